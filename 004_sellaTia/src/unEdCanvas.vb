@@ -1,0 +1,736 @@
+Option Strict Off
+Option Explicit On
+
+Imports unEd.TypeLib
+
+Partial Friend Class unEdCanvas
+
+    Public Event RefreshListOfTables As RefreshListOfTablesEventHandler
+    Public Event ReSetWorkingMode As ReSetWorkingModeEventHandler
+
+    Private _mMemBmp As Bitmap
+
+    'draw
+    Private _mvarZoomRect As Rectangle
+    Private _mvarMarginXY As Point
+    Private _mdblScaleRate As Double
+    Private _mdblCurrentScale As Double
+
+    'draw
+    Private _mNoPixelsInMM As Double
+
+
+    'string list canvas table
+    Private _mListOfTableNames As New List(Of structCanvasTable)
+    Private _m_list_of_names As New List(Of String)
+
+    'working mode
+    Private _mvarWorkingMode As enumWorkingMode
+
+    'snap
+    Private _mSnapModePoint As Boolean = False
+    Private _mSnapModeLine As Boolean = False
+    Private _mSnapModePerpendicular As Boolean = False
+    Private _mSnapTableName As String = ""
+    Private _mSnapIndex As Integer = -1
+    Private _mSnapPoint As New unEdPoint
+    'zde je ulozen bod na kterem se zrovna nachazi kurzor mysi v te dobe mouse up a mouse move
+
+    'selected
+    'in processing of moving feature
+    Private _mEditedTable As String = String.Empty
+
+    Private _mEditedSubType As Integer = -999999
+
+    'Editing
+    Private _mListOfEditedObjects As List(Of structEditedObject)
+
+    'now are pens created in unedcanvas initializer() and then used
+    Private _mEditInnerPen As Pen
+    Private _mEditBrush As Brush
+    Private _mEditSimplePen As Pen
+    Private _mEditOuterPen As Pen
+
+    'helper variables (because of flickering of screen)
+    Private _mHlpZoom As Rectangle
+
+    Private _mHlpMousePointer As Cursor
+
+    'Editing (add object line) - vynuti zadani atributu pro prvni a posledni bod zvolene vrstvy
+    Private _mFromFeature As String = ""
+    Private _mFromFeatureID As String = ""
+    Private _mToFeature As String = ""
+    Private _mToFeatureID As String = ""
+
+    'specialedit (first selected and second selected object)
+    Private _mFirstSelectedTable As String = ""
+    Private _mFirstSelectedIndex As Integer = -1
+
+    Private _mFirstSecondPart As Integer = -1
+    Private _mSecondSelectedTable As String = ""
+    Private _mSecondSelectedIndex As Integer = -1
+
+    Private _mJustEditedTable As String = ""
+    Private _mJustEditedIndex As Integer = -1
+
+    'pokud je v prubehu spusteni funkce - aby mohla byt spusteno opakovane
+    Private _mProcessingData As Boolean = False
+
+    Public Sub New()
+        MyBase.New()
+
+        Try
+
+            _mProcessingData = False
+
+            _mvarZoomRect = My.Computer.Screen.Bounds
+
+            ' The off-screen bitmap is as large as the primary screen's bounds and is never
+            ' resized here. Paint copies it unscaled at 0,0, so a picture box larger than the
+            ' screen shows nothing past the bitmap's edge.
+            _mMemBmp = New Bitmap(My.Computer.Screen.Bounds.Width, My.Computer.Screen.Bounds.Height)
+
+            _mvarMarginXY.X = 0
+            _mvarMarginXY.Y = 0
+            _mvarWorkingMode = enumWorkingMode.ZoomNone
+
+            _mdblCurrentScale = 1000
+
+            _mNoPixelsInMM = unEdMain.Get_NoPXInMM_X(Nothing)
+
+            _mListOfTableNames.Clear()
+            _m_list_of_names.Clear()
+
+            _mListOfEditedObjects = New List(Of structEditedObject)
+
+            _mEditInnerPen = New Pen(Color.LightGreen, 2)
+            _mEditBrush = New SolidBrush(_mEditInnerPen.Color)
+            _mEditSimplePen = New Pen(Color.Red, 1)
+
+            _mEditOuterPen = New Pen(_mEditSimplePen.Color, (2 + _mEditInnerPen.Width))
+            With _mEditOuterPen
+                ' The outer pen is 2 + 2 = 4 px wide, so this array is {0, 0.25, 0.75, 1}. That
+                ' draws two 1 px red bands with a 2 px gap, exactly the width of the green inner
+                ' pen. Drawing the inner pen over the same path gives a green line with a red
+                ' outline. Changing either width keeps the gap matched only while the 2 + inner
+                ' width formula is kept.
+                .CompoundArray = New Single() {0, (1 / _mEditOuterPen.Width), (1 - (1 / _mEditOuterPen.Width)), 1}
+                .DashStyle = System.Drawing.Drawing2D.DashStyle.Solid
+                .DashCap = System.Drawing.Drawing2D.DashCap.Round
+                .DashStyle = System.Drawing.Drawing2D.DashStyle.Solid
+                .MiterLimit = 0
+            End With
+
+        Catch ex As Exception
+            unEdMain.GlobalWriteError("unEdCanvas:New", ex, "", "unEd")
+        End Try
+
+    End Sub
+
+    'sets and gets
+    
+    Friend Property ScaleRate() As Double
+        Get
+            ScaleRate = _mdblScaleRate
+        End Get
+        Set(ByVal Value As Double)
+            _mdblScaleRate = Value
+        End Set
+    End Property
+    
+    Friend Property MarginXY() As Point
+        Get
+            MarginXY = _mvarMarginXY
+        End Get
+        Set(ByVal Value As Point)
+            _mvarMarginXY = Value
+        End Set
+    End Property
+    
+    Friend Property ZoomRect() As Rectangle
+        Get
+            ZoomRect = _mvarZoomRect
+        End Get
+        Set(ByVal Value As Rectangle)
+            _mvarZoomRect = Value
+        End Set
+    End Property
+
+    Friend Property WorkingMode() As enumWorkingMode
+        Get
+            WorkingMode = _mvarWorkingMode
+        End Get
+        Set(ByVal Value As enumWorkingMode)
+            _mvarWorkingMode = Value
+        End Set
+    End Property
+    
+    Friend Property Tables() As List(Of structCanvasTable)
+        Get
+            Tables = _mListOfTableNames
+        End Get
+        Set(ByVal Value As List(Of structCanvasTable))
+            _mListOfTableNames = Value
+
+            ' The list of visible names is rebuilt only here and in TableAdd/TableRemove. The list
+            ' is taken by reference, so later changes the caller makes to Show flags in it are not
+            ' reflected in the visible names.
+            _m_list_of_names.Clear()
+            For Each oObj In _mListOfTableNames
+                If oObj.Show = True Then
+                    _m_list_of_names.Add(oObj.Name)
+                End If
+            Next
+        End Set
+    End Property
+
+    Friend Property SnapModePoint() As Boolean
+        Get
+            SnapModePoint = _mSnapModePoint
+        End Get
+        Set(ByVal Value As Boolean)
+            _mSnapModePoint = Value
+        End Set
+    End Property
+   
+    Friend Property SnapModeLine() As Boolean
+        Get
+            SnapModeLine = _mSnapModeLine
+        End Get
+        Set(ByVal Value As Boolean)
+            _mSnapModeLine = Value
+            ' Perpendicular snap is bound to line snap: turning line snap off clears it. Setting
+            ' SnapModePerpendicular does not turn line snap on.
+            If _mSnapModeLine = False Then
+                _mSnapModePerpendicular = False
+            End If
+        End Set
+    End Property
+    
+    Friend Property SnapModePerpendicular() As Boolean
+        Get
+            SnapModePerpendicular = _mSnapModePerpendicular
+        End Get
+        Set(ByVal Value As Boolean)
+            _mSnapModePerpendicular = Value
+        End Set
+
+    End Property
+
+    Friend Sub MouseDown(ByVal picPic As PictureBox, ByVal e As MouseEventArgs)
+        Try
+            'samotne mouse move se bude zaujimat o zoomrect, markeryplan a markerscreen
+
+            'v pripade, ze je v prubehu spousteni procedury unedmain._unedcanvas._mprocessingdata =true - nemuze se
+            'pustit dalsi instance
+            If _mProcessingData = True Then Exit Sub
+
+            If e.Button = Windows.Forms.MouseButtons.Left Then
+                Select Case _mvarWorkingMode
+
+                    Case enumWorkingMode.ZoomIn
+                        MouseDown_ZoomIn(picPic, e.Location.X, e.Location.Y)
+
+                    Case enumWorkingMode.ZoomPan
+                        MouseDown_ZoomPan(picPic, e.Location.X, e.Location.Y)
+
+                End Select
+
+            ElseIf e.Button = Windows.Forms.MouseButtons.Middle Then
+                MouseDown_ZoomPan(picPic, e.Location.X, e.Location.Y)
+            End If
+        Catch ex As Exception
+            unEdMain.GlobalWriteError("unEdCanvas:MouseDown", ex, "", "unEd")
+        End Try
+    End Sub
+
+    Friend Sub MouseUp(ByVal picPic As PictureBox, ByVal e As MouseEventArgs, _
+                       ByRef info_status As ToolStripStatusLabel)
+
+        Try
+            'v pripade, ze je v prubehu spousteni procedury unedmain._unedcanvas._mprocessingdata =true - nemuze se
+            'pustit dalsi instance
+            If _mProcessingData = True Then Exit Sub
+
+            Dim sol As Boolean = False
+            Dim pozice As New unEdPoint
+
+            'vypocte souradnice, na kterych je provedeno MouseUp
+            unEdGraphicObject.RecalculatePixelsToUnits(e.Location.X, e.Location.Y, pozice.X, pozice.Y, _mvarZoomRect, _mvarMarginXY, _mdblScaleRate)
+
+            'vyhraceni pouze shift
+            If ListOfPlugins.Count > 0 AndAlso _mListOfTableNames.Count > 0 AndAlso bMouseUpShiftKeyShowProperties <> My.Computer.Keyboard.ShiftKeyDown Then
+
+                For i = 0 To ListOfPlugins.Count - 1
+                    ' Plugins receive the scale rate multiplied by 100, not the raw value.
+                    sol = ListOfPlugins(i).Event_MouseUp(picPic, e, _mvarWorkingMode, 100 * _mdblScaleRate, pozice, _m_list_of_names)
+                    If sol = True Then Exit For
+                Next i
+
+            End If
+
+            If sol = False Then
+
+                'pokud je nastaveno to plugin, pak neprovede dale nic
+
+                If e.Button = System.Windows.Forms.MouseButtons.Left Then
+                    Select Case _mvarWorkingMode
+
+                        Case enumWorkingMode.ZoomIn
+                            MouseUp_ZoomIn(picPic)
+
+                        Case enumWorkingMode.ZoomOut
+                            ' A click in ZoomOut mode zooms out the same way as the minus key. It
+                            ' is centred on the current view, not on the click point.
+                            PreviewKeyDown(picPic, Keys.Subtract)
+
+                        Case enumWorkingMode.ZoomPan
+                            MouseUp_ZoomPan(picPic, e.Location.X, e.Location.Y)
+
+                        Case enumWorkingMode.FeatureInfo
+                            MouseUp_FeatureInfo(picPic, pozice)
+
+                        Case enumWorkingMode.InfoMeasure
+                            MouseUp_InfoMeasure(picPic, pozice, info_status)
+
+                        Case enumWorkingMode.SelectFeature, enumWorkingMode.SelectFeatureAddToOther, _
+                             enumWorkingMode.SelectFeatureAddToEndOfOther, enumWorkingMode.SelectFeatureMakeDifference
+                            MouseUp_Select(picPic, pozice)
+
+                        Case enumWorkingMode.SelectFeatureByPolygon
+                            MouseUp_SelectByPolygon(picPic, pozice)
+
+                        Case enumWorkingMode.SelectFeatureMove
+                            MouseUp_SelectedMove(picPic, pozice)
+
+                        Case enumWorkingMode.AddNew
+                            MouseUp_AddNew(picPic, pozice)
+
+                        Case enumWorkingMode.Delete
+                            MouseUp_Delete(picPic, pozice)
+
+                        Case enumWorkingMode.Edit
+                            MouseUp_Edit(picPic, pozice)
+
+                        Case enumWorkingMode.EditVertex, enumWorkingMode.GeomSplitPart
+                            MouseUp_Edit_Vertex(picPic, pozice)
+
+                        Case enumWorkingMode.SpecEditConnectBottom, _
+                             enumWorkingMode.SpecEditConnectLeft, enumWorkingMode.SpecEditConnectRight, _
+                             enumWorkingMode.SpecEditConnectTop
+                            MouseUp_SpecEdit_FirstSecond(picPic, pozice)
+
+                    End Select
+
+                ElseIf e.Button = Windows.Forms.MouseButtons.Right Then
+                    Select Case _mvarWorkingMode
+                        Case enumWorkingMode.InfoMeasure
+                            ' A right click sends a NaN point, which the measure and polygon
+                            ' handlers receive instead of a real position.
+                            MouseUp_InfoMeasure(picPic, New unEdPoint(Double.NaN, Double.NaN, Double.NaN), info_status)
+
+                        Case enumWorkingMode.SelectFeatureByPolygon
+                            MouseUp_SelectByPolygon(picPic, New unEdPoint(Double.NaN, Double.NaN, Double.NaN))
+                    End Select
+                ElseIf e.Button = Windows.Forms.MouseButtons.Middle Then
+                    MouseUp_ZoomPan(picPic, e.Location.X, e.Location.Y)
+                End If
+            End If
+
+        Catch ex As Exception
+            unEdMain.GlobalWriteError("unEdCanvas:MouseUp", ex, "", "unEd")
+        End Try
+    End Sub
+
+    Friend Sub MouseMove(ByVal picPic As PictureBox, ByVal e As MouseEventArgs, _
+                         ByRef coor_status As ToolStripStatusLabel, ByRef info_status As ToolStripStatusLabel)
+        Dim _dr As Graphics
+        Dim _snaped As Boolean
+
+        Try
+            'zaskrtneto pokud je v prubehu jakychkoliv zmen!!!!
+            If _mProcessingData = True Then Exit Sub
+
+            Dim _location_uc As New unEdPoint
+
+            'vypocte souradnice, na kterych je provedeno MouseMove
+            unEdGraphicObject.RecalculatePixelsToUnits(e.Location.X, e.Location.Y, _location_uc.X, _location_uc.Y, _mvarZoomRect, _mvarMarginXY, _mdblScaleRate)
+
+            coor_status.Text = String.Format("x={0:f2} y={1:f2}", _location_uc.X, _location_uc.Y)
+            coor_status.Invalidate()
+
+            ' Drawing during a move goes straight to the screen, not into _mMemBmp. The next Paint
+            ' from the memory bitmap wipes it.
+            _dr = picPic.CreateGraphics
+
+            If e.Button = Windows.Forms.MouseButtons.None Then
+                ' The snap search runs before the mode handler so the handler can use the current
+                ' snap point.
+                MouseMove_Snap(_dr, _location_uc)
+                _snaped = False
+
+                'specialní funkce v módech kam nekcreslí snap navíc
+                Select Case _mvarWorkingMode
+
+                    Case enumWorkingMode.InfoMeasure
+                        _snaped = MouseMove_InfoMeasure(_dr, _location_uc, info_status)
+
+                    Case enumWorkingMode.SelectFeatureByPolygon
+                        _snaped = MouseMove_SelectByPolygon(_dr, e.Location.X, e.Location.Y)
+
+                    Case enumWorkingMode.SelectFeatureMove
+                        _snaped = MouseMove_SelectedMove(_dr, _location_uc)
+
+                    Case enumWorkingMode.AddNew
+                        _snaped = MouseMove_AddNew(_dr, _location_uc)
+
+                    Case enumWorkingMode.Edit, enumWorkingMode.EditVertex, enumWorkingMode.GeomSplitPart
+                        _snaped = MouseMove_Edit(_dr, _location_uc)
+                End Select
+                ' The snap marker is drawn here only when the mode handler did not already draw
+                ' it.
+                MouseMove_DrawSnap(_dr, Not _snaped)
+            Else
+                If e.Button = Windows.Forms.MouseButtons.Left Then
+
+                    Select Case _mvarWorkingMode
+
+                        Case enumWorkingMode.ZoomIn
+                            MouseMove_ZoomIn(_dr, e.Location.X, e.Location.Y)
+
+                        Case enumWorkingMode.ZoomPan
+                            MouseMove_ZoomPan(_dr, e.Location.X, e.Location.Y)
+
+                    End Select
+
+                ElseIf e.Button = Windows.Forms.MouseButtons.Right Then
+
+                ElseIf e.Button = Windows.Forms.MouseButtons.Middle Then
+                    MouseMove_ZoomPan(_dr, e.Location.X, e.Location.Y)
+
+                End If
+            End If
+
+            'Pokud je z nejake duvodu na markru kresleny snap, pak ktere funkce vykonaji, pak při dragging potom je vymaze,
+            'aby to nezustalo v okne. ale jen pokud je snap zaskrtnuty
+            'tzn pro tyto - mm_snap, mm_infomeasure, mm_selectbypolygon, mm_editmove
+
+            _dr.Dispose()
+
+        Catch ex As Exception
+            unEdMain.GlobalWriteError("unEdCanvas:MouseMove", ex, "", "unEd")
+        End Try
+    End Sub
+
+    Friend Sub MouseWheel(ByVal picPic As PictureBox, ByVal delta As Integer, ByVal x As Integer, ByVal y As Integer)
+        Dim _servis As unEdServis
+
+        Dim _old_mouse_location As Point
+        Dim _posunX As Single
+        Dim _posunY As Single
+        Dim _xsm As Integer
+        Dim _xse As Integer
+        Dim _ysm As Integer
+        Dim _yse As Integer
+
+        If _mProcessingData = True Then Exit Sub
+        _servis = New unEdServis
+        _servis.SetCursor(Cursors.WaitCursor)
+        _servis.StatusValue("Překresluji ...")
+        ' cely zoomrect posunout a
+        Try
+            ' A zero scale rate would divide by zero in the pixel/unit conversions below, so the
+            ' wheel does nothing then.
+            If _mdblScaleRate <> 0 Then
+                ' One wheel notch moves the view edges by one fifth of its width. For example, a
+                ' width of 1000 units gives a step of 200. Only the X step is used, for both axes.
+                _posunX = Math.Abs((_mvarZoomRect.Right - _mvarZoomRect.Left) / 5)
+                _posunY = 0
+                'ROZDIL MUSI BYT - JAKY JE ROZDIL MEZI CENTREM OBRAZOVKY A NADOLU XY, AT ZOOMUJE OKOLO NEJ AC SE SPRAVNE UMISTI DO MATICE, TAK POTOM I PRO X
+                _old_mouse_location.X = _mvarZoomRect.Left + ((x - _mvarMarginXY.X) / _mdblScaleRate)
+                _old_mouse_location.Y = _mvarZoomRect.Top - ((y - _mvarMarginXY.Y) / _mdblScaleRate)
+
+                If delta < 0 Then
+                    'vzdalujeme - scale mensi
+                    unEdGraphicObject.ChangeZoomByValue(CInt(-1 * _posunX), CInt(-1 * _posunX), CInt(_posunX), CInt(_posunX), _mvarZoomRect)
+                Else
+                    'priblizujeme - scale vetsi
+                    unEdGraphicObject.ChangeZoomByValue(CInt(_posunX), CInt(_posunX), CInt(-1 * _posunX), CInt(-1 * _posunX), _mvarZoomRect)
+                End If
+                ' The scale must be recalculated for the new rectangle before the shift below,
+                ' which converts with the new rate.
+                ScaleRateRecalcul(picPic.Width, picPic.Height, picPic.CreateGraphics, 0)
+                _xsm = _mvarZoomRect.Left
+                _ysm = _mvarZoomRect.Top
+                _xse = _mvarZoomRect.Right
+                _yse = _mvarZoomRect.Bottom
+                ' _posunX/_posunY now hold where the old map point would land in pixels at the new
+                ' scale. Their difference from the cursor, converted back to units, moves all four
+                ' edges. The point under the cursor therefore stays put while zooming.
+                _posunX = _mvarMarginXY.X + ((_old_mouse_location.X - _xsm) * _mdblScaleRate)
+                _posunY = _mvarMarginXY.Y + ((_ysm - _old_mouse_location.Y) * _mdblScaleRate)
+                _xse = _xse + ((_posunX - x) / _mdblScaleRate)
+                _ysm = _ysm - ((_posunY - y) / _mdblScaleRate)
+                _xsm = _xsm + ((_posunX - x) / _mdblScaleRate)
+                _yse = _yse - ((_posunY - y) / _mdblScaleRate)
+                _mvarZoomRect = Rectangle.FromLTRB(_xsm, _ysm, _xse, _yse)
+
+                Redraw(picPic.Width, picPic.Height, 0, Nothing, False)
+                picPic.Refresh()
+
+            End If
+
+        Catch ex As Exception
+            unEdMain.GlobalWriteError("unEdCanvas:MouseWheel", ex, "", "unEd")
+        Finally
+            _servis.ClearStatus()
+
+        End Try
+
+    End Sub
+
+    Friend Sub PreviewKeyDown(ByVal picPic As PictureBox, ByVal KeyCode As Keys)
+        Dim _refresh_redraw As Boolean
+        Dim _max_value As Integer
+
+        Try
+            If _mProcessingData = True Then Exit Sub
+            _refresh_redraw = True
+
+            ' Keyboard steps are one tenth of the view width. For example, a width of 5000 units
+            ' pans or zooms by 500.
+            _max_value = CInt(Math.Abs((_mvarZoomRect.Right - _mvarZoomRect.Left) / 10))
+
+            Select Case KeyCode
+                Case Keys.Escape
+                    If _mvarWorkingMode = enumWorkingMode.AddNew Then
+                        ' In AddNew, Escape is passed to AddNew, which redraws as needed. The
+                        ' generic redraw below is skipped.
+                        AddNew(picPic)
+                        _refresh_redraw = False
+
+                    ElseIf _mvarWorkingMode = enumWorkingMode.Edit Then
+                        'deselect all vertex now selected
+
+                        If _mListOfEditedObjects.Count > 0 Then
+
+                            For i = 0 To _mListOfEditedObjects.Count - 1
+                                ' The list holds structures, so each item is copied out, changed
+                                ' and written back. Changing the copy alone would leave the list
+                                ' unchanged.
+                                Dim _edited As structEditedObject = _mListOfEditedObjects(i)
+                                _edited.EditedVertex = -1
+                                _mListOfEditedObjects(i) = _edited
+                            Next
+
+                        End If
+
+                    Else
+                        ' In any other mode, Escape drops back to ZoomNone.
+                        _mvarWorkingMode = enumWorkingMode.ZoomNone
+                        RefreshWorkingMode(picPic)
+                        picPic.Refresh()
+                        _refresh_redraw = False
+                    End If
+
+                    'zoom out
+                Case Keys.Next, Keys.Subtract
+                    unEdGraphicObject.ChangeZoomByValue(-1 * _max_value, -1 * _max_value, _max_value, _max_value, _mvarZoomRect)
+
+                    'zoom in
+                Case Keys.Prior, Keys.Add
+                    unEdGraphicObject.ChangeZoomByValue(_max_value, _max_value, -1 * _max_value, -1 * _max_value, _mvarZoomRect)
+
+                Case Keys.Down
+                    unEdGraphicObject.ChangeZoomByValue(0, -1 * _max_value, 0, -1 * _max_value, _mvarZoomRect)
+                
+                Case Keys.Up
+                    unEdGraphicObject.ChangeZoomByValue(0, _max_value, 0, _max_value, _mvarZoomRect)
+                
+                Case Keys.Left
+                    unEdGraphicObject.ChangeZoomByValue(-1 * _max_value, 0, -1 * _max_value, 0, _mvarZoomRect)
+                
+                Case Keys.Right
+                    unEdGraphicObject.ChangeZoomByValue(_max_value, 0, _max_value, 0, _mvarZoomRect)
+                
+                Case Keys.Enter
+                    'zoom all
+                    unEdGraphicObject.ZoomAll(_mListOfTableNames, _mvarZoomRect)
+
+                Case Else
+
+                    ' Unhandled keys must not trigger the full Redraw.
+                    _refresh_redraw = False
+
+            End Select
+
+            If _refresh_redraw = True Then
+                Redraw(picPic.Width, picPic.Height, 0, Nothing, False)
+                picPic.Refresh()
+            End If
+
+        Catch ex As Exception
+            unEdMain.GlobalWriteError("unEdCanvas:PreviewKeyDown", ex, "", "unEd")
+        End Try
+    End Sub
+
+    Friend Sub Paint(ByVal sender As Object, ByVal e As PaintEventArgs)
+        ' Tell the PictureBox control to perform its update.
+        Try
+            With e.Graphics
+                ' SourceCopy with nearest-neighbour and no smoothing copies the bitmap pixels as
+                ' they are, with no blending or resampling.
+                .CompositingMode = Drawing2D.CompositingMode.SourceCopy
+                .CompositingQuality = Drawing2D.CompositingQuality.AssumeLinear
+                .SmoothingMode = Drawing2D.SmoothingMode.None
+                .InterpolationMode = Drawing2D.InterpolationMode.NearestNeighbor
+                .TextRenderingHint = Drawing.Text.TextRenderingHint.SystemDefault
+                .PixelOffsetMode = Drawing2D.PixelOffsetMode.HighSpeed
+            End With
+
+            e.Graphics.DrawImageUnscaled(_mMemBmp, 0, 0)
+
+        Catch ex As Exception
+            unEdMain.GlobalWriteError("unEdCanvas:Paint", ex, "", "unEd")
+        End Try
+    End Sub
+
+    Friend Sub Copy(ByVal obj As unEdCanvas)
+        Dim _stru As structCanvasTable
+
+        If Not obj Is Nothing Then
+            ' The bitmap is cloned so the two canvases do not draw into the same image.
+            _mMemBmp = CType(CType(obj._mMemBmp, Bitmap).Clone, Bitmap)
+            _mvarZoomRect = obj._mvarZoomRect
+            _mvarMarginXY = obj._mvarMarginXY
+            _mdblScaleRate = obj._mdblScaleRate
+            _mdblCurrentScale = obj._mdblCurrentScale
+
+            ' Names and tables from the source are appended to this canvas's lists without
+            ' clearing them first. The lists are cleared only when the source list is empty.
+            If obj._m_list_of_names.Count > 0 Then
+                For i = 0 To obj._m_list_of_names.Count - 1
+                    _m_list_of_names.Add(obj._m_list_of_names(i))
+                Next
+            Else
+                _m_list_of_names.Clear()
+            End If
+
+            If obj._mListOfTableNames.Count > 0 Then
+                For i = 0 To obj._mListOfTableNames.Count - 1
+
+                    With _stru
+                        .DrawAsDefault = obj._mListOfTableNames(i).DrawAsDefault
+                        .DrawDirectionArrow = obj._mListOfTableNames(i).DrawDirectionArrow
+                        .DrawingPosition = obj._mListOfTableNames(i).DrawingPosition
+                        .DrawVertexes = obj._mListOfTableNames(i).DrawVertexes
+                        .Name = obj._mListOfTableNames(i).Name
+                        .Show = obj._mListOfTableNames(i).Show
+                        .SnapMouse = obj._mListOfTableNames(i).SnapMouse
+                        .ThematicMapName = obj._mListOfTableNames(i).ThematicMapName
+
+                        ' _stru is a structure, so Add stores a copy and reusing _stru on the next
+                        ' pass does not change earlier entries.
+                        _mListOfTableNames.Add(_stru)
+                    End With
+
+                Next i
+            Else
+                _mListOfTableNames.Clear()
+            End If
+        End If
+    End Sub
+
+    Friend Sub TableAdd(ByVal strTableName As String, _
+                Optional ByVal show As Boolean = True, _
+                Optional ByVal snap_mouse As Boolean = False, _
+                Optional ByVal draw_vertex As Boolean = False, _
+                Optional ByVal draw_default As Boolean = False, _
+                Optional ByVal draw_direction_array As Boolean = False, _
+                Optional ByVal thematic_name As String = "")
+        Dim _candidate As New structCanvasTable
+        Dim _exist As Boolean
+
+        Try
+            _exist = False
+
+            With _candidate
+                .Name = strTableName
+                .Show = show
+                .SnapMouse = snap_mouse
+                .DrawVertexes = draw_vertex
+                .DrawAsDefault = draw_default
+                .DrawDirectionArrow = draw_direction_array
+                .ThematicMapName = thematic_name
+            End With
+
+            For Each it In _mListOfTableNames
+                ' Names are matched case-sensitively. An existing table keeps its old flags: the
+                ' new options are ignored.
+                If String.Equals(it.Name, strTableName) Then
+                    _exist = True
+                    Exit For
+                End If
+
+            Next
+
+            If _exist = False Then
+                _mListOfTableNames.Add(_candidate)
+            End If
+
+            ' The visible-names list is checked separately. A table already present with Show
+            ' False that is added again with show True becomes visible in the names list while its
+            ' entry still says Show False.
+            If _m_list_of_names.Contains(strTableName) = False Then
+                'jestli se bude zobrazovat
+                If show = True Then
+                    _m_list_of_names.Add(strTableName)
+                End If
+            End If
+
+        Catch ex As Exception
+            unEdMain.GlobalWriteError("unEdCanvas:TableAdd", ex, "", "unEd")
+        End Try
+    End Sub
+
+    Friend Sub TableRemove(ByVal strTableName As String)
+        Try
+            If _mListOfTableNames.Count > 0 Then
+                For Each vn In _mListOfTableNames
+                    If String.Equals(vn.Name, strTableName) Then
+                        ' Exit For right after Remove is required, because continuing a For Each
+                        ' over a modified List throws. Only the first matching entry is removed.
+                        _mListOfTableNames.Remove(vn)
+                        Exit For
+                    End If
+                Next
+            End If
+
+            If _m_list_of_names.Contains(strTableName) = True Then
+                _m_list_of_names.Remove(strTableName)
+            End If
+
+        Catch ex As Exception
+            unEdMain.GlobalWriteError("unEdCanvas:TableRemove", ex, "", "unEd")
+        End Try
+
+
+    End Sub
+
+
+    Friend Function GetImage(ByVal px_width As Integer, ByVal px_height As Integer) As System.Drawing.Image
+        Dim bmp As New Bitmap(px_width, px_height)
+        Dim pac_img As Graphics = Graphics.FromImage(bmp)
+        ' The rectangle has the memory bitmap's own size, so the image is cropped or padded to
+        ' px_width by px_height, not scaled. The caller owns and must dispose the returned bitmap.
+        Dim pic_rect As Rectangle = Rectangle.FromLTRB(0, 0, _mMemBmp.Width, _mMemBmp.Height)
+
+        pac_img.DrawImage(_mMemBmp, pic_rect)
+
+        pac_img.Dispose()
+
+        Return bmp
+
+    End Function
+
+End Class

@@ -1,0 +1,25 @@
+namespace sellaTia.Common
+{
+    /// <summary>
+    /// Numeric values are set explicitly; keep them stable if they are stored or compared.
+    /// </summary>
+    public enum enumDataType
+    {
+        Geometry = 1,
+        dHQ = 2,
+        HQ = 3,
+        TimeSeries = 4,
+        TimePattern = 5
+    }
+
+    public enum enumWKBGeometry
+    {
+        /// <summary>
+        /// -1 means the geometry type has not been assigned.
+        /// </summary>
+        WKBNotSet = -1,
+        WKBPoint = 1,
+        WKBLineString = 2,
+        WKBPolygon = 3
+    }
+}

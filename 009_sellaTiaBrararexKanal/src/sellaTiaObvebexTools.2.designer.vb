@@ -1,0 +1,4 @@
+Partial Class sellaTiaObvebexTools
+    Inherits System.Windows.Forms.Form
+
+End Class
