@@ -1,4 +1,4 @@
-Imports unEd.TypeLib
+Imports sellaTia.TypeLib
 
 ''' <summary>
 ''' Holds the raw records of the three files in 1-based arrays until FillTinData turns them into

@@ -1,4 +1,4 @@
-Imports unEd.TypeLib
+Imports sellaTia.TypeLib
 
 Partial Public Class unEdDMT
     Implements sellaTia.TypeLib.IPlugin

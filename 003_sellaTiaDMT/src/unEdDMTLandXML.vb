@@ -1,7 +1,7 @@
 Imports System
 Imports System.Xml
 Imports System.Windows.Forms
-Imports unEd.TypeLib
+Imports sellaTia.TypeLib
 ''' <summary>
 ''' Reads one TIN surface from a LandXML file into unEdDMTTin.ListOfPoints and ListOfTriangles.
 ''' </summary>

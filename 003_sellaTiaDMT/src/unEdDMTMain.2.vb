@@ -1,7 +1,7 @@
 Imports System.Reflection
 Imports System.Windows.Forms
 Imports sellaTia
-Imports unEd.TypeLib
+Imports sellaTia.TypeLib
 ''' <summary>
 ''' Shared service handle plus form localization, open-file dialog, number-text normalizing and
 ''' plane geometry helpers used by the other DMT modules.

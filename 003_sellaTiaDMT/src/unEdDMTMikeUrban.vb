@@ -3,7 +3,7 @@ Imports System.Data.OleDb
 Imports System.Reflection
 Imports System.Windows.Forms
 Imports System.Xml
-Imports unEd.TypeLib
+Imports sellaTia.TypeLib
 ''' <summary>
 ''' Fills missing manhole ground levels in the msm_Node table from the TIN currently held in
 ''' unEdDMTTin.

@@ -1,4 +1,4 @@
-Imports unEd.TypeLib
+Imports sellaTia.TypeLib
 
 ''' <summary>
 ''' Tool dialog working on the loaded terrain model (ListOfPoints and ListOfTriangles). It fills

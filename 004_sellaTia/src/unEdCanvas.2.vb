@@ -1,5 +1,5 @@
 Imports System.Drawing.Drawing2D
-Imports unEd.TypeLib
+Imports sellaTia.TypeLib
 
 Partial Friend Class unEdCanvas
 

@@ -1,7 +1,7 @@
 Option Strict Off
 Option Explicit On
 
-Imports unEd.TypeLib
+Imports sellaTia.TypeLib
 
 Partial Friend Class unEdCanvas
 

@@ -1,4 +1,4 @@
-Imports unEd.TypeLib
+Imports sellaTia.TypeLib
 
 ''' <summary>
 ''' Converts editor points to Clipper integer points scaled by 1000, so coordinates keep three

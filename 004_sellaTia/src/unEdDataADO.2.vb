@@ -7,7 +7,7 @@ Imports System.Collections.Generic
 Imports System.Data
 Imports System.Data.OleDb
 Imports WeifenLuo.WinFormsUI.Docking
-Imports unEd.TypeLib
+Imports sellaTia.TypeLib
 
 Partial Module unEdDataADO
 

@@ -5,7 +5,7 @@ Imports gdal = OSGeo.GDAL
 Imports ogrConst = OSGeo.OGR.Ogr
 Imports osr = OSGeo.OSR
 Imports ClipperLib
-Imports unEd.TypeLib
+Imports sellaTia.TypeLib
 
 Partial Module unEdDataADO
 

@@ -1,6 +1,6 @@
 Imports System.Text
 Imports System.Xml
-Imports unEd.TypeLib
+Imports sellaTia.TypeLib
 Imports sellaTia.Style
 ''' <summary>
 ''' Every reader and writer here logs its own exceptions through GlobalWriteError and does not

@@ -1,4 +1,4 @@
-Imports unEd.TypeLib
+Imports sellaTia.TypeLib
 Imports System.Data.OleDb
 
 Public Class unEdFrmAttribSynch

@@ -1,4 +1,4 @@
-Imports unEd.TypeLib
+Imports sellaTia.TypeLib
 
 Public Class unEdFrmCoorTransform
     Private hlp As HelpProvider

@@ -1,4 +1,4 @@
-Imports unEd.TypeLib
+Imports sellaTia.TypeLib
 
 Public Class unEdFrmJoin
     Private Sub unEdFrmJoin_Load(sender As Object, e As EventArgs) Handles MyBase.Load

@@ -84,7 +84,7 @@ Friend Class unEdFrmLabelDef
                         ' Only an existing annotation table switches the form to "existing". A
                         ' missing name, or one that belongs to another kind of table, stays in the
                         ' new-table box.
-                        If objTables.ContainsKey(.target_table) AndAlso objTables(.target_table).FeatureType = Global.unEd.TypeLib.enumFeatureType._AnnotationTable Then
+                        If objTables.ContainsKey(.target_table) AndAlso objTables(.target_table).FeatureType = Global.sellaTia.TypeLib.enumFeatureType._AnnotationTable Then
                             rabExisting.Checked = True
                             txtExisting.Text = .target_table
                             txtNew.Text = ""
@@ -259,7 +259,7 @@ Friend Class unEdFrmLabelDef
                             ' it.
                             MessageBox.Show(String.Format(UpdateLanguageOfItem("unEdFrmLabelDef.table_already_exist"), .target_table, vbNewLine), UpdateLanguageOfItem("message.error"), MessageBoxButtons.OK, MessageBoxIcon.Warning)
                         Else
-                            Call CreateNewTable(.target_table, objTables(.source_table).DataSet, Global.unEd.TypeLib.enumFeatureType._AnnotationTable)
+                            Call CreateNewTable(.target_table, objTables(.source_table).DataSet, Global.sellaTia.TypeLib.enumFeatureType._AnnotationTable)
                             Dim tableColumn(0) As DataColumn
                             ' UNEDID becomes the primary key of the new DataTable.
                             tableColumn(0) = objTables(.target_table).DataTable.Columns("UNEDID")
@@ -748,16 +748,16 @@ Friend Class unEdFrmLabelDef
             If feature_txt Is Nothing OrElse boolUpdateCoor Then
                 vertexes = New List(Of TypeLib.unEdPoint)
 
-                If src_feature.GraphicObject.Type = Global.unEd.TypeLib.enumGraphicObjectType.Polyline Then
+                If src_feature.GraphicObject.Type = Global.sellaTia.TypeLib.enumGraphicObjectType.Polyline Then
                     Dim positionOnLine As Integer = 0
                     ' The same positionOnLine is passed on to AngleOfLine, so the angle belongs to
                     ' the place where the label sits.
                     vertexes.Add(PointOnPolylineFromDistance(src_feature.GraphicObject.Vertexes, 50, positionOnLine, True))
                     orientation = AngleOfLine(src_feature.GraphicObject.Vertexes, positionOnLine, True)
-                ElseIf src_feature.GraphicObject.Type = Global.unEd.TypeLib.enumGraphicObjectType.Point Then
+                ElseIf src_feature.GraphicObject.Type = Global.sellaTia.TypeLib.enumGraphicObjectType.Point Then
                     vertexes.Add(New TypeLib.unEdPoint(src_feature.GraphicObject.Vertex(0)))
 
-                    Dim listConnectedFeatures As List(Of Global.unEd.TypeLib.IFeature) = GetListOfEdgeFeaturesConnectedToPointFeature(src_feature)
+                    Dim listConnectedFeatures As List(Of Global.sellaTia.TypeLib.IFeature) = GetListOfEdgeFeaturesConnectedToPointFeature(src_feature)
                     If Not listConnectedFeatures Is Nothing AndAlso listConnectedFeatures.Count > 0 Then
                         Dim positionOnLine As Integer = 0
 

@@ -1,4 +1,4 @@
-Imports unEd.TypeLib
+Imports sellaTia.TypeLib
 Friend Class unEdFrmMultiEdit
     Private hlp As HelpProvider
     Public Sub New()

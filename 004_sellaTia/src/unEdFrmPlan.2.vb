@@ -1,5 +1,5 @@
 Imports System.Math
-Imports unEd.TypeLib
+Imports sellaTia.TypeLib
 
 Partial Friend Class unEdFrmPlan
     Inherits WeifenLuo.WinFormsUI.Docking.DockContent

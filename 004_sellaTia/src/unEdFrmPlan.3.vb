@@ -1,7 +1,7 @@
 Imports System.Windows
 Imports System.Data.SQLite
 Imports OSGeo.GDAL
-Imports unEd.TypeLib
+Imports sellaTia.TypeLib
 
 Partial Friend Class unEdFrmPlan
     Inherits WeifenLuo.WinFormsUI.Docking.DockContent

@@ -1,6 +1,6 @@
 Option Strict On
 Option Explicit On
-Imports unEd.TypeLib
+Imports sellaTia.TypeLib
 
 Friend Class unEdFrmQuerySpace
 

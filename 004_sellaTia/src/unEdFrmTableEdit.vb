@@ -5,11 +5,11 @@ Imports System.Globalization.CultureInfo
 Imports unEd.unEdMain
 Imports unEd.unEdDeclare
 
-Imports unEd.TypeLib
-Imports unEd.TypeLib.ogr
-Imports unEd.TypeLib.ogr.FieldType
-Imports unEd.TypeLib.ogr.enumOGRFieldType
-Imports unEd.TypeLib.core
+Imports sellaTia.TypeLib
+Imports sellaTia.TypeLib.ogr
+Imports sellaTia.TypeLib.ogr.FieldType
+Imports sellaTia.TypeLib.ogr.enumOGRFieldType
+Imports sellaTia.TypeLib.core
 
 
 Friend Class unEdFrmTableEdit

@@ -1,5 +1,5 @@
 Imports System.Text.RegularExpressions
-Imports unEd.TypeLib
+Imports sellaTia.TypeLib
 
 ''' <summary>
 ''' This holds one GDAL raster: its map placement, a display bitmap, and for value grids the raw

@@ -1,7 +1,7 @@
 Option Strict Off
 Option Explicit On
 Imports VB = Microsoft.VisualBasic
-Imports unEd.TypeLib
+Imports sellaTia.TypeLib
 Imports OSGeo.GDAL
 Imports OSGeo.OGR
 Imports OSGeo.OSR

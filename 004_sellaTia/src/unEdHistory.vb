@@ -1,5 +1,5 @@
 Imports System.Data.SQLite
-Imports unEd.TypeLib
+Imports sellaTia.TypeLib
 Imports Microsoft.VisualBasic.ControlChars
 
 Module unEdHistory

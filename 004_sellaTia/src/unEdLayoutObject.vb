@@ -4,7 +4,7 @@ Imports System.Drawing.Printing
 Imports System.Runtime.InteropServices
 Imports SpireDoc = Spire.Doc
 Imports SpireXLS = Spire.Xls
-Imports unEd.TypeLib
+Imports sellaTia.TypeLib
 Imports System.IO
 
 ''' <summary>

@@ -1,5 +1,5 @@
 Imports System.IO
-Imports unEd.TypeLib
+Imports sellaTia.TypeLib
 Imports WeifenLuo.WinFormsUI.Docking
 
 ''' <summary>

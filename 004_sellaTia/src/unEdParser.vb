@@ -2,7 +2,7 @@ Imports System.Data
 
 Imports SpreadsheetGear
 
-Imports unEd.TypeLib
+Imports sellaTia.TypeLib
 
 ''' <summary>
 ''' Turns an attribute expression into text. First [column] tokens become the row's values, then

@@ -1,7 +1,7 @@
 Imports System.Data.OleDb
 
 
-Imports unEd.TypeLib
+Imports sellaTia.TypeLib
 
 ''' <summary>
 ''' Holds one plan's name, window and visible zoom rectangle, layout-only flag, EPSG code and

@@ -1,5 +1,5 @@
 Imports System.ComponentModel
-Imports unEd.TypeLib
+Imports sellaTia.TypeLib
 
 Module unEdProperiesEditor
 

@@ -5,7 +5,7 @@ Imports System.ComponentModel
 Imports System.Drawing.Design
 Imports System.Runtime.InteropServices
 
-Imports unEd.TypeLib
+Imports sellaTia.TypeLib
 
 
 ''' <summary>

@@ -1,6 +1,6 @@
 Option Explicit On
 
-Imports unEd.TypeLib
+Imports sellaTia.TypeLib
 
 ''' <summary>
 ''' Spatial selection between two tables held in objTables. Each public entry point picks a pair

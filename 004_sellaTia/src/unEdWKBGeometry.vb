@@ -1,4 +1,4 @@
-Imports unEd.TypeLib
+Imports sellaTia.TypeLib
 
 ''' <summary>
 ''' Encodes graphic objects as WKB with three coordinates and decodes any dimension. Every helper

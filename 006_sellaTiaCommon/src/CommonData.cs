@@ -1,7 +1,7 @@
 using System;
 using System.Collections.Generic;
 using System.Data;
-using unEd.TypeLib;
+using sellaTia.TypeLib;
 using sellaTia.Common;
 using WeifenLuo.WinFormsUI.Docking;
 

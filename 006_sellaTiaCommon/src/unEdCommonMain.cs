@@ -4,7 +4,7 @@ using System.Data;
 using System.IO;
 using System.Linq;
 using System.Reflection;
-using unEd.TypeLib;
+using sellaTia.TypeLib;
 using System.Windows.Forms;
 using System.Xml;
 using SpreadsheetGear;

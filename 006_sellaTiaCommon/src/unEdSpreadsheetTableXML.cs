@@ -7,7 +7,7 @@ using System.Linq;
 using System.Windows.Forms;
 using System.Xml;
 using sellaTia;
-using unEd.TypeLib;
+using sellaTia.TypeLib;
 
 namespace sellaTia.Common
 {

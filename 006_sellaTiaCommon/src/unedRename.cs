@@ -2,7 +2,7 @@ using System;
 using System.Data;
 using System.Windows.Forms;
 using System.Collections.Generic;
-using unEd.TypeLib;
+using sellaTia.TypeLib;
 
 namespace sellaTia.Common
 {

@@ -1,6 +1,6 @@
 Imports OSGeo
 Imports System.Collections.Generic
-Imports unEd.TypeLib
+Imports sellaTia.TypeLib
 
 Module unEdExportByGdal
 

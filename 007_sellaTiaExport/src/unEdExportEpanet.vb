@@ -2,7 +2,7 @@ Option Strict Off
 Option Explicit On
 
 Imports sellaTia
-Imports unEd.TypeLib
+Imports sellaTia.TypeLib
 Imports sellaTia.Common
 Imports System.Text
 

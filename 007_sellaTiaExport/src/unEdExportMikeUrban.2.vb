@@ -1,6 +1,6 @@
 Imports sellaTia.Common
 Imports sellaTia.Common.unWkbTools
-Imports unEd.TypeLib
+Imports sellaTia.TypeLib
 
 Imports System.Data.OleDb
 

@@ -2,7 +2,7 @@ Option Explicit On
 Option Strict On
 
 Imports System.Data.OleDb
-Imports unEd.TypeLib
+Imports sellaTia.TypeLib
 
 ''' <summary>
 ''' Export from unEdManager to MikeUrban

@@ -1,6 +1,6 @@
 Imports sellaTia
 Imports unEd.Math
-Imports unEd.TypeLib
+Imports sellaTia.TypeLib
 Imports System.Data.OleDb
 Partial Module unEdExportMikeUrban
 #Region "Export Curve"

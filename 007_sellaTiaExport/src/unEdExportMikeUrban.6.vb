@@ -1,4 +1,4 @@
-Imports unEd.TypeLib
+Imports sellaTia.TypeLib
 Imports System.Data
 Imports System.Data.OleDb
 Imports System.Math

@@ -2,7 +2,7 @@ Imports sellaTia
 Imports sellaTia.Common
 Imports System.Data
 Imports System.Data.OleDb
-Imports unEd.TypeLib
+Imports sellaTia.TypeLib
 
 Imports System.Text
 

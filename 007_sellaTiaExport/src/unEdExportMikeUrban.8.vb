@@ -1,6 +1,6 @@
 Imports System.IO
 Imports System.Xml
-Imports unEd.TypeLib
+Imports sellaTia.TypeLib
 Imports sellaTia.Common
 Imports sellaTia.Style
 

@@ -1,5 +1,5 @@
 Imports sellaTia.Common
-Imports unEd.TypeLib
+Imports sellaTia.TypeLib
 Imports Microsoft
 Imports System.Data.OleDb
 Imports System.Data.SqlClient

@@ -1,5 +1,5 @@
 Imports System.Xml
-Imports unEd.TypeLib
+Imports sellaTia.TypeLib
 
 Partial Module unEdExportMikeUrbanSimpleXML
 

@@ -1,7 +1,7 @@
 Imports System.Xml
 Imports sellaTia.Common
 Imports unEd.IO
-Imports unEd.TypeLib
+Imports sellaTia.TypeLib
 
 Partial Friend Module unEdExportMikeUrbanSimpleXML
 

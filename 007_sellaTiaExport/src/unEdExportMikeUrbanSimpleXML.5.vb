@@ -5,7 +5,7 @@ Option Infer Off
 Imports System.Data.OleDb
 Imports System.Math
 Imports System.Windows.Forms
-Imports unEd.TypeLib
+Imports sellaTia.TypeLib
 Imports sellaTia
 
 Partial Module unEdExportMikeUrbanSimpleXML

@@ -1,5 +1,5 @@
 Imports sellaTia
-Imports unEd.TypeLib
+Imports sellaTia.TypeLib
 
 Partial Friend Module unEdExportMikeUrbanSimpleXML
 

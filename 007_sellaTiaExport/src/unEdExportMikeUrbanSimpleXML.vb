@@ -1,7 +1,7 @@
 Imports System.IO
 Imports System.Text
 Imports System.Xml
-Imports unEd.TypeLib
+Imports sellaTia.TypeLib
 Imports sellaTia.Common
 Imports sellaTia.Common.Language
 Imports sellaTia.Common.Style

@@ -2,7 +2,7 @@ Option Strict Off
 Option Explicit On
 
 Imports System.Xml
-Imports unEd.TypeLib
+Imports sellaTia.TypeLib
 
 Friend Module unEdExportXML
 

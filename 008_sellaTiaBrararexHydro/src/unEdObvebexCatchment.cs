@@ -9,7 +9,7 @@ using System.Linq;
 
 using sellaTia;
 using sellaTia.Common;
-using unEd.TypeLib;
+using sellaTia.TypeLib;
 
 #endregion
 

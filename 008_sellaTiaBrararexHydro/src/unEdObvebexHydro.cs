@@ -1,6 +1,6 @@
 using System;
 using System.Collections.Generic;
-using unEd.TypeLib;
+using sellaTia.TypeLib;
 using System.Windows.Forms;
 using System.Drawing;
 using System.IO;

@@ -1,6 +1,6 @@
 #Region "imports"
 
-Imports unEd.TypeLib
+Imports sellaTia.TypeLib
 Imports sellaTia
 Imports System.Data
 Imports System.Math

@@ -1,4 +1,4 @@
-Imports unEd.TypeLib
+Imports sellaTia.TypeLib
 
 Partial Class unEdObvebexSelection
     Inherits System.Windows.Forms.Form

@@ -1,7 +1,7 @@
 Imports System.Data
 Imports System.Math
 
-Imports unEd.TypeLib
+Imports sellaTia.TypeLib
 Imports sellaTia.Common
 Imports SpreadsheetGear
 

@@ -1,7 +1,7 @@
 using System;
 using System.Collections.Generic;
 using System.Linq;
-using unEd.TypeLib;
+using sellaTia.TypeLib;
 using sellaTia.Common;
 
 namespace sellaTia.Brararex.Welratia

@@ -2,7 +2,7 @@ using System;
 using System.Collections.Generic;
 using System.Linq;
 using System.Data;
-using unEd.TypeLib;
+using sellaTia.TypeLib;
 using sellaTia.Common;
 
 namespace sellaTia.Brararex.Welratia

@@ -5,7 +5,7 @@ using System.Linq;
 using System.Data;
 using System.Windows.Forms;
 using sellaTia.Common;
-using unEd.TypeLib;
+using sellaTia.TypeLib;
 
 
 namespace sellaTia.Brararex.Welratia

@@ -4,7 +4,7 @@ using System.Data;
 using System.Linq;
 using System.Windows.Forms;
 using sellaTia;
-using unEd.TypeLib;
+using sellaTia.TypeLib;
 
 namespace sellaTia.Brararex.Welratia
 {

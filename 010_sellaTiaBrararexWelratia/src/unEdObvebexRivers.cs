@@ -1,7 +1,7 @@
 using System;
 using System.Collections.Generic;
 using System.Windows.Forms;
-using unEd.TypeLib;
+using sellaTia.TypeLib;
 
 namespace sellaTia.Brararex.Welratia
 {

@@ -6,7 +6,7 @@ using System.Windows.Forms;
 using System.Xml; // Pro XmlDocument
 
 using sellaTia;
-using unEd.TypeLib;
+using sellaTia.TypeLib;
 using sellaTia.LongProfile;
 
 namespace sellaTia.Brararex.Voda

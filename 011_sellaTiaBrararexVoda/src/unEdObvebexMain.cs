@@ -9,7 +9,7 @@ using System.Text;
 using System.Windows.Forms;
 using System.Xml;
 using sellaTia.Common;
-using unEd.TypeLib;
+using sellaTia.TypeLib;
 
 namespace sellaTia.Brararex.Voda
 {

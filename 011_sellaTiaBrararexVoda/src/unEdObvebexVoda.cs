@@ -5,7 +5,7 @@ using System.IO;
 using System.Collections.Generic;
 using System.Windows.Forms;
 using System.Drawing;
-using unEd.TypeLib;
+using sellaTia.TypeLib;
 
 
 namespace sellaTia.Brararex.Voda

@@ -1,5 +1,5 @@
 Imports System.Windows.Forms
-Imports unEd.TypeLib
+Imports sellaTia.TypeLib
 Imports System.IO
 Imports System.Data.OleDb
 

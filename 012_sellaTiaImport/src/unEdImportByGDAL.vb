@@ -2,7 +2,7 @@ Imports System.IO
 Imports OSGeo
 Imports OSGeo.OGR
 Imports OSGeo.GDAL
-Imports unEd.TypeLib
+Imports sellaTia.TypeLib
 Imports System.Data
 Imports System.Windows.Forms
 Imports System.Drawing.Drawing2D

@@ -1,4 +1,4 @@
-Imports unEd.TypeLib
+Imports sellaTia.TypeLib
 
 Module unEdImportGeomedia
     Friend Sub LoadGeomediaFeatures(ByVal dbCon As OleDb.OleDbConnection, _

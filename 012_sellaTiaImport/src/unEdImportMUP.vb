@@ -1,6 +1,6 @@
 Option Explicit On
 Option Strict On
-Imports unEd.TypeLib
+Imports sellaTia.TypeLib
 
 Module unEdImportMUP
 

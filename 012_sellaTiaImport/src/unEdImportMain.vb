@@ -1,6 +1,6 @@
 Imports System.Runtime.InteropServices
 Imports System.Xml
-Imports unEd.TypeLib
+Imports sellaTia.TypeLib
 
 Module unEdImportMain
 

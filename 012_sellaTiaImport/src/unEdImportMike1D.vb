@@ -2,7 +2,7 @@ Option Explicit On
 Option Strict On
 
 
-Imports unEd.TypeLib
+Imports sellaTia.TypeLib
 Imports System.IO
 
 

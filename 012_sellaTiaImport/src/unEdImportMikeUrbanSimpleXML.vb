@@ -1,4 +1,4 @@
-Imports unEd.TypeLib
+Imports sellaTia.TypeLib
 Imports System.Xml
 
 Module unEdImportMikeUrbanSimpleXML

@@ -1,5 +1,5 @@
 Imports System.Data.OleDb
-Imports unEd.TypeLib
+Imports sellaTia.TypeLib
 
 Module unEdImportObvebex3
 

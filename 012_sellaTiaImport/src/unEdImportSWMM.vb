@@ -1,6 +1,6 @@
 Option Strict Off
 
-Imports unEd.TypeLib
+Imports sellaTia.TypeLib
 Imports HydraVyp
 
 Module unEdImportSWMM

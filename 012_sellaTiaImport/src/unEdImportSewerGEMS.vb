@@ -1,6 +1,6 @@
 Imports System.Data.SQLite
 Imports HydraVyp.Profile
-Imports unEd.TypeLib
+Imports sellaTia.TypeLib
 
 ''' <summary>
 ''' modul je urcen pro import dat ze systemu Bentley SewerGEMS

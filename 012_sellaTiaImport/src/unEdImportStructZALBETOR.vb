@@ -1,5 +1,5 @@
 Imports ogr = OSGeo.OGR
-Imports unedtl = unEd.TypeLib
+Imports unedtl = sellaTia.TypeLib
 Imports sellaTia.Import.unEdImportMain
 Imports sellaTia.Import.unEdImportMath
 Imports sellaTia.Import.unEdImportMUP

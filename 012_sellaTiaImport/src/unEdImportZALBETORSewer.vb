@@ -1,4 +1,4 @@
-Imports unEd.TypeLib
+Imports sellaTia.TypeLib
 Imports sellaTia.Common
 Imports HydraVyp.Profile
 Imports System.Data.SQLite

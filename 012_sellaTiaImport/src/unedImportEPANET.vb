@@ -1,5 +1,5 @@
 Imports sellaTia.Common
-Imports unEd.TypeLib
+Imports sellaTia.TypeLib
 Imports System.IO
 Imports sellaTia.Import.unEdImportMain
 

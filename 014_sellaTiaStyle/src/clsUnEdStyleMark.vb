@@ -1,5 +1,5 @@
 Imports System.Drawing
-Imports unEd.TypeLib
+Imports sellaTia.TypeLib
 
 ''' <summary>
 ''' A single named mark with its drawing definition and font colour.

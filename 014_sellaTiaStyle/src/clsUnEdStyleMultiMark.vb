@@ -1,5 +1,5 @@
 Imports System.Drawing
-Imports unEd.TypeLib
+Imports sellaTia.TypeLib
 
 ''' <summary>
 ''' A named group of marks sharing one font colour.

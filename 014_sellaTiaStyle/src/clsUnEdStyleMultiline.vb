@@ -1,5 +1,5 @@
 Imports System.Drawing
-Imports unEd.TypeLib
+Imports sellaTia.TypeLib
 
 ''' <summary>
 ''' A named multiline: its lines plus the marks placed along it, sharing one font colour.

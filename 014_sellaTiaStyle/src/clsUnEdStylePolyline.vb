@@ -1,6 +1,6 @@
 Imports System.Drawing.Drawing2D
 
-Imports unEd.TypeLib
+Imports sellaTia.TypeLib
 
 ''' <summary>
 ''' Style of an open polyline: points and a pen, with no brush.

@@ -1,6 +1,6 @@
 Imports System.Drawing.Drawing2D
 
-Imports unEd.TypeLib
+Imports sellaTia.TypeLib
 
 ''' <summary>
 ''' Style of a filled shape: points drawn with a pen and filled with a brush.

@@ -2,7 +2,7 @@ Imports System
 Imports System.Collections.Generic
 Imports System.Drawing
 Imports System.Drawing.Drawing2D
-Imports unEd.TypeLib
+Imports sellaTia.TypeLib
 
 ''' <summary>
 ''' Circle style. It defaults to radius 5 at origin (0,0), a solid blue pen of width 1 and a

@@ -1,7 +1,7 @@
 Imports System
 Imports System.Drawing
 Imports System.Drawing.Drawing2D
-Imports unEd.TypeLib
+Imports sellaTia.TypeLib
 
 ''' <summary>
 ''' Wraps one GDI+ brush chosen by enumBrushType. NoBrush and SolidColor are both held as a

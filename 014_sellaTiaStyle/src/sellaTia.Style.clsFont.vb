@@ -2,7 +2,7 @@ Imports System
 Imports System.Drawing
 Imports System.Drawing.Text
 Imports System.Drawing.Drawing2D
-Imports unEd.TypeLib
+Imports sellaTia.TypeLib
 
 ''' <summary>
 ''' Stores font settings without units and builds a GDI+ Font in pixels on demand. Orientation

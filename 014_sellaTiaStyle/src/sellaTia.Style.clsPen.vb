@@ -2,7 +2,7 @@ Imports System
 Imports System.Collections.Generic
 Imports System.Drawing
 Imports System.Drawing.Drawing2D
-Imports unEd.TypeLib
+Imports sellaTia.TypeLib
 Imports System.Linq
 
 ''' <summary>

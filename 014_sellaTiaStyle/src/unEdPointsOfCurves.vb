@@ -1,5 +1,5 @@
 Imports System.Drawing
-Imports unEd.TypeLib
+Imports sellaTia.TypeLib
 
 Module unEdPointsOfCurves
     Public Sub GetPointsOf_SPLINE(ByRef tmpPB() As Point, ByRef OutXY() As Point)

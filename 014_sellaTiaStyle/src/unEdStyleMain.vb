@@ -4,7 +4,7 @@ Imports System.Drawing
 Imports System.Drawing.Imaging
 Imports System.Reflection
 Imports System.Windows.Forms
-Imports unEd.TypeLib
+Imports sellaTia.TypeLib
 
 
 Module unEdStyleMain

@@ -1,0 +1,6 @@
+Public Interface IExtends
+    Property Xmin As Double
+    Property Ymin As Double
+    Property Xmax As Double
+    Property Ymax As Double
+End Interface
