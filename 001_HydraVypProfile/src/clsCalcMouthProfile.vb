@@ -313,7 +313,7 @@ Public Class clsCalcMouthProfile
 
         Call Me.GetSR_Full(S, R)
 
-        Return modPressureFlow.GetValuesByWaterDepthAndSlopeAndLength(S, R, slope, length, H_in, H_out, V_in, hv_in, Q, V_out, hv_out, hm, hf)
+        Return modPressureFlow.GetValuesByWaterDepthAndSlopeAndLength(R, S, slope, length, H_in, H_out, V_in, hv_in, Q, V_out, hv_out, hm, hf)
     End Function
 
     ''' <summary>

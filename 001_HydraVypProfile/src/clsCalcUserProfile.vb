@@ -493,7 +493,7 @@ Public Class clsCalcUserProfile
 		Dim S As Double = 0
 		Dim R As Double = 0
 		GetSR_Full(S, R)
-		Return modPressureFlow.GetValuesByWaterDepthAndSlopeAndLength(S, R, slope, length, H_in, H_out, V_in, hv_in, Q, V_out, hv_out, hm, hf)
+		Return modPressureFlow.GetValuesByWaterDepthAndSlopeAndLength(R, S, slope, length, H_in, H_out, V_in, hv_in, Q, V_out, hv_out, hm, hf)
 
 	End Function
 

@@ -273,6 +273,10 @@ Module modUniformFlow
             Exit Function
         End If
 
+        ' The last step may have moved x0 to xr, so the residuals are taken again at x0 and x1.
+        f0 = BM_Function_CriticalDepth_HWSORArray(hwspr_array, Qreal, x0)
+        fr = BM_Function_CriticalDepth_HWSORArray(hwspr_array, Qreal, x1)
+
         Dim Xx0 As structHWSPR = hwspr_array(x0)
         Dim Xx1 As structHWSPR = hwspr_array(x1)
 
