@@ -10,10 +10,10 @@ Friend Module sellaTiaDMTGeoTiff
 #Region "FileParsing Structures and Variables"
     Private ImageWidth As Integer = 0
     Private ImageLength As Integer = 0
-    Private ModelTiepoint() As sellaTiaPoint = {New sellaTiaPoint, New sellaTiaPoint} 'model first and last tie point
-    Private ModelPixelScale As New sellaTiaPoint
+    Private ModelTiepoint() As unEdPoint = {New unEdPoint, New unEdPoint} 'model first and last tie point
+    Private ModelPixelScale As New unEdPoint
     Private NO_VALUE As Integer = -9999          'no data value from the file
-    Private pt_array(,) As sellaTiaPoint = Nothing   'array of 3d points to create DMT
+    Private pt_array(,) As unEdPoint = Nothing   'array of 3d points to create DMT
 #End Region
 
 #Region "TIFF file Structures and Variables"
@@ -187,7 +187,7 @@ Friend Module sellaTiaDMTGeoTiff
 
                 For j = 0 To columns ' for each column (contains id of the point ref to list of points)
                     If pt_array(i, j) IsNot Nothing AndAlso pt_array(i, j).Z <> NO_VALUE AndAlso pt_array(i, j).Z <> Int32.MinValue AndAlso pt_array(i, j).Z <> Single.MinValue AndAlso pt_array(i, j).Z <> Double.MinValue Then
-                        ListOfPoints.Add(New sellaTiaPoint(pt_array(i, j).X + ModelPixelScale.X / 2, pt_array(i, j).Y - ModelPixelScale.Y / 2, pt_array(i, j).Z))
+                        ListOfPoints.Add(New unEdPoint(pt_array(i, j).X + ModelPixelScale.X / 2, pt_array(i, j).Y - ModelPixelScale.Y / 2, pt_array(i, j).Z))
                         pta_i_array(i, j) = ListOfPoints.Count - 1
                     End If
                 Next
@@ -517,13 +517,13 @@ Friend Module sellaTiaDMTGeoTiff
             Case 33922 'ModelTiepointTag (I, J, K, X, Y, Z)
                 Read_DoubleArray(byte_array, de, pt3d_array)
                 For pt_array As Integer = 0 To pt3d_array.Length \ 6 - 1
-                    Dim tie_point_i As New sellaTiaPoint
+                    Dim tie_point_i As New unEdPoint
                     tie_point_i.X = pt3d_array(pt_array)
                     tie_point_i.Y = pt3d_array(pt_array + 1)
                     tie_point_i.Z = pt3d_array(pt_array + 2)
                     ModelTiepoint(0) = tie_point_i
 
-                    Dim tie_point_j As New sellaTiaPoint
+                    Dim tie_point_j As New unEdPoint
                     tie_point_j.X = pt3d_array(pt_array + 3)
                     tie_point_j.Y = pt3d_array(pt_array + 4)
                     tie_point_j.Z = pt3d_array(pt_array + 5)
@@ -569,18 +569,18 @@ Friend Module sellaTiaDMTGeoTiff
             GeoKeyDirectoryTag.Add(tempGeoKeyEntry)
         Next
     End Sub
-    Private Sub Fill3DPointArrayXYCoords(ByRef pt_array(,) As sellaTiaPoint)
+    Private Sub Fill3DPointArrayXYCoords(ByRef pt_array(,) As unEdPoint)
         ' fill x and y of each point
         For i As Integer = 0 To ImageLength - 1
             For j As Integer = 0 To ImageWidth - 1
-                Dim pt As New sellaTiaPoint
+                Dim pt As New unEdPoint
                 pt.X = ModelTiepoint(1).X + j * ModelPixelScale.X
                 pt.Y = ModelTiepoint(1).Y - i * ModelPixelScale.Y
                 pt_array(i, j) = pt
             Next
         Next
     End Sub
-    Private Sub Fill3DPointArrayByIntArray(ByRef pt_array(,) As sellaTiaPoint, ByRef row As Integer, ByRef column As Integer, ByVal int_array() As Integer)
+    Private Sub Fill3DPointArrayByIntArray(ByRef pt_array(,) As unEdPoint, ByRef row As Integer, ByRef column As Integer, ByVal int_array() As Integer)
         For i As Integer = 0 To int_array.Length - 1
             If row >= pt_array.GetLength(0) Then Exit For
             If int_array(i) = Int16.MaxValue OrElse int_array(i) = Int32.MaxValue Then int_array(i) = NO_VALUE
@@ -593,7 +593,7 @@ Friend Module sellaTiaDMTGeoTiff
             End If
         Next
     End Sub
-    Private Sub Fill3DPointArrayByDoubleArray(ByRef pt_array(,) As sellaTiaPoint, ByRef row As Integer, ByRef column As Integer, ByVal double_array() As Double)
+    Private Sub Fill3DPointArrayByDoubleArray(ByRef pt_array(,) As unEdPoint, ByRef row As Integer, ByRef column As Integer, ByVal double_array() As Double)
         For i As Integer = 0 To double_array.Length - 1
             If row >= pt_array.GetLength(0) Then Exit For
             If double_array(i) = Single.MaxValue OrElse double_array(i) = Double.MaxValue Then double_array(i) = NO_VALUE
@@ -731,7 +731,7 @@ Friend Module sellaTiaDMTGeoTiff
                                 End If
 
                                 For j As Integer = 0 To ImageWidth - 1
-                                    Dim pt As New sellaTiaPoint
+                                    Dim pt As New unEdPoint
                                     pt.X = ModelTiepoint(1).X + j * ModelPixelScale.X
                                     pt.Y = ModelTiepoint(1).Y - nCurrentRow * ModelPixelScale.Y
                                     pt.Z = Double.Parse(StringToNumber(singleValue(j)))

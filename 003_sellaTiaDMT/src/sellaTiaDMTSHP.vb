@@ -62,9 +62,9 @@ Module sellaTiaDMTSHP
 		End Try
 	End Sub
 	Private Function GetVertexIndex(ByVal x As Double, ByVal y As Double, ByVal z As Double) As Integer
-		Dim oP As sellaTia.TypeLib.sellaTiaPoint = Nothing
+		Dim oP As sellaTia.TypeLib.unEdPoint = Nothing
 		Dim nPointIndex As Integer = 0
-		oP = New sellaTia.TypeLib.sellaTiaPoint(x, y, z)
+		oP = New sellaTia.TypeLib.unEdPoint(x, y, z)
 		' A point equal to an existing one, by the point type's equality, reuses that index.
 		' Otherwise it is appended and takes the last index.
 		nPointIndex = sellaTiaDMTTin.ListOfPoints.IndexOf(oP)

@@ -9,7 +9,7 @@ Module sellaTiaDMTTin
     ''' Holds the model's vertices. Every cTriangle refers to them by position, so once triangles
     ''' exist this list must not be reordered, filtered or shortened.
     ''' </summary>
-    Public ListOfPoints As New List(Of sellaTiaPoint)
+    Public ListOfPoints As New List(Of unEdPoint)
     Public ListOfTriangles As New List(Of cTriangle)
 
     Public Sub LoadDMTModel(ByVal strFileName As String)
@@ -127,7 +127,7 @@ Module sellaTiaDMTTin
                     End If
                     point_legal = False
 
-                    Dim p As New sellaTiaPoint
+                    Dim p As New unEdPoint
 
                     ' Three columns are read as X Y Z. With four columns the first is ignored. Any
                     ' other column count skips the line.
@@ -161,7 +161,7 @@ Module sellaTiaDMTTin
 
     End Sub
 
-    Private Function CompareSellaTiaPointsByX(ByVal p1 As sellaTiaPoint, ByVal p2 As sellaTiaPoint) As Integer
+    Private Function CompareSellaTiaPointsByX(ByVal p1 As unEdPoint, ByVal p2 As unEdPoint) As Integer
         Return p1.X.CompareTo(p2.X)
     End Function
 
@@ -209,7 +209,7 @@ Module sellaTiaDMTTin
 
     End Sub
 
-    Private Function PointToPointDistance(ByVal p1 As sellaTiaPoint, ByVal p2 As sellaTiaPoint, Optional ByVal Use3D As Boolean = False) As Double
+    Private Function PointToPointDistance(ByVal p1 As unEdPoint, ByVal p2 As unEdPoint, Optional ByVal Use3D As Boolean = False) As Double
         Dim dist As Double = (p1.X - p2.X) ^ 2 + (p1.Y - p2.Y) ^ 2
         If Use3D Then dist += (p1.Z - p2.Z) ^ 2
         Return Math.Sqrt(dist)
@@ -300,9 +300,9 @@ Module sellaTiaDMTTin
         Try
 
             ' Get the triangle's vertices.
-            Dim a As sellaTiaPoint = ListOfPoints(theTriangle.vv0)
-            Dim b As sellaTiaPoint = ListOfPoints(theTriangle.vv1)
-            Dim c As sellaTiaPoint = ListOfPoints(theTriangle.vv2)
+            Dim a As unEdPoint = ListOfPoints(theTriangle.vv0)
+            Dim b As unEdPoint = ListOfPoints(theTriangle.vv1)
+            Dim c As unEdPoint = ListOfPoints(theTriangle.vv2)
             ' See on which sides of the triangle's legs the point lies.
             Dim which_ab As Integer = WhichSide(x, y, a, b)
             Dim which_bc As Integer = WhichSide(x, y, b, c)
@@ -326,7 +326,7 @@ Module sellaTiaDMTTin
     End Function
 
     ' See if a point lies above/below or on a segment between two vertices.
-    Private Function WhichSide(ByVal x As Double, ByVal y As Double, ByVal vertex1 As sellaTiaPoint, ByVal vertex2 As sellaTiaPoint) As Integer
+    Private Function WhichSide(ByVal x As Double, ByVal y As Double, ByVal vertex1 As unEdPoint, ByVal vertex2 As unEdPoint) As Integer
 
         Try
 
@@ -353,7 +353,7 @@ Module sellaTiaDMTTin
     ''' A, B and C form the normal (p2-p1) x (p3-p1), and Ax+By+Cz+D=0 is solved for z. With
     ''' p1=(0,0,0), p2=(1,0,0), p3=(0,1,1): A=0, B=-1, C=1, D=0, so z=y, and at (0.2,0.5) z=0.5.
     ''' </summary>
-    Private Function PlanePoint(ByVal x As Double, ByVal y As Double, ByVal p1 As sellaTiaPoint, ByVal p2 As sellaTiaPoint, ByVal p3 As sellaTiaPoint) As Double
+    Private Function PlanePoint(ByVal x As Double, ByVal y As Double, ByVal p1 As unEdPoint, ByVal p2 As unEdPoint, ByVal p3 As unEdPoint) As Double
 
         Try
 
@@ -384,21 +384,21 @@ Module sellaTiaDMTTin
     ''' result starts at the lowest point, runs counter-clockwise when Y points up, and does not
     ''' repeat the first point.
     ''' </summary>
-    Public Function MakeConvexHull(ByVal points As List(Of sellaTiaPoint)) As List(Of sellaTiaPoint)
+    Public Function MakeConvexHull(ByVal points As List(Of unEdPoint)) As List(Of unEdPoint)
 
         ' Cull.
         points = HullCull(points)
 
         ' Find the lowest point.
-        Dim lowest As sellaTiaPoint = points(0)
-        For Each pt As sellaTiaPoint In points
+        Dim lowest As unEdPoint = points(0)
+        For Each pt As unEdPoint In points
             If (pt.Y < lowest.Y OrElse _
                 (pt.Y = lowest.Y AndAlso pt.X < lowest.X)) _
                 Then lowest = pt
         Next pt
 
         ' Make a list to hold the result.
-        Dim result As New List(Of sellaTiaPoint)
+        Dim result As New List(Of unEdPoint)
 
         ' Add the lowest point.
         result.Add(lowest)
@@ -406,7 +406,7 @@ Module sellaTiaDMTTin
 
         ' Perform the Jarvis March.
         Dim prev_angle As Double = 0
-        Dim best_pt As sellaTiaPoint
+        Dim best_pt As unEdPoint
         Do
             ' Find the point with the smallest angle
             ' to the last point on the hull.
@@ -415,7 +415,7 @@ Module sellaTiaDMTTin
             Dim best_angle As Double = 360
             Dim x1 As Double = result(result.Count - 1).X
             Dim y1 As Double = result(result.Count - 1).Y
-            For Each pt As sellaTiaPoint In points
+            For Each pt As unEdPoint In points
                 Dim test_angle As Double = AngleValue(x1, y1, pt.X, pt.Y)
                 ' Requiring test_angle >= prev_angle keeps the walk turning one way, so directions
                 ' already passed are never chosen again.
@@ -446,14 +446,14 @@ Module sellaTiaDMTTin
     ''' or Bottom &lt; Top, common with few points), every point passes a test and nothing is
     ''' dropped.
     ''' </summary>
-    Private Function HullCull(ByVal points As List(Of sellaTiaPoint)) As List(Of sellaTiaPoint)
+    Private Function HullCull(ByVal points As List(Of unEdPoint)) As List(Of unEdPoint)
 
         ' Find an inscribed box of points.
         Dim inside_box As DoubleRect = GetMinMaxBox(points)
 
         ' Cull points outside of the box except for the box's corners.
-        Dim result As New List(Of sellaTiaPoint)
-        For Each pt As sellaTiaPoint In points
+        Dim result As New List(Of unEdPoint)
+        For Each pt As unEdPoint In points
             If (pt.X <= inside_box.Left) OrElse _
                 (pt.X >= inside_box.Right) OrElse _
                 (pt.Y <= inside_box.Top) OrElse _
@@ -468,13 +468,13 @@ Module sellaTiaDMTTin
     ''' On each side the box takes the innermost of the two relevant extreme points: Left =
     ''' max(ul.X, ll.X), Right = min(ur.X, lr.X), Top = max(ul.Y, ur.Y), Bottom = min(lr.Y, ll.Y).
     ''' </summary>
-    Private Function GetMinMaxBox(ByVal points As List(Of sellaTiaPoint)) As DoubleRect
+    Private Function GetMinMaxBox(ByVal points As List(Of unEdPoint)) As DoubleRect
 
         ' Find the extreme corners.
-        Dim ul As New sellaTiaPoint
-        Dim ur As New sellaTiaPoint
-        Dim ll As New sellaTiaPoint
-        Dim lr As New sellaTiaPoint
+        Dim ul As New unEdPoint
+        Dim ur As New unEdPoint
+        Dim ll As New unEdPoint
+        Dim lr As New unEdPoint
         GetMinMaxCorners(points, ul, ur, ll, lr)
 
         Dim xmin As Double = ul.X
@@ -509,7 +509,7 @@ Module sellaTiaDMTTin
     End Structure
 
     ' Find the points nearest the upper left, upper right, lower left, and lower right corners.
-    Private Sub GetMinMaxCorners(ByVal points As List(Of sellaTiaPoint), ByRef ul As sellaTiaPoint, ByRef ur As sellaTiaPoint, ByRef ll As sellaTiaPoint, ByRef lr As sellaTiaPoint)
+    Private Sub GetMinMaxCorners(ByVal points As List(Of unEdPoint), ByRef ul As unEdPoint, ByRef ur As unEdPoint, ByRef ll As unEdPoint, ByRef lr As unEdPoint)
 
         ' ul minimises X+Y, ur maximises X-Y, ll maximises Y-X, and lr maximises X+Y. Because the
         ' comparisons are strict, ties keep the earlier point.
@@ -518,7 +518,7 @@ Module sellaTiaDMTTin
         ll = ul
         lr = ul
 
-        For Each pt As sellaTiaPoint In points
+        For Each pt As unEdPoint In points
             If (-pt.X - pt.Y > -ul.X - ul.Y) Then ul = pt
             If (pt.X - pt.Y > ur.X - ur.Y) Then ur = pt
             If (-pt.X + pt.Y > -ll.X + ll.Y) Then ll = pt
@@ -555,7 +555,7 @@ Module sellaTiaDMTTin
     End Function
 
     ' Find the intersection points between the line segment (p_start, p_end) with ListOfTriangles.
-    Public Sub GetLineIntersectionsWithTriangles(ByVal p_start As sellaTiaPoint, ByVal p_end As sellaTiaPoint, ByRef list_of_points As List(Of sellaTiaPoint))
+    Public Sub GetLineIntersectionsWithTriangles(ByVal p_start As unEdPoint, ByVal p_end As unEdPoint, ByRef list_of_points As List(Of unEdPoint))
 
         ' Results are appended to the caller's list without clearing it, ordered by triangle index
         ' and edge rather than by position along the segment.
@@ -572,10 +572,10 @@ Module sellaTiaDMTTin
 
     ' Find the intersection points between the line segment
     '         (p_start, p_end) with triangle number i.
-    Private Sub GetTriangleIntersections(ByVal index As Integer, ByVal p_start As sellaTiaPoint, ByVal p_end As sellaTiaPoint, ByRef list_of_points As List(Of sellaTiaPoint))
+    Private Sub GetTriangleIntersections(ByVal index As Integer, ByVal p_start As unEdPoint, ByVal p_end As unEdPoint, ByRef list_of_points As List(Of unEdPoint))
 
         ' See if line (0, 1) intersects line (p_start, p_end).
-        Dim line_point As New sellaTiaPoint
+        Dim line_point As New unEdPoint
 
         If IntersectionOfTwoLines(ListOfPoints(ListOfTriangles(index).vv0), ListOfPoints(ListOfTriangles(index).vv1), p_start, p_end, line_point, True, True) Then
             ' Interpolate and add the positions.

@@ -96,8 +96,8 @@ Public Class unEdDMTTools
             For i As Integer = 0 To tables.Count - 1
                 ' Tables with no feature type and text tables are never offered for height
                 ' filling.
-                If unEdService.Table(tables(i)).FeatureType <> enumFeatureType.ftNone AndAlso
-                    unEdService.Table(tables(i)).FeatureType <> enumFeatureType.ftText Then
+                If unEdService.Table(tables(i)).FeatureType <> enumFeatureType.ftNonSpatial AndAlso
+                    unEdService.Table(tables(i)).FeatureType <> enumFeatureType.enumText Then
                     cbTable.Items.Add(tables(i))
                 End If
             Next
@@ -240,8 +240,8 @@ Public Class unEdDMTTools
         Try
             Dim factory As IObjectFactory = unEdService.GetObjectFactory()
             'Create the new FeatureTable
-            Dim tableNew As IFeatureTable = factory.GetNewFeatureTable(enumFeatureType.ftTIN, True)
-            Dim tableStyle As IGraphicObjectStyle = factory.GetNewGraphicObjectStyle(enumGraphicObjectType.otTIN)
+            Dim tableNew As IFeatureTable = factory.GetNewFeatureTable(enumFeatureType.Region, True)
+            Dim tableStyle As IGraphicObjectStyle = factory.GetNewGraphicObjectStyle(enumGraphicObjectType.enumPolygon)
             tableNew.DefaultStyle = tableStyle
             tableNew.Name = "DMT_TIN"
             tableNew.Description = unEdService.GetLanguageCorrectTextOfItem("unEd.DMT.DMT_TIN")
@@ -267,8 +267,8 @@ Public Class unEdDMTTools
                 pnts.Add(ListOfPoints(ListOfTriangles(i).vv0))
                 pnts.Add(ListOfPoints(ListOfTriangles(i).vv1))
                 pnts.Add(ListOfPoints(ListOfTriangles(i).vv2))
-                gobjNew = factory.GetNewGraphicObject(enumGraphicObjectType.otTIN, pnts)
-                gstyNew = factory.GetNewGraphicObjectStyle(enumGraphicObjectType.otTIN)
+                gobjNew = factory.GetNewGraphicObject(enumGraphicObjectType.enumPolygon, pnts)
+                gstyNew = factory.GetNewGraphicObjectStyle(enumGraphicObjectType.enumPolygon)
                 ' The feature number passed is zero-based, while the text passed is one-based: the
                 ' third triangle gets 2 and "3".
                 feaNew = factory.GetNewFeature(gobjNew, i, (i + 1).ToString)
@@ -288,8 +288,8 @@ Public Class unEdDMTTools
         Try
             Dim factory As IObjectFactory = unEdService.GetObjectFactory()
             'Create the new FeatureTable
-            Dim tableNew As IFeatureTable = factory.GetNewFeatureTable(enumFeatureType.ftTIN, True)
-            Dim tableStyle As IGraphicObjectStyle = factory.GetNewGraphicObjectStyle(enumGraphicObjectType.otTIN)
+            Dim tableNew As IFeatureTable = factory.GetNewFeatureTable(enumFeatureType.Region, True)
+            Dim tableStyle As IGraphicObjectStyle = factory.GetNewGraphicObjectStyle(enumGraphicObjectType.enumPolygon)
             tableNew.DefaultStyle = tableStyle
             tableNew.Name = "DMT_BOUND"
             tableNew.Description = unEdService.GetLanguageCorrectTextOfItem("unEd.DMT.DMT_BOUND")
@@ -297,8 +297,8 @@ Public Class unEdDMTTools
             tableNew.DataSourceType = enumDataSourceType.dstNone
             ' The whole boundary is a single feature built from all model points.
             Dim boundPnts As List(Of unEdPoint) = MakeConvexHull(ListOfPoints)
-            Dim gobjNew As IGraphicObject = factory.GetNewGraphicObject(enumGraphicObjectType.otTIN, boundPnts)
-            Dim gstyNew As IGraphicObjectStyle = factory.GetNewGraphicObjectStyle(enumGraphicObjectType.otTIN)
+            Dim gobjNew As IGraphicObject = factory.GetNewGraphicObject(enumGraphicObjectType.enumPolygon, boundPnts)
+            Dim gstyNew As IGraphicObjectStyle = factory.GetNewGraphicObjectStyle(enumGraphicObjectType.enumPolygon)
             Dim feaNew As IFeature = factory.GetNewFeature(gobjNew)
             feaNew.Style = gstyNew
             'Add the Features to the new FeatureTable
@@ -315,8 +315,8 @@ Public Class unEdDMTTools
         Try
             Dim factory As IObjectFactory = unEdService.GetObjectFactory()
             'Create the new FeatureTable
-            Dim tableNew As IFeatureTable = factory.GetNewFeatureTable(enumFeatureType.ftPOINT, True)
-            Dim tableStyle As IGraphicObjectStyle = factory.GetNewGraphicObjectStyle(enumGraphicObjectType.otPoint)
+            Dim tableNew As IFeatureTable = factory.GetNewFeatureTable(enumFeatureType.Point, True)
+            Dim tableStyle As IGraphicObjectStyle = factory.GetNewGraphicObjectStyle(enumGraphicObjectType.POINT)
             tableNew.DefaultStyle = tableStyle
             tableNew.Name = "DMT_POINT"
             tableNew.Description = unEdService.GetLanguageCorrectTextOfItem("unEd.DMT.DMT_POINT")
@@ -336,8 +336,8 @@ Public Class unEdDMTTools
                 unEdService.ProgressValue(percProgr)
                 pnts = New List(Of unEdPoint)
                 pnts.Add(ListOfPoints(i))
-                gobjNew = factory.GetNewGraphicObject(enumGraphicObjectType.otPoint, pnts)
-                gstyNew = factory.GetNewGraphicObjectStyle(enumGraphicObjectType.otPoint)
+                gobjNew = factory.GetNewGraphicObject(enumGraphicObjectType.POINT, pnts)
+                gstyNew = factory.GetNewGraphicObjectStyle(enumGraphicObjectType.POINT)
                 feaNew = factory.GetNewFeature(gobjNew, i, (i + 1).ToString)
                 feaNew.Style = gstyNew
                 'Add the Features to the new FeatureTable

@@ -40,7 +40,7 @@
     ''' Nothing leaves this box unchanged. A source narrower than 0.2 on an axis comes back widened,
     ''' so the copy can differ from it.
     ''' </summary>
-    Public Sub Copy(obj As sellaTia.TypeLib.IExtends)
+    Public Sub Copy(obj As sellaTia.TypeLib.IExtends) Implements TypeLib.IExtends.Copy
         If Not obj Is Nothing Then
             With obj
                 _mXmin = .Xmin

@@ -127,9 +127,9 @@ Friend Class clsFeatureConnection
         Dim results = New List(Of String)
         If (objTables.Count > 0) Then
             For Each kvp In objTables
-                If (kvp.Value.FeatureType = sellaTia.TypeLib.enumFeatureType.LineFeature _
-                    OrElse kvp.Value.FeatureType = sellaTia.TypeLib.enumFeatureType.PolygonFeature _
-                    OrElse kvp.Value.FeatureType = sellaTia.TypeLib.enumFeatureType.PhotoLinkFeature) Then
+                If (kvp.Value.FeatureType = sellaTia.TypeLib.enumFeatureType.Edge _
+                    OrElse kvp.Value.FeatureType = sellaTia.TypeLib.enumFeatureType.Region _
+                    OrElse kvp.Value.FeatureType = sellaTia.TypeLib.enumFeatureType.Edge) Then
                     Call results.Add(kvp.Key)
                 End If
             Next

@@ -40,22 +40,22 @@ Friend Class clsGraphicObject
 
         '--- create initial graphic object for easy modification ---
         Select Case feature_type
-            Case TypeLib.enumFeatureType.Text
-                _mType = TypeLib.enumGraphicObjectType.Text
+            Case TypeLib.enumFeatureType.enumText
+                _mType = TypeLib.enumGraphicObjectType.enumText
 
                 '--- create initial unit vector ---
                 _mVertexes.Add(New TypeLib.unEdPoint(0, 0, 0))
             Case TypeLib.enumFeatureType.Point
                 _mType = TypeLib.enumGraphicObjectType.Point
-            Case TypeLib.enumFeatureType.Line
-                _mType = TypeLib.enumGraphicObjectType.Edge
+            Case TypeLib.enumFeatureType.Edge
+                _mType = TypeLib.enumGraphicObjectType.UsekObjekt
 
                 '--- create initial unit line ---
                 _mVertexes.Add(New TypeLib.unEdPoint(0, 0, 0))
                 _mVertexes.Add(New TypeLib.unEdPoint(0, 1, 0))
                 _mVertexes.Add(New TypeLib.unEdPoint(1, 1, 0))
-            Case TypeLib.enumFeatureType.Area
-                _mType = TypeLib.enumGraphicObjectType.Region
+            Case TypeLib.enumFeatureType.Region
+                _mType = TypeLib.enumGraphicObjectType.enumPolygon
 
                 '--- create initial unit triangle ---
                 _mVertexes.Add(New TypeLib.unEdPoint(1, 1, 0))
@@ -100,30 +100,30 @@ Friend Class clsGraphicObject
             Case TypeLib.enumGraphicObjectType.None
                 '--- nothing to be prepared ---
             Case TypeLib.enumGraphicObjectType.Point,
-                 TypeLib.enumGraphicObjectType.LobPoint,
-                 TypeLib.enumGraphicObjectType.Text
+                 TypeLib.enumGraphicObjectType.POINT,
+                 TypeLib.enumGraphicObjectType.enumText
 
                 '--- create initial unit vector ---
                 _mVertexes.Add(New TypeLib.unEdPoint(0, 0, 0))
 
-            Case TypeLib.enumGraphicObjectType.Edge,
-                 TypeLib.enumGraphicObjectType.LobCurve,
-                 TypeLib.enumGraphicObjectType.Link
+            Case TypeLib.enumGraphicObjectType.UsekObjekt,
+                 TypeLib.enumGraphicObjectType.LINESTRING3D,
+                 TypeLib.enumGraphicObjectType.UsekObjekt
 
                 '--- create initial unit line ---
                 _mVertexes.Add(New TypeLib.unEdPoint(0, 0, 0))
                 _mVertexes.Add(New TypeLib.unEdPoint(0, 1, 0))
                 _mVertexes.Add(New TypeLib.unEdPoint(1, 1, 0))
 
-            Case TypeLib.enumGraphicObjectType.Region
+            Case TypeLib.enumGraphicObjectType.enumPolygon
 
                 '--- create initial unit triangle ---
                 _mVertexes.Add(New TypeLib.unEdPoint(1, 1, 0))
                 _mVertexes.Add(New TypeLib.unEdPoint(-1, -1, 0))
                 _mVertexes.Add(New TypeLib.unEdPoint(1, -1, 0))
 
-            Case TypeLib.enumGraphicObjectType.LobEllipse,
-                 TypeLib.enumGraphicObjectType.LobCircle
+            Case TypeLib.enumGraphicObjectType.ELLIPSE,
+                 TypeLib.enumGraphicObjectType.ELLIPSE
 
                 '--- create initial ellipse/circle unit  ---
                 _mVertexes.Add(New TypeLib.unEdPoint(1, 1, 0))
@@ -141,7 +141,7 @@ Friend Class clsGraphicObject
         '--- if graphic object is LobEllipse/LobCircle then there are only 2 unit points ---
         '--- and default unit ellipse/circle is a perfect ellipse/circle ---
         '--- it requires that only the first 2 points are regarded ---
-        If graphic_object_type = TypeLib.enumGraphicObjectType.LobEllipse OrElse graphic_object_type = TypeLib.enumGraphicObjectType.LobCircle Then
+        If graphic_object_type = TypeLib.enumGraphicObjectType.ELLIPSE OrElse graphic_object_type = TypeLib.enumGraphicObjectType.ELLIPSE Then
             If _mVertexes.Count > 2 Then
 
                 ' Removing from the end keeps lower indexes stable; e.g. five points lose indexes
@@ -377,7 +377,7 @@ Friend Class clsGraphicObject
     Private Sub MakeSurePolygonIsClockWise()
         Try
 
-            If _mType = TypeLib.enumGraphicObjectType.Region Then
+            If _mType = TypeLib.enumGraphicObjectType.enumPolygon Then
                 '--- the return value of positive area means clockwise polygon, negative if counterclockwise ---
                 Dim the_area As Double = unEdMath.AreaOfPolygon(_mVertexes)
 
@@ -401,7 +401,7 @@ Friend Class clsGraphicObject
     ''' </summary>
     Private Sub MakeSureNeighbouringPointsNotEqual()
         Try
-            If _mType = TypeLib.enumGraphicObjectType.Edge OrElse _mType = TypeLib.enumGraphicObjectType.Region OrElse _mType = TypeLib.enumGraphicObjectType.LobCurve Then
+            If _mType = TypeLib.enumGraphicObjectType.UsekObjekt OrElse _mType = TypeLib.enumGraphicObjectType.enumPolygon OrElse _mType = TypeLib.enumGraphicObjectType.LINESTRING3D Then
 
                 Dim the_dist As Double = 0
                 Dim the_minimum As Double = 0.001 '--- minimum distance to remove the point in polygon ---
@@ -461,7 +461,7 @@ Friend Class clsGraphicObject
     ''' </summary>
     Friend Sub TransferToEdge()
         Try
-            _mType = TypeLib.enumGraphicObjectType.Edge
+            _mType = TypeLib.enumGraphicObjectType.UsekObjekt
             If _mVertexes.Count < 2 Then
 
                 Dim center_pt As TypeLib.unEdPoint = unEdMath.GetCentroidOfGraphicObject(Me)
@@ -485,7 +485,7 @@ Friend Class clsGraphicObject
     ''' </summary>
     Friend Sub TransferToRegion()
         Try
-            _mType = TypeLib.enumGraphicObjectType.Region
+            _mType = TypeLib.enumGraphicObjectType.enumPolygon
             If _mVertexes.Count < 3 Then
 
                 Dim center_pt As TypeLib.unEdPoint = unEdMath.GetCentroidOfGraphicObject(Me)

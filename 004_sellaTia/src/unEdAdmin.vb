@@ -150,7 +150,7 @@ Module unEdAdmin
                                             ' parameter names. The new name must be added first
                                             ' (SET ?) and the old name second (WHERE ?).
                                             objCommand.Parameters.AddWithValue("@NewName", lstFeatures(i).DataRow(strFieldNameNewStructureName).ToString)
-                                            objCommand.Parameters.AddWithValue("@OldName", Convert.ToString(lstFeatures(i).unEdID))
+                                            objCommand.Parameters.AddWithValue("@OldName", Convert.ToString(lstFeatures(i).sellaTiaID))
                                             ' A failing statement is skipped and the loop goes on.
                                             ' Updates already executed are not rolled back.
                                             Try

@@ -111,8 +111,8 @@ Partial Friend Class unEdCanvas
                 ' One rectangle and one text feature are reused for every grid cell. txtPt is
                 ' their single vertex, so the label sits at the midpoint of the cell's first two
                 ' vertexes, e.g. (0,0) and (100,50) give (50,25).
-                Dim objFeatRect As IFeature = New clsFeature(New clsGraphicObject(enumGraphicObjectType.eGOTRectangle)) 'pro kazdy prvek grid samostatne nastaveni
-                Dim objFeatText As IFeature = New clsFeature(New clsGraphicObject(enumGraphicObjectType.eGOTText))
+                Dim objFeatRect As IFeature = New clsFeature(New clsGraphicObject(enumGraphicObjectType.BOX)) 'pro kazdy prvek grid samostatne nastaveni
+                Dim objFeatText As IFeature = New clsFeature(New clsGraphicObject(enumGraphicObjectType.enumText))
                 Dim txtPt As New unEdPoint
                 Dim arrVts As New List(Of unEdPoint)
                 arrVts.Add(txtPt)
@@ -125,9 +125,9 @@ Partial Friend Class unEdCanvas
                                 cnt -= 1 'od 0 do COUNT
                                 ' A fresh style is created for each grid table before copying, so
                                 ' the previous grid's style does not carry over.
-                                objFeatRect.Style = CreateNewGraphicObjectStyle(enumGraphicObjectType.eGOTRectangle)
+                                objFeatRect.Style = CreateNewGraphicObjectStyle(enumGraphicObjectType.BOX)
                                 objFeatRect.Style.Copy(objGrids(tableName.Name).rect_style)
-                                objFeatText.Style = CreateNewGraphicObjectStyle(enumGraphicObjectType.eGOTText)
+                                objFeatText.Style = CreateNewGraphicObjectStyle(enumGraphicObjectType.enumText)
                                 objFeatText.Style.Copy(objGrids(tableName.Name).text_style)
 
                                 For tt As Integer = 0 To cnt
@@ -261,7 +261,7 @@ Partial Friend Class unEdCanvas
 
             Dim arrTableNames(_mListOfTableNames.Count - 1) As String
             Dim baStartIndex As Integer = 0
-            Dim featType As enumFeatureType = enumFeatureType.enumPoint
+            Dim featType As enumFeatureType = enumFeatureType.Point
             ' Collects tables in a fixed order: points, then text, then lines, then polygons. Each
             ' table has one FeatureType and matches only one pass, so the array sized to the table
             ' count above never overflows.
@@ -275,7 +275,7 @@ Partial Friend Class unEdCanvas
                             ' Point and text tables are included only when point snapping or
                             ' mouse_up is on. Line and polygon tables are always included once the
                             ' check above has passed.
-                            If objTables(tableName.Name).FeatureType = enumFeatureType.enumPoint OrElse objTables(tableName.Name).FeatureType = enumFeatureType.enumText Then
+                            If objTables(tableName.Name).FeatureType = enumFeatureType.Point OrElse objTables(tableName.Name).FeatureType = enumFeatureType.enumText Then
                                 If _mSnapModePoint OrElse mouse_up Then
                                     arrTableNames(baStartIndex) = tableName.Name
                                     baStartIndex += 1
@@ -288,12 +288,12 @@ Partial Friend Class unEdCanvas
                     End If
                 Next
 
-                If featType = enumFeatureType.enumPoint Then
+                If featType = enumFeatureType.Point Then
                     featType = enumFeatureType.enumText
                 ElseIf featType = enumFeatureType.enumText Then
-                    featType = enumFeatureType.enumLine
-                ElseIf featType = enumFeatureType.enumLine Then
-                    featType = enumFeatureType.enumPoly
+                    featType = enumFeatureType.Edge
+                ElseIf featType = enumFeatureType.Edge Then
+                    featType = enumFeatureType.Region
                 Else
                     Exit Do
                 End If
@@ -354,53 +354,53 @@ Partial Friend Class unEdCanvas
 
             Dim objICONmemStream As IO.MemoryStream
             Select Case _mvarWorkingMode
-                Case enumWorkingMode.unEd '0
+                Case enumWorkingMode.wmNoMode '0
                     picPic.Cursor = Cursors.Default
 
-                Case enumWorkingMode.unEdZoomInMode '11
+                Case enumWorkingMode.ZoomIn '11
                     objICONmemStream = New IO.MemoryStream(My.Resources.unEdZoomIn)
                     picPic.Cursor = New Cursor(objICONmemStream)
 
-                Case enumWorkingMode.unEdZoomOutMode '12
+                Case enumWorkingMode.wmZoomOut '12
                     objICONmemStream = New IO.MemoryStream(My.Resources.unEdZoomOut)
                     picPic.Cursor = New Cursor(objICONmemStream)
 
-                Case enumWorkingMode.unEdPanMode '13
+                Case enumWorkingMode.ZoomPan '13
                     objICONmemStream = New IO.MemoryStream(My.Resources.unEdPan)
                     picPic.Cursor = New Cursor(objICONmemStream)
 
-                Case enumWorkingMode.unEdEditMode '21
+                Case enumWorkingMode.wmInfo '21
                     objICONmemStream = New IO.MemoryStream(My.Resources.unEdInfoEdit)
                     picPic.Cursor = New Cursor(objICONmemStream)
 
-                Case enumWorkingMode.unEdMeasureMode '22
+                Case enumWorkingMode.InfoMeasure '22
                     objICONmemStream = New IO.MemoryStream(My.Resources.unEdInfoMeasure)
                     picPic.Cursor = New Cursor(objICONmemStream)
 
-                Case enumWorkingMode.unEdSelectMode '31
+                Case enumWorkingMode.wmSelect '31
                     objICONmemStream = New IO.MemoryStream(My.Resources.unEdSelect)
                     picPic.Cursor = New Cursor(objICONmemStream)
 
-                Case enumWorkingMode.unEdSelectByPolygonMode '32
+                Case enumWorkingMode.SelectFeatureByPolygon '32
                     objICONmemStream = New IO.MemoryStream(My.Resources.unEdSelectByPolygon)
                     picPic.Cursor = New Cursor(objICONmemStream)
 
-                Case enumWorkingMode.unEdSelectBetweenMode '33
+                Case enumWorkingMode.wmSelectBetween '33
                     objICONmemStream = New IO.MemoryStream(My.Resources.unEdSelectBetween)
                     picPic.Cursor = New Cursor(objICONmemStream)
 
-                Case enumWorkingMode.unEdSelectIntersectionMode, enumWorkingMode.unEdSelectByTree '34, 35
+                Case enumWorkingMode.wmSelectTreeUp, enumWorkingMode.wmSelectTreeDown '34, 35
                     objICONmemStream = New IO.MemoryStream(My.Resources.unEdSelectTree)
                     picPic.Cursor = New Cursor(objICONmemStream)
 
                 Case enumWorkingMode.unEdTurnThematicMapValue '36
                     picPic.Cursor = Cursors.Hand
 
-                Case enumWorkingMode.unEdAddMode '41
+                Case enumWorkingMode.wmAdd '41
                     objICONmemStream = New IO.MemoryStream(My.Resources.unEdAdd)
                     picPic.Cursor = New Cursor(objICONmemStream)
 
-                Case enumWorkingMode.unEdEditItemsMode '51
+                Case enumWorkingMode.wmEdit '51
                     objICONmemStream = New IO.MemoryStream(My.Resources.unEdEdit)
                     picPic.Cursor = New Cursor(objICONmemStream)
 
@@ -415,19 +415,19 @@ Partial Friend Class unEdCanvas
                     objICONmemStream = New IO.MemoryStream(My.Resources.unEdDelete)
                     picPic.Cursor = New Cursor(objICONmemStream)
 
-                Case enumWorkingMode.unEdEditTrim '101
+                Case enumWorkingMode.wmEditLineTrim '101
                     objICONmemStream = New IO.MemoryStream(My.Resources.unEdEditTrim)
                     picPic.Cursor = New Cursor(objICONmemStream)
 
-                Case enumWorkingMode.unEdEditExtend '102
+                Case enumWorkingMode.wmEditLineExtend '102
                     objICONmemStream = New IO.MemoryStream(My.Resources.unEdEditExtend)
                     picPic.Cursor = New Cursor(objICONmemStream)
 
-                Case enumWorkingMode.unEdEditJoin '103
+                Case enumWorkingMode.wmEditJoin '103
                     objICONmemStream = New IO.MemoryStream(My.Resources.unEdEditJoin)
                     picPic.Cursor = New Cursor(objICONmemStream)
 
-                Case enumWorkingMode.unEdEditCut '104
+                Case enumWorkingMode.wmEditCut '104
                     objICONmemStream = New IO.MemoryStream(My.Resources.unEdEditCut)
                     picPic.Cursor = New Cursor(objICONmemStream)
 
@@ -498,7 +498,7 @@ Partial Friend Class unEdCanvas
 
                 ' In delete and edit-items modes a click on one table acts on all of its selected,
                 ' enabled rows, each step only after a Yes/No question.
-                If WorkingMode = enumWorkingMode.unEdDeleteMode OrElse WorkingMode = enumWorkingMode.unEdEditItemsMode Then
+                If WorkingMode = enumWorkingMode.unEdDeleteMode OrElse WorkingMode = enumWorkingMode.wmEdit Then
                     Dim arrDeleteIDs As List(Of String) = objTables(table_name).SelectObjectIDs("SELECTED=True and ENABLED=True")
                     If Not arrDeleteIDs Is Nothing AndAlso arrDeleteIDs.Count > 0 Then
                         Dim intCntUB As Integer = arrDeleteIDs.Count - 1
@@ -513,7 +513,7 @@ Partial Friend Class unEdCanvas
                                 Next
                                 DirectCast(My.Application.OpenForms("unEdMDIForm"), unEdMDIForm).PublicRedrawAll(0, Nothing)
                             End If
-                        ElseIf WorkingMode = enumWorkingMode.unEdEditItemsMode Then
+                        ElseIf WorkingMode = enumWorkingMode.wmEdit Then
                             ' Appends every selected, enabled feature of the table after the
                             ' object already added above. Answering No clears the whole list,
                             ' including that object.

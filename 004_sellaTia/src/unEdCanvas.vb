@@ -92,7 +92,7 @@ Partial Friend Class unEdCanvas
 
             _mvarMarginXY.X = 0
             _mvarMarginXY.Y = 0
-            _mvarWorkingMode = enumWorkingMode.ZoomNone
+            _mvarWorkingMode = enumWorkingMode.wmNoMode
 
             _mdblCurrentScale = 1000
 
@@ -279,7 +279,7 @@ Partial Friend Class unEdCanvas
                         Case enumWorkingMode.ZoomIn
                             MouseUp_ZoomIn(picPic)
 
-                        Case enumWorkingMode.ZoomOut
+                        Case enumWorkingMode.wmZoomOut
                             ' A click in ZoomOut mode zooms out the same way as the minus key. It
                             ' is centred on the current view, not on the click point.
                             PreviewKeyDown(picPic, Keys.Subtract)
@@ -287,14 +287,14 @@ Partial Friend Class unEdCanvas
                         Case enumWorkingMode.ZoomPan
                             MouseUp_ZoomPan(picPic, e.Location.X, e.Location.Y)
 
-                        Case enumWorkingMode.FeatureInfo
+                        Case enumWorkingMode.wmInfo
                             MouseUp_FeatureInfo(picPic, pozice)
 
                         Case enumWorkingMode.InfoMeasure
                             MouseUp_InfoMeasure(picPic, pozice, info_status)
 
-                        Case enumWorkingMode.SelectFeature, enumWorkingMode.SelectFeatureAddToOther, _
-                             enumWorkingMode.SelectFeatureAddToEndOfOther, enumWorkingMode.SelectFeatureMakeDifference
+                        Case enumWorkingMode.wmSelect, enumWorkingMode.wmSelect, _
+                             enumWorkingMode.wmSelect, enumWorkingMode.wmSelect
                             MouseUp_Select(picPic, pozice)
 
                         Case enumWorkingMode.SelectFeatureByPolygon
@@ -303,13 +303,13 @@ Partial Friend Class unEdCanvas
                         Case enumWorkingMode.SelectFeatureMove
                             MouseUp_SelectedMove(picPic, pozice)
 
-                        Case enumWorkingMode.AddNew
+                        Case enumWorkingMode.wmAdd
                             MouseUp_AddNew(picPic, pozice)
 
-                        Case enumWorkingMode.Delete
+                        Case enumWorkingMode.unEdDeleteMode
                             MouseUp_Delete(picPic, pozice)
 
-                        Case enumWorkingMode.Edit
+                        Case enumWorkingMode.wmEdit
                             MouseUp_Edit(picPic, pozice)
 
                         Case enumWorkingMode.EditVertex, enumWorkingMode.GeomSplitPart
@@ -381,10 +381,10 @@ Partial Friend Class unEdCanvas
                     Case enumWorkingMode.SelectFeatureMove
                         _snaped = MouseMove_SelectedMove(_dr, _location_uc)
 
-                    Case enumWorkingMode.AddNew
+                    Case enumWorkingMode.wmAdd
                         _snaped = MouseMove_AddNew(_dr, _location_uc)
 
-                    Case enumWorkingMode.Edit, enumWorkingMode.EditVertex, enumWorkingMode.GeomSplitPart
+                    Case enumWorkingMode.wmEdit, enumWorkingMode.EditVertex, enumWorkingMode.GeomSplitPart
                         _snaped = MouseMove_Edit(_dr, _location_uc)
                 End Select
                 ' The snap marker is drawn here only when the mode handler did not already draw
@@ -503,13 +503,13 @@ Partial Friend Class unEdCanvas
 
             Select Case KeyCode
                 Case Keys.Escape
-                    If _mvarWorkingMode = enumWorkingMode.AddNew Then
+                    If _mvarWorkingMode = enumWorkingMode.wmAdd Then
                         ' In AddNew, Escape is passed to AddNew, which redraws as needed. The
                         ' generic redraw below is skipped.
                         AddNew(picPic)
                         _refresh_redraw = False
 
-                    ElseIf _mvarWorkingMode = enumWorkingMode.Edit Then
+                    ElseIf _mvarWorkingMode = enumWorkingMode.wmEdit Then
                         'deselect all vertex now selected
 
                         If _mListOfEditedObjects.Count > 0 Then
@@ -527,7 +527,7 @@ Partial Friend Class unEdCanvas
 
                     Else
                         ' In any other mode, Escape drops back to ZoomNone.
-                        _mvarWorkingMode = enumWorkingMode.ZoomNone
+                        _mvarWorkingMode = enumWorkingMode.wmNoMode
                         RefreshWorkingMode(picPic)
                         picPic.Refresh()
                         _refresh_redraw = False

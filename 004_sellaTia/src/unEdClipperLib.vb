@@ -114,7 +114,7 @@ Module unEdClipperLib
             If Not lstPIndexes.Count < 2 Then
                 'obalka polygonu
                 Dim buffer As Double = 0.1
-                Dim obalka As List(Of TypeLib.unEdPoint) = unEdMath.CreateBufferVertexes(clip_polyline, enumGraphicObjectType.unEdPolyline, buffer)
+                Dim obalka As List(Of TypeLib.unEdPoint) = unEdMath.CreateBufferVertexes(clip_polyline, enumGraphicObjectType.UsekObjekt, buffer)
                 Dim res_polygons As List(Of List(Of TypeLib.unEdPoint)) = unEdClipperLib.PerformClippingOfTwoPolygons(subj_polygon, obalka, ClipperLib.ClipType.ctDifference)
                 If (res_polygons.Count > 0) Then
                     Dim count As Integer = res_polygons.Count - 1

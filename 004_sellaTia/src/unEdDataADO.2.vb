@@ -175,7 +175,7 @@ Partial Module unEdDataADO
                         Dim ds As Boolean = False
                         ' Only INTERN tables are written here. Tables of other source types still
                         ' count toward progress.
-                        If kvp.Value.DataSourceType = enumDataSourceType.INTERN Then
+                        If kvp.Value.DataSourceType = enumDataSourceType.unEd Then
                             ds = UpdateGeneralTable(kvp.Value, sTables, dbCon)
                         End If
                         If ds = True Then
@@ -331,15 +331,15 @@ Partial Module unEdDataADO
                         ' source_name is stored only for UNCLASS and UNKOWN_LINKED, and
                         ' source_reference only for UNKOWN_LINKED. Other source types leave both
                         ' columns unset.
-                        If .DataSourceType = enumDataSourceType.UNCLASS Then
+                        If .DataSourceType = enumDataSourceType.dstNone Then
                             dr.Item("source_name") = .DataSourceName
-                        ElseIf .DataSourceType = enumDataSourceType.UNKOWN_LINKED Then
+                        ElseIf .DataSourceType = enumDataSourceType.dstDATABASE Then
                             dr.Item("source_name") = .DataSourceName
                             dr.Item("source_reference") = .DataSourceReference
                         End If
                         dr.Item("description") = .Description
                         ' A style blob is stored only for tables whose feature type is not NONE.
-                        If .FeatureType <> sellaTia.TypeLib.enumFeatureType.NONE Then
+                        If .FeatureType <> sellaTia.TypeLib.enumFeatureType.ftNonSpatial Then
                             dr.Item("STYLE") = GetByteArrayFromGraphicObjectStyle(.DefaultStyle)
                         Else
                             dr.Item("STYLE") = Nothing

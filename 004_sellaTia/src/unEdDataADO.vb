@@ -358,7 +358,7 @@ Partial Friend Module unEdDataADO
                                         ' tratta il plan specificatamente
                                         current_LayoutObject.GraphicObject = unEdWKBGeometry.GetGraphicObjectFromWKBByteArray(indexByte,
                                                                                                                           tmpShape,
-                                                                                                                          TypeLib.enumGraphicObjectType.Plan)
+                                                                                                                          TypeLib.enumGraphicObjectType.BOX)
                                     Case Else
                                         '
                                         ' genera la feature 

@@ -199,7 +199,7 @@ Module unEdDataXML
                         strDataSet = GetElementAttributeValue(nodeList.Item(i), "dataset")
                         ' An item without a dataset goes to "unassigned".
                         If strDataSet.Length < 1 Then strDataSet = "unassigned"
-                        strFeatureType = enumFeatureType.none
+                        strFeatureType = enumFeatureType.ftNonSpatial
                         strFeatureTypeAttribute = GetElementAttributeValue(nodeList.Item(i), "feature_type")
                         ' CInt throws on a non-numeric feature_type. The Try around the loop then
                         ' ends it, so neither this table nor any later one in the list is created.
@@ -215,7 +215,7 @@ Module unEdDataXML
                         objItem.Description = GetElementAttributeValue(nodeList.Item(i), "description")
                         ' An empty description falls back to the table name.
                         If objItem.Description.Length < 1 Then objItem.Description = objItem.Name
-                        If objItem.FeatureType <> enumFeatureType.none Then
+                        If objItem.FeatureType <> enumFeatureType.ftNonSpatial Then
                             strASourceType = GetElementAttributeValue(nodeList.Item(i), "style")
                             If strASourceType.Length > 0 Then
                                 ' The style is Base64 of the byte form that CreateTableListElement
@@ -273,7 +273,7 @@ Module unEdDataXML
                             defaultStyle = New clsGraphicObjectEdgeStyle
                         Case enumFeatureType.region
                             defaultStyle = New clsGraphicObjectRegionStyle
-                        Case enumFeatureType.text
+                        Case enumFeatureType.enumText
                             defaultStyle = New clsGraphicObjectTextStyle
                         Case Else
                             defaultStyle = Nothing
@@ -1202,7 +1202,7 @@ Module unEdDataXML
                     xmlItem.SetAttribute("source_name", kvp.Value.DataSourceName)
                     xmlItem.SetAttribute("source_reference", kvp.Value.DataSourceReference)
                     xmlItem.SetAttribute("description", kvp.Value.Description)
-                    If kvp.Value.FeatureType <> enumFeatureType.none Then
+                    If kvp.Value.FeatureType <> enumFeatureType.ftNonSpatial Then
                         Dim styleByteArray = GetByteArrayFromGraphicObjectStyle(kvp.Value.DefaultStyle)
                         xmlItem.SetAttribute("style", Convert.ToBase64String(styleByteArray))
                     Else

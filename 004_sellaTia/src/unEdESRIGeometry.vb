@@ -4,12 +4,12 @@ Module unEdESRIGeometry
             If Not (graphic_object Is Nothing) Then
                 Select Case graphic_object.Type
                     ' Text and symbols are written as points taken from their first vertex.
-                    Case TypeLib.enumGraphicObjectType.enumMarker, TypeLib.enumGraphicObjectType.enumSymbol, TypeLib.enumGraphicObjectType.enumText
+                    Case TypeLib.enumGraphicObjectType.enumMarker, TypeLib.enumGraphicObjectType.enumMarker, TypeLib.enumGraphicObjectType.enumText
                         Return GetByteArrayFromPoint(graphic_object)
-                    Case TypeLib.enumGraphicObjectType.enumLine, TypeLib.enumGraphicObjectType.enumArc, TypeLib.enumGraphicObjectType.enumPolyline
+                    Case TypeLib.enumGraphicObjectType.UsekObjekt, TypeLib.enumGraphicObjectType.LINESTRING3D, TypeLib.enumGraphicObjectType.UsekObjekt
                         Return GetByteArrayFromEdge(graphic_object)
                     ' Circles and ellipses are written as polygons from their vertexes.
-                    Case TypeLib.enumGraphicObjectType.enumPolygon, TypeLib.enumGraphicObjectType.enumCircle, TypeLib.enumGraphicObjectType.enumEllipse
+                    Case TypeLib.enumGraphicObjectType.enumPolygon, TypeLib.enumGraphicObjectType.ELLIPSE, TypeLib.enumGraphicObjectType.ELLIPSE
                         Return GetByteArrayFromRegion(graphic_object)
                     Case Else
                         ' Unsupported types yield an empty array. Nothing instead means a null
@@ -259,7 +259,7 @@ Module unEdESRIGeometry
     Private Function GetEdgeFromByteArray(ByVal shape_type As Integer, ByVal byte_array() As Byte) As clsGraphicObject
         ' Created before Try so that a malformed record still returns a line, possibly without
         ' vertexes; the error is only logged.
-        Dim graphic_object As TypeLib.IGraphicObject = New clsGraphicObject(TypeLib.enumGraphicObjectType.enumLine)
+        Dim graphic_object As TypeLib.IGraphicObject = New clsGraphicObject(TypeLib.enumGraphicObjectType.UsekObjekt)
         Try
             Dim position As Integer = 4
             graphic_object.Extends.Copy(GetExtendsFromByteArray(position, byte_array))
@@ -305,7 +305,7 @@ Module unEdESRIGeometry
                     If i = 0 Then
                         graphic_object.Vertexes = xw_part.ToList
                     Else
-                        Dim part As clsGraphicObject = New clsGraphicObject(TypeLib.enumGraphicObjectType.enumLine)
+                        Dim part As clsGraphicObject = New clsGraphicObject(TypeLib.enumGraphicObjectType.UsekObjekt)
                         part.Vertexes = xw_part.ToList
                         ' Each child's extents come from its own vertexes, while the parent keeps
                         ' the box read from the record.
@@ -338,7 +338,7 @@ Module unEdESRIGeometry
             ' A polygon record of exactly two vertexes becomes a circle; every other count gives a
             ' polygon.
             If n_vertexes = 2 Then
-                graphic_object = New clsGraphicObject(TypeLib.enumGraphicObjectType.enumCircle)
+                graphic_object = New clsGraphicObject(TypeLib.enumGraphicObjectType.ELLIPSE)
             Else
                 graphic_object = New clsGraphicObject(TypeLib.enumGraphicObjectType.enumPolygon)
             End If

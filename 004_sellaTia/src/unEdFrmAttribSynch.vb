@@ -424,11 +424,11 @@ Public Class unEdFrmAttribSynch
                     ' Tables with no feature type, table structures and select views are skipped.
                     ' Of the rest, only tables for which IsSystemFeatureTable returns True are
                     ' listed.
-                    If objItem.Value.FeatureType <> enumFeatureType.ftNone Then
+                    If objItem.Value.FeatureType <> enumFeatureType.ftNonSpatial Then
 
                         'Tables-Structure and View-Select are hidden
-                        If objItem.Value.FeatureType <> enumFeatureType.ftTableStructure And _
-                            objItem.Value.FeatureType <> enumFeatureType.ftViewSelect Then
+                        If objItem.Value.FeatureType <> enumFeatureType.ftNonSpatial And _
+                            objItem.Value.FeatureType <> enumFeatureType.ftNonSpatial Then
 
                             'A system table is searched
                             If unEdFeatures.IsSystemFeatureTable(objItem.Key) = True Then .Add(objItem.Key)

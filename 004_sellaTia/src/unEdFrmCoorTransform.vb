@@ -124,7 +124,7 @@ Public Class unEdFrmCoorTransform
             TransformZ = chbZTransform.Checked
             If objTables.ContainsKey(FeatureTableName) Then
                 ' Tables with an undefined feature type are left untouched.
-                If objTables(FeatureTableName).FeatureType <> enumFeatureType.Undefined Then
+                If objTables(FeatureTableName).FeatureType <> enumFeatureType.ftNonSpatial Then
                     Dim strSELECT As String = "ENABLED=true"
                     ' Only enabled features are changed. When the box is ticked, they must also be
                     ' selected.
@@ -220,7 +220,7 @@ Public Class unEdFrmCoorTransform
         Dim objServis As unEdServis = Nothing
         Try
             If objTables.ContainsKey(FeatureTableName) Then
-                If objTables(FeatureTableName).FeatureType <> enumFeatureType.Undefined Then
+                If objTables(FeatureTableName).FeatureType <> enumFeatureType.ftNonSpatial Then
                     Dim strSELECT As String = "ENABLED=true"
                     If boolSelectedOnly = True Then
                         strSELECT += " AND SELECTED=True"

@@ -186,13 +186,13 @@ Friend Class unEdFrmDataAggregation
         ' when the target is an edge table. The target table itself is never offered.
         If intWhatTask = 0 Then ' if we assign attribute data to feature data selected by minimal distance
             For Each tab As KeyValuePair(Of String, clsFeatureTable) In objTables
-                If tab.Value.FeatureType = enumFeatureType._Point OrElse
-                    tab.Value.FeatureType = enumFeatureType._MultiPoint Then
+                If tab.Value.FeatureType = enumFeatureType.Point OrElse
+                    tab.Value.FeatureType = enumFeatureType.Point Then
                     ' if we assign data to vertexes, source table can be point, multipoint
                     If Not String.Equals(tab.Key, cbTargetTable.Items.Item(cbTargetTable.SelectedIndex).ToString) Then cbSourceTable.Items.Add(tab.Key)
 
-                ElseIf objTables.Item(cbTargetTable.Items.Item(cbTargetTable.SelectedIndex).ToString).FeatureType = enumFeatureType._Edge AndAlso
-                    tab.Value.FeatureType = enumFeatureType._Edge Then
+                ElseIf objTables.Item(cbTargetTable.Items.Item(cbTargetTable.SelectedIndex).ToString).FeatureType = enumFeatureType.Edge AndAlso
+                    tab.Value.FeatureType = enumFeatureType.Edge Then
                     ' if we assign data to edges, source table must be same feature type
                     If Not String.Equals(tab.Key, cbTargetTable.Items.Item(cbTargetTable.SelectedIndex).ToString) Then cbSourceTable.Items.Add(tab.Key)
                 End If
@@ -200,9 +200,9 @@ Friend Class unEdFrmDataAggregation
 
         ElseIf intWhatTask = 1 Then ' if we aggregate data back to regions
             For Each tab As KeyValuePair(Of String, clsFeatureTable) In objTables
-                If tab.Value.FeatureType = enumFeatureType._MultiPoint OrElse
-                    tab.Value.FeatureType = enumFeatureType._Edge OrElse
-                    tab.Value.FeatureType = enumFeatureType._Region Then
+                If tab.Value.FeatureType = enumFeatureType.Point OrElse
+                    tab.Value.FeatureType = enumFeatureType.Edge OrElse
+                    tab.Value.FeatureType = enumFeatureType.Region Then
                     If Not String.Equals(tab.Key, cbTargetTable.Items.Item(cbTargetTable.SelectedIndex).ToString) Then cbSourceTable.Items.Add(tab.Key)
                 End If
             Next
@@ -211,7 +211,7 @@ Friend Class unEdFrmDataAggregation
             ' The target is not excluded here. Targets for this task are point or edge tables, so
             ' they cannot be a region source.
             For Each tab As KeyValuePair(Of String, clsFeatureTable) In objTables
-                If tab.Value.FeatureType = enumFeatureType._Region Then
+                If tab.Value.FeatureType = enumFeatureType.Region Then
                     cbSourceTable.Items.Add(tab.Key)
                 End If
             Next
@@ -265,10 +265,10 @@ Friend Class unEdFrmDataAggregation
             Select Case objTables.Item(cbSourceTable.Items.Item(cbSourceTable.SelectedIndex).ToString).FeatureType
                 ' Pseudo entries go to index 0, so length or area is the default choice for edge
                 ' and region sources. Multipoint sources get none.
-                Case enumFeatureType._Edge
+                Case enumFeatureType.Edge
                     cbSourceColumn.Items.Insert(0, EDGE_LENGTH)
                     cbWeightedColumn.Items.Insert(0, EDGE_LENGTH)
-                Case enumFeatureType._Region
+                Case enumFeatureType.Region
                     cbSourceColumn.Items.Insert(0, REGION_AREA)
                     cbWeightedColumn.Items.Insert(0, REGION_AREA)
             End Select
@@ -371,8 +371,8 @@ Friend Class unEdFrmDataAggregation
             txtValue.Text = "2"
 
             For Each tab As KeyValuePair(Of String, clsFeatureTable) In objTables
-                If tab.Value.FeatureType = enumFeatureType._Point OrElse
-                    tab.Value.FeatureType = enumFeatureType._Edge Then
+                If tab.Value.FeatureType = enumFeatureType.Point OrElse
+                    tab.Value.FeatureType = enumFeatureType.Edge Then
                     ' target layer can be point or edge
                     cbTargetTable.Items.Add(tab.Key)
                 End If
@@ -399,7 +399,7 @@ Friend Class unEdFrmDataAggregation
 
             ' source layer can be only region
             For Each tab As KeyValuePair(Of String, clsFeatureTable) In objTables
-                If tab.Value.FeatureType = enumFeatureType._Region Then
+                If tab.Value.FeatureType = enumFeatureType.Region Then
                     cbSourceTable.Items.Add(tab.Key)
                 End If
             Next
@@ -408,8 +408,8 @@ Friend Class unEdFrmDataAggregation
             If cbSourceTable.Items.Count > 0 Then cbSourceTable.SelectedIndex = 0
 
             For Each tab As KeyValuePair(Of String, clsFeatureTable) In objTables
-                If tab.Value.FeatureType = enumFeatureType._Point OrElse
-                    tab.Value.FeatureType = enumFeatureType._Edge Then
+                If tab.Value.FeatureType = enumFeatureType.Point OrElse
+                    tab.Value.FeatureType = enumFeatureType.Edge Then
                     ' target layer can be point or edge
                     cbTargetTable.Items.Add(tab.Key)
                 End If
@@ -444,7 +444,7 @@ Friend Class unEdFrmDataAggregation
             cbFunction.SelectedIndex = 0
 
             For Each tab As KeyValuePair(Of String, clsFeatureTable) In objTables
-                If tab.Value.FeatureType = enumFeatureType._Region Then
+                If tab.Value.FeatureType = enumFeatureType.Region Then
                     cbTargetTable.Items.Add(tab.Key)
                 End If
             Next
@@ -470,9 +470,9 @@ Friend Class unEdFrmDataAggregation
 
             ' target layer can be point, edge or region
             For Each tab As KeyValuePair(Of String, clsFeatureTable) In objTables
-                If tab.Value.FeatureType = enumFeatureType._Point OrElse
-                    tab.Value.FeatureType = enumFeatureType._Edge OrElse
-                    tab.Value.FeatureType = enumFeatureType._Region Then
+                If tab.Value.FeatureType = enumFeatureType.Point OrElse
+                    tab.Value.FeatureType = enumFeatureType.Edge OrElse
+                    tab.Value.FeatureType = enumFeatureType.Region Then
                     cbTargetTable.Items.Add(tab.Key)
                 End If
             Next
@@ -670,7 +670,7 @@ Friend Class unEdFrmDataAggregation
                         ' For point targets only the first vertex is tested against each region.
                         ' Other targets must satisfy PolygonContainsPolyline with all their
                         ' vertexes.
-                        If objTables.Item(target_table_name).FeatureType = enumFeatureType._Point Then
+                        If objTables.Item(target_table_name).FeatureType = enumFeatureType.Point Then
                             bIsPoly = True
                         End If
 
@@ -882,13 +882,13 @@ Friend Class unEdFrmDataAggregation
 
         Try
             Select Case objTables.Item(src_table_name).FeatureType
-                Case enumFeatureType._Point, enumFeatureType._MultiPoint
+                Case enumFeatureType.Point, enumFeatureType.Point
                     result = GetPointFeaturesInsideRegionFeature(target_feature, src_table_name, selected_src_only)
 
-                Case enumFeatureType._Edge
+                Case enumFeatureType.Edge
                     result = GetEdgeFeaturesInsideRegionFeature(target_feature, src_table_name, selected_src_only)
 
-                Case enumFeatureType._Region
+                Case enumFeatureType.Region
                     result = GetRegionFeaturesInsideRegionFeature(target_feature, src_table_name, selected_src_only)
 
             End Select
@@ -983,11 +983,11 @@ Friend Class unEdFrmDataAggregation
                             If intersections.Count > 0 Then
                                 For j = 0 To intersections.Count - 1
                                     ' get centroid of intersection edge
-                                    point = GetCentroidOfGraphicObject(intersections.Item(j), enumGraphicObjectType.tLine)
+                                    point = GetCentroidOfGraphicObject(intersections.Item(j), enumGraphicObjectType.UsekObjekt)
 
                                     ' is centroid inside polygon
                                     If PointInPolygon(region_vertexes, point) Then
-                                        Dim clip_graphic As clsGraphicObject = New clsGraphicObject(enumGraphicObjectType.tLine, intersections.Item(j))
+                                        Dim clip_graphic As clsGraphicObject = New clsGraphicObject(enumGraphicObjectType.UsekObjekt, intersections.Item(j))
                                         Dim clip_feature As New clsFeature(clip_graphic)
                                         clip_feature.DataRow = objTables.Item(src_table_name).Features.Item(i).DataRow
 
@@ -1036,7 +1036,7 @@ Friend Class unEdFrmDataAggregation
 
                             If intersections.Count > 0 Then
                                 For j = 0 To intersections.Count - 1
-                                    Dim clip_graphic As clsGraphicObject = New clsGraphicObject(enumGraphicObjectType.tObjectRegion, intersections.Item(j))
+                                    Dim clip_graphic As clsGraphicObject = New clsGraphicObject(enumGraphicObjectType.enumPolygon, intersections.Item(j))
                                     Dim clip_feature As New clsFeature(clip_graphic)
                                     ' A piece is added even when its source has no DataRow. Parent
                                     ' and DataRow are set only when it has one.

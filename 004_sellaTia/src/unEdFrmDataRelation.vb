@@ -355,7 +355,7 @@ Friend Class unEdFrmDataRelation
             For Each t In objTables
                 ' A table is never offered as a link to itself, and tables whose FeatureType is
                 ' Undefined are never offered.
-                If t.Value.FeatureType <> enumFeatureType.Undefined AndAlso Not String.Equals(t.Value.Name, Me.mTableName) Then
+                If t.Value.FeatureType <> enumFeatureType.ftNonSpatial AndAlso Not String.Equals(t.Value.Name, Me.mTableName) Then
                     Me.cmbRelTable.Items.Add(t.Key)
                 End If
             Next

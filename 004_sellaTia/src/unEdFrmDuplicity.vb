@@ -51,7 +51,7 @@ Friend Class unEdFrmDuplicity
                 With item.Value
                     ' Only line and polygon layers are offered, since the location search reads
                     ' first and last vertices.
-                    If .FeatureType = enumFeatureType.stPolygon OrElse .FeatureType = enumFeatureType.stLine Then
+                    If .FeatureType = enumFeatureType.Region OrElse .FeatureType = enumFeatureType.Edge Then
                         cbTable.Items.Add(item.Key)
                     End If
                 End With
@@ -65,7 +65,7 @@ Friend Class unEdFrmDuplicity
     Private Sub FindDuplicties()
         If cbTable.SelectedIndex > -1 Then
             Dim __tableName As String = cbTable.SelectedItem.ToString()
-            If objTables.ContainsKey(__tableName) AndAlso Not objTables(__tableName).FeatureType = enumFeatureType.stPoint Then
+            If objTables.ContainsKey(__tableName) AndAlso Not objTables(__tableName).FeatureType = enumFeatureType.Point Then
                 ' Only enabled features are searched.
                 Dim list_of_features As List(Of IFeature) = objTables(__tableName).SelectFeatures("ENABLED=true")
                 If Not list_of_features Is Nothing AndAlso list_of_features.Count > 0 Then
@@ -131,7 +131,7 @@ Friend Class unEdFrmDuplicity
             If Not tmp_feat Is Nothing AndAlso Not tmp_feat.Selected Then
                 For j As Integer = 0 To count
                     If Not list_of_features(j) Is Nothing AndAlso i <> j AndAlso Not list_of_features(j).Selected Then
-                        If tmp_feat.Parent.FeatureType = enumFeatureType.stPolygon Then
+                        If tmp_feat.Parent.FeatureType = enumFeatureType.Region Then
                             ' Polygons are compared only by their first vertex.
                             If PointToPointDistance(tmp_feat.GraphicObject.Vertexes(0), list_of_features(j).GraphicObject.Vertexes(0), False) <= min_distance Then
                                 If boolSelectPrimary Then
@@ -139,7 +139,7 @@ Friend Class unEdFrmDuplicity
                                 End If
                                 list_of_features(j).Selected = True
                             End If
-                        ElseIf tmp_feat.Parent.FeatureType = enumFeatureType.stLine Then
+                        ElseIf tmp_feat.Parent.FeatureType = enumFeatureType.Edge Then
                             ' A line matches when both end points coincide in the same direction.
                             Dim d1 As Double = PointToPointDistance(tmp_feat.GraphicObject.Vertexes(0), list_of_features(j).GraphicObject.Vertexes(0), False)
                             d2 = PointToPointDistance(tmp_feat.GraphicObject.Vertexes(tmp_feat.GraphicObject.Vertexes.Count - 1), list_of_features(j).GraphicObject.Vertexes(list_of_features(j).GraphicObject.Vertexes.Count - 1), False)

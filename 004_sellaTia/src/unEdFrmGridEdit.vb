@@ -283,7 +283,7 @@ Friend Class unEdFrmGridEdit
                 Me.Width = 320
                 Me.Height = 380
                 DataGrid.EditMode = DataGridViewEditMode.EditOnKeystrokeOrF2
-                Me.Text = String.Format(UpdateLanguageOfItem("unEdFrmGridEdit.coordinates_edit"), m_TableName, objTables.Item(m_TableName).Features(m_FeatureIndex).unEdID)
+                Me.Text = String.Format(UpdateLanguageOfItem("unEdFrmGridEdit.coordinates_edit"), m_TableName, objTables.Item(m_TableName).Features(m_FeatureIndex).sellaTiaID)
                 With DataGrid
                     .ColumnCount = 3
                     .ColumnHeadersVisible = True
@@ -507,7 +507,7 @@ set_level:      .Item(0, iRowIndex).Value = UpdateLanguageOfItem("unEdFrmGridEdi
                     .Rows(0).DefaultCellStyle = objNewCellStyle
                     ' Row 0 is a bold read-only caption, table.unEdID; the editable values are in
                     ' column 1 of rows 1 to 3.
-                    .Item(0, 0).Value = String.Format("{0}.{1}", m_TableName, objTables(m_TableName).Features(m_FeatureIndex).unEdID)
+                    .Item(0, 0).Value = String.Format("{0}.{1}", m_TableName, objTables(m_TableName).Features(m_FeatureIndex).sellaTiaID)
                     .Item(0, 1).Value = UpdateLanguageOfItem("unEdFrmGridEdit.edit_connection_type")
                     .Item(0, 2).Value = UpdateLanguageOfItem("unEdFrmGridEdit.edit_connection_name")
                     .Item(0, 3).Value = UpdateLanguageOfItem("unEdFrmGridEdit.edit_connection_address")
@@ -751,7 +751,7 @@ set_level:      .Item(0, iRowIndex).Value = UpdateLanguageOfItem("unEdFrmGridEdi
             For Each pair As KeyValuePair(Of String, clsFeatureTable) In objTables
                 ' Only arc, node and polygon tables are listed, in the dictionary's enumeration
                 ' order.
-                If pair.Value.FeatureType = enumFeatureType.ftArc OrElse pair.Value.FeatureType = enumFeatureType.ftNode OrElse pair.Value.FeatureType = enumFeatureType.ftPolygon Then feature_list.Add(pair.Key)
+                If pair.Value.FeatureType = enumFeatureType.Edge OrElse pair.Value.FeatureType = enumFeatureType.Point OrElse pair.Value.FeatureType = enumFeatureType.Region Then feature_list.Add(pair.Key)
             Next
         End If
         Return feature_list

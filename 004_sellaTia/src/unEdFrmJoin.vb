@@ -124,8 +124,8 @@ Public Class unEdFrmJoin
         'Naplnění cbTargetTable
         For Each table As KeyValuePair(Of String, clsFeatureTable) In objTables
             ' Only point and line tables are offered, the two types the location match handles.
-            If table.Value.FeatureType = enumFeatureType.FeaturePoint OrElse
-                table.Value.FeatureType = enumFeatureType.FeatureLine Then
+            If table.Value.FeatureType = enumFeatureType.Point OrElse
+                table.Value.FeatureType = enumFeatureType.Edge Then
                 cbTargetTable.Items.Add(table.Key)
             End If
         Next
@@ -220,7 +220,7 @@ Public Class unEdFrmJoin
         If (cbTargetTable.SelectedIndex > -1 AndAlso cbConnectedTable.SelectedIndex > -1) Then
             Dim strTargetTable_Name As String = cbTargetTable.SelectedItem.ToString
             If objTables.ContainsKey(strTargetTable_Name) Then
-                If objTables(strTargetTable_Name).FeatureType <> enumFeatureType.FeatureNone Then
+                If objTables(strTargetTable_Name).FeatureType <> enumFeatureType.ftNonSpatial Then
                     ' Only features whose ENABLED attribute is true take part, on both sides.
                     Dim ListOfTargetFeatures As List(Of sellaTia.TypeLib.IFeature) = objTables(strTargetTable_Name).SelectFeatures("ENABLED=true")
                     If ListOfTargetFeatures IsNot Nothing Then
@@ -296,7 +296,7 @@ Public Class unEdFrmJoin
                         ' offers columns of the target join column's type.
                         If (target_f.DataRow(strTargetJoinColumnName).Equals(list_of_connected_features.Item(connected_ix).DataRow(strConnectedJoinColumnName))) Then
                             'Úprava atributů
-                            If boolTargetJoinUnEdID Then target_f.DataRow.Item("CONNECTED_UNEDID") = list_of_connected_features.Item(connected_ix).unEdID
+                            If boolTargetJoinUnEdID Then target_f.DataRow.Item("CONNECTED_UNEDID") = list_of_connected_features.Item(connected_ix).sellaTiaID
                             ' Target rows with no match keep their previous fill value. Each Apply
                             ' overwrites the fill value again for matched rows.
                             target_f.DataRow.Item(strTargetFillColumnName) = list_of_connected_features.Item(connected_ix).DataRow(strConnectedFillColumnName)
@@ -336,12 +336,12 @@ Public Class unEdFrmJoin
             If Not (target_f Is Nothing) Then
                 For connected_ix As Integer = 0 To connected_maxindex
                     If Not (list_of_connected_features.Item(connected_ix) Is Nothing) Then
-                        If target_f.Parent.FeatureType = enumFeatureType.FeaturePoint Then
+                        If target_f.Parent.FeatureType = enumFeatureType.Point Then
                             ' Points match if their first vertices are at most min_distance apart,
                             ' limit included.
                             If unEdMath.PointToPointDistance(target_f.GraphicObject.Vertexes.Item(0), list_of_connected_features.Item(connected_ix).GraphicObject.Vertexes.Item(0), False) <= min_distance Then
                                 'Úprava atributů
-                                If boolTargetJoinUnEdID Then target_f.DataRow.Item("CONNECTED_UNEDID") = list_of_connected_features.Item(connected_ix).unEdID
+                                If boolTargetJoinUnEdID Then target_f.DataRow.Item("CONNECTED_UNEDID") = list_of_connected_features.Item(connected_ix).sellaTiaID
                                 target_f.DataRow.Item(strTargetFillColumnName) = list_of_connected_features.Item(connected_ix).DataRow(strConnectedFillColumnName)
                                 'Označení nalezených prvků
                                 target_f.Selected = True
@@ -349,7 +349,7 @@ Public Class unEdFrmJoin
                                 Exit For
                             End If
 
-                        ElseIf target_f.Parent.FeatureType = enumFeatureType.FeatureLine Then
+                        ElseIf target_f.Parent.FeatureType = enumFeatureType.Edge Then
                             ' Lines are compared only by their end vertices; interior vertices are
                             ' not checked. This test covers both lines running in the same
                             ' direction.
@@ -357,7 +357,7 @@ Public Class unEdFrmJoin
                             d2 = unEdMath.PointToPointDistance(target_f.GraphicObject.Vertexes.Item(target_f.GraphicObject.Vertexes.Count - 1), list_of_connected_features.Item(connected_ix).GraphicObject.Vertexes.Item(list_of_connected_features.Item(connected_ix).GraphicObject.Vertexes.Count - 1), False)
                             If (d1 <= min_distance AndAlso d2 <= min_distance) Then
                                 'Úprava atributů
-                                If boolTargetJoinUnEdID Then target_f.DataRow.Item("CONNECTED_UNEDID") = list_of_connected_features.Item(connected_ix).unEdID
+                                If boolTargetJoinUnEdID Then target_f.DataRow.Item("CONNECTED_UNEDID") = list_of_connected_features.Item(connected_ix).sellaTiaID
                                 target_f.DataRow.Item(strTargetFillColumnName) = list_of_connected_features.Item(connected_ix).DataRow(strConnectedFillColumnName)
                                 'Označení nalezených prvků
                                 target_f.Selected = True
@@ -370,7 +370,7 @@ Public Class unEdFrmJoin
                                 d2 = unEdMath.PointToPointDistance(target_f.GraphicObject.Vertexes.Item(target_f.GraphicObject.Vertexes.Count - 1), list_of_connected_features.Item(connected_ix).GraphicObject.Vertexes.Item(0), False)
                                 If (d1 <= min_distance AndAlso d2 <= min_distance) Then
                                     'Úprava atributů
-                                    If boolTargetJoinUnEdID Then target_f.DataRow.Item("CONNECTED_UNEDID") = list_of_connected_features.Item(connected_ix).unEdID
+                                    If boolTargetJoinUnEdID Then target_f.DataRow.Item("CONNECTED_UNEDID") = list_of_connected_features.Item(connected_ix).sellaTiaID
                                     target_f.DataRow.Item(strTargetFillColumnName) = list_of_connected_features.Item(connected_ix).DataRow(strConnectedFillColumnName)
                                     'Označení nalezených prvků
                                     target_f.Selected = True

@@ -84,7 +84,7 @@ Friend Class unEdFrmLabelDef
                         ' Only an existing annotation table switches the form to "existing". A
                         ' missing name, or one that belongs to another kind of table, stays in the
                         ' new-table box.
-                        If objTables.ContainsKey(.target_table) AndAlso objTables(.target_table).FeatureType = Global.sellaTia.TypeLib.enumFeatureType._AnnotationTable Then
+                        If objTables.ContainsKey(.target_table) AndAlso objTables(.target_table).FeatureType = Global.sellaTia.TypeLib.enumFeatureType.enumText Then
                             rabExisting.Checked = True
                             txtExisting.Text = .target_table
                             txtNew.Text = ""
@@ -259,7 +259,7 @@ Friend Class unEdFrmLabelDef
                             ' it.
                             MessageBox.Show(String.Format(UpdateLanguageOfItem("unEdFrmLabelDef.table_already_exist"), .target_table, vbNewLine), UpdateLanguageOfItem("message.error"), MessageBoxButtons.OK, MessageBoxIcon.Warning)
                         Else
-                            Call CreateNewTable(.target_table, objTables(.source_table).DataSet, Global.sellaTia.TypeLib.enumFeatureType._AnnotationTable)
+                            Call CreateNewTable(.target_table, objTables(.source_table).DataSet, Global.sellaTia.TypeLib.enumFeatureType.enumText)
                             Dim tableColumn(0) As DataColumn
                             ' UNEDID becomes the primary key of the new DataTable.
                             tableColumn(0) = objTables(.target_table).DataTable.Columns("UNEDID")
@@ -654,7 +654,7 @@ Friend Class unEdFrmLabelDef
                 Dim tt As TypeLib.IFeatureTable = objTables(.target_table)
                 ' The default style is replaced on every run, so annotations created from here on
                 ' use the definition's current font.
-                tt.DefaultStyle = CreateNewGraphicObjectStyle(TypeLib.enumGraphicObjectType._Text)
+                tt.DefaultStyle = CreateNewGraphicObjectStyle(TypeLib.enumGraphicObjectType.enumText)
                 DirectCast(tt.DefaultStyle, TypeLib.IGraphicObjectTextStyle).Font = .Font
 
                 Dim int_percentage As Integer = 0
@@ -722,7 +722,7 @@ Friend Class unEdFrmLabelDef
                     ' Annotations are matched to their source by ToConnection (source table and
                     ' unEdID), the link set when they are created. Only the first match is used.
                     ' The query is deferred, so Count and (0) each scan the target features again.
-                    Dim target_feature = From fe As TypeLib.IFeature In tt.Features.AsEnumerable() Where String.Equals(fe.ToConnection.FeatureID, src_feature.unEdID) AndAlso String.Equals(fe.ToConnection.FeatureTable, sLD.source_table) Select fe
+                    Dim target_feature = From fe As TypeLib.IFeature In tt.Features.AsEnumerable() Where String.Equals(fe.ToConnection.FeatureID, src_feature.sellaTiaID) AndAlso String.Equals(fe.ToConnection.FeatureTable, sLD.source_table) Select fe
                     If target_feature.Count > 0 Then
                         Dim target_index As Integer = target_feature(0).Index
                         tt.FeatureRemove(target_index)
@@ -734,7 +734,7 @@ Friend Class unEdFrmLabelDef
             'hledaneme cilovy feature
             Dim feature_txt As TypeLib.IFeature = Nothing
             If boolUpdate Then
-                Dim target_feature = From fe As TypeLib.IFeature In tt.Features.AsEnumerable() Where String.Equals(fe.ToConnection.FeatureID, src_feature.unEdID) AndAlso String.Equals(fe.ToConnection.FeatureTable, sLD.source_table) Select fe
+                Dim target_feature = From fe As TypeLib.IFeature In tt.Features.AsEnumerable() Where String.Equals(fe.ToConnection.FeatureID, src_feature.sellaTiaID) AndAlso String.Equals(fe.ToConnection.FeatureTable, sLD.source_table) Select fe
                 If target_feature.Count > 0 Then
                     feature_txt = target_feature(0)
                 End If
@@ -748,7 +748,7 @@ Friend Class unEdFrmLabelDef
             If feature_txt Is Nothing OrElse boolUpdateCoor Then
                 vertexes = New List(Of TypeLib.unEdPoint)
 
-                If src_feature.GraphicObject.Type = Global.sellaTia.TypeLib.enumGraphicObjectType.Polyline Then
+                If src_feature.GraphicObject.Type = Global.sellaTia.TypeLib.enumGraphicObjectType.UsekObjekt Then
                     Dim positionOnLine As Integer = 0
                     ' The same positionOnLine is passed on to AngleOfLine, so the angle belongs to
                     ' the place where the label sits.
@@ -772,16 +772,16 @@ Friend Class unEdFrmLabelDef
                                 ' is this point, and they choose the vertex index each angle is
                                 ' taken at. If none matches, both angles keep their starting
                                 ' values before the +90.
-                                If listConnectedFeatures.Item(0).ToConnection.FeatureID.Equals(src_feature.unEdID) AndAlso listConnectedFeatures.Item(1).FromConnection.FeatureID.Equals(src_feature.unEdID) Then
+                                If listConnectedFeatures.Item(0).ToConnection.FeatureID.Equals(src_feature.sellaTiaID) AndAlso listConnectedFeatures.Item(1).FromConnection.FeatureID.Equals(src_feature.sellaTiaID) Then
                                     orientation = AngleOfLine(listConnectedFeatures.Item(0).GraphicObject.Vertexes, 0, False)
                                     orientation2 = AngleOfLine(listConnectedFeatures.Item(1).GraphicObject.Vertexes, 0, False)
-                                ElseIf listConnectedFeatures.Item(0).FromConnection.FeatureID.Equals(src_feature.unEdID) AndAlso listConnectedFeatures.Item(1).ToConnection.FeatureID.Equals(src_feature.unEdID) Then
+                                ElseIf listConnectedFeatures.Item(0).FromConnection.FeatureID.Equals(src_feature.sellaTiaID) AndAlso listConnectedFeatures.Item(1).ToConnection.FeatureID.Equals(src_feature.sellaTiaID) Then
                                     orientation = AngleOfLine(listConnectedFeatures.Item(1).GraphicObject.Vertexes, 0, False)
                                     orientation2 = AngleOfLine(listConnectedFeatures.Item(0).GraphicObject.Vertexes, 0, False)
-                                ElseIf listConnectedFeatures.Item(0).ToConnection.FeatureID.Equals(src_feature.unEdID) AndAlso listConnectedFeatures.Item(1).ToConnection.FeatureID.Equals(src_feature.unEdID) Then
+                                ElseIf listConnectedFeatures.Item(0).ToConnection.FeatureID.Equals(src_feature.sellaTiaID) AndAlso listConnectedFeatures.Item(1).ToConnection.FeatureID.Equals(src_feature.sellaTiaID) Then
                                     orientation = AngleOfLine(listConnectedFeatures.Item(0).GraphicObject.Vertexes, 0, False)
                                     orientation2 = AngleOfLine(listConnectedFeatures.Item(1).GraphicObject.Vertexes, listConnectedFeatures.Item(1).GraphicObject.Vertexes.Count - 1, False)
-                                ElseIf listConnectedFeatures.Item(0).FromConnection.FeatureID.Equals(src_feature.unEdID) AndAlso listConnectedFeatures.Item(1).FromConnection.FeatureID.Equals(src_feature.unEdID) Then
+                                ElseIf listConnectedFeatures.Item(0).FromConnection.FeatureID.Equals(src_feature.sellaTiaID) AndAlso listConnectedFeatures.Item(1).FromConnection.FeatureID.Equals(src_feature.sellaTiaID) Then
                                     orientation = AngleOfLine(listConnectedFeatures.Item(0).GraphicObject.Vertexes, listConnectedFeatures.Item(0).GraphicObject.Vertexes.Count - 1, False)
                                     orientation2 = AngleOfLine(listConnectedFeatures.Item(1).GraphicObject.Vertexes, 0, False)
                                 End If
@@ -824,15 +824,15 @@ Friend Class unEdFrmLabelDef
             End If
 
             If feature_txt Is Nothing Then
-                feature_txt = New clsFeature(New clsGraphicObject(TypeLib.enumGraphicObjectType._Text, vertexes))
+                feature_txt = New clsFeature(New clsGraphicObject(TypeLib.enumGraphicObjectType.enumText, vertexes))
                 tt.FeatureAdd(feature_txt)
                 If Not feature_txt Is Nothing Then
                     ' The update paths search for this link. mTableName equals sLD.source_table
                     ' because FillLabelDefStructure sets it so.
-                    feature_txt.ToConnection = New clsFeatureConnection(mTableName, src_feature.unEdID)
+                    feature_txt.ToConnection = New clsFeatureConnection(mTableName, src_feature.sellaTiaID)
                 End If
 
-                style_txt = CreateNewGraphicObjectStyle(TypeLib.enumGraphicObjectType._Text)
+                style_txt = CreateNewGraphicObjectStyle(TypeLib.enumGraphicObjectType.enumText)
                 ' New annotations start from the table's default style, which FillAnnotationTable
                 ' gives the definition's font.
                 style_txt.Copy(tt.DefaultStyle)

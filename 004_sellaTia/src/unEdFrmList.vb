@@ -202,13 +202,13 @@ Friend Class unEdFrmList
                             ' With booIncludePoints, point tables are listed together with line
                             ' and region tables. Annotation and other feature types are never
                             ' listed here.
-                            If objTable.Value.FeatureType = enumFeatureType.featuretype_point Or _
-                                objTable.Value.FeatureType = enumFeatureType.featuretype_line Or objTable.Value.FeatureType = enumFeatureType.featuretype_region Then
+                            If objTable.Value.FeatureType = enumFeatureType.Point Or _
+                                objTable.Value.FeatureType = enumFeatureType.Edge Or objTable.Value.FeatureType = enumFeatureType.Region Then
                                 data.Add(objTable.Key)
                                 .Add(objTable.Key)
                             End If
                         Else
-                            If objTable.Value.FeatureType = enumFeatureType.featuretype_line Or objTable.Value.FeatureType = enumFeatureType.featuretype_region Then
+                            If objTable.Value.FeatureType = enumFeatureType.Edge Or objTable.Value.FeatureType = enumFeatureType.Region Then
                                 data.Add(objTable.Key)
                                 .Add(objTable.Key)
                             End If
@@ -265,7 +265,7 @@ Friend Class unEdFrmList
             If objTables.Count > 0 Then
                 With lstList.Items
                     For Each objTable In objTables
-                        If objTable.Value.FeatureType = enumFeatureType.featuretype_point Then
+                        If objTable.Value.FeatureType = enumFeatureType.Point Then
                             data.Add(objTable.Key)
                             .Add(objTable.Key)
                         End If
@@ -293,7 +293,7 @@ Friend Class unEdFrmList
             If objTables.Count > 0 Then
                 With lstList.Items
                     For Each objTable In objTables
-                        If objTable.Value.FeatureType = enumFeatureType.featuretype_annotation Then
+                        If objTable.Value.FeatureType = enumFeatureType.enumText Then
                             data.Add(objTable.Key)
                             .Add(objTable.Key)
                         End If
@@ -445,12 +445,12 @@ Friend Class unEdFrmList
             txtFilter.Visible = False
             With lstList.Items
                 Select Case FeatureType
-                    Case enumFeatureType.featuretype_non
+                    Case enumFeatureType.ftNonSpatial
                         .Add(UpdateLanguageOfItem("unEdFrmList.graphic_type_unknown"))
                         If lstList.Items.Count > 0 Then
                             lstList.SelectedIndex = 0
                         End If
-                    Case enumFeatureType.featuretype_point
+                    Case enumFeatureType.Point
                         .Add(UpdateLanguageOfItem("unEdFrmList.graphic_type_point"))
                         .Add(UpdateLanguageOfItem("unEdFrmList.graphic_type_symbol"))
                         .Add(UpdateLanguageOfItem("unEdFrmList.graphic_type_text"))
@@ -463,7 +463,7 @@ Friend Class unEdFrmList
                             ' selected.
                             lstList.SelectedIndex = GraphicObjectType - 1
                         End If
-                    Case enumFeatureType.featuretype_line
+                    Case enumFeatureType.Edge
                         .Add(UpdateLanguageOfItem("unEdFrmList.graphic_type_polyline"))
                         .Add(UpdateLanguageOfItem("unEdFrmList.graphic_type_arc"))
                         .Add(UpdateLanguageOfItem("unEdFrmList.graphic_type_spline"))
@@ -471,7 +471,7 @@ Friend Class unEdFrmList
                             ' Line types start at 4, so 4 selects the first entry.
                             lstList.SelectedIndex = GraphicObjectType - 4
                         End If
-                    Case enumFeatureType.featuretype_region
+                    Case enumFeatureType.Region
                         .Add(UpdateLanguageOfItem("unEdFrmList.graphic_type_polygon"))
                         .Add(UpdateLanguageOfItem("unEdFrmList.graphic_type_rectangle"))
                         .Add(UpdateLanguageOfItem("unEdFrmList.graphic_type_ellipse"))
@@ -479,7 +479,7 @@ Friend Class unEdFrmList
                             ' Region types start at 7, so 7 selects the first entry.
                             lstList.SelectedIndex = GraphicObjectType - 7
                         End If
-                    Case enumFeatureType.featuretype_annotation
+                    Case enumFeatureType.enumText
                         .Add(UpdateLanguageOfItem("unEdFrmList.graphic_type_text"))
                         If lstList.Items.Count > 0 Then
                             lstList.SelectedIndex = 0

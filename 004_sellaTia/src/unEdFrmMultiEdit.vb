@@ -50,14 +50,14 @@ Friend Class unEdFrmMultiEdit
                                     If String.Equals(ColumnName, "UNEDID") Then
                                         'UNEDID of tables without features is edited directly in the datatable
                                         'otherwise through the feature
-                                        If objTables(cmbTable.SelectedItem.ToString).FeatureType = sellaTia.TypeLib.enumFeatureType.enumNoType Then
+                                        If objTables(cmbTable.SelectedItem.ToString).FeatureType = sellaTia.TypeLib.enumFeatureType.ftNonSpatial Then
                                             oRows(j).Item(ColumnName) = Value
                                         Else
                                             ' The feature is found by the row's current UNEDID,
                                             ' before the new value is assigned. If no feature
                                             ' matches, the row is left as it is.
                                             Feature = objTables(cmbTable.SelectedItem.ToString).Feature(oRows(j).Item(ColumnName).ToString)
-                                            If Not Feature Is Nothing Then Feature.unEdID = Value
+                                            If Not Feature Is Nothing Then Feature.sellaTiaID = Value
                                         End If
                                     Else
                                         oRows(j).Item(ColumnName) = Value
@@ -212,7 +212,7 @@ Friend Class unEdFrmMultiEdit
                     isValid = False
                     ' Only stand-alone tables are listed. With the checkbox on, the list is
                     ' further limited to system feature tables.
-                    If objTables.Item(i.Key).DataSourceType = enumDataSourceType.objStandAloneTable Then
+                    If objTables.Item(i.Key).DataSourceType = enumDataSourceType.nonSpatial Then
                         isValid = True
                         If cbSystemTablesOnly.Checked Then
                             isValid = IsSystemFeatureTable(i.Key)

@@ -274,7 +274,7 @@ Partial Friend Class unEdFrmPlan
             scSplit.SplitterDistance = SplitPos
 
             'Set working mode
-            SetWorkingMode(enumWorkingMode.globalMode)
+            SetWorkingMode(enumWorkingMode.wmNoMode)
 
             'Load plan
             If mPlanName.Length > 0 AndAlso objPlans.ContainsKey(mPlanName) Then

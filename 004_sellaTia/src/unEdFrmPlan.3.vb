@@ -589,7 +589,7 @@ Partial Friend Class unEdFrmPlan
 
 
                     ' The direction arrow checkbox is drawn only for AREA feature tables.
-                    If objTables.Item(structTable.Name).FeatureType = TypeLib.enumFeatureType.AREA Then
+                    If objTables.Item(structTable.Name).FeatureType = TypeLib.enumFeatureType.Region Then
                         If structTable.DrawDirectionArrow Then
                             rSourceBitmap = dBmpPublic.Item("check_small1")
                         Else

@@ -22,17 +22,17 @@ Partial Friend Class unEdFrmPlan
     If Not objCanvas Is Nothing Then
       Dim bCall As Boolean = True
       If e.Button = MouseButtons.Right Then
-        If objCanvas.WorkingMode = sellaTia.TypeLib.enumWorkingMode.wmEditAdd Then
+        If objCanvas.WorkingMode = sellaTia.TypeLib.enumWorkingMode.wmAdd Then
           If toolTable.SelectedIndex > -1 Then
             With objTables.Item(localListOfToolTables.Item(toolTable.SelectedIndex))
-              If Not .FeatureType = enumFeatureType.eftPoint Then              'for points - add point by simple click
+              If Not .FeatureType = enumFeatureType.Point Then              'for points - add point by simple click
                 ctxMenuAdd.Show(picPic, e.Location)
                 bCall = False
               End If
             End With
           End If
         ElseIf toolTable.SelectedIndex > -1 AndAlso _
-          (objCanvas.WorkingMode = sellaTia.TypeLib.enumWorkingMode.wmEditEdit OrElse _
+          (objCanvas.WorkingMode = sellaTia.TypeLib.enumWorkingMode.wmEdit OrElse _
           objCanvas.WorkingMode = sellaTia.TypeLib.enumWorkingMode.wmEditReshape OrElse _
           objCanvas.WorkingMode = sellaTia.TypeLib.enumWorkingMode.wmEditLengthChange) Then
           ' The edit menu opens only while an object is being edited. Otherwise the right-click
@@ -42,11 +42,11 @@ Partial Friend Class unEdFrmPlan
             ' the click position stored here.
             mMouseUpButtonRightPoint = e.Location
             ' Reverse is offered only for polyline tables.
-            ctxMenuEditReverse.Visible = (objTables.Item(localListOfToolTables.Item(toolTable.SelectedIndex)).FeatureType = enumFeatureType.eftPolyline)
+            ctxMenuEditReverse.Visible = (objTables.Item(localListOfToolTables.Item(toolTable.SelectedIndex)).FeatureType = enumFeatureType.Edge)
             ctxMenuEdit.Show(picPic, e.Location)
             bCall = False
           End If
-        ElseIf objCanvas.WorkingMode = enumWorkingMode.wmInfoEdit Then
+        ElseIf objCanvas.WorkingMode = enumWorkingMode.wmInfo Then
           'remove items added to the menu before
           If ctxMenuInfo.Items.Count > 1 Then
             ' Items are gathered first and removed afterwards, because removing from
@@ -286,7 +286,7 @@ Partial Friend Class unEdFrmPlan
         ' Here the loop stops at the first plugin that returns True, so only one plugin opens its
         ' dialogue.
         For i As Integer = 0 To ListOfPlugins.Count - 1
-          If ListOfPlugins(i).RunFunction("EditByDialogue", New Object() {efeature.Parent.Name, efeature.unEdID}) Then
+          If ListOfPlugins(i).RunFunction("EditByDialogue", New Object() {efeature.Parent.Name, efeature.sellaTiaID}) Then
             Exit For
           End If
         Next
@@ -301,7 +301,7 @@ Partial Friend Class unEdFrmPlan
 
   Private Sub toolInfoEdit_Click(ByVal sender As System.Object, ByVal e As EventArgs) Handles toolInfoEdit.Click
     Try
-      Me.SetWorkingMode(enumWorkingMode.wmInfoEdit)
+      Me.SetWorkingMode(enumWorkingMode.wmInfo)
     Catch ex As Exception
       GlobalWriteError("unEdFrmPlan:toolInfoEdit_Click", ex, "", "unEd")
     End Try
@@ -309,7 +309,7 @@ Partial Friend Class unEdFrmPlan
 
   Private Sub toolInfoMeasure_Click(ByVal sender As System.Object, ByVal e As EventArgs) Handles toolInfoMeasure.Click
     Try
-      Me.SetWorkingMode(enumWorkingMode.wmInfoMeasure)
+      Me.SetWorkingMode(enumWorkingMode.InfoMeasure)
     Catch ex As Exception
       GlobalWriteError("unEdFrmPlan:toolInfoMeasure_Click", ex, "", "unEd")
     End Try
@@ -317,7 +317,7 @@ Partial Friend Class unEdFrmPlan
 
   Private Sub toolZoomIn_Click(ByVal sender As System.Object, ByVal e As EventArgs) Handles toolZoomIn.Click
     Try
-      Me.SetWorkingMode(enumWorkingMode.wmZoomIn)
+      Me.SetWorkingMode(enumWorkingMode.ZoomIn)
     Catch ex As Exception
       GlobalWriteError("unEdFrmPlan:toolZoomIn_Click", ex, "", "unEd")
     End Try
@@ -349,7 +349,7 @@ Partial Friend Class unEdFrmPlan
 
   Private Sub toolSelectionByMouse_Click(ByVal sender As System.Object, ByVal e As EventArgs) Handles toolSelectionByMouse.Click
     Try
-      SetWorkingMode(enumWorkingMode.wmSelectionByMouse)
+      SetWorkingMode(enumWorkingMode.wmSelect)
     Catch ex As Exception
       GlobalWriteError("unEdFrmPlan:toolSelectionByMouse_Click", ex, "", "unEd")
     End Try
@@ -357,7 +357,7 @@ Partial Friend Class unEdFrmPlan
 
   Private Sub toolSelectionByPolygon_Click(ByVal sender As System.Object, ByVal e As EventArgs) Handles toolSelectionByPolygon.Click
     Try
-      SetWorkingMode(enumWorkingMode.wmSelectionByPolygon)
+      SetWorkingMode(enumWorkingMode.SelectFeatureByPolygon)
     Catch ex As Exception
       GlobalWriteError("unEdFrmPlan:toolSelectionByPolygon_Click", ex, "", "unEd")
     End Try
@@ -365,7 +365,7 @@ Partial Friend Class unEdFrmPlan
 
   Private Sub toolSelectionBetween_Click(ByVal sender As System.Object, ByVal e As EventArgs) Handles toolSelectionBetween.Click
     Try
-      SetWorkingMode(enumWorkingMode.wmSelectionBetween)
+      SetWorkingMode(enumWorkingMode.wmSelectBetween)
     Catch ex As Exception
       GlobalWriteError("unEdFrmPlan:toolSelectionBetween_Click", ex, "", "unEd")
     End Try
@@ -373,7 +373,7 @@ Partial Friend Class unEdFrmPlan
 
   Private Sub toolSelectionTreeUp_Click(ByVal sender As System.Object, ByVal e As EventArgs) Handles toolSelectionTreeUp.Click
     Try
-      SetWorkingMode(enumWorkingMode.wmSelectionTreeUp)
+      SetWorkingMode(enumWorkingMode.wmSelectTreeUp)
     Catch ex As Exception
       GlobalWriteError("unEdFrmPlan:toolSelectionTreeUp_Click", ex, "", "unEd")
     End Try
@@ -381,7 +381,7 @@ Partial Friend Class unEdFrmPlan
 
   Private Sub toolSelectionTreeDown_Click(ByVal sender As System.Object, ByVal e As EventArgs) Handles toolSelectionTreeDown.Click
     Try
-      SetWorkingMode(enumWorkingMode.wmSelectionTreeDown)
+      SetWorkingMode(enumWorkingMode.wmSelectTreeDown)
     Catch ex As Exception
       GlobalWriteError("unEdFrmPlan:toolSelectionTreeDown_Click", ex, "", "unEd")
     End Try
@@ -389,7 +389,7 @@ Partial Friend Class unEdFrmPlan
 
   Private Sub toolSelectionMove_Click(ByVal sender As System.Object, ByVal e As EventArgs) Handles toolSelectionMove.Click
     Try
-      SetWorkingMode(enumWorkingMode.wmSelectionMove)
+      SetWorkingMode(enumWorkingMode.SelectFeatureMove)
     Catch ex As Exception
       GlobalWriteError("unEdFrmPlan:toolSelectionMove_Click", ex, "", "unEd")
     End Try
@@ -485,7 +485,7 @@ Partial Friend Class unEdFrmPlan
   Private Sub toolAdd_Click(ByVal sender As System.Object, ByVal e As EventArgs) Handles toolAdd.Click
     Try
       ' The mode is set before AddNew, so the new object starts in add mode.
-      SetWorkingMode(enumWorkingMode.wmEditAdd)
+      SetWorkingMode(enumWorkingMode.wmAdd)
       objCanvas.AddNew(picPic)
     Catch ex As Exception
       GlobalWriteError("unEdFrmPlan:toolAdd_Click", ex, "", "unEd")
@@ -508,7 +508,7 @@ Partial Friend Class unEdFrmPlan
       ' toolAddSpline_Click.
       toolAddLine.Checked = True
       toolAddSpline.Checked = False
-      objCanvas.AddNewCorrectGraphicObjectType(enumGraphicObjectType.got_GeomLine)
+      objCanvas.AddNewCorrectGraphicObjectType(enumGraphicObjectType.UsekObjekt)
     Catch ex As Exception
       GlobalWriteError("unEdFrmPlan:toolAddLine_Click", ex, "", "unEd")
     End Try
@@ -518,7 +518,7 @@ Partial Friend Class unEdFrmPlan
     Try
       toolAddSpline.Checked = True
       toolAddLine.Checked = False
-      objCanvas.AddNewCorrectGraphicObjectType(enumGraphicObjectType.got_Spline)
+      objCanvas.AddNewCorrectGraphicObjectType(enumGraphicObjectType.GRIP)
     Catch ex As Exception
       GlobalWriteError("unEdFrmPlan:toolAddSpline_Click", ex, "", "unEd")
     End Try
@@ -531,7 +531,7 @@ Partial Friend Class unEdFrmPlan
       toolAddPolygon.Checked = True
       toolAddCircle.Checked = False
       toolAddRectangle.Checked = False
-      objCanvas.AddNewCorrectGraphicObjectType(enumGraphicObjectType.got_GeomPolygon)
+      objCanvas.AddNewCorrectGraphicObjectType(enumGraphicObjectType.enumPolygon)
     Catch ex As Exception
       GlobalWriteError("unEdFrmPlan:toolAddPolygon_Click", ex, "", "unEd")
     End Try
@@ -542,7 +542,7 @@ Partial Friend Class unEdFrmPlan
       toolAddCircle.Checked = True
       toolAddPolygon.Checked = False
       toolAddRectangle.Checked = False
-      objCanvas.AddNewCorrectGraphicObjectType(enumGraphicObjectType.got_GeomCircle)
+      objCanvas.AddNewCorrectGraphicObjectType(enumGraphicObjectType.ELLIPSE)
     Catch ex As Exception
       GlobalWriteError("unEdFrmPlan:toolAddCircle_Click", ex, "", "unEd")
     End Try
@@ -553,7 +553,7 @@ Partial Friend Class unEdFrmPlan
       toolAddRectangle.Checked = True
       toolAddPolygon.Checked = False
       toolAddCircle.Checked = False
-      objCanvas.AddNewCorrectGraphicObjectType(enumGraphicObjectType.got_Rectangle)
+      objCanvas.AddNewCorrectGraphicObjectType(enumGraphicObjectType.BOX)
     Catch ex As Exception
       GlobalWriteError("unEdFrmPlan:toolAddRectangle_Click", ex, "", "unEd")
     End Try
@@ -561,7 +561,7 @@ Partial Friend Class unEdFrmPlan
 
   Private Sub toolDelete_Click(ByVal sender As System.Object, ByVal e As EventArgs) Handles toolDelete.Click
     Try
-      SetWorkingMode(enumWorkingMode.wmEditDelete)
+      SetWorkingMode(enumWorkingMode.unEdDeleteMode)
       ' AddStorno is called after the mode switch, with the same arguments the add-menu cancel
       ' uses.
       objCanvas.AddStorno(picPic, True)
@@ -613,7 +613,7 @@ Partial Friend Class unEdFrmPlan
 
   Private Sub toolEdit_Click(ByVal sender As System.Object, ByVal e As EventArgs) Handles toolEdit.Click
     Try
-      SetWorkingMode(enumWorkingMode.wmEditEdit)
+      SetWorkingMode(enumWorkingMode.wmEdit)
       ' As in toolDelete_Click, AddStorno runs after the mode has switched.
       objCanvas.AddStorno(picPic, True)
     Catch ex As Exception

@@ -206,19 +206,19 @@ Partial Class unEdFrmPlan
             ' order point, line, spline, polygon, circle, rectangle; if none qualifies, no type is
             ' set.
             If toolAddPoint.Enabled AndAlso toolAddPoint.Checked Then
-                objCanvas.AddNewCorrectGraphicObjectType(enumGraphicObjectType.lgoPOINT)
+                objCanvas.AddNewCorrectGraphicObjectType(enumGraphicObjectType.POINT)
             ElseIf toolAddLine.Enabled AndAlso toolAddLine.Checked Then
-                objCanvas.AddNewCorrectGraphicObjectType(enumGraphicObjectType.lgoLINE)
+                objCanvas.AddNewCorrectGraphicObjectType(enumGraphicObjectType.UsekObjekt)
             ElseIf toolAddSpline.Enabled AndAlso toolAddSpline.Checked Then
-                objCanvas.AddNewCorrectGraphicObjectType(enumGraphicObjectType.lgoSPLINE)
+                objCanvas.AddNewCorrectGraphicObjectType(enumGraphicObjectType.GRIP)
             ElseIf toolAddPolygon.Enabled AndAlso toolAddPolygon.Checked Then
-                objCanvas.AddNewCorrectGraphicObjectType(enumGraphicObjectType.lgoPOLYGON)
+                objCanvas.AddNewCorrectGraphicObjectType(enumGraphicObjectType.enumPolygon)
             ElseIf toolAddCircle.Enabled AndAlso toolAddCircle.Checked Then
-                objCanvas.AddNewCorrectGraphicObjectType(enumGraphicObjectType.lgoCIRCLE)
+                objCanvas.AddNewCorrectGraphicObjectType(enumGraphicObjectType.ELLIPSE)
             ElseIf toolAddRectangle.Enabled AndAlso toolAddRectangle.Checked Then
-                objCanvas.AddNewCorrectGraphicObjectType(enumGraphicObjectType.lgoRECTANGLE)
+                objCanvas.AddNewCorrectGraphicObjectType(enumGraphicObjectType.BOX)
             End If
-        ElseIf objCanvas.WorkingMode = enumWorkingMode.wmDelete Then
+        ElseIf objCanvas.WorkingMode = enumWorkingMode.unEdDeleteMode Then
             ' Delete and edit modes make the same AddStorno call, passing ClearEdited through.
             objCanvas.AddStorno(picPic, ClearEdited)
         ElseIf objCanvas.WorkingMode = enumWorkingMode.wmEdit Then
@@ -362,7 +362,7 @@ Partial Class unEdFrmPlan
                 Case enumWorkingMode.wmNoMode
                     strText &= unEdLanguage.UpdateLanguageOfItem("unEdFrmPlan.wmNoMode")
 
-                Case enumWorkingMode.wmZoomIn
+                Case enumWorkingMode.ZoomIn
                     toolZoomIn.Checked = True
                     strText &= toolZoomIn.ToolTipText
 
@@ -370,14 +370,14 @@ Partial Class unEdFrmPlan
                     toolZoomOut.Checked = True
                     strText &= toolZoomOut.ToolTipText
 
-                Case enumWorkingMode.wmZoomPan
+                Case enumWorkingMode.ZoomPan
                     strText &= unEdLanguage.UpdateLanguageOfItem("unEdFrmPlan.wmZoomPan")
 
                 Case enumWorkingMode.wmInfo
                     toolInfoEdit.Checked = True
                     strText &= toolInfoEdit.ToolTipText
 
-                Case enumWorkingMode.wmInfoMeasure
+                Case enumWorkingMode.InfoMeasure
                     toolInfoMeasure.Checked = True
                     strText &= toolInfoMeasure.ToolTipText
 
@@ -385,7 +385,7 @@ Partial Class unEdFrmPlan
                     toolSelectionByMouse.Checked = True
                     strText &= unEdLanguage.UpdateLanguageOfItem("unEdFrmPlan.wmSelect")
 
-                Case enumWorkingMode.wmSelectionByPolygon
+                Case enumWorkingMode.SelectFeatureByPolygon
                     toolSelectionByPolygon.Checked = True
                     strText &= toolSelectionByPolygon.ToolTipText
 
@@ -401,7 +401,7 @@ Partial Class unEdFrmPlan
                     toolSelectionTreeDown.Checked = True
                     strText &= toolSelectionTreeDown.ToolTipText
 
-                Case enumWorkingMode.wmSelectDrag
+                Case enumWorkingMode.SelectFeatureMove
                     toolSelectionMove.Checked = True
                     strText &= toolSelectionMove.ToolTipText
 
@@ -414,7 +414,7 @@ Partial Class unEdFrmPlan
                     ' Delete and edit list them too.
                     Call FillToolTableCombo(False, strSelectedTable, intSelectedSubtype)
 
-                Case enumWorkingMode.wmDelete
+                Case enumWorkingMode.unEdDeleteMode
                     toolDelete.Checked = True
                     toolTable.Enabled = True
                     strText &= toolDelete.ToolTipText
@@ -484,14 +484,14 @@ Partial Class unEdFrmPlan
                 toolAddRectangle.Enabled = False
 
                 ' This requires toolTable.SelectedIndex to point into localListOfToolTables.
-                If objTables(localListOfToolTables(toolTable.SelectedIndex)).FeatureType = enumFeatureType.focBOD Then
+                If objTables(localListOfToolTables(toolTable.SelectedIndex)).FeatureType = enumFeatureType.Point Then
                     toolAddPoint.Enabled = True
                     toolAddPoint_Click(New Object, New System.EventArgs)
-                ElseIf objTables(localListOfToolTables(toolTable.SelectedIndex)).FeatureType = enumFeatureType.focLINE Then
+                ElseIf objTables(localListOfToolTables(toolTable.SelectedIndex)).FeatureType = enumFeatureType.Edge Then
                     toolAddLine.Enabled = True
                     toolAddSpline.Enabled = True
                     toolAddLine_Click(New Object, New System.EventArgs)
-                ElseIf objTables(localListOfToolTables(toolTable.SelectedIndex)).FeatureType = enumFeatureType.focPLOCHA Then
+                ElseIf objTables(localListOfToolTables(toolTable.SelectedIndex)).FeatureType = enumFeatureType.Region Then
                     toolAddPolygon.Enabled = True
                     toolAddCircle.Enabled = True
                     toolAddRectangle.Enabled = True
@@ -507,10 +507,10 @@ Partial Class unEdFrmPlan
                 ctxMenuEditDeletePoint.Enabled = False
 
                 If toolTable.Items.Count > 0 Then
-                    If objTables(localListOfToolTables(toolTable.SelectedIndex)).FeatureType = enumFeatureType.focLINE Then
+                    If objTables(localListOfToolTables(toolTable.SelectedIndex)).FeatureType = enumFeatureType.Edge Then
                         ctxMenuEditInsertPoint.Enabled = True
                         ctxMenuEditDeletePoint.Enabled = True
-                    ElseIf objTables(localListOfToolTables(toolTable.SelectedIndex)).FeatureType = enumFeatureType.focPLOCHA Then
+                    ElseIf objTables(localListOfToolTables(toolTable.SelectedIndex)).FeatureType = enumFeatureType.Region Then
                         ctxMenuEditInsertPoint.Enabled = True
                         ctxMenuEditDeletePoint.Enabled = True
                     End If

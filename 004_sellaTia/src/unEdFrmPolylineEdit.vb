@@ -41,7 +41,7 @@ Public Class unEdFrmPolylineEdit
             Dim ObjectExists As Boolean = False
             If (m_TableName.Length > 0) AndAlso _
                (objTables.ContainsKey(m_TableName) = True) AndAlso _
-               (objTables(m_TableName).FeatureType = sellaTia.TypeLib.enumFeatureType.ftPolyline) AndAlso _
+               (objTables(m_TableName).FeatureType = sellaTia.TypeLib.enumFeatureType.Edge) AndAlso _
                (Not (objTables(m_TableName).Features(m_FeatureIndex) Is Nothing)) Then
                 ObjectExists = True
             End If

@@ -347,7 +347,7 @@ Friend Class unEdFrmQueryAttrib
                 ' checked, the list is limited further to system feature tables.
                 For Each obs As KeyValuePair(Of String, clsFeatureTable) In objTables
                     blnOK = False
-                    If objTables(obs.Key).DataSourceType = enumDataSourceType.dstypeSpatial Then
+                    If objTables(obs.Key).DataSourceType = enumDataSourceType.unEd Then
                         blnOK = True
                         If Me.cbSystemTablesOnly.Checked = True Then
                             blnOK = unEdFeatures.IsSystemFeatureTable(obs.Key)
@@ -479,7 +479,7 @@ Friend Class unEdFrmQueryAttrib
 
             ' Non-spatial tables are marked through their SELECTED column. Spatial tables are
             ' marked through the Selected flag of each feature.
-            If objTables(cmbTable.SelectedItem.ToString()).FeatureType = enumFeatureType.tfNonSpatialTable Then
+            If objTables(cmbTable.SelectedItem.ToString()).FeatureType = enumFeatureType.ftNonSpatial Then
                 If objTables(cmbTable.SelectedItem.ToString()).RowCount > 0 Then
                     ' An invalid filter expression throws here. The catch below then returns
                     ' False, and the user sees the "no record selected" message.
@@ -531,7 +531,7 @@ Friend Class unEdFrmQueryAttrib
 
                 Dim current_table As String = Me.cmbTable.SelectedItem.ToString
                 'points
-                If objTables(current_table).FeatureType <> enumFeatureType.tfNonSpatialTable Then
+                If objTables(current_table).FeatureType <> enumFeatureType.ftNonSpatial Then
 
                     Dim tmp_features As List(Of TypeLib.IFeature) = objTables(current_table).SelectFeatures("ENABLED=True")
 
@@ -580,11 +580,11 @@ Friend Class unEdFrmQueryAttrib
             If f1.Parent Is f2.Parent Then
 
                 Select Case f1.Parent.FeatureType
-                    Case enumFeatureType.tfPoints
+                    Case enumFeatureType.Point
                         ' Points count as duplicates when their first vertices lie closer than
                         ' 0.001 map units.
                         If unEdMath.PointToPointDistance(f1.GraphicObject.Vertex(0), f2.GraphicObject.Vertex(0), False) < 0.001 Then blnDuplicity = True
-                    Case enumFeatureType.tfLines
+                    Case enumFeatureType.Edge
                         If unEdFeatures.IsSystemFeatureTable(f1.Parent.Name) = True Then
                             'network
                             If DirectCast(f1.FromConnection, clsFeatureConnection).Equals(f2.FromConnection) = True _
@@ -598,9 +598,9 @@ Friend Class unEdFrmQueryAttrib
                             blnDuplicity = CheckTopologyOfFeaturesIsEqual(f1, f2)
                         End If
 
-                    Case enumFeatureType.tfPolygons
+                    Case enumFeatureType.Region
                         blnDuplicity = CheckTopologyOfFeaturesIsEqual(f1, f2)
-                    Case enumFeatureType.tfLabels
+                    Case enumFeatureType.enumText
                         ' Labels need the same position and exactly the same text. The text
                         ' comparison is ordinal and case-sensitive.
                         If unEdMath.PointToPointDistance(f1.GraphicObject.Vertex(0), f2.GraphicObject.Vertex(0), False) < 0.001 _
@@ -672,7 +672,7 @@ Friend Class unEdFrmQueryAttrib
 
                     If Not duplicity Is Nothing AndAlso duplicity.Count > 0 Then
                         blnResult = True
-                        If objTables(current_table).FeatureType = enumFeatureType.tfNonSpatialTable Then
+                        If objTables(current_table).FeatureType = enumFeatureType.ftNonSpatial Then
                             For Each en In duplicity
                                 For Each dr In en
                                     dr("SELECTED") = True

@@ -150,7 +150,7 @@ Friend Class unEdFrmReferenceFiles
             ' the list keep only the first table for each file name, compared case-sensitively, so
             ' each file appears once.
             For Each item In objTables
-                If objTables.Item(item.Value.Name).DataSourceType = TypeLib.enumDataSourceType.dstSHP AndAlso objTables.Item(item.Value.Name).Features.Count = 0 Then
+                If objTables.Item(item.Value.Name).DataSourceType = TypeLib.enumDataSourceType.FILE AndAlso objTables.Item(item.Value.Name).Features.Count = 0 Then
                     Dim reference_file As New structReferenceFile
                     reference_file.name = item.Value.Name
                     reference_file.file_name = item.Value.DataSourceName
@@ -213,7 +213,7 @@ Friend Class unEdFrmReferenceFiles
 
                             ' Each listed file is imported once, even when several tables share
                             ' it.
-                            im_plugin.RunFunction("IMPORT", items.Value.file_name, TypeLib.enumDataSourceType.dstSHP, False)
+                            im_plugin.RunFunction("IMPORT", items.Value.file_name, TypeLib.enumDataSourceType.FILE, False)
                             System.Threading.Thread.Sleep(100)
                         End If
                     Next

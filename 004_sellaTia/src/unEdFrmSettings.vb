@@ -175,7 +175,7 @@ Public Class unEdFrmSettings
         oStyle.FeatureIndex = -1
         ' A new region style is wrapped around the working pen and brush so the style dialog can
         ' edit them.
-        Dim style As sellaTia.TypeLib.IGraphicObjectStyle = unEdGraphicObject.CreateNewGraphicObjectStyle(sellaTia.TypeLib.enumFeatureType.FE_REGION)
+        Dim style As sellaTia.TypeLib.IGraphicObjectStyle = unEdGraphicObject.CreateNewGraphicObjectStyle(sellaTia.TypeLib.enumFeatureType.Region)
         CType(style, sellaTia.TypeLib.IGraphicObjectRegionStyle).Pen = _mSelectedObjectPen
         CType(style, sellaTia.TypeLib.IGraphicObjectRegionStyle).Brush = _mSelectedObjectBrush
         oStyle.GraphicObjectStyle = style
@@ -194,7 +194,7 @@ Public Class unEdFrmSettings
         Dim oStyle As New unEdFrmStyle
         oStyle.TableName = [String].Empty
         oStyle.FeatureIndex = -1
-        Dim style As sellaTia.TypeLib.IGraphicObjectStyle = unEdGraphicObject.CreateNewGraphicObjectStyle(sellaTia.TypeLib.enumFeatureType.FE_REGION)
+        Dim style As sellaTia.TypeLib.IGraphicObjectStyle = unEdGraphicObject.CreateNewGraphicObjectStyle(sellaTia.TypeLib.enumFeatureType.Region)
         CType(style, sellaTia.TypeLib.IGraphicObjectRegionStyle).Pen = _mJustEditedObjectPen
         CType(style, sellaTia.TypeLib.IGraphicObjectRegionStyle).Brush = _mJustEditedObjectBrush
         oStyle.GraphicObjectStyle = style
@@ -211,7 +211,7 @@ Public Class unEdFrmSettings
         oStyle.TableName = [String].Empty
         oStyle.FeatureIndex = -1
         ' Connection lines use a line style, which has a pen and no brush.
-        Dim style As sellaTia.TypeLib.IGraphicObjectStyle = unEdGraphicObject.CreateNewGraphicObjectStyle(sellaTia.TypeLib.enumFeatureType.FE_LINE)
+        Dim style As sellaTia.TypeLib.IGraphicObjectStyle = unEdGraphicObject.CreateNewGraphicObjectStyle(sellaTia.TypeLib.enumFeatureType.Edge)
         CType(style, sellaTia.TypeLib.IGraphicObjectEdgeStyle).Pen = _mRegionToConnectionPen
         oStyle.GraphicObjectStyle = style
         If oStyle.ShowDialog(My.Application.OpenForms(0)) = Windows.Forms.DialogResult.OK Then
@@ -225,7 +225,7 @@ Public Class unEdFrmSettings
         Dim oStyle As New unEdFrmStyle
         oStyle.TableName = [String].Empty
         oStyle.FeatureIndex = -1
-        Dim style As sellaTia.TypeLib.IGraphicObjectStyle = unEdGraphicObject.CreateNewGraphicObjectStyle(sellaTia.TypeLib.enumFeatureType.FE_LINE)
+        Dim style As sellaTia.TypeLib.IGraphicObjectStyle = unEdGraphicObject.CreateNewGraphicObjectStyle(sellaTia.TypeLib.enumFeatureType.Edge)
         CType(style, sellaTia.TypeLib.IGraphicObjectEdgeStyle).Pen = _mPointToConnectionPen
         oStyle.GraphicObjectStyle = style
         If oStyle.ShowDialog(My.Application.OpenForms(0)) = Windows.Forms.DialogResult.OK Then

@@ -103,13 +103,13 @@ Friend Class unEdFrmStyle
             ' polygon carries edge, region and default size. If _mStyle is Nothing, this line
             ' throws and the catch logs it, so nothing is applied.
             Select Case _mStyle.FeatureType
-                Case sellaTia.TypeLib.enumFeatureType.enumPoint
+                Case sellaTia.TypeLib.enumFeatureType.Point
                     LineStyle_Out()
                     Call BrushStyle_Out()
                     Call PointStyle_Out()
-                Case sellaTia.TypeLib.enumFeatureType.enumPolyline
+                Case sellaTia.TypeLib.enumFeatureType.Edge
                     LineStyle_Out()
-                Case sellaTia.TypeLib.enumFeatureType.enumPolygon
+                Case sellaTia.TypeLib.enumFeatureType.Region
                     LineStyle_Out()
                     Call BrushStyle_Out()
                     Call DefaultDiamForRectEllipse_Out()
@@ -273,7 +273,7 @@ Friend Class unEdFrmStyle
         Try
             If _mTableName.Length > 0 Then
                 If _mFeatureIndex > -1 Then
-                    Me.Text = String.Format(UpdateLanguageOfItem("unEdFrmStyle.Text"), objTables(_mTableName).Description) & " (" & objTables(_mTableName).Features(_mFeatureIndex).unEdID & ")"
+                    Me.Text = String.Format(UpdateLanguageOfItem("unEdFrmStyle.Text"), objTables(_mTableName).Description) & " (" & objTables(_mTableName).Features(_mFeatureIndex).sellaTiaID & ")"
                 Else
                     Me.Text = String.Format(UpdateLanguageOfItem("unEdFrmStyle.Text"), objTables(_mTableName).Description) & " (" & UpdateLanguageOfItem("unEdFrmStyle.default") & ")"
                 End If
@@ -307,7 +307,7 @@ Friend Class unEdFrmStyle
             If Me._mStyle Is Nothing Then Exit Sub
 
             Select Case Me._mStyle.FeatureType
-                Case sellaTia.TypeLib.enumFeatureType.enumPoint
+                Case sellaTia.TypeLib.enumFeatureType.Point
                     ' Mark group 12..154, pen group 160..439, brush group 445..587, all inside a
                     ' 600 px form.
                     Me.gbUnEdMarkStyle.Left = 12
@@ -317,11 +317,11 @@ Friend Class unEdFrmStyle
                     Call BrushStyle_In()
                     Call PointStyle_In()
                     Me.Width = 600
-                Case sellaTia.TypeLib.enumFeatureType.enumPolyline
+                Case sellaTia.TypeLib.enumFeatureType.Edge
                     Me.gbPenStyle.Left = 12
                     Call LineStyle_In()
                     Me.Width = 305
-                Case sellaTia.TypeLib.enumFeatureType.enumPolygon
+                Case sellaTia.TypeLib.enumFeatureType.Region
                     ' Pen group 12..291 and brush group 297..439 fit a 455 px form. The
                     ' default-size group sits below them at Top 272.
                     Me.gbPenStyle.Left = 12
@@ -345,7 +345,7 @@ Friend Class unEdFrmStyle
     'objekt symbol pro vykreslení bodu
     Private Sub PointStyle_In()
         Try
-            If _mStyle.FeatureType = sellaTia.TypeLib.enumFeatureType.enumPoint Then
+            If _mStyle.FeatureType = sellaTia.TypeLib.enumFeatureType.Point Then
                 Dim iStyle As sellaTia.TypeLib.IGraphicObjectPointStyle
                 iStyle = _mStyle
                 If iStyle.unEdPointStyle.Length > 0 Then
@@ -372,7 +372,7 @@ Friend Class unEdFrmStyle
 
     Private Sub PointStyle_Out()
         Try
-            If _mStyle.FeatureType = sellaTia.TypeLib.enumFeatureType.enumPoint Then
+            If _mStyle.FeatureType = sellaTia.TypeLib.enumFeatureType.Point Then
                 Dim iStyle As sellaTia.TypeLib.IGraphicObjectPointStyle
                 iStyle = _mStyle
                 If Me.lstUnEdMarkStyle.SelectedIndex > -1 Then
@@ -403,9 +403,9 @@ Friend Class unEdFrmStyle
 #Region "Element LineStyle"
     Private Sub LineStyle_In()
         Try
-            If _mStyle.FeatureType = sellaTia.TypeLib.enumFeatureType.enumPoint _
-                OrElse _mStyle.FeatureType = sellaTia.TypeLib.enumFeatureType.enumPolyline _
-                OrElse _mStyle.FeatureType = sellaTia.TypeLib.enumFeatureType.enumPolygon Then
+            If _mStyle.FeatureType = sellaTia.TypeLib.enumFeatureType.Point _
+                OrElse _mStyle.FeatureType = sellaTia.TypeLib.enumFeatureType.Edge _
+                OrElse _mStyle.FeatureType = sellaTia.TypeLib.enumFeatureType.Region Then
                 Dim iStyle As sellaTia.TypeLib.IGraphicObjectEdgeStyle
                 iStyle = _mStyle
                 ' A non-empty unEd edge style name takes precedence over the Windows dash style.
@@ -440,9 +440,9 @@ Friend Class unEdFrmStyle
 
     Private Sub LineStyle_Out()
         Try
-            If _mStyle.FeatureType = sellaTia.TypeLib.enumFeatureType.enumPoint _
-                OrElse _mStyle.FeatureType = sellaTia.TypeLib.enumFeatureType.enumPolyline _
-                OrElse _mStyle.FeatureType = sellaTia.TypeLib.enumFeatureType.enumPolygon Then
+            If _mStyle.FeatureType = sellaTia.TypeLib.enumFeatureType.Point _
+                OrElse _mStyle.FeatureType = sellaTia.TypeLib.enumFeatureType.Edge _
+                OrElse _mStyle.FeatureType = sellaTia.TypeLib.enumFeatureType.Region Then
                 Dim iStyle As sellaTia.TypeLib.IGraphicObjectEdgeStyle
                 iStyle = _mStyle
                 Dim iPen As sellaTia.TypeLib.IPen = iStyle.Pen
@@ -503,8 +503,8 @@ Friend Class unEdFrmStyle
 
     Private Sub BrushStyle_In()
         Try
-            If _mStyle.FeatureType = sellaTia.TypeLib.enumFeatureType.enumPoint _
-                OrElse _mStyle.FeatureType = sellaTia.TypeLib.enumFeatureType.enumPolygon Then
+            If _mStyle.FeatureType = sellaTia.TypeLib.enumFeatureType.Point _
+                OrElse _mStyle.FeatureType = sellaTia.TypeLib.enumFeatureType.Region Then
                 Dim iStyle As sellaTia.TypeLib.IGraphicObjectRegionStyle
                 iStyle = _mStyle
                 Me.picBrushStyleForeColor.BackColor = System.Drawing.Color.FromArgb(iStyle.Brush.ForeColor.Alpha, iStyle.Brush.ForeColor.Red, iStyle.Brush.ForeColor.Green, iStyle.Brush.ForeColor.Blue)
@@ -518,9 +518,9 @@ Friend Class unEdFrmStyle
                 End If
                 ' Both sentinel items are always present, so these IndexOf calls always find a
                 ' position.
-                If iStyle.Brush.Type = sellaTia.TypeLib.enumBrushType.enumNULL Then
+                If iStyle.Brush.Type = sellaTia.TypeLib.enumBrushType.NoBrush Then
                     Me.lstBrushStyle.SelectedIndex = Me.lstBrushStyle.Items.IndexOf("-0")
-                ElseIf iStyle.Brush.Type = sellaTia.TypeLib.enumBrushType.enumSolid Then
+                ElseIf iStyle.Brush.Type = sellaTia.TypeLib.enumBrushType.SolidColor Then
                     Me.lstBrushStyle.SelectedIndex = Me.lstBrushStyle.Items.IndexOf("-1")
                 Else
                     Dim index As Integer = Me.lstBrushStyle.Items.IndexOf(CStr(CInt(iStyle.Brush.HatchStyle)))
@@ -537,8 +537,8 @@ Friend Class unEdFrmStyle
 
     Private Sub BrushStyle_Out()
         Try
-            If _mStyle.FeatureType = sellaTia.TypeLib.enumFeatureType.enumPoint _
-                OrElse _mStyle.FeatureType = sellaTia.TypeLib.enumFeatureType.enumPolygon Then
+            If _mStyle.FeatureType = sellaTia.TypeLib.enumFeatureType.Point _
+                OrElse _mStyle.FeatureType = sellaTia.TypeLib.enumFeatureType.Region Then
                 Dim iStyle As sellaTia.TypeLib.IGraphicObjectRegionStyle
                 iStyle = _mStyle
 
@@ -548,11 +548,11 @@ Friend Class unEdFrmStyle
                     ' type and hatch are left as loaded.
                     Select Case Me.lstBrushStyle.Items(Me.lstBrushStyle.SelectedIndex).ToString
                         Case "-1"
-                            iBrush.Type = sellaTia.TypeLib.enumBrushType.enumSolid
+                            iBrush.Type = sellaTia.TypeLib.enumBrushType.SolidColor
                         Case "-0"
-                            iBrush.Type = sellaTia.TypeLib.enumBrushType.enumNULL
+                            iBrush.Type = sellaTia.TypeLib.enumBrushType.NoBrush
                         Case Else
-                            iBrush.Type = sellaTia.TypeLib.enumBrushType.enumHatch
+                            iBrush.Type = sellaTia.TypeLib.enumBrushType.Hatched
                             iBrush.HatchStyle = CType(Me.lstBrushStyle.Items(Me.lstBrushStyle.SelectedIndex), Drawing.Drawing2D.HatchStyle)
                     End Select
                 End If
@@ -714,10 +714,10 @@ Friend Class unEdFrmStyle
             ' Changing the fill order in FillAllFormObjects breaks this split.
             If e.Index < objStyle.StyleLines.Count Then
                 objStyle.DrawUnEdStyleLineOnDC(e.Graphics, Me.lstUnEdPenStyle.Items(e.Index).ToString, line, size, 1000, _
-                                                _mNoPixelsInMM, CType(_mStyle, TypeLib.IGraphicObjectEdgeStyle), TypeLib.enumGraphicObjectType.enumLine, 0, Nothing)
+                                                _mNoPixelsInMM, CType(_mStyle, TypeLib.IGraphicObjectEdgeStyle), TypeLib.enumGraphicObjectType.UsekObjekt, 0, Nothing)
             Else
                 objStyle.DrawUnEdStyleMultiLineOnDC(e.Graphics, Me.lstUnEdPenStyle.Items(e.Index).ToString, line, size, 1000, _
-                                                _mNoPixelsInMM, CType(_mStyle, TypeLib.IGraphicObjectEdgeStyle), TypeLib.enumGraphicObjectType.enumLine, 0, Nothing)
+                                                _mNoPixelsInMM, CType(_mStyle, TypeLib.IGraphicObjectEdgeStyle), TypeLib.enumGraphicObjectType.UsekObjekt, 0, Nothing)
             End If
 
         Catch ex As Exception
@@ -904,7 +904,7 @@ Friend Class unEdFrmStyle
 #Region "DefaultDiamForRectEllipse"
     Private Sub DefaultDiamForRectEllipse_In()
         Try
-            If _mStyle.FeatureType = sellaTia.TypeLib.enumFeatureType.enumPolygon Then
+            If _mStyle.FeatureType = sellaTia.TypeLib.enumFeatureType.Region Then
                 Dim iStyle As sellaTia.TypeLib.IGraphicObjectRegionStyle
                 iStyle = _mStyle
                 ' A diameter of 0 or less means no default size and leaves the checkbox clear. The
@@ -925,7 +925,7 @@ Friend Class unEdFrmStyle
 
     Private Sub DefaultDiamForRectEllipse_Out()
         Try
-            If _mStyle.FeatureType = sellaTia.TypeLib.enumFeatureType.enumPolygon Then
+            If _mStyle.FeatureType = sellaTia.TypeLib.enumFeatureType.Region Then
                 Dim iStyle As sellaTia.TypeLib.IGraphicObjectRegionStyle
                 iStyle = _mStyle
                 If Me.chkDefaultDiam.Checked = True Then

@@ -149,7 +149,7 @@ Public Class unEdFrmSubTypeEdit
         ' constructor.
         _lineWidth = 0.3 / _mNoPixelsInMM
         Select Case unEdDeclare.objTables(_mFeatureTable).FeatureType
-          Case sellaTia.TypeLib.enumFeatureType.eftPoint
+          Case sellaTia.TypeLib.enumFeatureType.Point
             ReDim _ptsArray(0)
             _ptsArray(0).X = 25
             ' Vertical centre of the item. For example, bounds 35..70 shrink to 36..69, and
@@ -159,7 +159,7 @@ Public Class unEdFrmSubTypeEdit
               CType(_mSubTypeStyles.Item(e.Index), sellaTia.TypeLib.IGraphicObjectPointStyle), _
               unEdGraphicObject.GetDefaultGraphicObjectType(_mSubTypeStyles(e.Index).FeatureType), _
               _ptsArray, _lineWidth, 1000, _mNoPixelsInMM, True)
-          Case sellaTia.TypeLib.enumFeatureType.eftPolyline
+          Case sellaTia.TypeLib.enumFeatureType.Edge
             ReDim _ptsArray(1)
             _ptsArray(0).X = 5
             _ptsArray(0).Y = CInt((_boundRectangle.Bottom + _boundRectangle.Top) / 2.0)
@@ -169,7 +169,7 @@ Public Class unEdFrmSubTypeEdit
               CType(_mSubTypeStyles.Item(e.Index), sellaTia.TypeLib.IGraphicObjectEdgeStyle), _
               unEdGraphicObject.GetDefaultGraphicObjectType(_mSubTypeStyles(e.Index).FeatureType), _
               _ptsArray, _lineWidth, 1000, _mNoPixelsInMM, False, True, False)
-          Case sellaTia.TypeLib.enumFeatureType.eftPolygon
+          Case sellaTia.TypeLib.enumFeatureType.Region
             ReDim _ptsArray(3)
             _ptsArray(0).X = 5
             ' The preview rectangle sits 5 px inside the top and bottom edges. With 35 px items

@@ -236,7 +236,7 @@ Friend Class unEdFrmTableCopy
             fNewFeature.Copy(fDataToCopy(i))
             objTables(sTargetTable).FeatureAdd(fNewFeature)
 
-            fNewFeature.unEdID = AdjustUnedNameCopyFormat(fDataToCopy(i).unEdID)
+            fNewFeature.sellaTiaID = AdjustUnedNameCopyFormat(fDataToCopy(i).sellaTiaID)
             fNewFeature.Selected = True
 
             fDataToCopy(i).Selected = False

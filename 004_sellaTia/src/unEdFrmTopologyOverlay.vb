@@ -163,17 +163,17 @@ Friend Class unEdFrmTopologyOverlay
         '
         For Each kvpTable As System.Collections.Generic.KeyValuePair(Of String, clsFeatureTable) In objTables
             '
-            If kvpTable.Value.FeatureType <> enumFeatureType.FeatureTypeNone AndAlso _
-                kvpTable.Value.FeatureType <> enumFeatureType.FeatureTypeUnassigned AndAlso _
+            If kvpTable.Value.FeatureType <> enumFeatureType.ftNonSpatial AndAlso _
+                kvpTable.Value.FeatureType <> enumFeatureType.ftNonSpatial AndAlso _
                 String.Equals(kvpTable.Key, cmbSourceTable.Items(cmbSourceTable.SelectedIndex).ToString) = False Then
                 '
                 Select Case lstList.SelectedIndex
                     Case 0 'Clipped, only polygon can be as a clipper
-                        If kvpTable.Value.FeatureType = enumFeatureType.FeatureTypePolygon Then
+                        If kvpTable.Value.FeatureType = enumFeatureType.Region Then
                             cmbHelpTable.Items.Add(kvpTable.Key)
                         End If
                     Case 1 'Intersection, only polygon can be as a clipper
-                        If kvpTable.Value.FeatureType = enumFeatureType.FeatureTypePolygon Then
+                        If kvpTable.Value.FeatureType = enumFeatureType.Region Then
                             cmbHelpTable.Items.Add(kvpTable.Key)
                         End If
                     Case 2 'Union, unly the same feature type theme can be as union
@@ -199,8 +199,8 @@ Friend Class unEdFrmTopologyOverlay
         '
         For Each kvpTable As System.Collections.Generic.KeyValuePair(Of String, clsFeatureTable) In objTables
             '
-            If kvpTable.Value.FeatureType <> enumFeatureType.FeatureTypeNone AndAlso _
-                kvpTable.Value.FeatureType <> enumFeatureType.FeatureTypeUnassigned AndAlso _
+            If kvpTable.Value.FeatureType <> enumFeatureType.ftNonSpatial AndAlso _
+                kvpTable.Value.FeatureType <> enumFeatureType.ftNonSpatial AndAlso _
                 String.Equals(kvpTable.Key, cmbSourceTable.Items(cmbSourceTable.SelectedIndex).ToString) = False AndAlso _
                     String.Equals(kvpTable.Key, cmbHelpTable.Items(cmbHelpTable.SelectedIndex).ToString) = False Then
                     ' An existing target must have the source's feature type and be neither the
@@ -273,16 +273,16 @@ Friend Class unEdFrmTopologyOverlay
             'Naplní se vstupní tabulka
             For Each kvpTable As System.Collections.Generic.KeyValuePair(Of String, clsFeatureTable) In objTables
                 '
-                If kvpTable.Value.FeatureType <> enumFeatureType.FeatureTypeNone AndAlso _
-                    kvpTable.Value.FeatureType <> enumFeatureType.FeatureTypeUnassigned Then
+                If kvpTable.Value.FeatureType <> enumFeatureType.ftNonSpatial AndAlso _
+                    kvpTable.Value.FeatureType <> enumFeatureType.ftNonSpatial Then
                     '
                     Select Case lstList.SelectedIndex
                         Case 0 'Clipped, aspoň jeden prvek linie, polygon
-                            If kvpTable.Value.FeatureType = enumFeatureType.FeatureTypePoint Then Continue For 'U bodu nedává tento prvek smysl
+                            If kvpTable.Value.FeatureType = enumFeatureType.Point Then Continue For 'U bodu nedává tento prvek smysl
                             cmbSourceTable.Items.Add(kvpTable.Key)
                             '
                         Case 1 'Intersection,
-                            If kvpTable.Value.FeatureType = enumFeatureType.FeatureTypePoint Then Continue For 'U bodu nedává tento prvek smysl
+                            If kvpTable.Value.FeatureType = enumFeatureType.Point Then Continue For 'U bodu nedává tento prvek smysl
                             cmbSourceTable.Items.Add(kvpTable.Key)
                             '
                         Case 2 'Union, unly the same feature type theme can be as union
@@ -519,7 +519,7 @@ Friend Class unEdFrmTopologyOverlay
                             what_to_do, _
                             outputs)
                         '
-                        If outputs.Count > 0 Then AddFeatureToTargetTable(outputs, target_table, iFtr_src.unEdID, iFtr_hlp.unEdID)
+                        If outputs.Count > 0 Then AddFeatureToTargetTable(outputs, target_table, iFtr_src.sellaTiaID, iFtr_hlp.sellaTiaID)
                         '
                     Next zz
                     '
@@ -557,11 +557,11 @@ Friend Class unEdFrmTopologyOverlay
                     CType(src_feature.GraphicObject.Extends, clsExtends).IsContainedBy(clip_feature.GraphicObject.Extends) OrElse _
                     CType(src_feature.GraphicObject.Extends, clsExtends).Intersects(clip_feature.GraphicObject.Extends) Then
                 '
-                If objTables(cmbSourceTable.SelectedItem.ToString).FeatureType = enumFeatureType.FeatureTypeLine Then
+                If objTables(cmbSourceTable.SelectedItem.ToString).FeatureType = enumFeatureType.Edge Then
                     '
                     output_list = PerformClippingOfTwoPolylines(src_feature.GraphicObject.Vertexes, clip_feature.GraphicObject.Vertexes)
                     '
-                ElseIf objTables(cmbSourceTable.SelectedItem.ToString).FeatureType = enumFeatureType.FeatureTypePolygon Then
+                ElseIf objTables(cmbSourceTable.SelectedItem.ToString).FeatureType = enumFeatureType.Region Then
                     '
                     Select Case what_to_do
                         'Clip

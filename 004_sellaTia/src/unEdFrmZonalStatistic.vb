@@ -124,7 +124,7 @@ Public Class unEdFrmZonalStatistic
             Me.txtWX.Enabled = True
             Me.txtHY.Enabled = True
             For Each t In objTables
-                If (t.Value.FeatureType = enumFeatureType.TYPE_POINT) Then
+                If (t.Value.FeatureType = enumFeatureType.Point) Then
                     Me.cbSourceTable.Items.Add(t.Key)
                 End If
             Next
@@ -140,7 +140,7 @@ Public Class unEdFrmZonalStatistic
 
         'target table
         For Each t In objTables
-            If (t.Value.FeatureType = enumFeatureType.TYPE_POLYGON) Then
+            If (t.Value.FeatureType = enumFeatureType.Region) Then
                 Me.cbTargetTable.Items.Add(t.Key)
             End If
         Next
@@ -301,7 +301,7 @@ Public Class unEdFrmZonalStatistic
                                         ' its old values. A failed sort also skips the zone.
                                         If (olCounts.Count > 0) Then
                                             'get record by primary key
-                                            strSQL = String.Format("UNEDID='{0}'", fTarget.unEdID)
+                                            strSQL = String.Format("UNEDID='{0}'", fTarget.sellaTiaID)
                                             ' UNEDID is the primary key of the output table, so at
                                             ' most one row can match.
                                             Dim targetRows As DataRow() = ztStatisticFTable.DataTable.Select(strSQL)
@@ -316,7 +316,7 @@ Public Class unEdFrmZonalStatistic
                                             Else 'row or table not exist -> create new row
                                                 boolRecordFoundInTargetTable = True
                                                 targetStatisticValues = New Dictionary(Of String, Object)
-                                                targetStatisticValues.Add("UNEDID", fTarget.unEdID)
+                                                targetStatisticValues.Add("UNEDID", fTarget.sellaTiaID)
                                             End If
 
                                             'fill unchanged values
@@ -450,7 +450,7 @@ Public Class unEdFrmZonalStatistic
                 new_ft = objTables(new_ft_name)
             Else
                 'create table
-                new_ft = GetNewTable(new_ft_name, enumFeatureType.TYPE_UNKNOWN, True)
+                new_ft = GetNewTable(new_ft_name, enumFeatureType.ftNonSpatial, True)
 
                 'add column unEdID as primary key
                 Dim col As DataColumn = New DataColumn

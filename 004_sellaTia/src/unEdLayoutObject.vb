@@ -53,7 +53,7 @@ Friend Class unEdLayoutObject
         mPosition.Y = 0
         mSize = New Size(10, 10)
 
-        mStyle = unEdGraphicObject.CreateNewGraphicObjectStyle(enumGraphicObjectType.Polygon)
+        mStyle = unEdGraphicObject.CreateNewGraphicObjectStyle(enumGraphicObjectType.enumPolygon)
 
         mGraphicObject = Nothing
     End Sub
@@ -130,11 +130,11 @@ Friend Class unEdLayoutObject
             ' Grid highlights are drawn as filled areas. Any style that is not an area style is
             ' replaced by a region style copied from the grid's rect_style and filled solid red at
             ' the shared transparent alpha. mObjName must name an entry of objGrids at this point.
-            If mType = enumLayoutObjectType.LayoutGrid AndAlso mStyle.FeatureType <> enumFeatureType.Area Then
-                mStyle = unEdGraphicObject.CreateNewGraphicObjectStyle(enumGraphicObjectType.Region)
+            If mType = enumLayoutObjectType.LayoutGrid AndAlso mStyle.FeatureType <> enumFeatureType.Region Then
+                mStyle = unEdGraphicObject.CreateNewGraphicObjectStyle(enumGraphicObjectType.enumPolygon)
                 mStyle.Copy(unEdDeclare.objGrids.Item(mObjName).rect_style)
                 With CType(mStyle, IGraphicObjectRegionStyle)
-                    .Brush.Type = enumBrushType.Solid
+                    .Brush.Type = enumBrushType.SolidColor
                     .Brush.BackColor.SetColor(Color.Red)
                     .Brush.BackColor.Alpha = unEdDeclare.TransparentAlphaValue
                     .Brush.ForeColor = .Brush.BackColor
@@ -444,7 +444,7 @@ Friend Class unEdLayoutObject
             If mGraphicObject Is Nothing Then
                 ' Placeholder corners; both are overwritten before the method returns.
                 Dim vertexes() As unEdPoint = {New unEdPoint(0d, 100d, 0d), New unEdPoint(100d, 0d, 0d)}
-                mGraphicObject = New clsGraphicObject(enumGraphicObjectType.Rectangle, vertexes)
+                mGraphicObject = New clsGraphicObject(enumGraphicObjectType.BOX, vertexes)
             End If
 
             mGraphicObject.Vertexes(0).X = objPlans.Item(mObjName).Canvas.ZoomRect.Left / 100d
@@ -1153,7 +1153,7 @@ Friend Class unEdLayoutObject
                                         pointarray(0).Y = mPoint.Y + ((((i + 1) * lb_d) + (i * lb_d)) / 2)
 
                                         RedrawFeature_Point(hDc, .RangeArray(i).Style, GetDefaultGraphicObjectType(.RangeArray(i).Style.FeatureType), pointarray, NoPixelsInMM / 100, 1000, NoPixelsInMM, True)
-                                    Case enumFeatureType.Polyline
+                                    Case enumFeatureType.Edge
                                         ReDim pointarray(1)
                                         pointarray(0).X = mPoint.X + 5
                                         If bPrintPlot Then
@@ -1168,7 +1168,7 @@ Friend Class unEdLayoutObject
                                         pointarray(1).Y = mPoint.Y + ((((i + 1) * lb_d) + (i * lb_d)) / 2)
 
                                         RedrawFeature_Polyline(hDc, .RangeArray(i).Style, GetDefaultGraphicObjectType(.RangeArray(i).Style.FeatureType), pointarray, NoPixelsInMM / 100, 1000, NoPixelsInMM, False, True, bPrintPlot)
-                                    Case enumFeatureType.Area
+                                    Case enumFeatureType.Region
                                         ReDim pointarray(3)
                                         pointarray(0).X = mPoint.X + 5
                                         ' Area swatches fill the symbol column with 5 pixels free
@@ -1277,7 +1277,7 @@ Friend Class unEdLayoutObject
                                         pointarray(0).Y = mPoint.Y + ((((i + 1) * lb_d) + (i * lb_d)) / 2)
 
                                         RedrawFeature_Point(hDc, rr.Item(i), GetDefaultGraphicObjectType(rr.Item(i).FeatureType), pointarray, NoPixelsInMM / 100, 1000, NoPixelsInMM, True)
-                                    Case enumFeatureType.Polyline
+                                    Case enumFeatureType.Edge
                                         ReDim pointarray(1)
                                         pointarray(0).X = mPoint.X + 5
                                         ' When printing, the line start moves a fixed 5 pixels,
@@ -1290,7 +1290,7 @@ Friend Class unEdLayoutObject
                                         pointarray(1).Y = mPoint.Y + ((((i + 1) * lb_d) + (i * lb_d)) / 2)
 
                                         RedrawFeature_Polyline(hDc, rr.Item(i), GetDefaultGraphicObjectType(rr.Item(i).FeatureType), pointarray, NoPixelsInMM / 100, 1000, NoPixelsInMM, True, bPrintPlot, False)
-                                    Case enumFeatureType.Area
+                                    Case enumFeatureType.Region
                                         ReDim pointarray(3)
                                         pointarray(0).X = mPoint.X + 5
                                         pointarray(0).Y = mPoint.Y + ((i * lb_d) + 5)

@@ -667,7 +667,7 @@ Friend Class unEdMDIForm
                 Do While objTables_e.MoveNext
                     ' Only system feature tables of line type are adjusted. The bar jumps from 0
                     ' to 100 for each table.
-                    If IsSystemFeatureTable(objTables_e.Current.Key) AndAlso objTables_e.Current.Value.FeatureType = enumFeatureType.Line Then
+                    If IsSystemFeatureTable(objTables_e.Current.Key) AndAlso objTables_e.Current.Value.FeatureType = enumFeatureType.Edge Then
                         'Progress bar displaying
                         progress.Value = 0
                         'ANOTHER CALCULATION
@@ -1745,7 +1745,7 @@ Friend Class unEdMDIForm
                     lib_grid.name = String.Concat(lib_grid.name, "_", CStr(objGrids.Count))
                 End If
 
-                lib_grid.rect_style = CType(CreateNewGraphicObjectStyle(enumGraphicObjectType.Region), IGraphicObjectRegionStyle)
+                lib_grid.rect_style = CType(CreateNewGraphicObjectStyle(enumGraphicObjectType.enumPolygon), IGraphicObjectRegionStyle)
                 lib_grid.rect_style.Copy(objTables(GridTable).Features(0).Style)
                 With lib_grid.rect_style
                     If .Brush Is Nothing Then
@@ -1780,7 +1780,7 @@ Friend Class unEdMDIForm
                                 ' features leave gaps in the names, for example 0, 2, 3.
                                 small_grid.name = i.ToString
                                 small_grid.description = i.ToString
-                                small_grid.graphic_object = New clsGraphicObject(enumGraphicObjectType.Region, GetRectBounds(list_of_points))
+                                small_grid.graphic_object = New clsGraphicObject(enumGraphicObjectType.enumPolygon, GetRectBounds(list_of_points))
 
                                 lib_grid.grid.Add(small_grid)
                             End If
@@ -1867,7 +1867,7 @@ Friend Class unEdMDIForm
                                 ' B (5,10) and C (0,4) it spans X 0 to 5 and Y 4 to 10. Name and
                                 ' description start as the index of A in list_of_points, and are
                                 ' replaced below if a label falls inside.
-                                small_grid.graphic_object = New clsGraphicObject(enumGraphicObjectType.Region, GetRectBounds(vertexes2))
+                                small_grid.graphic_object = New clsGraphicObject(enumGraphicObjectType.enumPolygon, GetRectBounds(vertexes2))
 
                                 lib_grid.grid.Add(small_grid)
                             End If
@@ -1876,7 +1876,7 @@ Friend Class unEdMDIForm
                 End If
 
                 'go to description text in DescriptionTable
-                lib_grid.text_style = CType(CreateNewGraphicObjectStyle(enumGraphicObjectType.Text), IGraphicObjectTextStyle)
+                lib_grid.text_style = CType(CreateNewGraphicObjectStyle(enumGraphicObjectType.enumText), IGraphicObjectTextStyle)
                 ' -1 marks the size as not yet set. It stays -1 only when no description table
                 ' supplies a font, and is then replaced by 100 below.
                 lib_grid.text_style.Font.Size = -1

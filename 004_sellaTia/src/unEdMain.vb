@@ -84,7 +84,7 @@ Module unEdMain
         'nulování parametrů verze a modelu projektu
         unEdHistory.Clear()
         ProjectInfo.Application = ApplicationInfo.ProductName
-        ProjectInfo.Model = enumModelType.BRARAREX
+        ProjectInfo.Model = enumModelType.mike1d
         ProjectInfo.Version = last_update_project_info_version 'bude doplněno po upgradu při save As nebo po načtení vlastností projektu (při otevření projektu)
         If Not ApplicationInfo.ProductName.ToUpper.Contains("BRARAREX") Then
             If ApplicationInfo.ProductName.ToUpper.Contains("DESIRE") Then
@@ -540,9 +540,9 @@ Module unEdMain
             ApplicationInfo.ProjectName = "" 'při spuštění neexistuje projekt
             ApplicationInfo.ConnectionString = "Provider=Microsoft.Jet.OLEDB.4.0;Data Source='{0}';" 'formát defaultního formátu connection stringu pro OLEDB
             SelectedObjectPen = New Style.clsPen(Drawing2D.DashStyle.Solid, 5, Color.Red)
-            SelectedObjectBrush = New Style.clsBrush(TypeLib.enumBrushType.clsBRUSH_solid, Color.Red, Color.White, Drawing2D.HatchStyle.Cross)
+            SelectedObjectBrush = New Style.clsBrush(TypeLib.enumBrushType.SolidColor, Color.Red, Color.White, Drawing2D.HatchStyle.Cross)
             JustEditedObjectPen = New Style.clsPen(Drawing2D.DashStyle.Solid, 5, Color.Magenta)
-            JustEditedObjectBrush = New Style.clsBrush(TypeLib.enumBrushType.clsBRUSH_hatch, Color.Magenta, Color.White, Drawing2D.HatchStyle.Cross)
+            JustEditedObjectBrush = New Style.clsBrush(TypeLib.enumBrushType.Hatched, Color.Magenta, Color.White, Drawing2D.HatchStyle.Cross)
             bShowRegionToConnection = True
             RegionToConnectionPen = New Style.clsPen(Drawing2D.DashStyle.Dot, 1, Color.Blue)
             bShowPointToConnection = True

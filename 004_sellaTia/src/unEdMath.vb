@@ -986,7 +986,7 @@ Module unEdMath
         Try
             Dim oblast1_dej_imense As Drawing2D.GraphicsPath = Nothing
             Select Case regionType
-                Case enumGraphicObjectType.POLYGON
+                Case enumGraphicObjectType.enumPolygon
                     If array_int_points.Length > 2 Then
                         oblast1_dej_imense = New Drawing2D.GraphicsPath()
                         oblast1_dej_imense.AddPolygon(array_int_points)
@@ -1294,13 +1294,13 @@ Module unEdMath
     ''' </summary>
     Public Function LengthOfPolyline(graphic_object As IGraphicObject) As Double
         Select Case graphic_object.Type
-            Case enumGraphicObjectType.POINT2D, enumGraphicObjectType.POINT3D, enumGraphicObjectType.XYZ
+            Case enumGraphicObjectType.POINT, enumGraphicObjectType.enumMarker, enumGraphicObjectType.enumText
                 Return 0.0
-            Case enumGraphicObjectType.LINESTRING2D
+            Case enumGraphicObjectType.UsekObjekt
                 Return LengthOfPolyline(graphic_object.Vertexes, 0, graphic_object.Vertexes.Count - 1)
             Case enumGraphicObjectType.LINESTRING3D, enumGraphicObjectType.GRIP
                 Return LengthOfPolyline(graphic_object.Vertexes, 0, graphic_object.Vertexes.Count - 1)
-            Case enumGraphicObjectType.POLYGON
+            Case enumGraphicObjectType.enumPolygon
                 Return LengthOfPolyline(graphic_object.Vertexes, 0, graphic_object.Vertexes.Count - 1)
             Case enumGraphicObjectType.BOX
                 Return (2 * Math.Abs(graphic_object.Vertexes(0).X - graphic_object.Vertexes(1).X)) + (2 * Math.Abs(graphic_object.Vertexes(0).Y - graphic_object.Vertexes(1).Y))
@@ -1792,15 +1792,15 @@ Module unEdMath
         Dim new_polygon_vertexes As List(Of unEdPoint) = Nothing
         Try
             Select Case sGOType
-                Case enumGraphicObjectType.POINT2D, enumGraphicObjectType.POINT3D, enumGraphicObjectType.XYZ
+                Case enumGraphicObjectType.POINT, enumGraphicObjectType.enumMarker, enumGraphicObjectType.enumText
                     new_polygon_vertexes = Inner_CreateBufferVertexes_Point(sVertexes, BufferValue)
-                Case enumGraphicObjectType.LINESTRING2D, enumGraphicObjectType.GRIP
+                Case enumGraphicObjectType.UsekObjekt, enumGraphicObjectType.GRIP
                     new_polygon_vertexes = Inner_CreateBufferVertexes_Polyline(sVertexes, BufferValue)
                 Case enumGraphicObjectType.BOX
                     new_polygon_vertexes = Inner_CreateBufferVertexes_Rectangle(sVertexes, BufferValue)
                 Case enumGraphicObjectType.ELLIPSE
                     new_polygon_vertexes = Inner_CreateBufferVertexes_Ellipse(sVertexes, BufferValue)
-                Case enumGraphicObjectType.POLYGON
+                Case enumGraphicObjectType.enumPolygon
                     new_polygon_vertexes = Inner_CreateBufferVertexes_Polygon(sVertexes, BufferValue)
             End Select
         Catch ex As Exception
@@ -1934,11 +1934,11 @@ Module unEdMath
 
             Dim Cestpolyline As New Drawing2D.GraphicsPath
             Select Case graphic_object.Type
-                Case enumGraphicObjectType.LINESTRING2D, enumGraphicObjectType.LINESTRING3D, enumGraphicObjectType.GRIP
+                Case enumGraphicObjectType.UsekObjekt, enumGraphicObjectType.LINESTRING3D, enumGraphicObjectType.GRIP
                     Cestpolyline.AddLines(BodyPolyliniePaint)
                 Case enumGraphicObjectType.POLYGON_NOT_USED
                     Cestpolyline.AddLines(BodyPolyliniePaint)
-                Case enumGraphicObjectType.POLYGON
+                Case enumGraphicObjectType.enumPolygon
                     Cestpolyline.AddPolygon(BodyPolyliniePaint)
                 Case enumGraphicObjectType.BOX
                     Dim cr As RectangleF = RectangleF.FromLTRB(BodyPolyliniePaint(0).X, BodyPolyliniePaint(0).Y, BodyPolyliniePaint(1).X, BodyPolyliniePaint(1).Y)
@@ -2000,11 +2000,11 @@ Module unEdMath
                     Cestpolyline = New Drawing2D.GraphicsPath()
 
                     Select Case graphic_object.Type
-                        Case enumGraphicObjectType.LINESTRING2D, enumGraphicObjectType.LINESTRING3D, enumGraphicObjectType.GRIP
+                        Case enumGraphicObjectType.UsekObjekt, enumGraphicObjectType.LINESTRING3D, enumGraphicObjectType.GRIP
                             Cestpolyline.AddLines(BodyPolyliniePaint)
                         Case enumGraphicObjectType.POLYGON_NOT_USED
                             Cestpolyline.AddLines(BodyPolyliniePaint)
-                        Case enumGraphicObjectType.POLYGON
+                        Case enumGraphicObjectType.enumPolygon
                             Cestpolyline.AddPolygon(BodyPolyliniePaint)
                         Case enumGraphicObjectType.BOX
                             Dim cr As RectangleF = RectangleF.FromLTRB(BodyPolyliniePaint(0).X, BodyPolyliniePaint(0).Y, BodyPolyliniePaint(1).X, BodyPolyliniePaint(1).Y)
@@ -2213,9 +2213,9 @@ Module unEdMath
         Dim result_point As New unEdPoint() 'stred pre danu vzdialenost
         Try
             Select Case type
-                Case enumGraphicObjectType.POINT2D, enumGraphicObjectType.POINT3D, enumGraphicObjectType.XYZ
+                Case enumGraphicObjectType.POINT, enumGraphicObjectType.enumMarker, enumGraphicObjectType.enumText
                     result_point.Copy(sVertexes(0))
-                Case enumGraphicObjectType.LINESTRING2D
+                Case enumGraphicObjectType.UsekObjekt
                     If sVertexes.Count = 2 Then
                         result_point.X = (sVertexes(0).X + sVertexes(1).X) / 2
                         result_point.Y = (sVertexes(0).Y + sVertexes(1).Y) / 2
@@ -2227,7 +2227,7 @@ Module unEdMath
                 Case enumGraphicObjectType.LINESTRING3D, enumGraphicObjectType.GRIP
                     result_point.X = (sVertexes(0).X + sVertexes(sVertexes.Count - 1).X) / 2
                     result_point.Y = (sVertexes(0).Y + sVertexes(sVertexes.Count - 1).Y) / 2
-                Case enumGraphicObjectType.POLYGON
+                Case enumGraphicObjectType.enumPolygon
                     result_point = CentroidOfPolygon(sVertexes)
                 Case enumGraphicObjectType.BOX, enumGraphicObjectType.ELLIPSE
                     result_point.X = (sVertexes(0).X + sVertexes(1).X) / 2
@@ -2319,7 +2319,7 @@ Module unEdMath
     'vypocita plochu vhodneho modulu polygon /box/ ellipse ... 
     Public Function AreaOfPolygon(graphic_object As IGraphicObject) As Double
         Select Case graphic_object.Type
-            Case enumGraphicObjectType.POLYGON
+            Case enumGraphicObjectType.enumPolygon
                 Return AreaOfPolygon(graphic_object.Vertexes)
             Case enumGraphicObjectType.BOX
                 Dim A As Double = Math.Abs(graphic_object.Vertexes(0).X - graphic_object.Vertexes(1).X)

@@ -359,10 +359,10 @@ Friend Class unEdParser
                                         fromPoint = feat.GraphicObject.Vertexes(0)
 
                                         Select Case objTables(feat.FromConnection.FeatureTable).FeatureType
-                                            Case enumFeatureType.FeatureTypePoint, enumFeatureType.FeatureTypeText
+                                            Case enumFeatureType.Point, enumFeatureType.enumText
                                                 toPoint = toFeat.GraphicObject.Vertexes(0)
 
-                                            Case enumFeatureType.FeatureTypeLine
+                                            Case enumFeatureType.Edge
                                                 ' On a connected line, a FeatureAddress other than
                                                 ' -1 selects the point at that distance along the
                                                 ' line. An address of -1 falls back to the line's
@@ -373,7 +373,7 @@ Friend Class unEdParser
                                                     toPoint = unEdMath.GetCentroidOfGraphicObject(toFeat.GraphicObject)
                                                 End If
 
-                                            Case enumFeatureType.FeatureTypePolygon
+                                            Case enumFeatureType.Region
                                                 toPoint = unEdMath.GetCentroidOfGraphicObject(toFeat.GraphicObject)
 
                                             ' Connected features of any other type count as the
@@ -411,14 +411,14 @@ Friend Class unEdParser
                                         ' for lines, the centroid for polygons, and (0, 0)
                                         ' otherwise.
                                         Select Case objTables(sTableName).FeatureType
-                                            Case enumFeatureType.FeatureTypePoint, enumFeatureType.FeatureTypeText
+                                            Case enumFeatureType.Point, enumFeatureType.enumText
                                                 fromPoint = feat.GraphicObject.Vertexes(0)
 
-                                            Case enumFeatureType.FeatureTypeLine
+                                            Case enumFeatureType.Edge
                                                 retVertIdx = feat.GraphicObject.Vertexes.Count - 1
                                                 fromPoint = feat.GraphicObject.Vertexes(retVertIdx)
 
-                                            Case enumFeatureType.FeatureTypePolygon
+                                            Case enumFeatureType.Region
                                                 fromPoint = unEdMath.GetCentroidOfGraphicObject(feat.GraphicObject)
 
                                             Case Else
@@ -431,17 +431,17 @@ Friend Class unEdParser
                                         End Select
 
                                         Select Case objTables(feat.ToConnection.FeatureTable).FeatureType
-                                            Case enumFeatureType.FeatureTypePoint, enumFeatureType.FeatureTypeText
+                                            Case enumFeatureType.Point, enumFeatureType.enumText
                                                 toPoint = toFeat.GraphicObject.Vertexes(0)
 
-                                            Case enumFeatureType.FeatureTypeLine
+                                            Case enumFeatureType.Edge
                                                 If Not feat.ToConnection.FeatureAddress = -1 Then
                                                     toPoint = unEdMath.PointOnPolylineFromDistance(toFeat.GraphicObject.Vertexes, feat.ToConnection.FeatureAddress, retVertIdx, True)
                                                 Else
                                                     toPoint = unEdMath.GetCentroidOfGraphicObject(toFeat.GraphicObject)
                                                 End If
 
-                                            Case enumFeatureType.FeatureTypePolygon
+                                            Case enumFeatureType.Region
                                                 toPoint = unEdMath.GetCentroidOfGraphicObject(toFeat.GraphicObject)
 
                                             Case Else

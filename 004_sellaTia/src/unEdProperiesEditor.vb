@@ -207,7 +207,7 @@ Module unEdProperiesEditor
                                 End Select
                             Else
                                 If String.Equals(Cols(t), "UNEDID") Then
-                                    pgi = New unEdPropertyItem("UNEDID", UpdateLanguageOfItem("unEdFrmProperties.unedid"), "[UNEDID]:" + UpdateLanguageOfItem("unEdFrmProperties.unedid"), strCategory, objTables(_mTableName).Features(_mFeatureIndex).unEdID, False)
+                                    pgi = New unEdPropertyItem("UNEDID", UpdateLanguageOfItem("unEdFrmProperties.unedid"), "[UNEDID]:" + UpdateLanguageOfItem("unEdFrmProperties.unedid"), strCategory, objTables(_mTableName).Features(_mFeatureIndex).sellaTiaID, False)
                                 End If
                             End If
                         ElseIf objTables(_mTableName).DataTable IsNot Nothing AndAlso Not String.Equals(objTables(_mTableName).DataTable.Columns(Cols(t)).DataType.FullName, "System.Byte[]") Then
@@ -326,7 +326,7 @@ Module unEdProperiesEditor
                     ' Only these four system columns are written to the feature. Any other system
                     ' column changes nothing here, yet the plug-ins are still notified and the map
                     ' is redrawn.
-                    Case "UNEDID" : objTables(_mTableName).Features(_mFeatureIndex).unEdID = CType(value, String)
+                    Case "UNEDID" : objTables(_mTableName).Features(_mFeatureIndex).sellaTiaID = CType(value, String)
                     Case "ENABLED" : objTables(_mTableName).Features(_mFeatureIndex).Enabled = CBool(value)
                     Case "SELECTED" : objTables(_mTableName).Features(_mFeatureIndex).Selected = CBool(value)
                     Case "SUB_TYPE" : objTables(_mTableName).Features(_mFeatureIndex).SubType = CInt(value)
@@ -352,7 +352,7 @@ Module unEdProperiesEditor
             For Each ip In unEdDeclare.ListOfPlugins.AsEnumerable
                 ' The plug-ins receive the id read after the write, so a changed UNEDID reaches
                 ' them as the new id.
-                ip.RunFunction("UpdateData_FromPropertyGrid", _mTableName, objTables(_mTableName).Features(_mFeatureIndex).unEdID)
+                ip.RunFunction("UpdateData_FromPropertyGrid", _mTableName, objTables(_mTableName).Features(_mFeatureIndex).sellaTiaID)
             Next
 
 

@@ -707,7 +707,7 @@ Friend Class unEdGraphicObjectTypeEditor
                     ' objTables must contain TableName. Line features open the polyline editor
                     ' only when bUsePolylineEditor is set; all others use the general grid
                     ' form.
-                    If objTables(item.TableName).FeatureType = enumFeatureType.enumLine And bUsePolylineEditor = True Then
+                    If objTables(item.TableName).FeatureType = enumFeatureType.Edge And bUsePolylineEditor = True Then
                         frmGridEdit = New unEdFrmPolylineEdit
                         Dim frmSpecific As unEdFrmPolylineEdit = frmGridEdit
                         frmSpecific.TableName = item.TableName

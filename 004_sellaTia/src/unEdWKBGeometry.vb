@@ -333,7 +333,7 @@ Module unEdWKBGeometry
                     ' that into the loop's upper bound.
                     For i As Integer = 0 To count
                         ' Inner rings become Portal parts whatever type the caller asked for.
-                        Dim part_graphic_object As IGraphicObject = New clsGraphicObject(enumGraphicObjectType.Portal)
+                        Dim part_graphic_object As IGraphicObject = New clsGraphicObject(enumGraphicObjectType.enumPolygon)
                         part_graphic_object.Vertexes = GetLinearRingFromByteArray(position, byte_array, wkb_geometry_type)
                         part_graphic_object.ExtendsRefresh()
                         graphic_object.PartAdd(part_graphic_object)
@@ -343,8 +343,8 @@ Module unEdWKBGeometry
 
                 ' Only the outer object is checked, so inner rings stay Portal regardless of their
                 ' vertex count.
-                If graphic_object.NumberOfVertexes = 2 AndAlso graphic_object.Type = enumGraphicObjectType.Portal Then
-                    DirectCast(graphic_object, clsGraphicObject).ChangeGraphicObjectType(enumGraphicObjectType.Spline)
+                If graphic_object.NumberOfVertexes = 2 AndAlso graphic_object.Type = enumGraphicObjectType.enumPolygon Then
+                    DirectCast(graphic_object, clsGraphicObject).ChangeGraphicObjectType(enumGraphicObjectType.GRIP)
                 End If
             End If
         Catch exc As Exception

@@ -80,7 +80,7 @@ Public Class unEdBOBO
             Dim f As IFeature = CType(parameters(0), IFeature)
 
             If f IsNot Nothing Then
-                Dim CurrentLocation As New structTSLocation(enumStructType.Node, f.unEdID)
+                Dim CurrentLocation As New structTSLocation(enumStructType.Node, f.sellaTiaID)
                 ' The lookup below uses the type derived from the feature, not the Node
                 ' placeholder passed to the constructor.
                 CurrentLocation.StructType = GetStructTypeFromFeature(f)

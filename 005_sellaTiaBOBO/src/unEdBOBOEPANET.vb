@@ -406,13 +406,13 @@ Friend Module unEdBoboEpanet
                 For i = 0 To arrFeatures.Count - 1
                     ' Features are matched by unEdID against the first token of the report row.
                     ' Demand is rounded to 5 decimals, head and pressure to 3.
-                    If data_report_node.ContainsKey(arrFeatures(i).unEdID) Then
-                        arrFeatures(i).DataRow("rpt_potreba") = Math.Round(data_report_node(arrFeatures(i).unEdID).Item(0), 5)
-                        arrFeatures(i).DataRow("rpt_vyska") = Math.Round(data_report_node(arrFeatures(i).unEdID).Item(1), 3)
-                        arrFeatures(i).DataRow("rpt_tlak") = Math.Round(data_report_node(arrFeatures(i).unEdID).Item(2), 3)
+                    If data_report_node.ContainsKey(arrFeatures(i).sellaTiaID) Then
+                        arrFeatures(i).DataRow("rpt_potreba") = Math.Round(data_report_node(arrFeatures(i).sellaTiaID).Item(0), 5)
+                        arrFeatures(i).DataRow("rpt_vyska") = Math.Round(data_report_node(arrFeatures(i).sellaTiaID).Item(1), 3)
+                        arrFeatures(i).DataRow("rpt_tlak") = Math.Round(data_report_node(arrFeatures(i).sellaTiaID).Item(2), 3)
                         ' rpt_wq is written only for rows that carried a numeric quality column.
                         ' Otherwise it stays at the reset value 0.
-                        If data_report_node(arrFeatures(i).unEdID).Count > 3 Then arrFeatures(i).DataRow("rpt_wq") = Math.Round(data_report_node(arrFeatures(i).unEdID).Item(3), 3)
+                        If data_report_node(arrFeatures(i).sellaTiaID).Count > 3 Then arrFeatures(i).DataRow("rpt_wq") = Math.Round(data_report_node(arrFeatures(i).sellaTiaID).Item(3), 3)
                     End If
                 Next
             End If
@@ -422,11 +422,11 @@ Friend Module unEdBoboEpanet
             arrFeatures = unEdService.Table("v_potrubi").SelectFeatures("ENABLED=True")
             If arrFeatures.Count > 0 Then
                 For i = 0 To arrFeatures.Count - 1
-                    If data_report_pipe.ContainsKey(arrFeatures(i).unEdID) Then
+                    If data_report_pipe.ContainsKey(arrFeatures(i).sellaTiaID) Then
                         ' Flow is rounded to 3 decimals, velocity and loss to 5.
-                        arrFeatures(i).DataRow("rpt_prutok") = Math.Round(data_report_pipe(arrFeatures(i).unEdID).Item(0), 3)
-                        arrFeatures(i).DataRow("rpt_rychlost") = Math.Round(data_report_pipe(arrFeatures(i).unEdID).Item(1), 5)
-                        arrFeatures(i).DataRow("rpt_ztrata") = Math.Round(data_report_pipe(arrFeatures(i).unEdID).Item(2), 5)
+                        arrFeatures(i).DataRow("rpt_prutok") = Math.Round(data_report_pipe(arrFeatures(i).sellaTiaID).Item(0), 3)
+                        arrFeatures(i).DataRow("rpt_rychlost") = Math.Round(data_report_pipe(arrFeatures(i).sellaTiaID).Item(1), 5)
+                        arrFeatures(i).DataRow("rpt_ztrata") = Math.Round(data_report_pipe(arrFeatures(i).sellaTiaID).Item(2), 5)
                     End If
                 Next
             End If
@@ -1418,9 +1418,9 @@ Friend Module unEdBoboEpanet
                 ' list_of_names holds only non-blank names that have a key in TSDataResult, so the
                 ' lookups below cannot miss. Features from v_uzel and v_nadrz are both matched by
                 ' unEdID.
-                If list_of_names.Contains(arrFeatures(i).unEdID) Then
+                If list_of_names.Contains(arrFeatures(i).sellaTiaID) Then
                     ' control struct name
-                    structNode.StructName = arrFeatures(i).unEdID
+                    structNode.StructName = arrFeatures(i).sellaTiaID
 
                     ' STRUCT EXISTS IN ARRAY OF TSResult
                     ' SELECT OF MAX - MIN VALUES
@@ -1482,9 +1482,9 @@ Friend Module unEdBoboEpanet
 
                 ' The same matching rule as for nodes applies, over v_potrubi and v_cerpadlo
                 ' features. Flow is rounded to 3 decimals, the other values to 5.
-                If list_of_names.Contains(arrFeatures(i).unEdID) Then
+                If list_of_names.Contains(arrFeatures(i).sellaTiaID) Then
                     ' control struct name
-                    structLink.StructName = arrFeatures(i).unEdID
+                    structLink.StructName = arrFeatures(i).sellaTiaID
 
                     ' STRUCT EXISTS IN ARRAY OF TSResult
                     ' SELECT OF MAX - MIN VALUES

@@ -506,7 +506,7 @@ Friend Class unEdBOBOEpanetAnalysis
 
             TimeIndex = -1
 
-            tsl.StructName = ListOfSelectedNodes.Item(ii).unEdID
+            tsl.StructName = ListOfSelectedNodes.Item(ii).sellaTiaID
 
             If TSDataResult.ContainsKey(tsl) Then
 
@@ -542,7 +542,7 @@ Friend Class unEdBOBOEpanetAnalysis
 
         Dim ListOfDemand As New List(Of Double)
 
-        Dim tsl As New structTSLocation(enumStructType.Node, uzel.unEdID)
+        Dim tsl As New structTSLocation(enumStructType.Node, uzel.sellaTiaID)
 
         If TSDataResult.ContainsKey(tsl) Then
 
@@ -692,7 +692,7 @@ Friend Class unEdBOBOEpanetAnalysis
 
         If pl IsNot Nothing Then
 
-            pl.RunFunction("EXPORT_EPANET_RC_INP", New Object() {strInpName, uzel.unEdID, dDemandValue})
+            pl.RunFunction("EXPORT_EPANET_RC_INP", New Object() {strInpName, uzel.sellaTiaID, dDemandValue})
 
             boolResult = True
         Else

@@ -141,7 +141,7 @@ Friend Class unEdBOBOGraph
 
         ' Same placeholder-type pattern as SetTSDataToCompare. The feature's unEdID is the name
         ' part of the key.
-        Dim sl_result As New structTSLocation(enumStructType.Node, fStruct.unEdID)
+        Dim sl_result As New structTSLocation(enumStructType.Node, fStruct.sellaTiaID)
         sl_result.StructType = unEdBOBOMain.GetStructTypeFromFeature(fStruct)
         If Not unEdBOBOMain.TSDataResult Is Nothing AndAlso unEdBOBOMain.TSDataResult.ContainsKey(sl_result) Then
             _mTSDataResultShow = True

@@ -1171,7 +1171,7 @@ Module unEdBOBOMain
         If Not arrPolyTables Is Nothing AndAlso arrPolyTables.Count > 0 Then
             Dim lst_line_tables As List(Of String) = Nothing
             For t As Integer = 0 To arrPolyTables.Count - 1
-                If unEdService.Tables(arrPolyTables.Item(t)).FeatureType = enumFeatureType.Line Then
+                If unEdService.Tables(arrPolyTables.Item(t)).FeatureType = enumFeatureType.Edge Then
                     If lst_line_tables Is Nothing Then
                         lst_line_tables = New List(Of String)
                     End If
@@ -1491,9 +1491,9 @@ Module unEdBOBOMain
     ''' </summary>
     Public Function GetStructTypeFromFeature(ByVal fStruct As sellaTia.TypeLib.IFeature) As enumStructType
         Dim retType As enumStructType = enumStructType.Node
-        If fStruct.Parent.FeatureType = enumFeatureType.Point OrElse fStruct.Parent.FeatureType = enumFeatureType.MultiPoint Then
+        If fStruct.Parent.FeatureType = enumFeatureType.Point OrElse fStruct.Parent.FeatureType = enumFeatureType.Point Then
             retType = enumStructType.Node
-        ElseIf fStruct.Parent.FeatureType = enumFeatureType.Line Then
+        ElseIf fStruct.Parent.FeatureType = enumFeatureType.Edge Then
             If fStruct.Parent.Name.Equals("k_usek") Then
                 retType = enumStructType.Link
             ElseIf fStruct.Parent.Name.Equals("k_preliv") Then
@@ -1505,7 +1505,7 @@ Module unEdBOBOMain
             Else
                 retType = enumStructType.Link
             End If
-        ElseIf fStruct.Parent.FeatureType = enumFeatureType.Polygon Then
+        ElseIf fStruct.Parent.FeatureType = enumFeatureType.Region Then
             retType = enumStructType.Catchment
         End If
         Return retType

@@ -116,7 +116,7 @@ Module unEdBoboSewerResultEvaluation
       ' the division never sees zero.
       If (CInt(100 * i / (last_index + 1)) <> progress_value) Then progress_value = CInt(100 * i / (last_index + 1)) : unEdService.ProgressValue(progress_value)
       fNode = tNodes.Features(i)
-      structTS.StructName = fNode.unEdID
+      structTS.StructName = fNode.sellaTiaID
       If (TSDataResult.ContainsKey(structTS)) Then
         ' The column index is looked up once, from the first node with results, and reused for all
         ' later nodes. Every node's TSType list must therefore have the same order. While the
@@ -148,7 +148,7 @@ Module unEdBoboSewerResultEvaluation
     For i As Integer = 0 To last_index
       If (CInt(100 * i / (last_index + 1)) <> progress_value) Then progress_value = CInt(100 * i / (last_index + 1)) : unEdService.ProgressValue(progress_value)
       fPipe = tPipes.Features(i)
-      structTS.StructName = fPipe.unEdID
+      structTS.StructName = fPipe.sellaTiaID
       If (TSDataResult.ContainsKey(structTS)) Then
         ' These indexes are cached across pipes just like the node index, so all link results must
         ' list their series types in the same order.
@@ -195,7 +195,7 @@ Module unEdBoboSewerResultEvaluation
     For i As Integer = 0 To last_index
       If (CInt(100 * i / (last_index + 1)) <> progress_value) Then progress_value = CInt(100 * i / (last_index + 1)) : unEdService.ProgressValue(progress_value)
       fOrifice = tOrifices.Features(i)
-      structTS.StructName = fOrifice.unEdID
+      structTS.StructName = fOrifice.sellaTiaID
       If (TSDataResult.ContainsKey(structTS)) Then
         If (discharge_index < 0) Then discharge_index = TSDataResult(structTS).TSType.IndexOf(enumTSType.MOUSE_LinkDischarge)
         If (discharge_index > -1) Then
@@ -231,7 +231,7 @@ Module unEdBoboSewerResultEvaluation
       ' per event from CurrentBaseIndex on. ListOfMPS must be in the same order as the pipe table,
       ' which is how CreateListOfMPS builds it.
       LinkMPSEvaluation_UpdateListOfMPSByListOfEvents(i)
-      structTS.StructName = fPipe.unEdID
+      structTS.StructName = fPipe.sellaTiaID
       If (TSDataResult.ContainsKey(structTS)) Then
         Select Case et
           Case enumEvaluationType.MPS_Q
@@ -323,7 +323,7 @@ Module unEdBoboSewerResultEvaluation
     For i As Integer = 0 To last_index
       If (CInt(100 * i / (last_index + 1)) <> progress_value) Then progress_value = CInt(100 * i / (last_index + 1)) : unEdService.ProgressValue(progress_value)
       fWeirPump = tWeirPumps.Features(i)
-      structTS.StructName = fWeirPump.unEdID
+      structTS.StructName = fWeirPump.sellaTiaID
       If (TSDataResult.ContainsKey(structTS)) Then
         If (discharge_index < 0) Then discharge_index = TSDataResult(structTS).TSType.IndexOf(enumTSType.MOUSE_LinkDischarge)
         If (discharge_index > -1) Then
@@ -334,7 +334,7 @@ Module unEdBoboSewerResultEvaluation
         lst_PipeOrificeWeirPump = GetPipeOrificeWeirPumpLeadingInto(fWeirPump)
         If (lst_PipeOrificeWeirPump IsNot Nothing) AndAlso (lst_PipeOrificeWeirPump.Count > 0) Then
           For j As Integer = 0 To lst_PipeOrificeWeirPump.Count - 1
-            structTSPipeOrificeWeirPump.StructName = lst_PipeOrificeWeirPump(j).unEdID
+            structTSPipeOrificeWeirPump.StructName = lst_PipeOrificeWeirPump(j).sellaTiaID
             ' A parent table other than these four keeps the structure type of the previous
             ' neighbour.
             If (lst_PipeOrificeWeirPump(j).Parent.Name = "k_usek") Then
@@ -404,7 +404,7 @@ Module unEdBoboSewerResultEvaluation
       lst_PipeOrifice = GetPipeOrificeLeadingFromWeirPump(fPump)
       If (lst_PipeOrifice IsNot Nothing) AndAlso (lst_PipeOrifice.Count > 0) Then
         For j As Integer = 0 To lst_PipeOrifice.Count - 1
-          structTS.StructName = lst_PipeOrifice(j).unEdID
+          structTS.StructName = lst_PipeOrifice(j).sellaTiaID
           If (lst_PipeOrifice(j).Parent.Name = "k_usek") Then
             structTS.StructType = enumStructType.Link
           ElseIf (lst_PipeOrifice(j).Parent.Name = "k_otvor") Then
@@ -461,7 +461,7 @@ Module unEdBoboSewerResultEvaluation
     For i As Integer = 0 To last_index
       If (CInt(100 * i / (last_index + 1)) <> progress_value) Then progress_value = CInt(100 * i / (last_index + 1)) : unEdService.ProgressValue(progress_value)
       fWeir = tWeirs.Features(i)
-      structTS.StructName = fWeir.unEdID
+      structTS.StructName = fWeir.sellaTiaID
       If (TSDataResult.ContainsKey(structTS)) Then
         If (discharge_index < 0) Then discharge_index = TSDataResult(structTS).TSType.IndexOf(enumTSType.MOUSE_LinkDischarge)
         If (discharge_index > -1) Then
@@ -477,7 +477,7 @@ Module unEdBoboSewerResultEvaluation
             ' discharge never exceeded 0.0001.
             If (numOfOverflows > -1) Then    'so overrun is occured
               For j As Integer = 0 To lst_PipeOrifice.Count - 1
-                structTSPipeOrifice.StructName = lst_PipeOrifice(j).unEdID 'the first needed in our case is the Orifice because this is reflection UpstrU
+                structTSPipeOrifice.StructName = lst_PipeOrifice(j).sellaTiaID 'the first needed in our case is the Orifice because this is reflection UpstrU
                 If (lst_PipeOrifice(j).Parent.Name = "k_usek") Then
                   structTSPipeOrifice.StructType = enumStructType.Link
                 ElseIf (lst_PipeOrifice(j).Parent.Name = "k_otvor") Then
@@ -578,7 +578,7 @@ Module unEdBoboSewerResultEvaluation
     For i As Integer = 0 To last_index
       If (CInt(100 * i / (last_index + 1)) <> progress_value) Then progress_value = CInt(100 * i / (last_index + 1)) : unEdService.ProgressValue(progress_value)
       fWeir = tWeirs.Features(i)
-      structTS.StructName = fWeir.unEdID
+      structTS.StructName = fWeir.sellaTiaID
       If (TSDataResult.ContainsKey(structTS)) Then
         If (discharge_index < 0) Then discharge_index = TSDataResult(structTS).TSType.IndexOf(enumTSType.MOUSE_LinkDischarge)
         ' Weirs whose peak discharge is at most 0.0001 keep the zero values set by
@@ -1147,7 +1147,7 @@ Module unEdBoboSewerResultEvaluation
       Dim node As New structMPS
       node.Initialize()
       node.id = i
-      node.pipe_name = fPipe.unEdID
+      node.pipe_name = fPipe.sellaTiaID
       node.pipe_length = GetPipeLength(fPipe)
 
       node.profile_height = GetPipeProfileHeight(fPipe)

@@ -571,7 +571,7 @@ namespace sellaTia.Common
 
               // A row is reused only when exactly one row matches both FEATURE and FEATURE_ID.
               // Otherwise a new row is built.
-              drs = dtTench.Select(string.Format("FEATURE='{0}' and FEATURE_ID='{1}'", features[i].Parent.Name, features[i].unEdID));
+              drs = dtTench.Select(string.Format("FEATURE='{0}' and FEATURE_ID='{1}'", features[i].Parent.Name, features[i].sellaTiaID));
               if (drs != null && drs.Length == 1)
               {
                 dr = drs[0];
@@ -583,7 +583,7 @@ namespace sellaTia.Common
                 add_row = true;
 
                 dr["FEATURE"] = features[i].Parent.Name;
-                dr["FEATURE_ID"] = features[i].unEdID;
+                dr["FEATURE_ID"] = features[i].sellaTiaID;
 
                 // The new OBJECTID is the current maximum plus one. On an empty table OBJECTID is
                 // left unset.
@@ -834,7 +834,7 @@ namespace sellaTia.Common
 
           #region find or add row
 
-          drs = dtTench.Select(string.Format("FEATURE='{0}' and FEATURE_ID='{1}'", features[i].Parent.Name, features[i].unEdID));
+          drs = dtTench.Select(string.Format("FEATURE='{0}' and FEATURE_ID='{1}'", features[i].Parent.Name, features[i].sellaTiaID));
           if (drs != null && drs.Length == 1)
           {
             dr = drs[0];
@@ -846,7 +846,7 @@ namespace sellaTia.Common
             add_row = true;
 
             dr["FEATURE"] = features[i].Parent.Name;
-            dr["FEATURE_ID"] = features[i].unEdID;
+            dr["FEATURE_ID"] = features[i].sellaTiaID;
 
             drs = dtTench.Select("OBJECTID=MAX(OBJECTID)");
             if (drs != null && drs.Length == 1 && drs[0][0].GetType() != typeof(System.DBNull))

@@ -1120,7 +1120,7 @@ namespace sellaTia.Common
             }
             data_list.Add(h.ToList());
 
-            if ((unEdCommonMain.unEdService.GetProjectModelType() == (int)enumModelType.DecisiveCrossSection) || (unEdCommonMain.unEdService.GetProjectModelType() == (int)enumModelType.RetentionBasin))
+            if ((unEdCommonMain.unEdService.GetProjectModelType() == (int)enumModelType.mike1d) || (unEdCommonMain.unEdService.GetProjectModelType() == (int)enumModelType.mike1dmike2d))
             {
                 double[] top_W = new double[iend];
                 double[] top_area = new double[iend];
@@ -1133,7 +1133,7 @@ namespace sellaTia.Common
                 data_list.Add(top_W.ToList());
                 data_list.Add(top_area.ToList());
             }
-            else if ((unEdCommonMain.unEdService.GetProjectModelType() == (int)enumModelType.Culvert) || (unEdCommonMain.unEdService.GetProjectModelType() == (int)enumModelType.Detention))
+            else if ((unEdCommonMain.unEdService.GetProjectModelType() == (int)enumModelType.mikeUrban) || (unEdCommonMain.unEdService.GetProjectModelType() == (int)enumModelType.mikeUrban))
             {
                 double[] top_area = new double[iend];
                 for (int i = 0; i < iend; i++)
@@ -1169,7 +1169,7 @@ namespace sellaTia.Common
                     {
                         case enumDataType.Geometry:
                             {
-                                if ((unEdCommonMain.unEdService.GetProjectModelType() == (int)enumModelType.DecisiveCrossSection) || (unEdCommonMain.unEdService.GetProjectModelType() == (int)enumModelType.RetentionBasin))
+                                if ((unEdCommonMain.unEdService.GetProjectModelType() == (int)enumModelType.mike1d) || (unEdCommonMain.unEdService.GetProjectModelType() == (int)enumModelType.mike1dmike2d))
                                 {
                                     if (unEdCommonMain.GetRelationDataFromDataRowCell(foundRows[0]["h1"], ref x, ref y))
                                     {
@@ -1194,7 +1194,7 @@ namespace sellaTia.Common
                                         }
                                     }
                                 }
-                                else if (unEdCommonMain.unEdService.GetProjectModelType() == (int)enumModelType.Culvert)
+                                else if (unEdCommonMain.unEdService.GetProjectModelType() == (int)enumModelType.mikeUrban)
                                 {
                                     if (unEdCommonMain.GetRelationDataFromDataRowCell(foundRows[0]["h3"], ref x, ref y))
                                     {
@@ -1279,7 +1279,7 @@ namespace sellaTia.Common
             {
                 case enumDataType.Geometry:
                     {
-                        if ((unEdCommonMain.unEdService.GetProjectModelType() == (int)enumModelType.DecisiveCrossSection) || (unEdCommonMain.unEdService.GetProjectModelType() == (int)enumModelType.RetentionBasin))
+                        if ((unEdCommonMain.unEdService.GetProjectModelType() == (int)enumModelType.mike1d) || (unEdCommonMain.unEdService.GetProjectModelType() == (int)enumModelType.mike1dmike2d))
                         {
                             if (data_list.Count == 3)
                             {
@@ -1303,7 +1303,7 @@ namespace sellaTia.Common
                                 }
                             }
                         }
-                        else if (unEdCommonMain.unEdService.GetProjectModelType() == (int)enumModelType.Culvert)
+                        else if (unEdCommonMain.unEdService.GetProjectModelType() == (int)enumModelType.mikeUrban)
                         {
                             if (data_list.Count == 2)
                             {
@@ -2055,7 +2055,7 @@ namespace sellaTia.Common
                 int maxIndex = list_of_names.Count;
                 for (int i = 0; i < maxIndex; i++)
                 {
-                    if (unEdService.get_Table(list_of_names[i]).FeatureType == enumFeatureType.LineFeature)
+                    if (unEdService.get_Table(list_of_names[i]).FeatureType == enumFeatureType.Edge)
                     {
                         if (linearTableNames == null)
                         {
@@ -2104,11 +2104,11 @@ namespace sellaTia.Common
                 {
                     if (MyObjectTable.Features.Count > 0)
                     {
-                        if ((MyObjectTable.FeatureType == enumFeatureType.PointFeature) || (MyObjectTable.FeatureType == enumFeatureType.MultiPatchFeature))
+                        if ((MyObjectTable.FeatureType == enumFeatureType.Point) || (MyObjectTable.FeatureType == enumFeatureType.Point))
                         {
                             return MyObjectTable.SelectFeatures(filter);
                         }
-                        else if (MyObjectTable.FeatureType == enumFeatureType.LineFeature)
+                        else if (MyObjectTable.FeatureType == enumFeatureType.Edge)
                         {
                             IEnumerable<IFeature> fs = MyObjectTable.SelectFeatures(filter);
                             if ((fs != null) && (fs.Count() > 0))

@@ -372,7 +372,7 @@ namespace sellaTia.Common
 				tDialog.Text = unEdCommonMain.unEdService.GetLanguageCorrectTextOfItem("unEd.Common.list_of_tables");
 				// Only line-type tables are offered, and the current name is preselected when
 				// there is one.
-				tDialog.ListAllTableNames(true, sellaTia.TypeLib.enumFeatureType.Line);
+				tDialog.ListAllTableNames(true, sellaTia.TypeLib.enumFeatureType.Edge);
 				if (tbTableName.Text.Length > 0) {
 					tDialog.SetSelectedByListedText(tbTableName.Text);
 				}

@@ -338,17 +338,17 @@ namespace sellaTia.Common
                     //Create ID
                     newID = unEdCommonMain.GetFormatedStringByAttributes(currentBody, body_width, start_format, end_format);
                     //Add old ID
-                    this.lstOldNames.Add(this.lstFeatures[i].unEdID);
+                    this.lstOldNames.Add(this.lstFeatures[i].sellaTiaID);
                     //Asign new ID
-                    this.lstFeatures[i].unEdID = newID;
+                    this.lstFeatures[i].sellaTiaID = newID;
                     //If ID is duplicite add value
-                    if (!this.lstFeatures[i].unEdID.Equals(newID))
+                    if (!this.lstFeatures[i].sellaTiaID.Equals(newID))
                     {
                         // This runs only when the unEdID setter did not keep the assigned value;
                         // the feature's value in the chosen body column is then appended after an
                         // underscore.
                         newID = newID + "_" + this.lstFeatures[i].DataRow[cbBody.Text].ToString();
-                        this.lstFeatures[i].unEdID = newID;
+                        this.lstFeatures[i].sellaTiaID = newID;
                     }
                 }
 

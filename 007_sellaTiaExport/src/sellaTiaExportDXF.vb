@@ -37,7 +37,7 @@ Module sellaTiaExportDXF
     Public Sub SaveDXFFile(strFileName As String, lstOfTables As System.Collections.Generic.List(Of String), Optional MapPlanName As String = "", Optional boolSelectedOnly As Boolean = False)
         Try
             Dim sTable As IFeatureTable = Nothing
-            Dim pMax, pMin As New sellaTiaPoint
+            Dim pMax, pMin As New unEdPoint
             'get the max and min points of DXF file
             For i As Integer = 0 To lstOfTables.Count - 1 Step 1
                 sTable = sellaTiaExportMain.sellaTiaService.Table(lstOfTables(i))
@@ -86,7 +86,7 @@ Module sellaTiaExportDXF
 #End Region
 #Region " Private Functions "
 
-    Private Sub GetHeaderSection(ByRef dxf_sb As System.Text.StringBuilder, lstOfTables As System.Collections.Generic.List(Of String), EXTMAX As sellaTiaPoint, EXTMIN As sellaTiaPoint)
+    Private Sub GetHeaderSection(ByRef dxf_sb As System.Text.StringBuilder, lstOfTables As System.Collections.Generic.List(Of String), EXTMAX As unEdPoint, EXTMIN As unEdPoint)
         Try
             GetSequenceOfCodes(dxf_sb, 0, "SECTION")
             GetSequenceOfCodes(dxf_sb, 2, "HEADER")
@@ -101,7 +101,7 @@ Module sellaTiaExportDXF
             GetSequenceOfCodes(dxf_sb, 1, "AC1009")
             '
             GetSequenceOfCodes(dxf_sb, 9, "$INSBASE")
-            Get3DPoint(dxf_sb, New sellaTiaPoint(0, 0, 0))
+            Get3DPoint(dxf_sb, New unEdPoint(0, 0, 0))
             '
             GetSequenceOfCodes(dxf_sb, 9, "$EXTMIN")
             Get2DPoint(dxf_sb, EXTMIN)
@@ -111,10 +111,10 @@ Module sellaTiaExportDXF
             '
             GetSequenceOfCodes(dxf_sb, 9, "$LIMMIN")
             ' Drawing limits are fixed and do not follow the extents computed above.
-            Get2DPoint(dxf_sb, New sellaTiaPoint(0, 0, 0))
+            Get2DPoint(dxf_sb, New unEdPoint(0, 0, 0))
             '
             GetSequenceOfCodes(dxf_sb, 9, "$LIMMAX")
-            Get2DPoint(dxf_sb, New sellaTiaPoint(420, 297, 0))
+            Get2DPoint(dxf_sb, New unEdPoint(420, 297, 0))
             '
             GetSequenceOfCodes(dxf_sb, 0, "ENDSEC")
         Catch ex As Exception
@@ -122,7 +122,7 @@ Module sellaTiaExportDXF
         End Try
     End Sub
 
-    Private Sub GetTablesSection(ByRef dxf_sb As System.Text.StringBuilder, lstOfTables As System.Collections.Generic.List(Of String), EXTMAX As sellaTiaPoint, EXTMIN As sellaTiaPoint)
+    Private Sub GetTablesSection(ByRef dxf_sb As System.Text.StringBuilder, lstOfTables As System.Collections.Generic.List(Of String), EXTMAX As unEdPoint, EXTMIN As unEdPoint)
         Try
             GetSequenceOfCodes(dxf_sb, 0, "SECTION")
             GetSequenceOfCodes(dxf_sb, 2, "TABLES")
@@ -137,7 +137,7 @@ Module sellaTiaExportDXF
         End Try
     End Sub
 
-    Private Sub GetTables_VPORT(ByRef dxf_sb As System.Text.StringBuilder, EXTMAX As sellaTiaPoint, EXTMIN As sellaTiaPoint)
+    Private Sub GetTables_VPORT(ByRef dxf_sb As System.Text.StringBuilder, EXTMAX As unEdPoint, EXTMIN As unEdPoint)
         Try
             ' The view height is enlarged until height × aspect ratio covers the width. Example:
             ' extents 2000 wide and 500 high give 500 × 2.1286 ≈ 1064, which is less than 2000, so
@@ -162,15 +162,15 @@ Module sellaTiaExportDXF
             If dxf_version >= 1014 Then GetSequenceOfCodes(dxf_sb, 100, "AcDbViewportTableRecord")
             GetSequenceOfCodes(dxf_sb, 2, "*Active")
             GetSequenceOfCodes(dxf_sb, 70, "0")
-            Get2DPoint(dxf_sb, New sellaTiaPoint(0, 0, 0)) '(.Datovy tvar:10(x),20(y))
-            Get2DPoint(dxf_sb, New sellaTiaPoint(1, 1, 0), 1) '(.Datovy tvar:11(x),21(y))
+            Get2DPoint(dxf_sb, New unEdPoint(0, 0, 0)) '(.Datovy tvar:10(x),20(y))
+            Get2DPoint(dxf_sb, New unEdPoint(1, 1, 0), 1) '(.Datovy tvar:11(x),21(y))
             ' The view centre is the middle of the drawing extents.
-            Get2DPoint(dxf_sb, New sellaTiaPoint((EXTMAX.X + EXTMIN.X) / 2, (EXTMAX.Y + EXTMIN.Y) / 2, 0), 2) '(.Datovy tvar:12(x),22(y))
-            Get2DPoint(dxf_sb, New sellaTiaPoint(0, 0, 0), 3) '(.Datovy tvar:13(x),23(y))
-            Get2DPoint(dxf_sb, New sellaTiaPoint(10, 10, 0), 4) '(.Datovy tvar:14(x),24(y))
-            Get2DPoint(dxf_sb, New sellaTiaPoint(10, 10, 0), 5) '(.Datovy tvar:15(x),25(y))
-            Get3DPoint(dxf_sb, New sellaTiaPoint(0, 0, 1), 6) '(.Datovy tvar:16(x),26(y),36(z))
-            Get3DPoint(dxf_sb, New sellaTiaPoint(0, 0, 0), 7) '(.Datovy tvar:17(x),27(y),37(z))
+            Get2DPoint(dxf_sb, New unEdPoint((EXTMAX.X + EXTMIN.X) / 2, (EXTMAX.Y + EXTMIN.Y) / 2, 0), 2) '(.Datovy tvar:12(x),22(y))
+            Get2DPoint(dxf_sb, New unEdPoint(0, 0, 0), 3) '(.Datovy tvar:13(x),23(y))
+            Get2DPoint(dxf_sb, New unEdPoint(10, 10, 0), 4) '(.Datovy tvar:14(x),24(y))
+            Get2DPoint(dxf_sb, New unEdPoint(10, 10, 0), 5) '(.Datovy tvar:15(x),25(y))
+            Get3DPoint(dxf_sb, New unEdPoint(0, 0, 1), 6) '(.Datovy tvar:16(x),26(y),36(z))
+            Get3DPoint(dxf_sb, New unEdPoint(0, 0, 0), 7) '(.Datovy tvar:17(x),27(y),37(z))
             GetSequenceOfCodes(dxf_sb, 40, view_height.ToString) 'svisla velkost da sa vyratat, podla dlzky X* aspect ratio
             GetSequenceOfCodes(dxf_sb, 41, aspect_ration.ToString)
             GetVPORT_AddGroup_40_50(dxf_sb)
@@ -417,7 +417,7 @@ Module sellaTiaExportDXF
             If dxf_version >= 1014 Then GetSequenceOfCodes(dxf_sb, 100, "AcDbBlockBegin")
             GetSequenceOfCodes(dxf_sb, 2, "$MODEL_SPACE") 'Name of referred block
             GetSequenceOfCodes(dxf_sb, 70, "0")
-            Get3DPoint(dxf_sb, New sellaTiaPoint(0, 0, 0))
+            Get3DPoint(dxf_sb, New unEdPoint(0, 0, 0))
             GetSequenceOfCodes(dxf_sb, 3, "$MODEL_SPACE") 'Name of referred block
             GetSequenceOfCodes(dxf_sb, 1, "")
             GetSequenceOfCodes(dxf_sb, 0, "ENDBLK")
@@ -437,7 +437,7 @@ Module sellaTiaExportDXF
             If dxf_version >= 1014 Then GetSequenceOfCodes(dxf_sb, 100, "AcDbBlockBegin")
             GetSequenceOfCodes(dxf_sb, 2, "$PAPER_SPACE") 'Name of referred block
             GetSequenceOfCodes(dxf_sb, 70, "0")
-            Get3DPoint(dxf_sb, New sellaTiaPoint(0, 0, 0))
+            Get3DPoint(dxf_sb, New unEdPoint(0, 0, 0))
             GetSequenceOfCodes(dxf_sb, 3, "$PAPER_SPACE") 'Name of referred block
             GetSequenceOfCodes(dxf_sb, 1, "")
             GetSequenceOfCodes(dxf_sb, 0, "ENDBLK")
@@ -478,7 +478,7 @@ Module sellaTiaExportDXF
 
                     ' The block base point is the mark's own origin, so an INSERT puts that origin
                     ' at the insertion point.
-                    Get3DPoint(dxf_sb, New sellaTiaPoint(sMark.Value.Definition.Origin.X, sMark.Value.Definition.Origin.Y, 0))
+                    Get3DPoint(dxf_sb, New unEdPoint(sMark.Value.Definition.Origin.X, sMark.Value.Definition.Origin.Y, 0))
 
                     GetSequenceOfCodes(dxf_sb, 3, sMark.Key) 'Name of referred block
                     GetSequenceOfCodes(dxf_sb, 1, "")
@@ -486,7 +486,7 @@ Module sellaTiaExportDXF
                     Dim sLineType As String = String.Empty
                     Dim fThickness As Single = 0
                     Dim iColorIndex As Integer = 0
-                    Dim lstGeom As New List(Of sellaTiaPoint)
+                    Dim lstGeom As New List(Of unEdPoint)
                     ' circle list
                     If Not sMark.Value.Definition.CircleList Is Nothing AndAlso sMark.Value.Definition.CircleList.Count > 0 Then
                         For i As Integer = 0 To sMark.Value.Definition.CircleList.Count - 1 Step 1
@@ -495,7 +495,7 @@ Module sellaTiaExportDXF
                                 ' Block geometry is written on layer "0" with colour index 0,
                                 ' which DXF treats as BYBLOCK. Each INSERT that places the mark
                                 ' therefore decides its colour.
-                                GetEntity_CIRCLE(dxf_sb, New sellaTiaPoint(.Origin.X, .Origin.Y, 0), "0", .Radius, False, sLineType, fThickness, 0)
+                                GetEntity_CIRCLE(dxf_sb, New unEdPoint(.Origin.X, .Origin.Y, 0), "0", .Radius, False, sLineType, fThickness, 0)
                             End With
                         Next
                     End If
@@ -508,7 +508,7 @@ Module sellaTiaExportDXF
                                 ' entity is fully appended to the builder before the next Clear.
                                 lstGeom.Clear()
                                 For ii As Integer = 0 To .PointArray.Count - 1 Step 1
-                                    lstGeom.Add(New sellaTiaPoint(.PointArray(ii).X, .PointArray(ii).Y, 0))
+                                    lstGeom.Add(New unEdPoint(.PointArray(ii).X, .PointArray(ii).Y, 0))
                                 Next
                                 If dxf_version >= 1014 Then
                                     ' Shapes are written closed; the polyline list below uses the
@@ -527,7 +527,7 @@ Module sellaTiaExportDXF
                                 GetFeatureStyleCharacteristics(.Pen, sLineType, fThickness, iColorIndex)
                                 lstGeom.Clear()
                                 For ii As Integer = 0 To .PointArray.Count - 1 Step 1
-                                    lstGeom.Add(New sellaTiaPoint(.PointArray(ii).X, .PointArray(ii).Y, 0))
+                                    lstGeom.Add(New unEdPoint(.PointArray(ii).X, .PointArray(ii).Y, 0))
                                 Next
                                 If dxf_version >= 1014 Then
                                     GetEntity_LWPOLYLINE(dxf_sb, lstGeom, "0", False, False, sLineType, fThickness, 0)
@@ -598,13 +598,13 @@ Module sellaTiaExportDXF
                 ' Feature types not listed here are skipped. Annotation layers never receive a
                 ' thematic index.
                 Select Case sTable.FeatureType
-                    Case enumFeatureType.ftPoint
+                    Case enumFeatureType.Point
                         Call GetEntitiesInLayer_POINT(dxf_sb, sTable, bDrawAsDefault, idxOfThemaMap, boolSelectedOnly)
-                    Case enumFeatureType.ftEdge
+                    Case enumFeatureType.Edge
                         Call GetEntitiesInLayer_EDGE(dxf_sb, sTable, bDrawAsDefault, idxOfThemaMap, boolSelectedOnly)
-                    Case enumFeatureType.ftRegion
+                    Case enumFeatureType.Region
                         Call GetEntitiesInLayer_REGION(dxf_sb, sTable, bDrawAsDefault, idxOfThemaMap, boolSelectedOnly)
-                    Case enumFeatureType.ftAnnotation
+                    Case enumFeatureType.enumText
                         Call GetEntitiesInLayer_ANNOTATION(dxf_sb, sTable, bDrawAsDefault, boolSelectedOnly)
                 End Select
             Next i
@@ -664,13 +664,13 @@ Module sellaTiaExportDXF
                             Else
                                 blockRadius = 0.5
                             End If
-                            If obj_point_style.sellaTiaPointStyle.Length > 0 Then
+                            If obj_point_style.unEdPointStyle.Length > 0 Then
                                 If ThemaMapIndex > -1 Then
                                     ' Under a thematic map, a pen that resolved to ACI 7 at width
                                     ' 1.0 gives way to a non-zero fill colour.
                                     If iColorIndex = 7 AndAlso fThickness = 1.0 AndAlso iBrushColorIndex > 0 Then iColorIndex = iBrushColorIndex
                                 End If
-                                Call GetEntity_INSERT(dxf_sb, lstOfFeature(iFeature).GraphicObject.Vertexes(0), sTable.Name, obj_point_style.sellaTiaPointStyle, blockRadius, 0.0, bDrawAsDefault, sLineType, fThickness, iColorIndex)
+                                Call GetEntity_INSERT(dxf_sb, lstOfFeature(iFeature).GraphicObject.Vertexes(0), sTable.Name, obj_point_style.unEdPointStyle, blockRadius, 0.0, bDrawAsDefault, sLineType, fThickness, iColorIndex)
                             Else
                                 ' Without a symbol name the point becomes a circle, and the
                                 ' fill-colour substitution above does not apply.
@@ -732,7 +732,7 @@ Module sellaTiaExportDXF
                     '------------------------------------------------------
                     'graphic object
                     Select Case lstOfFeature(iFeature).GraphicObject.Type
-                        Case enumGraphicObjectType.otPolyline
+                        Case enumGraphicObjectType.UsekObjekt
                             ' A polyline with exactly two vertices becomes a single LINE entity.
                             If lstOfFeature(iFeature).GraphicObject.Vertexes.Count = 2 Then
                                 Call GetEntity_LINE(dxf_sb, lstOfFeature(iFeature).GraphicObject.Vertexes(0), lstOfFeature(iFeature).GraphicObject.Vertexes(1), sTable.Name, bDrawAsDefault, sLineType, fThickness, iColorIndex)
@@ -744,19 +744,19 @@ Module sellaTiaExportDXF
                                 End If
                             End If
                         ' A spline is written as its vertices joined by straight segments.
-                        Case enumGraphicObjectType.otSpline
+                        Case enumGraphicObjectType.GRIP
                             If dxf_version >= 1014 Then
                                 Call GetEntity_LWPOLYLINE(dxf_sb, lstOfFeature(iFeature).GraphicObject.Vertexes, sTable.Name, False, bDrawAsDefault, sLineType, fThickness, iColorIndex)
                             Else
                                 Call GetEntity_POLYLINE(dxf_sb, lstOfFeature(iFeature).GraphicObject.Vertexes, sTable.Name, False, bDrawAsDefault, sLineType, fThickness, iColorIndex)
                             End If
                         ' This type is always written as POLYLINE, whatever the version.
-                        Case enumGraphicObjectType.otPolylineSegment
+                        Case enumGraphicObjectType.UsekObjekt
                             Call GetEntity_POLYLINE(dxf_sb, lstOfFeature(iFeature).GraphicObject.Vertexes, sTable.Name, False, bDrawAsDefault, sLineType, fThickness, iColorIndex)
                     End Select
                     'extend of Edge style is line symbols
-                    If Not obj_style Is Nothing AndAlso CType(obj_style, clsGraphicObjectEdgeStyle).sellaTiaEdgeStyle.Length > 0 Then
-                        Call GetEntitiesInLayer_LINE_SYMBOL(dxf_sb, lstOfFeature(iFeature).GraphicObject.Vertexes, CType(obj_style, clsGraphicObjectEdgeStyle).sellaTiaEdgeStyle, bDrawAsDefault, sLineType, fThickness, iColorIndex)
+                    If Not obj_style Is Nothing AndAlso CType(obj_style, clsGraphicObjectEdgeStyle).unEdEdgeStyle.Length > 0 Then
+                        Call GetEntitiesInLayer_LINE_SYMBOL(dxf_sb, lstOfFeature(iFeature).GraphicObject.Vertexes, CType(obj_style, clsGraphicObjectEdgeStyle).unEdEdgeStyle, bDrawAsDefault, sLineType, fThickness, iColorIndex)
                     End If
                 Next iFeature 'next graphic object of layer
             End If
@@ -809,16 +809,16 @@ Module sellaTiaExportDXF
                     '------------------------------------------------------
                     'graphic object
                     Select Case lstOfFeature(iFeature).GraphicObject.Type
-                        Case enumGraphicObjectType.otRegion
+                        Case enumGraphicObjectType.enumPolygon
                             If dxf_version >= 1014 Then
                                 Call GetEntity_LWPOLYLINE(dxf_sb, lstOfFeature(iFeature).GraphicObject.Vertexes, sTable.Name, True, bDrawAsDefault, sLineType, fThickness, iColorIndex)
                             Else
                                 Call GetEntity_POLYLINE(dxf_sb, lstOfFeature(iFeature).GraphicObject.Vertexes, sTable.Name, True, bDrawAsDefault, sLineType, fThickness, iColorIndex)
                             End If
-                        Case enumGraphicObjectType.otRect
+                        Case enumGraphicObjectType.BOX
                             ' The first two vertices are taken as opposite corners.
                             Call GetEntity_RECT(dxf_sb, lstOfFeature(iFeature).GraphicObject.Vertexes(0), lstOfFeature(iFeature).GraphicObject.Vertexes(1), sTable.Name, bDrawAsDefault, sLineType, fThickness, iColorIndex)
-                        Case enumGraphicObjectType.otEllipse
+                        Case enumGraphicObjectType.ELLIPSE
                             ' The first two vertices are the corners of the ellipse's bounding
                             ' box.
                             Call GetEntity_ELLIPSE(dxf_sb, lstOfFeature(iFeature).GraphicObject.Vertexes(0), lstOfFeature(iFeature).GraphicObject.Vertexes(1), sTable.Name, bDrawAsDefault, sLineType, fThickness, iColorIndex)
@@ -849,10 +849,10 @@ Module sellaTiaExportDXF
                 For iFeature As Integer = 0 To lstOfFeature.Count - 1 Step 1
                     If Not CType(lstOfFeature(iFeature).Style, IGraphicObjectTextStyle).Text Is Nothing AndAlso CType(lstOfFeature(iFeature).Style, IGraphicObjectTextStyle).Text.Trim.Length > 0 Then
                         If bDrawAsDefault Then
-                            GetEntity_CheckSpecialTextFormat(dxf_sb, New sellaTiaPoint(lstOfFeature(iFeature).GraphicObject.Vertexes(0)), sTable.Name, CType(lstOfFeature(iFeature).Style, IGraphicObjectTextStyle).Text, CType(lstOfFeature(iFeature).Style, IGraphicObjectTextStyle).Font.Orientation, sTable.DefaultStyle, bDrawAsDefault)
+                            GetEntity_CheckSpecialTextFormat(dxf_sb, New unEdPoint(lstOfFeature(iFeature).GraphicObject.Vertexes(0)), sTable.Name, CType(lstOfFeature(iFeature).Style, IGraphicObjectTextStyle).Text, CType(lstOfFeature(iFeature).Style, IGraphicObjectTextStyle).Font.Orientation, sTable.DefaultStyle, bDrawAsDefault)
                         Else
                             GetFeatureStyleCharacteristics(lstOfFeature(iFeature).Style, sLineType, fThickness, iColorIndex, iBrushColorIndex)
-                            GetEntity_CheckSpecialTextFormat(dxf_sb, New sellaTiaPoint(lstOfFeature(iFeature).GraphicObject.Vertexes(0)), sTable.Name, CType(lstOfFeature(iFeature).Style, IGraphicObjectTextStyle).Text, CType(lstOfFeature(iFeature).Style, IGraphicObjectTextStyle).Font.Orientation, lstOfFeature(iFeature).Style, bDrawAsDefault, sLineType, fThickness, iColorIndex)
+                            GetEntity_CheckSpecialTextFormat(dxf_sb, New unEdPoint(lstOfFeature(iFeature).GraphicObject.Vertexes(0)), sTable.Name, CType(lstOfFeature(iFeature).Style, IGraphicObjectTextStyle).Text, CType(lstOfFeature(iFeature).Style, IGraphicObjectTextStyle).Font.Orientation, lstOfFeature(iFeature).Style, bDrawAsDefault, sLineType, fThickness, iColorIndex)
                         End If
                     End If
                 Next iFeature
@@ -867,9 +867,9 @@ Module sellaTiaExportDXF
     ''' the dictionary, or it has no marks, nothing is written. There is no Try here, so an
     ''' exception ends the calling layer through its handler.
     ''' </summary>
-    Private Sub GetEntitiesInLayer_LINE_SYMBOL(ByRef dxf_sb As System.Text.StringBuilder, ByVal vertexes As List(Of sellaTiaPoint), ByVal sellaTiaEdgeStyle As String, bDrawAsDefault As Boolean, Optional line_type As String = "", Optional thickness As Single = 0, Optional color_index As Integer = 0)
+    Private Sub GetEntitiesInLayer_LINE_SYMBOL(ByRef dxf_sb As System.Text.StringBuilder, ByVal vertexes As List(Of unEdPoint), ByVal sellaTiaEdgeStyle As String, bDrawAsDefault As Boolean, Optional line_type As String = "", Optional thickness As Single = 0, Optional color_index As Integer = 0)
         Dim iLine As Integer = 0
-        Dim pPoint As sellaTiaPoint = Nothing
+        Dim pPoint As unEdPoint = Nothing
         Dim fAngle As Double = 0
         ' add line symbols to map
         Dim fSymbolScale As Single = 0.1
@@ -929,7 +929,7 @@ Module sellaTiaExportDXF
         End If
     End Sub
 
-    Private Sub GetEntity_TEXT(ByRef dxf_sb As System.Text.StringBuilder, origin As sellaTiaPoint, LayerName As String, TextValue As String, TextHeight As Single, TextAngle As Single, _
+    Private Sub GetEntity_TEXT(ByRef dxf_sb As System.Text.StringBuilder, origin As unEdPoint, LayerName As String, TextValue As String, TextHeight As Single, TextAngle As Single, _
                                TextAlignment As System.Drawing.StringAlignment, TextLineAlignment As System.Drawing.StringAlignment, bDrawAsDefault As Boolean, Optional line_type As String = "", Optional thickness As Single = 0, Optional color_index As Integer = 0)
         GetEntity_CommonGroupCodes(dxf_sb, "TEXT", LayerName, bDrawAsDefault, line_type, thickness, color_index)
         If dxf_version >= 1014 Then GetSequenceOfCodes(dxf_sb, 100, "AcDbText")
@@ -967,13 +967,13 @@ Module sellaTiaExportDXF
         End Select
     End Sub
 
-    Private Sub GetEntity_POINT(ByRef dxf_sb As System.Text.StringBuilder, origin As sellaTiaPoint, LayerName As String, bDrawAsDefault As Boolean, Optional line_type As String = "", Optional thickness As Single = 0, Optional color_index As Integer = 0)
+    Private Sub GetEntity_POINT(ByRef dxf_sb As System.Text.StringBuilder, origin As unEdPoint, LayerName As String, bDrawAsDefault As Boolean, Optional line_type As String = "", Optional thickness As Single = 0, Optional color_index As Integer = 0)
         GetEntity_CommonGroupCodes(dxf_sb, "POINT", LayerName, bDrawAsDefault, line_type, thickness, color_index)
         If dxf_version >= 1014 Then GetSequenceOfCodes(dxf_sb, 100, "AcDbPoint")
         Get3DPoint(dxf_sb, origin)
     End Sub
 
-    Private Sub GetEntity_CIRCLE(ByRef dxf_sb As System.Text.StringBuilder, origin As sellaTiaPoint, LayerName As String, radius As Double, bDrawAsDefault As Boolean, Optional line_type As String = "", Optional thickness As Single = 0, Optional color_index As Integer = 0)
+    Private Sub GetEntity_CIRCLE(ByRef dxf_sb As System.Text.StringBuilder, origin As unEdPoint, LayerName As String, radius As Double, bDrawAsDefault As Boolean, Optional line_type As String = "", Optional thickness As Single = 0, Optional color_index As Integer = 0)
         GetEntity_CommonGroupCodes(dxf_sb, "CIRCLE", LayerName, bDrawAsDefault, line_type, thickness, color_index)
         If dxf_version >= 1014 Then GetSequenceOfCodes(dxf_sb, 100, "AcDbCircle")
         Get3DPoint(dxf_sb, origin)
@@ -985,9 +985,9 @@ Module sellaTiaExportDXF
     ''' (5,0) and ratio 0.4. Equal sides give a circle of radius dx/2, and so does every version
     ''' below 1014.
     ''' </summary>
-    Private Sub GetEntity_ELLIPSE(ByRef dxf_sb As System.Text.StringBuilder, left_upstr_point As sellaTiaPoint, right_dwnstr_point As sellaTiaPoint, LayerName As String, bDrawAsDefault As Boolean, Optional line_type As String = "", Optional thickness As Single = 0, Optional color_index As Integer = 0)
-        Dim eOrigin As New sellaTiaPoint((left_upstr_point.X + right_dwnstr_point.X) / 2, (left_upstr_point.Y + right_dwnstr_point.Y) / 2, (left_upstr_point.Z + right_dwnstr_point.Z) / 2)
-        Dim pMajorAxisPoint As sellaTiaPoint = Nothing
+    Private Sub GetEntity_ELLIPSE(ByRef dxf_sb As System.Text.StringBuilder, left_upstr_point As unEdPoint, right_dwnstr_point As unEdPoint, LayerName As String, bDrawAsDefault As Boolean, Optional line_type As String = "", Optional thickness As Single = 0, Optional color_index As Integer = 0)
+        Dim eOrigin As New unEdPoint((left_upstr_point.X + right_dwnstr_point.X) / 2, (left_upstr_point.Y + right_dwnstr_point.Y) / 2, (left_upstr_point.Z + right_dwnstr_point.Z) / 2)
+        Dim pMajorAxisPoint As unEdPoint = Nothing
         Dim fMinorMajorRatio As Double = 0
         Dim dx As Double = Math.Abs(right_dwnstr_point.X - left_upstr_point.X)
         Dim dy As Double = Math.Abs(right_dwnstr_point.Y - left_upstr_point.Y)
@@ -996,11 +996,11 @@ Module sellaTiaExportDXF
             If dx > dy Then
                 ' DXF stores the major-axis endpoint relative to the centre, so only the
                 ' half-width is written.
-                pMajorAxisPoint = New sellaTiaPoint(Math.Abs(right_dwnstr_point.X - eOrigin.X), 0, eOrigin.Z)
+                pMajorAxisPoint = New unEdPoint(Math.Abs(right_dwnstr_point.X - eOrigin.X), 0, eOrigin.Z)
                 fMinorMajorRatio = dy / dx
                 GetEntity_ELLIPSE(dxf_sb, eOrigin, LayerName, pMajorAxisPoint, fMinorMajorRatio, bDrawAsDefault, line_type, thickness, color_index)
             ElseIf dx < dy Then
-                pMajorAxisPoint = New sellaTiaPoint(0, Math.Abs(right_dwnstr_point.Y - eOrigin.Y), eOrigin.Z)
+                pMajorAxisPoint = New unEdPoint(0, Math.Abs(right_dwnstr_point.Y - eOrigin.Y), eOrigin.Z)
                 fMinorMajorRatio = dx / dy
                 GetEntity_ELLIPSE(dxf_sb, eOrigin, LayerName, pMajorAxisPoint, fMinorMajorRatio, bDrawAsDefault, line_type, thickness, color_index)
             Else
@@ -1018,7 +1018,7 @@ Module sellaTiaExportDXF
     ''' The ratio is always the smaller side over the larger, so it is at most 1. The sweep runs
     ''' from 0 to 2π, a full ellipse.
     ''' </summary>
-    Private Sub GetEntity_ELLIPSE(ByRef dxf_sb As System.Text.StringBuilder, origin As sellaTiaPoint, LayerName As String, major_axis_point As sellaTiaPoint, minor_major_ratio As Double, bDrawAsDefault As Boolean, Optional line_type As String = "", Optional thickness As Single = 0, Optional color_index As Integer = 0)
+    Private Sub GetEntity_ELLIPSE(ByRef dxf_sb As System.Text.StringBuilder, origin As unEdPoint, LayerName As String, major_axis_point As unEdPoint, minor_major_ratio As Double, bDrawAsDefault As Boolean, Optional line_type As String = "", Optional thickness As Single = 0, Optional color_index As Integer = 0)
         GetEntity_CommonGroupCodes(dxf_sb, "ELLIPSE", LayerName, bDrawAsDefault, line_type, thickness, color_index)
         GetSequenceOfCodes(dxf_sb, 100, "AcDbEllipse")
         '
@@ -1029,7 +1029,7 @@ Module sellaTiaExportDXF
         GetSequenceOfCodes(dxf_sb, 42, (Math.PI * 2).ToString) 'Full sweep
     End Sub
 
-    Private Sub GetEntity_LINE(ByRef dxf_sb As System.Text.StringBuilder, start_point As sellaTiaPoint, end_point As sellaTiaPoint, LayerName As String, bDrawAsDefault As Boolean, Optional line_type As String = "", Optional thickness As Single = 0, Optional color_index As Integer = 0)
+    Private Sub GetEntity_LINE(ByRef dxf_sb As System.Text.StringBuilder, start_point As unEdPoint, end_point As unEdPoint, LayerName As String, bDrawAsDefault As Boolean, Optional line_type As String = "", Optional thickness As Single = 0, Optional color_index As Integer = 0)
         GetEntity_CommonGroupCodes(dxf_sb, "LINE", LayerName, bDrawAsDefault, line_type, thickness, color_index)
         If dxf_version >= 1014 Then GetSequenceOfCodes(dxf_sb, 100, "AcDbLine")
         Get3DPoint(dxf_sb, start_point)
@@ -1040,7 +1040,7 @@ Module sellaTiaExportDXF
     ''' Group 90 must equal the number of 10/20 pairs that follow. Closed flag 1 joins the last
     ''' vertex to the first without repeating it.
     ''' </summary>
-    Private Sub GetEntity_LWPOLYLINE(ByRef dxf_sb As System.Text.StringBuilder, vertexes As List(Of sellaTiaPoint), LayerName As String, is_closed As Boolean, bDrawAsDefault As Boolean, Optional line_type As String = "", Optional thickness As Single = 0, Optional color_index As Integer = 0)
+    Private Sub GetEntity_LWPOLYLINE(ByRef dxf_sb As System.Text.StringBuilder, vertexes As List(Of unEdPoint), LayerName As String, is_closed As Boolean, bDrawAsDefault As Boolean, Optional line_type As String = "", Optional thickness As Single = 0, Optional color_index As Integer = 0)
         GetEntity_CommonGroupCodes(dxf_sb, "LWPOLYLINE", LayerName, bDrawAsDefault, line_type, thickness, color_index)
         GetSequenceOfCodes(dxf_sb, 100, "AcDbPolyline")
         GetSequenceOfCodes(dxf_sb, 90, vertexes.Count.ToString)
@@ -1059,7 +1059,7 @@ Module sellaTiaExportDXF
     ''' Each vertex becomes its own VERTEX entity, and SEQEND closes the list. A closed polyline
     ''' gets flag 1 only.
     ''' </summary>
-    Private Sub GetEntity_POLYLINE(ByRef dxf_sb As System.Text.StringBuilder, vertexes As List(Of sellaTiaPoint), LayerName As String, is_closed As Boolean, bDrawAsDefault As Boolean, Optional line_type As String = "", Optional thickness As Single = 0, Optional color_index As Integer = 0)
+    Private Sub GetEntity_POLYLINE(ByRef dxf_sb As System.Text.StringBuilder, vertexes As List(Of unEdPoint), LayerName As String, is_closed As Boolean, bDrawAsDefault As Boolean, Optional line_type As String = "", Optional thickness As Single = 0, Optional color_index As Integer = 0)
         GetEntity_CommonGroupCodes(dxf_sb, "POLYLINE", LayerName, bDrawAsDefault, line_type, thickness, color_index, True)
         If dxf_version >= 1014 Then GetSequenceOfCodes(dxf_sb, 100, "AcDb3dPolyline")
         GetSequenceOfCodes(dxf_sb, 66, "1") 'Entities follow flag (always 1)
@@ -1080,7 +1080,7 @@ Module sellaTiaExportDXF
         GetSequenceOfCodes(dxf_sb, 0, "SEQEND")
     End Sub
 
-    Private Sub GetEntity_VERTEX(ByRef dxf_sb As System.Text.StringBuilder, origin As sellaTiaPoint, LayerName As String, bDrawAsDefault As Boolean, Optional line_type As String = "", Optional thickness As Single = 0, Optional color_index As Integer = 0)
+    Private Sub GetEntity_VERTEX(ByRef dxf_sb As System.Text.StringBuilder, origin As unEdPoint, LayerName As String, bDrawAsDefault As Boolean, Optional line_type As String = "", Optional thickness As Single = 0, Optional color_index As Integer = 0)
         '70 = 32..vertex is a 3D polyline vertex
         GetEntity_CommonGroupCodes(dxf_sb, "VERTEX", LayerName, bDrawAsDefault, line_type, thickness, color_index, True)
         If dxf_version >= 1014 Then GetSequenceOfCodes(dxf_sb, 100, "AcDbVertex")
@@ -1092,12 +1092,12 @@ Module sellaTiaExportDXF
     ''' <summary>
     ''' Corners go in order around the box: first corner, (x2, y1), opposite corner, (x1, y2).
     ''' </summary>
-    Private Sub GetEntity_RECT(ByRef dxf_sb As System.Text.StringBuilder, left_upper_point As sellaTiaPoint, right_dwnstr_point As sellaTiaPoint, LayerName As String, bDrawAsDefault As Boolean, Optional line_type As String = "", Optional thickness As Single = 0, Optional color_index As Integer = 0)
-        Dim vertexes As New List(Of sellaTiaPoint)
+    Private Sub GetEntity_RECT(ByRef dxf_sb As System.Text.StringBuilder, left_upper_point As unEdPoint, right_dwnstr_point As unEdPoint, LayerName As String, bDrawAsDefault As Boolean, Optional line_type As String = "", Optional thickness As Single = 0, Optional color_index As Integer = 0)
+        Dim vertexes As New List(Of unEdPoint)
         vertexes.Add(left_upper_point)
-        vertexes.Add(New sellaTiaPoint(right_dwnstr_point.X, left_upper_point.Y, left_upper_point.Z))
+        vertexes.Add(New unEdPoint(right_dwnstr_point.X, left_upper_point.Y, left_upper_point.Z))
         vertexes.Add(right_dwnstr_point)
-        vertexes.Add(New sellaTiaPoint(left_upper_point.X, right_dwnstr_point.Y, right_dwnstr_point.Z))
+        vertexes.Add(New unEdPoint(left_upper_point.X, right_dwnstr_point.Y, right_dwnstr_point.Z))
         If dxf_version >= 1014 Then
             GetEntity_LWPOLYLINE(dxf_sb, vertexes, LayerName, True, bDrawAsDefault, line_type, thickness, color_index)
         Else
@@ -1110,25 +1110,25 @@ Module sellaTiaExportDXF
     ''' from it. rotation_angle is in radians. At angle 0, width 4, height 2 and corner (0,0), the
     ''' vertices are (0,0), (4,0), (4,-2) and (0,-2).
     ''' </summary>
-    Private Sub GetEntity_RECT(ByRef dxf_sb As System.Text.StringBuilder, left_upper_point As sellaTiaPoint, width As Single, height As Single, rotation_angle As Single, LayerName As String, bDrawAsDefault As Boolean, Optional line_type As String = "", Optional thickness As Single = 0, Optional color_index As Integer = 0)
-        Dim vertexes As New List(Of sellaTiaPoint)
-        Dim A, B, C As sellaTiaPoint
+    Private Sub GetEntity_RECT(ByRef dxf_sb As System.Text.StringBuilder, left_upper_point As unEdPoint, width As Single, height As Single, rotation_angle As Single, LayerName As String, bDrawAsDefault As Boolean, Optional line_type As String = "", Optional thickness As Single = 0, Optional color_index As Integer = 0)
+        Dim vertexes As New List(Of unEdPoint)
+        Dim A, B, C As unEdPoint
         Dim lenAB, lenBC As Single
         '
         vertexes.Add(left_upper_point)
-        A = New sellaTiaPoint(left_upper_point)
+        A = New unEdPoint(left_upper_point)
         lenAB = width
         lenBC = 0
         A.X = A.X + (lenAB * Math.Cos(rotation_angle) - lenBC * Math.Sin(rotation_angle))
         A.Y = A.Y + (lenAB * Math.Sin(rotation_angle) + lenBC * Math.Cos(rotation_angle))
         vertexes.Add(A)
-        B = New sellaTiaPoint(left_upper_point)
+        B = New unEdPoint(left_upper_point)
         lenAB = width
         lenBC = -height
         B.X = B.X + (lenAB * Math.Cos(rotation_angle) - lenBC * Math.Sin(rotation_angle))
         B.Y = B.Y + (lenAB * Math.Sin(rotation_angle) + lenBC * Math.Cos(rotation_angle))
         vertexes.Add(B)
-        C = New sellaTiaPoint(left_upper_point)
+        C = New unEdPoint(left_upper_point)
         lenAB = 0
         lenBC = -height
         C.X = C.X + (lenAB * Math.Cos(rotation_angle) - lenBC * Math.Sin(rotation_angle))
@@ -1146,7 +1146,7 @@ Module sellaTiaExportDXF
     ''' BlockName must name a block written in the BLOCKS section. The same scale is used for X and
     ''' Y. Rotation group 50 is omitted at 0, which DXF readers take as the default.
     ''' </summary>
-    Private Sub GetEntity_INSERT(ByRef dxf_sb As System.Text.StringBuilder, origin As sellaTiaPoint, LayerName As String, BlockName As String, scale As Single, rotation As Single, bDrawAsDefault As Boolean, Optional line_type As String = "", Optional thickness As Single = 0, Optional color_index As Integer = 0)
+    Private Sub GetEntity_INSERT(ByRef dxf_sb As System.Text.StringBuilder, origin As unEdPoint, LayerName As String, BlockName As String, scale As Single, rotation As Single, bDrawAsDefault As Boolean, Optional line_type As String = "", Optional thickness As Single = 0, Optional color_index As Integer = 0)
         GetEntity_CommonGroupCodes(dxf_sb, "INSERT", LayerName, bDrawAsDefault, line_type, thickness, color_index)
         If dxf_version >= 1014 Then GetSequenceOfCodes(dxf_sb, 100, "AcDbBlockReference")
         GetSequenceOfCodes(dxf_sb, 2, BlockName)
@@ -1320,7 +1320,7 @@ Module sellaTiaExportDXF
             'pre ine - farba pera
             If sellaTiaExportMain.sellaTiaService.Tables.ContainsKey(LayerName) Then
                 Select Case sellaTiaExportMain.sellaTiaService.Table(LayerName).FeatureType
-                    Case enumFeatureType.ftAnnotation
+                    Case enumFeatureType.enumText
                         iColor = GetACIFromColor(CType(sellaTiaExportMain.sellaTiaService.Table(LayerName).DefaultStyle, IGraphicObjectTextStyle).Font.Color)
                     Case Else
                         iColor = GetACIFromColor(CType(sellaTiaExportMain.sellaTiaService.Table(LayerName).DefaultStyle, IGraphicObjectEdgeStyle).Pen.Color)
@@ -1330,7 +1330,7 @@ Module sellaTiaExportDXF
             GetSequenceOfCodes(dxf_sb, 62, iColor.ToString)
             'linetype podla layeru
             Dim strLineType As String = "CONTINUOUS"
-            If sellaTiaExportMain.sellaTiaService.Tables.ContainsKey(LayerName) AndAlso sellaTiaExportMain.sellaTiaService.Table(LayerName).FeatureType <> enumFeatureType.ftAnnotation Then
+            If sellaTiaExportMain.sellaTiaService.Tables.ContainsKey(LayerName) AndAlso sellaTiaExportMain.sellaTiaService.Table(LayerName).FeatureType <> enumFeatureType.enumText Then
                 ' Same mapping as in GetFeatureStyleCharacteristics. A name missing from the LTYPE
                 ' table would leave the layer pointing at an undefined linetype. Styles with no
                 ' case here stay CONTINUOUS.
@@ -1484,7 +1484,7 @@ Module sellaTiaExportDXF
     ''' intShift picks the coordinate pair: 0 writes 10/20, 1 writes 11/21, 2 writes 12/22. No Z
     ''' group is written.
     ''' </summary>
-    Private Sub Get2DPoint(ByRef dxf_sb As System.Text.StringBuilder, p As sellaTiaPoint, Optional intShift As Integer = 0)
+    Private Sub Get2DPoint(ByRef dxf_sb As System.Text.StringBuilder, p As unEdPoint, Optional intShift As Integer = 0)
         Try
             If intShift <> 0 Then
                 GetSequenceOfCodes(dxf_sb, 10 + intShift, p.X.ToString)
@@ -1501,7 +1501,7 @@ Module sellaTiaExportDXF
     ''' <summary>
     ''' As Get2DPoint, plus 30 + intShift for Z; shift 1 writes 11/21/31.
     ''' </summary>
-    Private Sub Get3DPoint(ByRef dxf_sb As System.Text.StringBuilder, p As sellaTiaPoint, Optional intShift As Integer = 0)
+    Private Sub Get3DPoint(ByRef dxf_sb As System.Text.StringBuilder, p As unEdPoint, Optional intShift As Integer = 0)
         Try
             If intShift <> 0 Then
                 GetSequenceOfCodes(dxf_sb, 10 + intShift, p.X.ToString)
@@ -1565,12 +1565,12 @@ Module sellaTiaExportDXF
             brush_color_index = 0
 
             If feature_style Is Nothing Then Exit Sub
-            If feature_style.FeatureType <> enumFeatureType.ftAnnotation Then
+            If feature_style.FeatureType <> enumFeatureType.enumText Then
                 ' linetype
                 GetFeatureStyleCharacteristics(CType(feature_style, IGraphicObjectEdgeStyle).Pen, line_type, thickness, color_index)
-                If feature_style.FeatureType = enumFeatureType.ftPoint Then
+                If feature_style.FeatureType = enumFeatureType.Point Then
                     brush_color_index = GetACIFromColor(CType(CType(feature_style, IGraphicObjectPointStyle), IGraphicObjectRegionStyle).Brush.ForeColor)
-                ElseIf feature_style.FeatureType = enumFeatureType.ftRegion Then
+                ElseIf feature_style.FeatureType = enumFeatureType.Region Then
                     brush_color_index = GetACIFromColor(CType(feature_style, IGraphicObjectRegionStyle).Brush.ForeColor)
                 End If
             Else
@@ -1618,7 +1618,7 @@ Module sellaTiaExportDXF
     ''' bounded writer. Text with no marker becomes one TEXT entity that uses the size and alignment
     ''' of the given style.
     ''' </summary>
-    Private Sub GetEntity_CheckSpecialTextFormat(ByRef dxf_sb As System.Text.StringBuilder, origin As sellaTiaPoint, LayerName As String, TextValue As String, TextAngle As Single, ByRef TextStyle As IGraphicObjectStyle, bDrawAsDefault As Boolean, Optional line_type As String = "", Optional thickness As Single = 0, Optional color_index As Integer = 0)
+    Private Sub GetEntity_CheckSpecialTextFormat(ByRef dxf_sb As System.Text.StringBuilder, origin As unEdPoint, LayerName As String, TextValue As String, TextAngle As Single, ByRef TextStyle As IGraphicObjectStyle, bDrawAsDefault As Boolean, Optional line_type As String = "", Optional thickness As Single = 0, Optional color_index As Integer = 0)
         ' formating behaviour of text
         If TextValue.Contains("#FRACT") Then
             GetEntity_SpecialText_Fracted(dxf_sb, "#FRACT", origin, LayerName, TextValue, TextAngle, TextStyle, bDrawAsDefault, line_type, thickness, color_index)
@@ -1644,7 +1644,7 @@ Module sellaTiaExportDXF
     ''' and rotated by TextAngle, which is in degrees. Widths are estimates:
     ''' DXF_TextWidthHeightRatio × character count × height.
     ''' </summary>
-    Private Sub GetEntity_SpecialText_Fracted(ByRef dxf_sb As System.Text.StringBuilder, strFunc As String, origin As sellaTiaPoint, LayerName As String, TextValue As String, TextAngle As Single, ByRef TextStyle As IGraphicObjectStyle, bDrawAsDefault As Boolean, Optional line_type As String = "", Optional thickness As Single = 0, Optional color_index As Integer = 0)
+    Private Sub GetEntity_SpecialText_Fracted(ByRef dxf_sb As System.Text.StringBuilder, strFunc As String, origin As unEdPoint, LayerName As String, TextValue As String, TextAngle As Single, ByRef TextStyle As IGraphicObjectStyle, bDrawAsDefault As Boolean, Optional line_type As String = "", Optional thickness As Single = 0, Optional color_index As Integer = 0)
         Try
             Dim TextHeight As Single = CType(TextStyle, IGraphicObjectTextStyle).Font.Size
             Dim TextAlignment As System.Drawing.StringAlignment = CType(TextStyle, IGraphicObjectTextStyle).Font.Alignment
@@ -1660,8 +1660,8 @@ Module sellaTiaExportDXF
                 Dim currentWidth As Single = 0
                 Dim iter As Single = 0
                 Dim vertical As Single = 0
-                Dim pp As sellaTiaPoint = Nothing
-                Dim pLastPoint As sellaTiaPoint = Nothing
+                Dim pp As unEdPoint = Nothing
+                Dim pLastPoint As unEdPoint = Nothing
                 Dim angle As Single = TextAngle * Math.PI / 180.0
                 If vstTextValue(0).Length > 0 Then
                     GetEntity_TEXT(dxf_sb, origin, LayerName, vstTextValue(0), TextHeight, TextAngle, StringAlignment.Near, StringAlignment.Near, bDrawAsDefault, line_type, thickness, color_index)
@@ -1669,7 +1669,7 @@ Module sellaTiaExportDXF
                 Else
                     realTextWidth = 0
                 End If
-                pp = New sellaTiaPoint(origin)
+                pp = New unEdPoint(origin)
                 iter = realTextWidth + circleRadius
                 ' The bar sits half a text height below the origin. The suffix later adds that
                 ' half height back, so it shares the prefix's line.
@@ -1689,7 +1689,7 @@ Module sellaTiaExportDXF
                     End If
                     '
                     'top
-                    Dim ppL As New sellaTiaPoint(pp)
+                    Dim ppL As New unEdPoint(pp)
                     iter = (currentWidth) / 2.0
                     ' The top part is raised by the offset and aligned on its bottom (Far), so it
                     ' sits clear above the bar. The bottom part is lowered by the same offset and
@@ -1699,7 +1699,7 @@ Module sellaTiaExportDXF
                     ppL.Y = ppL.Y + (iter * Math.Sin(angle) + vertical * Math.Cos(angle))
                     GetEntity_TEXT(dxf_sb, ppL, LayerName, vstTextValue(1), TextHeight, TextAngle, StringAlignment.Center, StringAlignment.Far, bDrawAsDefault, line_type, thickness, color_index)
                     'bottom
-                    Dim ppR As New sellaTiaPoint(pp)
+                    Dim ppR As New unEdPoint(pp)
                     iter = (currentWidth) / 2.0
                     vertical = -realTextOffset
                     ppR.X = ppR.X + (iter * Math.Cos(angle) - vertical * Math.Sin(angle))
@@ -1709,7 +1709,7 @@ Module sellaTiaExportDXF
                     realTextWidth = sellaTiaExportMain.DXF_TextWidthHeightRatio * vstTextValue(1).Length * TextHeight
                     currentWidth = realTextWidth
                     'top
-                    Dim ppL As New sellaTiaPoint(pp)
+                    Dim ppL As New unEdPoint(pp)
                     iter = (currentWidth) / 2.0
                     vertical = realTextOffset
                     ppL.X = ppL.X + (iter * Math.Cos(angle) - vertical * Math.Sin(angle))
@@ -1719,7 +1719,7 @@ Module sellaTiaExportDXF
                     realTextWidth = sellaTiaExportMain.DXF_TextWidthHeightRatio * vstTextValue(2).Length * TextHeight
                     If currentWidth < realTextWidth Then currentWidth = realTextWidth
                     'bottom
-                    Dim pR As New sellaTiaPoint(pp)
+                    Dim pR As New unEdPoint(pp)
                     iter = (currentWidth) / 2.0
                     vertical = -realTextOffset
                     pR.X = pR.X + (iter * Math.Cos(angle) - vertical * Math.Sin(angle))
@@ -1727,7 +1727,7 @@ Module sellaTiaExportDXF
                     GetEntity_TEXT(dxf_sb, pR, LayerName, vstTextValue(2), TextHeight, TextAngle, StringAlignment.Center, StringAlignment.Near, bDrawAsDefault, line_type, thickness, color_index)
                 End If
                 'last lines
-                pLastPoint = New sellaTiaPoint(pp)
+                pLastPoint = New unEdPoint(pp)
                 iter = currentWidth
                 vertical = 0
                 pLastPoint.X = pLastPoint.X + (iter * Math.Cos(angle) - vertical * Math.Sin(angle))
@@ -1743,12 +1743,12 @@ Module sellaTiaExportDXF
                         Case "#CIRCFRACT"
                             GetEntity_LINE(dxf_sb, pp, pLastPoint, LayerName, bDrawAsDefault, line_type, thickness, color_index)
                             'circle part
-                            Dim pCirc As New sellaTiaPoint((pp.X + pLastPoint.X) / 2.0, (pp.Y + pLastPoint.Y) / 2.0, origin.Z)
+                            Dim pCirc As New unEdPoint((pp.X + pLastPoint.X) / 2.0, (pp.Y + pLastPoint.Y) / 2.0, origin.Z)
                             GetEntity_CIRCLE(dxf_sb, pCirc, LayerName, circleDiameter, bDrawAsDefault, line_type, thickness, color_index)
                         Case "#RECTFRACT"
                             GetEntity_LINE(dxf_sb, pp, pLastPoint, LayerName, bDrawAsDefault, line_type, thickness, color_index)
                             'rect part
-                            Dim pmove As New sellaTiaPoint(pp)
+                            Dim pmove As New unEdPoint(pp)
                             iter = 0
                             ' The frame's top-left corner is rectangleHeight above the bar start,
                             ' and the frame is twice that tall, so it reaches equally above and
@@ -1764,7 +1764,7 @@ Module sellaTiaExportDXF
                     End Select
                 End If
                 If vstTextValue(3).Length > 0 Then
-                    Dim pFraction As New sellaTiaPoint(pp)
+                    Dim pFraction As New unEdPoint(pp)
                     iter = currentWidth + circleRadius
                     ' This adds back the half height that the bar position took off, so the suffix
                     ' sits on the prefix's line.
@@ -1786,7 +1786,7 @@ Module sellaTiaExportDXF
     ''' inner text is centred in a circle or rectangle one gap later, and the suffix follows one gap
     ''' after the frame. drT accumulates the distance travelled along the text direction.
     ''' </summary>
-    Private Sub GetEntity_SpecialText_Bounded(ByRef dxf_sb As System.Text.StringBuilder, strFunc As String, origin As sellaTiaPoint, LayerName As String, TextValue As String, TextAngle As Single, ByRef TextStyle As IGraphicObjectStyle, bDrawAsDefault As Boolean, Optional line_type As String = "", Optional thickness As Single = 0, Optional color_index As Integer = 0)
+    Private Sub GetEntity_SpecialText_Bounded(ByRef dxf_sb As System.Text.StringBuilder, strFunc As String, origin As unEdPoint, LayerName As String, TextValue As String, TextAngle As Single, ByRef TextStyle As IGraphicObjectStyle, bDrawAsDefault As Boolean, Optional line_type As String = "", Optional thickness As Single = 0, Optional color_index As Integer = 0)
         Try
             Dim TextHeight As Single = CType(TextStyle, IGraphicObjectTextStyle).Font.Size
             Dim TextAlignment As System.Drawing.StringAlignment = CType(TextStyle, IGraphicObjectTextStyle).Font.Alignment
@@ -1800,7 +1800,7 @@ Module sellaTiaExportDXF
                 Dim drX As Single = 0
                 Dim drY As Single = 0
                 Dim drT As Single = 0
-                Dim pp As sellaTiaPoint = Nothing
+                Dim pp As unEdPoint = Nothing
                 Dim angle As Single = TextAngle * Math.PI / 180.0
                 ' set position
                 If vstTextValue(0).Length > 0 Then
@@ -1813,7 +1813,7 @@ Module sellaTiaExportDXF
                 ' txt shape
                 If vstTextValue(1).Length > 0 Then
                     realTextWidth = sellaTiaExportMain.DXF_TextWidthHeightRatio * vstTextValue(1).Length * TextHeight
-                    pp = New sellaTiaPoint(origin)
+                    pp = New unEdPoint(origin)
                     drX = drT + realTextWidth / 2.0
                     ' The inner text's centre is half a height below the origin, and the text is
                     ' centred both ways on it, so the frame drawn around the same point encloses
@@ -1828,7 +1828,7 @@ Module sellaTiaExportDXF
                         Case "#CIRC"
                             GetEntity_CIRCLE(dxf_sb, pp, LayerName, circleDiameter, bDrawAsDefault, line_type, thickness, color_index)
                         Case "#RECT"
-                            Dim pmove As New sellaTiaPoint(pp)
+                            Dim pmove As New unEdPoint(pp)
                             ' Moving half the width back and half the rectangle height up from the
                             ' centre gives the top-left corner. The realTextWidth ×
                             ' rectangleHeight frame is then centred on the inner text.
@@ -1846,7 +1846,7 @@ Module sellaTiaExportDXF
                 drT += realTextWidth + circleRadius
                 ' txt last element
                 If vstTextValue(2).Length > 0 Then
-                    pp = New sellaTiaPoint(origin)
+                    pp = New unEdPoint(origin)
                     drX = drT
                     drY = 0
                     pp.X = pp.X + (drX * Math.Cos(angle) - drY * Math.Sin(angle))

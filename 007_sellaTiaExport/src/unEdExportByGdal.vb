@@ -214,13 +214,13 @@ Module unEdExportByGdal
     ''' </summary>
     Private Function GetGeometryTypeFromFeatureTable(ByVal sTable As IFeatureTable) As Ogr.wkbGeometryType
 
-        If sTable.FeatureType = enumFeatureType.Bod Then
+        If sTable.FeatureType = enumFeatureType.Point Then
             Return Ogr.wkbGeometryType.wkbPoint
-        ElseIf sTable.FeatureType = enumFeatureType.TextovyBod Then
+        ElseIf sTable.FeatureType = enumFeatureType.enumText Then
             Return Ogr.wkbGeometryType.wkbPoint
-        ElseIf sTable.FeatureType = enumFeatureType.Usek Then
+        ElseIf sTable.FeatureType = enumFeatureType.Edge Then
             Return Ogr.wkbGeometryType.wkbLineString
-        ElseIf sTable.FeatureType = enumFeatureType.Plocha Then
+        ElseIf sTable.FeatureType = enumFeatureType.Region Then
             Return Ogr.wkbGeometryType.wkbPolygon
         Else
             Return Ogr.wkbGeometryType.wkbUnknown

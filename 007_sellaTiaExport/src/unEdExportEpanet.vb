@@ -136,7 +136,7 @@ Module unEdExportEpanet
                     ' The note follows the ';' so the simulator reads it as a comment. The Pattern
                     ' column is always left empty.
                     inp_sb.AppendLine(String.Format(line,
-                                                    JunctionList(i).unEdID,
+                                                    JunctionList(i).sellaTiaID,
                                                     GetSQLFormOfNumber(Math.Round(elevation, 2)),
                                                     GetSQLFormOfNumber(Math.Round(demand, 5)),
                                                     String.Empty,
@@ -170,7 +170,7 @@ Module unEdExportEpanet
                     note = GetNoteGlobalFormat(ReservoirList(i))
 
                     inp_sb.AppendLine(String.Format(line,
-                                                    ReservoirList(i).unEdID,
+                                                    ReservoirList(i).sellaTiaID,
                                                     GetSQLFormOfNumber(Math.Round(Head, 2)),
                                                     String.Empty,
                                                     note))
@@ -231,7 +231,7 @@ Module unEdExportEpanet
                     If (note.Length > 0) Then inp_sb.AppendLine(";" + note)
 
                     inp_sb.AppendLine(String.Format(line,
-                                                    TankList(i).unEdID,
+                                                    TankList(i).sellaTiaID,
                                                     GetSQLFormOfNumber(Math.Round(Elevation, 2)),
                                                     GetSQLFormOfNumber(Math.Round(InitLevel, 2)),
                                                     GetSQLFormOfNumber(Math.Round(MinLevel, 2)),
@@ -312,7 +312,7 @@ Module unEdExportEpanet
                     Note = GetNoteGlobalFormat(PipeList(i))
 
                     inp_sb.AppendLine(String.Format(line,
-                                                    PipeList(i).unEdID,
+                                                    PipeList(i).sellaTiaID,
                                                     PipeList(i).FromConnection.FeatureID,
                                                     PipeList(i).ToConnection.FeatureID,
                                                     GetSQLFormOfNumber(Math.Round(Length, 2)),
@@ -379,7 +379,7 @@ Module unEdExportEpanet
                     Note = GetNoteGlobalFormat(PumpList(i))
 
                     inp_sb.AppendLine(String.Format(line,
-                                                    PumpList(i).unEdID,
+                                                    PumpList(i).sellaTiaID,
                                                     PumpList(i).FromConnection.FeatureID,
                                                     PumpList(i).ToConnection.FeatureID,
                                                     Parameters,
@@ -464,7 +464,7 @@ Module unEdExportEpanet
                     Note = GetNoteGlobalFormat(ValveList(i))
 
                     inp_sb.AppendLine(String.Format(line,
-                                                    ValveList(i).unEdID,
+                                                    ValveList(i).sellaTiaID,
                                                     ValveList(i).FromConnection.FeatureID,
                                                     ValveList(i).ToConnection.FeatureID,
                                                     GetSQLFormOfNumber(Math.Round(Diameter, 2)),
@@ -499,7 +499,7 @@ Module unEdExportEpanet
                         FlowCoeff = EmitterList(i).DataRow("koef_prutoku")
                     End If
                     Note = GetNoteGlobalFormat(EmitterList(i))
-                    inp_sb.AppendLine(String.Format(line, EmitterList(i).unEdID, GetSQLFormOfNumber(Math.Round(FlowCoeff, 5)), Note))
+                    inp_sb.AppendLine(String.Format(line, EmitterList(i).sellaTiaID, GetSQLFormOfNumber(Math.Round(FlowCoeff, 5)), Note))
                 Next
             End If
             inp_sb.AppendLine()
@@ -615,7 +615,7 @@ Module unEdExportEpanet
             If (LinkList IsNot Nothing) AndAlso (LinkList.Count > 0) Then
                 Dim Status As String = "CLOSED"
                 For i As Integer = 0 To LinkList.Count - 1
-                    inp_sb.AppendLine(String.Format(line, LinkList(i).unEdID, Status))
+                    inp_sb.AppendLine(String.Format(line, LinkList(i).sellaTiaID, Status))
                 Next
             End If
 
@@ -623,7 +623,7 @@ Module unEdExportEpanet
             If (LinkList IsNot Nothing) AndAlso (LinkList.Count > 0) Then
                 Dim Status As String = "CLOSED"
                 For i As Integer = 0 To LinkList.Count - 1
-                    inp_sb.AppendLine(String.Format(line, LinkList(i).unEdID, Status))
+                    inp_sb.AppendLine(String.Format(line, LinkList(i).sellaTiaID, Status))
                 Next
             End If
 
@@ -1056,7 +1056,7 @@ Module unEdExportEpanet
 
                     ' Vertexes(0) is taken as the node position, so each enabled node needs at
                     ' least one vertex.
-                    inp_sb.AppendLine(String.Format(line, NodesList(i).unEdID, GetSQLFormOfNumber(Math.Round(NodesList(i).GraphicObject.Vertexes(0).X, 2)), GetSQLFormOfNumber(Math.Round(NodesList(i).GraphicObject.Vertexes(0).Y, 2))))
+                    inp_sb.AppendLine(String.Format(line, NodesList(i).sellaTiaID, GetSQLFormOfNumber(Math.Round(NodesList(i).GraphicObject.Vertexes(0).X, 2)), GetSQLFormOfNumber(Math.Round(NodesList(i).GraphicObject.Vertexes(0).Y, 2))))
 
                 Next
 
@@ -1069,7 +1069,7 @@ Module unEdExportEpanet
 
                 For i As Integer = 0 To NodesList.Count - 1
 
-                    inp_sb.AppendLine(String.Format(line, NodesList(i).unEdID, GetSQLFormOfNumber(Math.Round(NodesList(i).GraphicObject.Vertexes(0).X, 2)), GetSQLFormOfNumber(Math.Round(NodesList(i).GraphicObject.Vertexes(0).Y, 2))))
+                    inp_sb.AppendLine(String.Format(line, NodesList(i).sellaTiaID, GetSQLFormOfNumber(Math.Round(NodesList(i).GraphicObject.Vertexes(0).X, 2)), GetSQLFormOfNumber(Math.Round(NodesList(i).GraphicObject.Vertexes(0).Y, 2))))
 
                 Next
 
@@ -1102,7 +1102,7 @@ Module unEdExportEpanet
                         ' writes indexes 1 to 3.
                         For i As Integer = 1 To LinkList(u).GraphicObject.Vertexes.Count - 2
 
-                            inp_sb.AppendLine(String.Format(line, LinkList(u).unEdID, GetSQLFormOfNumber(Math.Round(LinkList(u).GraphicObject.Vertexes(i).X, 2)), GetSQLFormOfNumber(Math.Round(LinkList(u).GraphicObject.Vertexes(i).Y, 2))))
+                            inp_sb.AppendLine(String.Format(line, LinkList(u).sellaTiaID, GetSQLFormOfNumber(Math.Round(LinkList(u).GraphicObject.Vertexes(i).X, 2)), GetSQLFormOfNumber(Math.Round(LinkList(u).GraphicObject.Vertexes(i).Y, 2))))
 
                         Next
 
@@ -1121,7 +1121,7 @@ Module unEdExportEpanet
 
                         For i As Integer = 1 To LinkList(u).GraphicObject.Vertexes.Count - 2
 
-                            inp_sb.AppendLine(String.Format(line, LinkList(u).unEdID, GetSQLFormOfNumber(Math.Round(LinkList(u).GraphicObject.Vertexes(i).X, 2)), GetSQLFormOfNumber(Math.Round(LinkList(u).GraphicObject.Vertexes(i).Y, 2))))
+                            inp_sb.AppendLine(String.Format(line, LinkList(u).sellaTiaID, GetSQLFormOfNumber(Math.Round(LinkList(u).GraphicObject.Vertexes(i).X, 2)), GetSQLFormOfNumber(Math.Round(LinkList(u).GraphicObject.Vertexes(i).Y, 2))))
 
                         Next
 

@@ -220,7 +220,7 @@ Friend Class unEdExportFrmList
                 With lstList.Items
                     For Each ft As KeyValuePair(Of String, IFeatureTable) In dic
                         ' pouze pokud se jedná o tabulku FEATURE ..... 
-                        If ft.Value.FeatureType = enumFeatureType.StandardFeature OrElse ft.Value.FeatureType = enumFeatureType.DatabaseFeature OrElse ft.Value.FeatureType = enumFeatureType.ServiceFeature Then
+                        If ft.Value.FeatureType = enumFeatureType.Point OrElse ft.Value.FeatureType = enumFeatureType.Edge OrElse ft.Value.FeatureType = enumFeatureType.Region Then
                             .Add(ft.Key)
                         End If
                     Next

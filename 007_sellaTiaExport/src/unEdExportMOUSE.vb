@@ -112,7 +112,7 @@ Module unEdExportMOUSE
                     ' start with a comma and be one separator short.
                     Select Case arrHeader(i).ToUpper
                         Case "NODEID"
-                            builder.Append($"'{uzel.unEdID}'")
+                            builder.Append($"'{uzel.sellaTiaID}'")
                         Case "TYPENO"
                             ' TYPENO is the first character of SubType: 205 gives 2 and 310 gives
                             ' 3. This keeps it in step with the 200-299 and 300+ ranges tested
@@ -159,7 +159,7 @@ Module unEdExportMOUSE
                             ' GetUNDBlockMouseTabularDataBasinGeometry looks the node up by that
                             ' same name.
                             If 199 < uzel.SubType AndAlso uzel.SubType < 300 Then
-                                builder.Append($", '{uzel.unEdID}'")
+                                builder.Append($", '{uzel.sellaTiaID}'")
                             Else
                                 builder.Append($", ''")
                             End If
@@ -234,7 +234,7 @@ Module unEdExportMOUSE
                 For i As Integer = 0 To arrHeader.Length - 1
                     Select Case arrHeader(i).ToUpper
                         Case "LINKID"
-                            builder.Append($"'{usek.unEdID}'")
+                            builder.Append($"'{usek.sellaTiaID}'")
                         Case "FROMNODE"
                             ' A missing connection or an empty ID writes '' instead of dropping
                             ' the field, so the column count is kept.
@@ -440,7 +440,7 @@ Module unEdExportMOUSE
                 For i As Integer = 0 To arrHeader.Length - 1
                     Select Case arrHeader(i).ToUpper
                         Case "PUMPID"
-                            builder.Append($"'{k_cerpadlo.unEdID}'")
+                            builder.Append($"'{k_cerpadlo.sellaTiaID}'")
                         Case "LOCATION"
                             If k_cerpadlo.FromConnection IsNot Nothing AndAlso k_cerpadlo.FromConnection.FeatureID.Length > 0 Then
                                 builder.Append($", '{k_cerpadlo.FromConnection.FeatureID}'")
@@ -591,7 +591,7 @@ Module unEdExportMOUSE
                 For i As Integer = 0 To arrHeader.Length - 1
                     Select Case arrHeader(i).ToUpper
                         Case "WEIRID"
-                            builder.Append($"'{k_preliv.unEdID}'")
+                            builder.Append($"'{k_preliv.sellaTiaID}'")
                         Case "LOCATION"
                             If k_preliv.FromConnection IsNot Nothing AndAlso k_preliv.FromConnection.FeatureID.Length > 0 Then
                                 builder.Append($", '{k_preliv.FromConnection.FeatureID}'")
@@ -758,7 +758,7 @@ Module unEdExportMOUSE
                 For i As Integer = 0 To arrHeader.Length - 1
                     Select Case arrHeader(i).ToUpper
                         Case "ORIFICEID"
-                            builder.Append($"'{k_otvor.unEdID}'")
+                            builder.Append($"'{k_otvor.sellaTiaID}'")
                         Case "FROMNODE"
                             If k_otvor.FromConnection IsNot Nothing AndAlso k_otvor.FromConnection.FeatureID.Length > 0 Then
                                 builder.Append($", '{k_otvor.FromConnection.FeatureID}'")
@@ -1241,7 +1241,7 @@ Module unEdExportMOUSE
                                 builder.Append($"''")
                             End If
                         Case "CATCHMENTID"
-                            builder.Append($", '{povodi.unEdID}'")
+                            builder.Append($", '{povodi.sellaTiaID}'")
                         Case "TYPENO"
                             'Vždycky 1
                             builder.Append($", 1")

@@ -142,7 +142,7 @@ Partial Module unEdExportMikeUrban
                 Dim sNodes_to_delete As List(Of IFeature) = unEdService.Table("k_uzel").SelectFeatures("ENABLED=False")
                 If sNodes_to_delete IsNot Nothing AndAlso sNodes_to_delete.Count > 0 Then
                     For i = 0 To sNodes_to_delete.Count - 1
-                        rows = sDTNode.Select(String.Format("MUID='{0}'", sNodes_to_delete(i).unEdID))
+                        rows = sDTNode.Select(String.Format("MUID='{0}'", sNodes_to_delete(i).sellaTiaID))
                         If rows.Length > 0 Then
                             ' Only the first row with this MUID is removed.
                             DeleteNode(sNodes_to_delete(i), rows(0), sDTNodeShapeIndex, sDTTab, sDTTabD)
@@ -165,7 +165,7 @@ Partial Module unEdExportMikeUrban
 
                 ' Nodes are matched to the database on MUID = unEdID. A match is updated, and a
                 ' missing node is inserted.
-                rows = sDTNode.Select(String.Format("MUID='{0}'", sNodes(i).unEdID))
+                rows = sDTNode.Select(String.Format("MUID='{0}'", sNodes(i).sellaTiaID))
                 If rows.Length > 0 Then
                     UpdateNode(sNodes(i), sTableStructData, idxGridSize, rows(0), sDTNodeShapeIndex, sDTTab, sDTTabD, sOptionalAttributes)
                 Else
@@ -230,7 +230,7 @@ Partial Module unEdExportMikeUrban
             End If
 
             row("OBJECTID") = intNextID
-            row("MUID") = uzel.unEdID
+            row("MUID") = uzel.sellaTiaID
 
             ' OBJECTID must be set before UpdateNode runs, because UpdateNode keys the spatial
             ' index row by it. The row joins the table only after it is filled.
@@ -273,7 +273,7 @@ Partial Module unEdExportMikeUrban
                 If ExpSynch_NodeGeometry Then UpdateGeometryOfNode(uzel, sTableStructData.DataTable, sDTTab, sDTTabD)
 
                 ' GeometryID uses the node id, the same key as ms_Tab.MUID and ms_TabD.TabID.
-                row("GeometryID") = uzel.unEdID
+                row("GeometryID") = uzel.sellaTiaID
             Else
                 row("TypeNo") = 3
             End If
@@ -386,7 +386,7 @@ Partial Module unEdExportMikeUrban
                                      ByRef sDTTab As DataTable, _
                                      ByRef sDTTabD As DataTable)
         Try
-            Dim row() As DataRow = sDTTab.Select(String.Format("MUID='{0}'", uzel.unEdID))
+            Dim row() As DataRow = sDTTab.Select(String.Format("MUID='{0}'", uzel.sellaTiaID))
             If row.Length > 0 Then
                 UpdateGeometryTables(uzel, geometry_dt, row(0), sDTTabD)
             Else
@@ -396,7 +396,7 @@ Partial Module unEdExportMikeUrban
                 Else
                     row_new("OBJECTID") = CInt(sDTTab.Compute("MAX(OBJECTID)", "")) + 1
                 End If
-                row_new("MUID") = uzel.unEdID
+                row_new("MUID") = uzel.sellaTiaID
 
                 UpdateGeometryTables(uzel, geometry_dt, row_new, sDTTabD)
 
@@ -422,7 +422,7 @@ Partial Module unEdExportMikeUrban
 
             ' All table rows for this node are replaced. Old rows are deleted, then one row is
             ' written per height level with Sqn counting from 1 and Value1..3 = h, Sc, Sa.
-            Dim rows() As DataRow = sDTTabD.Select(String.Format("TabID='{0}'", uzel.unEdID))
+            Dim rows() As DataRow = sDTTabD.Select(String.Format("TabID='{0}'", uzel.sellaTiaID))
 
             Dim num_of_rows As Integer = rows.Length
             If num_of_rows > 0 Then
@@ -440,7 +440,7 @@ Partial Module unEdExportMikeUrban
                 Else
                     new_row("OBJECTID") = CInt(sDTTabD.Compute("MAX(OBJECTID)", "")) + 1
                 End If
-                new_row("TabID") = uzel.unEdID
+                new_row("TabID") = uzel.sellaTiaID
                 new_row("Sqn") = i + 1
                 new_row("Value1") = h(i)
                 new_row("Value2") = Sc(i)
@@ -459,7 +459,7 @@ Partial Module unEdExportMikeUrban
         ' Sa and strDesc but returns False.
         Dim bReturn As Boolean = False
         Try
-            Dim rows() As DataRow = geometry_dt.Select(String.Format("nazev='{0}' and typ=1", uzel.unEdID))
+            Dim rows() As DataRow = geometry_dt.Select(String.Format("nazev='{0}' and typ=1", uzel.sellaTiaID))
             If rows.Length > 0 Then
                 Dim sShapeBytes() As Byte = DirectCast(rows(0)("h1"), Byte())
                 GetWKBObjectFromByteArray(Sc, h, sShapeBytes)
@@ -521,12 +521,12 @@ Partial Module unEdExportMikeUrban
             ' Only TypeNo 2 nodes own ms_Tab and ms_TabD rows, so only they have those rows
             ' removed.
             If CInt(row("TypeNo")) = 2 Then
-                rows = sDTTab.Select(String.Format("MUID='{0}'", uzel.unEdID))
+                rows = sDTTab.Select(String.Format("MUID='{0}'", uzel.sellaTiaID))
                 If rows.Length > 0 Then
                     rows(0).Delete()
                 End If
 
-                rows = sDTTabD.Select(String.Format("TabID='{0}'", uzel.unEdID))
+                rows = sDTTabD.Select(String.Format("TabID='{0}'", uzel.sellaTiaID))
                 If rows.Length > 0 Then
                     For i = 0 To rows.Length - 1
                         rows(i).Delete()
@@ -580,7 +580,7 @@ Partial Module unEdExportMikeUrban
                 Dim sLinks_to_delete As List(Of IFeature) = unEdService.Table("k_usek").SelectFeatures("ENABLED=False")
                 If sLinks_to_delete IsNot Nothing AndAlso sLinks_to_delete.Count > 0 Then
                     For i = 0 To sLinks_to_delete.Count - 1
-                        rows = sDTLink.Select(String.Format("MUID='{0}'", sLinks_to_delete(i).unEdID))
+                        rows = sDTLink.Select(String.Format("MUID='{0}'", sLinks_to_delete(i).sellaTiaID))
                         If rows.Length > 0 Then
                             DeleteLink(sLinks_to_delete(i), rows(0), sDTLinkShapeIndex, sDTTab, sDTTabD)
                         End If
@@ -598,7 +598,7 @@ Partial Module unEdExportMikeUrban
                     unEdService.ProgressValue(percent)
                 End If
 
-                rows = sDTLink.Select(String.Format("MUID='{0}'", sLinks(i).unEdID))
+                rows = sDTLink.Select(String.Format("MUID='{0}'", sLinks(i).sellaTiaID))
                 If rows.Length > 0 Then
                     ' FROMNODE and TONODE are written only when the link table has those columns.
                     UpdateLink(sLinks(i), sTableStructData, idxGridSize, rows(0), sDTLinkShapeIndex, sDTTab, sDTTabD, sDTLink.Columns.Contains("FROMNODE"), sDTLink.Columns.Contains("TONODE"), sOptionalAttributes)
@@ -646,7 +646,7 @@ Partial Module unEdExportMikeUrban
             ' As with nodes, OBJECTID and MUID are set before UpdateLink fills the row, and the
             ' row is added afterwards.
             row("OBJECTID") = intNextID
-            row("MUID") = usek.unEdID
+            row("MUID") = usek.sellaTiaID
 
             UpdateLink(usek, sTableStructData, idxGridSize, row, sDTLinkShapeIndex, sDTTab, sDTTabD, sDTLink.Columns.Contains("FROMNODE"), sDTLink.Columns.Contains("TONODE"), sOptionalAttributes)
 

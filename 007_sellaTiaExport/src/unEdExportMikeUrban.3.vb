@@ -93,7 +93,7 @@ Partial Module unEdExportMikeUrban
             ' The regulation curve is written to ms_Tab/ms_TabD whenever a function ID exists, and
             ' that routine catches its own errors. A failed curve therefore does not stop the rest
             ' of this link update.
-            Dim strFID As String = GetLinRegulationFunctionID(usek.unEdID)
+            Dim strFID As String = GetLinRegulationFunctionID(usek.sellaTiaID)
             If strFID.Length > 0 Then
                 UpdateLinkRegulationCurve(strFID, sTableStructData.DataTable, sDTTab, sDTTabD)
             End If
@@ -346,7 +346,7 @@ Partial Module unEdExportMikeUrban
                            ByRef sDTTabD As DataTable)
         Try
             Dim rowsTD() As DataRow
-            Dim strFID As String = GetLinRegulationFunctionID(usek.unEdID)
+            Dim strFID As String = GetLinRegulationFunctionID(usek.sellaTiaID)
             ' The curve header in ms_Tab and all its points in ms_TabD are removed together, so no
             ' orphaned points are left behind for this function ID.
             If strFID.Length > 0 Then
@@ -413,7 +413,7 @@ Partial Module unEdExportMikeUrban
                         If Not sListPid Is Nothing Then
                             If sListPid.Count > 0 Then
                                 For Each iPid As IFeature In sListPid
-                                    rows = sDTPump.Select(String.Format("MUID='{0}'", iPid.unEdID))
+                                    rows = sDTPump.Select(String.Format("MUID='{0}'", iPid.sellaTiaID))
                                     If rows.Length > 0 Then
                                         DeletePump(iPid, rows(0), sDTPumpShapeIndex, sDTTab, sDTTabD)
                                     End If
@@ -432,7 +432,7 @@ Partial Module unEdExportMikeUrban
                             curPos = CInt(100 * idxP / (itm + 1))
                             unEdService.ProgressValue(curPos)
                         End If
-                        rows = sDTPump.Select(String.Format("MUID='{0}'", sListPump.Item(idxP).unEdID))
+                        rows = sDTPump.Select(String.Format("MUID='{0}'", sListPump.Item(idxP).sellaTiaID))
                         If rows.Length > 0 Then
                             ' Pumps with an existing MUID row are updated in place. All others get
                             ' a new row through InsertNewPump.
@@ -512,7 +512,7 @@ Partial Module unEdExportMikeUrban
             ' next insert's MAX(OBJECTID) includes it.
             rowNew.Item("OBJECTID") = idn
 
-            rowNew.Item("MUID") = k_cerpadlo.unEdID
+            rowNew.Item("MUID") = k_cerpadlo.sellaTiaID
 
             UpdatePump(k_cerpadlo, sTableStructData, idxGridSize, rowNew, sDTPumpShapeIndex, sDTTab, sDTTabD, sDTPump.Columns.Contains("FROMNODE"), sDTPump.Columns.Contains("TONODE"), sOptionalAttributes)
 

@@ -183,7 +183,7 @@ Partial Module unEdExportMikeUrban
                     Dim fColl_invalid As List(Of IFeature) = unEdService.Table("k_preliv").SelectFeatures("ENABLED=False")
                     If fColl_invalid IsNot Nothing AndAlso fColl_invalid.Count > 0 Then
                         For i As Integer = 0 To fColl_invalid.Count - 1
-                            rows = sDTWeir.Select(String.Format("MUID='{0}'", fColl_invalid(i).unEdID))
+                            rows = sDTWeir.Select(String.Format("MUID='{0}'", fColl_invalid(i).sellaTiaID))
                             If rows.Length > 0 Then
                                 DeleteWeir(fColl_invalid(i), rows(0), sDTWeirShapeIndex, sDTTab, sDTTabD)
                             End If
@@ -199,7 +199,7 @@ Partial Module unEdExportMikeUrban
                     ' 200 weirs, index 50 gives 25. The value is reported only when it changes.
                     Dim p As Integer = CInt(100 * (rowIdx) / (icount + 1))
                     If p <> pp Then pp = p : unEdService.ProgressValue(pp)
-                    rows = sDTWeir.Select(String.Format("MUID='{0}'", fColl(rowIdx).unEdID))
+                    rows = sDTWeir.Select(String.Format("MUID='{0}'", fColl(rowIdx).sellaTiaID))
                     If rows.Length > 0 Then
                         ' FROMNODE and TONODE are written only when those columns exist in
                         ' msm_Weir.
@@ -272,7 +272,7 @@ Partial Module unEdExportMikeUrban
             ' OBJECTID must be set before UpdateWeir runs, because the shape index row is keyed on
             ' it. The row is added to the table only after all its fields are filled.
             row("OBJECTID") = recordID
-            row("MUID") = k_preliv.unEdID
+            row("MUID") = k_preliv.sellaTiaID
             UpdateWeir(k_preliv, sTableStructData, idxGridSize, row, sDTWeirShapeIndex, sDTTab, sDTTabD, sDTWeir.Columns.Contains("FROMNODE"), sDTWeir.Columns.Contains("TONODE"), sOptionalAttributes)
             sDTWeir.Rows.Add(row)
         Catch ex As Exception

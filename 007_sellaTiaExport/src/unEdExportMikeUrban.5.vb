@@ -42,7 +42,7 @@ Partial Module unEdExportMikeUrban
                     Dim DeletedOrifice As List(Of IFeature) = unEdExportMain.unEdService.Table("k_otvor").SelectFeatures("ENABLED=False")
                     If DeletedOrifice IsNot Nothing AndAlso DeletedOrifice.Count > 0 Then
                         For i As Integer = 0 To DeletedOrifice.Count - 1
-                            Dim Orifice_rows() As DataRow = dtOrifice.Select(String.Format("MUID='{0}'", DeletedOrifice.Item(i).unEdID))
+                            Dim Orifice_rows() As DataRow = dtOrifice.Select(String.Format("MUID='{0}'", DeletedOrifice.Item(i).sellaTiaID))
                             If Orifice_rows.Length > 0 Then
                                 DeleteOrifice(DeletedOrifice.Item(i), Orifice_rows(0), dtOrificeShapeIndex)
                             End If
@@ -61,7 +61,7 @@ Partial Module unEdExportMikeUrban
                         last_per = CInt(100 * i / (Orifice_rows_cnt + 1))
                         unEdExportMain.unEdService.ProgressValue(last_per)
                     End If
-                    Dim Orifice_rows() As DataRow = dtOrifice.Select(String.Format("MUID='{0}'", Orifice.Item(i).unEdID))
+                    Dim Orifice_rows() As DataRow = dtOrifice.Select(String.Format("MUID='{0}'", Orifice.Item(i).sellaTiaID))
                     If Orifice_rows.Length > 0 Then
                         UpdateOrifice(Orifice.Item(i), TabStructData, idxGridSize, Orifice_rows(0), dtOrificeShapeIndex, dtOrifice.Columns.Contains("FROMNODE"), dtOrifice.Columns.Contains("TONODE"), sOptionalAttributes)
                     Else
@@ -142,7 +142,7 @@ Partial Module unEdExportMikeUrban
                 ID = CInt(sDTOrifice.Compute("MAX(OBJECTID)", "")) + 1
             End If
             row.Item("OBJECTID") = ID
-            row.Item("MUID") = k_otvor.unEdID
+            row.Item("MUID") = k_otvor.sellaTiaID
 
             ' The row is filled while still detached and added only afterwards. NewRow already
             ' links it to the table, so row.Table.Columns can be used inside UpdateOrifice.
@@ -370,7 +370,7 @@ Partial Module unEdExportMikeUrban
                     Dim DeletedCatchment As List(Of IFeature) = unEdExportMain.unEdService.Table("povodi").SelectFeatures("ENABLED=False")
                     If DeletedCatchment IsNot Nothing AndAlso DeletedCatchment.Count > 0 Then
                         For i As Integer = 0 To DeletedCatchment.Count - 1
-                            Dim Catchment_rows() As DataRow = dtCatchment.Select(String.Format("MUID='{0}'", DeletedCatchment.Item(i).unEdID))
+                            Dim Catchment_rows() As DataRow = dtCatchment.Select(String.Format("MUID='{0}'", DeletedCatchment.Item(i).sellaTiaID))
                             If Catchment_rows.Length > 0 Then
                                 ' A deleted catchment also needs its related connection, link,
                                 ' link index and HModA rows, so all those tables are passed along.
@@ -388,7 +388,7 @@ Partial Module unEdExportMikeUrban
                         last_per = CInt(100 * i / (Catchment_rows_cnt + 1))
                         unEdExportMain.unEdService.ProgressValue(last_per)
                     End If
-                    Dim Catchment_rows() As DataRow = dtCatchment.Select(String.Format("MUID='{0}'", Catchment.Item(i).unEdID))
+                    Dim Catchment_rows() As DataRow = dtCatchment.Select(String.Format("MUID='{0}'", Catchment.Item(i).sellaTiaID))
                     If Catchment_rows.Length > 0 Then
                         UpdateCatchment(Catchment.Item(i), idxGridSize, idxGridSizeConLink, Catchment_rows(0), dtCatchmentShapeIndex, dtCatchCon, dtCatchConLink, dtCatchConLinkShapeIndex, dtHModA, sOptionalAttributes)
                     Else
@@ -485,7 +485,7 @@ Partial Module unEdExportMikeUrban
                 ID = CInt(sDTCatchment.Compute("MAX(OBJECTID)", "")) + 1
             End If
             row.Item("OBJECTID") = ID
-            row.Item("MUID") = povodi.unEdID
+            row.Item("MUID") = povodi.sellaTiaID
 
             UpdateCatchment(povodi, idxGridSize, idxGridSizeConLink, row, sDTCatchmentShapeIndex, sDTCatchCon, sDTCatchConLink, sDTCatchConLinkShapeIndex, sDTHModA, sOptionalAttributes)
 

@@ -187,7 +187,7 @@ Partial Module unEdExportMikeUrban
                 ' and the link generation below uses it as its end point. The table update must
                 ' therefore run first.
                 Dim uzel As IFeature = Nothing
-                Dim drs As DataRow() = sDTCatchCon.Select(String.Format("CatchID='{0}'", povodi.unEdID))
+                Dim drs As DataRow() = sDTCatchCon.Select(String.Format("CatchID='{0}'", povodi.sellaTiaID))
                 If drs.Length > 0 Then
                     ' An existing connection keeps its MUID. The link lookup below uses that MUID
                     ' as CatchConID, and DeleteCatchment relies on the same key.
@@ -204,7 +204,7 @@ Partial Module unEdExportMikeUrban
                     End If
                     newrowCatchCon("OBJECTID") = catchConnId
                     newrowCatchCon("MUID") = catchConnId
-                    newrowCatchCon("CatchID") = povodi.unEdID
+                    newrowCatchCon("CatchID") = povodi.sellaTiaID
                     UpdateCatchConTable(povodi, newrowCatchCon, uzel)
                     sDTCatchCon.Rows.Add(newrowCatchCon)
                 End If
@@ -241,7 +241,7 @@ Partial Module unEdExportMikeUrban
                             ByRef sDTHModA As DataTable, _
                             ByRef sOptionalAttributes As Dictionary(Of String, DataColumn))
         Try
-            Dim rows() As DataRow = sDTHModA.Select(String.Format("CatchID='{0}'", povodi.unEdID))
+            Dim rows() As DataRow = sDTHModA.Select(String.Format("CatchID='{0}'", povodi.sellaTiaID))
             If rows.Length > 0 Then
                 UpdateHModATable(povodi, rows(0), sOptionalAttributes, False)
             Else
@@ -251,7 +251,7 @@ Partial Module unEdExportMikeUrban
                 Else
                     newrow("OBJECTID") = CInt(sDTHModA.Compute("MAX(OBJECTID)", "")) + 1
                 End If
-                newrow("CatchID") = povodi.unEdID
+                newrow("CatchID") = povodi.sellaTiaID
                 UpdateHModATable(povodi, newrow, sOptionalAttributes, True)
                 sDTHModA.Rows.Add(newrow)
             End If
@@ -330,7 +330,7 @@ Partial Module unEdExportMikeUrban
             ' If the catchment has no connection, node keeps the value passed in by the caller and
             ' NodeID follows it.
             If node IsNot Nothing Then
-                row("NodeID") = node.unEdID
+                row("NodeID") = node.sellaTiaID
             Else
                 row("NodeID") = System.DBNull.Value
             End If
@@ -359,7 +359,7 @@ Partial Module unEdExportMikeUrban
                 ' distinct points and a non-zero length.
                 list.Add(New unEdPoint(centroid.X + 10, centroid.Y, centroid.Z))
             End If
-            Dim link As IGraphicObject = unEdService.GetObjectFactory.GetNewGraphicObject(enumGraphicObjectType.ePolyLine, list)
+            Dim link As IGraphicObject = unEdService.GetObjectFactory.GetNewGraphicObject(enumGraphicObjectType.UsekObjekt, list)
             ' The bounding box must be refreshed before Extends is written into the record.
             link.ExtendsRefresh() 'refresh bounding box
             Dim byteIndex As Integer = Nothing
@@ -418,12 +418,12 @@ Partial Module unEdExportMikeUrban
                                 ByRef sDTHModA As DataTable)
         Try
             'hmota odvodnena
-            Dim rows() As DataRow = sDTHModA.Select(String.Format("CatchID='{0}'", povodi.unEdID))
+            Dim rows() As DataRow = sDTHModA.Select(String.Format("CatchID='{0}'", povodi.sellaTiaID))
             If rows.Length > 0 Then
                 rows(0).Delete()
             End If
             'catchment connection
-            rows = sDTCatchCon.Select(String.Format("CatchID='{0}'", povodi.unEdID))
+            rows = sDTCatchCon.Select(String.Format("CatchID='{0}'", povodi.sellaTiaID))
             If rows.Length > 0 Then
                 Dim CatchCon_MUID As Integer = CInt(rows(0).Item("MUID"))
                 ' MUID is read before Delete because a deleted row's current values can no longer
@@ -479,7 +479,7 @@ Partial Module unEdExportMikeUrban
                         ' never exported have no row and are skipped.
                         For j As Integer = 0 To uzlovy_vtoky_disabled.Count - 1
                             'vyhledani stejne hodnoty klice MUID/unEdId v tabulce  
-                            Dim rows() As DataRow = sDTLoadAlloc.Select(String.Format("MUID='{0}'", uzlovy_vtoky_disabled(j).unEdID))
+                            Dim rows() As DataRow = sDTLoadAlloc.Select(String.Format("MUID='{0}'", uzlovy_vtoky_disabled(j).sellaTiaID))
                             If rows.Length > 0 Then
                                 DeleteLoadAlloc(uzlovy_vtoky_disabled(j), rows(0), sDTLoadAllocShapeIndex)
                             End If
@@ -497,7 +497,7 @@ Partial Module unEdExportMikeUrban
                         idxProgressPercent = CInt(100 * i / (idxProgress + 1))
                         unEdService.ProgressValue(idxProgressPercent)
                     End If
-                    Dim rows() As DataRow = sDTLoadAlloc.Select(String.Format("MUID='{0}'", uzlovy_vtoky(i).unEdID))
+                    Dim rows() As DataRow = sDTLoadAlloc.Select(String.Format("MUID='{0}'", uzlovy_vtoky(i).sellaTiaID))
                     If rows.Length > 0 Then
                         UpdateLoadAlloc(uzlovy_vtoky(i), idxGridSize, rows(0), sDTLoadAllocShapeIndex, sOptionalAttributes)
                     Else
@@ -540,7 +540,7 @@ Partial Module unEdExportMikeUrban
             LoadedAllocrow("OBJECTID") = NetID
             ' MUID is the feature's unEdID, the same key used to find the row on later exports and
             ' for deletion.
-            LoadedAllocrow("MUID") = uzlovy_vtok.unEdID
+            LoadedAllocrow("MUID") = uzlovy_vtok.sellaTiaID
             ' OBJECTID is set before UpdateLoadAlloc because the shape index row is keyed by it.
             ' The row is added to the table only afterwards.
             UpdateLoadAlloc(uzlovy_vtok, idxGridSize, LoadedAllocrow, sDTLoadAllocShapeIndex, sOptionalAttributes)

@@ -59,7 +59,7 @@ Partial Module unEdExportMikeUrban
                         ' A record matches only when both the inflow ID and the current node ID
                         ' agree, so an inflow moved to another node gets a new boundary record and
                         ' the old one stays.
-                        sDRsBoundary = sDTBoundary.Select(String.Format("MUID='{0}' and NodeID='{1}'", my_uzlovy_vtok.unEdID, my_node.FeatureID))
+                        sDRsBoundary = sDTBoundary.Select(String.Format("MUID='{0}' and NodeID='{1}'", my_uzlovy_vtok.sellaTiaID, my_node.sellaTiaID))
 
                         If sDRsBoundary.Length < 1 Then
                             'add new record into msm_BBoundary a msm_BItem
@@ -117,7 +117,7 @@ Partial Module unEdExportMikeUrban
             item_row.Item("OBJECTID") = lIndex
             ' MUID must be set before UpdatePointInflow is called, because it looks up the item
             ' rows by this MUID.
-            item_row.Item("MUID") = uzlovy_vtok.unEdID
+            item_row.Item("MUID") = uzlovy_vtok.sellaTiaID
             item_row.Item("NodeID") = uzlovy_vtok.ToConnection.FeatureID
 
             'update other columns
@@ -189,7 +189,7 @@ Partial Module unEdExportMikeUrban
             ' nazev is only tested for NULL, not copied; e.g. unEdID "V12" with index 7 gives
             ' "V12_7", otherwise "Item_7".
             If uzlovy_vtok.DataRow("nazev").GetType IsNot GetType(System.DBNull) Then
-                item_row.Item("MUID") = String.Format("{0}_{1}", uzlovy_vtok.unEdID, lIndex)
+                item_row.Item("MUID") = String.Format("{0}_{1}", uzlovy_vtok.sellaTiaID, lIndex)
             Else
                 item_row.Item("MUID") = String.Format("Item_{0}", lIndex)
             End If

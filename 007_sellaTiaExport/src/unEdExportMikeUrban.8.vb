@@ -196,7 +196,7 @@ Partial Module unEdExportMikeUrban
         Try
             Dim uzel_width As Double = 0.0
             Dim related_usek As List(Of IFeature) = Nothing
-            Dim filter As String = String.Format("ENABLED=True AND (FROM_FEATURE_ID='{0}' OR TO_FEATURE_ID='{0}')", uzel.unEdID)
+            Dim filter As String = String.Format("ENABLED=True AND (FROM_FEATURE_ID='{0}' OR TO_FEATURE_ID='{0}')", uzel.sellaTiaID)
             related_usek = unEdExportMain.unEdService.Table("k_usek").SelectFeatures(filter)
             If related_usek.Count > 0 Then
                 For idx As Integer = 0 To related_usek.Count - 1

@@ -50,7 +50,7 @@ Partial Module unEdExportMikeUrbanSimpleXML
                         If wz_data(index_min_wz) < LastWZ Then
                             'first node (parallel)
                             xml_row = .CreateElement("R")
-                            xml_row.Attributes.Append(CreateAttribute(xmlDoc, "CrsID", cross_section.unEdID))
+                            xml_row.Attributes.Append(CreateAttribute(xmlDoc, "CrsID", cross_section.sellaTiaID))
                             xml_row.Attributes.Append(CreateAttribute(xmlDoc, "Sqn", sqn.ToString))
                             xml_row.Attributes.Append(CreateAttribute(xmlDoc, "HX", GetSQLFormOfNumber(hx_data(index_min_wz))))
                             If unEdExportMain.MUSimpleXML_ShiftCrossSectionInvertToZero Then
@@ -71,7 +71,7 @@ Partial Module unEdExportMikeUrbanSimpleXML
                         End If
                         For j As Integer = index_min_wz To index_bed_right_water_level
                             xml_row = .CreateElement("R")
-                            xml_row.Attributes.Append(CreateAttribute(xmlDoc, "CrsID", cross_section.unEdID))
+                            xml_row.Attributes.Append(CreateAttribute(xmlDoc, "CrsID", cross_section.sellaTiaID))
                             xml_row.Attributes.Append(CreateAttribute(xmlDoc, "Sqn", sqn.ToString))
                             xml_row.Attributes.Append(CreateAttribute(xmlDoc, "HX", GetSQLFormOfNumber(hx_data(j))))
                             If unEdExportMain.MUSimpleXML_ShiftCrossSectionInvertToZero Then
@@ -105,7 +105,7 @@ Partial Module unEdExportMikeUrbanSimpleXML
                         ' always the last row.
                         If wz_data(index_bed_right_water_level) < LastWZ Then
                             xml_row = .CreateElement("R")
-                            xml_row.Attributes.Append(CreateAttribute(xmlDoc, "CrsID", cross_section.unEdID))
+                            xml_row.Attributes.Append(CreateAttribute(xmlDoc, "CrsID", cross_section.sellaTiaID))
                             xml_row.Attributes.Append(CreateAttribute(xmlDoc, "Sqn", sqn.ToString))
                             xml_row.Attributes.Append(CreateAttribute(xmlDoc, "HX", GetSQLFormOfNumber(hx_data(index_bed_right_water_level))))
                             If unEdExportMain.MUSimpleXML_ShiftCrossSectionInvertToZero Then
@@ -125,7 +125,7 @@ Partial Module unEdExportMikeUrbanSimpleXML
                         ' MarksValue 3, while the cut path uses 4.
                         For j As Integer = 0 To i
                             xml_row = .CreateElement("R")
-                            xml_row.Attributes.Append(CreateAttribute(xmlDoc, "CrsID", cross_section.unEdID))
+                            xml_row.Attributes.Append(CreateAttribute(xmlDoc, "CrsID", cross_section.sellaTiaID))
                             xml_row.Attributes.Append(CreateAttribute(xmlDoc, "Sqn", (j + 1).ToString))
                             xml_row.Attributes.Append(CreateAttribute(xmlDoc, "HX", GetSQLFormOfNumber(hx_data(j))))
                             If unEdExportMain.MUSimpleXML_ShiftCrossSectionInvertToZero Then
@@ -308,7 +308,7 @@ Partial Module unEdExportMikeUrbanSimpleXML
         With xmlDoc
             xml_row = .CreateElement("R")
 
-            xml_row.Attributes.Append(CreateAttribute(xmlDoc, "MUID", junction.unEdID))
+            xml_row.Attributes.Append(CreateAttribute(xmlDoc, "MUID", junction.sellaTiaID))
             xml_row.Attributes.Append(CreateAttribute(xmlDoc, "TypeNo", "31"))
         End With
 
@@ -481,7 +481,7 @@ Partial Module unEdExportMikeUrbanSimpleXML
                     xml_row = .CreateElement("R")
 
                     'Data atributes
-                    xml_row.Attributes.Append(CreateAttribute(xmlDoc, "TabID", junction.unEdID))
+                    xml_row.Attributes.Append(CreateAttribute(xmlDoc, "TabID", junction.sellaTiaID))
                     xml_row.Attributes.Append(CreateAttribute(xmlDoc, "Sqn", (i + 1).ToString))
                     xml_row.Attributes.Append(CreateAttribute(xmlDoc, "Value1", GetSQLFormOfNumber(data(0)(i))))
                     xml_row.Attributes.Append(CreateAttribute(xmlDoc, "Value2", GetSQLFormOfNumber(data(1)(i))))

@@ -384,7 +384,7 @@ Partial Friend Module unEdExportMikeUrbanSimpleXML
                     End If
                     xmlRowElement = xmlDoc.CreateElement("R")
                     xmlRowElement.Attributes.Append(CreateAttribute(xmlDoc, "OBJECTID", CStr(i + 1)))
-                    xmlRowElement.Attributes.Append(CreateAttribute(xmlDoc, "MUID", ListOfFeatures.Item(i).unEdID))
+                    xmlRowElement.Attributes.Append(CreateAttribute(xmlDoc, "MUID", ListOfFeatures.Item(i).sellaTiaID))
                     xmlParentRowsElement.AppendChild(xmlRowElement)
                 Next
             End If
@@ -482,7 +482,7 @@ Partial Friend Module unEdExportMikeUrbanSimpleXML
                     ' writes one or two rows. Reaches writing 2, 1 and 2 rows get OBJECTIDs 1-2, 3
                     ' and 4-5.
                     xmlRowElement.Attributes.Append(CreateAttribute(xmlDoc, "OBJECTID", CStr(intOBJECTID))) : intOBJECTID += 1
-                    xmlRowElement.Attributes.Append(CreateAttribute(xmlDoc, "TopoID", ListOfFeatures.Item(i).unEdID))
+                    xmlRowElement.Attributes.Append(CreateAttribute(xmlDoc, "TopoID", ListOfFeatures.Item(i).sellaTiaID))
                     xmlRowElement.Attributes.Append(CreateAttribute(xmlDoc, "Sqn", "1"))
                     ' The start cross-section comes from the from-junction. If the from-junction
                     ' has none, the to-junction's cross-section is used so the first row still
@@ -517,7 +517,7 @@ Partial Friend Module unEdExportMikeUrbanSimpleXML
                         xmlRowElement = xmlDoc.CreateElement("R")
 
                         xmlRowElement.Attributes.Append(CreateAttribute(xmlDoc, "OBJECTID", CStr(intOBJECTID))) : intOBJECTID += 1
-                        xmlRowElement.Attributes.Append(CreateAttribute(xmlDoc, "TopoID", ListOfFeatures.Item(i).unEdID))
+                        xmlRowElement.Attributes.Append(CreateAttribute(xmlDoc, "TopoID", ListOfFeatures.Item(i).sellaTiaID))
                         xmlRowElement.Attributes.Append(CreateAttribute(xmlDoc, "Sqn", "2"))
                         xmlRowElement.Attributes.Append(CreateAttribute(xmlDoc, "CrsID", ftTempToJunction.DataRow("c_r_cross_section").ToString))
                         ' A stored length is used as its absolute value. The length is measured

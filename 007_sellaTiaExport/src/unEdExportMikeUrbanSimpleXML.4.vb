@@ -116,7 +116,7 @@ Partial Module unEdExportMikeUrbanSimpleXML
                         xmlRowEl = xmlDoc.CreateElement("R")
 
                         xmlRowEl.Attributes.Append(CreateAttribute(xmlDoc, "SHAPE", strWKB))
-                        xmlRowEl.Attributes.Append(CreateAttribute(xmlDoc, "MUID", lstCerpadla.Item(i).unEdID))
+                        xmlRowEl.Attributes.Append(CreateAttribute(xmlDoc, "MUID", lstCerpadla.Item(i).sellaTiaID))
 
                         ' c_vypocet_typ 2 maps to CapTypeNo 3, 3 maps to 2, and 4 maps to 1. Any
                         ' other value, and null, leaves CapTypeNo off the row.
@@ -331,7 +331,7 @@ Partial Module unEdExportMikeUrbanSimpleXML
                         xmlRowEl = xmlDoc.CreateElement("R")
 
                         xmlRowEl.Attributes.Append(CreateAttribute(xmlDoc, "SHAPE", strWKB))
-                        xmlRowEl.Attributes.Append(CreateAttribute(xmlDoc, "MUID", lstPrelivy.Item(i).unEdID))
+                        xmlRowEl.Attributes.Append(CreateAttribute(xmlDoc, "MUID", lstPrelivy.Item(i).sellaTiaID))
 
                         If lstPrelivy.Item(i).DataRow.Item("c_profil_typ").GetType IsNot GetType(System.DBNull) Then
                             ' c_profil_typ 3 gives TypeNo 3, and every other non-null value gives
@@ -534,7 +534,7 @@ Partial Module unEdExportMikeUrbanSimpleXML
                         xmlRowEl = xmlDoc.CreateElement("R")
 
                         xmlRowEl.Attributes.Append(CreateAttribute(xmlDoc, "SHAPE", strWKB))
-                        xmlRowEl.Attributes.Append(CreateAttribute(xmlDoc, "MUID", lstOtvory.Item(i).unEdID))
+                        xmlRowEl.Attributes.Append(CreateAttribute(xmlDoc, "MUID", lstOtvory.Item(i).sellaTiaID))
 
                         If lstOtvory.Item(i).DataRow.Item("c_profil_typ").GetType IsNot GetType(System.DBNull) Then
                             ' c_profil_typ 0 gives TypeNo 2 and is the only case that writes

@@ -350,7 +350,7 @@ Partial Module unEdExportMikeUrbanSimpleXML
                 ' would leave items without a boundary or boundaries without items.
                 If ListOfFeatures(i).ToConnection IsNot Nothing AndAlso ListOfFeatures(i).ToConnection.IsValid Then
                     xmlRow = xmlDoc.CreateElement("R")
-                    xmlRow.Attributes.Append(CreateAttribute(xmlDoc, "MUID", ListOfFeatures(i).unEdID))
+                    xmlRow.Attributes.Append(CreateAttribute(xmlDoc, "MUID", ListOfFeatures(i).sellaTiaID))
                     ' NodeID is the FeatureID of the feature the inflow connects to, not the
                     ' inflow's own ID.
                     xmlRow.Attributes.Append(CreateAttribute(xmlDoc, "NodeID", ListOfFeatures(i).ToConnection.FeatureID))
@@ -409,14 +409,14 @@ Partial Module unEdExportMikeUrbanSimpleXML
                         ' The suffix is the feature's index in the whole list plus one, not a
                         ' count of the rows written. Skipped features therefore leave gaps: if the
                         ' second of three features is skipped, the suffixes are _1 and _3.
-                        xmlRow.Attributes.Append(CreateAttribute(xmlDoc, "MUID", String.Format("{0}_{1}", .unEdID, i + 1)))
+                        xmlRow.Attributes.Append(CreateAttribute(xmlDoc, "MUID", String.Format("{0}_{1}", .sellaTiaID, i + 1)))
                         ' DataRow.Item returns DBNull.Value, not Nothing, for a null field, so
                         ' GetType here never meets Nothing. Description is left out when the field
                         ' is null.
                         If .DataRow.Item("poznamka").GetType IsNot GetType(DBNull) Then
                             xmlRow.Attributes.Append(CreateAttribute(xmlDoc, "Description", .DataRow.Item("poznamka").ToString))
                         End If
-                        xmlRow.Attributes.Append(CreateAttribute(xmlDoc, "BoundaryID", ListOfFeatures(i).unEdID))
+                        xmlRow.Attributes.Append(CreateAttribute(xmlDoc, "BoundaryID", ListOfFeatures(i).sellaTiaID))
                         xmlRow.Attributes.Append(CreateAttribute(xmlDoc, "BoundaryType", "5"))
                         xmlRow.Attributes.Append(CreateAttribute(xmlDoc, "TypeNo", "1"))
 

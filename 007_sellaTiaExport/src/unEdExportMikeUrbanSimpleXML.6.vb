@@ -80,17 +80,17 @@ Partial Friend Module unEdExportMikeUrbanSimpleXML
             Dim byteArray(-1) As Byte
             Select Case graphic_object.Type
                 ' Point-like types use only the first vertex.
-                Case enumGraphicObjectType.point, enumGraphicObjectType.pipeLastVertex, enumGraphicObjectType.pipeStartVertex
+                Case enumGraphicObjectType.point, enumGraphicObjectType.POINT, enumGraphicObjectType.POINT
                     SetWKBPointToByteArray(graphic_object.Vertexes(0), byteArray)
                     wkbString = System.Convert.ToBase64String(byteArray)
-                Case enumGraphicObjectType.polyline
+                Case enumGraphicObjectType.UsekObjekt
                     SetWKBLineStringToByteArray(graphic_object.Vertexes, byteArray)
                     wkbString = System.Convert.ToBase64String(byteArray)
-                Case enumGraphicObjectType.polygon
+                Case enumGraphicObjectType.enumPolygon
                     SetWKBPolygonToByteArray(graphic_object.Vertexes, byteArray)
                     wkbString = System.Convert.ToBase64String(byteArray)
                 ' These types have no WKB form here and give an empty string.
-                Case enumGraphicObjectType.circle, enumGraphicObjectType.rectangle, enumGraphicObjectType.text
+                Case enumGraphicObjectType.ELLIPSE, enumGraphicObjectType.BOX, enumGraphicObjectType.enumText
             End Select
         Catch ex As Exception
             GlobalWriteError("unEdExportMikeUrbanSimpleXML:GetWKBStringFromGraphicObject", ex, "")
@@ -240,7 +240,7 @@ Partial Friend Module unEdExportMikeUrbanSimpleXML
 
             Dim xs_junctions As List(Of IFeature) = Nothing
             ' Single quotes in the ID are doubled so it stays one literal in the filter.
-            xs_junctions = unEdExportMain.unEdService.Table("r_junction").SelectFeatures(String.Format("ENABLED=true and c_r_cross_section='{0}'", Replace(Convert.ToString(cross_section.unEdID), "'", "''")))
+            xs_junctions = unEdExportMain.unEdService.Table("r_junction").SelectFeatures(String.Format("ENABLED=true and c_r_cross_section='{0}'", Replace(Convert.ToString(cross_section.sellaTiaID), "'", "''")))
             Dim temp_length As System.Double = 0
             Dim dno As System.Single = 0
             For i As Int32 = 0 To max_dist

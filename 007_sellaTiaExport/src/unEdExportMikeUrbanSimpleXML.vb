@@ -560,7 +560,7 @@ Partial Friend Module unEdExportMikeUrbanSimpleXML
                 'ATTRIBUTES
                 'MUID
                 xml_r.Attributes.Append(CreateAttribute(xmlDoc, "MUID", _
-                                                        cross_section.unEdID))
+                                                        cross_section.sellaTiaID))
                 'TYPENO
                 xml_r.Attributes.Append(CreateAttribute(xmlDoc, "TypeNo", _
                                                         MUSimpleXML_CrossSectionType.ToString))

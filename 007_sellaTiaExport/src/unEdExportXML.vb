@@ -93,7 +93,7 @@ Friend Module unEdExportXML
     Private Function CreateManholeElement(ByVal xmlDoc As XmlDocument, ByVal uzel As IFeature, ByVal sTablePipe As IFeatureTable, ByRef ListOfPipes As List(Of sellaTia.TypeLib.IFeature)) As XmlElement
         Dim xmlItem As XmlElement = xmlDoc.CreateElement("manhole")
         Try
-            xmlItem.SetAttribute("name", uzel.unEdID)
+            xmlItem.SetAttribute("name", uzel.sellaTiaID)
             Dim xmlManhole As XmlElement = xmlDoc.CreateElement("terrain_level")
             Dim dblValue As Double = 0.0
             If Not uzel.DataRow.Item("teren").[GetType] Is (GetType(System.DBNull)) Then
@@ -115,7 +115,7 @@ Friend Module unEdExportXML
             xmlItem.AppendChild(xmlManhole)
             Dim direction_point As sellaTia.TypeLib.unEdPoint = Nothing
             ' Quotes in the ID are doubled so the ID stays one quoted literal in the filter.
-            Dim whereClause As String = String.Format("ENABLED=True AND FROM_FEATURE='{0}' AND FROM_FEATURE_ID='{1}'", "k_uzel", Replace(uzel.unEdID, "'", "''"))
+            Dim whereClause As String = String.Format("ENABLED=True AND FROM_FEATURE='{0}' AND FROM_FEATURE_ID='{1}'", "k_uzel", Replace(uzel.sellaTiaID, "'", "''"))
             Dim ListOfPipesFrom As List(Of IFeature) = sTablePipe.SelectFeatures(whereClause)
             If Not ListOfPipesFrom Is Nothing AndAlso ListOfPipesFrom.Count > 0 Then
                 For j As Integer = 0 To ListOfPipesFrom.Count - 1
@@ -138,7 +138,7 @@ Friend Module unEdExportXML
                 ' of an outflow direction.
                 direction_point = New sellaTia.TypeLib.unEdPoint()
             End If
-            whereClause = String.Format("ENABLED=True AND TO_FEATURE='{0}' AND TO_FEATURE_ID='{1}'", "k_uzel", Replace(uzel.unEdID, "'", "''"))
+            whereClause = String.Format("ENABLED=True AND TO_FEATURE='{0}' AND TO_FEATURE_ID='{1}'", "k_uzel", Replace(uzel.sellaTiaID, "'", "''"))
             Dim ListOfPipesTo As List(Of IFeature) = sTablePipe.SelectFeatures(whereClause)
             If Not ListOfPipesTo Is Nothing AndAlso ListOfPipesTo.Count > 0 Then
                 For j As Integer = 0 To ListOfPipesTo.Count - 1
@@ -167,7 +167,7 @@ Friend Module unEdExportXML
         Dim xmlItem As XmlElement = xmlDoc.CreateElement("outflow_pipe")
         Try
             Dim dblValue As Double = 0
-            xmlItem.SetAttribute("name", usek.unEdID)
+            xmlItem.SetAttribute("name", usek.sellaTiaID)
             Dim xmlManhole As XmlElement = xmlDoc.CreateElement("connection_level")
             If Not usek.DataRow.Item("vtok").[GetType] Is (GetType(System.DBNull)) Then
                 dblValue = usek.DataRow.Item("vtok")
@@ -200,7 +200,7 @@ Friend Module unEdExportXML
         Dim xmlItem As XmlElement = xmlDoc.CreateElement("inflow_pipe")
         Try
             Dim dblValue As Double = 0
-            xmlItem.SetAttribute("name", usek.unEdID)
+            xmlItem.SetAttribute("name", usek.sellaTiaID)
             Dim xmlManhole As XmlElement = xmlDoc.CreateElement("connection_level")
             If Not usek.DataRow.Item("vytok").[GetType] Is (GetType(System.DBNull)) Then
                 dblValue = usek.DataRow.Item("vytok")
@@ -250,7 +250,7 @@ Friend Module unEdExportXML
     Private Function CreatePipeElement(ByVal xmlDoc As XmlDocument, ByVal usek As IFeature) As XmlElement
         Dim xmlItem As XmlElement = xmlDoc.CreateElement("pipe")
         Try
-            xmlItem.SetAttribute("name", usek.unEdID)
+            xmlItem.SetAttribute("name", usek.sellaTiaID)
             Dim xmlPipe As XmlElement = xmlDoc.CreateElement("material")
             If Not usek.DataRow.Item("c_material").[GetType] Is (GetType(System.DBNull)) Then
                 xmlPipe.InnerText = usek.DataRow.Item("c_material").ToString()

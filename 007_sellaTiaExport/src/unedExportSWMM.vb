@@ -412,7 +412,7 @@ Friend Module unEdExportSWMM
                                 If ift.SubType = 2 Then
                                     If Not ift.DataRow.Item("c_ts_nazev") Is System.DBNull.Value Then
                                         inp_sb.AppendLine(String.Format("{0,-40}{1,-15}{2,-10}{3,-5}{4,-15}{5}",
-                                         ift.unEdID,
+                                         ift.sellaTiaID,
                                          "INTENSITY",
                                          Time_Interval,
                                          "1.0",
@@ -421,7 +421,7 @@ Friend Module unEdExportSWMM
                                     End If
                                 ElseIf ift.SubType = 3 Then
                                     inp_sb.AppendLine(String.Format("{0,-40}{1,-15}{2,-10}{3,-5}{4,-15}{5}   *   MM",
-                                         ift.unEdID,
+                                         ift.sellaTiaID,
                                          "INTENSITY",
                                          Time_Interval,
                                          "1.0",
@@ -580,7 +580,7 @@ Friend Module unEdExportSWMM
                                     ' here is rounded to two. CurbLength is always written as
                                     ' 0.
                                     inp_sb.AppendLine(String.Format("{0,-40}{1,-40}{2,-40}{3,-15:0.000000}{4,-10:0.00}{5,-10:#0.00}{6,-10:#0.00}{7,-10}",
-                                                    ift.unEdID,
+                                                    ift.sellaTiaID,
                                                     subc_raingage,
                                                     subc_outlet,
                                                     subc_area,
@@ -727,7 +727,7 @@ Friend Module unEdExportSWMM
                                     ' Roughness values keep four decimals, storage depths one
                                     ' and percentages two.
                                     inp_sb.AppendLine(String.Format("{0,-40}{1,-10:#0.0000}{2,-10:#0.0000}{3,-10:#0.0}{4,-10:#0.0}{5,-10:#0.00}{6,-20}{7,-10:#0.00}",
-                                                          ift.unEdID,
+                                                          ift.sellaTiaID,
                                                           area_n_imperv,
                                                           area_n_perv,
                                                           area_s_imperv,
@@ -855,7 +855,7 @@ Friend Module unEdExportSWMM
                                     ' Rates and decay keep three decimals, DryTime two and
                                     ' MaxInfil one.
                                     inp_sb.AppendLine(String.Format("{0,-40}{1,-10:#0.000}{2,-10:#0.000}{3,-10:#0.000}{4,-10:#0.00}{5,-10:#0.0}",
-                                                          ift.unEdID,
+                                                          ift.sellaTiaID,
                                                           si_param1,
                                                           si_param2,
                                                           si_param3,
@@ -969,7 +969,7 @@ Friend Module unEdExportSWMM
                                 End If
 
                                 inp_sb.AppendLine(String.Format("{0,-40}{1,-10:#0.00}{2,-10:#0.00}{3,-10:#0.00}{4,-10:#0.00}{5,-10:#0.00000}",
-                                                            ift.unEdID,
+                                                            ift.sellaTiaID,
                                                             jnc_InvertElev,
                                                             jnc_elevTer - jnc_InvertElev,
                                                             jnc_depth,
@@ -1047,7 +1047,7 @@ Friend Module unEdExportSWMM
                                     ' Every outfall is written as FREE, using its invert as
                                     ' the elevation. An empty dno gives 0.
                                     inp_sb.AppendLine(String.Format("{0,-40}{1,-10:#0.00}FREE",
-                                                            ift.unEdID,
+                                                            ift.sellaTiaID,
                                                             jnc_InvertElev
                                            ))
 
@@ -1152,12 +1152,12 @@ Friend Module unEdExportSWMM
                                     ' writes STORAGE curves from c_data rows with typ 1 under
                                     ' their nazev.
                                     inp_sb.AppendLine(String.Format("{0,-40}{1,-10:#0.00}{2,-10:#0.00}{3,-10:#0.00}{4,-15}{5}",
-                                                            ift.unEdID,
+                                                            ift.sellaTiaID,
                                                             jnc_InvertElev,
                                                             jnc_elevTer - jnc_InvertElev,
                                                             jnc_InitDepth,
                                                             "TABULAR",
-                                                            ift.unEdID
+                                                            ift.sellaTiaID
                                            ))
 
                                 End If  'Povolen
@@ -1311,7 +1311,7 @@ Friend Module unEdExportSWMM
                                     ' so String.Format also runs for NaN values; that unused
                                     ' result is simply discarded.
                                     inp_sb.AppendLine(String.Format("{0,-40}{1,-40}{2,-40}{3,-10:#0.00}{4,-10:#0.0000}{5,-10}{6,-10}",
-                                                    ift.unEdID,
+                                                    ift.sellaTiaID,
                                                     cnd_FromNode,
                                                     cnd_ToNode,
                                                     cnd_Length,
@@ -1440,7 +1440,7 @@ Friend Module unEdExportSWMM
 
                                     ' Every pump is written with an initial status of ON.
                                     inp_sb.AppendLine(String.Format("{0,-40}{1,-40}{2,-40}{3,-40}{4,-10}{5,-10:#0.00}{6,-10:#0.00}",
-                                                    ift.unEdID,
+                                                    ift.sellaTiaID,
                                                     pmp_FromNode,
                                                     pmp_ToNode,
                                                     pmp_curve,
@@ -1572,7 +1572,7 @@ Friend Module unEdExportSWMM
                                     End If
 
                                     inp_sb.AppendLine(String.Format("{0,-40}{1,-40}{2,-40}{3,-20}{4,-10}{5,-10:#0.000}{6,-10}{7}",
-                                                    ift.unEdID,
+                                                    ift.sellaTiaID,
                                                     ori_FromNode,
                                                     ori_ToNode,
                                                     ori_type,
@@ -1708,7 +1708,7 @@ Friend Module unEdExportSWMM
                                     ' The last four columns are fixed: NO for Flap, 0 for
                                     ' NoEC, 0 for QCoeff2 and YES for Surcharge.
                                     inp_sb.AppendLine(String.Format("{0,-40}{1,-40}{2,-40}{3,-20}{4,-10}{5,-10:#0.000}{6,-10}{7,-10}{8,-10}{9}",
-                                                    ift.unEdID,
+                                                    ift.sellaTiaID,
                                                     wei_FromNode,
                                                     wei_ToNode,
                                                     wei_type,
@@ -1798,7 +1798,7 @@ Friend Module unEdExportSWMM
                                         End If
 
                                         inp_sb.AppendLine(String.Format("{0,-40}{1,-20}{2}",
-                                                                        ift.unEdID,
+                                                                        ift.sellaTiaID,
                                                                         "IRREGULAR",
                                                                         prf_shape
                                                ))
@@ -1842,7 +1842,7 @@ Friend Module unEdExportSWMM
                                                 End If
 
                                                 inp_sb.AppendLine(String.Format("{0,-40}{1,-20}{2,-10:#0.000}{3}",
-                                                                ift.unEdID,
+                                                                ift.sellaTiaID,
                                                                 "CUSTOM",
                                                                 prf_geom1,
                                                                 prf_shape
@@ -1885,7 +1885,7 @@ Friend Module unEdExportSWMM
                                                 End Select
 
                                                 inp_sb.AppendLine(String.Format("{0,-40}{1,-20}{2,-10:#0.000}{3,-10:#0.000}{4,-10:#0.000}{5,-10:#0.000}",
-                                                                ift.unEdID,
+                                                                ift.sellaTiaID,
                                                                 prf_shape,
                                                                 prf_geom1,
                                                                 prf_geom2,
@@ -1909,7 +1909,7 @@ Friend Module unEdExportSWMM
                                                 End If
 
                                                 inp_sb.AppendLine(String.Format("{0,-40}{1,-20}{2,-10:#0.000}{3}",
-                                                                ift.unEdID,
+                                                                ift.sellaTiaID,
                                                                 "CUSTOM",
                                                                 prf_geom1,
                                                                 prf_shape
@@ -1930,7 +1930,7 @@ Friend Module unEdExportSWMM
                                                 End If
 
                                                 inp_sb.AppendLine(String.Format("{0,-40}{1,-20}{2,-10:#0.000}{3,-10:#0.000}{4,-10:#0.000}{5,-10:#0.000}",
-                                                                ift.unEdID,
+                                                                ift.sellaTiaID,
                                                                 prf_shape,
                                                                 prf_geom1,
                                                                 prf_geom2,
@@ -2184,7 +2184,7 @@ Friend Module unEdExportSWMM
                                         ift.ToConnection.IsValid Then
                                         iflwUp_Link = ift.ToConnection.FeatureID
                                     Else
-                                        iflwUp_Link = ift.unEdID
+                                        iflwUp_Link = ift.sellaTiaID
                                     End If
 
 
@@ -2272,7 +2272,7 @@ Friend Module unEdExportSWMM
                                         ift.ToConnection.IsValid Then
                                         iflwDry_Link = ift.ToConnection.FeatureID
                                     Else
-                                        iflwDry_Link = ift.unEdID
+                                        iflwDry_Link = ift.sellaTiaID
                                     End If
 
                                     If Not ift.DataRow.Item("q_konst") Is System.DBNull.Value Then
@@ -2708,7 +2708,7 @@ Friend Module unEdExportSWMM
 
                                     ' Only the first vertex is written.
                                     inp_sb.AppendLine(String.Format("{0,-40}{1,-20:#0.00}{2,-20:#0.00}",
-                                                        ift.unEdID,
+                                                        ift.sellaTiaID,
                                                         ift.GraphicObject.Vertexes(0).X,
                                                         ift.GraphicObject.Vertexes(0).Y
                                             ))
@@ -2774,7 +2774,7 @@ Friend Module unEdExportSWMM
                                 If ift.GraphicObject.Vertexes.Count > 2 Then
                                     For j As Integer = 1 To ift.GraphicObject.Vertexes.Count - 2
                                         inp_sb.AppendLine(String.Format("{0,-40}{1,-20:#0.00}{2,-20:#0.00}",
-                                                        ift.unEdID,
+                                                        ift.sellaTiaID,
                                                         ift.GraphicObject.Vertexes(j).X,
                                                         ift.GraphicObject.Vertexes(j).Y
                                             ))
@@ -2843,7 +2843,7 @@ Friend Module unEdExportSWMM
                                     ' stored order.
                                     For j As Integer = 0 To ift.GraphicObject.Vertexes.Count - 1
                                         inp_sb.AppendLine(String.Format("{0,-40}{1,-20:#0.00}{2,-20:#0.00}",
-                                                                        ift.unEdID,
+                                                                        ift.sellaTiaID,
                                                                         ift.GraphicObject.Vertexes(j).X,
                                                                         ift.GraphicObject.Vertexes(j).Y
                                                     ))
@@ -2904,7 +2904,7 @@ Friend Module unEdExportSWMM
                                 If ift.Enabled Then 'povolen
                                     ' Only the first vertex of each gauge is written.
                                     inp_sb.AppendLine(String.Format("{0,-40}{1,-20:#0.00}{2,-20:#0.00}",
-                                                        ift.unEdID,
+                                                        ift.sellaTiaID,
                                                         ift.GraphicObject.Vertexes(0).X,
                                                         ift.GraphicObject.Vertexes(0).Y
                                     ))

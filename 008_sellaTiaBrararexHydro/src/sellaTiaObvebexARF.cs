@@ -116,11 +116,11 @@ namespace sellaTia.Brararex.Hydro
                     {
                         // Only the first vertex of each gauge geometry is used, so gauges are
                         // treated as points.
-                        List<sellaTiaPoint> eco_points = new List<sellaTiaPoint>();
-                        eco_points.Add(new sellaTiaPoint(source_rain_gauge.GraphicObject.Vertexes[0].X,
+                        List<unEdPoint> eco_points = new List<unEdPoint>();
+                        eco_points.Add(new unEdPoint(source_rain_gauge.GraphicObject.Vertexes[0].X,
                                                      source_rain_gauge.GraphicObject.Vertexes[0].Y,
                                                      source_rain_gauge.GraphicObject.Vertexes[0].Z));
-                        eco_points.Add(new sellaTiaPoint(list_of_selected_rg[i].GraphicObject.Vertexes[0].X,
+                        eco_points.Add(new unEdPoint(list_of_selected_rg[i].GraphicObject.Vertexes[0].X,
                             list_of_selected_rg[i].GraphicObject.Vertexes[0].Y,
                             list_of_selected_rg[i].GraphicObject.Vertexes[0].Z));
                         IFeature direction_vector = sellaTiaObvebexMain.CreateNewEdgeFeature(string.Format("{0}_{1}", source_rain_gauge.sellaTiaID, list_of_selected_rg[i].sellaTiaID), eco_points, tbl_of_direction_vector.Name);
@@ -739,7 +739,7 @@ namespace sellaTia.Brararex.Hydro
             // as it is.
             if (angle > 360) angle -= 360;
 
-            List<sellaTiaPoint> arf_points = GetARFPointsOfDirectionVector(dv_feature, depthInStart, depthInEnd, allow_arf_higher_one, min_arf);
+            List<unEdPoint> arf_points = GetARFPointsOfDirectionVector(dv_feature, depthInStart, depthInEnd, allow_arf_higher_one, min_arf);
             if (arf_points != null && arf_points.Count > 0)
             {
                 double dDistance = 0.0;
@@ -920,11 +920,11 @@ namespace sellaTia.Brararex.Hydro
         /// The factor is taken as linear along the vector, and one point is made at each 0.1 step
         /// below 1, down to range_end.
         /// </summary>
-        internal static List<sellaTiaPoint> GetARFPointsOfDirectionVector(IFeature dv_feature, float depth_start, float depth_end,
+        internal static List<unEdPoint> GetARFPointsOfDirectionVector(IFeature dv_feature, float depth_start, float depth_end,
             bool allow_arf_higher_one,
             float range_end = 0f, float range_step = 0.1f)
         {
-            List<sellaTiaPoint> arf_points = new List<sellaTiaPoint>();
+            List<unEdPoint> arf_points = new List<unEdPoint>();
             if (dv_feature != null)
             {
                 float f_lenght_of_vector = sellaTiaObvebexAttributes.GetDirectionVectorLength(dv_feature);
@@ -966,7 +966,7 @@ namespace sellaTia.Brararex.Hydro
                         }
                     }
 
-                    sellaTiaPoint point = sellaTiaObvebexMain.PointOnLineByDistance(dv_feature.GraphicObject.Vertexes[0],
+                    unEdPoint point = sellaTiaObvebexMain.PointOnLineByDistance(dv_feature.GraphicObject.Vertexes[0],
                         dv_feature.GraphicObject.Vertexes[1],
                         relative_position_in_vector);
                     point.Z = d_this_range_equals;
@@ -1107,8 +1107,8 @@ namespace sellaTia.Brararex.Hydro
                 sellaTiaObvebexMain.sellaTiaService.AddTable(tbl_of_isolines);
             }
 
-            List<sellaTiaPoint> list_of_spline_points = null;
-            List<sellaTiaPoint> list_of_polygon_points = null;
+            List<unEdPoint> list_of_spline_points = null;
+            List<unEdPoint> list_of_polygon_points = null;
             List<IFeature> list_of_arf_points = null;
 
             IFeatureTable fArfPoints = sellaTiaObvebexMain.sellaTiaService.get_Table("rg_arf_points");
@@ -1196,11 +1196,11 @@ namespace sellaTia.Brararex.Hydro
                     List<IFeature> list_of_catchments = sellaTiaObvebexMain.sellaTiaService.get_Table("povodi").SelectFeatures("ENABLED=True");
                     if (list_of_catchments != null && list_of_catchments.Count > 0)
                     {
-                        List<sellaTiaPoint> list_of_centroids = new List<sellaTiaPoint>();
+                        List<unEdPoint> list_of_centroids = new List<unEdPoint>();
                         int count_catchment = list_of_catchments.Count;
                         for (int i = 0; i < count_catchment; i++)
                         {
-                            sellaTiaPoint pCentroid = sellaTiaObvebexMain.CentroidOfPolygon(list_of_catchments[i].GraphicObject.Vertexes);
+                            unEdPoint pCentroid = sellaTiaObvebexMain.CentroidOfPolygon(list_of_catchments[i].GraphicObject.Vertexes);
                             list_of_centroids.Add(pCentroid);
                             // Notes are cleared first so catchments outside every polygon end up
                             // with no value.
@@ -1232,19 +1232,19 @@ namespace sellaTia.Brararex.Hydro
             }
         }
 
-        private static List<sellaTiaPoint> SortARFFeaturesByDirectionVectorAngleAndGetGeometryPoints(List<IFeature> list_of_arf_features)
+        private static List<unEdPoint> SortARFFeaturesByDirectionVectorAngleAndGetGeometryPoints(List<IFeature> list_of_arf_features)
         {
-            List<sellaTiaPoint> list_of_points = new List<sellaTiaPoint>();
+            List<unEdPoint> list_of_points = new List<unEdPoint>();
             int count = list_of_arf_features.Count;
             for (int i = 0; i < count; i++)
             {
-                list_of_points.Add(new sellaTiaPoint(list_of_arf_features[i].GraphicObject.Vertexes[0]));
+                list_of_points.Add(new unEdPoint(list_of_arf_features[i].GraphicObject.Vertexes[0]));
                 // Z is borrowed to hold the vector angle for sorting, and it replaces the factor
                 // value in the points that are returned.
                 list_of_points[i].Z = Convert.ToSingle(list_of_arf_features[i].DataRow["vector_angle"]);
             }
 
-            list_of_points.Sort(new Comparison<sellaTiaPoint>(Compare_sellaTiaPointsByZ));
+            list_of_points.Sort(new Comparison<unEdPoint>(Compare_sellaTiaPointsByZ));
 
             return list_of_points;
         }
@@ -1252,7 +1252,7 @@ namespace sellaTia.Brararex.Hydro
         /// <summary>
         /// The sort is not stable, so points with the same angle may end up in any order.
         /// </summary>
-        private static int Compare_sellaTiaPointsByZ(sellaTiaPoint p1, sellaTiaPoint p2)
+        private static int Compare_sellaTiaPointsByZ(unEdPoint p1, unEdPoint p2)
         {
             return p1.Z.CompareTo(p2.Z);
         }

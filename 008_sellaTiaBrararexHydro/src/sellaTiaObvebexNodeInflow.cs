@@ -972,9 +972,9 @@ namespace sellaTia.Brararex.Hydro
             sellaTiaObvebexAttributes.SetNodeInflowTimePattern(feat, this.txtTimePattern.Text);
             sellaTiaObvebexAttributes.SetNodeInflowNote(feat, this.txtNote.Text);
 
-            System.Collections.Generic.List<sellaTiaPoint> list_of_vertexes = sellaTiaObvebexMain.GetHardCopyOfListOfVertexes(feat.GraphicObject.Vertexes);
+            System.Collections.Generic.List<unEdPoint> list_of_vertexes = sellaTiaObvebexMain.GetHardCopyOfListOfVertexes(feat.GraphicObject.Vertexes);
 
-            sellaTiaPoint new_location = new sellaTiaPoint(list_of_vertexes[0].X, list_of_vertexes[0].Y, list_of_vertexes[0].Z);
+            unEdPoint new_location = new unEdPoint(list_of_vertexes[0].X, list_of_vertexes[0].Y, list_of_vertexes[0].Z);
 
             // A coordinate box that does not parse keeps the feature's current value for that
             // axis.

@@ -615,8 +615,8 @@ namespace sellaTia.Brararex.Hydro
             sellaTiaObvebexAttributes.SetRainGaugeTSName(lf, txtTS.Text);
             sellaTiaObvebexAttributes.SetRainGaugeNote(lf, txtDescription.Text);
 
-            List<sellaTiaPoint> list = sellaTiaObvebexMain.GetHardCopyOfListOfVertexes(lf.GraphicObject.Vertexes);
-            sellaTiaPoint vertex = new sellaTiaPoint(list[0].X, list[0].Y, list[0].Z);
+            List<unEdPoint> list = sellaTiaObvebexMain.GetHardCopyOfListOfVertexes(lf.GraphicObject.Vertexes);
+            unEdPoint vertex = new unEdPoint(list[0].X, list[0].Y, list[0].Z);
 
             // Text that does not parse leaves that axis unchanged.
             double vCoor = 0;

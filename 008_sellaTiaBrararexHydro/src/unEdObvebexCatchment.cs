@@ -320,7 +320,7 @@ namespace sellaTia.Brararex.Hydro
                             int index = lstOldUnEdID.IndexOf(_mUnEdID);
                             if (index > -1)
                             {
-                                _mUnEdID = lstIFeatureNew[index].unEdID;
+                                _mUnEdID = lstIFeatureNew[index].sellaTiaID;
                             }
                         }
 
@@ -337,8 +337,8 @@ namespace sellaTia.Brararex.Hydro
                                 {
                                     // Pipes referencing the old name are moved to the new name
                                     // together with the grid cell.
-                                    DoRenamingInConnectedObjects(lstOldUnEdID[ix], lstIFeatureNew[ix].unEdID);
-                                    DataGrid["UNEDID", i].Value = lstIFeatureNew[ix].unEdID;
+                                    DoRenamingInConnectedObjects(lstOldUnEdID[ix], lstIFeatureNew[ix].sellaTiaID);
+                                    DataGrid["UNEDID", i].Value = lstIFeatureNew[ix].sellaTiaID;
                                 }
                             }
                         }
@@ -828,8 +828,8 @@ namespace sellaTia.Brararex.Hydro
                 IFeature objNode = unEdObvebexAttributes.GetCatchmentConnectedNode(objPovodi);
                 if (objNode != null)
                 {
-                    txtToNode.Text = objNode.unEdID;
-                    txtToNode.Tag = objNode.unEdID;
+                    txtToNode.Text = objNode.sellaTiaID;
+                    txtToNode.Tag = objNode.sellaTiaID;
                 }
                 else
                 {
@@ -838,7 +838,7 @@ namespace sellaTia.Brararex.Hydro
                 }
 
                 // Name
-                txtUnEdID.Text = objPovodi.unEdID;
+                txtUnEdID.Text = objPovodi.sellaTiaID;
 
                 // Subtype
                 int iValue = objPovodi.SubType;
@@ -968,9 +968,9 @@ namespace sellaTia.Brararex.Hydro
             objPovodi.ToConnection = objFConnection;
 
             // unEdID of actual catchment
-            string old_name = objPovodi.unEdID;
-            objPovodi.unEdID = txtUnEdID.Text;
-            _mUnEdID = objPovodi.unEdID;
+            string old_name = objPovodi.sellaTiaID;
+            objPovodi.sellaTiaID = txtUnEdID.Text;
+            _mUnEdID = objPovodi.sellaTiaID;
             // On a rename, pipes that referenced the old name are moved to the new one. If the
             // grid is empty because of an accelerated load, it is refilled with a filter on the
             // new name.

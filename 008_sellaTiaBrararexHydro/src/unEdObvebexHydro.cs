@@ -320,7 +320,7 @@ namespace sellaTia.Brararex.Hydro
                             // used to read the Features list and compare IDs again, so the
                             // dialogue opens only when index and ID refer to the same feature.
                             int iIndex = unEdObvebexMain.unEdService.get_Table(strTableName).get_Feature(strUNEDID).Index;
-                            if (unEdObvebexMain.unEdService.get_Table(strTableName).Features[iIndex].unEdID.Equals(strUNEDID))
+                            if (unEdObvebexMain.unEdService.get_Table(strTableName).Features[iIndex].sellaTiaID.Equals(strUNEDID))
                             {  // prvek pod podle jeho indexu má totožné jméno
                                 unEdObvebexMain.ShowDialogueOfObject(strTableName, iIndex);
                                 bResult = true;

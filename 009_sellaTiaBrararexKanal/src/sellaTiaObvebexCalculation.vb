@@ -421,7 +421,7 @@ Module sellaTiaObvebexCalculation
                             Dim max_ind As Integer = -1
                             Dim max_L As Double = 0
                             Dim act_L As Double = 0
-                            Dim arrP As List(Of sellaTiaPoint) = povodi.GraphicObject.Vertexes
+                            Dim arrP As List(Of unEdPoint) = povodi.GraphicObject.Vertexes
                             For i As Integer = 0 To num_of_vertexes
                                 act_L = PointToPointDistance(uzel.GraphicObject.Vertexes(0), arrP(i), False)
                                 If act_L > max_L Then
@@ -679,7 +679,7 @@ Module sellaTiaObvebexCalculation
             Dim listUp As List(Of IFeature) = sellaTiaService.GetListOfUpstreamFeatures(node)
             If listUp IsNot Nothing AndAlso listUp.Count > 0 Then
                 For i As Integer = 0 To listUp.Count - 1
-                    If listUp.Item(i).Parent.FeatureType = enumFeatureType.Line Then
+                    If listUp.Item(i).Parent.FeatureType = enumFeatureType.Edge Then
                         If upstream_conduits Is Nothing Then upstream_conduits = New List(Of IFeature)
                         upstream_conduits.Add(listUp.Item(i))
                     End If
@@ -715,7 +715,7 @@ Module sellaTiaObvebexCalculation
             listUp = sellaTiaService.GetListOfDownstreamFeatures(node)
             If listUp IsNot Nothing AndAlso listUp.Count > 0 Then
                 For i As Integer = 0 To listUp.Count - 1
-                    If listUp.Item(i).Parent.FeatureType = enumFeatureType.Line Then
+                    If listUp.Item(i).Parent.FeatureType = enumFeatureType.Edge Then
                         If downstream_conduits Is Nothing Then downstream_conduits = New List(Of IFeature)
                         downstream_conduits.Add(listUp.Item(i))
                     End If

@@ -184,7 +184,7 @@ Public Class sellaTiaObvebexKanal
     ''' <param name="list_of_tables"></param>
     ''' <returns></returns>
     ''' <remarks></remarks>
-    Public Function Event_MouseDown(ByVal sender As System.Object, ByVal e As System.Windows.Forms.MouseEventArgs, ByVal mode As TypeLib.enumWorkingMode, ByVal no_pixels_in_m As Double, ByVal coor As TypeLib.sellaTiaPoint, ByVal list_of_tables As System.Collections.Generic.List(Of String)) As Boolean Implements TypeLib.IPlugin.Event_MouseDown
+    Public Function Event_MouseDown(ByVal sender As System.Object, ByVal e As System.Windows.Forms.MouseEventArgs, ByVal mode As TypeLib.enumWorkingMode, ByVal no_pixels_in_m As Double, ByVal coor As TypeLib.unEdPoint, ByVal list_of_tables As System.Collections.Generic.List(Of String)) As Boolean Implements TypeLib.IPlugin.Event_MouseDown
         ' False tells the host the click was not handled.
         Return False 'kliknuti neni zpracovano
     End Function
@@ -200,7 +200,7 @@ Public Class sellaTiaObvebexKanal
     ''' <param name="list_of_tables"></param>
     ''' <returns></returns>
     ''' <remarks></remarks>
-    Public Function Event_MouseMove(ByVal sender As System.Object, ByVal e As System.Windows.Forms.MouseEventArgs, ByVal mode As TypeLib.enumWorkingMode, ByVal no_pixels_in_m As Double, ByVal coor As TypeLib.sellaTiaPoint, ByVal list_of_tables As System.Collections.Generic.List(Of String)) As Boolean Implements TypeLib.IPlugin.Event_MouseMove
+    Public Function Event_MouseMove(ByVal sender As System.Object, ByVal e As System.Windows.Forms.MouseEventArgs, ByVal mode As TypeLib.enumWorkingMode, ByVal no_pixels_in_m As Double, ByVal coor As TypeLib.unEdPoint, ByVal list_of_tables As System.Collections.Generic.List(Of String)) As Boolean Implements TypeLib.IPlugin.Event_MouseMove
         'reakce na MouseMove-pozice kurzoru
         Return False 'kliknuti neni zpracovano
     End Function
@@ -216,9 +216,9 @@ Public Class sellaTiaObvebexKanal
     ''' <param name="list_of_tables"></param>
     ''' <returns></returns>
     ''' <remarks></remarks>
-    Public Function Event_MouseUp(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs, ByVal mode As TypeLib.enumWorkingMode, ByVal no_pixels_in_m As Double, ByVal coor As TypeLib.sellaTiaPoint, ByVal list_of_tables As System.Collections.Generic.List(Of String)) As Boolean Implements TypeLib.IPlugin.Event_MouseUp
+    Public Function Event_MouseUp(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs, ByVal mode As TypeLib.enumWorkingMode, ByVal no_pixels_in_m As Double, ByVal coor As TypeLib.unEdPoint, ByVal list_of_tables As System.Collections.Generic.List(Of String)) As Boolean Implements TypeLib.IPlugin.Event_MouseUp
         Dim distance As Double
-        Dim p1 As sellaTiaPoint
+        Dim p1 As unEdPoint
         Dim distance_in_m As Double
         Dim bReturnValue As Boolean = False
         Dim search_id As Integer
@@ -229,11 +229,11 @@ Public Class sellaTiaObvebexKanal
                 If e.Button = Windows.Forms.MouseButtons.Left Then
                     ' Only a left-button release in the plug-in edit mode is handled. Any
                     ' other button or mode returns False, leaving the event to the host.
-                    If mode = enumWorkingMode.PlugInEditData Then
+                    If mode = enumWorkingMode.wmInfo Then
                         ' A click tolerance of 5 screen pixels, expressed in map metres. At 20
                         ' pixels per metre this is 0.25 m.
                         distance_in_m = 5 / no_pixels_in_m
-                        p1 = New sellaTiaPoint()
+                        p1 = New unEdPoint()
                         search_id = -1
                         '
                         distance = 1000 * distance_in_m
@@ -728,7 +728,7 @@ Public Class sellaTiaObvebexKanal
     ''' Uses the same hundredths scaling as the bounding test. Edges count as inside, and Top is
     ''' taken as the larger Y.
     ''' </summary>
-    Private Function PointInCanvasZoomRectangle(ByVal p As sellaTiaPoint, ByVal canvasZoomRect As Rectangle) As Boolean
+    Private Function PointInCanvasZoomRectangle(ByVal p As unEdPoint, ByVal canvasZoomRect As Rectangle) As Boolean
         Return (canvasZoomRect.Left / 100 <= p.X AndAlso p.X <= canvasZoomRect.Right / 100) AndAlso _
                (canvasZoomRect.Bottom / 100 <= p.Y AndAlso p.Y <= canvasZoomRect.Top / 100)
     End Function

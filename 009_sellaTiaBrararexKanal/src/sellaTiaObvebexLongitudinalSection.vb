@@ -78,9 +78,9 @@ Module sellaTiaObvebexLongitudinalSection
                 Dim feature_table As IFeatureTable = sellaTiaObvebexMain.sellaTiaService.Table(table_name) 'Tabulka kde se ma hledat pomoci Filtru
 
                 If feature_table.Features.Count > 0 Then
-                    If feature_table.FeatureType = enumFeatureType.sellaTiaFeaturePoint Then
+                    If feature_table.FeatureType = enumFeatureType.Point Then
                         Return feature_table.SelectFeatures(filter)
-                    ElseIf feature_table.FeatureType = enumFeatureType.sellaTiaFeaturePolyline Then
+                    ElseIf feature_table.FeatureType = enumFeatureType.Edge Then
                         Dim fs As IEnumerable(Of IFeature) = feature_table.SelectFeatures(filter)
                         If fs IsNot Nothing AndAlso fs.Count > 0 Then
                             ' Serazeni podle toho odkud - kam
@@ -995,10 +995,10 @@ Module sellaTiaObvebexLongitudinalSection
         ' only if it exists, is a polygon table and has that column.
         Dim tb As IFeatureTable = Nothing
         Dim areas As List(Of IFeature) = Nothing
-        Dim intersection_point_list As List(Of sellaTiaPoint) = Nothing
+        Dim intersection_point_list As List(Of unEdPoint) = Nothing
         Dim dist_to_next As Double = 0
         Dim dist_from_previous As Double = 0
-        Dim pt As New sellaTiaPoint
+        Dim pt As New unEdPoint
         Dim pt3d As New cPoint3D
         Dim pt_idx As Integer = 0
         Dim value_of_attribute As String = String.Empty
@@ -1009,7 +1009,7 @@ Module sellaTiaObvebexLongitudinalSection
             ' Najde se prislusna tabulka
             If sellaTiaObvebexMain.sellaTiaService.Tables.ContainsKey(list_of_area_style_table_names(i)) Then
                 tb = sellaTiaObvebexMain.sellaTiaService.Table(list_of_area_style_table_names(i))
-                If tb.FeatureType = enumFeatureType.sellaTiaFeaturePolygon Then
+                If tb.FeatureType = enumFeatureType.Region Then
                     If tb.DataTable IsNot Nothing AndAlso tb.DataTable.Columns.Contains(list_of_area_style_attribute_names(i)) Then
                         ' Najdou se popisovane oblasti v tabulce
                         areas = tb.SelectFeatures("ENABLED=true")
@@ -1080,28 +1080,28 @@ Module sellaTiaObvebexLongitudinalSection
     ''' <param name="usek">kanalizacni usek</param>
     ''' <returns></returns>
     ''' <remarks>V seznamu nejsou duplicitní body, nehlásí chybu</remarks>
-    Private Function GetPipeIntersectionPointsWithAreaTable(ByRef list_of_areas As List(Of IFeature), ByVal usek As IFeature) As List(Of sellaTiaPoint)
+    Private Function GetPipeIntersectionPointsWithAreaTable(ByRef list_of_areas As List(Of IFeature), ByVal usek As IFeature) As List(Of unEdPoint)
         ' Returns Nothing when no polygon crosses the pipe. Polygons with fewer than three
         ' vertices are skipped.
-        Dim pipe_intersection_points As List(Of sellaTiaPoint) = Nothing
+        Dim pipe_intersection_points As List(Of unEdPoint) = Nothing
 
-        Dim pipe_vertexes As List(Of sellaTiaPoint) = usek.GraphicObject.Vertexes
-        Dim polygon As List(Of sellaTiaPoint) = Nothing
-        Dim intersection_list As List(Of sellaTiaPoint) = Nothing
+        Dim pipe_vertexes As List(Of unEdPoint) = usek.GraphicObject.Vertexes
+        Dim polygon As List(Of unEdPoint) = Nothing
+        Dim intersection_list As List(Of unEdPoint) = Nothing
         Dim param_list As List(Of Double) = Nothing
         For i As Int32 = 0 To list_of_areas.Count - 1
             If list_of_areas(i) IsNot Nothing AndAlso list_of_areas(i).GraphicObject.Vertexes.Count > 2 Then
                 polygon = list_of_areas(i).GraphicObject.Vertexes
                 ' Adds the last point at the end of the polygon list
                 If PointToPointDistance(polygon(0), polygon(polygon.Count - 1), False) > 0.1 Then
-                    polygon.Add(New sellaTiaPoint(polygon(0)))
+                    polygon.Add(New unEdPoint(polygon(0)))
                 End If
 
                 Call IntersectionOfTwoPolylines(usek.GraphicObject.Vertexes, polygon, intersection_list, param_list, True, True)
 
                 If intersection_list IsNot Nothing AndAlso intersection_list.Count > 0 Then
                     If pipe_intersection_points Is Nothing Then
-                        pipe_intersection_points = New List(Of sellaTiaPoint)
+                        pipe_intersection_points = New List(Of unEdPoint)
                     End If
 
                     ' The first non-empty result is taken whole. Later results are checked point
@@ -1141,7 +1141,7 @@ Module sellaTiaObvebexLongitudinalSection
     ''' <param name="pt">bod nad kterym se hleda hodnota</param>
     ''' <returns></returns>
     ''' <remarks>Vraci hodnotu prvního vyhovujícího bodu polygonu</remarks>
-    Private Function GetPointValueInAreaTable(ByRef list_of_areas As List(Of IFeature), ByVal pt As sellaTiaPoint, ByVal str_attribute As String) As String
+    Private Function GetPointValueInAreaTable(ByRef list_of_areas As List(Of IFeature), ByVal pt As unEdPoint, ByVal str_attribute As String) As String
         ' The first polygon in list order that contains the point and has a non-null value wins,
         ' so overlaps are resolved by that order. Returns an empty string when none matches.
         For i As Int32 = 0 To list_of_areas.Count - 1
@@ -1423,7 +1423,7 @@ Module sellaTiaObvebexLongitudinalSection
         If ListOfUsek IsNot Nothing AndAlso ListOfUsek.Count > 0 Then
             Dim plugin_dem As IPlugin = sellaTiaObvebexMain.sellaTiaService.GetPlugIn("sellaTia.DMT.dll")
             If plugin_dem IsNot Nothing AndAlso plugin_dem.RunFunction("is_dem") Then
-                Dim terrain_points As New List(Of sellaTiaPoint)
+                Dim terrain_points As New List(Of unEdPoint)
                 Dim node_counter As Int32 = 0
                 For i As Int32 = 0 To ListOfUsek.Count - 1
                     ' Breaks are queried per polyline segment, so bends of the pipe are followed
@@ -1451,7 +1451,7 @@ Module sellaTiaObvebexLongitudinalSection
     ''' </summary>
     ''' <param name="sellaTiaLP">LongProfile object</param>
     ''' <remarks></remarks>
-    Private Sub AddTerrainNodesToLongProfile(ByRef sellaTiaLP As sellaTiaLongProfile, ByVal list_of_points As List(Of sellaTiaPoint), ByVal index As Integer)
+    Private Sub AddTerrainNodesToLongProfile(ByRef sellaTiaLP As sellaTiaLongProfile, ByVal list_of_points As List(Of unEdPoint), ByVal index As Integer)
         ' index is passed ByVal, so the caller advances its own counter. Example: counter 5 with
         ' three points gives T5, T6 and T7, and the caller moves on to 8.
         For i As Integer = 0 To list_of_points.Count - 1
@@ -1467,7 +1467,7 @@ Module sellaTiaObvebexLongitudinalSection
     ''' </summary>
     Private Structure strDistanceOfPoint
         Public distance As Double
-        Public pt As sellaTiaPoint
+        Public pt As unEdPoint
     End Structure
 
 End Module

@@ -75,8 +75,8 @@ Module sellaTiaObvebexMain
     ''' objFactory must already be set by CreateInstanceOfSellaTiaService. The single point is
     ''' wrapped in a list because the factory takes a vertex list.
     ''' </summary>
-    Friend Function CreateNewPointFeature(ByVal index As Integer, ByVal strSellaTiaID As String, ByVal pt As sellaTiaPoint) As IFeature
-        Dim ptlist As New List(Of sellaTiaPoint)
+    Friend Function CreateNewPointFeature(ByVal index As Integer, ByVal strSellaTiaID As String, ByVal pt As unEdPoint) As IFeature
+        Dim ptlist As New List(Of unEdPoint)
         ptlist.Add(pt)
         Dim go As IGraphicObject = objFactory.GetNewGraphicObject(enumGraphicObjectType.Point, ptlist)
         Dim gos As IGraphicObjectStyle = objFactory.GetNewGraphicObjectStyle(enumGraphicObjectType.Point)
@@ -85,9 +85,9 @@ Module sellaTiaObvebexMain
         Return nf
     End Function
 
-    Friend Function CreateNewEdgeFeature(ByVal index As Integer, ByVal strSellaTiaID As String, ByVal pt_list As List(Of sellaTiaPoint)) As IFeature
-        Dim go As IGraphicObject = objFactory.GetNewGraphicObject(enumGraphicObjectType.EdgeUndirected, pt_list)
-        Dim gos As IGraphicObjectStyle = objFactory.GetNewGraphicObjectStyle(enumGraphicObjectType.EdgeUndirected)
+    Friend Function CreateNewEdgeFeature(ByVal index As Integer, ByVal strSellaTiaID As String, ByVal pt_list As List(Of unEdPoint)) As IFeature
+        Dim go As IGraphicObject = objFactory.GetNewGraphicObject(enumGraphicObjectType.UsekObjekt, pt_list)
+        Dim gos As IGraphicObjectStyle = objFactory.GetNewGraphicObjectStyle(enumGraphicObjectType.UsekObjekt)
         Dim nf As IFeature = objFactory.GetNewFeature(go, index, strSellaTiaID)
         nf.Style = gos
         Return nf
@@ -310,10 +310,10 @@ Module sellaTiaObvebexMain
     ''' Builds a new list with a new sellaTiaPoint from each source point. The splitting code
     ''' edits this list while the feature gets new vertexes.
     ''' </summary>
-    Friend Function GetHardCopyOfListOfVertexes(ByVal source_list As List(Of sellaTiaPoint)) As List(Of sellaTiaPoint)
-        Dim l As New List(Of sellaTiaPoint)
+    Friend Function GetHardCopyOfListOfVertexes(ByVal source_list As List(Of unEdPoint)) As List(Of unEdPoint)
+        Dim l As New List(Of unEdPoint)
         For i As Integer = 0 To source_list.Count - 1
-            l.Add(New sellaTiaPoint(source_list.Item(i)))
+            l.Add(New unEdPoint(source_list.Item(i)))
         Next 'i
         Return l
     End Function
@@ -726,17 +726,17 @@ Module sellaTiaObvebexMain
                 ' rest with its start moved to the new node. After the loop, usek is the most
                 ' downstream piece.
                 For counter As Integer = 1 To no_cut_of_last
-                    Dim copy_list As List(Of sellaTiaPoint) = sellaTiaObvebexMain.GetHardCopyOfListOfVertexes(usek.GraphicObject.Vertexes)
+                    Dim copy_list As List(Of unEdPoint) = sellaTiaObvebexMain.GetHardCopyOfListOfVertexes(usek.GraphicObject.Vertexes)
                     Dim existing_upstream_node As IFeature = sellaTiaObvebexAttributes.GetPipeUpstreamNode(usek)
 
                     Dim index As Integer = -1
-                    Dim new_node_point As sellaTiaPoint = sellaTiaObvebexMath.PointOnPolylineFromDistance(copy_list, distance, index, False)
+                    Dim new_node_point As unEdPoint = sellaTiaObvebexMath.PointOnPolylineFromDistance(copy_list, distance, index, False)
 
-                    Dim usek_A As New List(Of sellaTiaPoint)
-                    Dim usek_B As New List(Of sellaTiaPoint)
+                    Dim usek_A As New List(Of unEdPoint)
+                    Dim usek_B As New List(Of unEdPoint)
                     sellaTiaObvebexMath.DivideListOfVertexesIntoTwo(copy_list, new_node_point, usek_A, usek_B)
 
-                    Dim new_node_list As New List(Of sellaTiaPoint)
+                    Dim new_node_list As New List(Of unEdPoint)
                     new_node_list.Add(new_node_point)
                     Dim go As IGraphicObject = objFactory.GetNewGraphicObject(enumGraphicObjectType.Point, new_node_list)
                     Dim new_node As IFeature = objFactory.GetNewFeature(go)
@@ -750,7 +750,7 @@ Module sellaTiaObvebexMain
                     new_node.Copy(existing_upstream_node)
                     sellaTiaObvebexMath.SetValueOfGraphicObjectVertexes(new_node_list, new_node, True)
 
-                    Dim new_usek_go As IGraphicObject = objFactory.GetNewGraphicObject(enumGraphicObjectType.EdgeUndirected, usek_A)
+                    Dim new_usek_go As IGraphicObject = objFactory.GetNewGraphicObject(enumGraphicObjectType.UsekObjekt, usek_A)
                     Dim new_usek As IFeature = objFactory.GetNewFeature(new_usek_go)
                     tableUsek.FeatureAdd(new_usek)
                     If new_usek Is Nothing Then Continue For
@@ -801,7 +801,7 @@ Module sellaTiaObvebexMain
         Try
             Dim upstream_node As IFeature = Nothing
             Dim downstream_node As IFeature = Nothing
-            Dim copy_list As List(Of sellaTiaPoint) = Nothing
+            Dim copy_list As List(Of unEdPoint) = Nothing
             Dim index As Integer = 0
             Dim index_node As Integer = 0
             ' A node counts as lying in a vertex when its first vertex is less than 0.01 away
@@ -866,7 +866,7 @@ Module sellaTiaObvebexMain
         End Try
     End Sub
 
-    Private Function GetFirstIndexOfVertexNearNode(ByVal ListOfVertexes As List(Of sellaTiaPoint), ByVal ListOfNodes As List(Of IFeature), ByVal delta As Single, ByRef node As IFeature) As Integer
+    Private Function GetFirstIndexOfVertexNearNode(ByVal ListOfVertexes As List(Of unEdPoint), ByVal ListOfNodes As List(Of IFeature), ByVal delta As Single, ByRef node As IFeature) As Integer
         Dim index_of_vertex_w_node_or_pipe As Integer = -1
         Dim index_of_node As Integer = 0
         ' The first and last vertex are skipped because they are the pipe's existing end
@@ -882,7 +882,7 @@ Module sellaTiaObvebexMain
         Return index_of_vertex_w_node_or_pipe
     End Function
 
-    Private Function GetIndexOfNodeNearVertex(ByVal vertex As sellaTiaPoint, ByVal ListOfNodes As List(Of IFeature), ByVal delta As Single) As Integer
+    Private Function GetIndexOfNodeNearVertex(ByVal vertex As unEdPoint, ByVal ListOfNodes As List(Of IFeature), ByVal delta As Single) As Integer
         Dim index_of_node As Integer = -1
         For i As Integer = 0 To ListOfNodes.Count - 1
             ' The first node within delta wins, even if a later node lies closer. Only each
@@ -895,7 +895,7 @@ Module sellaTiaObvebexMain
         Return index_of_node
     End Function
 
-    Private Function GetFirsIndexOfVertexWithMinDistanceToNeigbours(ByVal ListOfVertexes As List(Of sellaTiaPoint), ByVal min_vertexes_distance As Single) As Integer
+    Private Function GetFirsIndexOfVertexWithMinDistanceToNeigbours(ByVal ListOfVertexes As List(Of unEdPoint), ByVal min_vertexes_distance As Single) As Integer
         Dim index_of_vertex As Integer = -1
         ' A vertex qualifies if either neighbour is farther than min_vertexes_distance.
         ' Example: vertexes at chainage 0, 0.2 and 5 with a minimum of 1 make vertex 1 qualify
@@ -913,8 +913,8 @@ Module sellaTiaObvebexMain
         Return index_of_vertex
     End Function
 
-    Private Function CreateNewNodeInVertex(ByVal vertex As sellaTiaPoint, ByVal node_to_copy As IFeature) As IFeature
-        Dim vertexes As New List(Of sellaTiaPoint)
+    Private Function CreateNewNodeInVertex(ByVal vertex As unEdPoint, ByVal node_to_copy As IFeature) As IFeature
+        Dim vertexes As New List(Of unEdPoint)
         vertexes.Add(vertex)
         Dim new_node_go As IGraphicObject = objFactory.GetNewGraphicObject(enumGraphicObjectType.Point, vertexes)
         Dim new_node As IFeature = objFactory.GetNewFeature(new_node_go)
@@ -938,11 +938,11 @@ Module sellaTiaObvebexMain
     End Function
 
     Private Sub Internal_CutPipeByExistingNodeInVertexe(ByRef usek As IFeature, ByRef sTableUsek As IFeatureTable, _
-                                                 ByVal ListOfVertexes As List(Of sellaTiaPoint), ByVal vertex_index As Integer, _
+                                                 ByVal ListOfVertexes As List(Of unEdPoint), ByVal vertex_index As Integer, _
                                                  ByVal upstream_node As IFeature, ByVal downstream_node As IFeature, _
                                                  ByVal boolDownstreamNodeIsNew As Boolean)
-        Dim usek_up As New List(Of sellaTiaPoint)
-        Dim usek_down As New List(Of sellaTiaPoint)
+        Dim usek_up As New List(Of unEdPoint)
+        Dim usek_down As New List(Of unEdPoint)
         ' The vertex at vertex_index goes into both halves, so the two pipes meet exactly at
         ' the node.
         For i As Integer = 0 To ListOfVertexes.Count - 1
@@ -955,7 +955,7 @@ Module sellaTiaObvebexMain
                 usek_down.Add(ListOfVertexes.Item(i))
             End If
         Next 'i
-        Dim go_up_usek As IGraphicObject = objFactory.GetNewGraphicObject(enumGraphicObjectType.EdgeUndirected, usek_up)
+        Dim go_up_usek As IGraphicObject = objFactory.GetNewGraphicObject(enumGraphicObjectType.UsekObjekt, usek_up)
         Dim up_usek As IFeature = objFactory.GetNewFeature(go_up_usek)
         sTableUsek.FeatureAdd(up_usek)
         If up_usek IsNot Nothing Then
@@ -1498,7 +1498,7 @@ Module sellaTiaObvebexMain
                 Dim vrstva_features As List(Of IFeature) = Nothing
                 ' Layers of source type LAYER use all their features. Other tables use only
                 ' features with ENABLED=True.
-                If sellaTiaService.Table(crossing_table.vrstva).DataSourceType = enumDataSourceType.LAYER Then
+                If sellaTiaService.Table(crossing_table.vrstva).DataSourceType = enumDataSourceType.dstNone Then
                     vrstva_features = sellaTiaService.Table(crossing_table.vrstva).Features
                 Else
                     vrstva_features = sellaTiaService.Table(crossing_table.vrstva).SelectFeatures("ENABLED=True")
@@ -1508,9 +1508,9 @@ Module sellaTiaObvebexMain
                     Dim cps As New structCrossingPoint
                     Dim i_max As Integer = ListOfSystemLineFeatures.Count - 1
                     Dim j_max As Integer = vrstva_features.Count - 1
-                    Dim sv_list_vertexes_first_set As List(Of sellaTiaPoint) = Nothing
-                    Dim sv_list_vertexes_second_set As List(Of sellaTiaPoint) = Nothing
-                    Dim list_of_intersection_vertexes As List(Of sellaTiaPoint) = Nothing
+                    Dim sv_list_vertexes_first_set As List(Of unEdPoint) = Nothing
+                    Dim sv_list_vertexes_second_set As List(Of unEdPoint) = Nothing
+                    Dim list_of_intersection_vertexes As List(Of unEdPoint) = Nothing
                     Dim list_of_distance_of_vertexes As List(Of Double) = Nothing
                     Dim bottom_level_spad_of_pipe As Double = 0.0
                     Dim bottom_level_invert_of_pipe As Double = 0.0
@@ -1527,7 +1527,7 @@ Module sellaTiaObvebexMain
                                 For k As Integer = 0 To list_of_intersection_vertexes.Count - 1
                                     cps.table = crossing_table.vrstva
                                     cps.sellatia_id = vrstva_features.Item(j).sellaTiaID
-                                    cps.point = New sellaTiaPoint(list_of_intersection_vertexes.Item(k).X, list_of_intersection_vertexes.Item(k).Y, list_of_intersection_vertexes.Item(k).Z)
+                                    cps.point = New unEdPoint(list_of_intersection_vertexes.Item(k).X, list_of_intersection_vertexes.Item(k).Y, list_of_intersection_vertexes.Item(k).Z)
 
                                     ' For utility layers the Z is taken from the terrain
                                     ' levels of the sewer pipe's end nodes, and the
@@ -1602,9 +1602,9 @@ Module sellaTiaObvebexMain
             Dim i_max As Integer = ListOfSewerLines_FirstSet.Count - 1
             Dim j_max As Integer = ListOfSewerLines_SecondSet.Count - 1
             Dim net_type_index As Integer = 0
-            Dim sv_list_vertexes_first_set As List(Of sellaTiaPoint) = Nothing
-            Dim sv_list_vertexes_second_set As List(Of sellaTiaPoint) = Nothing
-            Dim list_of_intersection_vertexes As List(Of sellaTiaPoint) = Nothing
+            Dim sv_list_vertexes_first_set As List(Of unEdPoint) = Nothing
+            Dim sv_list_vertexes_second_set As List(Of unEdPoint) = Nothing
+            Dim list_of_intersection_vertexes As List(Of unEdPoint) = Nothing
             Dim list_of_distance_of_vertexes As List(Of Double) = Nothing
             Dim bottom_level_spad_of_pipe As Double = 0.0
             Dim bottom_level_invert_of_pipe As Double = 0.0
@@ -1625,7 +1625,7 @@ Module sellaTiaObvebexMain
                             For k As Integer = 0 To list_of_intersection_vertexes.Count - 1
                                 xp.table = ListOfSewerLines_SecondSet.Item(j).Parent.Name
                                 xp.sellatia_id = ListOfSewerLines_SecondSet.Item(j).sellaTiaID
-                                xp.point = New sellaTiaPoint(list_of_intersection_vertexes.Item(k).X, list_of_intersection_vertexes.Item(k).Y, list_of_intersection_vertexes.Item(k).Z)
+                                xp.point = New unEdPoint(list_of_intersection_vertexes.Item(k).X, list_of_intersection_vertexes.Item(k).Y, list_of_intersection_vertexes.Item(k).Z)
 
                                 ' Here the Z comes from the crossed pipe's own upstream and
                                 ' downstream levels, not from its nodes. No depth is
@@ -1729,9 +1729,9 @@ Module sellaTiaObvebexMain
             Dim xp As New structCrossingPoint
             Dim i_max As Integer = ListOfSewerLines.Count - 1
             Dim j_max As Integer = ListOfWaterLines.Count - 1
-            Dim sv_list_vertexes_first_set As List(Of sellaTiaPoint) = Nothing
-            Dim sv_list_vertexes_second_set As List(Of sellaTiaPoint) = Nothing
-            Dim list_of_intersection_vertexes As List(Of sellaTiaPoint) = Nothing
+            Dim sv_list_vertexes_first_set As List(Of unEdPoint) = Nothing
+            Dim sv_list_vertexes_second_set As List(Of unEdPoint) = Nothing
+            Dim list_of_intersection_vertexes As List(Of unEdPoint) = Nothing
             Dim list_of_distance_of_vertexes As List(Of Double) = Nothing
             Dim bottom_level_spad_of_pipe As Double = 0.0
             Dim bottom_level_invert_of_pipe As Double = 0.0
@@ -1749,7 +1749,7 @@ Module sellaTiaObvebexMain
                         For k As Integer = 0 To list_of_intersection_vertexes.Count - 1
                             xp.table = ListOfWaterLines.Item(j).Parent.Name
                             xp.sellatia_id = ListOfWaterLines.Item(j).sellaTiaID
-                            xp.point = New sellaTiaPoint(list_of_intersection_vertexes.Item(k).X, list_of_intersection_vertexes.Item(k).Y, list_of_intersection_vertexes.Item(k).Z)
+                            xp.point = New unEdPoint(list_of_intersection_vertexes.Item(k).X, list_of_intersection_vertexes.Item(k).Y, list_of_intersection_vertexes.Item(k).Z)
 
                             ' Water line levels come from the invert levels of their end
                             ' nodes, not from the pipe record.
@@ -2082,7 +2082,7 @@ Module sellaTiaObvebexMain
     Friend Structure structCrossingPoint
         Dim table As String
         Dim sellatia_id As String
-        Dim point As sellaTiaPoint
+        Dim point As unEdPoint
         Dim system_feature_table As String
         Dim system_feature_sellatia_id As String
         Dim system_feature_distance As Single

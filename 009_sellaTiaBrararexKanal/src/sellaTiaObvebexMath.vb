@@ -13,7 +13,7 @@ Module sellaTiaObvebexMath
     ''' 2D distance unless get_3d_distance; even then a Z difference of 0.001 or less is ignored.
     ''' Example: (0,0,0) to (3,4,2) gives 5 in 2D and about 5.385 in 3D.
     ''' </summary>
-    Friend Function PointToPointDistance(ByVal p1 As sellaTiaPoint, ByVal p2 As sellaTiaPoint, _
+    Friend Function PointToPointDistance(ByVal p1 As unEdPoint, ByVal p2 As unEdPoint, _
                                      Optional ByVal get_3d_distance As Boolean = False) As Double
         Dim Result As Double = 0
         Dim dwz As Double = 0
@@ -35,7 +35,7 @@ Module sellaTiaObvebexMath
         Return Result
     End Function
 
-    Friend Function LengthOfPolyline(ByVal ListOfPoints As List(Of sellaTiaPoint)) As Double
+    Friend Function LengthOfPolyline(ByVal ListOfPoints As List(Of unEdPoint)) As Double
         Dim Result As Double
         Try
             Result = LengthOfPolyline(ListOfPoints, 0, ListOfPoints.Count - 1)
@@ -50,7 +50,7 @@ Module sellaTiaObvebexMath
     ''' Sum of 2D segment lengths from start_index to end_index; 0 unless 0 &lt;= start_index &lt;
     ''' end_index &lt; Count.
     ''' </summary>
-    Friend Function LengthOfPolyline(ByVal ListOfPoints As List(Of sellaTiaPoint), ByVal start_index As Integer, ByVal end_index As Integer) As Double
+    Friend Function LengthOfPolyline(ByVal ListOfPoints As List(Of unEdPoint), ByVal start_index As Integer, ByVal end_index As Integer) As Double
         Dim Result As Double = 0
         Dim dxy As Double = 0
         Try
@@ -75,7 +75,7 @@ Module sellaTiaObvebexMath
     ''' last Z) / total 2D length, positive when falling. Example: Z 10, 9, 7 over two segments of
     ''' 100 gives 3 / 200 = 0.015. A zero-length segment adds no drop even if its Z values differ.
     ''' </summary>
-    Friend Function SlopeOfPolyline(ByVal ListOfPoints As List(Of sellaTiaPoint)) As Double
+    Friend Function SlopeOfPolyline(ByVal ListOfPoints As List(Of unEdPoint)) As Double
         Dim Result As Double = 0
         Try
             If ListOfPoints.Count > 1 Then
@@ -113,8 +113,8 @@ Module sellaTiaObvebexMath
     ''' (1,0), pb (0,0), pc (0,1) gives 90. If pb coincides with pa or pc the result is NaN, not an
     ''' exception.
     ''' </summary>
-    Friend Function GetAngleBetweenThreePoints(ByVal pa As sellaTiaPoint, ByVal pb As sellaTiaPoint, _
-                                               ByVal pc As sellaTiaPoint) As Double
+    Friend Function GetAngleBetweenThreePoints(ByVal pa As unEdPoint, ByVal pb As unEdPoint, _
+                                               ByVal pc As unEdPoint) As Double
         Dim Result As Double = 0
         Try
             Dim ab As Double = Math.Sqrt((pa.X - pb.X) ^ 2 + (pa.Y - pb.Y) ^ 2)
@@ -133,9 +133,9 @@ Module sellaTiaObvebexMath
     ''' ang_ab + 180. Examples: a (0,0), b (1,0), c (2,0) gives 180; c (1,1) gives 270; c (1,-1)
     ''' gives 90.
     ''' </summary>
-    Friend Function GetAngleBetweenThreePoints_Oriented(ByVal pa As sellaTiaPoint,
-                                                        ByVal pb As sellaTiaPoint, _
-                                                        ByVal pc As sellaTiaPoint) As Double
+    Friend Function GetAngleBetweenThreePoints_Oriented(ByVal pa As unEdPoint,
+                                                        ByVal pb As unEdPoint, _
+                                                        ByVal pc As unEdPoint) As Double
         Dim Result As Double = 0
         Try
             'get angle between ab and o-x
@@ -232,7 +232,7 @@ Module sellaTiaObvebexMath
     ''' <summary>
     ''' StartIndex must be at most Count - 2; the last index fails, is logged and gives 0.
     ''' </summary>
-    Private Function AngleOfLine(ByVal AB As List(Of sellaTiaPoint), ByVal StartIndex As Integer) As Double
+    Private Function AngleOfLine(ByVal AB As List(Of unEdPoint), ByVal StartIndex As Integer) As Double
         Dim Result As Double = 0
         Try
             If StartIndex < AB.Count Then
@@ -252,8 +252,8 @@ Module sellaTiaObvebexMath
     ''' Even-odd ray cast: a ray from pt towards +X crosses the edges an odd number of times only
     ''' when pt is inside. Nothing or fewer than three points give False.
     ''' </summary>
-    Friend Function PointInPolygon(ByVal pol As List(Of sellaTiaPoint),
-                                   ByVal pt As sellaTiaPoint,
+    Friend Function PointInPolygon(ByVal pol As List(Of unEdPoint),
+                                   ByVal pt As unEdPoint,
                                    Optional ByVal including_borders As Boolean = False) As Boolean
         Dim Result As Boolean = False
         Try
@@ -294,7 +294,7 @@ Module sellaTiaObvebexMath
         End Try
         Return Result
     End Function
-    Friend Function IsPointOnPolyline(ByVal pol As List(Of sellaTiaPoint), ByVal pt As sellaTiaPoint) As Boolean
+    Friend Function IsPointOnPolyline(ByVal pol As List(Of unEdPoint), ByVal pt As unEdPoint) As Boolean
         Dim Result As Boolean = False
         Try
             Dim i As Integer = pol.Count - 1
@@ -307,7 +307,7 @@ Module sellaTiaObvebexMath
             Dim d As Double = PointToPointDistance(pol(0), pol(i))
             Dim b As Boolean = False
             If dmin <= d AndAlso d <= dmax Then b = True
-            Dim cp As New sellaTiaPoint
+            Dim cp As New unEdPoint
             For i = 0 To pol.Count - 2
                 d = PointToLineDistance(pol(i), pol(i + 1), pt, cp)
                 If dmin <= d AndAlso d <= dmax Then
@@ -340,8 +340,8 @@ Module sellaTiaObvebexMath
     ''' mean. Zero or one point returns a default point, and a polyline of zero length returns
     ''' Nothing.
     ''' </summary>
-    Friend Function GetCentroidOfPolyline(ByVal sVertexes As List(Of sellaTiaPoint)) As sellaTiaPoint
-        Dim Result As New sellaTiaPoint
+    Friend Function GetCentroidOfPolyline(ByVal sVertexes As List(Of unEdPoint)) As unEdPoint
+        Dim Result As New unEdPoint
         Try
             If sVertexes.Count = 2 Then
                 Result.X = (sVertexes(0).X + sVertexes(1).X) / 2.0D
@@ -364,15 +364,15 @@ Module sellaTiaObvebexMath
     ''' Z is never set on an interpolated point, and when the length reaches the end, the list's own
     ''' last point object is returned.
     ''' </summary>
-    Friend Function PointOnPolylineFromDistance_old(ByVal sVertexes As List(Of sellaTiaPoint),
+    Friend Function PointOnPolylineFromDistance_old(ByVal sVertexes As List(Of unEdPoint),
                                                     ByVal AddressLength As Double,
                                                     ByRef from_vertex_index As Integer,
-                                                    Optional ByVal IsAddressLengthPercentage As Boolean = True) As sellaTiaPoint
+                                                    Optional ByVal IsAddressLengthPercentage As Boolean = True) As unEdPoint
 
-        Dim Result As sellaTiaPoint = Nothing
+        Dim Result As unEdPoint = Nothing
         Try
             If sVertexes.Count > 0 Then
-                Result = New sellaTiaPoint
+                Result = New unEdPoint
                 Dim len As Double = LengthOfPolyline(sVertexes)
                 Dim length As Double = AddressLength
                 If IsAddressLengthPercentage Then length = len * (AddressLength / 100.0D)
@@ -414,15 +414,15 @@ Module sellaTiaObvebexMath
     ''' length-200 line means 50). Always a new point. Negative or too large distances and
     ''' zero-length lines return Nothing with segment_index 0.
     ''' </summary>
-    Friend Function PointOnPolylineFromDistance(ByVal list_of_points As List(Of sellaTiaPoint),
+    Friend Function PointOnPolylineFromDistance(ByVal list_of_points As List(Of unEdPoint),
                                                 ByVal distance As Double, ByRef segment_index As Integer,
-                                                Optional ByVal IsDistanceRelativeAddressInPercents As Boolean = True) As sellaTiaPoint
+                                                Optional ByVal IsDistanceRelativeAddressInPercents As Boolean = True) As unEdPoint
 
         Try
             If list_of_points.Count > 0 AndAlso distance >= 0 Then
                 If distance = 0 Then
                     segment_index = 0
-                    Return New sellaTiaPoint(list_of_points(0).X, list_of_points(0).Y, list_of_points(0).Z)
+                    Return New unEdPoint(list_of_points(0).X, list_of_points(0).Y, list_of_points(0).Z)
                 End If
                 Dim line_length As Double = LengthOfPolyline(list_of_points)
                 If IsDistanceRelativeAddressInPercents Then distance *= (line_length / 100.0D)
@@ -432,11 +432,11 @@ Module sellaTiaObvebexMath
                     ' without walking the segments.
                     If line_length - distance < 0.01 Then
                         segment_index = last_index - 1
-                        Return New sellaTiaPoint(list_of_points(last_index).X, list_of_points(last_index).Y, list_of_points(last_index).Z)
+                        Return New unEdPoint(list_of_points(last_index).X, list_of_points(last_index).Y, list_of_points(last_index).Z)
                     End If
                     last_index -= 1
                     Dim rest_distance As Double = distance
-                    Dim pt As sellaTiaPoint = Nothing
+                    Dim pt As unEdPoint = Nothing
                     Dim dd As Double = 0
                     ' Each segment either holds the point or is subtracted from rest_distance.
                     ' Example: (0,0), (100,0), (100,50) at 90 percent: 135 passes segment 0, and
@@ -464,14 +464,14 @@ Module sellaTiaObvebexMath
     ''' Z is interpolated over the 2D length. Example: (0,0,10) to (3,4,20) at 2.5 gives (1.5, 2,
     ''' 15). Nothing when distance is outside 0..length or the segment has no 2D length.
     ''' </summary>
-    Private Function PointOnLineSegmentByDistance(ByVal start_point As sellaTiaPoint,
-                                          ByVal end_point As sellaTiaPoint,
-                                          ByVal distance As Double) As sellaTiaPoint
+    Private Function PointOnLineSegmentByDistance(ByVal start_point As unEdPoint,
+                                          ByVal end_point As unEdPoint,
+                                          ByVal distance As Double) As unEdPoint
         Try
             Dim line_length As Double = PointToPointDistance(start_point, end_point)
             If line_length > 0 AndAlso distance >= 0 AndAlso line_length >= distance Then
-                If distance = 0 Then Return New sellaTiaPoint(start_point.X, start_point.Y, start_point.Z)
-                If distance = line_length Then Return New sellaTiaPoint(end_point.X, end_point.Y, end_point.Z)
+                If distance = 0 Then Return New unEdPoint(start_point.X, start_point.Y, start_point.Z)
+                If distance = line_length Then Return New unEdPoint(end_point.X, end_point.Y, end_point.Z)
                 'so line must be divided into two parts
                 Dim dx As Double = end_point.X - start_point.X
                 Dim dy As Double = end_point.Y - start_point.Y
@@ -482,7 +482,7 @@ Module sellaTiaObvebexMath
                 Dim new_x As Double = start_point.X + cos * distance
                 Dim new_y As Double = start_point.Y + sin * distance
                 Dim new_z As Double = start_point.Z + sin_z * distance
-                Return New sellaTiaPoint(new_x, new_y, new_z)
+                Return New unEdPoint(new_x, new_y, new_z)
             End If
         Catch ex As Exception
             GlobalWriteError("sellaTiaObvebexMath:PointOnLineSegmentByDistance", ex, "")
@@ -500,10 +500,10 @@ Module sellaTiaObvebexMath
     ''' rest, index being the nearest segment. Example: A, B, C, D with nearest segment B-C give V0
     ''' = A, B, S and V1 = S, C, D.
     ''' </summary>
-    Friend Sub DivideListOfVertexesIntoTwo(ByVal sVertexesToDivide As List(Of sellaTiaPoint), _
-                                           ByRef sVertex As sellaTiaPoint, _
-                                           ByRef V0 As List(Of sellaTiaPoint), _
-                                           ByRef V1 As List(Of sellaTiaPoint))
+    Friend Sub DivideListOfVertexesIntoTwo(ByVal sVertexesToDivide As List(Of unEdPoint), _
+                                           ByRef sVertex As unEdPoint, _
+                                           ByRef V0 As List(Of unEdPoint), _
+                                           ByRef V1 As List(Of unEdPoint))
         Try
             Dim min As Double = -1
             Dim d As Double = 0
@@ -543,18 +543,18 @@ Module sellaTiaObvebexMath
                     sVertex.Y = cp_min.Y / 100.0D
                     ' V0_ holds index + 1 vertices plus the split point; V1_ holds the split point
                     ' in slot 0, which is why i1 starts at 1.
-                    Dim V0_ As sellaTiaPoint() = New sellaTiaPoint(index + 1) {}
-                    Dim V1_ As sellaTiaPoint() = New sellaTiaPoint(sVertexesToDivide.Count - index - 1) {}
+                    Dim V0_ As unEdPoint() = New unEdPoint(index + 1) {}
+                    Dim V1_ As unEdPoint() = New unEdPoint(sVertexesToDivide.Count - index - 1) {}
                     Dim i0 As Integer = 0
                     Dim i1 As Integer = 1
-                    V0_(index + 1) = New sellaTiaPoint(sVertex)
-                    V1_(0) = New sellaTiaPoint(sVertex)
+                    V0_(index + 1) = New unEdPoint(sVertex)
+                    V1_(0) = New unEdPoint(sVertex)
                     For i As Integer = 0 To sVertexesToDivide.Count - 1
                         If i <= index Then
-                            V0_(i0) = New sellaTiaPoint(sVertexesToDivide.Item(i))
+                            V0_(i0) = New unEdPoint(sVertexesToDivide.Item(i))
                             i0 = i0 + 1
                         Else
-                            V1_(i1) = New sellaTiaPoint(sVertexesToDivide.Item(i))
+                            V1_(i1) = New unEdPoint(sVertexesToDivide.Item(i))
                             i1 = i1 + 1
                         End If
                     Next
@@ -573,7 +573,7 @@ Module sellaTiaObvebexMath
 #End Region
 
 #Region "IFeature, GraphicObject, SetValueOfGraphicObjectVertexes"
-    Friend Sub SetValueOfGraphicObjectVertexes(ByVal v As List(Of sellaTiaPoint), ByRef f As IFeature, _
+    Friend Sub SetValueOfGraphicObjectVertexes(ByVal v As List(Of unEdPoint), ByRef f As IFeature, _
                                                Optional ByVal refresh_extend As Boolean = False)
         Try
             Dim go As IGraphicObject = f.GraphicObject
@@ -596,15 +596,15 @@ Module sellaTiaObvebexMath
     ''' (100,50), AddressLength 150, i.e. 75 percent. Fewer than two points give -1 and leave the
     ''' ByRef values unchanged. Exceptions are not caught here.
     ''' </summary>
-    Friend Function PointToPolylineDistance(ByVal sVertexes As List(Of sellaTiaPoint), _
-                                            ByVal PointFrom As sellaTiaPoint,
-                                            ByRef PointOn As sellaTiaPoint, ByRef AddressLength As Double, _
+    Friend Function PointToPolylineDistance(ByVal sVertexes As List(Of unEdPoint), _
+                                            ByVal PointFrom As unEdPoint,
+                                            ByRef PointOn As unEdPoint, ByRef AddressLength As Double, _
                                             Optional ByVal IsAddressLengthPercentage As Boolean = True) As Double
         Dim Result As Double = -1
         Dim n As Integer = sVertexes.Count
         If n > 0 Then
-            Dim cp As New sellaTiaPoint
-            Dim cp_ab_min As New sellaTiaPoint
+            Dim cp As New unEdPoint
+            Dim cp_ab_min As New unEdPoint
             Dim d As Double = 0
             n = n - 2
             Dim index As Integer = -1
@@ -619,7 +619,7 @@ Module sellaTiaObvebexMath
             Next
             If index > -1 Then
                 If PointOn Is Nothing Then
-                    PointOn = New sellaTiaPoint(cp_ab_min)
+                    PointOn = New unEdPoint(cp_ab_min)
                 Else
                     PointOn.Copy(cp_ab_min)
                 End If
@@ -642,8 +642,8 @@ Module sellaTiaObvebexMath
     ''' <summary>
     ''' start_index must be at most Count - 2.
     ''' </summary>
-    Friend Function PointToLineDistance(ByVal AB As List(Of sellaTiaPoint), ByVal start_index As Integer, _
-                                        ByVal PP As sellaTiaPoint, ByRef cp As sellaTiaPoint) As Double
+    Friend Function PointToLineDistance(ByVal AB As List(Of unEdPoint), ByVal start_index As Integer, _
+                                        ByVal PP As unEdPoint, ByRef cp As unEdPoint) As Double
         Return PointToLineDistance(AB(start_index), AB(start_index + 1), PP, cp)
     End Function
 
@@ -651,9 +651,9 @@ Module sellaTiaObvebexMath
     ''' cp receives the nearest point, X and Y only; cp.Z is never written. cp must be an existing
     ''' instance, since its members are assigned; Nothing fails and yields -1000.
     ''' </summary>
-    Friend Function PointToLineDistance(ByVal start_point As sellaTiaPoint,
-                                        ByVal end_point As sellaTiaPoint,
-                                        ByVal PP As sellaTiaPoint, ByRef cp As sellaTiaPoint) As Double
+    Friend Function PointToLineDistance(ByVal start_point As unEdPoint,
+                                        ByVal end_point As unEdPoint,
+                                        ByVal PP As unEdPoint, ByRef cp As unEdPoint) As Double
         ' Sign convention: a positive result is the perpendicular distance to a foot inside the
         ' segment, a negative result is minus the distance to the nearer end vertex, and -1000
         ' means an exception was logged. Callers wanting a plain distance take Math.Abs, and
@@ -888,7 +888,7 @@ Module sellaTiaObvebexMath
     ''' up. Example: (0,0), (2,0), (2,2), (0,2) gives (4 + 4) / 2 = 4. A repeated closing vertex
     ''' adds a zero-area triangle; fewer than three points give 0.
     ''' </summary>
-    Friend Function AreaOfPolygon(ByVal sPoints As List(Of sellaTiaPoint)) As Double
+    Friend Function AreaOfPolygon(ByVal sPoints As List(Of unEdPoint)) As Double
         Dim Result As Double = 0
         Dim a As Double = 0
         For i As Integer = 1 To sPoints.Count - 2
@@ -901,7 +901,7 @@ Module sellaTiaObvebexMath
     ''' <summary>
     ''' Twice the signed area of triangle abc.
     ''' </summary>
-    Private Function Area2(ByVal a As sellaTiaPoint, ByVal b As sellaTiaPoint, ByVal c As sellaTiaPoint) As Double
+    Private Function Area2(ByVal a As unEdPoint, ByVal b As unEdPoint, ByVal c As unEdPoint) As Double
         Return (b.X - a.X) * (c.Y - a.Y) - (c.X - a.X) * (b.Y - a.Y)
     End Function
 #End Region
@@ -912,12 +912,12 @@ Module sellaTiaObvebexMath
     ''' Area centroid if inside the vertices' bounding box, otherwise the vertex mean, where a
     ''' repeated closing vertex counts twice. Z is never set.
     ''' </summary>
-    Friend Function GetCentroidOfPolygon(ByVal sPoints As List(Of sellaTiaPoint)) As sellaTiaPoint
-        Dim Result As New sellaTiaPoint
+    Friend Function GetCentroidOfPolygon(ByVal sPoints As List(Of unEdPoint)) As unEdPoint
+        Dim Result As New unEdPoint
         Try
             Dim xred, yred As Double 'min max dimension of polygon
             Dim xmax, ymax As Double 'min max dimension of polygon
-            Dim CG As New sellaTiaPoint 'Center of gravity
+            Dim CG As New unEdPoint 'Center of gravity
             FindCG(sPoints.Count, sPoints, CG)
             xred = sPoints.Item(0).X
             yred = sPoints.Item(0).Y
@@ -948,10 +948,10 @@ Module sellaTiaObvebexMath
         Return Result
     End Function
 
-    Private Sub FindCG(ByVal n As Long, ByVal sPoints As List(Of sellaTiaPoint), ByRef CG As sellaTiaPoint)
+    Private Sub FindCG(ByVal n As Long, ByVal sPoints As List(Of unEdPoint), ByRef CG As unEdPoint)
         Try
             Dim A As Double 'A = area
-            Dim Cp As New sellaTiaPoint
+            Dim Cp As New unEdPoint
             If sPoints.Count > 1000 Then
                 CG.X = sPoints.Item(0).X
                 CG.Y = sPoints.Item(0).Y
@@ -979,7 +979,7 @@ Module sellaTiaObvebexMath
     ''' <summary>
     ''' Returns the vertex sum, three times the centroid; FindCG divides the 3 out.
     ''' </summary>
-    Private Sub Centroid3(ByVal p1 As sellaTiaPoint, ByVal p2 As sellaTiaPoint, ByVal p3 As sellaTiaPoint, ByRef c As sellaTiaPoint)
+    Private Sub Centroid3(ByVal p1 As unEdPoint, ByVal p2 As unEdPoint, ByVal p3 As unEdPoint, ByRef c As unEdPoint)
         c.X = p1.X + p2.X + p3.X
         c.Y = p1.Y + p2.Y + p3.Y
     End Sub
@@ -1011,16 +1011,16 @@ Module sellaTiaObvebexMath
     ''' created or cleared first. Hits follow segment order, are not sorted within a segment, and a
     ''' hit at a shared vertex can appear once per touching segment.
     ''' </summary>
-    Friend Sub IntersectionOfTwoPolylines(ByVal first_list As List(Of sellaTiaPoint),
-                                          ByVal second_list As List(Of sellaTiaPoint),
-                                          ByRef lst_intersect As List(Of sellaTiaPoint),
+    Friend Sub IntersectionOfTwoPolylines(ByVal first_list As List(Of unEdPoint),
+                                          ByVal second_list As List(Of unEdPoint),
+                                          ByRef lst_intersect As List(Of unEdPoint),
                                           ByRef lst_dist As List(Of Double),
                                           Optional ByVal including_start_end_vertexes As Boolean = True,
                                           Optional ByVal is_line_segment As Boolean = True)
         Try
 
             If lst_intersect Is Nothing Then
-                lst_intersect = New List(Of sellaTiaPoint)
+                lst_intersect = New List(Of unEdPoint)
             Else
                 lst_intersect.Clear()
             End If
@@ -1029,7 +1029,7 @@ Module sellaTiaObvebexMath
             Else
                 lst_dist.Clear()
             End If
-            Dim IP As New sellaTiaPoint
+            Dim IP As New unEdPoint
             Dim AddV As Boolean 'add vertex
             Dim dd As Double = 0
             Dim dd2 As Double = 0
@@ -1072,7 +1072,7 @@ Module sellaTiaObvebexMath
                         If AddV Then
                             ' IP is reused for every pair, so each hit is copied out; only X and Y
                             ' come from the intersection.
-                            lst_intersect.Add(New sellaTiaPoint(IP.X, IP.Y, IP.Z))
+                            lst_intersect.Add(New unEdPoint(IP.X, IP.Y, IP.Z))
                             dd2 = PointToPointDistance(first_list(i), IP)
                             lst_dist.Add(dd + dd2)
                         End If
@@ -1087,16 +1087,16 @@ Module sellaTiaObvebexMath
             GlobalWriteError("sellaTiaObvebexMath:IntersectionOfTwoPolylines:List(Of sellaTiaPoint)", ex, "")
         End Try
     End Sub
-    Friend Function IntersectionOfTwoPolylines(ByVal first_list As List(Of sellaTiaPoint),
-                                               ByVal second_list As List(Of sellaTiaPoint)) As List(Of sellaTiaPoint)
-        Dim Result As New List(Of sellaTiaPoint)
+    Friend Function IntersectionOfTwoPolylines(ByVal first_list As List(Of unEdPoint),
+                                               ByVal second_list As List(Of unEdPoint)) As List(Of unEdPoint)
+        Dim Result As New List(Of unEdPoint)
         Try
-            Dim IP As New sellaTiaPoint
+            Dim IP As New unEdPoint
             For i As Integer = 0 To first_list.Count - 2
                 For j As Integer = 0 To second_list.Count - 2
                     If IntersectionOfTwoLines(first_list(i), first_list(i + 1), second_list(j), second_list(j + 1), _
                                               IP, True, True) Then
-                        Result.Add(New sellaTiaPoint(IP.X, IP.Y, IP.Z))
+                        Result.Add(New unEdPoint(IP.X, IP.Y, IP.Z))
                     End If
                 Next
             Next
@@ -1109,9 +1109,9 @@ Module sellaTiaObvebexMath
     ''' <summary>
     ''' Sets only X and Y of intersect_point, only when True; it must be an existing instance.
     ''' </summary>
-    Private Function IntersectionOfTwoLines(ByVal LineA0 As sellaTiaPoint, ByVal LineA1 As sellaTiaPoint,
-                                           ByVal LineB0 As sellaTiaPoint, ByVal LineB1 As sellaTiaPoint, _
-                                           ByRef intersect_point As sellaTiaPoint,
+    Private Function IntersectionOfTwoLines(ByVal LineA0 As unEdPoint, ByVal LineA1 As unEdPoint,
+                                           ByVal LineB0 As unEdPoint, ByVal LineB1 As unEdPoint, _
+                                           ByRef intersect_point As unEdPoint,
                                            Optional ByVal including_vertexes As Boolean = True,
                                        Optional ByVal is_line_segment As Boolean = True) As Boolean
         Dim Result As Boolean = False
@@ -1133,7 +1133,7 @@ Module sellaTiaObvebexMath
     ''' All-zero Z or fewer than two points give False whatever start_z and end_z are; NaN skips
     ''' that end check.
     ''' </summary>
-    Friend Function IsPolyline3D(ByVal pol As List(Of sellaTiaPoint),
+    Friend Function IsPolyline3D(ByVal pol As List(Of unEdPoint),
                                  Optional ByVal start_z As Double = Double.NaN,
                                  Optional ByVal end_z As Double = Double.NaN) As Boolean
         Dim Result As Boolean = False
@@ -1165,9 +1165,9 @@ Module sellaTiaObvebexMath
     ''' Example: (0,0,10)-(10,0,20) and pt (4,0) give Z 14. If no segment is close, pt.Z is
     ''' unchanged.
     ''' </summary>
-    Friend Sub UpdateIntersectionPointElevationOn3DPolyline(ByVal pol As List(Of sellaTiaPoint),
-                                                            ByRef pt As sellaTiaPoint)
-        Dim cp As New sellaTiaPoint
+    Friend Sub UpdateIntersectionPointElevationOn3DPolyline(ByVal pol As List(Of unEdPoint),
+                                                            ByRef pt As unEdPoint)
+        Dim cp As New unEdPoint
         Dim d As Double = 0
         Dim dmin As Double = -0.01 'zaokruhlovaci chyba
         Dim dmax As Double = 0.01
@@ -1309,13 +1309,13 @@ Module sellaTiaObvebexMath
     ''' = 1, returned as -1. 0 means exactly on the infinite line through A and B, with no
     ''' tolerance.
     ''' </summary>
-    Friend Function DirectionOfPointFromLineSegment(A As sellaTiaPoint, B As sellaTiaPoint, P As sellaTiaPoint) As Integer
+    Friend Function DirectionOfPointFromLineSegment(A As unEdPoint, B As unEdPoint, P As unEdPoint) As Integer
         'Returns:
         '-1: P is on left side of segment
         '0: P is on segment line
         '1: P is on right side of segment
-        Dim AB As New sellaTiaPoint(B.X - A.X, B.Y - A.Y, B.Z)
-        Dim AP As New sellaTiaPoint(P.X - A.X, P.Y - A.Y, P.Z)
+        Dim AB As New unEdPoint(B.X - A.X, B.Y - A.Y, B.Z)
+        Dim AP As New unEdPoint(P.X - A.X, P.Y - A.Y, P.Z)
         Dim d As Double = AB.X * AP.Y - AB.Y * AP.X
         If d > 0 Then
             Return -1

@@ -2376,17 +2376,17 @@ Friend Module sellaTiaObvebexRationalMethod
                 End If
             Loop While inter_dt < 300 AndAlso i_inter_cykl <= 100000
 
-            Dim rec_of_cw_diagram As New List(Of sellaTiaPoint) '1, 2, i., n
-            rec_of_cw_diagram.Add(New sellaTiaPoint(inter_x.Item(0), line_y(0), 0))
+            Dim rec_of_cw_diagram As New List(Of unEdPoint) '1, 2, i., n
+            rec_of_cw_diagram.Add(New unEdPoint(inter_x.Item(0), line_y(0), 0))
             i_last = c_diagram.Count - 1
             Try
                 For i As Integer = 0 To i_last
-                    If inter_x.Item(0) < x(i) AndAlso x(i) < inter_x.Item(1) Then rec_of_cw_diagram.Add(New sellaTiaPoint(x(i), y(i), 0))
+                    If inter_x.Item(0) < x(i) AndAlso x(i) < inter_x.Item(1) Then rec_of_cw_diagram.Add(New unEdPoint(x(i), y(i), 0))
                 Next
             Catch ex As Exception
                 GlobalWriteError("sellaTiaObvebexRationalMethod:GetAreaOfFlowDiagramSumaryCup", ex, "")
             End Try
-            rec_of_cw_diagram.Add(New sellaTiaPoint(inter_x.Item(1), line_y(0), 0))
+            rec_of_cw_diagram.Add(New unEdPoint(inter_x.Item(1), line_y(0), 0))
             ' The list is reversed when AreaOfPolygon is positive, so GetCentroidOfPolygon always
             ' receives the orientation with non-positive signed area.
             If AreaOfPolygon(rec_of_cw_diagram) > 0 Then rec_of_cw_diagram.Reverse()

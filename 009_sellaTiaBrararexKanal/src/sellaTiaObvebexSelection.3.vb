@@ -310,7 +310,7 @@ Partial Class sellaTiaObvebexSelection
                     layer_name = list_of_pipe_layers(table_index)
                     ' Within each layer, features keep the order returned by
                     ' GetLineFeaturesByQueryInTheRightOrder. Layers follow list_of_pipe_layers.
-                    list_of_id = (From f In list_of_selected_pipes Where f.FeatureTable.Name = layer_name Select f.sellaTiaID).ToList
+                    list_of_id = (From f In list_of_selected_pipes Where f.Parent.Name = layer_name Select f.sellaTiaID).ToList
                     If list_of_id IsNot Nothing AndAlso list_of_id.Count > 0 Then
                         xmlNode = CreateSelectionListElement(xmlDoc, list_of_pipe_layers(table_index), list_of_id)
                         xmlRoot.AppendChild(xmlNode)
@@ -369,7 +369,7 @@ Partial Class sellaTiaObvebexSelection
                 Dim layer_name As String = String.Empty
                 For table_index As Integer = 0 To list_of_pipe_layers.Count - 1
                     layer_name = list_of_pipe_layers(table_index)
-                    list_of_id = (From f In list_of_selected_pipes Where f.FeatureTable.Name = layer_name Select f.sellaTiaID)
+                    list_of_id = (From f In list_of_selected_pipes Where f.Parent.Name = layer_name Select f.sellaTiaID)
                     If list_of_id IsNot Nothing AndAlso list_of_id.Count > 0 Then
                         Select Case layer_name
                             Case "k_usek"

@@ -542,7 +542,7 @@ Partial Public Class sellaTiaObvebexSewer
                     Dim graphicObject As sellaTia.TypeLib.IGraphicObject = Nothing
                     Dim graphicObjectStyle As sellaTia.TypeLib.IGraphicObjectStyle = Nothing
                     Dim feature As sellaTia.TypeLib.IFeature = Nothing
-                    Dim sellaTiaPoints As New Generic.List(Of sellaTia.TypeLib.sellaTiaPoint)
+                    Dim sellaTiaPoints As New Generic.List(Of sellaTia.TypeLib.unEdPoint)
 
                     ' Converts the sewers in the current list, so a query filter limits the
                     ' output.
@@ -582,8 +582,8 @@ Partial Public Class sellaTiaObvebexSewer
                                     Next
 
 
-                                    graphicObject = objFactory.GetNewGraphicObject(sellaTia.TypeLib.enumGraphicObjectType.gotPPolyline, sellaTiaPoints)
-                                    graphicObjectStyle = objFactory.GetNewGraphicObjectStyle(sellaTia.TypeLib.enumGraphicObjectType.gotPPolyline)
+                                    graphicObject = objFactory.GetNewGraphicObject(sellaTia.TypeLib.enumGraphicObjectType.UsekObjekt, sellaTiaPoints)
+                                    graphicObjectStyle = objFactory.GetNewGraphicObjectStyle(sellaTia.TypeLib.enumGraphicObjectType.UsekObjekt)
                                     feature = objFactory.GetNewFeature(graphicObject)
                                     feature.Style = graphicObjectStyle
 
@@ -730,15 +730,15 @@ Partial Public Class sellaTiaObvebexSewer
 
             ' If a step after GetNewFeatureTable fails, the error is logged and the partly set-up
             ' table is still returned.
-            tableSewer = objFactory.GetNewFeatureTable(sellaTia.TypeLib.enumFeatureType.gftEditLine, True)
-            Dim tableTypeLibrary As sellaTia.TypeLib.IGraphicObjectStyle = objFactory.GetNewGraphicObjectStyle(sellaTia.TypeLib.enumGraphicObjectType.gotPPolyline)
+            tableSewer = objFactory.GetNewFeatureTable(sellaTia.TypeLib.enumFeatureType.Edge, True)
+            Dim tableTypeLibrary As sellaTia.TypeLib.IGraphicObjectStyle = objFactory.GetNewGraphicObjectStyle(sellaTia.TypeLib.enumGraphicObjectType.UsekObjekt)
             tableSewer.DefaultStyle = tableTypeLibrary
 
             ' UNEDID holds the sewer name in the converted layer; only its caption is localised.
             tableSewer.DataTable.Columns("UNEDID").Caption = sellaTiaObvebexMain.UpdateLanguageOfTextItem("name")
             tableSewer.Name = sellaTiaObvebexMain.UpdateLanguageOfTextItem("sewer_pipelines")
             tableSewer.DataSourceName = String.Empty
-            tableSewer.DataSourceType = sellaTia.TypeLib.enumDataSourceType.dstTable
+            tableSewer.DataSourceType = sellaTia.TypeLib.enumDataSourceType.unEd
         Catch errEx As System.Exception
             sellaTiaObvebexMain.GlobalWriteError("sellaTiaObvebexSewer:CreateSewerTable", errEx, "")
         End Try

@@ -406,7 +406,7 @@ Partial Friend Class sellaTiaObvebexTools
     Dim i, j, n, NearestNode_index As Integer
     Dim bAllCatchments As Boolean
     Dim pb_value As Integer
-    Dim CentPoint As sellaTiaPoint
+    Dim CentPoint As unEdPoint
     Dim connectedNode As IFeature
     Dim distance, nearest_distance As Double
 
@@ -743,9 +743,9 @@ Partial Friend Class sellaTiaObvebexTools
   Private Function GetListOfNodesInsideCatchment(catchment As IFeature) As List(Of IFeature)
     Dim ResultFeaturelist As List(Of IFeature) = Nothing
     Dim i As Integer
-    Dim ptItem As sellaTiaPoint
+    Dim ptItem As unEdPoint
     Dim PolygonExtendsCatchment As IExtends
-    Dim PolygonVertexes As List(Of sellaTia.TypeLib.sellaTiaPoint)
+    Dim PolygonVertexes As List(Of sellaTia.TypeLib.unEdPoint)
     Dim ITable As IFeatureTable = Nothing
     Dim j As Integer
 
@@ -765,7 +765,7 @@ Partial Friend Class sellaTiaObvebexTools
 
         For i = 0 To j
 
-          If ITable.Features.Item(i) Is Nothing OrElse Not ITable.Features.Item(i).Enabled OrElse ITable.Features.Item(i).GraphicObject Is Nothing OrElse ITable.Features.Item(i).GraphicObject.VertexCount < 1 Then Continue For
+          If ITable.Features.Item(i) Is Nothing OrElse Not ITable.Features.Item(i).Enabled OrElse ITable.Features.Item(i).GraphicObject Is Nothing OrElse ITable.Features.Item(i).GraphicObject.NumberOfVertexes < 1 Then Continue For
 
           ' Only the first vertex of a node is tested. Disabled nodes and nodes without geometry
           ' were skipped above.

@@ -156,10 +156,10 @@ Partial Friend Class sellaTiaObvebexTools
             If tblPipes.Features.Count > 0 Then
                 Dim intPipes As Integer = tblPipes.Features.Count - 1
                 Dim extCatchment As IExtends = catchment.GraphicObject.Extends
-                Dim polyCatchment As List(Of sellaTiaPoint) = catchment.GraphicObject.Vertexes
+                Dim polyCatchment As List(Of unEdPoint) = catchment.GraphicObject.Vertexes
 
-                Dim polyPipeCurrent As List(Of sellaTiaPoint)
-                Dim pointCentroid As sellaTiaPoint = Nothing
+                Dim polyPipeCurrent As List(Of unEdPoint)
+                Dim pointCentroid As unEdPoint = Nothing
                 For i As Integer = 0 To intPipes
                     ' Nothing entries and disabled pipes are skipped.
                     If tblPipes.Features(i) IsNot Nothing AndAlso tblPipes.Features(i).Enabled Then
@@ -579,9 +579,9 @@ Partial Friend Class sellaTiaObvebexTools
             lstHouses = tblPipes.SelectFeatures(strPrompt)
             If lstHouses IsNot Nothing AndAlso lstHouses.Count > 0 Then
 
-                Dim hshPolygonCurrent As sellaTiaPoint = Nothing
-                Dim hshPointFoundOnFirstGeometry As sellaTiaPoint = Nothing
-                Dim hshPointFoundOnSecondGeometry As sellaTiaPoint = New sellaTiaPoint
+                Dim hshPolygonCurrent As unEdPoint = Nothing
+                Dim hshPointFoundOnFirstGeometry As unEdPoint = Nothing
+                Dim hshPointFoundOnSecondGeometry As unEdPoint = New unEdPoint
                 Dim dbDistance As Double = Nothing
                 Dim snnDistance As Single = 0
                 Dim nodDownstream As IFeature = Nothing
@@ -613,7 +613,7 @@ Partial Friend Class sellaTiaObvebexTools
 
                             ' A new point per node, so the copy below does not change a point
                             ' from an earlier node.
-                            hshPointFoundOnFirstGeometry = New sellaTiaPoint
+                            hshPointFoundOnFirstGeometry = New unEdPoint
                             Dim netNodeType = GetNodeNetType(nodDownstream)
                             bestFeature = Nothing
                             ' Candidates come from the whole pipe table, not only the selected

@@ -340,9 +340,9 @@ Partial Friend Class sellaTiaObvebexTools
                 If DownstreamNodeInvertMin < DownstreamNodeTerrain Then DownstreamNodeTerrain = DownstreamNodeInvertMin
                 RiderSlope = 1000.0R * (UpstreamNodeTerrain - DownstreamNodeTerrain) / RiderLength
 
-                Dim plist As New List(Of sellaTiaPoint)
-                plist.Add(New sellaTia.TypeLib.sellaTiaPoint(UpstreamNode.GraphicObject.Vertexes(0)))
-                plist.Add(New sellaTia.TypeLib.sellaTiaPoint(DownstreamNode.GraphicObject.Vertexes(0)))
+                Dim plist As New List(Of unEdPoint)
+                plist.Add(New sellaTia.TypeLib.unEdPoint(UpstreamNode.GraphicObject.Vertexes(0)))
+                plist.Add(New sellaTia.TypeLib.unEdPoint(DownstreamNode.GraphicObject.Vertexes(0)))
                 RiderPipe = sellaTiaObvebexMain.CreateNewEdgeFeature(-1, String.Format("RIDER_{0}", pipes(ix).sellaTiaID), plist)
                 pipeTable.FeatureAdd(RiderPipe)
                 If RiderPipe Is Nothing Then Continue For
@@ -413,7 +413,7 @@ Partial Friend Class sellaTiaObvebexTools
             pipeTable = sellaTiaService.Table("k_usek")
             sTableReg = sellaTiaService.Table("msm_PasReg")
 
-            Dim terrainpoint As sellaTia.TypeLib.sellaTiaPoint = Nothing
+            Dim terrainpoint As sellaTia.TypeLib.unEdPoint = Nothing
             Dim tankNode As IFeature = Nothing
             Dim fictivePipe As IFeature = Nothing
             Dim downstreamNode As IFeature = Nothing
@@ -471,9 +471,9 @@ Partial Friend Class sellaTiaObvebexTools
                 SetDataOfNewFictiveTank(tankNode, catchment_fictive_volume, DownstreamNodeTerrain, DownstreamNodeInvert, node_width, nodeTable.ColumnNames.Contains("Element_S"))
                 tankNode.Selected = True
 
-                Dim plist As New List(Of sellaTiaPoint)
-                plist.Add(New sellaTia.TypeLib.sellaTiaPoint(tankNode.GraphicObject.Vertexes(0)))
-                plist.Add(New sellaTia.TypeLib.sellaTiaPoint(downstreamNode.GraphicObject.Vertexes(0)))
+                Dim plist As New List(Of unEdPoint)
+                plist.Add(New sellaTia.TypeLib.unEdPoint(tankNode.GraphicObject.Vertexes(0)))
+                plist.Add(New sellaTia.TypeLib.unEdPoint(downstreamNode.GraphicObject.Vertexes(0)))
                 fictivePipe = sellaTiaObvebexMain.CreateNewEdgeFeature(-1, catchments(ix).sellaTiaID, plist)
                 pipeTable.FeatureAdd(fictivePipe)
                 If fictivePipe Is Nothing Then

@@ -310,7 +310,7 @@ Partial Friend Class sellaTiaObvebexTools
             ' index 1, which does not exist.
             If lstOfFeatures.Count > 1 Then
                 Dim oNode As sellaTia.TypeLib.IFeature = Nothing
-                Dim lstVertexes() As sellaTia.TypeLib.sellaTiaPoint
+                Dim lstVertexes() As sellaTia.TypeLib.unEdPoint
                 Dim iMax As Integer = lstOfFeatures.Count
                 Dim iIndexStart As Integer = 0
                 Dim iIndexEnd As Integer = 1

@@ -95,7 +95,7 @@ Partial Friend Class sellaTiaObvebexUsek
         ' back on only after the last segment.
         sellaTiaObvebexMain.sellaTiaService.GlobalStopRedrawing = True
         Dim oGraphicObject As sellaTia.TypeLib.IGraphicObject = Nothing
-        Dim oVertexes As List(Of sellaTia.TypeLib.sellaTiaPoint) = Nothing
+        Dim oVertexes As List(Of sellaTia.TypeLib.unEdPoint) = Nothing
         Dim dLevelI As Double = 0, dLevelK As Double = 0, dZ As Double = 0, dTotalDistance As Double = 0, iVertLast As Integer = 0
         For iFeature As Integer = 0 To oFeatures.Count - 1
             oGraphicObject = oFeatures(iFeature).GraphicObject

@@ -354,7 +354,7 @@ Friend Class sellaTiaObvebexUzel
             sellaTiaObvebexMain.sellaTiaService.GlobalStopRedrawing = True
 
             Dim sellaTia_geo_object As IGraphicObject = Nothing
-            Dim list_of_vertexes As List(Of sellaTiaPoint) = Nothing
+            Dim list_of_vertexes As List(Of unEdPoint) = Nothing
             Dim double_value As Double = 0.0
             For i As Integer = 0 To list_of_features.Count - 1
                 sellaTia_geo_object = list_of_features(i).GraphicObject
@@ -928,10 +928,10 @@ Friend Class sellaTiaObvebexUzel
             sellaTiaObvebexAttributes.SetNodeNote(uzel, Me.txtNote.Text)
 
             ' úprava souřadnic - případně posun vrcholů uzlu
-            Dim list_of_vertexes As List(Of sellaTiaPoint) = uzel.GraphicObject.Vertexes
+            Dim list_of_vertexes As List(Of unEdPoint) = uzel.GraphicObject.Vertexes
             ' The new point copies Z from the first vertex, so only X and Y follow the text boxes.
             ' A field that does not parse keeps the old value.
-            Dim sellaTia_point As New sellaTiaPoint(list_of_vertexes(0).X, list_of_vertexes(0).Y, list_of_vertexes(0).Z)
+            Dim sellaTia_point As New unEdPoint(list_of_vertexes(0).X, list_of_vertexes(0).Y, list_of_vertexes(0).Z)
             If Double.TryParse(Me.txtXCoor.Text, double_value) Then sellaTia_point.X = double_value
             If Double.TryParse(Me.txtYCoor.Text, double_value) Then sellaTia_point.Y = double_value
 

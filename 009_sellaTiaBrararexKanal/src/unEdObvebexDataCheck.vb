@@ -229,7 +229,7 @@ Public Class unEdObvebexDataCheck
                             ' The row is matched on nazev = unEdID and typ = 1. Single quotes are
                             ' doubled because DataTable.Select filters use quoted literals, and an
                             ' ID containing an apostrophe would otherwise end the literal.
-                            rowData = unEdService.Table("c_data").DataTable.Select(String.Format("nazev='{0}' and typ={1}", Replace(nodeList(i).unEdID, "'", "''"), 1))
+                            rowData = unEdService.Table("c_data").DataTable.Select(String.Format("nazev='{0}' and typ={1}", Replace(nodeList(i).sellaTiaID, "'", "''"), 1))
                             If rowData.Length < 1 Then
                                 boolResult = True
                             End If
@@ -672,7 +672,7 @@ Public Class unEdObvebexDataCheck
                         ' step of this same pump. The IsNot Nothing guard skips the rule instead
                         ' of failing it. A pump without an upstream node has already failed in the
                         ' connectivity step.
-                        pumpBound = nodeUpstream.unEdID
+                        pumpBound = nodeUpstream.sellaTiaID
 
                         ' This counts k_usek pipes whose ToConnection is the pump's upstream node,
                         ' meaning pipes feeding that node rather than the pump itself. It reads
@@ -950,7 +950,7 @@ Public Class unEdObvebexDataCheck
                         ' feature itself. Every k_usek feature is included, disabled ones too, and
                         ' IDs are matched ordinally. This rule does not depend on the connectivity
                         ' step.
-                        weirBound = weirsList(i).unEdID
+                        weirBound = weirsList(i).sellaTiaID
 
                         weirConnectedPipeList = unEdService.Table("k_usek").Features.Where(Function(f) (f.FromConnection IsNot Nothing AndAlso String.Equals(f.FromConnection.FeatureID, weirBound))).Select(Function(f) f)
 
@@ -1135,7 +1135,7 @@ Public Class unEdObvebexDataCheck
                         ' The catchment needs at least one enabled k_usek pipe whose c_povodi
                         ' equals its ID. Quotes are doubled so the ID stays one literal in the
                         ' filter.
-                        pipeList = unEdService.Table("k_usek").SelectFeatures(String.Format("ENABLED=True AND c_povodi='{0}'", Replace(catchmentList(i).unEdID, "'", "''")))
+                        pipeList = unEdService.Table("k_usek").SelectFeatures(String.Format("ENABLED=True AND c_povodi='{0}'", Replace(catchmentList(i).sellaTiaID, "'", "''")))
 
                         If pipeList Is Nothing OrElse pipeList.Count = 0 Then
                             boolResult = True
@@ -1380,7 +1380,7 @@ Public Class unEdObvebexDataCheck
                                         ' aligned. Doubles are formatted with the current culture.
                                         pipeInList(j).Selected = True
                                         '--- record error to log
-                                        stLogRecords.Add(String.Format("ERROR{0}{1}{0}{2}{0}{3}{0}{4}{0}{5}{0}{6}{0}{7}{0}{8}", vbTab, cbConnectionsInvertInflow.Text, nodeList(i).unEdID, nodeInvert, pipeInList(j).unEdID, pipeInDownstreamInvert, String.Empty, String.Empty, unEdObvebexAttributes.GetPipeSewerName(pipeInList(j))))
+                                        stLogRecords.Add(String.Format("ERROR{0}{1}{0}{2}{0}{3}{0}{4}{0}{5}{0}{6}{0}{7}{0}{8}", vbTab, cbConnectionsInvertInflow.Text, nodeList(i).sellaTiaID, nodeInvert, pipeInList(j).sellaTiaID, pipeInDownstreamInvert, String.Empty, String.Empty, unEdObvebexAttributes.GetPipeSewerName(pipeInList(j))))
                                     End If
                                 Next
                             End If
@@ -1409,7 +1409,7 @@ Public Class unEdObvebexDataCheck
                                         ' The other rules take it from the inflow pipe.
                                         pipeOutList(j).Selected = True
                                         '--- record error to log
-                                        stLogRecords.Add(String.Format("ERROR{0}{1}{0}{2}{0}{3}{0}{4}{0}{5}{0}{6}{0}{7}{0}{8}", vbTab, cbConnectionsInvertOutflow.Text, nodeList(i).unEdID, nodeInvert, String.Empty, String.Empty, pipeOutList(j).unEdID, pipeOutUpstreamInvert, unEdObvebexAttributes.GetPipeSewerName(pipeOutList(j))))
+                                        stLogRecords.Add(String.Format("ERROR{0}{1}{0}{2}{0}{3}{0}{4}{0}{5}{0}{6}{0}{7}{0}{8}", vbTab, cbConnectionsInvertOutflow.Text, nodeList(i).sellaTiaID, nodeInvert, String.Empty, String.Empty, pipeOutList(j).sellaTiaID, pipeOutUpstreamInvert, unEdObvebexAttributes.GetPipeSewerName(pipeOutList(j))))
                                     End If
                                 Next
                             End If
@@ -1444,7 +1444,7 @@ Public Class unEdObvebexDataCheck
                                                 pipeInList(j).Selected = True
                                                 pipeOutList(k).Selected = True
                                                 '--- record error to log
-                                                stLogRecords.Add(String.Format("WARNING{0}{1}{0}{2}{0}{3}{0}{4}{0}{5}{0}{6}{0}{7}{0}{8}", vbTab, cbConnectionsInflowOutflow.Text, nodeList(i).unEdID, String.Empty, pipeInList(j).unEdID, pipeInDownstreamInvert, pipeOutList(k).unEdID, pipeOutUpstreamInvert, unEdObvebexAttributes.GetPipeSewerName(pipeInList(j))))
+                                                stLogRecords.Add(String.Format("WARNING{0}{1}{0}{2}{0}{3}{0}{4}{0}{5}{0}{6}{0}{7}{0}{8}", vbTab, cbConnectionsInflowOutflow.Text, nodeList(i).sellaTiaID, String.Empty, pipeInList(j).sellaTiaID, pipeInDownstreamInvert, pipeOutList(k).sellaTiaID, pipeOutUpstreamInvert, unEdObvebexAttributes.GetPipeSewerName(pipeInList(j))))
                                             End If
                                         Next
                                     End If
@@ -1483,7 +1483,7 @@ Public Class unEdObvebexDataCheck
                                                 pipeInList(j).Selected = True
                                                 pipeOutList(k).Selected = True
                                                 '--- record error to log
-                                                stLogRecords.Add(String.Format("WARNING{0}{1}{0}{2}{0}{3}{0}{4}{0}{5}{0}{6}{0}{7}{0}{8}", vbTab, cbConnectionsDiameter.Text, nodeList(i).unEdID, String.Empty, pipeInList(j).unEdID, pipeInDownstreamInvert, pipeOutList(k).unEdID, pipeOutUpstreamInvert, unEdObvebexAttributes.GetPipeSewerName(pipeInList(j))))
+                                                stLogRecords.Add(String.Format("WARNING{0}{1}{0}{2}{0}{3}{0}{4}{0}{5}{0}{6}{0}{7}{0}{8}", vbTab, cbConnectionsDiameter.Text, nodeList(i).sellaTiaID, String.Empty, pipeInList(j).sellaTiaID, pipeInDownstreamInvert, pipeOutList(k).sellaTiaID, pipeOutUpstreamInvert, unEdObvebexAttributes.GetPipeSewerName(pipeInList(j))))
                                             End If
                                         Next
                                     End If

@@ -182,7 +182,7 @@ Module unEdObvebexFindSelect
                         For j As Integer = 0 To list_of_input_nodes.Count - 1
                             ' One upstream line is enough to rule the node out, so the inner loop
                             ' stops at the first one.
-                            If list_of_input_nodes.Item(j).Parent.FeatureType = sellaTia.TypeLib.enumFeatureType.efLine Then
+                            If list_of_input_nodes.Item(j).Parent.FeatureType = sellaTia.TypeLib.enumFeatureType.Edge Then
                                 BOOLvstup = False
                                 Exit For
                             End If
@@ -242,7 +242,7 @@ Module unEdObvebexFindSelect
                     If list_of_output_nodes IsNot Nothing AndAlso list_of_output_nodes.Count > 0 Then
                         boolVystup = True
                         For j As Integer = 0 To list_of_output_nodes.Count - 1
-                            If list_of_output_nodes.Item(j).Parent.FeatureType = sellaTia.TypeLib.enumFeatureType.efLine Then
+                            If list_of_output_nodes.Item(j).Parent.FeatureType = sellaTia.TypeLib.enumFeatureType.Edge Then
                                 boolVystup = False
                                 Exit For
                             End If
@@ -286,7 +286,7 @@ Module unEdObvebexFindSelect
                     Vstupy = unEdObvebexMain.unEdService.GetListOfUpstreamFeatures(uzly.Item(i))
                     If Vstupy IsNot Nothing AndAlso Vstupy.Count > 0 Then
                         For j As Integer = 0 To Vstupy.Count - 1
-                            If Vstupy.Item(j).Parent.FeatureType = sellaTia.TypeLib.enumFeatureType.efLine Then
+                            If Vstupy.Item(j).Parent.FeatureType = sellaTia.TypeLib.enumFeatureType.Edge Then
                                 BOOLvstup = False
                                 Exit For
                             End If
@@ -299,7 +299,7 @@ Module unEdObvebexFindSelect
                         Vstupy = unEdObvebexMain.unEdService.GetListOfDownstreamFeatures(uzly.Item(i))
                         If Vstupy IsNot Nothing AndAlso Vstupy.Count > 0 Then
                             For j As Integer = 0 To Vstupy.Count - 1
-                                If Vstupy.Item(j).Parent.FeatureType = sellaTia.TypeLib.enumFeatureType.efLine Then
+                                If Vstupy.Item(j).Parent.FeatureType = sellaTia.TypeLib.enumFeatureType.Edge Then
                                     BOOLvstup = False
                                     Exit For
                                 End If
@@ -333,7 +333,7 @@ Module unEdObvebexFindSelect
         If tablenames IsNot Nothing AndAlso tablenames.Count > 0 Then
             Dim FTnames As List(Of String) = Nothing
             For i As Integer = 0 To tablenames.Count - 1
-                If unEdObvebexMain.unEdService.Tables.Item(tablenames.Item(i)).FeatureType = sellaTia.TypeLib.enumFeatureType.efLine Then
+                If unEdObvebexMain.unEdService.Tables.Item(tablenames.Item(i)).FeatureType = sellaTia.TypeLib.enumFeatureType.Edge Then
                     If FTnames Is Nothing Then FTnames = New List(Of String)
                     FTnames.Add(tablenames.Item(i))
                 End If

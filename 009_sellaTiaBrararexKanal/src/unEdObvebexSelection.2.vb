@@ -45,7 +45,7 @@ Partial Friend Class unEdObvebexSelection
             Dim NodesSelected = From s As IFeature In oMNTable.Features _
                 Where s.Enabled = True _
                 AndAlso s.Selected = True _
-                Select s.unEdID
+                Select s.sellaTiaID
             Dim oSelArr As List(Of IFeature)
 
             If NodesSelected.Count > 0 Then

@@ -177,7 +177,7 @@ Partial Class unEdObvebexSelection
             ' NodeIDs is a deferred query. Count and each NodeIDs(ID) enumerate it again over the
             ' current features. The index stays valid because the loop changes only pipe
             ' selection, never the Enabled or Selected state of nodes.
-            Dim NodeIDs As IEnumerable(Of String) = (From s As IFeature In NodeTable.Features Where s.Enabled AndAlso s.Selected Select s.unEdID)
+            Dim NodeIDs As IEnumerable(Of String) = (From s As IFeature In NodeTable.Features Where s.Enabled AndAlso s.Selected Select s.sellaTiaID)
             If NodeIDs.Count > 0 Then
                 Dim Pipes As List(Of IFeature)
                 Dim ID As Integer
@@ -344,7 +344,7 @@ Partial Class unEdObvebexSelection
             Dim PipeIDs As IEnumerable(Of String) = (From s As IFeature In PipeTable.Features
                                                 Where s.Enabled AndAlso (s.FromConnection Is Nothing OrElse s.ToConnection Is Nothing OrElse
                                                     (Not s.FromConnection.IsValid) OrElse (Not s.ToConnection.IsValid))
-                                                Select s.unEdID)
+                                                Select s.sellaTiaID)
             If PipeIDs.Count > 0 Then
                 Dim ID As Integer
                 Dim LastID As Integer = PipeIDs.Count - 1
@@ -382,7 +382,7 @@ Partial Class unEdObvebexSelection
             ' CatchmentIDs stay stable.
             Dim CatchmentIDs As IEnumerable(Of String) = (From s As IFeature In CatchmentTable.Features
                                                 Where s.Enabled AndAlso (s.ToConnection Is Nothing OrElse (Not s.ToConnection.IsValid))
-                                                Select s.unEdID)
+                                                Select s.sellaTiaID)
             If CatchmentIDs.Count > 0 Then
                 Dim ID As Integer
                 Dim LastID As Integer = CatchmentIDs.Count - 1
@@ -436,7 +436,7 @@ Partial Class unEdObvebexSelection
                     unEdObvebexMain.unEdService.ProgressValue(ProgressValue)
                     ' One pipe query runs per catchment. Quotes in the ID are doubled so they stay
                     ' inside the filter literal. Only enabled pipes count as a connection.
-                    Pipes = unEdObvebexMain.unEdService.Table("k_usek").SelectFeatures(String.Format("ENABLED=True AND c_povodi='{0}'", Replace(Catchments(ID).unEdID, "'", "''")))
+                    Pipes = unEdObvebexMain.unEdService.Table("k_usek").SelectFeatures(String.Format("ENABLED=True AND c_povodi='{0}'", Replace(Catchments(ID).sellaTiaID, "'", "''")))
                     If Pipes Is Nothing OrElse Pipes.Count = 0 Then
                         If Me.chkbSelectNotConnectedFeatures.Checked AndAlso Me.cbSelectNotConnectedFeatures_SubType.SelectedIndex > -1 Then
                             If Catchments(ID).SubType = SubType Then
@@ -464,7 +464,7 @@ Partial Class unEdObvebexSelection
             ' indexed list stays the same throughout the loop.
             Dim InflowIDs As IEnumerable(Of String) = (From s As IFeature In NodeInflowTable.Features
                                                 Where s.Enabled AndAlso (s.ToConnection Is Nothing OrElse (Not s.ToConnection.IsValid))
-                                                Select s.unEdID)
+                                                Select s.sellaTiaID)
             If InflowIDs.Count > 0 Then
                 Dim ID As Integer
                 Dim LastID As Integer = InflowIDs.Count - 1

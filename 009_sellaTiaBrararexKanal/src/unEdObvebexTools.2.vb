@@ -426,7 +426,7 @@ Partial Friend Class unEdObvebexTools
                 newPipeNodeFrom = GetPipeDownstreamNode(newPipeFeature)
               Else
                 'jedna se o vlozeni bodu
-                newPipeNodeFrom = CreateNewPointFeature(-1, String.Format("{0}_{1}", listOfNodes(i).unEdID, newPipeFeature.unEdID), nodeTo)
+                newPipeNodeFrom = CreateNewPointFeature(-1, String.Format("{0}_{1}", listOfNodes(i).sellaTiaID, newPipeFeature.sellaTiaID), nodeTo)
                 nodeFeatureTable.FeatureAdd(newPipeNodeFrom)
                 If newPipeNodeFrom IsNot Nothing Then
                   newPipeNodeFrom.SubType = 199
@@ -434,7 +434,7 @@ Partial Friend Class unEdObvebexTools
                   SetNodeWidth(newPipeNodeFrom, 1)
                   SetNodeLength(newPipeNodeFrom, 1)
                   SetNodeNetType(newPipeNodeFrom, 1)
-                  newPipeNodeFrom.ToConnection = objFactory.GetNewFeatureConnection("k_usek", newPipeFeature.unEdID, floatAddress)
+                  newPipeNodeFrom.ToConnection = objFactory.GetNewFeatureConnection("k_usek", newPipeFeature.sellaTiaID, floatAddress)
                   newPipeNodeFrom.DataRow("DATUM") = DateTime.Now
                 End If
               End If
@@ -443,7 +443,7 @@ Partial Friend Class unEdObvebexTools
                 Dim newEdgePoints As New List(Of unEdPoint)
                 newEdgePoints.Add(nodeFrom)
                 newEdgePoints.Add(nodeTo)
-                newConnectionPipe = CreateNewEdgeFeature(-1, String.Format("{0}_{1}", listOfNodes(i).unEdID, newPipeFeature.unEdID), newEdgePoints)
+                newConnectionPipe = CreateNewEdgeFeature(-1, String.Format("{0}_{1}", listOfNodes(i).sellaTiaID, newPipeFeature.sellaTiaID), newEdgePoints)
                 pipeFeatureTable.FeatureAdd(newConnectionPipe)
                 If newConnectionPipe IsNot Nothing Then
                   newConnectionPipe.SubType = 50
@@ -458,8 +458,8 @@ Partial Friend Class unEdObvebexTools
                   SetPipeNetType(newConnectionPipe, 1)
                   ' The connection always runs from the selected manhole to the reused or inserted
                   ' node on the target pipe.
-                  newConnectionPipe.FromConnection = objFactory.GetNewFeatureConnection("k_uzel", listOfNodes(i).unEdID)
-                  newConnectionPipe.ToConnection = objFactory.GetNewFeatureConnection("k_uzel", newPipeNodeFrom.unEdID)
+                  newConnectionPipe.FromConnection = objFactory.GetNewFeatureConnection("k_uzel", listOfNodes(i).sellaTiaID)
+                  newConnectionPipe.ToConnection = objFactory.GetNewFeatureConnection("k_uzel", newPipeNodeFrom.sellaTiaID)
                   newConnectionPipe.DataRow("DATUM") = DateTime.Now
                 End If
               End If

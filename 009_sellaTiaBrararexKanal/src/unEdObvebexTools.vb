@@ -63,7 +63,7 @@ Partial Friend Class unEdObvebexTools
                         unEdObvebexMain.unEdService.ProgressValue(progress)
                         ' Single quotes are doubled so the ID stays a literal inside the
                         ' DataTable.Select filter.
-                        If dataTab.DataTable.Select(String.Format("nazev='{0}' and typ={1}", CStr(dataQuery(i).unEdID).Replace("'", "''"), 1)).Length = 0 OrElse iresult = DialogResult.Yes Then
+                        If dataTab.DataTable.Select(String.Format("nazev='{0}' and typ={1}", CStr(dataQuery(i).sellaTiaID).Replace("'", "''"), 1)).Length = 0 OrElse iresult = DialogResult.Yes Then
                             Dim invertLev As Double = GetNodeInvertLevel(dataQuery(i))
                             ' Int32.MaxValue is the getters' marker for a missing value. A missing
                             ' invert defaults to 0 and a missing terrain to 2.
@@ -93,7 +93,7 @@ Partial Friend Class unEdObvebexTools
                                 SetNodeLength(dataQuery(i), length)
                             End If
                             Dim lst As List(Of List(Of Double)) = unEdObvebexMain.CommonData.CreateNewObjectGeometryData(terainLev - invertLev, invertLev, width, length)
-                            unEdObvebexMain.CommonData.SetRelationData(dataQuery(i).unEdID, CType(1, enumDataType), lst)
+                            unEdObvebexMain.CommonData.SetRelationData(dataQuery(i).sellaTiaID, CType(1, enumDataType), lst)
                         End If
                     Next i
                 End If
@@ -128,7 +128,7 @@ Partial Friend Class unEdObvebexTools
                         If new_name.Length < 1 Then
                             ' Each generated name draws a new object ID. The name is then cut to
                             ' 40 characters, so a long unEdID can cut off the ID suffix.
-                            new_name = String.Format("{0}_pump_{1}", pumpQuery(i).unEdID, unEdObvebexMain.CommonData.GetNextObjectIdOfDataTable)
+                            new_name = String.Format("{0}_pump_{1}", pumpQuery(i).sellaTiaID, unEdObvebexMain.CommonData.GetNextObjectIdOfDataTable)
                             If new_name.Length > 40 Then new_name = new_name.Substring(0, 40)
                         End If
                         new_comp_type = GetPumpComputationType(pumpQuery(i))
@@ -243,7 +243,7 @@ Partial Friend Class unEdObvebexTools
                         ' the crest level is missing, the weir stays unnamed but an object ID is
                         ' still consumed.
                         If new_name.Length < 1 Then
-                            new_name = String.Format("{0}_weir_{1}", weirQuery(i).unEdID, unEdObvebexMain.CommonData.GetNextObjectIdOfDataTable)
+                            new_name = String.Format("{0}_weir_{1}", weirQuery(i).sellaTiaID, unEdObvebexMain.CommonData.GetNextObjectIdOfDataTable)
                             If new_name.Length > 40 Then new_name = new_name.Substring(0, 40)
                         End If
                         ' Weir curves are always data type 3. An existing curve with this name is

@@ -794,7 +794,7 @@ Partial Friend Class unEdObvebexUsek
                         ' the end finds it under its new name.
                         Dim ibrada As Integer = OldID.IndexOf(_mUnEdID)
                         If ibrada > -1 Then
-                            _mUnEdID = FeaturesFromGrid(ibrada).unEdID
+                            _mUnEdID = FeaturesFromGrid(ibrada).sellaTiaID
                         End If
                     End If
 
@@ -807,8 +807,8 @@ Partial Friend Class unEdObvebexUsek
                             If index > -1 Then
                                 ' Connected objects are renamed from old to new ID before the grid
                                 ' cell changes, and each row is looked up by its old ID.
-                                DoRenamingInConnectedObjects(OldID(index), FeaturesFromGrid(index).unEdID)
-                                DataGrid.Item("UNEDID", i).Value = FeaturesFromGrid(index).unEdID
+                                DoRenamingInConnectedObjects(OldID(index), FeaturesFromGrid(index).sellaTiaID)
+                                DataGrid.Item("UNEDID", i).Value = FeaturesFromGrid(index).sellaTiaID
                             End If
                         Next
                     End If

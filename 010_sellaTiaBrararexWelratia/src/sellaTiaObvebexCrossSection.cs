@@ -815,7 +815,7 @@ namespace sellaTia.Brararex.Welratia
                 sellaTiaObvebexAttributes.SetCrossSectionStationing(cs, Int32.MaxValue);
             }
             // data příčného profilu
-            List<sellaTiaPoint> l_vertexes = sellaTiaObvebexMain.GetHardCopyOfListOfVertexes(cs.GraphicObject.Vertexes);
+            List<unEdPoint> l_vertexes = sellaTiaObvebexMain.GetHardCopyOfListOfVertexes(cs.GraphicObject.Vertexes);
             // Elevations are written only when the edited array has one value per vertex;
             // otherwise the vertices are written back unchanged.
             if (_mZ.Length == l_vertexes.Count)
@@ -1063,13 +1063,13 @@ namespace sellaTia.Brararex.Welratia
                     {
                         l_sellatia_id += "_right";
                     }
-                    l_junction = sellaTiaObvebexMain.CreateNewPointFeature(l_sellatia_id, new sellaTiaPoint(0, 0, 0), "r_junction");
+                    l_junction = sellaTiaObvebexMain.CreateNewPointFeature(l_sellatia_id, new unEdPoint(0, 0, 0), "r_junction");
                 }
 
                 IFeature l_cs = sellaTiaObvebexMain.sellaTiaService.get_Table("r_cross_section").get_Feature(this._mSellaTiaID);
                 // The junction feature is moved and updated at once; Cancel only closes the dialog
                 // and does not undo this.
-                sellaTiaObvebexMain.SetValueOfGraphicObjectVertexes(new List<sellaTiaPoint>() { new sellaTiaPoint(l_cs.GraphicObject.Vertexes[this._mXYZRowIndex]) }, ref l_junction, true);
+                sellaTiaObvebexMain.SetValueOfGraphicObjectVertexes(new List<unEdPoint>() { new unEdPoint(l_cs.GraphicObject.Vertexes[this._mXYZRowIndex]) }, ref l_junction, true);
                 l_junction.SubType = junction_sub_type;
                 sellaTiaObvebexAttributes.SetJunctionCrossSectionName(l_junction, this._mSellaTiaID);
                 sellaTiaObvebexAttributes.SetJunctionRiverName(l_junction, sellaTiaObvebexAttributes.GetCrossSectionRiverName(l_cs));

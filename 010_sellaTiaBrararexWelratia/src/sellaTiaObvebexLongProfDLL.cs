@@ -306,7 +306,7 @@ namespace sellaTia.Brararex.Welratia
                                     {
                                         // The vertex list is edited as a separate list and written
                                         // back as a whole.
-                                        List<sellaTiaPoint> point_list = sellaTiaObvebexMain.GetHardCopyOfListOfVertexes(objCrossSection.GraphicObject.Vertexes);
+                                        List<unEdPoint> point_list = sellaTiaObvebexMain.GetHardCopyOfListOfVertexes(objCrossSection.GraphicObject.Vertexes);
                                         point_list[index].Z = (double)invert_level;
                                         // Neighbours lying exactly at the old invert are lowered
                                         // with it, so a flat bottom stays flat. Example: Z values
@@ -583,7 +583,7 @@ namespace sellaTia.Brararex.Welratia
                                     // vertexes. Z values are then copied point by point.
                                     if (cs_feature.GraphicObject.Vertexes.Count == user_list.Count)
                                     {
-                                        List<sellaTiaPoint> old_list = sellaTiaObvebexMain.GetHardCopyOfListOfVertexes(cs_feature.GraphicObject.Vertexes);
+                                        List<unEdPoint> old_list = sellaTiaObvebexMain.GetHardCopyOfListOfVertexes(cs_feature.GraphicObject.Vertexes);
                                         new_invert_level = float.NaN;
                                         for (int i = 0, j = user_list.Count; i < j; i++)
                                         {

@@ -585,7 +585,7 @@ namespace sellaTia.Brararex.Welratia
 				{
 					if (PlugInCad.RunFunction("is_dmt"))
 					{
-						List<sellaTiaPoint> BreakPointList = new List<sellaTiaPoint>();
+						List<unEdPoint> BreakPointList = new List<unEdPoint>();
 						int count_of_line_ft = ListOfUsek.Count;
 						int count_of_usek_points = 0;
 						int terrainNodeIndex = 0;
@@ -612,7 +612,7 @@ namespace sellaTia.Brararex.Welratia
 			return bRes;
 		}
 
-		internal static void AddTerrainNodesToLongProfile(ref sellaTiaLongProfile sellaTiaLP, List<sellaTiaPoint> list_of_points, int index)
+		internal static void AddTerrainNodesToLongProfile(ref sellaTiaLongProfile sellaTiaLP, List<unEdPoint> list_of_points, int index)
 		{
 			int count = list_of_points.Count;
 			for (int j = 0; j < count; j++)

@@ -47,7 +47,7 @@ namespace sellaTia.Brararex.Welratia
             /// <summary>
             /// Souřadnice bodu "Krizeni" (nebo "Krizeni_pata") z tabulky (vrstvy) r_cross_section
             /// </summary>
-            public sellaTiaPoint point;
+            public unEdPoint point;
 
             /// <summary>
             /// Vrstva (tabulka), ve které je umístěn systémový bod, který je na blízko bodu "Krizeni" (nebo "Krizeni_pata").
@@ -977,7 +977,7 @@ namespace sellaTia.Brararex.Welratia
         #region ***** EDITORY ******
         #region ********* MATHEMATICAL RELATED FUNCTIONS **********
 
-        internal static double PointToPointDistance(sellaTiaPoint p1, sellaTiaPoint p2)
+        internal static double PointToPointDistance(unEdPoint p1, unEdPoint p2)
         {
             return PointToPointDistance(p1.X, p1.Y, p2.X, p2.Y);
         }
@@ -996,7 +996,7 @@ namespace sellaTia.Brararex.Welratia
         /// <summary>
         /// An empty list gives end_index -1 and returns 0.
         /// </summary>
-        internal static double LengthOfPolyline(List<sellaTiaPoint> ListOfPoints)
+        internal static double LengthOfPolyline(List<unEdPoint> ListOfPoints)
         {
             return LengthOfPolyline(ListOfPoints, 0, ListOfPoints.Count - 1);
         }
@@ -1004,7 +1004,7 @@ namespace sellaTia.Brararex.Welratia
         /// Sums the segment lengths from vertex start_index to end_index. An invalid or empty range
         /// returns 0. Despite its name, the result is in coordinate units.
         /// </summary>
-        internal static double LengthOfPolyline(List<sellaTiaPoint> ListOfPoints, int start_index, int end_index)
+        internal static double LengthOfPolyline(List<unEdPoint> ListOfPoints, int start_index, int end_index)
         {
             double distance_in_km = 0d;
             if (ListOfPoints.Count > 0 && start_index < end_index && start_index > -1 && end_index < ListOfPoints.Count)
@@ -1027,7 +1027,7 @@ namespace sellaTia.Brararex.Welratia
         /// returns -1 and leaves both refs unchanged when the list is empty. With a single vertex
         /// the loop never runs, old_i stays -1, and dist is also -1.
         /// </summary>
-        internal static double PointToPolylineDistance(List<sellaTiaPoint> sVertexes, sellaTiaPoint PointFrom, ref sellaTiaPoint PointOn, ref double AddressLength, bool IsAddressLengthPercentage = true)
+        internal static double PointToPolylineDistance(List<unEdPoint> sVertexes, unEdPoint PointFrom, ref unEdPoint PointOn, ref double AddressLength, bool IsAddressLengthPercentage = true)
         {
             // This procedure calculates the x, y coordinates of the point (on polyline),
             // which is a projection of the selected (point from) to this polyline, if such
@@ -1042,8 +1042,8 @@ namespace sellaTia.Brararex.Welratia
             if (lngVertexes > 0)
             {
                 // Pripravim si promenne, abych nemusel definovat nove promenne v FOR cyklu.
-                sellaTiaPoint XcPointOn = new sellaTiaPoint();
-                sellaTiaPoint oldPointOn = new sellaTiaPoint();
+                unEdPoint XcPointOn = new unEdPoint();
+                unEdPoint oldPointOn = new unEdPoint();
                 double dLineLength = 0d;
                 int old_i = -1;
 
@@ -1078,7 +1078,7 @@ namespace sellaTia.Brararex.Welratia
                     // liniové segmenty v Polyline.
                     if (PointOn is null)
                     {
-                        PointOn = new sellaTiaPoint(oldPointOn);
+                        PointOn = new unEdPoint(oldPointOn);
                     }
                     else
                     {
@@ -1123,7 +1123,7 @@ namespace sellaTia.Brararex.Welratia
         /// PointToPolylineDistance and PointOnPolyline_PositionInvestigation do. cp receives the
         /// nearest point either way.
         /// </summary>
-        internal static double PointToLineDistance(sellaTiaPoint start_point, sellaTiaPoint end_point, sellaTiaPoint PP, ref sellaTiaPoint cp)
+        internal static double PointToLineDistance(unEdPoint start_point, unEdPoint end_point, unEdPoint PP, ref unEdPoint cp)
         {
             // Calculates the distance of the point (PP - Point_from) from the line segment, which is 
             // defined by (A,B) - which are the Point_Line_start (start_point) and Point_Line_end (end_point)
@@ -1375,7 +1375,7 @@ namespace sellaTia.Brararex.Welratia
         /// is null or empty. Vertex matches are checked first, so a point on a vertex never reports
         /// the segment.
         /// </summary>
-        internal static void PointOnPolyline_PositionInvestigation(List<sellaTiaPoint> sVertexes, sellaTiaPoint pt, ref int vertex_index_before, ref int vertex_index_after)
+        internal static void PointOnPolyline_PositionInvestigation(List<unEdPoint> sVertexes, unEdPoint pt, ref int vertex_index_before, ref int vertex_index_after)
         {
             vertex_index_before = -1;
             vertex_index_after = -1;
@@ -1407,7 +1407,7 @@ namespace sellaTia.Brararex.Welratia
                 // ********************************************************
                 // 2)
                 // pokud je to bod na segmentu, vraci indexy koncovych vertexu segmentu
-                sellaTiaPoint cp = new sellaTiaPoint();
+                unEdPoint cp = new unEdPoint();
                 for (int i = 0, loopTo1 = n - 2; i <= loopTo1; i++)
                 {
                     if (System.Math.Abs(PointToLineDistance(sVertexes[i], sVertexes[i + 1], pt, ref cp)) < 0.01f)
@@ -1425,7 +1425,7 @@ namespace sellaTia.Brararex.Welratia
         /// Chainage of pt along the polyline from its first vertex. It returns int.MaxValue when pt
         /// is not on the polyline within the 0.01 tolerance.
         /// </summary>
-        internal static double PointOnPolyline_DistanceFromStartingPoint(List<sellaTiaPoint> sVertexes, sellaTiaPoint pt)
+        internal static double PointOnPolyline_DistanceFromStartingPoint(List<unEdPoint> sVertexes, unEdPoint pt)
         {
             double Adresarova_delka = int.MaxValue;
             int intLB = -1;
@@ -1472,10 +1472,10 @@ namespace sellaTia.Brararex.Welratia
         /// is appended to first_list_index, which the caller must create beforehand. Its entries
         /// line up one-to-one with the returned points.
         /// </summary>
-        internal static List<sellaTiaPoint> IntersectionOfTwoPolylines(List<sellaTiaPoint> first_list, List<sellaTiaPoint> second_list, ref List<int> first_list_index)
+        internal static List<unEdPoint> IntersectionOfTwoPolylines(List<unEdPoint> first_list, List<unEdPoint> second_list, ref List<int> first_list_index)
         {
-            List<sellaTiaPoint> vertexes = null;
-            sellaTiaPoint sellaTiaPoint = new sellaTiaPoint();
+            List<unEdPoint> vertexes = null;
+            unEdPoint sellaTiaPoint = new unEdPoint();
             int listCount_first = first_list.Count - 1;
             int listCount_second = second_list.Count - 1;
             for (int si1 = 0; si1 < listCount_first; si1++)
@@ -1485,8 +1485,8 @@ namespace sellaTia.Brararex.Welratia
                     if (IntersectionOfTwoLines(first_list[si1], first_list[si1 + 1], second_list[si2], second_list[si2 + 1], ref sellaTiaPoint, true, true))
                     {
                         if (vertexes == null)
-                            vertexes = new List<sellaTiaPoint>();
-                        sellaTiaPoint new_point = new sellaTiaPoint(sellaTiaPoint.X, sellaTiaPoint.Y, sellaTiaPoint.Z);
+                            vertexes = new List<unEdPoint>();
+                        unEdPoint new_point = new unEdPoint(sellaTiaPoint.X, sellaTiaPoint.Y, sellaTiaPoint.Z);
                         // A crossing that lands on a shared vertex is found by two adjacent
                         // segments. It is kept only once, provided sellaTiaPoint equality compares
                         // coordinates. The coordinates are rounded to 3 decimals, which helps
@@ -1503,7 +1503,7 @@ namespace sellaTia.Brararex.Welratia
             return vertexes;
         }
 
-        internal static bool IntersectionOfTwoLines(sellaTiaPoint LineA0, sellaTiaPoint LineA1, sellaTiaPoint LineB0, sellaTiaPoint LineB1, ref sellaTiaPoint intersect_point, bool including_vertexes = true, bool is_line_segment = true)
+        internal static bool IntersectionOfTwoLines(unEdPoint LineA0, unEdPoint LineA1, unEdPoint LineB0, unEdPoint LineB1, ref unEdPoint intersect_point, bool including_vertexes = true, bool is_line_segment = true)
         {
             // This function searches for the intersection point among
             // two lines, which can be one-segment lines (if is_line_segment = True), or
@@ -1569,7 +1569,7 @@ namespace sellaTia.Brararex.Welratia
             return func_intersection_result;
         }
 
-        internal static double SmernicePrimky(sellaTiaPoint a, sellaTiaPoint b)
+        internal static double SmernicePrimky(unEdPoint a, unEdPoint b)
         {
             return Inner_SmernicePrimky(a.X, a.Y, b.X, b.Y);
         }
@@ -1600,7 +1600,7 @@ namespace sellaTia.Brararex.Welratia
             return smernice;
         } // Inner_SmernicePrimky
 
-        internal static double AngleOfLine_Smernice(sellaTiaPoint a, sellaTiaPoint b)
+        internal static double AngleOfLine_Smernice(unEdPoint a, unEdPoint b)
         {
             return AngleOfLine_Smernice(a.X, a.Y, b.X, b.Y);
         }
@@ -1668,7 +1668,7 @@ namespace sellaTia.Brararex.Welratia
         /// NaN. Rounding error can also push the Acos argument slightly past ±1, which also gives
         /// NaN.
         /// </summary>
-        internal static double GetAngleBetweenThreePoints(sellaTiaPoint pa, sellaTiaPoint pb, sellaTiaPoint pc)
+        internal static double GetAngleBetweenThreePoints(unEdPoint pa, unEdPoint pb, unEdPoint pc)
         {
             //Strana "a" A-B
             double a = System.Math.Sqrt(System.Math.Pow(pa.X - pb.X, 2d) + System.Math.Pow(pa.Y - pb.Y, 2d));
@@ -1679,7 +1679,7 @@ namespace sellaTia.Brararex.Welratia
             return System.Math.Round(System.Math.Acos((System.Math.Pow(a, 2d) + System.Math.Pow(b, 2d) - System.Math.Pow(c, 2d)) / (2d * a * b)) * (180d / System.Math.PI), 1);
         }
 
-        internal static double GetAngleBetweenThreePoints_Oriented(sellaTiaPoint pa, sellaTiaPoint pb, sellaTiaPoint pc)
+        internal static double GetAngleBetweenThreePoints_Oriented(unEdPoint pa, unEdPoint pb, unEdPoint pc)
         {
             double uhel2 = 0d;
             double uhel3 = 0d;
@@ -1723,13 +1723,13 @@ namespace sellaTia.Brararex.Welratia
         /// distance of zero returns a copy of p_on_line. The vertical and horizontal cases below
         /// are keyed to the swapped return values of SmernicePrimky.
         /// </summary>
-        internal static sellaTiaPoint GetPointOnPerpendicularLine(sellaTiaPoint p_line_from, sellaTiaPoint p_on_line, double distance)
+        internal static unEdPoint GetPointOnPerpendicularLine(unEdPoint p_line_from, unEdPoint p_on_line, double distance)
         {
             // pokud je vzdalenost 0, pak vratim kopii bodu p_on_line
-            sellaTiaPoint func_p = null;
+            unEdPoint func_p = null;
             if (distance == 0d)
             {
-                func_p = new sellaTiaPoint(p_on_line.X, p_on_line.Y, p_on_line.Z);
+                func_p = new unEdPoint(p_on_line.X, p_on_line.Y, p_on_line.Z);
             }
             else
             {
@@ -1738,22 +1738,22 @@ namespace sellaTia.Brararex.Welratia
                 {
                     if (p_line_from.Y < p_on_line.Y)
                     {
-                        func_p = new sellaTiaPoint(p_on_line.X + distance, p_on_line.Y, p_on_line.Z);
+                        func_p = new unEdPoint(p_on_line.X + distance, p_on_line.Y, p_on_line.Z);
                     }
                     else
                     {
-                        func_p = new sellaTiaPoint(p_on_line.X - distance, p_on_line.Y, p_on_line.Z);
+                        func_p = new unEdPoint(p_on_line.X - distance, p_on_line.Y, p_on_line.Z);
                     }
                 }
                 else if (double.IsNaN(smernice))
                 {
                     if (p_line_from.X < p_on_line.X)
                     {
-                        func_p = new sellaTiaPoint(p_on_line.X, p_on_line.Y - distance, p_on_line.Z);
+                        func_p = new unEdPoint(p_on_line.X, p_on_line.Y - distance, p_on_line.Z);
                     }
                     else
                     {
-                        func_p = new sellaTiaPoint(p_on_line.X, p_on_line.Y + distance, p_on_line.Z);
+                        func_p = new unEdPoint(p_on_line.X, p_on_line.Y + distance, p_on_line.Z);
                     }
                 }
                 else
@@ -1765,7 +1765,7 @@ namespace sellaTia.Brararex.Welratia
                     double distance_x = distance * System.Math.Cos(smernice_of_perpendicular_line);
                     double distance_y = distance * System.Math.Sin(smernice_of_perpendicular_line);
                     // žádaný bod smím posunovat o vypočítanou vzdálenost ve směru normály k této přímce
-                    func_p = new sellaTiaPoint(p_on_line.X - distance_x, p_on_line.Y - distance_y, p_on_line.Z);
+                    func_p = new unEdPoint(p_on_line.X - distance_x, p_on_line.Y - distance_y, p_on_line.Z);
 
                     // This point can be in the both ways shifted from the original line...
                     // We have to check it away and we have to shift it to the opposite way...
@@ -1786,11 +1786,11 @@ namespace sellaTia.Brararex.Welratia
         /// inverted: a point to the left of A→B (Z &gt; 0) gives -1, a point to the right gives 1,
         /// and a collinear point gives 0.
         /// </summary>
-        internal static int DirectionOfPointFromLineSegment(sellaTiaPoint A, sellaTiaPoint B, sellaTiaPoint P)
+        internal static int DirectionOfPointFromLineSegment(unEdPoint A, unEdPoint B, unEdPoint P)
         {
             // podle znamenka vrací a vypočítává, na které straně od úsečky (A - B) se nachází bod (P)
-            sellaTiaPoint AB = new sellaTiaPoint(B.X - A.X, B.Y - A.Y, B.Z);
-            sellaTiaPoint AP = new sellaTiaPoint(P.X - A.X, P.Y - A.Y, P.Z);
+            unEdPoint AB = new unEdPoint(B.X - A.X, B.Y - A.Y, B.Z);
+            unEdPoint AP = new unEdPoint(P.X - A.X, P.Y - A.Y, P.Z);
 
             // apply a cross product and extract the z component 
             // if this value will be zero, then the point P will be on line of the line segment.
@@ -1813,7 +1813,7 @@ namespace sellaTia.Brararex.Welratia
         /// Ray-casting (even–odd) test. Points exactly on an edge may land either side. The
         /// division cannot hit zero because the Y straddle test already excludes horizontal edges.
         /// </summary>
-        internal static bool IsPointInPolygon1(List<sellaTiaPoint> polygon, sellaTiaPoint test_point)
+        internal static bool IsPointInPolygon1(List<unEdPoint> polygon, unEdPoint test_point)
         {
             if (polygon is null)
                 return false;
@@ -1837,16 +1837,16 @@ namespace sellaTia.Brararex.Welratia
         /// horizontal edge. That edge check only matches when oldPoint.X &lt;= pointD.X. An empty
         /// list throws at Last().
         /// </summary>
-        internal static bool IsPointInPolygon2(List<sellaTiaPoint> polygon, sellaTiaPoint test_point)
+        internal static bool IsPointInPolygon2(List<unEdPoint> polygon, unEdPoint test_point)
         {
             if (polygon is null)
                 return false;
 
             bool inside = false;
 
-            sellaTiaPoint oldPoint = polygon.Last();
+            unEdPoint oldPoint = polygon.Last();
 
-            foreach (sellaTiaPoint pointD in polygon)
+            foreach (unEdPoint pointD in polygon)
             {
                 if (pointD.X == test_point.X && pointD.Y == test_point.Y)
                     return true;
@@ -1865,7 +1865,7 @@ namespace sellaTia.Brararex.Welratia
             return inside;
         } // IsPointInPolygon2
 
-        internal static int IsPointInDistanceFromPolylineVertex(List<sellaTiaPoint> polyline, sellaTiaPoint test_point, double distance)
+        internal static int IsPointInDistanceFromPolylineVertex(List<unEdPoint> polyline, unEdPoint test_point, double distance)
         {
             int lvCount = polyline.Count;
             for (int i = 0, loopTo = lvCount; i < loopTo; i++)
@@ -1882,7 +1882,7 @@ namespace sellaTia.Brararex.Welratia
         /// Checks only the first and last vertex, with the first taking priority. It returns that
         /// vertex's index, or -1 if neither is within the distance. An empty list throws.
         /// </summary>
-        internal static int IsPointInDistanceFromPolylineEnd(List<sellaTiaPoint> polyline, sellaTiaPoint test_point, double distance)
+        internal static int IsPointInDistanceFromPolylineEnd(List<unEdPoint> polyline, unEdPoint test_point, double distance)
         {
             if (PointToPointDistance(polyline[0], test_point) < distance)
             {
@@ -1917,7 +1917,7 @@ namespace sellaTia.Brararex.Welratia
         /// vertices, so the split point is duplicated as V0's last and V1's first. With fewer than
         /// two vertices the refs are left as they were.
         /// </summary>
-        internal static void DivideListOfVertexesIntoTwo(List<sellaTiaPoint> sVertexesToDivide, ref sellaTiaPoint sVertex, ref List<sellaTiaPoint> V0, ref List<sellaTiaPoint> V1)
+        internal static void DivideListOfVertexesIntoTwo(List<unEdPoint> sVertexesToDivide, ref unEdPoint sVertex, ref List<unEdPoint> V0, ref List<unEdPoint> V1)
         {
             int i = 0;
             int lngCount = 0;
@@ -1986,10 +1986,10 @@ namespace sellaTia.Brararex.Welratia
                     sVertex.Y = np.Y / 100d;
 
                     // this code creates the "BOTTOM" part - the part BEFORE the intersection...
-                    sellaTiaPoint[] ur_pt0_points = new sellaTiaPoint[lngPointPositionInLine + 2];
+                    unEdPoint[] ur_pt0_points = new unEdPoint[lngPointPositionInLine + 2];
                     // Example: 5 vertices with the hit on segment 1. V0 gets vertices 0–1 plus the
                     // split point (3 items). V1 gets the split point plus vertices 2–4 (4 items).
-                    sellaTiaPoint[] ur_pt1_points = new sellaTiaPoint[sVertexesToDivide.Count - lngPointPositionInLine];
+                    unEdPoint[] ur_pt1_points = new unEdPoint[sVertexesToDivide.Count - lngPointPositionInLine];
 
                     // this code creates the "TOP" part - the part AFTER the intersection...
                     int li_0 = default;
@@ -1999,19 +1999,19 @@ namespace sellaTia.Brararex.Welratia
 
                     // this code couples intersection point with the last point of ur_pt0_points, and
                     // with the first point of ur_pt1_points ...
-                    ur_pt0_points[lngPointPositionInLine + 1] = new sellaTiaPoint(sVertex);
-                    ur_pt1_points[0] = new sellaTiaPoint(sVertex);
+                    ur_pt0_points[lngPointPositionInLine + 1] = new unEdPoint(sVertex);
+                    ur_pt1_points[0] = new unEdPoint(sVertex);
 
                     for (i = 0; i < sVertexesToDivide.Count; i++)
                     {
                         if (i <= lngPointPositionInLine) // this condition is present even for first point
                         {
-                            ur_pt0_points[li_0] = new sellaTiaPoint(sVertexesToDivide[i]);
+                            ur_pt0_points[li_0] = new unEdPoint(sVertexesToDivide[i]);
                             li_0 += 1;
                         }
                         else
                         {
-                            ur_pt1_points[li_1] = new sellaTiaPoint(sVertexesToDivide[i]);
+                            ur_pt1_points[li_1] = new unEdPoint(sVertexesToDivide[i]);
                             li_1 += 1;
                         }
                     }
@@ -2036,7 +2036,7 @@ namespace sellaTia.Brararex.Welratia
         /// </summary>
         /// <param name="list_of_vertexes"></param>
         /// <param name="f"></param>
-        internal static void SetValueOfGraphicObjectVertexes(List<sellaTiaPoint> list_of_vertexes, ref IFeature f, bool refresh_extend = false)
+        internal static void SetValueOfGraphicObjectVertexes(List<unEdPoint> list_of_vertexes, ref IFeature f, bool refresh_extend = false)
         {
             IGraphicObject graphic_object = f.GraphicObject;
             graphic_object.Vertexes = list_of_vertexes;
@@ -2047,12 +2047,12 @@ namespace sellaTia.Brararex.Welratia
         /// <summary>
         /// Each point is copied, so editing the result does not alter the source vertices.
         /// </summary>
-        internal static List<sellaTiaPoint> GetHardCopyOfListOfVertexes(List<sellaTiaPoint> source_list)
+        internal static List<unEdPoint> GetHardCopyOfListOfVertexes(List<unEdPoint> source_list)
         {
-            List<sellaTiaPoint> target_list = new List<sellaTiaPoint>();
+            List<unEdPoint> target_list = new List<unEdPoint>();
             for (int target_point = 0, loopTo = source_list.Count; target_point < loopTo; target_point++)
             {
-                target_list.Add(new sellaTiaPoint(source_list[target_point]));
+                target_list.Add(new unEdPoint(source_list[target_point]));
             }
             return target_list;
         }
@@ -2062,10 +2062,10 @@ namespace sellaTia.Brararex.Welratia
         /// "R1_12". That suffix is not re-checked, so it can still collide. Quotes are doubled so
         /// the name can sit inside the filter literal.
         /// </summary>
-        internal static IFeature CreateNewLineFeature(string feature_name, List<sellaTiaPoint> pt_list, string table_name)
+        internal static IFeature CreateNewLineFeature(string feature_name, List<unEdPoint> pt_list, string table_name)
         {
-            IGraphicObject sellatiaGraphicObject = objFactory.GetNewGraphicObject(enumGraphicObjectType.enumGraphicObjectLine, pt_list);
-            IGraphicObjectStyle sellatiaGraphicObjectStyle = objFactory.GetNewGraphicObjectStyle(enumGraphicObjectType.enumGraphicObjectLine);
+            IGraphicObject sellatiaGraphicObject = objFactory.GetNewGraphicObject(enumGraphicObjectType.UsekObjekt, pt_list);
+            IGraphicObjectStyle sellatiaGraphicObjectStyle = objFactory.GetNewGraphicObjectStyle(enumGraphicObjectType.UsekObjekt);
             IFeature unedfeature = objFactory.GetNewFeature(sellatiaGraphicObject, -1, feature_name);
             unedfeature.Style = sellatiaGraphicObjectStyle;
             // Single quotes are doubled to keep the name a valid string literal in the filter
@@ -2082,12 +2082,12 @@ namespace sellaTia.Brararex.Welratia
         /// <summary>
         /// Same naming rule as CreateNewLineFeature, applied to a single-vertex point feature.
         /// </summary>
-        internal static IFeature CreateNewPointFeature(string feature_name, sellaTiaPoint pt, string table_name)
+        internal static IFeature CreateNewPointFeature(string feature_name, unEdPoint pt, string table_name)
         {
-            List<sellaTiaPoint> pt_list = new List<sellaTiaPoint>();
+            List<unEdPoint> pt_list = new List<unEdPoint>();
             pt_list.Add(pt);
-            IGraphicObject sellatiaGraphicObject = objFactory.GetNewGraphicObject(enumGraphicObjectType.enumGraphicObjectPoint, pt_list);
-            IGraphicObjectStyle sellatiaGraphicObjectStyle = objFactory.GetNewGraphicObjectStyle(enumGraphicObjectType.enumGraphicObjectPoint);
+            IGraphicObject sellatiaGraphicObject = objFactory.GetNewGraphicObject(enumGraphicObjectType.POINT, pt_list);
+            IGraphicObjectStyle sellatiaGraphicObjectStyle = objFactory.GetNewGraphicObjectStyle(enumGraphicObjectType.POINT);
             IFeature unedfeature = objFactory.GetNewFeature(sellatiaGraphicObject, -1, feature_name);
             unedfeature.Style = sellatiaGraphicObjectStyle;
             List<int> selected_index = sellaTiaService.get_Table(table_name).SelectIndexes(string.Format("unedid='{0}'", (feature_name ?? "").Replace("'", "''")));

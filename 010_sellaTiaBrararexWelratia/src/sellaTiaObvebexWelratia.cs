@@ -140,7 +140,7 @@ namespace sellaTia.Brararex.Welratia
         //    no_pixels_in_m       - poměr přiblížení obrazu 1:xx
         //    coor                 - aktuální souřadnice pod myší
         //    list_of_tables       - seznam tabulek zapojených do aktuální mapy
-        public bool Event_MouseDown(object sender, MouseEventArgs e, enumWorkingMode mode, Double no_pixels_in_m, sellaTiaPoint coor, List<String> list_of_tables)
+        public bool Event_MouseDown(object sender, MouseEventArgs e, enumWorkingMode mode, Double no_pixels_in_m, unEdPoint coor, List<String> list_of_tables)
         {
             // Returns false, reporting that this plugin did nothing with the event, as
             // Event_MouseUp does when no object is opened.
@@ -154,7 +154,7 @@ namespace sellaTia.Brararex.Welratia
         //    no_pixels_in_m       - poměr přiblížení obrazu 1:xx
         //    coor                 - aktuální souřadnice pod myší
         //    list_of_tables       - seznam tabulek zapojených do aktuální mapy
-        public bool Event_MouseMove(object sender, MouseEventArgs e, enumWorkingMode mode, Double no_pixels_in_m, sellaTiaPoint coor, List<String> list_of_tables)
+        public bool Event_MouseMove(object sender, MouseEventArgs e, enumWorkingMode mode, Double no_pixels_in_m, unEdPoint coor, List<String> list_of_tables)
         {
             // Returns false, reporting that this plugin did nothing with the event.
             return false;
@@ -167,7 +167,7 @@ namespace sellaTia.Brararex.Welratia
         //    no_pixels_in_m       - poměr přiblížení obrazu 1:xx
         //    coor                 - aktuální souřadnice pod myší
         //    list_of_tables       - seznam tabulek zapojených do aktuální mapy
-        public bool Event_MouseUp(object sender, MouseEventArgs e, enumWorkingMode mode, Double no_pixels_in_m, sellaTiaPoint coor, List<String> list_of_tables)
+        public bool Event_MouseUp(object sender, MouseEventArgs e, enumWorkingMode mode, Double no_pixels_in_m, unEdPoint coor, List<String> list_of_tables)
         {
             // This becomes true only when a dialog is opened. Any exception is logged and the
             // method then returns false.
@@ -176,13 +176,13 @@ namespace sellaTia.Brararex.Welratia
             try
             {
                 // jestliže je aktivní aplikace sellaTia jako hostitel pluginu a jestliže je stisknuto levé tlačítko myši a je pracovní režim "objektové vyhledávání"
-                if ((sellaTiaObvebexMain.sellaTiaService != null) && (e.Button == MouseButtons.Left) && (mode == enumWorkingMode.mwmSearchObject))
+                if ((sellaTiaObvebexMain.sellaTiaService != null) && (e.Button == MouseButtons.Left) && (mode == enumWorkingMode.wmInfo))
                 {
                     // maximální mapový rozměr pro vyhledání objektu
                     Double max_search_distance = 5 / no_pixels_in_m;
                     // The search radius is 5 screen pixels converted to map units. At 2 pixels per
                     // metre it is 5 / 2 = 2.5 m; at 0.5 pixels per metre it is 10 m.
-                    sellaTiaPoint searched_point = new sellaTiaPoint();
+                    unEdPoint searched_point = new unEdPoint();
                     Int32 searched_index = -1;
 
                     // styčník vodního toku v okolí raw bodu

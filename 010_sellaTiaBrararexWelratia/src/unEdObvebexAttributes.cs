@@ -177,7 +177,7 @@ namespace sellaTia.Brararex.Welratia
                 junction_names = new string[vec_count];
                 junction_types = new int[vec_count];
                 // obtain related junction
-                List<IFeature> junctions = unEdObvebexMain.unEdService.get_Table("r_junction").SelectFeatures(string.Format("ENABLED=true and c_r_cross_section='{0}'", cross_section.unEdID?.Replace("'", "''")));
+                List<IFeature> junctions = unEdObvebexMain.unEdService.get_Table("r_junction").SelectFeatures(string.Format("ENABLED=true and c_r_cross_section='{0}'", cross_section.sellaTiaID?.Replace("'", "''")));
                 // loop over vertexes
                 double dist = 0.0d;
                 float terrain_level = 0.0f;
@@ -296,7 +296,7 @@ namespace sellaTia.Brararex.Welratia
                                 }                                
                                 // assign junction to terrain level
                                 if (!junc_types_is_ok) break;
-                                junction_names[i] = junctions[j].unEdID;
+                                junction_names[i] = junctions[j].sellaTiaID;
                                 junction_types[i] = junctions[j].SubType;
                                 break;
                             }

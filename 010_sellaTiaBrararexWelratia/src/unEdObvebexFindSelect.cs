@@ -192,7 +192,7 @@ namespace sellaTia.Brararex.Welratia
             {
                 List<string> line_tbl_names = null;
                 for (int i = tbl_names.Count, x = 0; x<i; x++)
-                    if (unEdObvebexMain.unEdService.get_Table(tbl_names[x]).FeatureType == enumFeatureType.ftLine)
+                    if (unEdObvebexMain.unEdService.get_Table(tbl_names[x]).FeatureType == enumFeatureType.Edge)
                     {
                         if (line_tbl_names == null) line_tbl_names = new List<string>();
                         line_tbl_names.Add(tbl_names[x]);

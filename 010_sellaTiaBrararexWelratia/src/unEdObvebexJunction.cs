@@ -322,7 +322,7 @@ namespace sellaTia.Brararex.Welratia
 							// test existence of old junction
 							if(index > - 1)
 							{
-								_mUnEdID = list_of_junctions[index].unEdID;
+								_mUnEdID = list_of_junctions[index].sellaTiaID;
 							}	// if old was found
 						}	// if there is selected junction in main part
 
@@ -339,10 +339,10 @@ namespace sellaTia.Brararex.Welratia
 								{
 									// change uned_id in connected objects
 									DoRenamingInConnectedObjects(old_uneds[index],
-										list_of_junctions[index].unEdID);
+										list_of_junctions[index].sellaTiaID);
 
 									// set new uned_id in data grid
-									DataGrid["UNEDID", j].Value = list_of_junctions[index].unEdID;
+									DataGrid["UNEDID", j].Value = list_of_junctions[index].sellaTiaID;
 								}	// if old was found
 							}	// for all items in grid
 						}	// if almost the same count
@@ -405,7 +405,7 @@ namespace sellaTia.Brararex.Welratia
 										{
 											// write name of cross section to junction
 											unEdObvebexAttributes.SetJunctionCrossSectionName(list_of_junctions[i],
-												list_of_1d[j].unEdID);
+												list_of_1d[j].sellaTiaID);
 											// SubType changes only when the junction is also
 											// within 0.1 of an end vertex; otherwise the previous
 											// subtype stays. The start vertex is tested first, so
@@ -452,7 +452,7 @@ namespace sellaTia.Brararex.Welratia
 										{
 											// write name of reach to junction
 											unEdObvebexAttributes.SetJunctionReachName(list_of_junctions[i],
-												list_of_1d[j].unEdID);
+												list_of_1d[j].sellaTiaID);
 
 											// write name of river on which is reach placed
 											unEdObvebexAttributes.SetJunctionRiverName(list_of_junctions[i],
@@ -884,7 +884,7 @@ namespace sellaTia.Brararex.Welratia
 				unEdObvebexMain.unEdService.HighlightFeature("r_junction",
 					i_feature.Index, true);
 
-				tbUnEdId.Text = i_feature.unEdID;
+				tbUnEdId.Text = i_feature.sellaTiaID;
 
 				int i_subtype = i_feature.SubType;
 				cbSubType.SelectedValue = i_subtype;
@@ -931,9 +931,9 @@ namespace sellaTia.Brararex.Welratia
 			if (_mUnEdID.Length < 1) return;
 
 			IFeature i_feature = unEdObvebexMain.unEdService.get_Table("r_junction").get_Feature(_mUnEdID);
-			string s_uned_id = i_feature.unEdID;
-			i_feature.unEdID = tbUnEdId.Text;
-			_mUnEdID = i_feature.unEdID;
+			string s_uned_id = i_feature.sellaTiaID;
+			i_feature.sellaTiaID = tbUnEdId.Text;
+			_mUnEdID = i_feature.sellaTiaID;
 
 			// test changing of uned_id
 			if(!string.Equals(s_uned_id, _mUnEdID))

@@ -246,7 +246,7 @@ namespace sellaTia.Brararex.Welratia
                             int processed_index = originalNames.IndexOf(_mUnEdID);
                             if (processed_index > -1)
                             {
-                                _mUnEdID = selected[processed_index].unEdID;
+                                _mUnEdID = selected[processed_index].sellaTiaID;
                             }
                         }
 
@@ -260,8 +260,8 @@ namespace sellaTia.Brararex.Welratia
                                 renamed_index = originalNames.IndexOf(this.DataGrid["UNEDID", j].Value.ToString());
                                 if (renamed_index > -1)
                                 {
-                                    this.DoRenamingInConnectedObjects(originalNames[renamed_index], selected[renamed_index].unEdID);
-                                    this.DataGrid["UNEDID", j].Value = selected[renamed_index].unEdID;
+                                    this.DoRenamingInConnectedObjects(originalNames[renamed_index], selected[renamed_index].sellaTiaID);
+                                    this.DataGrid["UNEDID", j].Value = selected[renamed_index].sellaTiaID;
                                 }
                             }
                         }
@@ -645,7 +645,7 @@ namespace sellaTia.Brararex.Welratia
                 IFeature reach = unEdObvebexMain.unEdService.get_Table("r_reach").get_Feature(_mUnEdID);
                 unEdObvebexMain.unEdService.HighlightFeature("r_reach", reach.Index, true);
 
-                this.tbUnEdId.Text = reach.unEdID;
+                this.tbUnEdId.Text = reach.sellaTiaID;
 
                 int x = reach.SubType;
                 this.cbSubType.SelectedValue = x;
@@ -674,8 +674,8 @@ namespace sellaTia.Brararex.Welratia
                 IFeature junction = unEdObvebexAttributes.GetReachUpstreamJunction(reach);
                 if (junction != null)
                 {
-                    this.txtFromNode.Text = junction.unEdID;
-                    this.txtFromNode.Tag = junction.unEdID;
+                    this.txtFromNode.Text = junction.sellaTiaID;
+                    this.txtFromNode.Tag = junction.sellaTiaID;
                 }
                 else
                 {
@@ -686,8 +686,8 @@ namespace sellaTia.Brararex.Welratia
                 junction = unEdObvebexAttributes.GetReachDownstreamJunction(reach);
                 if (junction != null)
                 {
-                    this.txtToNode.Text = junction.unEdID;
-                    this.txtToNode.Tag = junction.unEdID;
+                    this.txtToNode.Text = junction.sellaTiaID;
+                    this.txtToNode.Tag = junction.sellaTiaID;
                 }
                 else
                 {
@@ -723,11 +723,11 @@ namespace sellaTia.Brararex.Welratia
             }
             reach.ToConnection = connection;
 
-            string old_name = reach.unEdID;
+            string old_name = reach.sellaTiaID;
             // The feature is renamed first, and then references in connected objects are moved
             // from the old id to the new one.
-            reach.unEdID = this.tbUnEdId.Text;
-            _mUnEdID = reach.unEdID;
+            reach.sellaTiaID = this.tbUnEdId.Text;
+            _mUnEdID = reach.sellaTiaID;
             if (!string.Equals(old_name, _mUnEdID))
             {
                 this.tbUnEdId.Text = _mUnEdID;

@@ -618,7 +618,7 @@ namespace sellaTia.Brararex.Voda
         struct strDistanceOfPoint
         {
             public double distance;
-            public sellaTia.TypeLib.sellaTiaPoint pt;
+            public sellaTia.TypeLib.unEdPoint pt;
         }
 
         /// <summary>
@@ -637,11 +637,11 @@ namespace sellaTia.Brararex.Voda
             // at the last vertex closes the final stretch.
             sellaTia.TypeLib.IFeatureTable sellaTia_geom_table = null;
             List<sellaTia.TypeLib.IFeature> list_of_areas = null;
-            List<sellaTia.TypeLib.sellaTiaPoint> list_of_intersection_points = null;
+            List<sellaTia.TypeLib.unEdPoint> list_of_intersection_points = null;
             List<strDistanceOfPoint> list_of_dist_and_arear_att =null;
             double prev_dist = 0;
             double dist = 0;
-            sellaTia.TypeLib.sellaTiaPoint dist_pt = new sellaTia.TypeLib.sellaTiaPoint();
+            sellaTia.TypeLib.unEdPoint dist_pt = new sellaTia.TypeLib.unEdPoint();
             sellaTia.LongProfile.cPoint3D pt3d = new sellaTia.LongProfile.cPoint3D();
             int seg_ind = 0;
             string str_att = string.Empty;
@@ -655,7 +655,7 @@ namespace sellaTia.Brararex.Voda
                 if (sellaTiaObvebexMain.sellaTiaService.Tables.ContainsKey(list_of_area_style_table_names[ind_tb]))
                 {
                     sellaTia_geom_table = sellaTiaObvebexMain.sellaTiaService.get_Table(list_of_area_style_table_names[ind_tb]);
-                    if (sellaTia_geom_table.FeatureType == sellaTia.TypeLib.enumFeatureType.ftPolygon)
+                    if (sellaTia_geom_table.FeatureType == sellaTia.TypeLib.enumFeatureType.Region)
                     {
                         if (sellaTia_geom_table.DataTable != null && sellaTia_geom_table.DataTable.Columns.Contains(list_of_area_style_attribute_names[ind_tb]))
                         {
@@ -664,7 +664,7 @@ namespace sellaTia.Brararex.Voda
                             // Only features with ENABLED=true take part in intersection and
                             // lookup.
                             list_of_areas = sellaTia_geom_table.SelectFeatures("ENABLED=true");  // first param is SQL string for features
-                            list_of_intersection_points = new List<sellaTia.TypeLib.sellaTiaPoint>();
+                            list_of_intersection_points = new List<sellaTia.TypeLib.unEdPoint>();
                             list_of_intersection_points = GetPipeIntersectionPointsWithAreaTable(ref list_of_areas, link);
                             if (list_of_intersection_points!= null && list_of_intersection_points.Count > 0)
                             {
@@ -722,15 +722,15 @@ namespace sellaTia.Brararex.Voda
         /// <param name="list_of_areas"></param>
         /// <param name="usek"></param>
         /// <returns></returns>
-        static List<sellaTia.TypeLib.sellaTiaPoint> GetPipeIntersectionPointsWithAreaTable(ref List<sellaTia.TypeLib.IFeature> list_of_areas, sellaTia.TypeLib.IFeature usek)
+        static List<sellaTia.TypeLib.unEdPoint> GetPipeIntersectionPointsWithAreaTable(ref List<sellaTia.TypeLib.IFeature> list_of_areas, sellaTia.TypeLib.IFeature usek)
         {
             // Collects every point where the pipe crosses the boundary of any listed area. Points
             // closer than 0.01 to an already collected point are dropped. It returns null when
             // nothing intersects.
-            List<sellaTia.TypeLib.sellaTiaPoint> list_of_intersection_points = null;   // seznam všech vertexů, kde dochází k průniku
-            List<sellaTia.TypeLib.sellaTiaPoint> trasa = usek.GraphicObject.Vertexes;   // trasa geometrie usek (IPolyline)
-            List<sellaTia.TypeLib.sellaTiaPoint> po = null;         //pomocný seznam vertexů protínající pliny - nastavuje se také obsah v cyklu
-            List<sellaTia.TypeLib.sellaTiaPoint> tip = null;        // temporal intersection points
+            List<sellaTia.TypeLib.unEdPoint> list_of_intersection_points = null;   // seznam všech vertexů, kde dochází k průniku
+            List<sellaTia.TypeLib.unEdPoint> trasa = usek.GraphicObject.Vertexes;   // trasa geometrie usek (IPolyline)
+            List<sellaTia.TypeLib.unEdPoint> po = null;         //pomocný seznam vertexů protínající pliny - nastavuje se také obsah v cyklu
+            List<sellaTia.TypeLib.unEdPoint> tip = null;        // temporal intersection points
             List<double> list_of_distances_on_uzel = null;          //vzdálenost bodů průniku podél usek A
             int APolyCount = list_of_areas.Count;
             int cnt = 0;
@@ -744,13 +744,13 @@ namespace sellaTia.Brararex.Voda
                     // A ring whose ends are more than 0.1 apart is closed by appending its first
                     // point, so the closing edge is also tested for crossings.
                     if (sellaTiaObvebexMain.PointToPointDistance(po[0], po[po.Count - 1]) > 0.1f)
-                        po.Add(new sellaTia.TypeLib.sellaTiaPoint(po[0]));
+                        po.Add(new sellaTia.TypeLib.unEdPoint(po[0]));
                     // calculations
                     sellaTiaObvebexMain.IntersectionOfTwoPolylines(trasa, po, ref tip, ref list_of_distances_on_uzel, true, true); //podel celé délky
                     if (tip != null && tip.Count > 0)  // tip = temporal intersection points
                     {
                         if (list_of_intersection_points == null)
-                            list_of_intersection_points = new List<sellaTia.TypeLib.sellaTiaPoint>();
+                            list_of_intersection_points = new List<sellaTia.TypeLib.unEdPoint>();
 
                         // The first batch of points is taken as it is. Later batches are checked
                         // against everything collected so far, so a crossing on an edge shared by
@@ -797,7 +797,7 @@ namespace sellaTia.Brararex.Voda
         /// <param name="pt">Intersection point on the pipe</param>
         /// <param name="str_attribute">In this case from D360WaterTank</param> 
         /// <returns></returns>
-        static string GetPointValueInAreaTable(ref List<sellaTia.TypeLib.IFeature> list_of_areas, sellaTia.TypeLib.sellaTiaPoint pt, string str_attribute)
+        static string GetPointValueInAreaTable(ref List<sellaTia.TypeLib.IFeature> list_of_areas, sellaTia.TypeLib.unEdPoint pt, string str_attribute)
         {
             // The first enabled area that contains the point and has a non-null value wins.
             // Overlapping areas after it are ignored. If none matches, the result is empty.
@@ -852,7 +852,7 @@ namespace sellaTia.Brararex.Voda
                 sellaTia.TypeLib.IPlugin sellatiaDMT = sellaTiaObvebexMain.sellaTiaService.GetPlugIn("sellaTia.DMT.dll");
                 if (sellatiaDMT != null && sellatiaDMT.RunFunction("is_dmt"))
                 {
-                    List<sellaTia.TypeLib.sellaTiaPoint> brakes_coords = new List<sellaTia.TypeLib.sellaTiaPoint>();
+                    List<sellaTia.TypeLib.unEdPoint> brakes_coords = new List<sellaTia.TypeLib.unEdPoint>();
                     int cntOfUsek = ListOfUsek.Count;
                     int vertexesCount = 0;
                     int terr_br_ind = 0;
@@ -891,7 +891,7 @@ namespace sellaTia.Brararex.Voda
         /// <param name="sellaTiaLP"></param>
         /// <param name="list_of_points"></param>
         /// <param name="index"></param>
-        internal static void AddTerrainNodesToLongProfile(ref sellaTia.LongProfile.sellaTiaLongProfile sellaTiaLP, List<sellaTia.TypeLib.sellaTiaPoint> list_of_points, int index)
+        internal static void AddTerrainNodesToLongProfile(ref sellaTia.LongProfile.sellaTiaLongProfile sellaTiaLP, List<sellaTia.TypeLib.unEdPoint> list_of_points, int index)
         {
             int itemsCount = list_of_points.Count;
             for (int ind = 0; ind < itemsCount; ind++)

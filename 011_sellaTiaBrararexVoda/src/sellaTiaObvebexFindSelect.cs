@@ -51,7 +51,7 @@ namespace sellaTia.Brararex.Voda
                 var list_of_line_system_feature_table_names = new List<string>();
                 for (int index = 0; index < list_of_system_feature_table_names.Count; index++)
                 {
-                    if (sellaTiaObvebexMain.sellaTiaService[list_of_system_feature_table_names[index]].FeatureType == enumFeatureType.Line)
+                    if (sellaTiaObvebexMain.sellaTiaService[list_of_system_feature_table_names[index]].FeatureType == enumFeatureType.Edge)
                     { list_of_line_system_feature_table_names.Add(list_of_system_feature_table_names[index]); }
                 }
                 return list_of_line_system_feature_table_names;
@@ -186,7 +186,7 @@ namespace sellaTia.Brararex.Voda
                             {
                                 // Only the feature type of the parent table is checked. The table
                                 // name plays no part here.
-                                if (list_of_connected_links[ipoint].Parent.FeatureType == enumFeatureType.Line)
+                                if (list_of_connected_links[ipoint].Parent.FeatureType == enumFeatureType.Edge)
                                 {
                                     boolPointIsInflow = false;
                                     break;
@@ -284,7 +284,7 @@ namespace sellaTia.Brararex.Voda
                             point_count = list_of_connected_links.Count;
                             for (int ipoint = 0; ipoint < point_count; ipoint++)
                             {
-                                if (list_of_connected_links[ipoint].Parent.FeatureType == enumFeatureType.Line)
+                                if (list_of_connected_links[ipoint].Parent.FeatureType == enumFeatureType.Edge)
                                 {
                                     boolPointIsOutflow = false;
                                     break;
@@ -339,7 +339,7 @@ namespace sellaTia.Brararex.Voda
                         }
                         // Upstream features that are not lines, such as inflow points, are
                         // skipped.
-                        if (list_of_upstream_line_features[index].Parent.FeatureType == enumFeatureType.Line)
+                        if (list_of_upstream_line_features[index].Parent.FeatureType == enumFeatureType.Edge)
                         {
                             boolValidPoint = true;
                             // An empty table name keeps lines from every line table. A non-empty
@@ -391,7 +391,7 @@ namespace sellaTia.Brararex.Voda
                             percent = 100 * index / (feature_count + 1);
                             sellaTiaObvebexMain.sellaTiaService.ProgressValue(percent);
                         }
-                        if (list_of_downstream_line_features[index].Parent.FeatureType == enumFeatureType.Line)
+                        if (list_of_downstream_line_features[index].Parent.FeatureType == enumFeatureType.Edge)
                         {
                             boolValidPoint = true;
                             // Same table-name rule as for incoming lines, applied to the lines

@@ -124,11 +124,11 @@ namespace sellaTia.Brararex.Voda
                 {
                     ft = sellaTiaObvebexMain.sellaTiaService.get_Table(names_of_tables[i]);
 
-                    if (ft.FeatureType == enumFeatureType.ftPoint)
+                    if (ft.FeatureType == enumFeatureType.Point)
                     {
                         this.list_of_point_feature_names.Add(names_of_tables[i]);
                     }
-                    else if (ft.FeatureType == enumFeatureType.ftPolyline)
+                    else if (ft.FeatureType == enumFeatureType.Edge)
                     {
                         this.list_of_line_feature_names.Add(names_of_tables[i]);
                     }

@@ -519,7 +519,7 @@ namespace sellaTia.Brararex.Voda
                         int closest_idx = 0;
                         double closest_dist = 0;
                         double dist = 0;
-                        sellaTiaPoint closest_point = new sellaTiaPoint();
+                        unEdPoint closest_point = new unEdPoint();
                         IFeature sPipe = null;
                         IFeature aPipe = null;
                         IFeature bPipe = null;
@@ -639,7 +639,7 @@ namespace sellaTia.Brararex.Voda
                                         // Example: selected pipe [A, B, C] and downstream pipe
                                         // [C', D, E], where C and C' are the ends meeting at the
                                         // shared node, become [A, B, C', D, E].
-                                        List<sellaTiaPoint> lstVertexes = this.GetHardCopyOfListOfVertexes(lstSelectedPipes[i].GraphicObject.Vertexes);
+                                        List<unEdPoint> lstVertexes = this.GetHardCopyOfListOfVertexes(lstSelectedPipes[i].GraphicObject.Vertexes);
                                         lstVertexes.RemoveAt(lstVertexes.Count - 1); //jdi vyhodit zeměřický uzel
                                         lstVertexes.AddRange(sNode.GraphicObject.Vertexes); //přidej vertexes těchto dvou potrubních dat
 
@@ -723,7 +723,7 @@ namespace sellaTia.Brararex.Voda
                                         // survives. Example: upstream [P, Q, R] and selected [R',
                                         // S] become [P, Q, R', S], and the upstream pipe then ends
                                         // where the selected pipe ended.
-                                        List<sellaTiaPoint> lstVertexes = this.GetHardCopyOfListOfVertexes(sNode.GraphicObject.Vertexes);
+                                        List<unEdPoint> lstVertexes = this.GetHardCopyOfListOfVertexes(sNode.GraphicObject.Vertexes);
                                         lstVertexes.RemoveAt(lstVertexes.Count - 1); //jdi vyhodit zeměřický uzel
                                         lstVertexes.AddRange(lstSelectedPipes[i].GraphicObject.Vertexes); //přidej vertexes těchto dvou potrubních dat
 
@@ -755,14 +755,14 @@ namespace sellaTia.Brararex.Voda
         /// Builds a new list of new point objects, so changing the list or its points leaves the
         /// source geometry alone.
         /// </summary>
-        private List<sellaTiaPoint> GetHardCopyOfListOfVertexes(List<sellaTiaPoint> source_list)
+        private List<unEdPoint> GetHardCopyOfListOfVertexes(List<unEdPoint> source_list)
         {
-            List<sellaTiaPoint> o = new List<sellaTiaPoint>();
+            List<unEdPoint> o = new List<unEdPoint>();
             int i = 0;
             int N = source_list.Count;
             for (i = 0; i < N; i++)
             {
-                o.Add(new sellaTiaPoint(source_list[i]));
+                o.Add(new unEdPoint(source_list[i]));
             }
             return o;
         }
@@ -771,7 +771,7 @@ namespace sellaTia.Brararex.Voda
         /// refresh_extend defaults to false, and both merges rely on that default, so
         /// ExtendsRefresh is not called for them.
         /// </summary>
-        private void SetValueOfGraphicObjectVertexes(List<sellaTiaPoint> v, ref IFeature f, bool refresh_extend = false)
+        private void SetValueOfGraphicObjectVertexes(List<unEdPoint> v, ref IFeature f, bool refresh_extend = false)
         {
             IGraphicObject i = f.GraphicObject;
             i.Vertexes = v;
@@ -971,7 +971,7 @@ namespace sellaTia.Brararex.Voda
                 IFeature fNode = null;
                 IFeature tNode = null;
                 IGraphicObject sGraphic = null;
-                List<sellaTiaPoint> vtxes = null;
+                List<unEdPoint> vtxes = null;
 
                 double f = 0;
                 double t = 0;

@@ -868,9 +868,9 @@ namespace sellaTia.Brararex.Voda
                     }
                 }
                 // vrchol geometrie
-                List<sellaTiaPoint> lstOriginVertexes = ZvolenyPrvek.GraphicObject.Vertexes;
+                List<unEdPoint> lstOriginVertexes = ZvolenyPrvek.GraphicObject.Vertexes;
                 // The copy keeps the original Z. X and Y are replaced only by fields that parse.
-                sellaTiaPoint newPosition = new sellaTiaPoint(lstOriginVertexes[0].X, lstOriginVertexes[0].Y, lstOriginVertexes[0].Z);
+                unEdPoint newPosition = new unEdPoint(lstOriginVertexes[0].X, lstOriginVertexes[0].Y, lstOriginVertexes[0].Z);
                 // double.TryParse here and ToString in GetDataUzlu both use the current culture,
                 // so the decimal separator shown is the one accepted.
                 if (double.TryParse(txtXCoor.Text, out dblValue))

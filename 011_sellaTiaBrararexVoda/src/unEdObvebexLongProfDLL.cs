@@ -404,7 +404,7 @@ namespace sellaTia.Brararex.Voda
             {
                 // Both id and table name must match, because an id alone may occur in more than
                 // one table.
-                if (link.unEdID.Equals(object_id) && link.Parent.Name.Equals(object_table))
+                if (link.sellaTiaID.Equals(object_id) && link.Parent.Name.Equals(object_table))
                 {
                     // Grafické zvýraznění
                     unEdObvebexMain.unEdService.HighlightFeature(object_table, link.Index, true);
@@ -508,7 +508,7 @@ namespace sellaTia.Brararex.Voda
             // No break here, so every link matching both id and table is processed.
             foreach (var link in this.m_ListOfLinks)
             {
-                if (link.unEdID.Equals(object_id) && link.Parent.Name.Equals(object_table))
+                if (link.sellaTiaID.Equals(object_id) && link.Parent.Name.Equals(object_table))
                 {
                     switch (property_name)
                     {

@@ -663,8 +663,8 @@ namespace sellaTia.Brararex.Voda
                                 if (feature_index > -1)
                                 {
                                     if(AccelerateDialogueLoad)
-                                        oForm.AccelerateDialogueLoad(unEdService.get_Table("v_uzel").Features[feature_index].unEdID);
-                                    oForm.ShowFeature(unEdService.get_Table("v_uzel").Features[feature_index].unEdID);
+                                        oForm.AccelerateDialogueLoad(unEdService.get_Table("v_uzel").Features[feature_index].sellaTiaID);
+                                    oForm.ShowFeature(unEdService.get_Table("v_uzel").Features[feature_index].sellaTiaID);
                                 }
 
                                 bAlreadyIsOpened = true;
@@ -677,13 +677,13 @@ namespace sellaTia.Brararex.Voda
                                 if (feature_index > -1)
                                 {
                                     if (AccelerateDialogueLoad)
-                                        unEd.AccelerateDialogueLoad(unEdService.get_Table("v_uzel").Features[feature_index].unEdID);
+                                        unEd.AccelerateDialogueLoad(unEdService.get_Table("v_uzel").Features[feature_index].sellaTiaID);
                                     // The form is shown first and only then given the feature,
                                     // when an index is supplied. This ordering is the reverse of
                                     // the reuse branch above, where the feature is set on a form
                                     // that is already visible.
                                     unEd.Show(unEdService.GetMainForm());
-                                    unEd.ShowFeature(unEdService.get_Table("v_uzel").Features[feature_index].unEdID);
+                                    unEd.ShowFeature(unEdService.get_Table("v_uzel").Features[feature_index].sellaTiaID);
                                 }
                                 else
                                     unEd.Show(unEdService.GetMainForm());
@@ -1572,7 +1572,7 @@ namespace sellaTia.Brararex.Voda
                                 lst2.Add(ListOfPoints[i]);
                         }
 
-                        IGraphicObject goA = objFactory.GetNewGraphicObject(enumGraphicObjectType.POLYLINE, lst1);
+                        IGraphicObject goA = objFactory.GetNewGraphicObject(enumGraphicObjectType.UsekObjekt, lst1);
                         IFeature oF1 = objFactory.GetNewFeature(goA);
 
                         sTableUsek.FeatureAdd(ref oF1);  // add new feature
@@ -1584,11 +1584,11 @@ namespace sellaTia.Brararex.Voda
                             // geometry are set right after.
                             oF1.Copy(usek);
 
-                            oF1.FromConnection = objFactory.GetNewFeatureConnection("v_uzel", sNodeUpstream.unEdID);
-                            oF1.ToConnection = objFactory.GetNewFeatureConnection("v_uzel", sNewNodeInVertex.unEdID);
+                            oF1.FromConnection = objFactory.GetNewFeatureConnection("v_uzel", sNodeUpstream.sellaTiaID);
+                            oF1.ToConnection = objFactory.GetNewFeatureConnection("v_uzel", sNewNodeInVertex.sellaTiaID);
                             SetValueOfGraphicObjectVertexes(lst1, ref oF1, true);
 
-                            usek.FromConnection = objFactory.GetNewFeatureConnection("v_uzel", sNewNodeInVertex.unEdID);
+                            usek.FromConnection = objFactory.GetNewFeatureConnection("v_uzel", sNewNodeInVertex.sellaTiaID);
                             SetValueOfGraphicObjectVertexes(lst2, ref usek, true);
 
                             dDist2 = LengthOfPolyline(lst1);
@@ -1724,23 +1724,23 @@ namespace sellaTia.Brararex.Voda
                             // Part B is built first and connected to the current downstream node,
                             // while usek still points to it. usek's ToConnection is changed only
                             // afterwards.
-                            IGraphicObject goA = objFactory.GetNewGraphicObject(enumGraphicObjectType.POLYLINE, lstB);
-                            IFeature oF1 = objFactory.GetNewFeature(goA,0, string.Format("{0}B", usek.unEdID));
+                            IGraphicObject goA = objFactory.GetNewGraphicObject(enumGraphicObjectType.UsekObjekt, lstB);
+                            IFeature oF1 = objFactory.GetNewFeature(goA,0, string.Format("{0}B", usek.sellaTiaID));
                             
                             sTableUsek.FeatureAdd(ref oF1);  // add new feature
                             if (oF1 != null)
                             {
                                 oF1.Copy(usek);
 
-                                oF1.FromConnection = objFactory.GetNewFeatureConnection("v_uzel", sNodeNew.unEdID);
-                                oF1.ToConnection = objFactory.GetNewFeatureConnection("v_uzel", unEdObvebexAttributes.GetPipeDownstreamNode(usek).unEdID);
+                                oF1.FromConnection = objFactory.GetNewFeatureConnection("v_uzel", sNodeNew.sellaTiaID);
+                                oF1.ToConnection = objFactory.GetNewFeatureConnection("v_uzel", unEdObvebexAttributes.GetPipeDownstreamNode(usek).sellaTiaID);
 
                                 SetValueOfGraphicObjectVertexes(lstB, ref oF1, true);
 
                                 // The rename happens after "<id>B" has been built from the old id,
                                 // so both new ids share the same base.
-                                usek.unEdID = string.Format("{0}A", usek.unEdID);
-                                usek.ToConnection = objFactory.GetNewFeatureConnection("v_uzel", sNodeNew.unEdID);
+                                usek.sellaTiaID = string.Format("{0}A", usek.sellaTiaID);
+                                usek.ToConnection = objFactory.GetNewFeatureConnection("v_uzel", sNodeNew.sellaTiaID);
 
                                 SetValueOfGraphicObjectVertexes(lstA, ref usek, true);
 
@@ -2015,7 +2015,7 @@ namespace sellaTia.Brararex.Voda
                 if (unEdService.Tables.ContainsKey(crossing_table.vrstva))
                 {
                     List<IFeature> ListOfModelLines = null;
-                    if (unEdService.get_Table(crossing_table.vrstva).DataSourceType == enumDataSourceType.WITHOUT_DATA_SOURCE)
+                    if (unEdService.get_Table(crossing_table.vrstva).DataSourceType == enumDataSourceType.dstNone)
                         ListOfModelLines = unEdService.get_Table(crossing_table.vrstva).Features;
                     else
                         ListOfModelLines = unEdService.get_Table(crossing_table.vrstva).SelectFeatures("ENABLED=True");
@@ -2058,7 +2058,7 @@ namespace sellaTia.Brararex.Voda
 
                                         // crossean point on intersecting model line
                                         oCP.table = crossing_table.vrstva;
-                                        oCP.uned_id = ListOfModelLines[j].unEdID;
+                                        oCP.uned_id = ListOfModelLines[j].sellaTiaID;
                                         oCP.point = new unEdPoint(aCPs[k].X, aCPs[k].Y, aCPs[k].Z);
                                         // The Z here comes from the network pipe's terrain, not
                                         // from the utility line: interpolated along the pipe, then
@@ -2100,7 +2100,7 @@ namespace sellaTia.Brararex.Voda
 
                                         // pipe in the network
                                         oCP.system_feature_table = ListOfSystemLineFeatures[i].Parent.Name;
-                                        oCP.system_feature_uned_id = ListOfSystemLineFeatures[i].unEdID;
+                                        oCP.system_feature_uned_id = ListOfSystemLineFeatures[i].sellaTiaID;
                                         oCP.system_feature_distance = (float)aD[k];
 
                                         oCP.sirka = crossing_table.prumer;
@@ -2179,7 +2179,7 @@ namespace sellaTia.Brararex.Voda
                                     
                                     // crossean point on intersecting model line
                                     oCP.table = ListOfWaterLines_SecondSet[j].Parent.Name;
-                                    oCP.uned_id = ListOfWaterLines_SecondSet[j].unEdID;
+                                    oCP.uned_id = ListOfWaterLines_SecondSet[j].sellaTiaID;
                                     oCP.point = new unEdPoint(aCPs[k].X, aCPs[k].Y, aCPs[k].Z);
                                     db1 = unEdObvebexAttributes.GetNodeElevation(unEdObvebexAttributes.GetPipeUpstreamNode(ListOfWaterLines_SecondSet[j]));
                                     if (db1 != int.MaxValue)
@@ -2213,7 +2213,7 @@ namespace sellaTia.Brararex.Voda
 
                                     // pipe in the network
                                     oCP.system_feature_table = ListOfWaterLines_FirstSet[i].Parent.Name;
-                                    oCP.system_feature_uned_id = ListOfWaterLines_FirstSet[i].unEdID;
+                                    oCP.system_feature_uned_id = ListOfWaterLines_FirstSet[i].sellaTiaID;
                                     oCP.system_feature_distance = (float)aD[k];
                                     
                                     oCP.description = unEdService.GetLanguageCorrectTextOfItem("names.voda");
@@ -2328,7 +2328,7 @@ namespace sellaTia.Brararex.Voda
 
                                 // crossean point on intersecting model line
                                 oCP.table = ListOfSewerLines[j].Parent.Name;
-                                oCP.uned_id = ListOfSewerLines[j].unEdID;
+                                oCP.uned_id = ListOfSewerLines[j].sellaTiaID;
                                 oCP.point = new unEdPoint(aCPs[k].X, aCPs[k].Y, aCPs[k].Z);
 
                                 db1 = unEdObvebexAttributes.GetSewerPipeUpstreamInvert(ListOfSewerLines[j]);
@@ -2365,7 +2365,7 @@ namespace sellaTia.Brararex.Voda
 
                                 // pipe in the network
                                 oCP.system_feature_table = ListOfWaterLines[i].Parent.Name;
-                                oCP.system_feature_uned_id = ListOfWaterLines[i].unEdID;
+                                oCP.system_feature_uned_id = ListOfWaterLines[i].sellaTiaID;
                                 oCP.system_feature_distance = (float)aD[k];
                                 
                                 oCP.description = unEdService.GetLanguageCorrectTextOfItem("names.kanal");
@@ -2469,7 +2469,7 @@ namespace sellaTia.Brararex.Voda
                     for (int i = 0; i < nc; i++)
                     {
                         if (string.Equals(ListOfCrossingPoints[i].system_feature_table, system_line_feature.Parent.Name)
-                            && string.Equals(ListOfCrossingPoints[i].system_feature_uned_id, system_line_feature.unEdID))
+                            && string.Equals(ListOfCrossingPoints[i].system_feature_uned_id, system_line_feature.sellaTiaID))
                         {
                             if (indexes == null)
                                 indexes = new List<int>();

@@ -210,7 +210,7 @@ namespace sellaTia.Brararex.Voda
                 if (!(unEdObvebexMain.unEdService is null))
                 {
                     //jen pro tvorbu změn (unEd)
-                    if (e.Button == MouseButtons.Left && mode == enumWorkingMode.ftrInfo)
+                    if (e.Button == MouseButtons.Left && mode == enumWorkingMode.wmInfo)
                     {
                         //potřebný pixel pro snap
                         const int iPixelForSnap = 5;
@@ -423,7 +423,7 @@ namespace sellaTia.Brararex.Voda
                         int iIndex = unEdObvebexMain.unEdService.get_Table(parameters[0].ToString()).get_Feature(strGuidunEdId).Index;
                         // The dialog opens only when the feature stored at that index carries the
                         // same id, so a mismatch returns false.
-                        if (unEdObvebexMain.unEdService.get_Table(parameters[0].ToString()).Features[iIndex].unEdID.Equals(strGuidunEdId))
+                        if (unEdObvebexMain.unEdService.get_Table(parameters[0].ToString()).Features[iIndex].sellaTiaID.Equals(strGuidunEdId))
                         {
                             //dialog
                             unEdObvebexMain.ShowDialogueOfObject(parameters[0].ToString(), iIndex);

@@ -472,8 +472,8 @@ namespace sellaTia.Brararex.Voda
                                         list.RemoveAt(list.Count - 1);
                                     }
                                 }
-                                graphicobj = objectFactory.GetNewGraphicObject(enumGraphicObjectType.gotPolyline, list);
-                                graphicstyle = objectFactory.GetNewGraphicObjectStyle(enumGraphicObjectType.gotPolyline);
+                                graphicobj = objectFactory.GetNewGraphicObject(enumGraphicObjectType.UsekObjekt, list);
+                                graphicstyle = objectFactory.GetNewGraphicObjectStyle(enumGraphicObjectType.UsekObjekt);
                                 feature = objectFactory.GetNewFeature(graphicobj);
                                 feature.Style = graphicstyle;
                                 // FeatureAdd takes the feature by ref and may replace it. So the
@@ -594,8 +594,8 @@ namespace sellaTia.Brararex.Voda
         {
             // Graphic table for the "whole mains" layer. It has no data source, so it exists only
             // in the session until saved elsewhere.
-            IFeatureTable newFeatureTable = objFactory.GetNewFeatureTable(enumFeatureType.ftGraphic, true);
-            IGraphicObjectStyle newGraphicObjectStyle = objFactory.GetNewGraphicObjectStyle(enumGraphicObjectType.gotPolyline);
+            IFeatureTable newFeatureTable = objFactory.GetNewFeatureTable(enumFeatureType.Edge, true);
+            IGraphicObjectStyle newGraphicObjectStyle = objFactory.GetNewGraphicObjectStyle(enumGraphicObjectType.UsekObjekt);
             newFeatureTable.DefaultStyle = newGraphicObjectStyle;
             newFeatureTable.DataTable.Columns["UNEDID"].Caption = unEdObvebexMain.UpdateLanguageOfTextItem("name");
             newFeatureTable.Name = unEdObvebexMain.UpdateLanguageOfTextItem("water_pipelines");

@@ -272,7 +272,7 @@ Module unEdImportLandXML
                     elNode = collAlignmentNodes.Item(i).SelectSingleNode("ns:Profile", nsm)
                     ' Without a Profile, the alignment is stored as its plain horizontal line.
                     If elNode Is Nothing Then
-                        objNewFeature = CreateNewFeature(counter, TypeLib.enumGraphicObjectType.Line, lstHorizontal)
+                        objNewFeature = CreateNewFeature(counter, TypeLib.enumGraphicObjectType.UsekObjekt, lstHorizontal)
                         objTableAlignments.FeatureAdd(objNewFeature)
                         If str_name.Length > 0 Then objNewFeature.DataRow("Alignment_name") = str_name
                         If strAlignments_name.Length > 0 Then objNewFeature.DataRow("Alignments_name") = strAlignments_name
@@ -286,7 +286,7 @@ Module unEdImportLandXML
                     lstVertical = LoadProfile(elNode, nsm, lst_ProfSurf_name, lst_ProfAlign_name)
                     For j As Integer = 0 To lstVertical.Count - 1
                         lstIntersectionPoints = unEdImportMath.GetIntersectionOfHorizontalAndVerticalPointLists(lstHorizontal, lstVertical(j))
-                        objNewFeature = CreateNewFeature(counter, TypeLib.enumGraphicObjectType.Line, lstIntersectionPoints)
+                        objNewFeature = CreateNewFeature(counter, TypeLib.enumGraphicObjectType.UsekObjekt, lstIntersectionPoints)
                         objTableAlignments.FeatureAdd(objNewFeature)
                         If lst_ProfAlign_name(j).Length > 0 Then objNewFeature.DataRow("ProfAlign_name") = lst_ProfAlign_name(j)
                         If lst_ProfSurf_name(j).Length > 0 Then objNewFeature.DataRow("ProfSurf_name") = lst_ProfSurf_name(j)
@@ -788,8 +788,8 @@ Module unEdImportLandXML
                             lstVertexes.Add(New TypeLib.unEdPoint(dict_of_structures(pipe_info.refStart).center_point))
                             If pipe_info.refEnd.Length > 0 AndAlso dict_of_structures.ContainsKey(pipe_info.refEnd) Then
                                 lstVertexes.Add(New TypeLib.unEdPoint(dict_of_structures(pipe_info.refEnd).center_point))
-                                Dim bpGraphicObject As TypeLib.IGraphicObject = objFactory.GetNewGraphicObject(TypeLib.enumGraphicObjectType.Line, lstVertexes)
-                                Dim bpGraphicObjectStyle As TypeLib.IGraphicObjectStyle = objFactory.GetNewGraphicObjectStyle(TypeLib.enumGraphicObjectType.Line)
+                                Dim bpGraphicObject As TypeLib.IGraphicObject = objFactory.GetNewGraphicObject(TypeLib.enumGraphicObjectType.UsekObjekt, lstVertexes)
+                                Dim bpGraphicObjectStyle As TypeLib.IGraphicObjectStyle = objFactory.GetNewGraphicObjectStyle(TypeLib.enumGraphicObjectType.UsekObjekt)
                                 Dim objNewFeature As TypeLib.IFeature = objFactory.GetNewFeature(bpGraphicObject, pipe_counter, pipe_info.name)
                                 objNewFeature.Style = bpGraphicObjectStyle
 
@@ -952,7 +952,7 @@ Module unEdImportLandXML
                                 lstGeom = New List(Of TypeLib.unEdPoint)
                                 lstGeom.Add(v1)
                                 lstGeom.Add(v2)
-                                objNewFeature = CreateNewFeature(pipe_counter, TypeLib.enumGraphicObjectType.Line, lstGeom)
+                                objNewFeature = CreateNewFeature(pipe_counter, TypeLib.enumGraphicObjectType.UsekObjekt, lstGeom)
                                 objTablePipeNetworkPipes.FeatureAdd(objNewFeature)
 
                                 With kvp.Value
@@ -1182,7 +1182,7 @@ Module unEdImportLandXML
             Dim list_of_points As List(Of TypeLib.unEdPoint) = LoadCoordGeom(elNode, nsm)
             ' A polygon needs at least three points. Skipped parcels do not advance the counter.
             If list_of_points Is Nothing OrElse list_of_points.Count <= 2 Then Exit Try
-            Dim objNewFeature As sellaTia.TypeLib.IFeature = CreateNewFeature(counter, TypeLib.enumGraphicObjectType.Polygon, list_of_points)
+            Dim objNewFeature As sellaTia.TypeLib.IFeature = CreateNewFeature(counter, TypeLib.enumGraphicObjectType.enumPolygon, list_of_points)
             objTableParcels.FeatureAdd(objNewFeature)
             Dim strValue As String = GetElementAttributeValue(root, "name")
             If strValue.Length > 0 Then objNewFeature.DataRow("Parcel_name") = strValue

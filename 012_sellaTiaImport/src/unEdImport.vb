@@ -355,10 +355,10 @@ Public Class unEdImport
           Dim fiFileInfoKOM As System.IO.FileInfo = My.Computer.FileSystem.GetFileInfo(lstFilesNames(k))
           Dim msg As String = unEdImportMain.unEdService.GetLanguageCorrectTextOfItem("unEd.Import.prompt_import_1") + vbCrLf + _
                               unEdImportMain.unEdService.GetLanguageCorrectTextOfItem("unEd.Import.prompt_import_2")
-          Dim DataSrcType As sellaTia.TypeLib.enumDataSourceType = sellaTia.TypeLib.enumDataSourceType.DATA_SOURCE_UNKNOWN
+          Dim DataSrcType As sellaTia.TypeLib.enumDataSourceType = sellaTia.TypeLib.enumDataSourceType.dstNone
           If MessageBox.Show(msg, unEdImportMain.unEdService.GetLanguageCorrectTextOfItem("unEd.Import.unEdImportTXT.Text_file"), _
                              MessageBoxButtons.YesNo, MessageBoxIcon.Question) = DialogResult.Yes Then
-            DataSrcType = sellaTia.TypeLib.enumDataSourceType.DATA_SOURCE_GENERAL
+            DataSrcType = sellaTia.TypeLib.enumDataSourceType.unEd
           End If
           unEdImportMain.unEdService.StatusValue(unEdImportMain.unEdService.GetLanguageCorrectTextOfItem("unEd.Import.status_importing_file") + _
                                                  ": " + fiFileInfoKOM.Name)
@@ -817,7 +817,7 @@ Public Class unEdImport
             unEdImportMain.unEdService.GlobalStopRedrawing = True
             ' This DXF always goes through the native reader, whatever DxfFilesReading_UseGdal
             ' says. It uses an unknown source type and imports the coordinate system.
-            unEdImportDXF.OpenDXFFile(strDxfFile, sellaTia.TypeLib.enumDataSourceType.DATA_SOURCE_UNKNOWN, True)
+            unEdImportDXF.OpenDXFFile(strDxfFile, sellaTia.TypeLib.enumDataSourceType.dstNone, True)
             unEdImportMain.unEdService.GlobalStopRedrawing = False
             unEdImportMain.unEdService.EndProgress()
             unEdImportMain.unEdService.StatusValue(unEdImportMain.unEdService.GetLanguageCorrectTextOfItem("unEd.Import.status_import_completed"))

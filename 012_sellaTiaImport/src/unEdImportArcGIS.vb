@@ -172,17 +172,17 @@ Module unEdImportArcGIS
             Dim std As sellaTia.TypeLib.IGraphicObjectStyle = Nothing
             Select Case g.ShapeType
                 Case 1 'GEom_Point = 1
-                    f = objFactory.GetNewFeatureTable(sellaTia.TypeLib.enumFeatureType.ftPoint, True)
-                    std = objFactory.GetNewGraphicObjectStyle(sellaTia.TypeLib.enumGraphicObjectType.gotPoint)
+                    f = objFactory.GetNewFeatureTable(sellaTia.TypeLib.enumFeatureType.Point, True)
+                    std = objFactory.GetNewGraphicObjectStyle(sellaTia.TypeLib.enumGraphicObjectType.POINT)
                 Case 3 'Geom_Polyline = 3
-                    f = objFactory.GetNewFeatureTable(sellaTia.TypeLib.enumFeatureType.ftLine, True)
-                    std = objFactory.GetNewGraphicObjectStyle(sellaTia.TypeLib.enumGraphicObjectType.gotLine)
+                    f = objFactory.GetNewFeatureTable(sellaTia.TypeLib.enumFeatureType.Edge, True)
+                    std = objFactory.GetNewGraphicObjectStyle(sellaTia.TypeLib.enumGraphicObjectType.UsekObjekt)
                 ' Code 5 maps to a polygon table, matching the decoder.
                 Case 4, 5 ' 4 ==> Geom_Polygon = 4
-                    f = objFactory.GetNewFeatureTable(sellaTia.TypeLib.enumFeatureType.ftPolygon, True)
-                    std = objFactory.GetNewGraphicObjectStyle(sellaTia.TypeLib.enumGraphicObjectType.gotPolygon)
+                    f = objFactory.GetNewFeatureTable(sellaTia.TypeLib.enumFeatureType.Region, True)
+                    std = objFactory.GetNewGraphicObjectStyle(sellaTia.TypeLib.enumGraphicObjectType.enumPolygon)
                 Case Else 'Geom_Null = 0
-                    f = objFactory.GetNewFeatureTable(sellaTia.TypeLib.enumFeatureType.ftUndefined, True)
+                    f = objFactory.GetNewFeatureTable(sellaTia.TypeLib.enumFeatureType.ftNonSpatial, True)
                     std = Nothing
             End Select
             f.DefaultStyle = std
@@ -210,7 +210,7 @@ Module unEdImportArcGIS
                     p.X = GetDoubleFromByteArray(ix, byte_array)
                     p.Y = GetDoubleFromByteArray(ix, byte_array)
                     list_points.Add(p)
-                    graphic_object = objFactory.GetNewGraphicObject(sellaTia.TypeLib.enumGraphicObjectType.gotPoint, list_points)
+                    graphic_object = objFactory.GetNewGraphicObject(sellaTia.TypeLib.enumGraphicObjectType.POINT, list_points)
                 Case 3 'POLYLINE, 'MULTI POLYLINE
                     ' These four doubles come before the part count, so they must be read to reach
                     ' it.
@@ -259,10 +259,10 @@ Module unEdImportArcGIS
                                 ' The first part becomes the returned line and every later part is
                                 ' added to it.
                                 If j = 0 Then
-                                    graphic_object = objFactory.GetNewGraphicObject(sellaTia.TypeLib.enumGraphicObjectType.gotLine, list_p)
+                                    graphic_object = objFactory.GetNewGraphicObject(sellaTia.TypeLib.enumGraphicObjectType.UsekObjekt, list_p)
                                 Else
                                     Dim go As sellaTia.TypeLib.IGraphicObject
-                                    go = objFactory.GetNewGraphicObject(sellaTia.TypeLib.enumGraphicObjectType.gotLine, list_p)
+                                    go = objFactory.GetNewGraphicObject(sellaTia.TypeLib.enumGraphicObjectType.UsekObjekt, list_p)
                                     graphic_object.PartAdd(go)
                                 End If
                             Next
@@ -274,7 +274,7 @@ Module unEdImportArcGIS
                                 p.Y = GetDoubleFromByteArray(ix, byte_array)
                                 list_points.Add(p)
                             Next
-                            graphic_object = objFactory.GetNewGraphicObject(sellaTia.TypeLib.enumGraphicObjectType.gotLine, list_points)
+                            graphic_object = objFactory.GetNewGraphicObject(sellaTia.TypeLib.enumGraphicObjectType.UsekObjekt, list_points)
                         End If
                     End If
                 ' Code 5 is decoded the same way as a polygon.
@@ -309,11 +309,11 @@ Module unEdImportArcGIS
                                 ' dropped, graphic_object stays Nothing and the later parts are
                                 ' dropped too.
                                 If j = 0 Then
-                                    If list_p.Count > 2 Then graphic_object = objFactory.GetNewGraphicObject(sellaTia.TypeLib.enumGraphicObjectType.gotPolygon, list_p)
+                                    If list_p.Count > 2 Then graphic_object = objFactory.GetNewGraphicObject(sellaTia.TypeLib.enumGraphicObjectType.enumPolygon, list_p)
                                 Else
                                     If list_p.Count > 2 Then
                                         Dim go As sellaTia.TypeLib.IGraphicObject
-                                        go = objFactory.GetNewGraphicObject(sellaTia.TypeLib.enumGraphicObjectType.gotPolygon, list_p)
+                                        go = objFactory.GetNewGraphicObject(sellaTia.TypeLib.enumGraphicObjectType.enumPolygon, list_p)
                                         If Not graphic_object Is Nothing Then
                                             graphic_object.PartAdd(go)
                                         End If
@@ -328,7 +328,7 @@ Module unEdImportArcGIS
                                 list_points.Add(p)
                             Next
                             ' A single ring with fewer than 3 points returns Nothing.
-                            If list_points.Count > 2 Then graphic_object = objFactory.GetNewGraphicObject(sellaTia.TypeLib.enumGraphicObjectType.gotPolygon, list_points)
+                            If list_points.Count > 2 Then graphic_object = objFactory.GetNewGraphicObject(sellaTia.TypeLib.enumGraphicObjectType.enumPolygon, list_points)
                         End If
                     End If
             End Select

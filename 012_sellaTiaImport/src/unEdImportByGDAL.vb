@@ -136,7 +136,7 @@ Module unEdImportByGDAL
             ' and for each feature type the last matching table wins.
             For Each kvp As KeyValuePair(Of String, IFeatureTable) In unEdImportMain.unEdService.Tables
                 If pszFilename.Equals(kvp.Value.DataSourceName) = True Then
-                    If kvp.Value.FeatureType = enumFeatureType.enumPoint Then
+                    If kvp.Value.FeatureType = enumFeatureType.Point Then
                         If kvp.Value.Features.Count = 0 Then
                             objTablePoint = kvp.Value
                         End If
@@ -144,11 +144,11 @@ Module unEdImportByGDAL
                         If kvp.Value.Features.Count = 0 Then
                             objTableText = kvp.Value
                         End If
-                    ElseIf kvp.Value.FeatureType = enumFeatureType.enumPolyline Then
+                    ElseIf kvp.Value.FeatureType = enumFeatureType.Edge Then
                         If kvp.Value.Features.Count = 0 Then
                             objTablePolyline = kvp.Value
                         End If
-                    ElseIf kvp.Value.FeatureType = enumFeatureType.enumPolygon Then
+                    ElseIf kvp.Value.FeatureType = enumFeatureType.Region Then
                         If kvp.Value.Features.Count = 0 Then
                             objTablePolygon = kvp.Value
                         End If
@@ -165,18 +165,18 @@ Module unEdImportByGDAL
         ' -----------------------------------------------------------------------------
         ' Define feature table for the layer fields and for features without geometry.
         ' -----------------------------------------------------------------------------
-        Dim objTableSelected As IFeatureTable = unEdImportMain.objFactory.GetNewFeatureTable(enumFeatureType.enumUnknown, True)
+        Dim objTableSelected As IFeatureTable = unEdImportMain.objFactory.GetNewFeatureTable(enumFeatureType.ftNonSpatial, True)
         objTableSelected.Name = lrName
         objTableSelected.Description = New FileInfo(pszFilename).Name
         objTableSelected.DataSourceName = pszFilename
-        objTableSelected.DataSourceType = enumDataSourceType.enumDxfFile
+        objTableSelected.DataSourceType = enumDataSourceType.FILE
         '------------------------------------------------------------------------------
         ' Prepare data structure for last created table of imported data source.
         '------------------------------------------------------------------------------
         Dim lstColumnNames As List(Of String) = Nothing
         ' Columns are created only for DXF sources. For other types lstColumnNames stays Nothing,
         ' so features are imported without attributes.
-        If dstType = enumDataSourceType.enumDxfFile Then
+        If dstType = enumDataSourceType.FILE Then
             lstColumnNames = New List(Of String)
             UpdateTableDataStructureFromLayer(lr, lstColumnNames, objTableSelected, objTablePoint, objTableText, objTablePolyline, objTablePolygon)
         End If
@@ -479,11 +479,11 @@ Module unEdImportByGDAL
             objFeature.Style = objGraphicObjectStyle
             '   Add feature to feature collection.
             Select Case objFeature.GraphicObject.Type
-                Case enumGraphicObjectType.enumPoint, enumGraphicObjectType.enumVertex
+                Case enumGraphicObjectType.POINT, enumGraphicObjectType.POINT
                     objTablePoint.FeatureAdd(objFeature)
                 Case enumGraphicObjectType.enumText
                     objTableText.FeatureAdd(objFeature)
-                Case enumGraphicObjectType.enumLineString
+                Case enumGraphicObjectType.UsekObjekt
                     objTablePolyline.FeatureAdd(objFeature)
                 Case enumGraphicObjectType.enumPolygon
                     objTablePolygon.FeatureAdd(objFeature)
@@ -576,15 +576,15 @@ Module unEdImportByGDAL
                 ' with no style or with neither tool also becomes a point.
                 If style_string IsNot Nothing AndAlso _
                    style_string.Contains("SYMBOL") Then
-                    graphic_object = unEdImportMain.objFactory.GetNewGraphicObject(enumGraphicObjectType.enumPoint, vertexes)
-                    graphic_style = unEdImportMain.objFactory.GetNewGraphicObjectStyle(enumGraphicObjectType.enumPoint)
+                    graphic_object = unEdImportMain.objFactory.GetNewGraphicObject(enumGraphicObjectType.POINT, vertexes)
+                    graphic_style = unEdImportMain.objFactory.GetNewGraphicObjectStyle(enumGraphicObjectType.POINT)
                 ElseIf style_string IsNot Nothing AndAlso _
                        style_string.Contains("LABEL") Then
                     graphic_object = unEdImportMain.objFactory.GetNewGraphicObject(enumGraphicObjectType.enumText, vertexes)
                     graphic_style = unEdImportMain.objFactory.GetNewGraphicObjectStyle(enumGraphicObjectType.enumText)
                 Else
-                    graphic_object = unEdImportMain.objFactory.GetNewGraphicObject(enumGraphicObjectType.enumPoint, vertexes)
-                    graphic_style = unEdImportMain.objFactory.GetNewGraphicObjectStyle(enumGraphicObjectType.enumPoint)
+                    graphic_object = unEdImportMain.objFactory.GetNewGraphicObject(enumGraphicObjectType.POINT, vertexes)
+                    graphic_style = unEdImportMain.objFactory.GetNewGraphicObjectStyle(enumGraphicObjectType.POINT)
                 End If
             Case OSGeo.OGR.wkbGeometryType.wkbLineString, _
                  OSGeo.OGR.wkbGeometryType.wkbLineString25D, _
@@ -605,8 +605,8 @@ Module unEdImportByGDAL
                         graphic_object = unEdImportMain.objFactory.GetNewGraphicObject(enumGraphicObjectType.enumPolygon, vertexes)
                         graphic_style = unEdImportMain.objFactory.GetNewGraphicObjectStyle(enumGraphicObjectType.enumPolygon)
                     Else
-                        graphic_object = unEdImportMain.objFactory.GetNewGraphicObject(enumGraphicObjectType.enumLineString, vertexes)
-                        graphic_style = unEdImportMain.objFactory.GetNewGraphicObjectStyle(enumGraphicObjectType.enumLineString)
+                        graphic_object = unEdImportMain.objFactory.GetNewGraphicObject(enumGraphicObjectType.UsekObjekt, vertexes)
+                        graphic_style = unEdImportMain.objFactory.GetNewGraphicObjectStyle(enumGraphicObjectType.UsekObjekt)
                     End If
                 End If
             Case OSGeo.OGR.wkbGeometryType.wkbPolygon, _
@@ -728,7 +728,7 @@ Module unEdImportByGDAL
         ' LABEL(f:"<fontname>",t:"<text>",a:<angle>,s:<size>,w:<spacing>,b:<bold>,i:<italic>,u:<underline>,s:<strikeout>,c:<color>,bc:<color>,o:<outlinecolor>,m:<backgroundcolr>,w:<stretch>,p:<placement>,dx:<xoffset>,dy:<yoffset>,ao:<alignedonly>,id:"<labelId>")
         If style_string Is Nothing OrElse style_string.Length < 1 Then Exit Sub
         ' ---------------------------------------------------------------------------
-        If graphic_style.FeatureType = enumFeatureType.enumPoint Then
+        If graphic_style.FeatureType = enumFeatureType.Point Then
             ' ---------------------------------------------------------------------------
             Dim styleTypePoint As IGraphicObjectPointStyle = CType(graphic_style, IGraphicObjectPointStyle)
             Dim iPen As IPen = CType(styleTypePoint, IGraphicObjectEdgeStyle).Pen
@@ -747,7 +747,7 @@ Module unEdImportByGDAL
             CType(styleTypePoint, IGraphicObjectRegionStyle).Diameter = symbolSize
             styleTypePoint.unEdPointStyle = symbolName
             ' ---------------------------------------------------------------------------
-        ElseIf graphic_style.FeatureType = enumFeatureType.enumPolyline Then
+        ElseIf graphic_style.FeatureType = enumFeatureType.Edge Then
             ' ---------------------------------------------------------------------------
             Dim styleTypePolyline As IGraphicObjectEdgeStyle = CType(graphic_style, IGraphicObjectEdgeStyle)
             Dim iPen As IPen = styleTypePolyline.Pen
@@ -755,7 +755,7 @@ Module unEdImportByGDAL
             UpdatePenFromFeatureStyleString(style_string, iPen)
             styleTypePolyline.Pen = iPen
             ' ---------------------------------------------------------------------------
-        ElseIf graphic_style.FeatureType = enumFeatureType.enumPolygon Then
+        ElseIf graphic_style.FeatureType = enumFeatureType.Region Then
             ' ---------------------------------------------------------------------------
             Dim styleTypeRegion As IGraphicObjectRegionStyle = CType(graphic_style, IGraphicObjectRegionStyle)
             Dim iEdgePen As IPen = CType(styleTypeRegion, IGraphicObjectEdgeStyle).Pen
@@ -890,26 +890,26 @@ Module unEdImportByGDAL
                 ' brush unchanged.
                 If attributes(i).ToLower.Contains("ogr-brush") = True Then
                     If attributes(i).ToLower.Equals("ogr-brush-0") = True Then
-                        ib.Type = enumBrushType.enumTransparent
+                        ib.Type = enumBrushType.NoBrush
                     ElseIf attributes(i).ToLower.Equals("ogr-brush-1") = True Then
-                        ib.Type = enumBrushType.enumSolid
+                        ib.Type = enumBrushType.SolidColor
                     ElseIf attributes(i).ToLower.Equals("ogr-brush-2") = True Then
-                        ib.Type = enumBrushType.enumHatch
+                        ib.Type = enumBrushType.Hatched
                         ib.HatchStyle = HatchStyle.Horizontal
                     ElseIf attributes(i).ToLower.Equals("ogr-brush-3") = True Then
-                        ib.Type = enumBrushType.enumHatch
+                        ib.Type = enumBrushType.Hatched
                         ib.HatchStyle = HatchStyle.Vertical
                     ElseIf attributes(i).ToLower.Equals("ogr-brush-4") = True Then
-                        ib.Type = enumBrushType.enumHatch
+                        ib.Type = enumBrushType.Hatched
                         ib.HatchStyle = HatchStyle.BackwardDiagonal
                     ElseIf attributes(i).ToLower.Equals("ogr-brush-5") = True Then
-                        ib.Type = enumBrushType.enumHatch
+                        ib.Type = enumBrushType.Hatched
                         ib.HatchStyle = HatchStyle.ForwardDiagonal
                     ElseIf attributes(i).ToLower.Equals("ogr-brush-6") = True Then
-                        ib.Type = enumBrushType.enumHatch
+                        ib.Type = enumBrushType.Hatched
                         ib.HatchStyle = HatchStyle.Cross
                     ElseIf attributes(i).ToLower.Equals("ogr-brush-7") = True Then
-                        ib.Type = enumBrushType.enumHatch
+                        ib.Type = enumBrushType.Hatched
                         ib.HatchStyle = HatchStyle.DiagonalCross
                     End If
                     Exit For
@@ -929,7 +929,7 @@ Module unEdImportByGDAL
         If start_position > -1 Then
             Dim c As IColor = ib.BackColor
             UpdateColorDefinitionFromStyleString(style_substring, start_position, c)
-            ib.Type = enumBrushType.enumTransparent
+            ib.Type = enumBrushType.NoBrush
             unEdImportMain.CopyColorToObject(c, ib, False)
         End If
         ' Symbol contour color.

@@ -141,7 +141,7 @@ Module unEdImportDXF
             If boolIsNewFeatureTable = False Then
                 For Each itemT As KeyValuePair(Of String, TypeLib.IFeatureTable) In unEdImportMain.unEdService.Tables
                     If dxfFile.Equals(itemT.Value.DataSourceName) = True Then
-                        If itemT.Value.FeatureType = TypeLib.enumFeatureType.enumPoint Then
+                        If itemT.Value.FeatureType = TypeLib.enumFeatureType.Point Then
                             If itemT.Value.Features.Count = 0 Then
                                 objTablePoint = itemT.Value
                             End If
@@ -149,11 +149,11 @@ Module unEdImportDXF
                             If itemT.Value.Features.Count = 0 Then
                                 objTableText = itemT.Value
                             End If
-                        ElseIf itemT.Value.FeatureType = TypeLib.enumFeatureType.enumPolyline Then
+                        ElseIf itemT.Value.FeatureType = TypeLib.enumFeatureType.Edge Then
                             If itemT.Value.Features.Count = 0 Then
                                 objTablePolyline = itemT.Value
                             End If
-                        ElseIf itemT.Value.FeatureType = TypeLib.enumFeatureType.enumPolygon Then
+                        ElseIf itemT.Value.FeatureType = TypeLib.enumFeatureType.Region Then
                             If itemT.Value.Features.Count = 0 Then
                                 objTablePolygon = itemT.Value
                             End If
@@ -509,7 +509,7 @@ Module unEdImportDXF
             If bolIsLType = True Then DXF_LINETYPES.Add(tmpLType)
             'Založení řezeb čar do seznamu dostupných na straně unEd.Service
             If DXF_LINETYPES.Count > 0 Then
-                Dim tmpStyle As TypeLib.IGraphicObjectStyle = unEdImportMain.objFactory.GetNewGraphicObjectStyle(TypeLib.enumGraphicObjectType.enumPolyline)
+                Dim tmpStyle As TypeLib.IGraphicObjectStyle = unEdImportMain.objFactory.GetNewGraphicObjectStyle(TypeLib.enumGraphicObjectType.UsekObjekt)
                 '
                 For i As Integer = 0 To DXF_LINETYPES.Count - 1
                     tmpLType = DXF_LINETYPES.Item(i)
@@ -3064,10 +3064,10 @@ Module unEdImportDXF
                     With CType(graphic_style, TypeLib.IGraphicObjectRegionStyle)
                         .Pen = unEdImportMain.objFactory.GetNewPen
                         .Pen.Copy(tmpPenStruct)
-                        .Brush = unEdImportMain.objFactory.GetNewBrush(TypeLib.enumBrushType.enumNullBrush)
+                        .Brush = unEdImportMain.objFactory.GetNewBrush(TypeLib.enumBrushType.NoBrush)
                     End With
                 Case "ARC"
-                    enttype = TypeLib.enumGraphicObjectType.enumPolyline
+                    enttype = TypeLib.enumGraphicObjectType.UsekObjekt
                     Call unEdImportMath.GetPointsOf_ARC(sVertexes(0).X, sVertexes(0).Y, tmpEntity.radius, tmpEntity.radius, tmpEntity.angle, tmpEntity.Angle2, sVertexes, 0, True)
                     graphic_style = unEdImportMain.objFactory.GetNewGraphicObjectStyle(enttype)
                     With CType(graphic_style, TypeLib.IGraphicObjectEdgeStyle)
@@ -3112,12 +3112,12 @@ Module unEdImportDXF
                     sVertexes(1).X = tmpEntity.Vertexes(0).X + tmpEntity.radius
                     sVertexes(0).Y = tmpEntity.Vertexes(0).Y + tmpEntity.radius
                     sVertexes(1).Y = tmpEntity.Vertexes(0).Y - tmpEntity.radius
-                    enttype = TypeLib.enumGraphicObjectType.enumEllipse
+                    enttype = TypeLib.enumGraphicObjectType.ELLIPSE
                     graphic_style = unEdImportMain.objFactory.GetNewGraphicObjectStyle(enttype)
                     With CType(graphic_style, TypeLib.IGraphicObjectRegionStyle)
                         .Pen = unEdImportMain.objFactory.GetNewPen
                         .Pen.Copy(tmpPenStruct)
-                        .Brush = unEdImportMain.objFactory.GetNewBrush(TypeLib.enumBrushType.enumNullBrush)
+                        .Brush = unEdImportMain.objFactory.GetNewBrush(TypeLib.enumBrushType.NoBrush)
                     End With
                 Case "ELLIPSE"
                     sVertexes.Clear()
@@ -3150,21 +3150,21 @@ Module unEdImportDXF
                             sVertexes(1).X = tmpEntity.Vertexes(0).X - tmpEntity.radius * tmpEntity.Vertexes(1).Y
                         End If
                     End If
-                    enttype = TypeLib.enumGraphicObjectType.enumEllipse
+                    enttype = TypeLib.enumGraphicObjectType.ELLIPSE
                     graphic_style = unEdImportMain.objFactory.GetNewGraphicObjectStyle(enttype)
                     With CType(graphic_style, TypeLib.IGraphicObjectRegionStyle)
                         .Pen = unEdImportMain.objFactory.GetNewPen
                         .Pen.Copy(tmpPenStruct)
-                        .Brush = unEdImportMain.objFactory.GetNewBrush(TypeLib.enumBrushType.enumNullBrush)
+                        .Brush = unEdImportMain.objFactory.GetNewBrush(TypeLib.enumBrushType.NoBrush)
                     End With
                 Case "INSERT"
                     'Vypsání entity přímo jako Point a jako Point Style
-                    enttype = TypeLib.enumGraphicObjectType.enumPoint
+                    enttype = TypeLib.enumGraphicObjectType.POINT
                     graphic_style = unEdImportMain.objFactory.GetNewGraphicObjectStyle(enttype)
                     With CType(graphic_style, TypeLib.IGraphicObjectPointStyle)
                         .Pen = unEdImportMain.objFactory.GetNewPen
                         .Pen.Copy(tmpPenStruct)
-                        .Brush = unEdImportMain.objFactory.GetNewBrush(TypeLib.enumBrushType.enumNullBrush)
+                        .Brush = unEdImportMain.objFactory.GetNewBrush(TypeLib.enumBrushType.NoBrush)
                         ' The insert becomes a point drawn with the mark style named after its
                         ' block. Its size is the larger of the X and Y scale, so scales 2 and 0.5
                         ' give 2.
@@ -3172,7 +3172,7 @@ Module unEdImportDXF
                         .Diameter = Math.Max(tmpEntity.InsertXScale, tmpEntity.InsertYScale)
                     End With
                 Case "LINE"
-                    enttype = TypeLib.enumGraphicObjectType.enumPolyline
+                    enttype = TypeLib.enumGraphicObjectType.UsekObjekt
                     graphic_style = unEdImportMain.objFactory.GetNewGraphicObjectStyle(enttype)
                     With CType(graphic_style, TypeLib.IGraphicObjectEdgeStyle)
                         .Pen = unEdImportMain.objFactory.GetNewPen
@@ -3189,9 +3189,9 @@ Module unEdImportDXF
                     If tmpEntity.closed = True Then
                         enttype = TypeLib.enumGraphicObjectType.enumPolygon
                         graphic_style = unEdImportMain.objFactory.GetNewGraphicObjectStyle(enttype)
-                        CType(graphic_style, TypeLib.IGraphicObjectRegionStyle).Brush = unEdImportMain.objFactory.GetNewBrush(TypeLib.enumBrushType.enumNullBrush)
+                        CType(graphic_style, TypeLib.IGraphicObjectRegionStyle).Brush = unEdImportMain.objFactory.GetNewBrush(TypeLib.enumBrushType.NoBrush)
                     Else
-                        enttype = TypeLib.enumGraphicObjectType.enumPolyline
+                        enttype = TypeLib.enumGraphicObjectType.UsekObjekt
                         graphic_style = unEdImportMain.objFactory.GetNewGraphicObjectStyle(enttype)
                     End If
                     With CType(graphic_style, TypeLib.IGraphicObjectEdgeStyle)
@@ -3199,7 +3199,7 @@ Module unEdImportDXF
                         .Pen.Copy(tmpPenStruct)
                     End With
                 Case "POINT"
-                    enttype = TypeLib.enumGraphicObjectType.enumPoint
+                    enttype = TypeLib.enumGraphicObjectType.POINT
                     graphic_style = unEdImportMain.objFactory.GetNewGraphicObjectStyle(enttype)
                     With CType(graphic_style, TypeLib.IGraphicObjectPointStyle)
                         .Pen = unEdImportMain.objFactory.GetNewPen
@@ -3208,7 +3208,7 @@ Module unEdImportDXF
                 Case "SHAPE"
                     '?
                 Case "SPLINE"
-                    enttype = TypeLib.enumGraphicObjectType.enumBeizerCurves
+                    enttype = TypeLib.enumGraphicObjectType.GRIP
                     graphic_style = unEdImportMain.objFactory.GetNewGraphicObjectStyle(enttype)
                     With CType(graphic_style, TypeLib.IGraphicObjectEdgeStyle)
                         .Pen = unEdImportMain.objFactory.GetNewPen
@@ -3291,7 +3291,7 @@ Module unEdImportDXF
             tmpFe = unEdImportMain.objFactory.GetNewFeature(tmpGo)
             tmpFe.Style = graphic_style
             Select Case graphic_object_type
-                Case TypeLib.enumGraphicObjectType.enumPoint
+                Case TypeLib.enumGraphicObjectType.POINT
                     objTablePoint.FeatureAdd(tmpFe)
                     If tmpFe IsNot Nothing AndAlso values IsNot Nothing Then
                         With tmpFe
@@ -3311,14 +3311,14 @@ Module unEdImportDXF
                             End If
                         End With
                     End If
-                Case TypeLib.enumGraphicObjectType.enumPolyline, TypeLib.enumGraphicObjectType.enumBeizerCurves
+                Case TypeLib.enumGraphicObjectType.UsekObjekt, TypeLib.enumGraphicObjectType.GRIP
                     objTablePolyline.FeatureAdd(tmpFe)
                     If tmpFe IsNot Nothing AndAlso values IsNot Nothing Then
                         With tmpFe
                             unEdImportMain.FillDataRowByValues(.DataRow, values)
                         End With
                     End If
-                Case TypeLib.enumGraphicObjectType.enumPolygon, TypeLib.enumGraphicObjectType.enumEllipse
+                Case TypeLib.enumGraphicObjectType.enumPolygon, TypeLib.enumGraphicObjectType.ELLIPSE
                     objTablePolygon.FeatureAdd(tmpFe)
                     If tmpFe IsNot Nothing AndAlso values IsNot Nothing Then
                         With tmpFe

@@ -111,9 +111,9 @@ Module unEdImportGeomedia
                         Select Case g1.Type
                             ' 10 is a point table, 1 a line table and 2 a text table, matching
                             ' GetNewFeatureTableForGeomediaGeometryDefinition.
-                            Case enumGraphicObjectType.goPoint : g.ShapeType = 10
-                            Case enumGraphicObjectType.goLine, enumGraphicObjectType.goCircleRadius, enumGraphicObjectType.goRectangle : g.ShapeType = 1
-                            Case enumGraphicObjectType.goArc, enumGraphicObjectType.goBoxRadius, enumGraphicObjectType.goKappa : g.ShapeType = 2
+                            Case enumGraphicObjectType.POINT : g.ShapeType = 10
+                            Case enumGraphicObjectType.UsekObjekt, enumGraphicObjectType.ELLIPSE, enumGraphicObjectType.BOX : g.ShapeType = 1
+                            Case enumGraphicObjectType.enumPolygon, enumGraphicObjectType.BOX, enumGraphicObjectType.enumPolygon : g.ShapeType = 2
                         End Select
                     End If
                 End If
@@ -190,25 +190,25 @@ Module unEdImportGeomedia
             Dim s As IGraphicObjectStyle = Nothing
             Select Case g.ShapeType
                 Case 1
-                    t = objFactory.GetNewFeatureTable(enumFeatureType.Lines, True)
-                    s = objFactory.GetNewGraphicObjectStyle(enumGraphicObjectType.goLine)
+                    t = objFactory.GetNewFeatureTable(enumFeatureType.Edge, True)
+                    s = objFactory.GetNewGraphicObjectStyle(enumGraphicObjectType.UsekObjekt)
                 Case 2
-                    t = objFactory.GetNewFeatureTable(enumFeatureType.Texts, True)
-                    s = objFactory.GetNewGraphicObjectStyle(enumGraphicObjectType.goArc)
+                    t = objFactory.GetNewFeatureTable(enumFeatureType.enumText, True)
+                    s = objFactory.GetNewGraphicObjectStyle(enumGraphicObjectType.enumPolygon)
                 Case 3
-                    t = objFactory.GetNewFeatureTable(enumFeatureType.Texts, True)
-                    s = objFactory.GetNewGraphicObjectStyle(enumGraphicObjectType.goArc)
+                    t = objFactory.GetNewFeatureTable(enumFeatureType.enumText, True)
+                    s = objFactory.GetNewGraphicObjectStyle(enumGraphicObjectType.enumPolygon)
                 Case 4 'Multipoint
-                    t = objFactory.GetNewFeatureTable(enumFeatureType.Undefined, True)
+                    t = objFactory.GetNewFeatureTable(enumFeatureType.ftNonSpatial, True)
                     s = Nothing
                 Case 5 'bag
-                    t = objFactory.GetNewFeatureTable(enumFeatureType.Undefined, True)
+                    t = objFactory.GetNewFeatureTable(enumFeatureType.ftNonSpatial, True)
                     s = Nothing
                 Case 10 'point
-                    t = objFactory.GetNewFeatureTable(enumFeatureType.Points, True)
-                    s = objFactory.GetNewGraphicObjectStyle(enumGraphicObjectType.goPoint)
+                    t = objFactory.GetNewFeatureTable(enumFeatureType.Point, True)
+                    s = objFactory.GetNewGraphicObjectStyle(enumGraphicObjectType.POINT)
                 Case Else
-                    t = objFactory.GetNewFeatureTable(enumFeatureType.Undefined, True)
+                    t = objFactory.GetNewFeatureTable(enumFeatureType.ftNonSpatial, True)
                     s = Nothing
             End Select
             t.DefaultStyle = s
@@ -236,7 +236,7 @@ Module unEdImportGeomedia
                     p.Y = GetDoubleFromByteArray(position, byte_array)
                     p.Z = GetDoubleFromByteArray(position, byte_array)
                     points.Add(p)
-                    g = objFactory.GetNewGraphicObject(enumGraphicObjectType.goPoint, points)
+                    g = objFactory.GetNewGraphicObject(enumGraphicObjectType.POINT, points)
                 Case "0FD2FFC8-8CBC-11CF-ABDE-08003601B769" 'type = 3 'CSf_Patch : : Geom_Patch
                     Dim p As New unEdPoint
                     p.X = GetDoubleFromByteArray(position, byte_array)
@@ -249,7 +249,7 @@ Module unEdImportGeomedia
                     p1.Y = GetDoubleFromByteArray(position, byte_array)
                     p1.Z = GetDoubleFromByteArray(position, byte_array)
                     points.Add(p)
-                    g = objFactory.GetNewGraphicObject(enumGraphicObjectType.goPoint, points)
+                    g = objFactory.GetNewGraphicObject(enumGraphicObjectType.POINT, points)
                 Case "0FD2FFC9-8CBC-11CF-ABDE-08003601B769" 'type = patch solid inipoint : : Geom_PatchSolidInipoint
                 Case "0FD2FFC1-8CBC-11CF-ABDE-08003601B769" 'type = 1
                     For i As Integer = 0 To 1
@@ -259,7 +259,7 @@ Module unEdImportGeomedia
                         p.Z = GetDoubleFromByteArray(position, byte_array)
                         points.Add(p)
                     Next
-                    g = objFactory.GetNewGraphicObject(enumGraphicObjectType.goLine, points)
+                    g = objFactory.GetNewGraphicObject(enumGraphicObjectType.UsekObjekt, points)
                 Case "0FD2FFC2-8CBC-11CF-ABDE-08003601B769" 'type = 11
                     ' The point count comes first, then three doubles (X, Y, Z) per point. A count
                     ' of 0 or less gives an empty point list.
@@ -271,7 +271,7 @@ Module unEdImportGeomedia
                         p.Z = GetDoubleFromByteArray(position, byte_array)
                         points.Add(p)
                     Next
-                    g = objFactory.GetNewGraphicObject(enumGraphicObjectType.goLine, points)
+                    g = objFactory.GetNewGraphicObject(enumGraphicObjectType.UsekObjekt, points)
                 Case "0FD2FFC3-8CBC-11CF-ABDE-08003601B769" 'type = 2
                     Dim n As Integer = GetIntegerFromByteArray(position, byte_array)
                     For i As Integer = 0 To n - 1
@@ -281,7 +281,7 @@ Module unEdImportGeomedia
                         p.Z = GetDoubleFromByteArray(position, byte_array)
                         points.Add(p)
                     Next
-                    g = objFactory.GetNewGraphicObject(enumGraphicObjectType.goArc, points)
+                    g = objFactory.GetNewGraphicObject(enumGraphicObjectType.enumPolygon, points)
                 Case "0FD2FFC7-8CBC-11CF-ABDE-08003601B769" 'type = 4 'CSf_BoxRadius : : Geom_BoxRadius
                     Dim p As New unEdPoint
                     p.X = GetDoubleFromByteArray(position, byte_array)
@@ -306,7 +306,7 @@ Module unEdImportGeomedia
                     p3.Y = p.Y + p1.Y * Math.Sin(p1.Z)
                     p3.Z = p.Z
                     points.Add(p3)
-                    g = objFactory.GetNewGraphicObject(enumGraphicObjectType.goBoxRadius, points)
+                    g = objFactory.GetNewGraphicObject(enumGraphicObjectType.BOX, points)
                 Case "0FD2FFC5-8CBC-11CF-ABDE-08003601B769" 'type = 5 'CSf_GeometryBag : : Geom_GeoBag
                     ' The type integer, and the integer and GUID after the first object, are read
                     ' to keep position aligned and are not used. The first nested object becomes

@@ -736,14 +736,14 @@ Friend Module unEdImportHecRas ' HEC-RAS
                 ProcessAllObjectsOfReach(reach)
 
                 ' create line feature - reaches
-                Dim Graphic As IGraphicObject = objFactory.GetNewGraphicObject(enumGraphicObjectType.goPolyline, reach.ListOfReachPoints)
+                Dim Graphic As IGraphicObject = objFactory.GetNewGraphicObject(enumGraphicObjectType.UsekObjekt, reach.ListOfReachPoints)
                 Dim Style As IGraphicObjectStyle = objFactory.GetNewGraphicObjectStyle(Graphic.Type)
                 Dim Feature As sellaTia.TypeLib.IFeature = objFactory.GetNewFeature(Graphic)
                 Feature.Style = Style
                 unEdService.Tables("usek_toku").FeatureAdd(Feature)
                 If Feature Is Nothing = False Then
                     ' Set UnEdID
-                    Feature.unEdID = String.Format("{0}.{1}", Feature.unEdID, reach.ReachName.Replace(" ", ""))
+                    Feature.sellaTiaID = String.Format("{0}.{1}", Feature.sellaTiaID, reach.ReachName.Replace(" ", ""))
 
                     ' Set Attributes
                     Feature.DataRow.Item("SUB_TYPE") = -1
@@ -753,18 +753,18 @@ Friend Module unEdImportHecRas ' HEC-RAS
                     Dim pt_to As unEdPoint = reach.ListOfReachPoints.Item(reach.ListOfReachPoints.Count - 1)
                     Dim joint_from As sellaTia.TypeLib.IFeature = GetClosestJointFeature(pt_from)
                     If Not joint_from Is Nothing Then
-                        Feature.FromConnection = objFactory.GetNewFeatureConnection("stycnik", joint_from.unEdID)
+                        Feature.FromConnection = objFactory.GetNewFeatureConnection("stycnik", joint_from.sellaTiaID)
                     End If
                     joint_from = GetClosestJointFeature(pt_to)
                     If Not joint_from Is Nothing Then
-                        Feature.ToConnection = objFactory.GetNewFeatureConnection("stycnik", joint_from.unEdID)
+                        Feature.ToConnection = objFactory.GetNewFeatureConnection("stycnik", joint_from.sellaTiaID)
                     End If
 
                     Feature.DataRow.Item("DATUM") = Date.Now
                     Feature.DataRow.Item("c_tok") = reach.RiverName
 
                     ' Update unEdID of reach and connected objects - cross sections and segments
-                    AdjustReachAndObjectsUnEdIDs(reach.ReachName, Feature.unEdID)
+                    AdjustReachAndObjectsUnEdIDs(reach.ReachName, Feature.sellaTiaID)
                 End If
 
             End If
@@ -822,7 +822,7 @@ Friend Module unEdImportHecRas ' HEC-RAS
                                 ' The joint keeps its position along the cross section. Only the
                                 ' target id of the connection changes.
                                 milage = List_Seg(i).ToConnection.FeatureAddress
-                                List_Seg(i).ToConnection = objFactory.GetNewFeatureConnection("profil", List_CSFs(0).unEdID, milage)
+                                List_Seg(i).ToConnection = objFactory.GetNewFeatureConnection("profil", List_CSFs(0).sellaTiaID, milage)
                             End If
                         End If
                     End With
@@ -876,7 +876,7 @@ Friend Module unEdImportHecRas ' HEC-RAS
                 Dim listCSFPoint As List(Of unEdPoint) = ProcessCutAndElevationLinesOfCrossSection(cs, reach_name, list_of_reach_point, cs_address_on_reach, ListOfCSAddData)
 
                 ' create line feature - cross sections, lines (data_add_typ, data_add_drsnost)
-                Dim Graphic As IGraphicObject = objFactory.GetNewGraphicObject(enumGraphicObjectType.goPolyline, listCSFPoint)
+                Dim Graphic As IGraphicObject = objFactory.GetNewGraphicObject(enumGraphicObjectType.UsekObjekt, listCSFPoint)
                 Dim Style As IGraphicObjectStyle = objFactory.GetNewGraphicObjectStyle(Graphic.Type)
                 Dim Feature As sellaTia.TypeLib.IFeature = objFactory.GetNewFeature(Graphic)
                 Feature.Style = Style
@@ -887,7 +887,7 @@ Friend Module unEdImportHecRas ' HEC-RAS
                     End If
 
                     ' Set UnEdID
-                    Feature.unEdID = String.Format("{0}.{1}", Feature.unEdID, cs.Milage)
+                    Feature.sellaTiaID = String.Format("{0}.{1}", Feature.sellaTiaID, cs.Milage)
 
                     ' Set Attributes
                     Feature.DataRow.Item("SUB_TYPE") = 1
@@ -897,11 +897,11 @@ Friend Module unEdImportHecRas ' HEC-RAS
                     Dim ptTo As unEdPoint = listCSFPoint(listCSFPoint.Count - 1)
                     Dim jointFrom As sellaTia.TypeLib.IFeature = GetClosestJointFeature(ptFrom)
                     If Not jointFrom Is Nothing Then
-                        Feature.FromConnection = objFactory.GetNewFeatureConnection("stycnik", jointFrom.unEdID)
+                        Feature.FromConnection = objFactory.GetNewFeatureConnection("stycnik", jointFrom.sellaTiaID)
                     End If
                     jointFrom = GetClosestJointFeature(ptTo)
                     If Not jointFrom Is Nothing Then
-                        Feature.ToConnection = objFactory.GetNewFeatureConnection("stycnik", jointFrom.unEdID)
+                        Feature.ToConnection = objFactory.GetNewFeatureConnection("stycnik", jointFrom.sellaTiaID)
                     End If
 
                     Feature.DataRow.Item("DATUM") = Date.Now
@@ -1190,7 +1190,7 @@ Friend Module unEdImportHecRas ' HEC-RAS
             Dim listOfPoints As New List(Of unEdPoint)
             listOfPoints.Add(p)
 
-            Dim Graphic As IGraphicObject = objFactory.GetNewGraphicObject(enumGraphicObjectType.goPoint, listOfPoints)
+            Dim Graphic As IGraphicObject = objFactory.GetNewGraphicObject(enumGraphicObjectType.POINT, listOfPoints)
             Dim Style As IGraphicObjectStyle = objFactory.GetNewGraphicObjectStyle(Graphic.Type)
             Dim Feature As sellaTia.TypeLib.IFeature = objFactory.GetNewFeature(Graphic)
             Feature.Style = Style
@@ -1198,7 +1198,7 @@ Friend Module unEdImportHecRas ' HEC-RAS
 
             If Feature Is Nothing = False Then
                 ' Set UnEdID
-                Feature.unEdID = String.Format("{0}.{1}", Feature.unEdID, milage)
+                Feature.sellaTiaID = String.Format("{0}.{1}", Feature.sellaTiaID, milage)
 
                 ' Set Attributes
                 Feature.DataRow.Item("SUB_TYPE") = sub_type
@@ -1288,7 +1288,7 @@ Friend Module unEdImportHecRas ' HEC-RAS
 
     Private Sub AddSegmentFeature(ByVal reach_name As String, ByVal points As List(Of unEdPoint), ByVal from_joint As sellaTia.TypeLib.IFeature, ByVal to_joint As sellaTia.TypeLib.IFeature)
         Try
-            Dim Graphic As IGraphicObject = objFactory.GetNewGraphicObject(enumGraphicObjectType.goPolyline, points)
+            Dim Graphic As IGraphicObject = objFactory.GetNewGraphicObject(enumGraphicObjectType.UsekObjekt, points)
             Dim Style As IGraphicObjectStyle = objFactory.GetNewGraphicObjectStyle(Graphic.Type)
             Dim Feature As sellaTia.TypeLib.IFeature = objFactory.GetNewFeature(Graphic)
             Feature.Style = Style
@@ -1300,17 +1300,17 @@ Friend Module unEdImportHecRas ' HEC-RAS
                 End If
 
                 ' Set UnEdID
-                Feature.unEdID = String.Format("{0}.{1}", Feature.unEdID, reach_name)
+                Feature.sellaTiaID = String.Format("{0}.{1}", Feature.sellaTiaID, reach_name)
 
                 ' Set Attributes
                 Feature.DataRow.Item("SUB_TYPE") = -1 ' -1 = standard reach segment
 
                 ' Set From and To Feature Connections
                 If Not from_joint Is Nothing Then
-                    Feature.FromConnection = objFactory.GetNewFeatureConnection("stycnik", from_joint.unEdID)
+                    Feature.FromConnection = objFactory.GetNewFeatureConnection("stycnik", from_joint.sellaTiaID)
                 End If
                 If Not to_joint Is Nothing Then
-                    Feature.ToConnection = objFactory.GetNewFeatureConnection("stycnik", to_joint.unEdID)
+                    Feature.ToConnection = objFactory.GetNewFeatureConnection("stycnik", to_joint.sellaTiaID)
                 End If
 
                 Feature.DataRow.Item("DATUM") = Date.Now
@@ -1363,7 +1363,7 @@ Friend Module unEdImportHecRas ' HEC-RAS
             Dim sqlWhere As String
             ' Segments run from the higher-milage joint to the lower one. That is why FROM is the
             ' upstream section and TO the downstream one.
-            sqlWhere = String.Format("ENABLED=True and usek_toku_id='{0}' and FROM_FEATURE_ID='{1}' and To_FEATURE_ID='{2}'", reach_name.Replace("'", "''"), upstr_center.unEdID.Replace("'", "''"), dwnstr_center.unEdID.Replace("'", "''"))
+            sqlWhere = String.Format("ENABLED=True and usek_toku_id='{0}' and FROM_FEATURE_ID='{1}' and To_FEATURE_ID='{2}'", reach_name.Replace("'", "''"), upstr_center.sellaTiaID.Replace("'", "''"), dwnstr_center.sellaTiaID.Replace("'", "''"))
             Dim arrSegm As List(Of sellaTia.TypeLib.IFeature) = unEdService.Table("segment_toku").SelectFeatures(sqlWhere)
             If Not arrSegm Is Nothing AndAlso arrSegm.Count = 1 Then
                 ' The bridge point is the deck centre, measured from the segment's first vertex,
@@ -1375,7 +1375,7 @@ Friend Module unEdImportHecRas ' HEC-RAS
 
                 Dim listOfPoints As New List(Of unEdPoint)
                 listOfPoints.Add(pt)
-                Dim Graphic As IGraphicObject = objFactory.GetNewGraphicObject(enumGraphicObjectType.goPoint, listOfPoints)
+                Dim Graphic As IGraphicObject = objFactory.GetNewGraphicObject(enumGraphicObjectType.POINT, listOfPoints)
                 Dim Style As IGraphicObjectStyle = objFactory.GetNewGraphicObjectStyle(Graphic.Type)
                 Dim Feature As sellaTia.TypeLib.IFeature = objFactory.GetNewFeature(Graphic)
                 Feature.Style = Style
@@ -1383,7 +1383,7 @@ Friend Module unEdImportHecRas ' HEC-RAS
 
                 If Feature Is Nothing = False Then
                     ' Set UnEdID
-                    Feature.unEdID = String.Format("{0}.{1}", Feature.unEdID, bridge.Milage)
+                    Feature.sellaTiaID = String.Format("{0}.{1}", Feature.sellaTiaID, bridge.Milage)
 
                     ' Set Attributes
                     Feature.DataRow.Item("SUB_TYPE") = -1 '-1 = bridge
@@ -1393,7 +1393,7 @@ Friend Module unEdImportHecRas ' HEC-RAS
                     ' The position is converted to a percentage of the segment length. For
                     ' example, 14 on a 56 m segment gives 25.
                     length_upstr = 100 * (length_upstr / length_segm)
-                    Feature.ToConnection = objFactory.GetNewFeatureConnection("segment_toku", arrSegm(0).unEdID, CSng(length_upstr))
+                    Feature.ToConnection = objFactory.GetNewFeatureConnection("segment_toku", arrSegm(0).sellaTiaID, CSng(length_upstr))
 
                     Feature.DataRow.Item("DATUM") = Date.Now
                     Feature.DataRow.Item("usek_toku_id") = reach_name

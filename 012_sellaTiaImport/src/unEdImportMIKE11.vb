@@ -1041,8 +1041,8 @@ Partial Module unEdImportMIKE11
                 Dim listOfPoints As New List(Of sellaTia.TypeLib.unEdPoint)
                 'add fist point to new list, in general new list should include more tan just only one point as well but for simple UzelObjekt graphic object is enough
                 listOfPoints.Add(ListOfM11Points(list_of_point_names.Item(i)).pt)
-                Dim objNewGraphicObject As sellaTia.TypeLib.IGraphicObject = unEdImportMain.objFactory.GetNewGraphicObject(sellaTia.TypeLib.enumGraphicObjectType.UzelObjekt, listOfPoints)
-                Dim objNewStyle As sellaTia.TypeLib.IGraphicObjectStyle = unEdImportMain.objFactory.GetNewGraphicObjectStyle(sellaTia.TypeLib.enumGraphicObjectType.UzelObjekt)
+                Dim objNewGraphicObject As sellaTia.TypeLib.IGraphicObject = unEdImportMain.objFactory.GetNewGraphicObject(sellaTia.TypeLib.enumGraphicObjectType.POINT, listOfPoints)
+                Dim objNewStyle As sellaTia.TypeLib.IGraphicObjectStyle = unEdImportMain.objFactory.GetNewGraphicObjectStyle(sellaTia.TypeLib.enumGraphicObjectType.POINT)
                 Dim objNewFeature As sellaTia.TypeLib.IFeature = unEdImportMain.objFactory.GetNewFeature(objNewGraphicObject, i, ListOfM11Points(list_of_point_names.Item(i)).name)
                 objNewFeature.Style = objNewStyle
                 solObject.FeatureAdd(objNewFeature)
@@ -1125,11 +1125,11 @@ Partial Module unEdImportMIKE11
         Dim solObject As sellaTia.TypeLib.IFeatureTable = Nothing
 
         Try
-            solObject = unEdImportMain.objFactory.GetNewFeatureTable(sellaTia.TypeLib.enumFeatureType.PointtType, "m11_points", True)
+            solObject = unEdImportMain.objFactory.GetNewFeatureTable(sellaTia.TypeLib.enumFeatureType.Point, "m11_points", True)
             solObject.DataSourceName = "M11"
-            solObject.DataSourceType = sellaTia.TypeLib.enumDataSourceType.SIM11
+            solObject.DataSourceType = sellaTia.TypeLib.enumDataSourceType.FILE
             'load default style
-            solObject.DefaultStyle = unEdImportMain.objFactory.GetNewGraphicObjectStyle(sellaTia.TypeLib.enumGraphicObjectType.PointObject)
+            solObject.DefaultStyle = unEdImportMain.objFactory.GetNewGraphicObjectStyle(sellaTia.TypeLib.enumGraphicObjectType.POINT)
 
             'create feature table columns
             'table has M11 point table type which has in points file from M11 standard fields, so don't need to created them, only new added columns relevnat to the project fieldwork 
@@ -1149,8 +1149,8 @@ Partial Module unEdImportMIKE11
                 Dim listOfPoints As New List(Of sellaTia.TypeLib.unEdPoint)
                 listOfPoints.Add(kvp.Value.pt)
 
-                Dim objNewGraphicObject As sellaTia.TypeLib.IGraphicObject = unEdImportMain.objFactory.GetNewGraphicObject(sellaTia.TypeLib.enumGraphicObjectType.PointObject, listOfPoints)
-                Dim objNewStyle As sellaTia.TypeLib.IGraphicObjectStyle = unEdImportMain.objFactory.GetNewGraphicObjectStyle(sellaTia.TypeLib.enumGraphicObjectType.PointObject)
+                Dim objNewGraphicObject As sellaTia.TypeLib.IGraphicObject = unEdImportMain.objFactory.GetNewGraphicObject(sellaTia.TypeLib.enumGraphicObjectType.POINT, listOfPoints)
+                Dim objNewStyle As sellaTia.TypeLib.IGraphicObjectStyle = unEdImportMain.objFactory.GetNewGraphicObjectStyle(sellaTia.TypeLib.enumGraphicObjectType.POINT)
                 Dim objNewFeature As sellaTia.TypeLib.IFeature = unEdImportMain.objFactory.GetNewFeature(objNewGraphicObject, featureCount, kvp.Key)
                 objNewFeature.Style = objNewStyle
                 solObject.FeatureAdd(objNewFeature)
@@ -1182,9 +1182,9 @@ Partial Module unEdImportMIKE11
         Dim solObject As sellaTia.TypeLib.IFeatureTable = Nothing
 
         Try
-            solObject = unEdImportMain.objFactory.GetNewFeatureTable(sellaTia.TypeLib.enumFeatureType.UsekType, "m11_branch", True)
+            solObject = unEdImportMain.objFactory.GetNewFeatureTable(sellaTia.TypeLib.enumFeatureType.Edge, "m11_branch", True)
             solObject.DataSourceName = "M11"
-            solObject.DataSourceType = sellaTia.TypeLib.enumDataSourceType.SIM11
+            solObject.DataSourceType = sellaTia.TypeLib.enumDataSourceType.FILE
             'load default style
             solObject.DefaultStyle = unEdImportMain.objFactory.GetNewGraphicObjectStyle(sellaTia.TypeLib.enumGraphicObjectType.UsekObjekt)
 
@@ -1289,9 +1289,9 @@ Partial Module unEdImportMIKE11
         Dim solObject As sellaTia.TypeLib.IFeatureTable = Nothing
 
         Try
-            solObject = unEdImportMain.objFactory.GetNewFeatureTable(sellaTia.TypeLib.enumFeatureType.UsekType, "m11_connection", True)
+            solObject = unEdImportMain.objFactory.GetNewFeatureTable(sellaTia.TypeLib.enumFeatureType.Edge, "m11_connection", True)
             solObject.DataSourceName = "M11"
-            solObject.DataSourceType = sellaTia.TypeLib.enumDataSourceType.SIM11
+            solObject.DataSourceType = sellaTia.TypeLib.enumDataSourceType.FILE
             'load default style
             solObject.DefaultStyle = unEdImportMain.objFactory.GetNewGraphicObjectStyle(sellaTia.TypeLib.enumGraphicObjectType.UsekObjekt)
 
@@ -1454,9 +1454,9 @@ Partial Module unEdImportMIKE11
             'are there some cross-sections?
             If ListOfM11CrossSections IsNot Nothing AndAlso ListOfM11CrossSections.Count > 0 Then
 
-                solObject = unEdImportMain.objFactory.GetNewFeatureTable(sellaTia.TypeLib.enumFeatureType.UsekType, "m11_cross_section", True)
+                solObject = unEdImportMain.objFactory.GetNewFeatureTable(sellaTia.TypeLib.enumFeatureType.Edge, "m11_cross_section", True)
                 solObject.DataSourceName = "M11"
-                solObject.DataSourceType = sellaTia.TypeLib.enumDataSourceType.SIM11
+                solObject.DataSourceType = sellaTia.TypeLib.enumDataSourceType.FILE
                 'load default style
                 solObject.DefaultStyle = unEdImportMain.objFactory.GetNewGraphicObjectStyle(sellaTia.TypeLib.enumGraphicObjectType.UsekObjekt)
 
@@ -1699,11 +1699,11 @@ Partial Module unEdImportMIKE11
             'are there some boundaries?
             If ListOfM11Boundaries IsNot Nothing AndAlso ListOfM11Boundaries.Count > 0 Then
 
-                solObject = unEdImportMain.objFactory.GetNewFeatureTable(sellaTia.TypeLib.enumFeatureType.PointtType, "m11_boundary", True)
+                solObject = unEdImportMain.objFactory.GetNewFeatureTable(sellaTia.TypeLib.enumFeatureType.Point, "m11_boundary", True)
                 solObject.DataSourceName = "M11"
-                solObject.DataSourceType = sellaTia.TypeLib.enumDataSourceType.SIM11
+                solObject.DataSourceType = sellaTia.TypeLib.enumDataSourceType.FILE
                 'load default style
-                solObject.DefaultStyle = unEdImportMain.objFactory.GetNewGraphicObjectStyle(sellaTia.TypeLib.enumGraphicObjectType.PointObject)
+                solObject.DefaultStyle = unEdImportMain.objFactory.GetNewGraphicObjectStyle(sellaTia.TypeLib.enumGraphicObjectType.POINT)
 
                 'create feature table columns
                 'branch_name
@@ -1763,8 +1763,8 @@ Partial Module unEdImportMIKE11
                         End If
                         'create boundary feature?
                         If listOfPoints.Count = 1 Then
-                            Dim objNewGraphicObject As sellaTia.TypeLib.IGraphicObject = unEdImportMain.objFactory.GetNewGraphicObject(sellaTia.TypeLib.enumGraphicObjectType.PointObject, listOfPoints)
-                            Dim objNewStyle As sellaTia.TypeLib.IGraphicObjectStyle = unEdImportMain.objFactory.GetNewGraphicObjectStyle(sellaTia.TypeLib.enumGraphicObjectType.PointObject)
+                            Dim objNewGraphicObject As sellaTia.TypeLib.IGraphicObject = unEdImportMain.objFactory.GetNewGraphicObject(sellaTia.TypeLib.enumGraphicObjectType.POINT, listOfPoints)
+                            Dim objNewStyle As sellaTia.TypeLib.IGraphicObjectStyle = unEdImportMain.objFactory.GetNewGraphicObjectStyle(sellaTia.TypeLib.enumGraphicObjectType.POINT)
 
                             Dim objNewFeature As sellaTia.TypeLib.IFeature = unEdImportMain.objFactory.GetNewFeature(objNewGraphicObject)
                             objNewFeature.Style = objNewStyle

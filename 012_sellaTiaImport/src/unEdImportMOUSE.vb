@@ -154,8 +154,8 @@ Friend Module unEdImportMOUSE
                         Next
                         ptList.Add(pt)
 
-                        Dim GraphicObject As TypeLib.IGraphicObject = objFactory.GetNewGraphicObject(TypeLib.enumGraphicObjectType.tPoint, ptList)
-                        Dim Style As TypeLib.IGraphicObjectStyle = objFactory.GetNewGraphicObjectStyle(TypeLib.enumGraphicObjectType.tPoint)
+                        Dim GraphicObject As TypeLib.IGraphicObject = objFactory.GetNewGraphicObject(TypeLib.enumGraphicObjectType.POINT, ptList)
+                        Dim Style As TypeLib.IGraphicObjectStyle = objFactory.GetNewGraphicObjectStyle(TypeLib.enumGraphicObjectType.POINT)
 
                         Dim feature As TypeLib.IFeature = objFactory.GetNewFeature(GraphicObject, i - position, nodeID)
                         feature.Style = Style
@@ -328,8 +328,8 @@ Friend Module unEdImportMOUSE
 
                                 '---pokud existuje i druhý uzel
                                 ptList.Add(New TypeLib.unEdPoint(kUzel.Feature(nodeID02).GraphicObject.Vertexes(0)))
-                                Dim GraphicObject As TypeLib.IGraphicObject = objFactory.GetNewGraphicObject(TypeLib.enumGraphicObjectType.tLine, ptList)
-                                Dim Style As TypeLib.IGraphicObjectStyle = objFactory.GetNewGraphicObjectStyle(TypeLib.enumGraphicObjectType.tLine)
+                                Dim GraphicObject As TypeLib.IGraphicObject = objFactory.GetNewGraphicObject(TypeLib.enumGraphicObjectType.UsekObjekt, ptList)
+                                Dim Style As TypeLib.IGraphicObjectStyle = objFactory.GetNewGraphicObjectStyle(TypeLib.enumGraphicObjectType.UsekObjekt)
 
                                 Dim feature As TypeLib.IFeature = objFactory.GetNewFeature(GraphicObject, i - position, linkID)
                                 feature.Style = Style
@@ -566,8 +566,8 @@ Friend Module unEdImportMOUSE
                                 End With
                             End If
 
-                            Dim GraphicObject As TypeLib.IGraphicObject = objFactory.GetNewGraphicObject(TypeLib.enumGraphicObjectType.tLine, ptList)
-                            Dim Style As TypeLib.IGraphicObjectStyle = objFactory.GetNewGraphicObjectStyle(TypeLib.enumGraphicObjectType.tLine)
+                            Dim GraphicObject As TypeLib.IGraphicObject = objFactory.GetNewGraphicObject(TypeLib.enumGraphicObjectType.UsekObjekt, ptList)
+                            Dim Style As TypeLib.IGraphicObjectStyle = objFactory.GetNewGraphicObjectStyle(TypeLib.enumGraphicObjectType.UsekObjekt)
 
                             Dim feature As TypeLib.IFeature = objFactory.GetNewFeature(GraphicObject, i - position, pumpID)
                             feature.Style = Style
@@ -724,8 +724,8 @@ Friend Module unEdImportMOUSE
                                 End With
                             End If
 
-                            Dim GraphicObject As TypeLib.IGraphicObject = objFactory.GetNewGraphicObject(TypeLib.enumGraphicObjectType.tLine, ptList)
-                            Dim Style As TypeLib.IGraphicObjectStyle = objFactory.GetNewGraphicObjectStyle(TypeLib.enumGraphicObjectType.tLine)
+                            Dim GraphicObject As TypeLib.IGraphicObject = objFactory.GetNewGraphicObject(TypeLib.enumGraphicObjectType.UsekObjekt, ptList)
+                            Dim Style As TypeLib.IGraphicObjectStyle = objFactory.GetNewGraphicObjectStyle(TypeLib.enumGraphicObjectType.UsekObjekt)
 
                             Dim feature As TypeLib.IFeature = objFactory.GetNewFeature(GraphicObject, i - position, weirID)
                             feature.Style = Style
@@ -909,8 +909,8 @@ Friend Module unEdImportMOUSE
                             If kUzel.Feature(nodeID02) IsNot Nothing Then
                                 '---pokud existuje i druhý uzel
                                 ptList.Add(New TypeLib.unEdPoint(kUzel.Feature(nodeID02).GraphicObject.Vertexes(0)))
-                                Dim GraphicObject As TypeLib.IGraphicObject = objFactory.GetNewGraphicObject(TypeLib.enumGraphicObjectType.tLine, ptList)
-                                Dim Style As TypeLib.IGraphicObjectStyle = objFactory.GetNewGraphicObjectStyle(TypeLib.enumGraphicObjectType.tLine)
+                                Dim GraphicObject As TypeLib.IGraphicObject = objFactory.GetNewGraphicObject(TypeLib.enumGraphicObjectType.UsekObjekt, ptList)
+                                Dim Style As TypeLib.IGraphicObjectStyle = objFactory.GetNewGraphicObjectStyle(TypeLib.enumGraphicObjectType.UsekObjekt)
 
                                 Dim feature As TypeLib.IFeature = objFactory.GetNewFeature(GraphicObject, i - position, weirID)
                                 feature.Style = Style
@@ -1535,8 +1535,8 @@ Friend Module unEdImportMOUSE
                                         ptList.Add(New TypeLib.unEdPoint(.X - cradius, .Y + cradius, .Z))
                                     End With
 
-                                    Dim GraphicObject As TypeLib.IGraphicObject = objFactory.GetNewGraphicObject(TypeLib.enumGraphicObjectType.tPolygon, ptList)
-                                    Dim Style As TypeLib.IGraphicObjectStyle = objFactory.GetNewGraphicObjectStyle(TypeLib.enumGraphicObjectType.tPolygon)
+                                    Dim GraphicObject As TypeLib.IGraphicObject = objFactory.GetNewGraphicObject(TypeLib.enumGraphicObjectType.enumPolygon, ptList)
+                                    Dim Style As TypeLib.IGraphicObjectStyle = objFactory.GetNewGraphicObjectStyle(TypeLib.enumGraphicObjectType.enumPolygon)
 
                                     Dim feature As TypeLib.IFeature = objFactory.GetNewFeature(GraphicObject, i - position, catchmentID)
                                     feature.Style = Style

@@ -558,16 +558,16 @@ Private boolIsManningM As Boolean = False
 
                         If TypeOf pdTable.Rows(i).Item(g.FieldName) Is Byte() Then
                             Dim geo As IGraphicObject = GetGraphicObjectFromArcGISMDBByteArray(CType(pdTable.Rows(i).Item(g.FieldName), Byte()))
-                            Dim st As IGraphicObjectStyle = objFactory.GetNewGraphicObjectStyle(enumGraphicObjectType.tPoint)
+                            Dim st As IGraphicObjectStyle = objFactory.GetNewGraphicObjectStyle(enumGraphicObjectType.POINT)
                             Dim f As IFeature = objFactory.GetNewFeature(geo, i_FeatureCount, (i_FeatureCount + 1).ToString)
                             f.Style = st
                             If Not TypeOf pdTable.Rows(i).Item("MUID") Is DBNull Then
-                                f.unEdID = pdTable.Rows(i).Item("MUID").ToString.Trim
+                                f.sellaTiaID = pdTable.Rows(i).Item("MUID").ToString.Trim
                             Else
                                 ' The fallback ID uses the source row index, not the feature
                                 ' counter: row 7 gives "MU0007". D4 is only a minimum width, so
                                 ' row 12345 gives "MU12345". Skipped rows leave gaps.
-                                f.unEdID = "MU" & String.Format("{0:D4}", i)
+                                f.sellaTiaID = "MU" & String.Format("{0:D4}", i)
                             End If
                             sTableUzel.FeatureAdd(f)
                             If f IsNot Nothing Then
@@ -601,7 +601,7 @@ Private boolIsManningM As Boolean = False
                                             pDr = sTableStructData.DataTable.Select(String.Format("nazev='{0}' and typ=1", pdTable.Rows(i).Item("GeometryID").ToString.Trim))
                                             If pDr IsNot Nothing AndAlso pDr.Length = 1 Then
                                                 ' 070623: tahle struktura hodnot se nedá umístit přímo na objekt - nutná aktualizace linku
-                                                pDr(0).Item("nazev") = f.unEdID
+                                                pDr(0).Item("nazev") = f.sellaTiaID
                                             End If
                                         End If
                                     Else
@@ -715,13 +715,13 @@ Private boolIsManningM As Boolean = False
 
                     If TypeOf pdTable.Rows(i).Item(g.FieldName) Is Byte() Then
                         Dim geo As IGraphicObject = GetGraphicObjectFromArcGISMDBByteArray(CType(pdTable.Rows(i).Item(g.FieldName), Byte()))
-                        Dim st As IGraphicObjectStyle = objFactory.GetNewGraphicObjectStyle(enumGraphicObjectType.tPolyLine)
+                        Dim st As IGraphicObjectStyle = objFactory.GetNewGraphicObjectStyle(enumGraphicObjectType.UsekObjekt)
                         Dim f As IFeature = objFactory.GetNewFeature(geo, i_FeatureCount, (i_FeatureCount + 1).ToString)
                         f.Style = st
                         If Not TypeOf pdTable.Rows(i).Item("MUID") Is DBNull Then
-                            f.unEdID = pdTable.Rows(i).Item("MUID").ToString.Trim
+                            f.sellaTiaID = pdTable.Rows(i).Item("MUID").ToString.Trim
                         Else
-                            f.unEdID = "MU" & String.Format("{0:D4}", i)
+                            f.sellaTiaID = "MU" & String.Format("{0:D4}", i)
                         End If
                         sTableUsek.FeatureAdd(f)
                         If f IsNot Nothing Then
@@ -908,13 +908,13 @@ Private boolIsManningM As Boolean = False
 
                     If TypeOf pdTable.Rows(i).Item(g.FieldName) Is Byte() Then
                         Dim geo As IGraphicObject = GetGraphicObjectFromArcGISMDBByteArray(CType(pdTable.Rows(i).Item(g.FieldName), Byte()))
-                        Dim st As IGraphicObjectStyle = objFactory.GetNewGraphicObjectStyle(enumGraphicObjectType.tPolyLine)
+                        Dim st As IGraphicObjectStyle = objFactory.GetNewGraphicObjectStyle(enumGraphicObjectType.UsekObjekt)
                         Dim f As IFeature = objFactory.GetNewFeature(geo, i_FeatureCount, (i_FeatureCount + 1).ToString)
                         f.Style = st
                         If Not TypeOf pdTable.Rows(i).Item("MUID") Is DBNull Then
-                            f.unEdID = pdTable.Rows(i).Item("MUID").ToString.Trim
+                            f.sellaTiaID = pdTable.Rows(i).Item("MUID").ToString.Trim
                         Else
-                            f.unEdID = "MU" & String.Format("{0:D4}", i)
+                            f.sellaTiaID = "MU" & String.Format("{0:D4}", i)
                         End If
                         sTableCS.FeatureAdd(f)
                         If f IsNot Nothing Then
@@ -1020,13 +1020,13 @@ Private boolIsManningM As Boolean = False
 
                     If TypeOf pdTable.Rows(i).Item(g.FieldName) Is Byte() Then
                         Dim geo As IGraphicObject = GetGraphicObjectFromArcGISMDBByteArray(CType(pdTable.Rows(i).Item(g.FieldName), Byte()))
-                        Dim st As IGraphicObjectStyle = objFactory.GetNewGraphicObjectStyle(enumGraphicObjectType.tPolyLine)
+                        Dim st As IGraphicObjectStyle = objFactory.GetNewGraphicObjectStyle(enumGraphicObjectType.UsekObjekt)
                         Dim f As IFeature = objFactory.GetNewFeature(geo, i_FeatureCount, (i_FeatureCount + 1).ToString)
                         f.Style = st
                         If Not TypeOf pdTable.Rows(i).Item("MUID") Is DBNull Then
-                            f.unEdID = pdTable.Rows(i).Item("MUID").ToString.Trim
+                            f.sellaTiaID = pdTable.Rows(i).Item("MUID").ToString.Trim
                         Else
-                            f.unEdID = "MU" & String.Format("{0:D4}", i)
+                            f.sellaTiaID = "MU" & String.Format("{0:D4}", i)
                         End If
                         sTableOK.FeatureAdd(f)
                         If f IsNot Nothing Then
@@ -1144,13 +1144,13 @@ Private boolIsManningM As Boolean = False
 
                     If TypeOf pdTable.Rows(i).Item(g.FieldName) Is Byte() Then
                         Dim geo As IGraphicObject = GetGraphicObjectFromArcGISMDBByteArray(CType(pdTable.Rows(i).Item(g.FieldName), Byte()))
-                        Dim st As IGraphicObjectStyle = objFactory.GetNewGraphicObjectStyle(enumGraphicObjectType.tPolyLine)
+                        Dim st As IGraphicObjectStyle = objFactory.GetNewGraphicObjectStyle(enumGraphicObjectType.UsekObjekt)
                         Dim f As IFeature = objFactory.GetNewFeature(geo, i_FeatureCount, (i_FeatureCount + 1).ToString)
                         f.Style = st
                         If Not TypeOf pdTable.Rows(i).Item("MUID") Is DBNull Then
-                            f.unEdID = pdTable.Rows(i).Item("MUID").ToString.Trim
+                            f.sellaTiaID = pdTable.Rows(i).Item("MUID").ToString.Trim
                         Else
-                            f.unEdID = "MU" & String.Format("{0:D4}", i)
+                            f.sellaTiaID = "MU" & String.Format("{0:D4}", i)
                         End If
                         sTableOtvor.FeatureAdd(f)
                         If f IsNot Nothing Then
@@ -1300,20 +1300,20 @@ Private boolIsManningM As Boolean = False
                         ' Only this loader checks for a missing geometry object; rows whose bytes
                         ' produce none are skipped.
                         If geo IsNot Nothing Then
-                            Dim st As IGraphicObjectStyle = objFactory.GetNewGraphicObjectStyle(enumGraphicObjectType.tPolygon)
+                            Dim st As IGraphicObjectStyle = objFactory.GetNewGraphicObjectStyle(enumGraphicObjectType.enumPolygon)
                             Dim f As IFeature = objFactory.GetNewFeature(geo, i_FeatureCount, (i_FeatureCount + 1).ToString)
                             f.Style = st
                             If Not TypeOf pdTable.Rows(i).Item("MUID") Is DBNull Then
-                                f.unEdID = pdTable.Rows(i).Item("MUID").ToString.Trim
+                                f.sellaTiaID = pdTable.Rows(i).Item("MUID").ToString.Trim
                             Else
-                                f.unEdID = "MU" & String.Format("{0:D4}", i)
+                                f.sellaTiaID = "MU" & String.Format("{0:D4}", i)
                             End If
                             sTablePovodi.FeatureAdd(f)
                             If f IsNot Nothing Then
                                 Dim r As DataRow = f.DataRow
                                 ' Apostrophes are doubled for the SQL literal, so A'1 becomes
                                 ' A''1. A Nothing ID becomes an empty string first.
-                                Dim catchID As String = If(f.unEdID, String.Empty).Replace("'", "''")
+                                Dim catchID As String = If(f.sellaTiaID, String.Empty).Replace("'", "''")
 
                                 '--------------------------------------------------------------------------------------
                                 '   hodnotu koeficientu kf
@@ -1524,13 +1524,13 @@ Private boolIsManningM As Boolean = False
                     End If
                     If TypeOf pdTable.Rows(i).Item(g.FieldName) Is Byte() Then
                         Dim geo As IGraphicObject = GetGraphicObjectFromArcGISMDBByteArray(CType(pdTable.Rows(i).Item(g.FieldName), Byte()))
-                        Dim st As IGraphicObjectStyle = objFactory.GetNewGraphicObjectStyle(enumGraphicObjectType.tPoint)
+                        Dim st As IGraphicObjectStyle = objFactory.GetNewGraphicObjectStyle(enumGraphicObjectType.POINT)
                         Dim f As IFeature = objFactory.GetNewFeature(geo, i_FeatureCount, (i_FeatureCount + 1).ToString)
                         f.Style = st
                         If Not TypeOf pdTable.Rows(i).Item("MUID") Is DBNull Then
-                            f.unEdID = pdTable.Rows(i).Item("MUID").ToString.Trim
+                            f.sellaTiaID = pdTable.Rows(i).Item("MUID").ToString.Trim
                         Else
-                            f.unEdID = "MU" & String.Format("{0:D4}", i)
+                            f.sellaTiaID = "MU" & String.Format("{0:D4}", i)
                         End If
                         sTableUzlovyVtok.FeatureAdd(f)
                         If f IsNot Nothing Then

@@ -57,30 +57,30 @@ Module unEdImportMain
                 End With
             End If
             If objTableText Is Nothing Then
-                objTableText = objFactory.GetNewFeatureTable(enumFeatureType.TEXT, strTableName & "_TEXT", dstType = enumDataSourceType.FILE)
+                objTableText = objFactory.GetNewFeatureTable(enumFeatureType.enumText, strTableName & "_TEXT", dstType = enumDataSourceType.FILE)
                 With objTableText
                     .Description = infoOFile.Name
                     .DataSourceName = strFileName
                     .DataSourceType = dstType
-                    .DefaultStyle = objFactory.GetNewGraphicObjectStyle(enumGraphicObjectType.TEXT)
+                    .DefaultStyle = objFactory.GetNewGraphicObjectStyle(enumGraphicObjectType.enumText)
                 End With
             End If
             If objTablePolyline Is Nothing Then
-                objTablePolyline = objFactory.GetNewFeatureTable(enumFeatureType.POLYLINE, strTableName & "_POLYLINE", dstType = enumDataSourceType.FILE)
+                objTablePolyline = objFactory.GetNewFeatureTable(enumFeatureType.Edge, strTableName & "_POLYLINE", dstType = enumDataSourceType.FILE)
                 With objTablePolyline
                     .Description = infoOFile.Name
                     .DataSourceName = strFileName
                     .DataSourceType = dstType
-                    .DefaultStyle = objFactory.GetNewGraphicObjectStyle(enumGraphicObjectType.POLYLINE)
+                    .DefaultStyle = objFactory.GetNewGraphicObjectStyle(enumGraphicObjectType.UsekObjekt)
                 End With
             End If
             If objTablePolygon Is Nothing Then
-                objTablePolygon = objFactory.GetNewFeatureTable(enumFeatureType.POLYGON, strTableName & "_POLYGON", dstType = enumDataSourceType.FILE)
+                objTablePolygon = objFactory.GetNewFeatureTable(enumFeatureType.Region, strTableName & "_POLYGON", dstType = enumDataSourceType.FILE)
                 With objTablePolygon
                     .Description = infoOFile.Name
                     .DataSourceName = strFileName
                     .DataSourceType = dstType
-                    .DefaultStyle = objFactory.GetNewGraphicObjectStyle(enumGraphicObjectType.POLYGON)
+                    .DefaultStyle = objFactory.GetNewGraphicObjectStyle(enumGraphicObjectType.enumPolygon)
                 End With
             End If
             'check and adjust structure of geometry tables
@@ -256,8 +256,8 @@ Module unEdImportMain
                     IniTableStringColumns(New String() {"_name", "_code", "_desc", "CgPoints_name"}, objTable, New String() {"String", "String", "String.250", "String"})
                 Case "Alignments"
                     ' alignments (polylines)
-                    objTable = objFactory.GetNewFeatureTable(enumFeatureType.POLYLINE, strTableName & "_Alignments", True)
-                    objTable.DefaultStyle = objFactory.GetNewGraphicObjectStyle(enumGraphicObjectType.POLYLINE)
+                    objTable = objFactory.GetNewFeatureTable(enumFeatureType.Edge, strTableName & "_Alignments", True)
+                    objTable.DefaultStyle = objFactory.GetNewGraphicObjectStyle(enumGraphicObjectType.UsekObjekt)
                     ' Without a type list, every column is a 50-character string.
                     IniTableStringColumns(New String() {"ProfAlign_name", "ProfSurf_name", "Profile_name", "Alignment_name", "Alignments_name"}, objTable)
                 Case "PipeNetworkStructs"
@@ -269,16 +269,16 @@ Module unEdImportMain
                                                                                                                                "Double", "String.250", "String", "String"})
                 Case "PipeNetworkPipes"
                     ' sewage sections (polylines)
-                    objTable = objFactory.GetNewFeatureTable(enumFeatureType.POLYLINE, strTableName & "_PipeNetworkPipes", True)
-                    objTable.DefaultStyle = objFactory.GetNewGraphicObjectStyle(enumGraphicObjectType.POLYLINE)
+                    objTable = objFactory.GetNewFeatureTable(enumFeatureType.Edge, strTableName & "_PipeNetworkPipes", True)
+                    objTable.DefaultStyle = objFactory.GetNewGraphicObjectStyle(enumGraphicObjectType.UsekObjekt)
                     IniTableStringColumns(New String() {"Pipe_name", "Struct_refStart", "Struct_refEnd", "Pipe_length", "Pipe_slope", "Pipe_invert_in", "Pipe_invert_out",
                                                    "Pipe_desc", "Pipe_shape", "Pipe_width", "Pipe_height", "Pipe_material",
                                                    "PipeNetwork_name", "PipeNetwork_type"}, objTable, New String() {"String", "String", "String", "Double", "Double", "Double",
                                                                                                                "Double", "String.250", "String", "Double", "Double", "String", "String", "String"})
                 Case "Parcels"
                     ' parcels
-                    objTable = objFactory.GetNewFeatureTable(enumFeatureType.POLYGON, strTableName & "_Parcels", True)
-                    objTable.DefaultStyle = objFactory.GetNewGraphicObjectStyle(enumGraphicObjectType.POLYGON)
+                    objTable = objFactory.GetNewFeatureTable(enumFeatureType.Region, strTableName & "_Parcels", True)
+                    objTable.DefaultStyle = objFactory.GetNewGraphicObjectStyle(enumGraphicObjectType.enumPolygon)
                     IniTableStringColumns(New String() {"Parcel_name", "area"}, objTable, New String() {"String", "Double"})
             End Select
             ' set data source
@@ -1165,16 +1165,16 @@ Module unEdImportMain
     ''' pt_list goes to the factory as given.
     ''' </summary>
     Friend Function CreateNewEdgeFeature(index As Integer, strUnEdID As String, pt_list As List(Of unEdPoint)) As IFeature
-        Dim newGeometry As IGraphicObject = objFactory.GetNewGraphicObject(enumGraphicObjectType.POLYLINE, pt_list)
-        Dim styNew As IGraphicObjectStyle = objFactory.GetNewGraphicObjectStyle(enumGraphicObjectType.POLYLINE)
+        Dim newGeometry As IGraphicObject = objFactory.GetNewGraphicObject(enumGraphicObjectType.UsekObjekt, pt_list)
+        Dim styNew As IGraphicObjectStyle = objFactory.GetNewGraphicObjectStyle(enumGraphicObjectType.UsekObjekt)
         Dim newFeature As IFeature = objFactory.GetNewFeature(newGeometry, index, strUnEdID)
         newFeature.Style = styNew
         Return newFeature
     End Function
 
     Friend Function CreateNewRegionFeature(index As Integer, strUnEdID As String, pt_list As List(Of unEdPoint)) As IFeature
-        Dim newGeometry As IGraphicObject = objFactory.GetNewGraphicObject(enumGraphicObjectType.POLYGON, pt_list)
-        Dim styNew As IGraphicObjectStyle = objFactory.GetNewGraphicObjectStyle(enumGraphicObjectType.POLYGON)
+        Dim newGeometry As IGraphicObject = objFactory.GetNewGraphicObject(enumGraphicObjectType.enumPolygon, pt_list)
+        Dim styNew As IGraphicObjectStyle = objFactory.GetNewGraphicObjectStyle(enumGraphicObjectType.enumPolygon)
         Dim newFeature As IFeature = objFactory.GetNewFeature(newGeometry, index, strUnEdID)
         newFeature.Style = styNew
         Return newFeature

@@ -183,7 +183,7 @@ Module unEdImportMike1D
         Dim f As List(Of Integer) = sTable.SelectIndexes(String.Format("unedid='{0}'", point_name))
         If f IsNot Nothing AndAlso f.Count > 0 Then
             point_name = String.Format("{0}_{1}", point_name, Now.Ticks)
-            objPointFeature.unEdID = point_name
+            objPointFeature.sellaTiaID = point_name
         End If
         sTable.FeatureAdd(objPointFeature)
         Return objPointFeature
@@ -199,7 +199,7 @@ Module unEdImportMike1D
         Dim f As List(Of Integer) = sTable.SelectIndexes(String.Format("unedid='{0}'", line_name))
         If f IsNot Nothing AndAlso f.Count > 0 Then
             line_name = String.Format("{0}_{1}", line_name, Now.Ticks)
-            objLineFeature.unEdID = line_name
+            objLineFeature.sellaTiaID = line_name
         End If
         sTable.FeatureAdd(objLineFeature)
         Return objLineFeature
@@ -215,7 +215,7 @@ Module unEdImportMike1D
         Dim f As List(Of Integer) = sTable.SelectIndexes(String.Format("unedid='{0}'", polygon_name))
         If f IsNot Nothing AndAlso f.Count > 0 Then
             polygon_name = String.Format("{0}_{1}", polygon_name, Now.Ticks)
-            objPolygonFeature.unEdID = polygon_name
+            objPolygonFeature.sellaTiaID = polygon_name
         End If
         sTable.FeatureAdd(objPolygonFeature)
         Return objPolygonFeature

@@ -1109,19 +1109,19 @@ Module unEdImportMikeUrbanSimpleXML
 
                         geom = GetGeometryObjectFromXMLNode(nodeList.Item(i))
                         If Not geom Is Nothing Then
-                            styleO = objFactory.GetNewGraphicObjectStyle(enumGraphicObjectType.ptGEOM_NODE)
+                            styleO = objFactory.GetNewGraphicObjectStyle(enumGraphicObjectType.POINT)
                             objN = objFactory.GetNewFeature(geom, iUEID, (iUEID + 1).ToString)
                             objN.Style = styleO
 
                             '--- set MU ID
                             strVal = GetElementAttributeValue(nodeList.Item(i), "MUID")
                             If strVal.Length > 0 Then
-                                objN.unEdID = strVal
+                                objN.sellaTiaID = strVal
                             Else
                                 ' Without an MUID, the ID is MU plus the row position padded to
                                 ' four digits, so row 7 gives MU0007. The position also counts
                                 ' skipped rows, and each group starts again at 0.
-                                objN.unEdID = "MU" & String.Format("{0:D4}", i)
+                                objN.sellaTiaID = "MU" & String.Format("{0:D4}", i)
                             End If
 
                             sTableUzel.FeatureAdd(objN)
@@ -1275,18 +1275,18 @@ Module unEdImportMikeUrbanSimpleXML
 
                         geom = GetGeometryObjectFromXMLNode(nodeList.Item(i))
                         If Not geom Is Nothing Then
-                            styleO = objFactory.GetNewGraphicObjectStyle(enumGraphicObjectType.ptGEOM_ARC)
+                            styleO = objFactory.GetNewGraphicObjectStyle(enumGraphicObjectType.UsekObjekt)
                             objL = objFactory.GetNewFeature(geom, iUEID, (iUEID + 1).ToString)
                             objL.Style = styleO
 
                             '--- set MU ID
                             strVal = GetElementAttributeValue(nodeList.Item(i), "MUID")
                             If strVal.Length > 0 Then
-                                objL.unEdID = strVal
+                                objL.sellaTiaID = strVal
                             Else
                                 ' The fallback ID uses the row position within this group, so a
                                 ' pipe and a manhole can both get a fallback such as MU0003.
-                                objL.unEdID = "MU" & String.Format("{0:D4}", i)
+                                objL.sellaTiaID = "MU" & String.Format("{0:D4}", i)
                             End If
 
                             sTableUsek.FeatureAdd(objL)
@@ -1539,16 +1539,16 @@ Module unEdImportMikeUrbanSimpleXML
 
                         geom = GetGeometryObjectFromXMLNode(nodeList.Item(i))
                         If Not geom Is Nothing Then
-                            styleO = objFactory.GetNewGraphicObjectStyle(enumGraphicObjectType.ptGEOM_ARC)
+                            styleO = objFactory.GetNewGraphicObjectStyle(enumGraphicObjectType.UsekObjekt)
                             objCS = objFactory.GetNewFeature(geom, iUEID, (iUEID + 1).ToString)
                             objCS.Style = styleO
 
                             '--- set MU ID
                             strVal = GetElementAttributeValue(nodeList.Item(i), "MUID")
                             If strVal.Length > 0 Then
-                                objCS.unEdID = strVal
+                                objCS.sellaTiaID = strVal
                             Else
-                                objCS.unEdID = "MU" & String.Format("{0:D4}", i)
+                                objCS.sellaTiaID = "MU" & String.Format("{0:D4}", i)
                             End If
 
                             sTableCS.FeatureAdd(objCS)
@@ -1684,16 +1684,16 @@ Module unEdImportMikeUrbanSimpleXML
 
                         geom = GetGeometryObjectFromXMLNode(nodeList.Item(i))
                         If Not geom Is Nothing Then
-                            styleO = objFactory.GetNewGraphicObjectStyle(enumGraphicObjectType.ptGEOM_ARC)
+                            styleO = objFactory.GetNewGraphicObjectStyle(enumGraphicObjectType.UsekObjekt)
                             objOK = objFactory.GetNewFeature(geom, iUEID, (iUEID + 1).ToString)
                             objOK.Style = styleO
 
                             '--- set MU ID
                             strVal = GetElementAttributeValue(nodeList.Item(i), "MUID")
                             If strVal.Length > 0 Then
-                                objOK.unEdID = strVal
+                                objOK.sellaTiaID = strVal
                             Else
-                                objOK.unEdID = "MU" & String.Format("{0:D4}", i)
+                                objOK.sellaTiaID = "MU" & String.Format("{0:D4}", i)
                             End If
 
                             sTableOK.FeatureAdd(objOK)
@@ -1841,16 +1841,16 @@ Module unEdImportMikeUrbanSimpleXML
 
                         geom = GetGeometryObjectFromXMLNode(nodeList.Item(i))
                         If Not geom Is Nothing Then
-                            styleO = objFactory.GetNewGraphicObjectStyle(enumGraphicObjectType.ptGEOM_ARC)
+                            styleO = objFactory.GetNewGraphicObjectStyle(enumGraphicObjectType.UsekObjekt)
                             objOV = objFactory.GetNewFeature(geom, iUEID, (iUEID + 1).ToString)
                             objOV.Style = styleO
 
                             '--- set MU ID
                             strVal = GetElementAttributeValue(nodeList.Item(i), "MUID")
                             If strVal.Length > 0 Then
-                                objOV.unEdID = strVal
+                                objOV.sellaTiaID = strVal
                             Else
-                                objOV.unEdID = "MU" & String.Format("{0:D4}", i)
+                                objOV.sellaTiaID = "MU" & String.Format("{0:D4}", i)
                             End If
 
                             sTableOtvor.FeatureAdd(objOV)
@@ -2036,16 +2036,16 @@ Module unEdImportMikeUrbanSimpleXML
 
                         geom = GetGeometryObjectFromXMLNode(nodeList.Item(i))
                         If Not geom Is Nothing Then
-                            styleO = objFactory.GetNewGraphicObjectStyle(enumGraphicObjectType.ptGEOM_POLYGON)
+                            styleO = objFactory.GetNewGraphicObjectStyle(enumGraphicObjectType.enumPolygon)
                             objCM = objFactory.GetNewFeature(geom, iUEID, (iUEID + 1).ToString)
                             objCM.Style = styleO
 
                             '--- set MU ID
                             strVal = GetElementAttributeValue(nodeList.Item(i), "MUID")
                             If strVal.Length > 0 Then
-                                objCM.unEdID = strVal
+                                objCM.sellaTiaID = strVal
                             Else
-                                objCM.unEdID = "MU" & String.Format("{0:D4}", i)
+                                objCM.sellaTiaID = "MU" & String.Format("{0:D4}", i)
                             End If
 
                             sTablePovodi.FeatureAdd(objCM)
@@ -2165,16 +2165,16 @@ Module unEdImportMikeUrbanSimpleXML
 
                         geom = GetGeometryObjectFromXMLNode(nodeList.Item(i))
                         If Not geom Is Nothing Then
-                            styleO = objFactory.GetNewGraphicObjectStyle(enumGraphicObjectType.ptGEOM_NODE)
+                            styleO = objFactory.GetNewGraphicObjectStyle(enumGraphicObjectType.POINT)
                             objNI = objFactory.GetNewFeature(geom, iUEID, (iUEID + 1).ToString)
                             objNI.Style = styleO
 
                             '--- set MU ID
                             strVal = GetElementAttributeValue(nodeList.Item(i), "MUID")
                             If strVal.Length > 0 Then
-                                objNI.unEdID = strVal
+                                objNI.sellaTiaID = strVal
                             Else
-                                objNI.unEdID = "MU" & String.Format("{0:D4}", i)
+                                objNI.sellaTiaID = "MU" & String.Format("{0:D4}", i)
                             End If
 
                             sTableUzlovyVtok.FeatureAdd(objNI)
@@ -2493,7 +2493,7 @@ Module unEdImportMikeUrbanSimpleXML
                     If Not pt Is Nothing Then
                         pts = New List(Of unEdPoint)
                         pts.Add(pt)
-                        geom = objFactory.GetNewGraphicObject(enumGraphicObjectType.ptGEOM_NODE, pts)
+                        geom = objFactory.GetNewGraphicObject(enumGraphicObjectType.POINT, pts)
                     End If
 
                 Case enumWKBGeometryType.wkbLineString
@@ -2502,14 +2502,14 @@ Module unEdImportMikeUrbanSimpleXML
                     ' A line needs at least two points and a polygon at least three. Fewer points
                     ' give Nothing, so the row is skipped.
                     If Not pts Is Nothing AndAlso pts.Count > 1 Then
-                        geom = objFactory.GetNewGraphicObject(enumGraphicObjectType.ptGEOM_ARC, pts)
+                        geom = objFactory.GetNewGraphicObject(enumGraphicObjectType.UsekObjekt, pts)
                     End If
 
                 Case enumWKBGeometryType.wkbPolygon
 
                     pts = GetWKBPolygonFromByteArray(bWKB)
                     If Not pts Is Nothing AndAlso pts.Count > 2 Then
-                        geom = objFactory.GetNewGraphicObject(enumGraphicObjectType.ptGEOM_POLYGON, pts)
+                        geom = objFactory.GetNewGraphicObject(enumGraphicObjectType.enumPolygon, pts)
                     End If
 
             End Select
@@ -2545,8 +2545,8 @@ Module unEdImportMikeUrbanSimpleXML
                         For i As Integer = 0 To iMax
                             ' The node ID is taken as text from msm_CatchCon and is not checked
                             ' against k_uzel.
-                            If CatchmentConnectionDictionary.ContainsKey(fts(i).unEdID) Then
-                                fts(i).ToConnection = objFactory.GetNewFeatureConnection("k_uzel", CatchmentConnectionDictionary.Item(fts(i).unEdID))
+                            If CatchmentConnectionDictionary.ContainsKey(fts(i).sellaTiaID) Then
+                                fts(i).ToConnection = objFactory.GetNewFeatureConnection("k_uzel", CatchmentConnectionDictionary.Item(fts(i).sellaTiaID))
                             End If
                         Next
                     End If
@@ -2554,18 +2554,18 @@ Module unEdImportMikeUrbanSimpleXML
                     '--- impervious area and parameter set
                     If Not CatchmentImperviousAreaDictionary Is Nothing AndAlso CatchmentImperviousAreaDictionary.Count > 0 Then
                         For i As Integer = 0 To iMax
-                            If CatchmentImperviousAreaDictionary.ContainsKey(fts(i).unEdID) Then
+                            If CatchmentImperviousAreaDictionary.ContainsKey(fts(i).sellaTiaID) Then
                                 ' The impervious area or runoff value goes to kf, whichever the
                                 ' runoff model produced.
-                                fts(i).DataRow("kf") = CatchmentImperviousAreaDictionary.Item(fts(i).unEdID)
+                                fts(i).DataRow("kf") = CatchmentImperviousAreaDictionary.Item(fts(i).sellaTiaID)
                             End If
                         Next
                     End If
                     ' ParAID is written only when the catchment table has that column.
                     If Not CatchmentParameterSetDictionary Is Nothing AndAlso CatchmentParameterSetDictionary.Count > 0 AndAlso sTablePovodi.DataTable.Columns.Contains("ParAID") Then
                         For i As Integer = 0 To iMax
-                            If CatchmentParameterSetDictionary.ContainsKey(fts(i).unEdID) Then
-                                fts(i).DataRow("ParAID") = CatchmentParameterSetDictionary.Item(fts(i).unEdID)
+                            If CatchmentParameterSetDictionary.ContainsKey(fts(i).sellaTiaID) Then
+                                fts(i).DataRow("ParAID") = CatchmentParameterSetDictionary.Item(fts(i).sellaTiaID)
                             End If
                         Next
                     End If

@@ -432,10 +432,10 @@ Module unEdImportObvebex3
                         o_ze_NewPoint.X = CDbl(dt.Rows(iRow).Item("x"))
                         o_ze_NewPoint.Y = CDbl(dt.Rows(iRow).Item("y"))
                         o_po_listPoints.Add(o_ze_NewPoint)
-                        Dim o_po_NewGraphicObject As IGraphicObject = objFactory.GetNewGraphicObject(enumGraphicObjectType.gotPoint, o_po_listPoints)
+                        Dim o_po_NewGraphicObject As IGraphicObject = objFactory.GetNewGraphicObject(enumGraphicObjectType.POINT, o_po_listPoints)
 
                         'Novy Style
-                        Dim o_ds_GraphicObjectStyle As IGraphicObjectStyle = objFactory.GetNewGraphicObjectStyle(enumGraphicObjectType.gotPoint)
+                        Dim o_ds_GraphicObjectStyle As IGraphicObjectStyle = objFactory.GetNewGraphicObjectStyle(enumGraphicObjectType.POINT)
                         'Nova entita feature
                         Dim o_pr_NewFeature As IFeature = objFactory.GetNewFeature(o_po_NewGraphicObject, iFeatureCount, CStr(iFeatureCount + 1))
                         o_pr_NewFeature.Style = o_ds_GraphicObjectStyle
@@ -444,12 +444,12 @@ Module unEdImportObvebex3
                         ' catchments. It must match the manhole names those tables refer to.
                         If (Not Object.ReferenceEquals(dt.Rows(iRow).Item("jmeno").GetType(), GetType(System.DBNull))) AndAlso _
                                    dt.Rows(iRow).Item("jmeno").ToString.Length > 0 Then
-                            o_pr_NewFeature.unEdID = dt.Rows(iRow).Item("jmeno").ToString().Trim()
+                            o_pr_NewFeature.sellaTiaID = dt.Rows(iRow).Item("jmeno").ToString().Trim()
                         Else
                             ' The fallback pads the source id to four digits, so id 7 gives
                             ' "ID0007". Larger ids are not cut, so 12345 gives "ID12345". The D4
                             ' format applies only to integer values.
-                            o_pr_NewFeature.unEdID = String.Format("ID{0:D4}", dt.Rows(iRow).Item("id"))
+                            o_pr_NewFeature.sellaTiaID = String.Format("ID{0:D4}", dt.Rows(iRow).Item("id"))
                         End If
 
                         'Pridani noveho bodu
@@ -545,20 +545,20 @@ Module unEdImportObvebex3
                         Dim endPoint As New unEdPoint(CDbl(dt.Rows(iRow).Item("x_dolni")), _
                                                     CDbl(dt.Rows(iRow).Item("y_dolni")), 0.0)
                         o_po_listPoints.Add(endPoint)
-                        Dim o_po_NewGraphicObject As IGraphicObject = objFactory.GetNewGraphicObject(enumGraphicObjectType.gotLineString, o_po_listPoints)
+                        Dim o_po_NewGraphicObject As IGraphicObject = objFactory.GetNewGraphicObject(enumGraphicObjectType.UsekObjekt, o_po_listPoints)
                         Dim startVertex As IVertex = o_po_NewGraphicObject.Vertex(0)
                         Dim endVertex As IVertex = o_po_NewGraphicObject.Vertex(o_po_NewGraphicObject.Vertexes.Count - 1)
                         'Novy Style
-                        Dim o_ds_GraphicObjectStyle As IGraphicObjectStyle = objFactory.GetNewGraphicObjectStyle(enumGraphicObjectType.gotLineString)
+                        Dim o_ds_GraphicObjectStyle As IGraphicObjectStyle = objFactory.GetNewGraphicObjectStyle(enumGraphicObjectType.UsekObjekt)
                         'Nova entita feature
                         Dim o_pr_NewFeature As IFeature = objFactory.GetNewFeature(o_po_NewGraphicObject, iFeatureCount, CStr(iFeatureCount + 1))
                         o_pr_NewFeature.Style = o_ds_GraphicObjectStyle
 
                         If dt.Columns.Contains("muid") AndAlso (Not Object.ReferenceEquals(dt.Rows(iRow).Item("muid").GetType(), GetType(System.DBNull))) AndAlso _
                                    dt.Rows(iRow).Item("muid").ToString.Length > 0 Then
-                            o_pr_NewFeature.unEdID = dt.Rows(iRow).Item("muid").ToString().Trim()
+                            o_pr_NewFeature.sellaTiaID = dt.Rows(iRow).Item("muid").ToString().Trim()
                         Else
-                            o_pr_NewFeature.unEdID = String.Format("ID{0:D4}", dt.Rows(iRow).Item("id"))
+                            o_pr_NewFeature.sellaTiaID = String.Format("ID{0:D4}", dt.Rows(iRow).Item("id"))
                         End If
 
                         'Pridani noveho useku
@@ -751,9 +751,9 @@ Module unEdImportObvebex3
                                 listPoints.Add(ls_o_Point)
                                 Dim ls_d_Point As New unEdPoint(sTableUzel.Feature(c_DataRows(0).Item("kam_jmeno").ToString()).GraphicObject.Vertex(0))
                                 listPoints.Add(ls_d_Point)
-                                Dim o_NewGraphicObject As IGraphicObject = objFactory.GetNewGraphicObject(enumGraphicObjectType.gotLineString, listPoints)
+                                Dim o_NewGraphicObject As IGraphicObject = objFactory.GetNewGraphicObject(enumGraphicObjectType.UsekObjekt, listPoints)
                                 'Novy Style
-                                Dim o_GraphicObjectStyle As IGraphicObjectStyle = objFactory.GetNewGraphicObjectStyle(enumGraphicObjectType.gotLineString)
+                                Dim o_GraphicObjectStyle As IGraphicObjectStyle = objFactory.GetNewGraphicObjectStyle(enumGraphicObjectType.UsekObjekt)
 
                                 'Create new feature
                                 Dim o_NewFeature As IFeature = objFactory.GetNewFeature(o_NewGraphicObject, iFeatureCount, CStr(iFeatureCount + 1))
@@ -762,12 +762,12 @@ Module unEdImportObvebex3
                                 'Set new feature identifier
                                 If dt.Columns.Contains("muid") AndAlso (Not Object.ReferenceEquals(DataRows(dataRow).Item("muid").GetType(), GetType(System.DBNull))) AndAlso _
                                     DataRows(dataRow).Item("muid").ToString.Length > 0 Then
-                                    o_NewFeature.unEdID = DataRows(dataRow).Item("muid").ToString().Trim()
+                                    o_NewFeature.sellaTiaID = DataRows(dataRow).Item("muid").ToString().Trim()
                                 Else
                                     ' The fallback uses a "CS" prefix, unlike the "ID" prefix used
                                     ' for nodes, pipes and catchments. Example: id 12 gives
                                     ' "CS0012".
-                                    o_NewFeature.unEdID = String.Format("CS{0:D4}", DataRows(dataRow).Item("id"))
+                                    o_NewFeature.sellaTiaID = String.Format("CS{0:D4}", DataRows(dataRow).Item("id"))
                                 End If
 
                                 'Add newly created featue to feature class
@@ -930,9 +930,9 @@ Module unEdImportObvebex3
                             listPoints.Add(New_Point)
                         Next
 
-                        Dim o_NewGraphicObject As IGraphicObject = objFactory.GetNewGraphicObject(enumGraphicObjectType.gotPolygon, listPoints)
+                        Dim o_NewGraphicObject As IGraphicObject = objFactory.GetNewGraphicObject(enumGraphicObjectType.enumPolygon, listPoints)
                         'Novy Style
-                        Dim o_GraphicObjectStyle As IGraphicObjectStyle = objFactory.GetNewGraphicObjectStyle(enumGraphicObjectType.gotPolygon)
+                        Dim o_GraphicObjectStyle As IGraphicObjectStyle = objFactory.GetNewGraphicObjectStyle(enumGraphicObjectType.enumPolygon)
 
                         'Novy prvok
                         Dim o_NewFeature As IFeature = objFactory.GetNewFeature(o_NewGraphicObject, iFeatureCount, CStr(iFeatureCount + 1))
@@ -942,12 +942,12 @@ Module unEdImportObvebex3
                         ' digits.
                         If (Not Object.ReferenceEquals(dt.Rows(iRow).Item("jmeno").GetType(), GetType(System.DBNull))) AndAlso _
                                 dt.Rows(iRow).Item("jmeno").ToString.Length > 0 Then
-                            o_NewFeature.unEdID = dt.Rows(iRow).Item("jmeno").ToString().Trim()
+                            o_NewFeature.sellaTiaID = dt.Rows(iRow).Item("jmeno").ToString().Trim()
                         ElseIf dt.Columns.Contains("muid") AndAlso (Not Object.ReferenceEquals(dt.Rows(iRow).Item("muid").GetType(), GetType(System.DBNull))) AndAlso _
                                 dt.Rows(iRow).Item("muid").ToString.Length > 0 Then
-                            o_NewFeature.unEdID = dt.Rows(iRow).Item("muid").ToString().Trim()
+                            o_NewFeature.sellaTiaID = dt.Rows(iRow).Item("muid").ToString().Trim()
                         Else
-                            o_NewFeature.unEdID = String.Format("ID{0:D4}", dt.Rows(iRow).Item("id"))
+                            o_NewFeature.sellaTiaID = String.Format("ID{0:D4}", dt.Rows(iRow).Item("id"))
                         End If
 
                         'Pridani noveho povodi

@@ -84,7 +84,7 @@ Module unEdImportObvebex4
                         If lst_userTables.Contains(lst(i).Name) Then
                             ' Plain data tables are merged by key. Every other feature type goes
                             ' through the geometry import.
-                            If lst(i).FeatureType = sellaTia.TypeLib.enumFeatureType.enum_TABLE Then
+                            If lst(i).FeatureType = sellaTia.TypeLib.enumFeatureType.ftNonSpatial Then
                                 LoadDataTable(dbCon, lst(i).Name)
                             Else
                                 LoadFeatureTable(dbCon, lst(i).Name, lst(i).FeatureType)
@@ -348,7 +348,7 @@ Module unEdImportObvebex4
                             ' Reset before every decode so that no value carries over from the
                             ' previous row.
                             objectId = 0
-                            Dim curIGeoObjekt As IGraphicObject = unEdImportMain.unEdService.GetGraphicObject_DatabaseByteArray(objectId, cArray, sellaTia.TypeLib.enumGraphicObjectType.GOT_POINT)
+                            Dim curIGeoObjekt As IGraphicObject = unEdImportMain.unEdService.GetGraphicObject_DatabaseByteArray(objectId, cArray, sellaTia.TypeLib.enumGraphicObjectType.POINT)
 
                             'version with new style
                             Dim NewIGeoObjektStyle As IGraphicObjectStyle = Nothing
@@ -360,13 +360,13 @@ Module unEdImportObvebex4
                                     NewIGeoObjektStyle = unEdImportMain.unEdService.GetGraphicObjectStyle_DatabaseByteArray(cArray)
                                 End If
                             End If
-                            If NewIGeoObjektStyle Is Nothing Then NewIGeoObjektStyle = unEdImportMain.objFactory.GetNewGraphicObjectStyle(sellaTia.TypeLib.enumGraphicObjectType.GOT_POINT)
+                            If NewIGeoObjektStyle Is Nothing Then NewIGeoObjektStyle = unEdImportMain.objFactory.GetNewGraphicObjectStyle(sellaTia.TypeLib.enumGraphicObjectType.POINT)
 
                             ' Index and name come from the running count, not from the source
                             ' OBJECTID.
                             Dim featureNODE As IFeature = unEdImportMain.objFactory.GetNewFeature(curIGeoObjekt, pocetObjektu, (pocetObjektu + 1).ToString)
                             featureNODE.Style = NewIGeoObjektStyle
-                            featureNODE.unEdID = curUNEDID
+                            featureNODE.sellaTiaID = curUNEDID
                             sTableUzel.FeatureAdd(featureNODE)
 
                             If featureNODE IsNot Nothing Then
@@ -471,7 +471,7 @@ Module unEdImportObvebex4
                         If TypeOf (dbTabulka.Rows(zaznamIndex).Item("SHAPE")) Is Byte() Then
                             Dim cArray As Byte() = dbTabulka.Rows(zaznamIndex).Item("SHAPE")
                             objectId = 0
-                            Dim curIGeoObjekt As IGraphicObject = unEdImportMain.unEdService.GetGraphicObject_DatabaseByteArray(objectId, cArray, sellaTia.TypeLib.enumGraphicObjectType.GOT_LINE)
+                            Dim curIGeoObjekt As IGraphicObject = unEdImportMain.unEdService.GetGraphicObject_DatabaseByteArray(objectId, cArray, sellaTia.TypeLib.enumGraphicObjectType.UsekObjekt)
 
                             Dim NewIGeoObjektStyle As IGraphicObjectStyle = Nothing
                             If dbTabulka.Rows(zaznamIndex).Item("STYLE").GetType IsNot GetType(System.DBNull) Then
@@ -480,12 +480,12 @@ Module unEdImportObvebex4
                                     NewIGeoObjektStyle = unEdImportMain.unEdService.GetGraphicObjectStyle_DatabaseByteArray(cArray)
                                 End If
                             End If
-                            If NewIGeoObjektStyle Is Nothing Then NewIGeoObjektStyle = unEdImportMain.objFactory.GetNewGraphicObjectStyle(sellaTia.TypeLib.enumGraphicObjectType.GOT_POINT)
+                            If NewIGeoObjektStyle Is Nothing Then NewIGeoObjektStyle = unEdImportMain.objFactory.GetNewGraphicObjectStyle(sellaTia.TypeLib.enumGraphicObjectType.POINT)
                             'emd of style
 
                             Dim featureLINK As IFeature = unEdImportMain.objFactory.GetNewFeature(curIGeoObjekt, pocetObjektu, (pocetObjektu + 1).ToString)
                             featureLINK.Style = NewIGeoObjektStyle
-                            featureLINK.unEdID = curUNEDID
+                            featureLINK.sellaTiaID = curUNEDID
                             sTableUsek.FeatureAdd(featureLINK)
 
                             If featureLINK IsNot Nothing Then
@@ -603,7 +603,7 @@ Module unEdImportObvebex4
                         If TypeOf (dbTabulka.Rows(zaznamIndex).Item("SHAPE")) Is Byte() Then
                             Dim cArray As Byte() = dbTabulka.Rows(zaznamIndex).Item("SHAPE")
                             objectId = 0
-                            Dim curIGeoObjekt As IGraphicObject = unEdImportMain.unEdService.GetGraphicObject_DatabaseByteArray(objectId, cArray, sellaTia.TypeLib.enumGraphicObjectType.GOT_LINE)
+                            Dim curIGeoObjekt As IGraphicObject = unEdImportMain.unEdService.GetGraphicObject_DatabaseByteArray(objectId, cArray, sellaTia.TypeLib.enumGraphicObjectType.UsekObjekt)
 
                             Dim NewIGeoObjektStyle As IGraphicObjectStyle = Nothing
                             If dbTabulka.Rows(zaznamIndex).Item("STYLE").GetType IsNot GetType(System.DBNull) Then
@@ -612,12 +612,12 @@ Module unEdImportObvebex4
                                     NewIGeoObjektStyle = unEdImportMain.unEdService.GetGraphicObjectStyle_DatabaseByteArray(cArray)
                                 End If
                             End If
-                            If NewIGeoObjektStyle Is Nothing Then NewIGeoObjektStyle = unEdImportMain.objFactory.GetNewGraphicObjectStyle(sellaTia.TypeLib.enumGraphicObjectType.GOT_POINT)
+                            If NewIGeoObjektStyle Is Nothing Then NewIGeoObjektStyle = unEdImportMain.objFactory.GetNewGraphicObjectStyle(sellaTia.TypeLib.enumGraphicObjectType.POINT)
                             'emd of style
 
                             Dim featurePUMP As IFeature = unEdImportMain.objFactory.GetNewFeature(curIGeoObjekt, pocetObjektu, (pocetObjektu + 1).ToString)
                             featurePUMP.Style = NewIGeoObjektStyle
-                            featurePUMP.unEdID = curUNEDID
+                            featurePUMP.sellaTiaID = curUNEDID
                             sTableCS.FeatureAdd(featurePUMP)
 
                             If featurePUMP IsNot Nothing Then
@@ -730,7 +730,7 @@ Module unEdImportObvebex4
                         If TypeOf (dbTabulka.Rows(zaznamIndex).Item("SHAPE")) Is Byte() Then
                             Dim cArray As Byte() = dbTabulka.Rows(zaznamIndex).Item("SHAPE")
                             objectId = 0
-                            Dim curIGeoObjekt As IGraphicObject = unEdImportMain.unEdService.GetGraphicObject_DatabaseByteArray(objectId, cArray, sellaTia.TypeLib.enumGraphicObjectType.GOT_LINE)
+                            Dim curIGeoObjekt As IGraphicObject = unEdImportMain.unEdService.GetGraphicObject_DatabaseByteArray(objectId, cArray, sellaTia.TypeLib.enumGraphicObjectType.UsekObjekt)
 
                             Dim NewIGeoObjektStyle As IGraphicObjectStyle = Nothing
                             If dbTabulka.Rows(zaznamIndex).Item("STYLE").GetType IsNot GetType(System.DBNull) Then
@@ -739,12 +739,12 @@ Module unEdImportObvebex4
                                     NewIGeoObjektStyle = unEdImportMain.unEdService.GetGraphicObjectStyle_DatabaseByteArray(cArray)
                                 End If
                             End If
-                            If NewIGeoObjektStyle Is Nothing Then NewIGeoObjektStyle = unEdImportMain.objFactory.GetNewGraphicObjectStyle(sellaTia.TypeLib.enumGraphicObjectType.GOT_POINT)
+                            If NewIGeoObjektStyle Is Nothing Then NewIGeoObjektStyle = unEdImportMain.objFactory.GetNewGraphicObjectStyle(sellaTia.TypeLib.enumGraphicObjectType.POINT)
                             'emd of style
 
                             Dim featureWEIR As IFeature = unEdImportMain.objFactory.GetNewFeature(curIGeoObjekt, pocetObjektu, (pocetObjektu + 1).ToString)
                             featureWEIR.Style = NewIGeoObjektStyle
-                            featureWEIR.unEdID = curUNEDID
+                            featureWEIR.sellaTiaID = curUNEDID
                             sTableOK.FeatureAdd(featureWEIR)
 
                             If featureWEIR IsNot Nothing Then
@@ -857,7 +857,7 @@ Module unEdImportObvebex4
                         If TypeOf (dbTabulka.Rows(zaznamIndex).Item("SHAPE")) Is Byte() Then
                             Dim cArray As Byte() = dbTabulka.Rows(zaznamIndex).Item("SHAPE")
                             objectId = 0
-                            Dim curIGeoObjekt As IGraphicObject = unEdImportMain.unEdService.GetGraphicObject_DatabaseByteArray(objectId, cArray, sellaTia.TypeLib.enumGraphicObjectType.GOT_LINE)
+                            Dim curIGeoObjekt As IGraphicObject = unEdImportMain.unEdService.GetGraphicObject_DatabaseByteArray(objectId, cArray, sellaTia.TypeLib.enumGraphicObjectType.UsekObjekt)
 
                             Dim NewIGeoObjektStyle As IGraphicObjectStyle = Nothing
                             If dbTabulka.Rows(zaznamIndex).Item("STYLE").GetType IsNot GetType(System.DBNull) Then
@@ -866,12 +866,12 @@ Module unEdImportObvebex4
                                     NewIGeoObjektStyle = unEdImportMain.unEdService.GetGraphicObjectStyle_DatabaseByteArray(cArray)
                                 End If
                             End If
-                            If NewIGeoObjektStyle Is Nothing Then NewIGeoObjektStyle = unEdImportMain.objFactory.GetNewGraphicObjectStyle(sellaTia.TypeLib.enumGraphicObjectType.GOT_POINT)
+                            If NewIGeoObjektStyle Is Nothing Then NewIGeoObjektStyle = unEdImportMain.objFactory.GetNewGraphicObjectStyle(sellaTia.TypeLib.enumGraphicObjectType.POINT)
                             'emd of style
 
                             Dim featureORIFICE As IFeature = unEdImportMain.objFactory.GetNewFeature(curIGeoObjekt, pocetObjektu, (pocetObjektu + 1).ToString)
                             featureORIFICE.Style = NewIGeoObjektStyle
-                            featureORIFICE.unEdID = curUNEDID
+                            featureORIFICE.sellaTiaID = curUNEDID
                             sTableOtvor.FeatureAdd(featureORIFICE)
 
                             If featureORIFICE IsNot Nothing Then
@@ -984,7 +984,7 @@ Module unEdImportObvebex4
                         If TypeOf (dbTabulka.Rows(zaznamIndex).Item("SHAPE")) Is Byte() Then
                             Dim cArray As Byte() = dbTabulka.Rows(zaznamIndex).Item("SHAPE")
                             objectId = 0
-                            Dim curIGeoObjekt As IGraphicObject = unEdImportMain.unEdService.GetGraphicObject_DatabaseByteArray(objectId, cArray, sellaTia.TypeLib.enumGraphicObjectType.GOT_AREA)
+                            Dim curIGeoObjekt As IGraphicObject = unEdImportMain.unEdService.GetGraphicObject_DatabaseByteArray(objectId, cArray, sellaTia.TypeLib.enumGraphicObjectType.enumPolygon)
 
                             Dim NewIGeoObjektStyle As IGraphicObjectStyle = Nothing
                             If dbTabulka.Rows(zaznamIndex).Item("STYLE").GetType IsNot GetType(System.DBNull) Then
@@ -993,12 +993,12 @@ Module unEdImportObvebex4
                                     NewIGeoObjektStyle = unEdImportMain.unEdService.GetGraphicObjectStyle_DatabaseByteArray(cArray)
                                 End If
                             End If
-                            If NewIGeoObjektStyle Is Nothing Then NewIGeoObjektStyle = unEdImportMain.objFactory.GetNewGraphicObjectStyle(sellaTia.TypeLib.enumGraphicObjectType.GOT_POINT)
+                            If NewIGeoObjektStyle Is Nothing Then NewIGeoObjektStyle = unEdImportMain.objFactory.GetNewGraphicObjectStyle(sellaTia.TypeLib.enumGraphicObjectType.POINT)
                             'emd of style
 
                             Dim featurePOLYGON As IFeature = unEdImportMain.objFactory.GetNewFeature(curIGeoObjekt, pocetObjektu, (pocetObjektu + 1).ToString)
                             featurePOLYGON.Style = NewIGeoObjektStyle
-                            featurePOLYGON.unEdID = curUNEDID
+                            featurePOLYGON.sellaTiaID = curUNEDID
                             sTablePovodi.FeatureAdd(featurePOLYGON)
 
                             If featurePOLYGON IsNot Nothing Then
@@ -1082,7 +1082,7 @@ Module unEdImportObvebex4
                         If TypeOf (dbTabulka.Rows(zaznamIndex).Item("SHAPE")) Is Byte() Then
                             Dim cArray As Byte() = dbTabulka.Rows(zaznamIndex).Item("SHAPE")
                             objectId = 0
-                            Dim curIGeoObjekt As IGraphicObject = unEdImportMain.unEdService.GetGraphicObject_DatabaseByteArray(objectId, cArray, sellaTia.TypeLib.enumGraphicObjectType.GOT_AREA)
+                            Dim curIGeoObjekt As IGraphicObject = unEdImportMain.unEdService.GetGraphicObject_DatabaseByteArray(objectId, cArray, sellaTia.TypeLib.enumGraphicObjectType.enumPolygon)
 
                             Dim NewIGeoObjektStyle As IGraphicObjectStyle = Nothing
                             If dbTabulka.Rows(zaznamIndex).Item("STYLE").GetType IsNot GetType(System.DBNull) Then
@@ -1091,12 +1091,12 @@ Module unEdImportObvebex4
                                     NewIGeoObjektStyle = unEdImportMain.unEdService.GetGraphicObjectStyle_DatabaseByteArray(cArray)
                                 End If
                             End If
-                            If NewIGeoObjektStyle Is Nothing Then NewIGeoObjektStyle = unEdImportMain.objFactory.GetNewGraphicObjectStyle(sellaTia.TypeLib.enumGraphicObjectType.GOT_POINT)
+                            If NewIGeoObjektStyle Is Nothing Then NewIGeoObjektStyle = unEdImportMain.objFactory.GetNewGraphicObjectStyle(sellaTia.TypeLib.enumGraphicObjectType.POINT)
                             'emd of style
 
                             Dim featurePOINT As IFeature = unEdImportMain.objFactory.GetNewFeature(curIGeoObjekt, pocetObjektu, (pocetObjektu + 1).ToString)
                             featurePOINT.Style = NewIGeoObjektStyle
-                            featurePOINT.unEdID = curUNEDID
+                            featurePOINT.sellaTiaID = curUNEDID
                             sTableUzlovyVtok.FeatureAdd(featurePOINT)
 
                             If featurePOINT IsNot Nothing Then
@@ -1260,14 +1260,14 @@ Module unEdImportObvebex4
                             ' Node, link, surface and object map to point, line, area and
                             ' multipoint. For any other feature type the geometry and the default
                             ' style stay Nothing.
-                            If feature_type = sellaTia.TypeLib.enumFeatureType.enum_NODE Then
-                                NewIGeoObjekt = unEdImportMain.unEdService.GetGraphicObject_DatabaseByteArray(objectId, cArray, sellaTia.TypeLib.enumGraphicObjectType.GOT_POINT)
-                            ElseIf feature_type = sellaTia.TypeLib.enumFeatureType.enum_LINK Then
-                                NewIGeoObjekt = unEdImportMain.unEdService.GetGraphicObject_DatabaseByteArray(objectId, cArray, sellaTia.TypeLib.enumGraphicObjectType.GOT_LINE)
-                            ElseIf feature_type = sellaTia.TypeLib.enumFeatureType.enum_SURFACE Then
-                                NewIGeoObjekt = unEdImportMain.unEdService.GetGraphicObject_DatabaseByteArray(objectId, cArray, sellaTia.TypeLib.enumGraphicObjectType.GOT_AREA)
-                            ElseIf feature_type = sellaTia.TypeLib.enumFeatureType.enum_OBJECT Then
-                                NewIGeoObjekt = unEdImportMain.unEdService.GetGraphicObject_DatabaseByteArray(objectId, cArray, sellaTia.TypeLib.enumGraphicObjectType.GOT_MULTI_POINT)
+                            If feature_type = sellaTia.TypeLib.enumFeatureType.Point Then
+                                NewIGeoObjekt = unEdImportMain.unEdService.GetGraphicObject_DatabaseByteArray(objectId, cArray, sellaTia.TypeLib.enumGraphicObjectType.POINT)
+                            ElseIf feature_type = sellaTia.TypeLib.enumFeatureType.Edge Then
+                                NewIGeoObjekt = unEdImportMain.unEdService.GetGraphicObject_DatabaseByteArray(objectId, cArray, sellaTia.TypeLib.enumGraphicObjectType.UsekObjekt)
+                            ElseIf feature_type = sellaTia.TypeLib.enumFeatureType.Region Then
+                                NewIGeoObjekt = unEdImportMain.unEdService.GetGraphicObject_DatabaseByteArray(objectId, cArray, sellaTia.TypeLib.enumGraphicObjectType.enumPolygon)
+                            ElseIf feature_type = sellaTia.TypeLib.enumFeatureType.enumText Then
+                                NewIGeoObjekt = unEdImportMain.unEdService.GetGraphicObject_DatabaseByteArray(objectId, cArray, sellaTia.TypeLib.enumGraphicObjectType.enumText)
                             End If
                             'version with new style
                             Dim NewIGeoObjektStyle As IGraphicObjectStyle = Nothing
@@ -1279,21 +1279,21 @@ Module unEdImportObvebex4
                                 End If
                             End If
                             If NewIGeoObjektStyle Is Nothing Then
-                                If feature_type = sellaTia.TypeLib.enumFeatureType.enum_NODE Then
-                                    NewIGeoObjektStyle = unEdImportMain.objFactory.GetNewGraphicObjectStyle(sellaTia.TypeLib.enumGraphicObjectType.GOT_POINT)
-                                ElseIf feature_type = sellaTia.TypeLib.enumFeatureType.enum_LINK Then
-                                    NewIGeoObjektStyle = unEdImportMain.objFactory.GetNewGraphicObjectStyle(sellaTia.TypeLib.enumGraphicObjectType.GOT_LINE)
-                                ElseIf feature_type = sellaTia.TypeLib.enumFeatureType.enum_SURFACE Then
-                                    NewIGeoObjektStyle = unEdImportMain.objFactory.GetNewGraphicObjectStyle(sellaTia.TypeLib.enumGraphicObjectType.GOT_AREA)
-                                ElseIf feature_type = sellaTia.TypeLib.enumFeatureType.enum_OBJECT Then
-                                    NewIGeoObjektStyle = unEdImportMain.objFactory.GetNewGraphicObjectStyle(sellaTia.TypeLib.enumGraphicObjectType.GOT_MULTI_POINT)
+                                If feature_type = sellaTia.TypeLib.enumFeatureType.Point Then
+                                    NewIGeoObjektStyle = unEdImportMain.objFactory.GetNewGraphicObjectStyle(sellaTia.TypeLib.enumGraphicObjectType.POINT)
+                                ElseIf feature_type = sellaTia.TypeLib.enumFeatureType.Edge Then
+                                    NewIGeoObjektStyle = unEdImportMain.objFactory.GetNewGraphicObjectStyle(sellaTia.TypeLib.enumGraphicObjectType.UsekObjekt)
+                                ElseIf feature_type = sellaTia.TypeLib.enumFeatureType.Region Then
+                                    NewIGeoObjektStyle = unEdImportMain.objFactory.GetNewGraphicObjectStyle(sellaTia.TypeLib.enumGraphicObjectType.enumPolygon)
+                                ElseIf feature_type = sellaTia.TypeLib.enumFeatureType.enumText Then
+                                    NewIGeoObjektStyle = unEdImportMain.objFactory.GetNewGraphicObjectStyle(sellaTia.TypeLib.enumGraphicObjectType.enumText)
                                 End If
                             End If
 
 
                             Dim feature As IFeature = unEdImportMain.objFactory.GetNewFeature(NewIGeoObjekt, feature_count, (feature_count + 1).ToString)
                             feature.Style = NewIGeoObjektStyle
-                            feature.unEdID = eUnedID
+                            feature.sellaTiaID = eUnedID
                             feature_table.FeatureAdd(feature)
 
                             If feature IsNot Nothing Then
@@ -1309,7 +1309,7 @@ Module unEdImportObvebex4
                                 End If
 
                                 'from
-                                If feature_type = sellaTia.TypeLib.enumFeatureType.enum_LINK Then
+                                If feature_type = sellaTia.TypeLib.enumFeatureType.Edge Then
                                     If Not TypeOf rows(index).Item("FROM_FEATURE") Is DBNull Then
                                         Dim featureConnection As IFeatureConnection = unEdImportMain.objFactory.GetNewFeatureConnection(CStr(rows(index).Item("FROM_FEATURE")), "")
 
@@ -1338,7 +1338,7 @@ Module unEdImportObvebex4
                                     ' kept only when TO_FEATURE names a table the editor has.
                                     ' Other feature types keep it whatever it names.
                                     target_column_exists = True
-                                    If feature_type = sellaTia.TypeLib.enumFeatureType.enum_NODE Then
+                                    If feature_type = sellaTia.TypeLib.enumFeatureType.Point Then
                                         target_column_exists = unEdImportMain.unEdService.Tables.ContainsKey(CStr(rows(index).Item("TO_FEATURE")))
                                     End If
                                     If target_column_exists Then

@@ -4028,7 +4028,7 @@ Module unEdImportSWMM
                     lstOfH(index) += dNodeTerrain
                 Next
 
-                InsertNewGeometryData(sTableStructData, lstFeatures(0).unEdID, New structDataRelation(1, strStorageID), lstOfH.ToArray, lstOfArea, lstOfSa.ToArray)
+                InsertNewGeometryData(sTableStructData, lstFeatures(0).sellaTiaID, New structDataRelation(1, strStorageID), lstOfH.ToArray, lstOfArea, lstOfSa.ToArray)
             End If
 
         Catch ex As Exception

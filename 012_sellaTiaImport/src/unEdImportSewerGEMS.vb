@@ -1018,7 +1018,7 @@ Friend Module unEdImportSewerGEMS
             row("DATUM") = DateTime.Now
             ' Points the junction at the cross-section line, which is created next under the
             ' same label.
-            row("c_r_cross_section") = ftrk.unEdID
+            row("c_r_cross_section") = ftrk.sellaTiaID
 
             row("element_id") = DomainElementID
             If ElementIdNoteDict.ContainsKey(DomainElementID) Then row("element_notes") = ElementIdNoteDict.Item(DomainElementID)
@@ -2818,7 +2818,7 @@ Friend Module unEdImportSewerGEMS
         Dim LisOfSelectedIndexes As List(Of Integer) = tbl.SelectIndexes(String.Format("unedid='{0}'", ElementIdLabelDict.Item(DomainElementID)))
         If LisOfSelectedIndexes IsNot Nothing AndAlso LisOfSelectedIndexes.Count > 0 Then
             ElementIdLabelDict.Item(DomainElementID) = String.Format("{0}_{1}", ElementIdLabelDict.Item(DomainElementID), DomainElementID)
-            ftr.unEdID = ElementIdLabelDict.Item(DomainElementID)
+            ftr.sellaTiaID = ElementIdLabelDict.Item(DomainElementID)
         End If
 
         tbl.FeatureAdd(ftr)
@@ -2843,7 +2843,7 @@ Friend Module unEdImportSewerGEMS
         Dim LisOfSelectedIndexes As List(Of Integer) = tbl.SelectIndexes(String.Format("unedid='{0}'", ElementIdLabelDict.Item(DomainElementID)))
         If LisOfSelectedIndexes IsNot Nothing AndAlso LisOfSelectedIndexes.Count > 0 Then
             ElementIdLabelDict.Item(DomainElementID) = String.Format("{0}_{1}", ElementIdLabelDict.Item(DomainElementID), DomainElementID)
-            ftr.unEdID = ElementIdLabelDict.Item(DomainElementID)
+            ftr.sellaTiaID = ElementIdLabelDict.Item(DomainElementID)
         End If
 
         tbl.FeatureAdd(ftr)
@@ -2860,7 +2860,7 @@ Friend Module unEdImportSewerGEMS
         Dim LisOfSelectedIndexes As List(Of Integer) = tbl.SelectIndexes(String.Format("unedid='{0}'", ElementIdLabelDict.Item(DomainElementID)))
         If LisOfSelectedIndexes IsNot Nothing AndAlso LisOfSelectedIndexes.Count > 0 Then
             ElementIdLabelDict.Item(DomainElementID) = String.Format("{0}_{1}", ElementIdLabelDict.Item(DomainElementID), DomainElementID)
-            ftr.unEdID = ElementIdLabelDict.Item(DomainElementID)
+            ftr.sellaTiaID = ElementIdLabelDict.Item(DomainElementID)
         End If
 
         tbl.FeatureAdd(ftr)
@@ -3183,10 +3183,10 @@ Friend Module unEdImportSewerGEMS
                 With ftr.DataRow
                     .Item("teren") = ftrCrossSection.GraphicObject.Vertexes.Item(0).Z
                     .Item("DATUM") = DateTime.Now
-                    .Item("c_r_cross_section") = ftrCrossSection.unEdID
+                    .Item("c_r_cross_section") = ftrCrossSection.sellaTiaID
                 End With
 
-                ftrCrossSection.FromConnection = objFactory.GetNewFeatureConnection(ftr.Parent.Name, ftr.unEdID)
+                ftrCrossSection.FromConnection = objFactory.GetNewFeatureConnection(ftr.Parent.Name, ftr.sellaTiaID)
             End If
         End If
 
@@ -3201,10 +3201,10 @@ Friend Module unEdImportSewerGEMS
                 With ftr.DataRow
                     .Item("teren") = ftrCrossSection.GraphicObject.Vertexes.Item(Index).Z
                     .Item("DATUM") = DateTime.Now
-                    .Item("c_r_cross_section") = ftrCrossSection.unEdID
+                    .Item("c_r_cross_section") = ftrCrossSection.sellaTiaID
                 End With
 
-                ftrCrossSection.ToConnection = objFactory.GetNewFeatureConnection(ftr.Parent.Name, ftr.unEdID)
+                ftrCrossSection.ToConnection = objFactory.GetNewFeatureConnection(ftr.Parent.Name, ftr.sellaTiaID)
             End If
         End If
     End Sub

@@ -173,8 +173,8 @@ Module unEdImportStructZALBETOR
                             'add new feature
                             If Not bln_yet_exist Then
                                 lstPoints.Add(pt)
-                                Dim graphic As unedtl.IGraphicObject = objFactory.GetNewGraphicObject(unedtl.enumGraphicObjectType.unEdPoint, lstPoints)
-                                Dim graphicStyle As unedtl.IGraphicObjectStyle = objFactory.GetNewGraphicObjectStyle(unedtl.enumGraphicObjectType.unEdPoint)
+                                Dim graphic As unedtl.IGraphicObject = objFactory.GetNewGraphicObject(unedtl.enumGraphicObjectType.POINT, lstPoints)
+                                Dim graphicStyle As unedtl.IGraphicObjectStyle = objFactory.GetNewGraphicObjectStyle(unedtl.enumGraphicObjectType.POINT)
                                 Dim feat As unedtl.IFeature = objFactory.GetNewFeature(graphic, ctr, arrLineData(0))
                                 feat.Style = graphicStyle
                                 sTable.FeatureAdd(feat)
@@ -231,7 +231,7 @@ Module unEdImportStructZALBETOR
             Dim sb As System.Text.StringBuilder = Nothing
             If IsUpdate Then
                 sb = New System.Text.StringBuilder
-                sb.AppendLine(String.Format("Manhole {0} already exists:", feature.unEdID))
+                sb.AppendLine(String.Format("Manhole {0} already exists:", feature.sellaTiaID))
                 ' The old x and y are read before the vertex is replaced further down.
                 sb.AppendLine(String.Format("{0}x={1}, new={2}", ControlChars.Tab, feature.GraphicObject.Vertexes(0).X, pt.X))
                 sb.AppendLine(String.Format("{0}y={1}, new={2}", ControlChars.Tab, feature.GraphicObject.Vertexes(0).Y, pt.Y))
@@ -412,8 +412,8 @@ Module unEdImportStructZALBETOR
 
                         If Not bln_yet_exist Then
                             'add new feature
-                            Dim graphic As unedtl.IGraphicObject = objFactory.GetNewGraphicObject(unedtl.enumGraphicObjectType.unEdPolyline, lstPoints)
-                            Dim graphicStyle As unedtl.IGraphicObjectStyle = objFactory.GetNewGraphicObjectStyle(unedtl.enumGraphicObjectType.unEdPolyline)
+                            Dim graphic As unedtl.IGraphicObject = objFactory.GetNewGraphicObject(unedtl.enumGraphicObjectType.UsekObjekt, lstPoints)
+                            Dim graphicStyle As unedtl.IGraphicObjectStyle = objFactory.GetNewGraphicObjectStyle(unedtl.enumGraphicObjectType.UsekObjekt)
                             Dim feat As unedtl.IFeature = objFactory.GetNewFeature(graphic, ctr, arrLineData(0))
                             feat.Style = graphicStyle
                             sTablePipe.FeatureAdd(feat)
@@ -476,7 +476,7 @@ Module unEdImportStructZALBETOR
             Dim sb As System.Text.StringBuilder = Nothing
             If IsUpdate Then
                 sb = New System.Text.StringBuilder
-                sb.AppendLine(String.Format("Pipe {0} already exists:", feature.unEdID))
+                sb.AppendLine(String.Format("Pipe {0} already exists:", feature.sellaTiaID))
                 sb.AppendLine(String.Format("{0}from={1}, new={2}", ControlChars.Tab, feature.FromConnection.FeatureID, strData(1)))
                 sb.AppendLine(String.Format("{0}to={1}, new={2}", ControlChars.Tab, feature.ToConnection.FeatureID, strData(2)))
 
@@ -1269,8 +1269,8 @@ Module unEdImportStructZALBETOR
                                     'add new feature
                                     If Not bln_yet_exist Then
                                         lstPoints.Add(pt)
-                                        Dim graphic As unedtl.IGraphicObject = objFactory.GetNewGraphicObject(unedtl.enumGraphicObjectType.unEdPoint, lstPoints)
-                                        Dim graphicStyle As unedtl.IGraphicObjectStyle = objFactory.GetNewGraphicObjectStyle(unedtl.enumGraphicObjectType.unEdPoint)
+                                        Dim graphic As unedtl.IGraphicObject = objFactory.GetNewGraphicObject(unedtl.enumGraphicObjectType.POINT, lstPoints)
+                                        Dim graphicStyle As unedtl.IGraphicObjectStyle = objFactory.GetNewGraphicObjectStyle(unedtl.enumGraphicObjectType.POINT)
                                         Dim feat As unedtl.IFeature = objFactory.GetNewFeature(graphic, ctr, str_junction_id)
                                         feat.Style = graphicStyle
                                         tb_junction.FeatureAdd(feat)
@@ -1381,8 +1381,8 @@ Module unEdImportStructZALBETOR
                 ' The polyline is added only when no single feature with this cross-section ID
                 ' exists, and only when at least two new junctions were added.
                 If lstFeatures Is Nothing OrElse lstFeatures.Count <> 1 Then
-                    Dim graphic As unedtl.IGraphicObject = objFactory.GetNewGraphicObject(unedtl.enumGraphicObjectType.unEdPolyline, ptList)
-                    Dim graphicStyle As unedtl.IGraphicObjectStyle = objFactory.GetNewGraphicObjectStyle(unedtl.enumGraphicObjectType.unEdPolyline)
+                    Dim graphic As unedtl.IGraphicObject = objFactory.GetNewGraphicObject(unedtl.enumGraphicObjectType.UsekObjekt, ptList)
+                    Dim graphicStyle As unedtl.IGraphicObjectStyle = objFactory.GetNewGraphicObjectStyle(unedtl.enumGraphicObjectType.UsekObjekt)
                     Dim feat As unedtl.IFeature = objFactory.GetNewFeature(graphic, 0, str_crosssection)
                     feat.Style = graphicStyle
                     tb_cross_section.FeatureAdd(feat)

@@ -265,11 +265,11 @@ Public Class unEdImportTXT
         Dim lstCol As List(Of System.Data.DataColumn)
         Dim intCount As Integer, intStartRow As Integer
         Dim objRow As Dictionary(Of String, Object)
-        objTable = unEdImportMain.objFactory.GetNewFeatureTable(sellaTia.TypeLib.enumFeatureType.Unknown, True)
+        objTable = unEdImportMain.objFactory.GetNewFeatureTable(sellaTia.TypeLib.enumFeatureType.ftNonSpatial, True)
         If Not (objTable Is Nothing) Then
             objTable.Name = GetTableName()
             objTable.DataSourceName = Me.mFileName
-            objTable.DataSourceType = sellaTia.TypeLib.enumDataSourceType.Import
+            objTable.DataSourceType = sellaTia.TypeLib.enumDataSourceType.FILE
             lstCol = GetListOfDataColumns()
             ' There is one column per arrData column, so every row supplies a value for each
             ' column.
@@ -311,7 +311,7 @@ Public Class unEdImportTXT
             If Not (objTable Is Nothing) Then
                 objTable.Name = GetTableName()
                 objTable.DataSourceName = Me.mFileName
-                objTable.DataSourceType = sellaTia.TypeLib.enumDataSourceType.Import
+                objTable.DataSourceType = sellaTia.TypeLib.enumDataSourceType.FILE
                 objTable.DefaultStyle = unEdImportMain.objFactory.GetNewGraphicObjectStyle(sellaTia.TypeLib.enumFeatureType.Point)
                 lstCol = GetListOfDataColumns()
                 ' The file must have exactly as many columns as the chosen layout; otherwise bIsOK
@@ -435,12 +435,12 @@ Public Class unEdImportTXT
                             objFeature = unEdImportMain.objFactory.GetNewFeature(objGeometry)
                             objFeature.Style = unEdImportMain.objFactory.GetNewGraphicObjectStyle(sellaTia.TypeLib.enumFeatureType.Point)
                             If (strID.Length > 0) Then
-                                objFeature.unEdID = strID
+                                objFeature.sellaTiaID = strID
                             End If
                             objTable.FeatureAdd(objFeature)
                             If (Not objFeature Is Nothing) Then
                                 If (strID.Length > 0) Then
-                                    objFeature.unEdID = strID
+                                    objFeature.sellaTiaID = strID
                                 End If
                                 With objFeature.DataRow
                                     .Item("x") = dbX

@@ -18,7 +18,7 @@ Public Class clsUnEdStyleShape
         ReDim Me._mPointArray(-1)
         Me._mPen = New clsPen(DashStyle.Solid, 1, Drawing.Color.Blue)
         ' Default fill is a blue cross hatch on wheat.
-        Me._mBrush = New clsBrush(enumBrushType.Hatch, Drawing.Color.Blue, Drawing.Color.Wheat, Drawing2D.HatchStyle.Cross)
+        Me._mBrush = New clsBrush(enumBrushType.Hatched, Drawing.Color.Blue, Drawing.Color.Wheat, Drawing2D.HatchStyle.Cross)
     End Sub
 
     ''' <summary>

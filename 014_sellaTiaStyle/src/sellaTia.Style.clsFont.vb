@@ -166,7 +166,7 @@ Public Class clsFont
 #End Region
 
     ''' <summary> GetFont As Font </summary>
-    Public Function GetFont(ByVal ScaleRate As Double) As Font
+    Public Function GetFont(ByVal ScaleRate As Double) As Font Implements sellaTia.TypeLib.IFont.GetFont
         Dim font_Style As FontStyle = FontStyle.Regular
 
 

@@ -725,7 +725,7 @@ Module unEdStyleMain
             ' it.
             if(.Brush.BackColor.Red=255) andalso (.Brush.BackColor.Green=255) AndAlso (.Brush.BackColor.Blue=255) AndAlso (.Brush.BackColor.Alpha=255) then
                 tmpBrush=.Brush.GetBrush
-            ElseIf(thema_style IsNot Nothing) AndAlso (TypeOf thema_style Is IGraphicObjectRegionStyle) AndAlso (CType(thema_style,IGraphicObjectRegionStyle).Brush IsNot Nothing) AndAlso CType(thema_style,IGraphicObjectRegionStyle).Brush.Type<>enumBrushType.BRUSH_TYPE_NONE then
+            ElseIf(thema_style IsNot Nothing) AndAlso (TypeOf thema_style Is IGraphicObjectRegionStyle) AndAlso (CType(thema_style,IGraphicObjectRegionStyle).Brush IsNot Nothing) AndAlso CType(thema_style,IGraphicObjectRegionStyle).Brush.Type<>enumBrushType.NoBrush then
                 tmpBrush=CType(thema_style,IGraphicObjectRegionStyle).Brush.GetBrush
             Else
                 tmpBrush = .Brush.GetBrush
@@ -752,7 +752,7 @@ Module unEdStyleMain
             Dim tmpBrush As Brush
             if(.Brush.BackColor.Red=255) andalso (.Brush.BackColor.Green=255) AndAlso (.Brush.BackColor.Blue=255) AndAlso (.Brush.BackColor.Alpha=255) then
                 tmpBrush=.Brush.GetBrush
-            ElseIf(thema_style IsNot Nothing) AndAlso (TypeOf thema_style Is IGraphicObjectRegionStyle) AndAlso (CType(thema_style,IGraphicObjectRegionStyle).Brush IsNot Nothing) AndAlso CType(thema_style,IGraphicObjectRegionStyle).Brush.Type<>enumBrushType.BRUSH_TYPE_NONE then
+            ElseIf(thema_style IsNot Nothing) AndAlso (TypeOf thema_style Is IGraphicObjectRegionStyle) AndAlso (CType(thema_style,IGraphicObjectRegionStyle).Brush IsNot Nothing) AndAlso CType(thema_style,IGraphicObjectRegionStyle).Brush.Type<>enumBrushType.NoBrush then
                 tmpBrush=CType(thema_style,IGraphicObjectRegionStyle).Brush.GetBrush
             Else
                 tmpBrush = .Brush.GetBrush
@@ -851,22 +851,22 @@ Module unEdStyleMain
                 CopyColorToObject(style.Pen.color,Tmppen,-1*style.Pen.Width)
             End If
             Dim pStroke As Pen = tmpPen.GetPen
-            if(graphic_object_type = enumGraphicObjectType.CLS_GRAPHIC_LINE) then
+            if(graphic_object_type = enumGraphicObjectType.UsekObjekt) then
                 hDc.DrawLines(pStroke,arrPoints)
-            ElseIf(graphic_object_type = enumGraphicObjectType.CLS_GRAPHIC_ARC) then
+            ElseIf(graphic_object_type = enumGraphicObjectType.LINESTRING3D) then
                 Dim rect As Rectangle=Rectangle.FromLTRB(arrPoints(0).X,arrPoints(0).Y,arrPoints(1).X,arrPoints(1).Y)
                 hDc.DrawArc(pStroke,rect,0.0f,0.0f)
-            ElseIf(graphic_object_type = enumGraphicObjectType.CLS_GRAPHIC_BAZIER) then
+            ElseIf(graphic_object_type = enumGraphicObjectType.GRIP) then
                 Dim arrTempPoints As Point() = nothing
                 unEdPointsOfCurves.GetPointsOf_BAZIER(arrPoints,arrTempPoints)
                 hDc.DrawLines(pStroke,arrTempPoints)
-            ElseIf(graphic_object_type = enumGraphicObjectType.CLS_GRAPHIC_POLYGON) then
+            ElseIf(graphic_object_type = enumGraphicObjectType.enumPolygon) then
                 hDc.DrawPolygon(pStroke,arrPoints)
-            ElseIf(graphic_object_type = enumGraphicObjectType.CLS_GRAPHIC_RECTANGLE) then
+            ElseIf(graphic_object_type = enumGraphicObjectType.BOX) then
                 ' The first two points are opposite corners of the bounding box.
                 Dim rect As Rectangle=Rectangle.FromLTRB(arrPoints(0).X,arrPoints(0).Y,arrPoints(1).X,arrPoints(1).Y)
                 hDc.DrawRectangle(pStroke,rect)
-            ElseIf(graphic_object_type = enumGraphicObjectType.CLS_GRAPHIC_ELLIPSE) then
+            ElseIf(graphic_object_type = enumGraphicObjectType.ELLIPSE) then
                 Dim rect As Rectangle=Rectangle.FromLTRB(arrPoints(0).X,arrPoints(0).Y,arrPoints(1).X,arrPoints(1).Y)
                 hDc.DrawEllipse(pStroke,rect)
             End If
@@ -968,7 +968,7 @@ Module unEdStyleMain
         Try
             With f
             Select Case .GraphicObject.Type
-                Case enumGraphicObjectType.CLS_GRAPHIC_LINE
+                Case enumGraphicObjectType.UsekObjekt
                     Dim tmplist As List(Of clsUnEdStylePolyline) = mark.Definition.PolylineList
                     Dim xTmp As clsUnEDStylePolyline = GetUnEdStylePolylineFromFeature(f)
                     ' The new element gets the next position in its own list, so it is drawn after
@@ -977,19 +977,19 @@ Module unEdStyleMain
                     xTmp.Position = tmplist.Count
                     tmplist.add(xTmp)
                     mark.Definition.PolylineList=tmplist
-                Case enumGraphicObjectType.CLS_GRAPHIC_POLYGON
+                Case enumGraphicObjectType.enumPolygon
                     Dim tmplist As List(Of clsUnEdStyleShape) = mark.Definition.ShapeList
                     Dim xTmp As clsUnEDStyleShape = GetUnEdStyleShapeFromFeature(f)
                     xTmp.Position = tmplist.Count
                     tmplist.add(xTmp)
                     mark.Definition.ShapeList=tmplist
-                Case enumGraphicObjectType.CLS_GRAPHIC_ELLIPSE
+                Case enumGraphicObjectType.ELLIPSE
                     Dim tmplist As List(Of clsUnEdStyleCircle) = mark.Definition.CircleList
                     Dim xTmp As clsUnEDStyleCircle = GetUnEdStyleCircleFromFeature(f)
                     xTmp.Position = tmplist.Count
                     tmplist.add(xTmp)
                     mark.Definition.CircleList=tmplist
-                Case enumGraphicObjectType.CLS_GRAPHIC_NONE,enumGraphicObjectType.CLS_GRAPHIC_POINT,enumGraphicObjectType.CLS_GRAPHIC_TEXT,enumGraphicObjectType.CLS_GRAPHIC_CURVE
+                Case enumGraphicObjectType.None,enumGraphicObjectType.POINT,enumGraphicObjectType.enumText,enumGraphicObjectType.LINESTRING3D
 
             End Select
             mark.IsScalable=bIsScalable

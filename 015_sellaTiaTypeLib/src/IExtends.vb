@@ -3,4 +3,5 @@ Public Interface IExtends
     Property Ymin As Double
     Property Xmax As Double
     Property Ymax As Double
+    Sub Copy(obj As IExtends)
 End Interface
