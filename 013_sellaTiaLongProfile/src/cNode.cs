@@ -321,7 +321,7 @@ namespace sellaTia.LongProfile
                     value = m_stationing;
                     break;
                 case "node_computed_terrain":
-                    value = unEdLPMain.GetNodeTerrain(this, m_list_of_connected_links);
+                    value = sellaTiaLPMain.GetNodeTerrain(this, m_list_of_connected_links);
                     break;
                 default: break;
             }
@@ -436,30 +436,30 @@ namespace sellaTia.LongProfile
 
         /* Fills property box */
 
-        public void FillPropertyBag(ref unEdPropertyBag pb, Dictionary<string, cData> Def_NodeData)
+        public void FillPropertyBag(ref sellaTiaPropertyBag pb, Dictionary<string, cData> Def_NodeData)
         {
-            pb = new unEdPropertyBag();
+            pb = new sellaTiaPropertyBag();
             pb.EditedObject = this;
 
             string category = "Basic data";
-            unEdPropertyItem pi;
+            sellaTiaPropertyItem pi;
 
             // Each item's position is the count plus one, so items are numbered from 1 in the
             // order they are added; inserting an item moves all later ones.
-            pi = new unEdPropertyItem("m_name", "Name", "Unique node identifier", category, m_name, true);
+            pi = new sellaTiaPropertyItem("m_name", "Name", "Unique node identifier", category, m_name, true);
             pi.Position = pb.Properties.Count + 1;
             pb.Properties.Add(pi);
-            pi = new unEdPropertyItem("m_description", "Description", "Description to display", category, m_description, false);
+            pi = new sellaTiaPropertyItem("m_description", "Description", "Description to display", category, m_description, false);
             pi.Position = pb.Properties.Count + 1;
             pb.Properties.Add(pi);
-            pi = new unEdPropertyItem("m_type", "Type", "Node type (node, terrain, crossing)", category, m_type, true);
+            pi = new sellaTiaPropertyItem("m_type", "Type", "Node type (node, terrain, crossing)", category, m_type, true);
             pi.Position = pb.Properties.Count + 1;
             pi.Datasource = Enum.GetValues(typeof(eNodeType));
             pi.CustomTypeConverter = new EnumStringConverter();
             pb.Properties.Add(pi);
             // The label for z depends on the type: terrain for most types but invert for a
             // crossing, since a crossing is measured upward from its invert.
-            pi = new unEdPropertyItem("m_xyz.z", string.Empty, string.Empty, category, m_xyz.z, false);
+            pi = new sellaTiaPropertyItem("m_xyz.z", string.Empty, string.Empty, category, m_xyz.z, false);
             pi.CustomTypeConverter = new System.ComponentModel.SingleConverter();
             switch (m_type)
             {
@@ -473,7 +473,7 @@ namespace sellaTia.LongProfile
             pb.Properties.Add(pi);
             if (m_type != eNodeType.Terrain)
             {
-                pi = new unEdPropertyItem("m_depth", string.Empty, string.Empty, category, m_depth, false);
+                pi = new sellaTiaPropertyItem("m_depth", string.Empty, string.Empty, category, m_depth, false);
                 pi.CustomTypeConverter = new System.ComponentModel.SingleConverter();
                 pi.Position = pb.Properties.Count + 1;
                 switch (m_type)
@@ -487,7 +487,7 @@ namespace sellaTia.LongProfile
             }
             if (m_type != eNodeType.Terrain && m_type != eNodeType.ConnectedObject)
             {
-                pi = new unEdPropertyItem("m_width", string.Empty, string.Empty, category, m_width, false);
+                pi = new sellaTiaPropertyItem("m_width", string.Empty, string.Empty, category, m_width, false);
                 pi.CustomTypeConverter = new System.ComponentModel.SingleConverter();
                 pi.Position = pb.Properties.Count + 1;
                 switch (m_type)
@@ -500,7 +500,7 @@ namespace sellaTia.LongProfile
             }
             if (m_type != eNodeType.Terrain && m_type != eNodeType.ConnectedObject)
             {
-                pi = new unEdPropertyItem("m_shape", string.Empty, string.Empty, category, m_shape, false);
+                pi = new sellaTiaPropertyItem("m_shape", string.Empty, string.Empty, category, m_shape, false);
                 pi.Position = pb.Properties.Count + 1;
                 pi.Datasource = Enum.GetValues(typeof(eShape));
                 pi.CustomTypeConverter = new EnumStringConverter();
@@ -514,7 +514,7 @@ namespace sellaTia.LongProfile
             }
             if (m_type == eNodeType.ConnectedObject)
             {
-                pi = new unEdPropertyItem("m_object_type", "Object type", "Connected object type", category, m_object_type, false);
+                pi = new sellaTiaPropertyItem("m_object_type", "Object type", "Connected object type", category, m_object_type, false);
                 pi.Position = pb.Properties.Count + 1;
                 pi.Datasource = Enum.GetValues(typeof(eConnectedObjectType));
                 pi.CustomTypeConverter = new EnumStringConverter();
@@ -522,7 +522,7 @@ namespace sellaTia.LongProfile
             }
             if (m_type == eNodeType.ConnectedObject)
             {
-                pi = new unEdPropertyItem("m_is_from_right_side", "Object direction", "Object connected from right side", category, m_is_from_right_side, false);
+                pi = new sellaTiaPropertyItem("m_is_from_right_side", "Object direction", "Object connected from right side", category, m_is_from_right_side, false);
                 pi.CustomTypeConverter = new System.ComponentModel.BooleanConverter();
                 pi.Position = pb.Properties.Count + 1;
                 pb.Properties.Add(pi);
@@ -533,7 +533,7 @@ namespace sellaTia.LongProfile
                 category = "Table data";
                 foreach (KeyValuePair<string, cPairOfInOutValuesF> kvp in m_data_values)
                 {
-                    pi = new unEdPropertyItem(kvp.Key, Def_NodeData[kvp.Key].DisplayName, Def_NodeData[kvp.Key].Description, category, kvp.Value, false);
+                    pi = new sellaTiaPropertyItem(kvp.Key, Def_NodeData[kvp.Key].DisplayName, Def_NodeData[kvp.Key].Description, category, kvp.Value, false);
                     pi.CustomTypeConverter = new PairOfInOutValuesFTypeConverter();
                     pi.Position = pb.Properties.Count + 1;
                     pb.Properties.Add(pi);
@@ -541,7 +541,7 @@ namespace sellaTia.LongProfile
             }
             category = "Longitudinal profile specific";
             // Stationing is shown read-only because it comes from the profile, not from editing.
-            pi = new unEdPropertyItem("m_stationing", "Stationing", "Horizontal distance from the first node [m]", category, m_stationing, true);
+            pi = new sellaTiaPropertyItem("m_stationing", "Stationing", "Horizontal distance from the first node [m]", category, m_stationing, true);
             pi.Position = pb.Properties.Count + 1;
             pb.Properties.Add(pi);
         }
@@ -651,7 +651,7 @@ namespace sellaTia.LongProfile
             // differs from the computed terrain at this point.
             if (this.m_type == eNodeType.Crossing && this.m_depth != 0.0f && this.m_width != 0.0f)
             {
-                float terrain = unEdLPMain.GetNodeTerrain(this, m_list_of_connected_links);
+                float terrain = sellaTiaLPMain.GetNodeTerrain(this, m_list_of_connected_links);
                 if (this.m_xyz.z != terrain)
                 {
                     ret_val = true;
@@ -894,11 +894,11 @@ namespace sellaTia.LongProfile
                     {
                         // The default node sub-type follows the current profile format, with sewer
                         // manhole for every format other than water supply and river.
-                        if (unEdLPMain.FormatType == enumFormatType.WaterSupply)
+                        if (sellaTiaLPMain.FormatType == enumFormatType.WaterSupply)
                         {
                             m_sub_type = eNodeSubType.FittingChamber;
                         }
-                        else if (unEdLPMain.FormatType == enumFormatType.River)
+                        else if (sellaTiaLPMain.FormatType == enumFormatType.River)
                         {
                             m_sub_type = eNodeSubType.CrossSection;
                         }
@@ -926,27 +926,27 @@ namespace sellaTia.LongProfile
                 if (this.m_type == eNodeType.Node)
                 {
                     // Node sub-types are further split by format: below 20 for sewer, 20 to 49 for
-                    // water supply, 50 and up for river; DATA3D accepts the whole range, and other
-                    // formats change nothing.
-                    if (unEdLPMain.FormatType == enumFormatType.DATA3D)
+                    // water supply, 50 and up for river; a format not yet defined accepts the whole
+                    // range.
+                    if (sellaTiaLPMain.FormatType == enumFormatType.NotDefined)
                     {
                         m_sub_type = sub_type;
                     }
-                    else if (unEdLPMain.FormatType == enumFormatType.SewerGravity || unEdLPMain.FormatType == enumFormatType.SewerDelivery)
+                    else if (sellaTiaLPMain.FormatType == enumFormatType.SewerGravity || sellaTiaLPMain.FormatType == enumFormatType.SewerDelivery)
                     {
                         if (st < 20)
                         {
                             m_sub_type = sub_type;
                         }
                     }
-                    else if (unEdLPMain.FormatType == enumFormatType.WaterSupply)
+                    else if (sellaTiaLPMain.FormatType == enumFormatType.WaterSupply)
                     {
                         if (19 < st && st < 50)
                         {
                             m_sub_type = sub_type;
                         }
                     }
-                    else if (unEdLPMain.FormatType == enumFormatType.River)
+                    else if (sellaTiaLPMain.FormatType == enumFormatType.River)
                     {
                         if (49 < st)
                         {

@@ -89,7 +89,7 @@ namespace sellaTia.LongProfile
 
         public cNodeConnectedLink NodeConnectedLink;
         /// <summary>
-        /// The constructor gives every eConnectedObjectType a style. Access gets an arrow head,
+        /// The constructor gives every eConnectedObjectType a style. A breakpoint gets an arrow head,
         /// HouseConnection a rectangle and all others a cross.
         /// </summary>
         public Dictionary<eConnectedObjectType, eConnectedObjectStyle> NodeType_ConnectedObject_Style = new Dictionary<eConnectedObjectType, eConnectedObjectStyle>();
@@ -162,9 +162,9 @@ namespace sellaTia.LongProfile
 
                 // elevation
                 cElevationLabel elb = null;
-                // Road axis and terrain elevations are drawn as lines, while every other node type
+                // Breakpoint and terrain elevations are drawn as lines, while every other node type
                 // keeps the default cElevationLabel.
-                if (nt == eNodeType.Road_axis || nt == eNodeType.Terrain )
+                if (nt == eNodeType.ElevationDirectionalBreakpoint || nt == eNodeType.Terrain )
                 {
                     elb = new cElevationLabel(false, eElevationLabel.Line, "{0}"); // (false, eElevationLabel.Line), because this are link to bpContinued point !!!
                 }
@@ -192,7 +192,7 @@ namespace sellaTia.LongProfile
                 // Each enum value is added exactly once, and continue stops the default from
                 // adding the same key a second time. A duplicate key would make Dictionary.Add
                 // throw.
-                if (t == eConnectedObjectType.Access) { NodeType_ConnectedObject_Style.Add(t, eConnectedObjectStyle.ArrowHead); continue; }
+                if (t == eConnectedObjectType.ElevationDirectionalBreakpoint) { NodeType_ConnectedObject_Style.Add(t, eConnectedObjectStyle.ArrowHead); continue; }
 
                 // change for specific type
                 if (t == eConnectedObjectType.HouseConnection) { NodeType_ConnectedObject_Style.Add(t, eConnectedObjectStyle.Rectangle); continue; }

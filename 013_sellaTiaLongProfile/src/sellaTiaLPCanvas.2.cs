@@ -12,7 +12,7 @@ namespace sellaTia.LongProfile
 		{
 			// A preview is drawn only when an operation is active and the range holds at least one
 			// link; the non-short-circuit & still evaluates every condition.
-			if ((m_DrawFuncionEffect != enumFunctionType.NoOperation) & (m_StartIndex > -1) & (m_EndIndex > m_StartIndex))
+			if ((m_DrawFuncionEffect != enumFunctionType.None) & (m_StartIndex > -1) & (m_EndIndex > m_StartIndex))
 			{
 				var v = new Point[2];
 				var sf = new StringFormat();
@@ -376,7 +376,7 @@ namespace sellaTia.LongProfile
 			Font ft = GetFontInProperSize(m_Settings.ReferencePlaneFont);
 			((SolidBrush)m_StandardBrush).Color = m_Settings.ReferencePlanePen.Color;
 			string text = string.Format(m_Settings.ReferencePlaneFormat, m_ListOfStationingReferencePlanePoints[0].Y);
-			if (m_Settings.ReferencePlaneStyle == eReferencePlaneStyle.Simple)
+			if (m_Settings.ReferencePlaneStyle == eReferencePlaneStyle.Text)
 			{
 				g.DrawString(text, ft, m_StandardBrush, (float)x, (float)y, sf);
 			}

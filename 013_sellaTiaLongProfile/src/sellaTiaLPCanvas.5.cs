@@ -23,13 +23,13 @@ namespace sellaTia.LongProfile
             int iy = 0;
             if (left_right_both == 0)
             {//left
-                RecalculateUnitsToPixels(mm10x - 20.0f, mm10y + 10.0f, out ix, out iy);
+                RecalculateUnitsToPixels(mm10x - 20.0f, mm10y + 10.0f, ref ix, ref iy);
                 points[0].X = ix;
                 points[0].Y = iy;
-                RecalculateUnitsToPixels(mm10x, mm10y, out ix, out iy);
+                RecalculateUnitsToPixels(mm10x, mm10y, ref ix, ref iy);
                 points[1].X = ix;
                 points[1].Y = iy;
-                RecalculateUnitsToPixels(mm10x - 20.0f, mm10y - 10.0f, out ix, out iy);
+                RecalculateUnitsToPixels(mm10x - 20.0f, mm10y - 10.0f, ref ix, ref iy);
                 points[2].X = ix;
                 points[2].Y = iy;
                 // Point 3 repeats point 2 so the same four-point array can be passed to DrawLines.
@@ -39,13 +39,13 @@ namespace sellaTia.LongProfile
             }
             else if (left_right_both == 1)
             {//right
-                RecalculateUnitsToPixels(mm10x + 20.0f, mm10y + 10.0f, out ix, out iy);
+                RecalculateUnitsToPixels(mm10x + 20.0f, mm10y + 10.0f, ref ix, ref iy);
                 points[0].X = ix;
                 points[0].Y = iy;
-                RecalculateUnitsToPixels(mm10x, mm10y, out ix, out iy);
+                RecalculateUnitsToPixels(mm10x, mm10y, ref ix, ref iy);
                 points[1].X = ix;
                 points[1].Y = iy;
-                RecalculateUnitsToPixels(mm10x + 20.0f, mm10y - 10.0f, out ix, out iy);
+                RecalculateUnitsToPixels(mm10x + 20.0f, mm10y - 10.0f, ref ix, ref iy);
                 points[2].X = ix;
                 points[2].Y = iy;
                 points[3].X = points[2].X;
@@ -56,16 +56,16 @@ namespace sellaTia.LongProfile
                 // The points are stored crosswise: 0 and 1 are opposite corners, and so are 2 and
                 // 3. Lines 0-1 and 2-3 are the diagonals that cross at the tip. Lines 0-3 and 2-1
                 // close the two outer ends, giving two arrowheads that meet at the centre.
-                RecalculateUnitsToPixels(mm10x - 20.0f, mm10y + 10.0f, out ix, out iy);
+                RecalculateUnitsToPixels(mm10x - 20.0f, mm10y + 10.0f, ref ix, ref iy);
                 points[0].X = ix;
                 points[0].Y = iy;
-                RecalculateUnitsToPixels(mm10x + 20.0f, mm10y - 10.0f, out ix, out iy);
+                RecalculateUnitsToPixels(mm10x + 20.0f, mm10y - 10.0f, ref ix, ref iy);
                 points[1].X = ix;
                 points[1].Y = iy;
-                RecalculateUnitsToPixels(mm10x + 20.0f, mm10y + 10.0f, out ix, out iy);
+                RecalculateUnitsToPixels(mm10x + 20.0f, mm10y + 10.0f, ref ix, ref iy);
                 points[2].X = ix;
                 points[2].Y = iy;
-                RecalculateUnitsToPixels(mm10x - 20.0f, mm10y - 10.0f, out ix, out iy);
+                RecalculateUnitsToPixels(mm10x - 20.0f, mm10y - 10.0f, ref ix, ref iy);
                 points[3].X = ix;
                 points[3].Y = iy;
             }
@@ -130,8 +130,8 @@ namespace sellaTia.LongProfile
                 count = pointlist.Count;
                 for (int i = 0; i < count; i++)
                 {
-                    RecalculateMetersTo10MM(pointlist[i].X, pointlist[i].Y, out mm10x, out mm10y);
-                    RecalculateUnitsToPixels(mm10x, mm10y, out ix, out iy);
+                    RecalculateMetersTo10MM(pointlist[i].X, pointlist[i].Y, ref mm10x, ref mm10y);
+                    RecalculateUnitsToPixels(mm10x, mm10y, ref ix, ref iy);
                     pl[i].X = ix;
                     pl[i].Y = iy;
                 }
@@ -148,7 +148,7 @@ namespace sellaTia.LongProfile
                         g.DrawLine(System.Drawing.Pens.Black, pl[0].X, pl[0].Y, pl[1].X, pl[1].Y);
                     }
                 }
-                else if (link.Type == eLinkType.LinkHorizontalAlignment
+                else if (link.Type == eLinkType.Duct
                     || link.Type == eLinkType.HouseConnection
                     )
                 {
@@ -243,8 +243,8 @@ namespace sellaTia.LongProfile
                         float mm10y = 0.0f;
                         for (int i = 0; i < 4; i++)
                         {
-                            RecalculateMetersTo10MM(point_list[i].X, point_list[i].Y, out mm10x, out mm10y);
-                            RecalculateUnitsToPixels(mm10x, mm10y, out ix, out iy);
+                            RecalculateMetersTo10MM(point_list[i].X, point_list[i].Y, ref mm10x, ref mm10y);
+                            RecalculateUnitsToPixels(mm10x, mm10y, ref ix, ref iy);
                             point_array[i].X = ix;
                             point_array[i].Y = iy;
                         }
@@ -376,12 +376,12 @@ namespace sellaTia.LongProfile
                         // The frame runs horizontally from the first node's stationing to the last
                         // node's stationing. Vertically it spans DisplayPosition down by
                         // DisplayHeight from the page zero.
-                        RecalculateMetersTo10MM(node_in.Stationing, m_GridRect.Bottom, out mmx, out mmy);
-                        RecalculateUnitsToPixels(mmx, m_Settings.PageEdgeToZero.Y + table.DisplayPosition, out px0, out py0);
+                        RecalculateMetersTo10MM(node_in.Stationing, m_GridRect.Bottom, ref mmx, ref mmy);
+                        RecalculateUnitsToPixels(mmx, m_Settings.PageEdgeToZero.Y + table.DisplayPosition, ref px0, ref py0);
 
                         node_in = m_LongitudinalSectionDefinition[m_LongitudinalSectionDefinition.Count - 1].StartNode;
-                        RecalculateMetersTo10MM(node_in.Stationing, m_GridRect.Bottom, out mmx, out mmy);
-                        RecalculateUnitsToPixels(mmx, m_Settings.PageEdgeToZero.Y + table.DisplayPosition - table.DisplayHeight, out px1, out py1);
+                        RecalculateMetersTo10MM(node_in.Stationing, m_GridRect.Bottom, ref mmx, ref mmy);
+                        RecalculateUnitsToPixels(mmx, m_Settings.PageEdgeToZero.Y + table.DisplayPosition - table.DisplayHeight, ref px1, ref py1);
 
                         g.DrawRectangle(m_StandardPen, px0, py0
                             , px1 - px0, py1 - py0);
@@ -416,11 +416,11 @@ namespace sellaTia.LongProfile
                     int px1 = 0;
                     int py1 = 0;
                     float mmx = 0, mmy = 0;
-                    RecalculateMetersTo10MM(node.Stationing, m_GridRect.Bottom, out mmx, out mmy);
-                    RecalculateUnitsToPixels(mmx, m_Settings.PageEdgeToZero.Y + table.DisplayPosition, out px0, out py0);
-                    RecalculateUnitsToPixels(mmx, m_Settings.PageEdgeToZero.Y + table.DisplayPosition - table.DisplayHeight, out px1, out py1);
+                    RecalculateMetersTo10MM(node.Stationing, m_GridRect.Bottom, ref mmx, ref mmy);
+                    RecalculateUnitsToPixels(mmx, m_Settings.PageEdgeToZero.Y + table.DisplayPosition, ref px0, ref py0);
+                    RecalculateUnitsToPixels(mmx, m_Settings.PageEdgeToZero.Y + table.DisplayPosition - table.DisplayHeight, ref px1, ref py1);
 
-                    if (table.GraphicStyle == eTableGraphic.Center_3_Labels)
+                    if (table.GraphicStyle == eTableGraphic.None)
                     {
                         if (table.TextIsHorizontal == false)
                         {
@@ -446,7 +446,7 @@ namespace sellaTia.LongProfile
                         float value_out = 0.0f;
                         // When the table yields numeric in and out values, they are drawn as
                         // numbers. Otherwise the table's text for the node is used.
-                        if (sellaTiaLPMain.FillNodeTableValuesOfNode(table, node, out value_in, out value_out) == true)
+                        if (sellaTiaLPMain.FillNodeTableValuesOfNode(table, node, ref value_in, ref value_out) == true)
                         {
                             if (table.Show == true)
                             {
@@ -718,7 +718,7 @@ namespace sellaTia.LongProfile
             {
                 // value_in and value_out are overwritten from here on. The start point has already
                 // captured the node's value_in.
-                if (sellaTiaLPMain.FillNodeTableValuesOfLink(table, node.LinkIn, out value_in, out value_out) == true)
+                if (sellaTiaLPMain.FillNodeTableValuesOfLink(table, node.LinkIn, ref value_in, ref value_out) == true)
                 {
 
                     PointF pf_end = new PointF(node.LinkIn.StartNode.Region[1].X, value_out);
@@ -732,7 +732,7 @@ namespace sellaTia.LongProfile
                         {
                             if (table.Types.Contains((int)nodelist[i].Type) == true)
                             {
-                                if (sellaTiaLPMain.FillNodeTableValuesOfNode(table, nodelist[i], out value_in, out value_out) == true)
+                                if (sellaTiaLPMain.FillNodeTableValuesOfNode(table, nodelist[i], ref value_in, ref value_out) == true)
                                 {
                                     PointF pfX = new PointF(nodelist[i].Stationing, value_out);
                                     // Only nodes strictly between the start and the end are added,
@@ -752,9 +752,9 @@ namespace sellaTia.LongProfile
 
                                     if (table.Show == true)
                                     {
-                                        RecalculateMetersTo10MM(nodelist[i].Stationing, m_GridRect.Bottom, out mmx, out mmy);
-                                        RecalculateUnitsToPixels(mmx, m_Settings.PageEdgeToZero.Y + table.DisplayPosition, out px0, out py0);
-                                        RecalculateUnitsToPixels(mmx, m_Settings.PageEdgeToZero.Y + table.DisplayPosition - table.DisplayHeight, out px1, out py1);
+                                        RecalculateMetersTo10MM(nodelist[i].Stationing, m_GridRect.Bottom, ref mmx, ref mmy);
+                                        RecalculateUnitsToPixels(mmx, m_Settings.PageEdgeToZero.Y + table.DisplayPosition, ref px0, ref py0);
+                                        RecalculateUnitsToPixels(mmx, m_Settings.PageEdgeToZero.Y + table.DisplayPosition - table.DisplayHeight, ref px1, ref py1);
                                         if (table.DrawBoundary == true)
                                         {
                                             if (table.TextIsHorizontal == false)
@@ -785,10 +785,10 @@ namespace sellaTia.LongProfile
                 float mmx = 0.0f, mmy = 0.0f;
                 for (int i = 0, count = station_list.Count - 1; i < count; i++)
                 {
-                    RecalculateMetersTo10MM(station_list[i].X, station_list[i].Y, out mmx, out mmy);
-                    RecalculateUnitsToPixels(mmx, mmy, out ix, out iy);
-                    RecalculateMetersTo10MM(station_list[i + 1].X, station_list[i + 1].Y, out mmx, out mmy);
-                    RecalculateUnitsToPixels(mmx, mmy, out ix2, out iy2);
+                    RecalculateMetersTo10MM(station_list[i].X, station_list[i].Y, ref mmx, ref mmy);
+                    RecalculateUnitsToPixels(mmx, mmy, ref ix, ref iy);
+                    RecalculateMetersTo10MM(station_list[i + 1].X, station_list[i + 1].Y, ref mmx, ref mmy);
+                    RecalculateUnitsToPixels(mmx, mmy, ref ix2, ref iy2);
                     // Where the stationing reference plane changes at this node, the first
                     // segment's end height is worked out at the start station. The end X computed
                     // from the end station is kept. The height therefore follows the vertical
@@ -799,8 +799,8 @@ namespace sellaTia.LongProfile
                        )
                     {
                         int test = ix2;
-                        RecalculateMetersTo10MM(station_list[i].X, station_list[i + 1].Y, out mmx, out mmy);
-                        RecalculateUnitsToPixels(mmx, mmy, out ix2, out iy2);
+                        RecalculateMetersTo10MM(station_list[i].X, station_list[i + 1].Y, ref mmx, ref mmy);
+                        RecalculateUnitsToPixels(mmx, mmy, ref ix2, ref iy2);
                         ix2 = test;
                     }
                     g.DrawLine(table.DrawPen, ix, iy, ix2, iy2);
@@ -830,9 +830,9 @@ namespace sellaTia.LongProfile
                             string text_to_draw = sellaTiaLPMain.GetNodeTableText(table, nodelist[i]);
                             if (text_to_draw.Length > 0)
                             {
-                                RecalculateMetersTo10MM(nodelist[i].Stationing, m_GridRect.Bottom, out mmx, out mmy);
-                                RecalculateUnitsToPixels(mmx, m_Settings.PageEdgeToZero.Y + table.DisplayPosition, out px0, out py0);
-                                RecalculateUnitsToPixels(mmx, m_Settings.PageEdgeToZero.Y + table.DisplayPosition - table.DisplayHeight, out px1, out py1);
+                                RecalculateMetersTo10MM(nodelist[i].Stationing, m_GridRect.Bottom, ref mmx, ref mmy);
+                                RecalculateUnitsToPixels(mmx, m_Settings.PageEdgeToZero.Y + table.DisplayPosition, ref px0, ref py0);
+                                RecalculateUnitsToPixels(mmx, m_Settings.PageEdgeToZero.Y + table.DisplayPosition - table.DisplayHeight, ref px1, ref py1);
                                 if (table.DrawBoundary == true)
                                 {
                                     if (table.TextIsHorizontal == false)

@@ -602,7 +602,7 @@ namespace sellaTia.LongProfile
                 }
             }
 
-            if (link.DuctShape == eShape.Circular || link.DuctShape == eShape.Egg)
+            if (link.DuctShape == eShape.Circle || link.DuctShape == eShape.Egg)
             {
                 sellaTiaLPDXF.GetEntity_ELLIPSE(ref dxf_sb, p1, p2, "Node", false, pen_type_string, pen_type_float, pen_type_m10siz);
             }

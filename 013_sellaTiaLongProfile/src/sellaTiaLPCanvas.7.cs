@@ -66,7 +66,7 @@ namespace sellaTia.LongProfile
                     false, pen_type, pen_thickness, pen_colorindex);
 
             }
-            else if (link.Type == eLinkType.Branch || link.Type == eLinkType.HouseConnection)
+            else if (link.Type == eLinkType.Duct || link.Type == eLinkType.HouseConnection)
             {
                 //drawing breakable lines 
                 collection_count = pl_1.Count() / 2;
@@ -324,7 +324,7 @@ namespace sellaTia.LongProfile
             // tops round to the same integer share one text stripe.
             int sta_key = (int)p0.Y;
 
-            if (table.GraphicStyle == eTableGraphic.Dim)
+            if (table.GraphicStyle == eTableGraphic.None)
             {
                 // A stripe is created only for vertical text, and only once per key. Later nodes
                 // of the same table append to the existing stripe's text list.

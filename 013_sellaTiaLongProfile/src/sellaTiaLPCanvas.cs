@@ -456,14 +456,14 @@ namespace sellaTia.LongProfile
 
 		/// <summary>
 		/// Returns the upper end of a node's axis in paper units, chosen by the node type's Top
-		/// setting. ReferencePlane and Link both give the reference level plus the band, clamped to
+		/// setting. Grid and Link both give the reference level plus the band, clamped to
 		/// the grid top.
 		/// </summary>
 		private PointF GetNodeAxisPositionOnPaper_Topmost(cNode node)
 		{
 			float mm10x = 0f;
 			float mm10y = 0f;
-			if (this.m_Settings.NodeTypeAxis[node.Type].Top == eAxisPosition.ReferencePlane)
+			if (this.m_Settings.NodeTypeAxis[node.Type].Top == eAxisPosition.Grid)
 			{
 				int currentIndexOfStationingReferencePlanePoint = this.GetCurrentIndexOfStationingReferencePlanePoint(node.Stationing);
 				float num = this.m_ListOfStationingReferencePlanePoints[currentIndexOfStationingReferencePlanePoint].Y + this.m_MaxHeightByTables;
@@ -548,7 +548,7 @@ namespace sellaTia.LongProfile
 		{
 			float mm10x = 0f;
 			float mm10y = 0f;
-			if (this.m_Settings.NodeTypeAxis[node.Type].Bottom == eAxisPosition.ReferencePlane)
+			if (this.m_Settings.NodeTypeAxis[node.Type].Bottom == eAxisPosition.Grid)
 			{
 				int currentIndexOfStationingReferencePlanePoint = this.GetCurrentIndexOfStationingReferencePlanePoint(node.Stationing);
 				this.RecalculateMetersTo10MM(node.Stationing, this.m_ListOfStationingReferencePlanePoints[currentIndexOfStationingReferencePlanePoint].Y, ref mm10x, ref mm10y);
@@ -815,7 +815,7 @@ namespace sellaTia.LongProfile
 
 		private string GetInfo_Node(cNode node)
 		{
-			if (node.Type == eNodeType.Standard)
+			if (node.Type == eNodeType.Node)
 			{
 				if (node.Shape == eShape.CrossSection)
 				{

@@ -27,7 +27,7 @@ namespace sellaTia.LongProfile
         private cSettingsOfLP MySettings;
         private sellaTiaLPData MyPropSettings;
         private sellaTiaLPData MyPropData;
-        private sellaTiaLPView MyView;
+        private unEdLPView MyView;
         internal Dictionary<string, cData> Def_NodeData;
         internal Dictionary<string, cTable> Def_NodeTables;
         internal Dictionary<string, cData> Def_LinkData;
@@ -1129,29 +1129,27 @@ namespace sellaTia.LongProfile
             return this.MyPropData;
         }
 
-        public sellaTiaLPView GetViewDialogue(bool is_to_dock)
+        public unEdLPView GetViewDialogue(bool is_to_dock)
         {
             if (this.MyCanvas != null)
             {
                 if (this.MyView == null)
                 {
-                    this.MyView = new sellaTiaLPView();
+                    this.MyView = new unEdLPView();
                     this.MyView.MyCanvas = this.MyCanvas;
                 }
 
                 #region View dialogue settings.
-                // These lines set the close button on the data panel (MyPropData), not the view
-                // panel, and they need GetDataDialogue to have been called first.
                 if (is_to_dock)
                 {
                     #region Dockable view dialogue settings.
-                    this.MyPropData.CloseButtonVisible = false;
+                    this.MyView.CloseButtonVisible = false;
                     #endregion
                 }
                 else
                 {
                     #region Floating view dialogue settings.
-                    this.MyPropData.CloseButtonVisible = true;
+                    this.MyView.CloseButtonVisible = true;
                     #endregion
                 }
                 #endregion

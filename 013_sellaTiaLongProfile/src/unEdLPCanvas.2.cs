@@ -7,12 +7,12 @@ using System.Text;
 
 namespace sellaTia.LongProfile
 {
-    internal partial class unEdLPCanvas
+    internal partial class sellaTiaLPCanvas
     {
         private void DrawNodeTableGraphic_NodeExternConnections(Graphics g, cTable table, cNode node, Font table_font, StringFormat sf, int px0, int py0, int px1, int py1)
         {
             // The line and both arrows are drawn only for a node with non-empty table text.
-            string text_to_display = unEdLPMain.GetNodeTableText(table, node);
+            string text_to_display = sellaTiaLPMain.GetNodeTableText(table, node);
 
             // I_Did_Draw starts true so that nothing is drawn when the node has no text; it turns
             // false only when there is text to place.
@@ -303,13 +303,13 @@ namespace sellaTia.LongProfile
             float f1 = list_of_f[0];
             float f2 = list_of_f[1];
 
-            t0 = unEdLPMain.GetTableText(table, list_of_attr_values);
+            t0 = sellaTiaLPMain.GetTableText(table, list_of_attr_values);
 
             count = list_of_g.Count;
             for (int i = 0; i < count; i++)
             {
                 list_of_attr_values[0] = list_of_g[i];
-                string t1 = unEdLPMain.GetTableText(table, list_of_attr_values);
+                string t1 = sellaTiaLPMain.GetTableText(table, list_of_attr_values);
                 // Consecutive slopes whose formatted text is equal are merged into one cell; a
                 // cell is drawn only when the text changes, from f1 to the current f2.
                 if (!t1.Equals(t0))
@@ -394,11 +394,11 @@ namespace sellaTia.LongProfile
                 RecalculateMetersTo10MM(l.StartNode.Stationing, this.m_GridRect.Bottom, ref f0, ref g0);
                 RecalculateUnitsToPixels(f0, m_Settings.PageEdgeToZero.Y + table.DisplayPosition - table.DisplayHeight, ref x1, ref y1);
 
-                string t0 = unEdLPMain.GetLinkTableText(table, l);
+                string t0 = sellaTiaLPMain.GetLinkTableText(table, l);
                 cLink l_next = null;
                 for (l_next = l.StartNode.LinkIn; l_next != null; l_next = l_next.StartNode.LinkIn)
                 {
-                    string t1 = unEdLPMain.GetLinkTableText(table, l_next);
+                    string t1 = sellaTiaLPMain.GetLinkTableText(table, l_next);
                     // Following links are merged into the current cell while their text is the
                     // same and they start inside the grid's right edge; link_length sums their
                     // lengths for the length summary.
@@ -516,7 +516,7 @@ namespace sellaTia.LongProfile
                 // With ReverseData the first cell starts at the first node's stationing instead of
                 // the first area stationing, and each cell ends at the previous entry rather than
                 // the current one.
-                if (!unEdLPMain.ReverseData)
+                if (!sellaTiaLPMain.ReverseData)
                 {
                     f1 = f[0];
                 }
@@ -528,7 +528,7 @@ namespace sellaTia.LongProfile
                     {
                         RecalculateMetersTo10MM(f1, this.m_GridRect.Bottom, ref f0, ref g0);
                         RecalculateUnitsToPixels(f0, m_Settings.PageEdgeToZero.Y + table.DisplayPosition, ref x0, ref y0);
-                        if (unEdLPMain.ReverseData)
+                        if (sellaTiaLPMain.ReverseData)
                         {
                             RecalculateMetersTo10MM(f[i-1], this.m_GridRect.Bottom, ref f0, ref g0);
                         }
@@ -542,7 +542,7 @@ namespace sellaTia.LongProfile
                         if (t0.Length < 1) { t0 = table.EmptyText; }
                         if (table.IsLengthSummary)
                         {
-                            if (unEdLPMain.ReverseData)
+                            if (sellaTiaLPMain.ReverseData)
                             {
                                 t0 = String.Format("{0} - {1:n2}", t0, f[i-1] - f1);
                             }
@@ -562,7 +562,7 @@ namespace sellaTia.LongProfile
                             g.DrawString(m_LegendOfLinkTableText.Count.ToString(), table_font, m_StandardBrush, (x1 + x0) / 2, (y1 + y0) / 2, sf);
                         }
 
-                        if (unEdLPMain.ReverseData)
+                        if (sellaTiaLPMain.ReverseData)
                         {
                             f1 = f[i-1];
                         }
@@ -838,16 +838,16 @@ namespace sellaTia.LongProfile
                 string pen_style_name = "";
                 float pen_style_length = 0.0f;
                 int pen_style_tags = 0;
-                unEdLPDXF.GetPenStyleCharacteristics(this.m_StandardPen, ref pen_style_name, ref pen_style_length, ref pen_style_tags);
+                sellaTiaLPDXF.GetPenStyleCharacteristics(this.m_StandardPen, ref pen_style_name, ref pen_style_length, ref pen_style_tags);
 
-                unEdLPDXF.GetEntity_RECT(ref dxf_sb, new PointF(0, m_Settings.PageSize.Height), new PointF(m_Settings.PageSize.Width, 0), "PageEdgesAndMargins", false, pen_style_name, pen_style_length, pen_style_tags);
+                sellaTiaLPDXF.GetEntity_RECT(ref dxf_sb, new PointF(0, m_Settings.PageSize.Height), new PointF(m_Settings.PageSize.Width, 0), "PageEdgesAndMargins", false, pen_style_name, pen_style_length, pen_style_tags);
 
                 // The pen's dash style is switched to dotted for the margin rectangle and then
                 // restored, since the pen is shared with other drawing.
                 DashStyle pen_style = this.m_StandardPen.DashStyle;
                 this.m_StandardPen.DashStyle = DashStyle.Dot;
-                unEdLPDXF.GetPenStyleCharacteristics(this.m_StandardPen, ref pen_style_name, ref pen_style_length, ref pen_style_tags);
-                unEdLPDXF.GetEntity_RECT(ref dxf_sb, new PointF(m_Settings.PageMargins.Width, m_Settings.PageSize.Height - m_Settings.PageMargins.Height), new PointF(m_Settings.PageSize.Width - m_Settings.PageMargins.Width, m_Settings.PageMargins.Height), "PageEdgesAndMargins", false, pen_style_name, pen_style_length, pen_style_tags);
+                sellaTiaLPDXF.GetPenStyleCharacteristics(this.m_StandardPen, ref pen_style_name, ref pen_style_length, ref pen_style_tags);
+                sellaTiaLPDXF.GetEntity_RECT(ref dxf_sb, new PointF(m_Settings.PageMargins.Width, m_Settings.PageSize.Height - m_Settings.PageMargins.Height), new PointF(m_Settings.PageSize.Width - m_Settings.PageMargins.Width, m_Settings.PageMargins.Height), "PageEdgesAndMargins", false, pen_style_name, pen_style_length, pen_style_tags);
                 this.m_StandardPen.DashStyle = pen_style;
             }
         }

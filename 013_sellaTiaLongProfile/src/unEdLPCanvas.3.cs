@@ -9,12 +9,12 @@ using System.Xml.Linq;
 using System.Security.Cryptography;
 
 
-using static sellaTia.LongProfile.unEdLPMain;
+using static sellaTia.LongProfile.sellaTiaLPMain;
 
 
 namespace sellaTia.LongProfile
 {
-	internal partial class unEdLPCanvas
+	internal partial class sellaTiaLPCanvas
 	{
 		/// <summary>
 		/// Dispatches on node.SubType and stacks one or more symbol parts into dxf_sb. A subtype
@@ -123,12 +123,12 @@ namespace sellaTia.LongProfile
 		/// </summary>
 		private void DXF_DrawNode_Shape_Manhole(ref StringBuilder dxf_sb, cNode node, PointF[] p, string line_type, float thickness, int color_index)
 		{
-			unEdLPDXF.GetEntity_LINE(ref dxf_sb, p[0], p[1], "Node", false, line_type, thickness, color_index);
-			unEdLPDXF.GetEntity_LINE(ref dxf_sb, p[1], p[2], "Node", false, line_type, thickness, color_index);
-			unEdLPDXF.GetEntity_LINE(ref dxf_sb, p[2], p[3], "Node", false, line_type, thickness, color_index);
-			unEdLPDXF.GetEntity_LINE(ref dxf_sb, p[4], p[5], "Node", false, line_type, thickness, color_index);
-			unEdLPDXF.GetEntity_LINE(ref dxf_sb, p[5], p[6], "Node", false, line_type, thickness, color_index);
-			unEdLPDXF.GetEntity_LINE(ref dxf_sb, p[6], p[7], "Node", false, line_type, thickness, color_index);
+			sellaTiaLPDXF.GetEntity_LINE(ref dxf_sb, p[0], p[1], "Node", false, line_type, thickness, color_index);
+			sellaTiaLPDXF.GetEntity_LINE(ref dxf_sb, p[1], p[2], "Node", false, line_type, thickness, color_index);
+			sellaTiaLPDXF.GetEntity_LINE(ref dxf_sb, p[2], p[3], "Node", false, line_type, thickness, color_index);
+			sellaTiaLPDXF.GetEntity_LINE(ref dxf_sb, p[4], p[5], "Node", false, line_type, thickness, color_index);
+			sellaTiaLPDXF.GetEntity_LINE(ref dxf_sb, p[5], p[6], "Node", false, line_type, thickness, color_index);
+			sellaTiaLPDXF.GetEntity_LINE(ref dxf_sb, p[6], p[7], "Node", false, line_type, thickness, color_index);
 
             // Only the first and last definition entries are checked, so a node at either end of
             // the profile gets its open side closed off, while an interior node keeps both sides
@@ -136,12 +136,12 @@ namespace sellaTia.LongProfile
             if (m_LongitudinalSectionDefinition[0].EndNode == node)
             {
                 // INFLOW NODE ... END OF LINE
-                unEdLPDXF.GetEntity_LINE(ref dxf_sb, p[0], p[7], "Node", false, line_type, thickness, color_index);
+                sellaTiaLPDXF.GetEntity_LINE(ref dxf_sb, p[0], p[7], "Node", false, line_type, thickness, color_index);
             }
             else if (m_LongitudinalSectionDefinition[m_LongitudinalSectionDefinition.Count - 1].StartNode == node)
             {
                 // OUT/DOWNFLOW NODE ... END OF LONGITUDINAL SECTION DEFINITION
-                unEdLPDXF.GetEntity_LINE(ref dxf_sb, p[4], p[3], "Node", false, line_type, thickness, color_index);
+                sellaTiaLPDXF.GetEntity_LINE(ref dxf_sb, p[4], p[3], "Node", false, line_type, thickness, color_index);
             }
         }
 
@@ -157,7 +157,7 @@ namespace sellaTia.LongProfile
             PointF p2 = new PointF(p[2].X, p[2].Y - block_height_10mm);
 
             // TOP TERRAIN BLOCK
-            unEdLPDXF.GetEntity_RECT(ref dxf_sb, p[1], p2, "Node", false, line_type, 2 * thickness, color_index);
+            sellaTiaLPDXF.GetEntity_RECT(ref dxf_sb, p[1], p2, "Node", false, line_type, 2 * thickness, color_index);
 
 			// p2 is reused for the second block, so both of its fields must be overwritten before
 			// the next rectangle.
@@ -165,7 +165,7 @@ namespace sellaTia.LongProfile
             p2.Y = p[5].Y - block_height_10mm;
 
             // BOTTOM BLOCK
-            unEdLPDXF.GetEntity_RECT(ref dxf_sb, p[6], p2, "Node", false, line_type, 2 * thickness, color_index);
+            sellaTiaLPDXF.GetEntity_RECT(ref dxf_sb, p[6], p2, "Node", false, line_type, 2 * thickness, color_index);
         }
 
         /// <summary>
@@ -201,10 +201,10 @@ namespace sellaTia.LongProfile
             PointF p3 = new PointF(p2[2].X, p[6].Y);
 
             // BOTTOM LINE OF VALVE 
-            unEdLPDXF.GetEntity_LINE(ref dxf_sb, p2[2], p3, "Node", false, line_type, thickness, color_index);
+            sellaTiaLPDXF.GetEntity_LINE(ref dxf_sb, p2[2], p3, "Node", false, line_type, thickness, color_index);
 
             // UPPER TRIANGLE OF VALVE
-            unEdLPDXF.GetEntity_POLYLINE(ref dxf_sb, p2.ToList(), "Node", true, false, line_type, 2 * thickness, color_index);
+            sellaTiaLPDXF.GetEntity_POLYLINE(ref dxf_sb, p2.ToList(), "Node", true, false, line_type, 2 * thickness, color_index);
         }
 
         /// <summary>
@@ -237,10 +237,10 @@ namespace sellaTia.LongProfile
             PointF p3 = new PointF(p2[2].X, p[6].Y);
 
             // BOTTOM LINE OF VALVE 
-            unEdLPDXF.GetEntity_LINE(ref dxf_sb, p3, p2[2], "Node", false, line_type, thickness, color_index);
+            sellaTiaLPDXF.GetEntity_LINE(ref dxf_sb, p3, p2[2], "Node", false, line_type, thickness, color_index);
 
             // UPPER TRIANGLE OF VALVE
-            unEdLPDXF.GetEntity_POLYLINE(ref dxf_sb, p2.ToList(), "Node", true, false, line_type, 2 * thickness, color_index);
+            sellaTiaLPDXF.GetEntity_POLYLINE(ref dxf_sb, p2.ToList(), "Node", true, false, line_type, 2 * thickness, color_index);
         }
 
         /// <summary>
@@ -257,7 +257,7 @@ namespace sellaTia.LongProfile
             p2[1] = new PointF((p[1].X + p[2].X) / 2, p[6].Y - (3 * block_height_10mm));
 
             // LINE FROM TERRAIN TO BOTTOM OF TRIANGLE
-            unEdLPDXF.GetEntity_LINE(ref dxf_sb, p2[0], p2[1], "Node", false, line_type, 2 * thickness, color_index);
+            sellaTiaLPDXF.GetEntity_LINE(ref dxf_sb, p2[0], p2[1], "Node", false, line_type, 2 * thickness, color_index);
         }
 
         /// <summary>
@@ -271,7 +271,7 @@ namespace sellaTia.LongProfile
 			float y_mm10 = 0;
 			RecalculateMetersTo10MM(node.Stationing, node.Z, ref x_mm10, ref y_mm10);
 
-			List<PointF> hydrant_ellipse = unEdLPMain.GetPointsOf_ELLIPSE(new PointF(x_mm10, y_mm10 + 40), 10, 10, 0);
+			List<PointF> hydrant_ellipse = sellaTiaLPMain.GetPointsOf_ELLIPSE(new PointF(x_mm10, y_mm10 + 40), 10, 10, 0);
 
             int tunel = 10;
 
@@ -282,8 +282,8 @@ namespace sellaTia.LongProfile
             p2[1] = new PointF(hydrant_ellipse[13].X, hydrant_ellipse[13].Y);
 
 			// LINE FROM BOTTOM OF HYDRANT
-			unEdLPDXF.GetEntity_LINE(ref dxf_sb, p2[0], p2[1], "Node", false, line_type, thickness, color_index);
-			unEdLPDXF.GetEntity_POLYLINE(ref dxf_sb, hydrant_ellipse, "Node", true, false, line_type, thickness, color_index);
+			sellaTiaLPDXF.GetEntity_LINE(ref dxf_sb, p2[0], p2[1], "Node", false, line_type, thickness, color_index);
+			sellaTiaLPDXF.GetEntity_POLYLINE(ref dxf_sb, hydrant_ellipse, "Node", true, false, line_type, thickness, color_index);
             
 			// A 10 unit post rises from point 39, and a crossbar 20 units wide is drawn centred on
 			// its top end.
@@ -293,7 +293,7 @@ namespace sellaTia.LongProfile
             p2[1].X = hydrant_ellipse[39].X;
             p2[1].Y = hydrant_ellipse[39].Y + tunel;
 
-            unEdLPDXF.GetEntity_LINE(ref dxf_sb, p2[0], p2[1], "Node", false, line_type, thickness, color_index);
+            sellaTiaLPDXF.GetEntity_LINE(ref dxf_sb, p2[0], p2[1], "Node", false, line_type, thickness, color_index);
 
             p2[0].X = hydrant_ellipse[39].X - tunel;
             p2[0].Y = hydrant_ellipse[39].Y + tunel;
@@ -301,11 +301,11 @@ namespace sellaTia.LongProfile
             p2[1].X = hydrant_ellipse[39].X + tunel;
             p2[1].Y = hydrant_ellipse[39].Y + tunel;
 
-            unEdLPDXF.GetEntity_LINE(ref dxf_sb, p2[0], p2[1], "Node", false, line_type, thickness, color_index);
+            sellaTiaLPDXF.GetEntity_LINE(ref dxf_sb, p2[0], p2[1], "Node", false, line_type, thickness, color_index);
 
             if (is_paved)
             {
-                unEdLPDXF.GetEntity_LINE(ref dxf_sb, hydrant_ellipse[19], hydrant_ellipse[45], "Node", false, line_type, thickness, color_index);
+                sellaTiaLPDXF.GetEntity_LINE(ref dxf_sb, hydrant_ellipse[19], hydrant_ellipse[45], "Node", false, line_type, thickness, color_index);
             }
         }
 
@@ -320,7 +320,7 @@ namespace sellaTia.LongProfile
             float y_mm10 = 0;
             RecalculateMetersTo10MM(node.Stationing, node.Z, ref x_mm10, ref y_mm10);
 
-            List<PointF> hydrant_ellipse = unEdLPMain.GetPointsOf_ELLIPSE(new PointF(x_mm10, y_mm10 + 40), 10, 10, 0);
+            List<PointF> hydrant_ellipse = sellaTiaLPMain.GetPointsOf_ELLIPSE(new PointF(x_mm10, y_mm10 + 40), 10, 10, 0);
 
             int tunel = 10;
 
@@ -329,8 +329,8 @@ namespace sellaTia.LongProfile
             p2[1] = new PointF(hydrant_ellipse[13].X, hydrant_ellipse[13].Y);
 
             // LINE FROM BOTTOM OF HYDRANT
-            unEdLPDXF.GetEntity_LINE(ref dxf_sb, p2[0], p2[1], "Node", false, line_type, thickness, color_index);
-            unEdLPDXF.GetEntity_POLYLINE(ref dxf_sb, hydrant_ellipse, "Node", true, false, line_type, thickness, color_index);
+            sellaTiaLPDXF.GetEntity_LINE(ref dxf_sb, p2[0], p2[1], "Node", false, line_type, thickness, color_index);
+            sellaTiaLPDXF.GetEntity_POLYLINE(ref dxf_sb, hydrant_ellipse, "Node", true, false, line_type, thickness, color_index);
 
             p2[0].X = hydrant_ellipse[39].X;
             p2[0].Y = hydrant_ellipse[39].Y;
@@ -338,7 +338,7 @@ namespace sellaTia.LongProfile
             p2[1].X = hydrant_ellipse[39].X;
             p2[1].Y = hydrant_ellipse[39].Y + tunel;
 
-            unEdLPDXF.GetEntity_LINE(ref dxf_sb, p2[0], p2[1], "Node", false, line_type, thickness, color_index);
+            sellaTiaLPDXF.GetEntity_LINE(ref dxf_sb, p2[0], p2[1], "Node", false, line_type, thickness, color_index);
 
             p2[0].X = hydrant_ellipse[0].X;
             p2[0].Y = hydrant_ellipse[0].Y;
@@ -346,7 +346,7 @@ namespace sellaTia.LongProfile
             p2[1].X = hydrant_ellipse[0].X + tunel;
             p2[1].Y = hydrant_ellipse[0].Y;
 
-            unEdLPDXF.GetEntity_LINE(ref dxf_sb, p2[0], p2[1], "Node", false, line_type, thickness, color_index);
+            sellaTiaLPDXF.GetEntity_LINE(ref dxf_sb, p2[0], p2[1], "Node", false, line_type, thickness, color_index);
 
             p2[0].X = hydrant_ellipse[26].X;
             p2[0].Y = hydrant_ellipse[26].Y;
@@ -354,13 +354,13 @@ namespace sellaTia.LongProfile
             p2[1].X = hydrant_ellipse[26].X - tunel;
             p2[1].Y = hydrant_ellipse[26].Y;
 
-            unEdLPDXF.GetEntity_LINE(ref dxf_sb, p2[0], p2[1], "Node", false, line_type, thickness, color_index);
+            sellaTiaLPDXF.GetEntity_LINE(ref dxf_sb, p2[0], p2[1], "Node", false, line_type, thickness, color_index);
         }
 
         private void DXF_DrawNode_Shape_CrossSection(ref StringBuilder dxf_sb, cNode node, PointF[] p, string line_type, float thickness, int color_index)
 		{
-            unEdLPDXF.GetEntity_LINE(ref dxf_sb, p[0], p[1], "Node", false, line_type, thickness, color_index);
-			unEdLPDXF.GetEntity_LINE(ref dxf_sb, p[1], p[4], "Node", false, line_type, thickness, color_index);
+            sellaTiaLPDXF.GetEntity_LINE(ref dxf_sb, p[0], p[1], "Node", false, line_type, thickness, color_index);
+			sellaTiaLPDXF.GetEntity_LINE(ref dxf_sb, p[1], p[4], "Node", false, line_type, thickness, color_index);
         }
 
 		/// <summary>
@@ -407,16 +407,16 @@ namespace sellaTia.LongProfile
             p[1].X = mm10x + 10;
             p[1].Y = mm10y - 30;
 
-			unEdLPDXF.GetEntity_RECT(ref dxf_sb, p[0], p[1], "Node", false, line_type, thickness, color_index);
+			sellaTiaLPDXF.GetEntity_RECT(ref dxf_sb, p[0], p[1], "Node", false, line_type, thickness, color_index);
             if (left_right_both == 0)
             {
                 // LEFT AND INVERTED
                 p[2].X = (p[0].X + p[1].X) / 2;
                 p[2].Y = p[1].Y;
-                unEdLPDXF.GetEntity_RECT(ref dxf_sb, p[0], p[2], "Node", false, line_type, 4 * thickness, color_index);
+                sellaTiaLPDXF.GetEntity_RECT(ref dxf_sb, p[0], p[2], "Node", false, line_type, 4 * thickness, color_index);
 
                 // LEFT DIAGONAL
-                unEdLPDXF.GetEntity_LINE(ref dxf_sb, p[0], p[2], "Node", false, line_type, thickness, color_index);
+                sellaTiaLPDXF.GetEntity_LINE(ref dxf_sb, p[0], p[2], "Node", false, line_type, thickness, color_index);
 
                 // RIGHT DIAGONAL - INVERTED
                 p[3].X = p[0].X;
@@ -424,52 +424,52 @@ namespace sellaTia.LongProfile
                 // p[2].Y is overwritten only after the half rectangle and the first diagonal have
                 // been emitted. Moving this line earlier would change both of them.
                 p[2].Y = p[0].Y;
-                unEdLPDXF.GetEntity_LINE(ref dxf_sb, p[3], p[2], "Node", false, line_type, thickness, color_index);
+                sellaTiaLPDXF.GetEntity_LINE(ref dxf_sb, p[3], p[2], "Node", false, line_type, thickness, color_index);
             }
             else if (left_right_both == 1)
             {
                 // RIGHT ... NOT INVERTED
                 p[2].X = (p[0].X + p[1].X) / 2;
                 p[2].Y = p[0].Y;
-                unEdLPDXF.GetEntity_RECT(ref dxf_sb, p[2], p[1], "Node", false, line_type, 4 * thickness, color_index);
+                sellaTiaLPDXF.GetEntity_RECT(ref dxf_sb, p[2], p[1], "Node", false, line_type, 4 * thickness, color_index);
 
                 // LEFT DIAGONAL
-                unEdLPDXF.GetEntity_LINE(ref dxf_sb, p[2], p[1], "Node", false, line_type, thickness, color_index);
+                sellaTiaLPDXF.GetEntity_LINE(ref dxf_sb, p[2], p[1], "Node", false, line_type, thickness, color_index);
 
                 // RIGHT DIAGONAL
                 p[3].X = p[1].X;
                 p[3].Y = p[0].Y;
                 p[2].Y = p[1].Y;
-                unEdLPDXF.GetEntity_LINE(ref dxf_sb, p[2], p[3], "Node", false, line_type, thickness, color_index);
+                sellaTiaLPDXF.GetEntity_LINE(ref dxf_sb, p[2], p[3], "Node", false, line_type, thickness, color_index);
             }
             else if (left_right_both == 2)
             {
                 // BOTH - LEFT INVERTED
                 p[2].X = (p[0].X + p[1].X) / 2;
                 p[2].Y = (p[0].Y + p[1].Y) / 2;
-                unEdLPDXF.GetEntity_RECT(ref dxf_sb, p[0], p[2], "Node", false, line_type, 4 * thickness, color_index);
+                sellaTiaLPDXF.GetEntity_RECT(ref dxf_sb, p[0], p[2], "Node", false, line_type, 4 * thickness, color_index);
 
                 // LEFT DIAGONAL
-                unEdLPDXF.GetEntity_LINE(ref dxf_sb, p[0], p[2], "Node", false, line_type, thickness, color_index);
+                sellaTiaLPDXF.GetEntity_LINE(ref dxf_sb, p[0], p[2], "Node", false, line_type, thickness, color_index);
 
 				// RIGHT DIAGONAL INVERTED
 				p[3].X = p[0].X;
 				p[3].Y = p[2].Y;
                 p[2].Y = p[0].Y;
-                unEdLPDXF.GetEntity_LINE(ref dxf_sb, p[3], p[2], "Node", false, line_type, thickness, color_index);
+                sellaTiaLPDXF.GetEntity_LINE(ref dxf_sb, p[3], p[2], "Node", false, line_type, thickness, color_index);
 
                 p[2].X = (p[0].X + p[1].X) / 2;
                 p[2].Y = (p[0].Y + p[1].Y) / 2;
-                unEdLPDXF.GetEntity_RECT(ref dxf_sb, p[2], p[1], "Node", false, line_type, 4 * thickness, color_index);
+                sellaTiaLPDXF.GetEntity_RECT(ref dxf_sb, p[2], p[1], "Node", false, line_type, 4 * thickness, color_index);
 
                 // LEFT DIAGONAL
-                unEdLPDXF.GetEntity_LINE(ref dxf_sb, p[2], p[1], "Node", false, line_type, thickness, color_index);
+                sellaTiaLPDXF.GetEntity_LINE(ref dxf_sb, p[2], p[1], "Node", false, line_type, thickness, color_index);
 
                 // RIGHT DIAGONAL
                 p[3].X = p[2].X;
                 p[3].Y = p[1].Y;
                 p[2].X = p[1].X;
-                unEdLPDXF.GetEntity_LINE(ref dxf_sb, p[3], p[2], "Node", false, line_type, thickness, color_index);
+                sellaTiaLPDXF.GetEntity_LINE(ref dxf_sb, p[3], p[2], "Node", false, line_type, thickness, color_index);
             }
         }
 
@@ -480,10 +480,10 @@ namespace sellaTia.LongProfile
         /// </summary>
         private void DXF_DrawNode_ConnectedObjectUpperMark_CIRCLE(ref StringBuilder dxf_sb, float mm10x, float mm10y, int left_right_both, string line_type, float thickness, int color_index)
         {
-            List<PointF> circle = unEdLPMain.GetPointsOf_ELLIPSE(new PointF(mm10x, mm10y - 10), 10, 10, 0);
+            List<PointF> circle = sellaTiaLPMain.GetPointsOf_ELLIPSE(new PointF(mm10x, mm10y - 10), 10, 10, 0);
 
             // BASIC CIRCLE
-			unEdLPDXF.GetEntity_POLYLINE(ref dxf_sb, circle, "Node", true, false, line_type, thickness, color_index);
+			sellaTiaLPDXF.GetEntity_POLYLINE(ref dxf_sb, circle, "Node", true, false, line_type, thickness, color_index);
 
             int k = 0;
 			PointF[] p = null;
@@ -498,14 +498,14 @@ namespace sellaTia.LongProfile
                     k++;
                 }
 
-                unEdLPDXF.GetEntity_POLYLINE(ref dxf_sb, p.ToList(), "Node", true, false, line_type, 4 * thickness, color_index);
+                sellaTiaLPDXF.GetEntity_POLYLINE(ref dxf_sb, p.ToList(), "Node", true, false, line_type, 4 * thickness, color_index);
                 // After p has been written out as the arc, p[0] is reused as the circle centre for
                 // the radius line. The polyline has already been emitted, so this reuse does not
                 // affect it.
                 p[0].X = mm10x;
                 p[0].Y = mm10y - 10;
 
-                unEdLPDXF.GetEntity_LINE(ref dxf_sb, circle[26], p[0], "Node", false, line_type, thickness, color_index);
+                sellaTiaLPDXF.GetEntity_LINE(ref dxf_sb, circle[26], p[0], "Node", false, line_type, thickness, color_index);
             }
             else if (left_right_both == 1)
             {
@@ -522,11 +522,11 @@ namespace sellaTia.LongProfile
                     k++;
                 }
 
-                unEdLPDXF.GetEntity_POLYLINE(ref dxf_sb, p.ToList(), "Node", true, false, line_type, 4 * thickness, color_index);
+                sellaTiaLPDXF.GetEntity_POLYLINE(ref dxf_sb, p.ToList(), "Node", true, false, line_type, 4 * thickness, color_index);
                 p[0].X = mm10x;
                 p[0].Y = mm10y - 10;
 
-                unEdLPDXF.GetEntity_LINE(ref dxf_sb, circle[0], p[0], "Node", false, line_type, thickness, color_index);
+                sellaTiaLPDXF.GetEntity_LINE(ref dxf_sb, circle[0], p[0], "Node", false, line_type, thickness, color_index);
             }
             else if (left_right_both == 2)
             {
@@ -544,8 +544,8 @@ namespace sellaTia.LongProfile
                     k++;
                 }
 
-                unEdLPDXF.GetEntity_POLYLINE(ref dxf_sb, p.ToList(), "Node", true, false, line_type, 4 * thickness, color_index);
-                unEdLPDXF.GetEntity_LINE(ref dxf_sb, circle[6], p[0], "Node", false, line_type, thickness, color_index);
+                sellaTiaLPDXF.GetEntity_POLYLINE(ref dxf_sb, p.ToList(), "Node", true, false, line_type, 4 * thickness, color_index);
+                sellaTiaLPDXF.GetEntity_LINE(ref dxf_sb, circle[6], p[0], "Node", false, line_type, thickness, color_index);
 
                 k = 1;
                 for (int i = 26; i < 40; i++)
@@ -554,8 +554,8 @@ namespace sellaTia.LongProfile
                     k++;
                 }
 
-                unEdLPDXF.GetEntity_POLYLINE(ref dxf_sb, p.ToList(), "Node", true, false, line_type, 4 * thickness, color_index);
-                unEdLPDXF.GetEntity_LINE(ref dxf_sb, circle[32], p[0], "Node", false, line_type, thickness, color_index);
+                sellaTiaLPDXF.GetEntity_POLYLINE(ref dxf_sb, p.ToList(), "Node", true, false, line_type, 4 * thickness, color_index);
+                sellaTiaLPDXF.GetEntity_LINE(ref dxf_sb, circle[32], p[0], "Node", false, line_type, thickness, color_index);
             }
         }
         /// <summary>
@@ -571,14 +571,14 @@ namespace sellaTia.LongProfile
             p[1].X = mm10x + 10;
             p[1].Y = mm10y - 10;
 
-            unEdLPDXF.GetEntity_LINE(ref dxf_sb, p[0], p[1], "Node", false, line_type, thickness, color_index);
+            sellaTiaLPDXF.GetEntity_LINE(ref dxf_sb, p[0], p[1], "Node", false, line_type, thickness, color_index);
 
             p[2].X = p[0].X;
             p[2].Y = p[1].Y;
             p[3].X = p[1].X;
             p[3].Y = p[0].Y;
 
-            unEdLPDXF.GetEntity_LINE(ref dxf_sb, p[2], p[3], "Node", false, line_type, thickness, color_index);
+            sellaTiaLPDXF.GetEntity_LINE(ref dxf_sb, p[2], p[3], "Node", false, line_type, thickness, color_index);
         }
 
         /// <summary>
@@ -625,14 +625,14 @@ namespace sellaTia.LongProfile
 
 			if (left_right_both == 2)
 			{
-                unEdLPDXF.GetEntity_LINE(ref dxf_sb, p[0], p[1], "Node", false, line_type, thickness, color_index);
-                unEdLPDXF.GetEntity_LINE(ref dxf_sb, p[2], p[3], "Node", false, line_type, thickness, color_index);
+                sellaTiaLPDXF.GetEntity_LINE(ref dxf_sb, p[0], p[1], "Node", false, line_type, thickness, color_index);
+                sellaTiaLPDXF.GetEntity_LINE(ref dxf_sb, p[2], p[3], "Node", false, line_type, thickness, color_index);
             }
 			else
 			{
-                unEdLPDXF.GetEntity_LINE(ref dxf_sb, p[0], p[1], "Node", false, line_type, thickness, color_index);
-                unEdLPDXF.GetEntity_LINE(ref dxf_sb, p[1], p[2], "Node", false, line_type, thickness, color_index);
-                unEdLPDXF.GetEntity_LINE(ref dxf_sb, p[1], p[3], "Node", false, line_type, thickness, color_index);
+                sellaTiaLPDXF.GetEntity_LINE(ref dxf_sb, p[0], p[1], "Node", false, line_type, thickness, color_index);
+                sellaTiaLPDXF.GetEntity_LINE(ref dxf_sb, p[1], p[2], "Node", false, line_type, thickness, color_index);
+                sellaTiaLPDXF.GetEntity_LINE(ref dxf_sb, p[1], p[3], "Node", false, line_type, thickness, color_index);
             }
         }
 
@@ -676,16 +676,16 @@ namespace sellaTia.LongProfile
 
             if (left_right_both == 2)
             {
-                unEdLPDXF.GetEntity_LINE(ref dxf_sb, p[0], p[1], "Node", false, line_type, thickness, color_index);
-                unEdLPDXF.GetEntity_LINE(ref dxf_sb, p[2], p[3], "Node", false, line_type, thickness, color_index);
-                unEdLPDXF.GetEntity_LINE(ref dxf_sb, p[0], p[3], "Node", false, line_type, thickness, color_index);
-                unEdLPDXF.GetEntity_LINE(ref dxf_sb, p[2], p[1], "Node", false, line_type, thickness, color_index);
+                sellaTiaLPDXF.GetEntity_LINE(ref dxf_sb, p[0], p[1], "Node", false, line_type, thickness, color_index);
+                sellaTiaLPDXF.GetEntity_LINE(ref dxf_sb, p[2], p[3], "Node", false, line_type, thickness, color_index);
+                sellaTiaLPDXF.GetEntity_LINE(ref dxf_sb, p[0], p[3], "Node", false, line_type, thickness, color_index);
+                sellaTiaLPDXF.GetEntity_LINE(ref dxf_sb, p[2], p[1], "Node", false, line_type, thickness, color_index);
             }
             else
             {
                 // Take(3) leaves out the unset p[3], which would otherwise add a segment to the
                 // default point (0, 0).
-                unEdLPDXF.GetEntity_POLYLINE(ref dxf_sb, p.Take(3).ToList(), "Node", false, false, line_type, thickness, color_index);
+                sellaTiaLPDXF.GetEntity_POLYLINE(ref dxf_sb, p.Take(3).ToList(), "Node", false, false, line_type, thickness, color_index);
             }
         }
     }

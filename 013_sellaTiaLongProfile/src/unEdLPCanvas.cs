@@ -4,14 +4,12 @@ using System.Drawing;
 using System.Text;
 using System.Windows.Forms;
 using System.Drawing.Drawing2D;
-using CTU_HDM_unEd4;
-using unEd.Functions;
 
 using System.Linq;
 
 namespace sellaTia.LongProfile
 {
-    internal partial class unEdLPCanvas
+    internal partial class sellaTiaLPCanvas
     {
         #region EventDeclaration
         internal event EventType_Info OnEvent_ShowStatusInfo;
@@ -71,14 +69,14 @@ namespace sellaTia.LongProfile
         private Dictionary<int, cTextStripe> m_DictionaryOfVerticalText;
         #endregion variables
 
-        internal unEdLPCanvas(cSettingsOfLP MySettings)
+        internal sellaTiaLPCanvas(cSettingsOfLP MySettings)
         {
             m_ListOfNodes = null;
             m_LongitudinalSectionDefinition = null;
             m_LongSectionCaption = string.Empty;
             m_width = Screen.PrimaryScreen.Bounds.Width;
             m_height = Screen.PrimaryScreen.Bounds.Height;
-            m_px_in_mm = unEdLPMain.Get_NoPxInMM_X();
+            m_px_in_mm = sellaTiaLPMain.Get_NoPxInMM_X();
             m_Settings = MySettings;
 
             m_ZoomRect.Width = m_Settings.PageSize.Width;
@@ -114,7 +112,7 @@ namespace sellaTia.LongProfile
         /// The finalizer releases the GDI+ bitmap, pens and brush held for the lifetime of the
         /// canvas.
         /// </summary>
-        ~unEdLPCanvas()
+        ~sellaTiaLPCanvas()
         {
             m_Bmp.Dispose();
             m_Bmp = null;
@@ -250,44 +248,44 @@ namespace sellaTia.LongProfile
             List<string> mDXFLayers = new List<string> { "PageEdgesAndMargins", "Grid", "AxisPlaneScale", "Node", "Link", "NodeLabel", "LinkLabel", "NodeTable", "LinkTable", "IndependentText" };
             // The DXF text is built in the order header, entity section start, entities, entity
             // section end, finish, and is written to the file only once it is complete.
-            unEdLPDXF.CreateDXFRecord(ref m_FileContent, m_CMax, m_CMin, mDXFLayers);
+            sellaTiaLPDXF.CreateDXFRecord(ref m_FileContent, m_CMax, m_CMin, mDXFLayers);
 
-            unEdLPDXF.StartEntitySection(ref m_FileContent);
+            sellaTiaLPDXF.StartEntitySection(ref m_FileContent);
 
             DXF_Redraw(ref m_FileContent);
 
-            unEdLPDXF.EndEntitySection(ref m_FileContent);
+            sellaTiaLPDXF.EndEntitySection(ref m_FileContent);
 
-            unEdLPDXF.FinishDXFRecord(ref m_FileContent);
-            unEdLPDXF.SaveDataIntoFile(m_FileContent, file_name);
+            sellaTiaLPDXF.FinishDXFRecord(ref m_FileContent);
+            sellaTiaLPDXF.SaveDataIntoFile(m_FileContent, file_name);
         }
 
         internal void DataCheckSettings()
         {
             if (m_LongitudinalSectionDefinition != null && m_LongitudinalSectionDefinition.Count > 0)
             {
-                if (unEdLPMain.FormatType == enumFormatType.SewerGravity ||
-                    unEdLPMain.FormatType == enumFormatType.SewerDelivery)
+                if (sellaTiaLPMain.FormatType == enumFormatType.SewerGravity ||
+                    sellaTiaLPMain.FormatType == enumFormatType.SewerDelivery)
                 {
                     // The check definitions for the current format are built only once, while
                     // FceLinkBool is still null, and are reused afterwards.
-                    if (unEdLPMain.FceLinkBool == null)
+                    if (sellaTiaLPMain.FceLinkBool == null)
                     {
-                        unEdLPMain.DataCheckDefinition_Sewer();
+                        sellaTiaLPMain.DataCheckDefinition_Sewer();
                     }
                 }
-                else if (unEdLPMain.FormatType == enumFormatType.WaterSupply)
+                else if (sellaTiaLPMain.FormatType == enumFormatType.WaterSupply)
                 {
-                    if (unEdLPMain.FceLinkBool == null)
+                    if (sellaTiaLPMain.FceLinkBool == null)
                     {
-                        unEdLPMain.DataCheckDefinition_Water();
+                        sellaTiaLPMain.DataCheckDefinition_Water();
                     }
                 }
-                else if (unEdLPMain.FormatType == enumFormatType.River)
+                else if (sellaTiaLPMain.FormatType == enumFormatType.River)
                 {
-                    if (unEdLPMain.FceLinkBool == null)
+                    if (sellaTiaLPMain.FceLinkBool == null)
                     {
-                        unEdLPMain.DataCheckDefinition_River();
+                        sellaTiaLPMain.DataCheckDefinition_River();
                     }
                 }
                 unEdLPDataCheck DataCheckDialog = new unEdLPDataCheck();
@@ -303,16 +301,16 @@ namespace sellaTia.LongProfile
                 m_DataCheckNodes.Clear();
                 m_DataCheckLinks.Clear();
 
-                if (unEdLPMain.FormatType == enumFormatType.SewerGravity ||
-                    unEdLPMain.FormatType == enumFormatType.SewerDelivery)
+                if (sellaTiaLPMain.FormatType == enumFormatType.SewerGravity ||
+                    sellaTiaLPMain.FormatType == enumFormatType.SewerDelivery)
                 {
                     SewerDataCheck();
                 }
-                else if (unEdLPMain.FormatType == enumFormatType.WaterSupply)
+                else if (sellaTiaLPMain.FormatType == enumFormatType.WaterSupply)
                 {
                     WaterSupplyDataCheck();
                 }
-                else if(unEdLPMain.FormatType == enumFormatType.River)
+                else if(sellaTiaLPMain.FormatType == enumFormatType.River)
                 {
                     RiverDataCheck();
                 }
@@ -803,7 +801,7 @@ namespace sellaTia.LongProfile
             if (m_ListOfNodes != null && m_ListOfNodes.Count > 0)
             {
                 Graphics g = Graphics.FromImage(m_Bmp);
-                m_px_in_mm = unEdLPMain.Get_NoPxInMM_X(g);
+                m_px_in_mm = sellaTiaLPMain.Get_NoPxInMM_X(g);
                 RecalculateScaleRate((int)m_width, (int)m_height);
                 RecalculateGridSpecification();
                 RecalculateListOfStationingReferencePlanePoints();

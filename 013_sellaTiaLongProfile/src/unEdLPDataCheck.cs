@@ -150,15 +150,15 @@ namespace sellaTia.LongProfile
         /// </summary>
         private void AddCheckBoxesForLinkDataCheck()
         {
-            if (unEdLPMain.FceLinkBool != null)
+            if (sellaTiaLPMain.FceLinkBool != null)
             {
                 System.Drawing.Point checkBoxLoc = new System.Drawing.Point(6, 19);
-                foreach (KeyValuePair<string, bool> cb in unEdLPMain.FceLinkBool)
+                foreach (KeyValuePair<string, bool> cb in sellaTiaLPMain.FceLinkBool)
                 {
                     var checkBox = new CheckBox();
                     checkBox.Name = cb.Key;
                     checkBox.Checked = cb.Value;
-                    checkBox.Text = unEdLPMain.FceLinkString[cb.Key];
+                    checkBox.Text = sellaTiaLPMain.FceLinkString[cb.Key];
                     gbLinks.Controls.Add(checkBox);
                     checkBox.AutoSize = true;
                     checkBox.Visible = true;
@@ -172,15 +172,15 @@ namespace sellaTia.LongProfile
         }
         private void AddCheckBoxesForNodeDataCheck()
         {
-            if (unEdLPMain.FceNodeBool != null)
+            if (sellaTiaLPMain.FceNodeBool != null)
             {
                 System.Drawing.Point checkBoxLoc = new System.Drawing.Point(6, 19);
-                foreach (KeyValuePair<string, bool> cb in unEdLPMain.FceNodeBool)
+                foreach (KeyValuePair<string, bool> cb in sellaTiaLPMain.FceNodeBool)
                 {
                     var checkBox = new CheckBox();
                     checkBox.Name = cb.Key;
                     checkBox.Checked = cb.Value;
-                    checkBox.Text = unEdLPMain.FceNodeString[cb.Key];
+                    checkBox.Text = sellaTiaLPMain.FceNodeString[cb.Key];
                     gbNodes.Controls.Add(checkBox);
                     checkBox.AutoSize = true;
                     checkBox.Visible = true;
@@ -197,21 +197,21 @@ namespace sellaTia.LongProfile
         /// </summary>
         private void GetResultsFromCheckBoxesForLinkDataCheck()
         {
-            if (unEdLPMain.FceLinkBool != null)
+            if (sellaTiaLPMain.FceLinkBool != null)
             {
-                foreach (var cb in unEdLPMain.FceLinkString)
+                foreach (var cb in sellaTiaLPMain.FceLinkString)
                 {
-                    unEdLPMain.FceLinkBool[cb.Key] = ((CheckBox)gbLinks.Controls[cb.Key]).Checked;
+                    sellaTiaLPMain.FceLinkBool[cb.Key] = ((CheckBox)gbLinks.Controls[cb.Key]).Checked;
                 }
             }
         }
         private void GetResultsFromCheckBoxesForNodeDataCheck()
         {
-            if (unEdLPMain.FceNodeBool != null)
+            if (sellaTiaLPMain.FceNodeBool != null)
             {
-                foreach (var cb in unEdLPMain.FceNodeString)
+                foreach (var cb in sellaTiaLPMain.FceNodeString)
                 {
-                    unEdLPMain.FceNodeBool[cb.Key] = ((CheckBox)gbNodes.Controls[cb.Key]).Checked;
+                    sellaTiaLPMain.FceNodeBool[cb.Key] = ((CheckBox)gbNodes.Controls[cb.Key]).Checked;
                 }
             }
         }

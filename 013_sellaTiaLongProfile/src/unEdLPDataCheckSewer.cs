@@ -204,15 +204,15 @@ namespace sellaTia.LongProfile
             // "slope", "in_depth", "out_depth", "in_out_depth" and "in_out_diameter". A missing
             // key throws KeyNotFoundException. The texts from FceNodeString replace the designer
             // texts.
-            cbLinkSlope.Checked = unEdLPMain.FceLinkBool["slope"];
-            cbNodeInDepth.Checked = unEdLPMain.FceNodeBool["in_depth"];
-            cbNodeInDepth.Text = unEdLPMain.FceNodeString["in_depth"];
-            cbNodeOutDepth.Checked = unEdLPMain.FceNodeBool["out_depth"];
-            cbNodeOutDepth.Text = unEdLPMain.FceNodeString["out_depth"];
-            cbNodeInOutDepth.Checked = unEdLPMain.FceNodeBool["in_out_depth"];
-            cbNodeInOutDepth.Text = unEdLPMain.FceNodeString["in_out_depth"];
-            cbNodeInOutDiameter.Checked = unEdLPMain.FceNodeBool["in_out_diameter"];
-            cbNodeInOutDiameter.Text = unEdLPMain.FceNodeString["in_out_diameter"];
+            cbLinkSlope.Checked = sellaTiaLPMain.FceLinkBool["slope"];
+            cbNodeInDepth.Checked = sellaTiaLPMain.FceNodeBool["in_depth"];
+            cbNodeInDepth.Text = sellaTiaLPMain.FceNodeString["in_depth"];
+            cbNodeOutDepth.Checked = sellaTiaLPMain.FceNodeBool["out_depth"];
+            cbNodeOutDepth.Text = sellaTiaLPMain.FceNodeString["out_depth"];
+            cbNodeInOutDepth.Checked = sellaTiaLPMain.FceNodeBool["in_out_depth"];
+            cbNodeInOutDepth.Text = sellaTiaLPMain.FceNodeString["in_out_depth"];
+            cbNodeInOutDiameter.Checked = sellaTiaLPMain.FceNodeBool["in_out_diameter"];
+            cbNodeInOutDiameter.Text = sellaTiaLPMain.FceNodeString["in_out_diameter"];
         }
         /// <summary>
         /// Only the five designer check boxes are copied back; generated check boxes are not read
@@ -220,11 +220,11 @@ namespace sellaTia.LongProfile
         /// </summary>
         private void cmdApply_Click(object sender, EventArgs e)
         {
-            unEdLPMain.FceLinkBool["slope"] = cbLinkSlope.Checked;
-            unEdLPMain.FceNodeBool["in_depth"] = cbNodeInDepth.Checked;
-            unEdLPMain.FceNodeBool["out_depth"] = cbNodeOutDepth.Checked;
-            unEdLPMain.FceNodeBool["in_out_depth"] = cbNodeInOutDepth.Checked;
-            unEdLPMain.FceNodeBool["in_out_diameter"] = cbNodeInOutDiameter.Checked;
+            sellaTiaLPMain.FceLinkBool["slope"] = cbLinkSlope.Checked;
+            sellaTiaLPMain.FceNodeBool["in_depth"] = cbNodeInDepth.Checked;
+            sellaTiaLPMain.FceNodeBool["out_depth"] = cbNodeOutDepth.Checked;
+            sellaTiaLPMain.FceNodeBool["in_out_depth"] = cbNodeInOutDepth.Checked;
+            sellaTiaLPMain.FceNodeBool["in_out_diameter"] = cbNodeInOutDiameter.Checked;
             DialogResult = DialogResult.OK;
             Close();
         }
@@ -238,16 +238,16 @@ namespace sellaTia.LongProfile
         {
             // Check box names come from the map keys, and every key must also exist in
             // FceLinkString. If the map is null, the group keeps its designer height of 40.
-            if (unEdLPMain.FceLinkBool != null)
+            if (sellaTiaLPMain.FceLinkBool != null)
             {
                 System.Drawing.Point checkBoxLoc = new System.Drawing.Point(6, 19);
-                foreach (KeyValuePair<string, bool> cb in unEdLPMain.FceLinkBool)
+                foreach (KeyValuePair<string, bool> cb in sellaTiaLPMain.FceLinkBool)
                 {
                     var checkBox = new CheckBox();
                     checkBox.AutoSize = true;
                     checkBox.Name = cb.Key;
                     checkBox.Checked = cb.Value;
-                    checkBox.Text = unEdLPMain.FceLinkString[cb.Key];
+                    checkBox.Text = sellaTiaLPMain.FceLinkString[cb.Key];
                     gbLinks.Controls.Add(checkBox);
                     checkBox.Location = checkBoxLoc;
                     checkBoxLoc.Y += checkBox.Height;
@@ -259,16 +259,16 @@ namespace sellaTia.LongProfile
         }
         private void AddCheckBoxesForNodeDataCheck()
         {
-            if (unEdLPMain.FceNodeBool != null)
+            if (sellaTiaLPMain.FceNodeBool != null)
             {
                 System.Drawing.Point checkBoxLoc = new System.Drawing.Point(6, 19);
-                foreach (KeyValuePair<string, bool> cb in unEdLPMain.FceNodeBool)
+                foreach (KeyValuePair<string, bool> cb in sellaTiaLPMain.FceNodeBool)
                 {
                     var checkBox = new CheckBox();
                     checkBox.AutoSize = true;
                     checkBox.Name = cb.Key;
                     checkBox.Checked = cb.Value;
-                    checkBox.Text = unEdLPMain.FceNodeString[cb.Key];
+                    checkBox.Text = sellaTiaLPMain.FceNodeString[cb.Key];
                     gbNodes.Controls.Add(checkBox);
                     checkBox.Location = checkBoxLoc;
                     checkBoxLoc.Y += checkBox.Height;

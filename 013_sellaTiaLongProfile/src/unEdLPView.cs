@@ -12,8 +12,8 @@ namespace sellaTia.LongProfile
         /// <summary>
         /// May be null; every handler then drops the event and draws nothing.
         /// </summary>
-        private unEdLPCanvas m_Canvas;
-        internal unEdLPCanvas MyCanvas 
+        private sellaTiaLPCanvas m_Canvas;
+        internal sellaTiaLPCanvas MyCanvas 
         { 
             get
             {

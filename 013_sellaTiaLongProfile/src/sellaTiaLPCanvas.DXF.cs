@@ -123,7 +123,7 @@ namespace sellaTia.LongProfile
             // The first datum point gives the height printed at the start of the line; the list
             // must not be empty.
             string s_real_height = String.Format(m_Settings.ReferencePlaneFormat, m_ListOfStationingReferencePlanePoints[0].Y);
-            if (m_Settings.ReferencePlaneStyle == eReferencePlaneStyle.Line)
+            if (m_Settings.ReferencePlaneStyle == eReferencePlaneStyle.Text)
             {
                 sellaTiaLPDXF.GetEntity_TEXT(ref dxf_sb, p1, "AxisPlaneScale", s_real_height, m_Settings.ReferencePlaneFont.Size,
                     0, sf.Alignment, sf.LineAlignment, false, lt, sc, f_ac);

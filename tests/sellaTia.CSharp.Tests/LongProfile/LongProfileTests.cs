@@ -1,0 +1,84 @@
+using System.Collections.Generic;
+using System.Drawing;
+using System.Globalization;
+using System.IO;
+using System.Linq;
+using System.Threading;
+using sellaTia.LongProfile;
+using Xunit;
+
+namespace sellaTia.CSharp.Tests.LongProfile
+{
+    /// <summary>
+    /// A sewer path as 009 hands it in: manholes S1 -> S2 -> S3 (flow towards S3), link L1 straight
+    /// (50 m), link L2 along a route with one bend (30 m + 40 m). Stationing starts at S3.
+    /// </summary>
+    public class LongProfileTests
+    {
+        private static sellaTiaLongProfile NewProfile(float l2_end_depth)
+        {
+            Thread.CurrentThread.CurrentCulture = CultureInfo.InvariantCulture;
+            string dir = Path.GetDirectoryName(typeof(sellaTiaLongProfile).Assembly.Location);
+            sellaTiaLongProfile lp = new sellaTiaLongProfile(Path.Combine(dir, "sellaTiaLongProfileSewer.xml"));
+            lp.NodeAdd("S1", 0, 0, 250.0f, 2.0f, 1.0f, 0);
+            lp.NodeAdd("S2", 30, 40, 249.5f, 2.2f, 1.0f, 0);
+            lp.NodeAdd("S3", 60, 80, 249.0f, 2.3f, 1.0f, 0);
+            lp.LinkAdd("L1", "S1", "S2", 2.0f, 2.2f, 0.3f, 0.3f, 0);
+            lp.LinkAdd("L2", "S2", "S3", 2.2f, l2_end_depth, 0.3f, 0.3f, 0);
+            lp.LinkRouteUpdate("L2", new List<cPoint3D> { new cPoint3D(30, 40, 247.3f), new cPoint3D(60, 40, 247.0f), new cPoint3D(60, 80, 249.0f - l2_end_depth) });
+            lp.AddSectionLink("L1");
+            lp.AddSectionLink("L2");
+            lp.SetStartStationing(100.0f);
+            lp.RedrawCanvas(new Rectangle(0, 0, 1000, 700));
+            return lp;
+        }
+
+        private static string[] DxfOf(sellaTiaLongProfile lp)
+        {
+            string file = Path.GetTempFileName();
+            lp.DXFToFile(file);
+            return File.ReadAllLines(file).Select(l => l.Trim()).ToArray();
+        }
+
+        [Fact]
+        public void Stationing_RunsUpstreamFromStartAlongRoutes_AndTablesShowTheLevels()
+        {
+            sellaTiaLongProfile lp = NewProfile(2.3f);
+
+            Assert.Equal(100.0f, (float)lp.GetNodeAttribute("S3", "Stationing"), 3);
+            Assert.Equal(170.0f, (float)lp.GetNodeAttribute("S2", "Stationing"), 3);
+            Assert.Equal(220.0f, (float)lp.GetNodeAttribute("S1", "Stationing"), 3);
+            string[] dxf = DxfOf(lp);
+            Assert.Contains("250.00", dxf);
+            Assert.Contains("249.50", dxf);
+            Assert.Contains("249.00", dxf);
+        }
+
+        [Fact]
+        public void DataCheck_ReportsTheLinkWhoseBottomRisesAgainstTheFlow()
+        {
+            // L2 leaves S2 at 247.30 and reaches S3 at 247.50.
+            sellaTiaLongProfile lp = NewProfile(1.5f);
+            string report = Path.Combine(Path.GetTempPath(), "sellaTiaLongProfileDataCheck.txt");
+            File.Delete(report);
+
+            lp.DataCheckAndReport();
+
+            string[] lines = File.ReadAllLines(report);
+            Assert.Contains(lines, l => l.StartsWith("L2: Warning: slope"));
+            Assert.DoesNotContain(lines, l => l.StartsWith("L1:"));
+        }
+
+        [Fact]
+        public void DXF_HoldsTheTopAndBottomLineOfEachLink()
+        {
+            string[] dxf = DxfOf(NewProfile(2.3f));
+
+            Assert.Contains("ENTITIES", dxf);
+            // A LINE entity: "LINE", then group 8 with its layer.
+            int lines_of_links = Enumerable.Range(0, dxf.Length - 2).Count(i => dxf[i] == "LINE" && dxf[i + 2] == "Link");
+            Assert.Equal(6, lines_of_links);
+            Assert.Equal("EOF", dxf[dxf.Length - 1]);
+        }
+    }
+}
