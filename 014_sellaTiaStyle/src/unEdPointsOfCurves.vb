@@ -1,7 +1,7 @@
 Imports System.Drawing
 Imports sellaTia.TypeLib
 
-Module unEdPointsOfCurves
+Public Module unEdPointsOfCurves
     Public Sub GetPointsOf_SPLINE(ByRef tmpPB() As Point, ByRef OutXY() As Point)
         Dim P(-1) As Single, u(-1) As Single
         SetParametersOfCubicSpline(P, u, tmpPB)
@@ -159,18 +159,18 @@ Module unEdPointsOfCurves
     Poles = MxMultiplyCV(MxInv, MatrixPoles)
 
     nP -= 1
-    ReDim GetPointsOf_POLYNOMIAL_TREND(nP)
+    Dim Trend(nP) As unEdPoint
     For i = 0 To nP
-        GetPointsOf_POLYNOMIAL_TREND(i).X = Data(i).X
-        GetPointsOf_POLYNOMIAL_TREND(i).Y = Poles(0, 0)
+        Trend(i) = New unEdPoint(Data(i).X, Poles(0, 0), 0)
     Next
     For i = 0 To nP
         For j = 1 To Degree - 1
             ' Poles(j, 0) is the coefficient of x^j. The trend is evaluated at each input X, in
             ' input order.
-            GetPointsOf_POLYNOMIAL_TREND(i).Y += Poles(j, 0) * GetPointsOf_POLYNOMIAL_TREND(i).X ^ j
+            Trend(i).Y += Poles(j, 0) * Trend(i).X ^ j
         Next
     Next
+    Return Trend
   End Function
 
   Private Function MxMultiplyCV(ByRef Matrix1(,) As Double, ByRef ColumnVector(,) As Double) As Double(,)

@@ -28,7 +28,7 @@ Module unEdStyleMain
         Try
             ' The service is created only once. Later calls keep the existing instance.
             If IsNothing(unEdService) Then
-                Dim unEdAsm As System.Reflection.Assembly = Assembly.Load("unEd")
+                Dim unEdAsm As System.Reflection.Assembly = Assembly.Load("sellaTia")
                 If unEdAsm IsNot Nothing Then
                     Dim types As Type() = unEdAsm.GetTypes
                     For Each t As Type In types
@@ -520,7 +520,7 @@ Module unEdStyleMain
         Try
             If root IsNot Nothing Then
                 If root.Attributes.count > 0 Then
-                    xml_attribute = root.Attributes.Item(strAttributeName)
+                    xml_attribute = root.Attributes(strAttributeName)
                     If xml_attribute IsNot Nothing Then
                         Return  xml_attribute.Value
                     End if

@@ -1,0 +1,100 @@
+Imports System.IO
+Imports System.Reflection
+Imports sellaTia.Style
+Imports sellaTia.TypeLib
+
+Namespace Style
+
+    ''' <summary>
+    ''' The style library as the main program holds it: New Style.Style loads unEdStyle.xml from the
+    ''' application data folder that the host service names (unEdMain), and the style dialog draws its
+    ''' marks and lines onto a Graphics (unEdFrmStyle).
+    ''' </summary>
+    Public Class StyleLibraryTests
+
+        ''' <summary> Stands for the main program's unEdServis, which the library binds late. </summary>
+        Public Class HostService
+            Public AppData As String = Path.Combine(Path.GetTempPath(), Path.GetRandomFileName())
+            Public Errors As New List(Of String)
+            Public Function GetDirectoryName_SpecialFolderApplicationData() As String
+                Return AppData
+            End Function
+            Public Function GetLanguageCorrectTextOfItem(item As String) As String
+                Return item
+            End Function
+            Public Sub ReportError(part As String, procedure As String, ex As Exception, info As String)
+                Errors.Add(procedure & ": " & ex.Message)
+            End Sub
+        End Class
+
+        ' A blue disc with a red rim, radius 500 units; a red line 3 wide carrying the disc half way.
+        Private Const StyleXml As String =
+            "<uned_style><MARKS><mark name=""disc""><definition><circle radius=""500"">" &
+            "<pen dash_style=""0"" width=""1""><color a=""255"" r=""255"" g=""0"" b=""0""/></pen>" &
+            "<brush type=""1""><back_color a=""255"" r=""0"" g=""0"" b=""255""/></brush>" &
+            "</circle></definition></mark></MARKS>" &
+            "<LINES><line name=""red""><pen dash_style=""0"" width=""3""><color a=""255"" r=""255"" g=""0"" b=""0""/></pen>" &
+            "<with_mark name=""disc""/></line></LINES></uned_style>"
+
+        ' 0.4 pixels in a mm: a mark unit is 0.04 px, so the disc's radius is 20 px.
+        Private Const NoPixelsInMM As Double = 0.4
+
+        Private ReadOnly host As New HostService
+        Private ReadOnly library As sellaTia.Style.Style
+        Private ReadOnly bmp As New Bitmap(100, 100)
+        Private ReadOnly g As Graphics = Graphics.FromImage(bmp)
+
+        Public Sub New()
+            Directory.CreateDirectory(host.AppData)
+            File.WriteAllText(Path.Combine(host.AppData, "unEdStyle.xml"), StyleXml)
+            GetType(sellaTia.Style.Style).Assembly.GetType("sellaTia.Style.unEdStyleMain").GetField("unEdService", BindingFlags.NonPublic Or BindingFlags.Static).SetValue(Nothing, host)
+            library = New sellaTia.Style.Style
+            g.Clear(Color.White)
+        End Sub
+
+        Private Function PixelAt(x As Integer, y As Integer) As Integer
+            g.Flush()
+            Return bmp.GetPixel(x, y).ToArgb
+        End Function
+
+        <Fact>
+        Public Sub Mark_LoadsFromStyleFile_AndDrawsItsCircle()
+            Assert.True(library.StyleMarks.ContainsKey("disc"))
+            library.DrawUnEdStyleMarkOnDC(g, "disc", 50, 50, 0, 1.0, 1000, NoPixelsInMM, 0, 0, Nothing, False)
+            Assert.Equal(Color.Blue.ToArgb, PixelAt(50, 50))
+            Assert.Equal(Color.Red.ToArgb, PixelAt(30, 50))
+            Assert.Equal(Color.White.ToArgb, PixelAt(25, 50))
+            Assert.Empty(host.Errors)
+        End Sub
+
+        <Fact>
+        Public Sub Line_LoadsFromStyleFile_AndDrawsWithItsMarkHalfWay()
+            Dim line As Point() = {New Point(0, 50), New Point(100, 50)}
+            library.DrawUnEdStyleLineOnDC(g, "red", line, 1.0, 1000, NoPixelsInMM, New clsGraphicObjectEdgeStyle, enumGraphicObjectType.UsekObjekt)
+            Assert.Equal(Color.Red.ToArgb, PixelAt(10, 51))
+            Assert.Equal(Color.Blue.ToArgb, PixelAt(50, 40))
+            Assert.Equal(Color.White.ToArgb, PixelAt(10, 55))
+            Assert.Empty(host.Errors)
+        End Sub
+
+        <Fact>
+        Public Sub UnknownStyleName_DrawsNothing()
+            library.DrawUnEdStyleMarkOnDC(g, "no such mark", 50, 50, 0, 1.0, 1000, NoPixelsInMM)
+            library.DrawUnEdStyleLineOnDC(g, "no such line", {New Point(0, 50), New Point(100, 50)}, 1.0, 1000, NoPixelsInMM, New clsGraphicObjectEdgeStyle, enumGraphicObjectType.UsekObjekt)
+            Assert.Equal(Color.White.ToArgb, PixelAt(50, 50))
+            Assert.Empty(host.Errors)
+        End Sub
+
+        <Fact>
+        Public Sub Pen_SavedAndLoadedBack_KeepsWidthColourAndDashes()
+            Dim pen As New clsPen(Drawing2D.DashStyle.Solid, 3, Color.Red)
+            pen.DashStyle = Drawing2D.DashStyle.Custom
+            pen.DashPattern = New List(Of Single) From {4, 2}
+            Dim loaded As clsPen = library.LoadElementPEN(library.SaveElementPEN(New Xml.XmlDocument, pen))
+            Assert.Equal(3.0F, loaded.Width)
+            Assert.Equal(Color.Red.ToArgb, loaded.Color.GetColor.ToArgb)
+            Assert.Equal(New Single() {4, 2}, loaded.DashPattern.ToArray)
+            Assert.Empty(host.Errors)
+        End Sub
+    End Class
+End Namespace
