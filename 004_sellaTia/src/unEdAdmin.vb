@@ -5,9 +5,9 @@ Module unEdAdmin
     ''' table, then the ID of a deleted feature in it. Cancelling or choosing nothing at either step
     ''' changes nothing. Any exception is logged, not rethrown.
     ''' </summary>
-    Friend Sub UndeleteFeatures(ByVal frmMain As unEdForms.unEdMDIForm)
+    Friend Sub UndeleteFeatures(ByVal frmMain As unEdMDIForm)
         Try
-            Dim frmList As New unEdForms.unEdFrmList
+            Dim frmList As New unEdFrmList
             frmList.Text = "Vyberte tabulku"
             If (MessageBox.Show("Zobrazit jen systémové tabulky?", "Typ tabulek",
                                 MessageBoxButtons.YesNo, MessageBoxIcon.Question) = DialogResult.Yes) Then
@@ -42,7 +42,7 @@ Module unEdAdmin
     ''' Builds one text block in five sections and shows it in a message box. An exception from any
     ''' query stops the build, so the error is logged and no box appears.
     ''' </summary>
-    Friend Sub ComputerInfo(ByVal frmMain As unEdForms.unEdMDIForm)
+    Friend Sub ComputerInfo(ByVal frmMain As unEdMDIForm)
         Try
             Dim objSB As New Text.StringBuilder
 
@@ -87,13 +87,13 @@ Module unEdAdmin
     ''' field, an existing file and at least one feature are chosen. There is no outer Try, so
     ''' exceptions outside the per-statement execute reach the caller.
     ''' </summary>
-    Friend Sub RenameStructuresInTargetProject(ByVal frmMain As unEdForms.unEdMDIForm)
+    Friend Sub RenameStructuresInTargetProject(ByVal frmMain As unEdMDIForm)
         '---------------------------------------------------------------------------------------------------
         ' Procedure   : RenameStructuresInTargetProject
         ' DateTime    : 06.12.2023 11:19
         ' Source      : unEdAdmin
         '---------------------------------------------------------------------------------------------------
-        Dim frmList As New unEdForms.unEdFrmList
+        Dim frmList As New unEdFrmList
         frmList.Text = "Vyberte cílový typ projektu"
         Dim lst As New List(Of String)
         lst.Add("Vybrané šachty → MikeUrban")
@@ -240,7 +240,7 @@ Module unEdAdmin
     ''' <summary>
     ''' DoEvents lets the bar and the wait cursor paint before the long loop blocks the UI thread.
     ''' </summary>
-    Private Sub StartProgress(ByVal frmMain As unEdForms.unEdMDIForm)
+    Private Sub StartProgress(ByVal frmMain As unEdMDIForm)
         frmMain.progress.Visible = True
         frmMain.progress.Value = frmMain.progress.Minimum
         frmMain.StatusStrip.Refresh()
@@ -251,7 +251,7 @@ Module unEdAdmin
     ''' The value is clamped to the bar's range, so 120 becomes Maximum. DoEvents runs only at
     ''' multiples of 10: 15 / 10 = 1.5 rounds to 2, and 2 * 10 = 20 differs from 15.
     ''' </summary>
-    Private Sub ProgressValue(ByVal frmMain As unEdForms.unEdMDIForm, ByVal pValue As Integer)
+    Private Sub ProgressValue(ByVal frmMain As unEdMDIForm, ByVal pValue As Integer)
         If (pValue < frmMain.progress.Minimum) Then pValue = frmMain.progress.Minimum
         If (pValue > frmMain.progress.Maximum) Then pValue = frmMain.progress.Maximum
         frmMain.progress.Value = pValue
@@ -265,7 +265,7 @@ Module unEdAdmin
     ''' <summary>
     ''' Hides and resets the bar so the next StartProgress begins from Minimum.
     ''' </summary>
-    Private Sub EndProgress(ByVal frmMain As unEdForms.unEdMDIForm)
+    Private Sub EndProgress(ByVal frmMain As unEdMDIForm)
         frmMain.progress.Visible = False
         frmMain.progress.Value = frmMain.progress.Minimum
         frmMain.Cursor = System.Windows.Forms.Cursors.Default

@@ -53,7 +53,7 @@ Partial Friend Class unEdCanvas
             End If
 
             If objRasters.Count > 0 AndAlso _mListOfTableNames.Count > 0 Then
-                For Each tableName In _mListOfTableNames
+                For Each tableName As structCanvasTable In _mListOfTableNames
                     If tableName.Show Then
                         If objRasters.ContainsKey(tableName.Name) Then
                             Dim clr As Color = Color.Black
@@ -75,7 +75,7 @@ Partial Friend Class unEdCanvas
             End If
 
             If objTables.Count > 0 AndAlso _mListOfTableNames.Count > 0 Then
-                For Each tableName In _mListOfTableNames
+                For Each tableName As structCanvasTable In _mListOfTableNames
                     If tableName.Show Then
                         ' A theme map is used only if both its name and its src_table match; the
                         ' first match wins. -1, or DrawAsDefault, draws the table with its own
@@ -116,7 +116,7 @@ Partial Friend Class unEdCanvas
                 Dim txtPt As New unEdPoint
                 Dim arrVts As New List(Of unEdPoint)
                 arrVts.Add(txtPt)
-                For Each tableName In _mListOfTableNames
+                For Each tableName As structCanvasTable In _mListOfTableNames
                     If tableName.Show Then
                         If objGrids.ContainsKey(tableName.Name) Then
                             Dim cnt As Integer = objGrids(tableName.Name).grid.Count
@@ -185,7 +185,7 @@ Partial Friend Class unEdCanvas
                                 ' is kept. The colour is always the highlight pen colour.
                                 If Not textObjectStyle.Font Is Nothing Then
                                     textObjectStyle.Font.Copy(DirectCast(objTables(_mJustEditedTable).Features(_mJustEditedIndex).Style, IGraphicObjectTextStyle).Font)
-                                    For Each tableName In _mListOfTableNames
+                                    For Each tableName As structCanvasTable In _mListOfTableNames
                                         If String.Equals(tableName.Name, _mJustEditedTable) AndAlso Not tableName.DrawAsDefault Then
                                             textObjectStyle.Font.Copy(DirectCast(objTables(_mJustEditedTable).DefaultStyle, IGraphicObjectTextStyle).Font)
                                             textObjectStyle.Font.Orientation = DirectCast(objTables(_mJustEditedTable).Features(_mJustEditedIndex).Style, IGraphicObjectTextStyle).Font.Orientation
@@ -266,7 +266,7 @@ Partial Friend Class unEdCanvas
             ' table has one FeatureType and matches only one pass, so the array sized to the table
             ' count above never overflows.
             Do
-                For Each tableName In _mListOfTableNames
+                For Each tableName As structCanvasTable In _mListOfTableNames
                     If tableName.Show AndAlso objTables.ContainsKey(tableName.Name) Then
                         Dim bCont As Boolean = True
                         If mouse_Snap Then bCont = tableName.SnapMouse
@@ -432,10 +432,11 @@ Partial Friend Class unEdCanvas
                     picPic.Cursor = New Cursor(objICONmemStream)
 
             End Select
-            ' These two resets happen on every mode change, including the modes that keep edited
+            ' These resets happen on every mode change, including the modes that keep edited
             ' objects.
             _mHlpZoom.Width = -100
             _mSnapTableName = ""
+            _mHelpPolygon.Clear()
 
             ' Switching to any other tool drops the edited table, its objects and both selections,
             ' so nothing from the previous tool is redrawn as selected.
@@ -571,5 +572,262 @@ Partial Friend Class unEdCanvas
             GlobalWriteError("unEdCanvas:GetEditedObjectIndex", ex, "", "unEd")
         End Try
     End Function
+
+    ''' <summary>
+    ''' The vertexes being entered and the objects in edit, as a green line with a red outline; with
+    ''' bDrawVertexes their vertexes too. A chosen vertex gets a red square.
+    ''' </summary>
+    Private Sub DrawHelpPolygon(ByVal hDc As Graphics, ByVal bDrawVertexes As Boolean)
+        Try
+            Dim lists As New List(Of List(Of unEdPoint))
+            lists.Add(_mHelpPolygon)
+            For Each eo As structEditedObject In _mListOfEditedObjects
+                lists.Add(eo.GraphicObject.Vertexes)
+            Next
+            For Each v As List(Of unEdPoint) In lists
+                Dim pts() As Point = v.Select(Function(q) UnitsToPixels(q)).ToArray()
+                If pts.Length > 1 Then
+                    hDc.DrawLines(_mEditOuterPen, pts)
+                    hDc.DrawLines(_mEditInnerPen, pts)
+                End If
+                If bDrawVertexes Then
+                    For Each p As Point In pts
+                        hDc.FillRectangle(_mEditBrush, p.X - 3, p.Y - 3, 6, 6)
+                    Next
+                End If
+            Next
+            For Each eo As structEditedObject In _mListOfEditedObjects
+                If eo.EditedVertex > -1 Then
+                    Dim p As Point = UnitsToPixels(eo.GraphicObject.Vertex(eo.EditedVertex))
+                    hDc.DrawRectangle(_mEditSimplePen, p.X - 5, p.Y - 5, 10, 10)
+                End If
+            Next
+        Catch ex As Exception
+            GlobalWriteError("unEdCanvas:DrawHelpPolygon", ex, "", "unEd")
+        End Try
+    End Sub
+
+    ''' <summary>
+    ''' Draws a first or second selected feature in its own style with the selection pen and brush.
+    ''' </summary>
+    Private Sub DrawSelectedFirstSecondFeatures(ByVal hDc As Graphics, ByVal table_name As String, ByVal index As Integer)
+        Try
+            Dim f As IFeature = objTables(table_name).Features(index)
+            Dim objStyle As IGraphicObjectStyle = CreateNewGraphicObjectStyle(f.GraphicObject.Type)
+            If f.Style IsNot Nothing Then objStyle.Copy(f.Style)
+            If TypeOf objStyle Is IGraphicObjectEdgeStyle Then DirectCast(objStyle, IGraphicObjectEdgeStyle).Pen = SelectedObjectPen
+            If TypeOf objStyle Is IGraphicObjectRegionStyle Then
+                DirectCast(objStyle, IGraphicObjectRegionStyle).Pen = SelectedObjectPen
+                DirectCast(objStyle, IGraphicObjectRegionStyle).Brush = SelectedObjectBrush
+            End If
+            RedrawFeature(hDc, f, _mvarZoomRect, _mvarMarginXY, _mdblScaleRate, _mdblCurrentScale, _mNoPixelsInMM, False, False, objStyle, False)
+        Catch ex As Exception
+            GlobalWriteError("unEdCanvas:DrawSelectedFirstSecondFeatures", ex, "", "unEd")
+        End Try
+    End Sub
+
+    ''' <summary>
+    ''' At the right edge, for each shown table drawn by a thematic map: the map's name over one row
+    ''' per range, its symbol and its description. Rows are 5 mm high.
+    ''' </summary>
+    Private Sub DrawThematicMapLegend(ByVal hDc As Graphics, ByVal px_width As Integer)
+        Try
+            Dim row As Integer = CInt(5 * _mNoPixelsInMM)
+            Dim x As Integer = _mvarMarginXY.X + px_width - 12 * row
+            Dim y As Integer = _mvarMarginXY.Y + row \ 2
+            Using fnt As New Font("Arial", CSng(3 * _mNoPixelsInMM), FontStyle.Regular, GraphicsUnit.Pixel)
+                For Each tableName As structCanvasTable In _mListOfTableNames
+                    If Not tableName.Show OrElse tableName.DrawAsDefault OrElse tableName.ThematicMapName.Length = 0 OrElse Not objTables.ContainsKey(tableName.Name) Then Continue For
+                    For Each tm As structThematicMap In objThematicMaps
+                        If String.Equals(tm.name, tableName.ThematicMapName) AndAlso String.Equals(tm.src_table, tableName.Name) Then
+                            hDc.DrawString(String.Format("{0} ({1})", tm.name, objTables(tableName.Name).Description), fnt, Brushes.Black, x, y)
+                            For i As Integer = 0 To tm.RangeArray.Length - 1
+                                y += row
+                                Select Case objTables(tableName.Name).FeatureType
+                                    Case enumFeatureType.Point
+                                        RedrawFeature_Point(hDc, tm.RangeArray(i).Style, enumGraphicObjectType.POINT, {New Point(x + row \ 2, y + row \ 2)}, _mNoPixelsInMM / 100, 1000, _mNoPixelsInMM, True)
+                                    Case enumFeatureType.Edge
+                                        RedrawFeature_Polyline(hDc, tm.RangeArray(i).Style, enumGraphicObjectType.UsekObjekt, {New Point(x, y + row \ 2), New Point(x + row, y + row \ 2)}, _mNoPixelsInMM / 100, 1000, _mNoPixelsInMM, False, True, False)
+                                    Case enumFeatureType.Region
+                                        RedrawFeature_Polygon(hDc, tm.RangeArray(i).Style, enumGraphicObjectType.BOX, {New Point(x, y + 2), New Point(x + row, y + row - 2)}, _mNoPixelsInMM / 100, 1000, _mNoPixelsInMM, True)
+                                End Select
+                                hDc.DrawString(tm.RangeArray(i).description, fnt, Brushes.Black, x + row + 5, y)
+                            Next
+                            y += 2 * row
+                            Exit For
+                        End If
+                    Next
+                Next
+            End Using
+        Catch ex As Exception
+            GlobalWriteError("unEdCanvas:DrawThematicMapLegend", ex, "", "unEd")
+        End Try
+    End Sub
+
+    ''' <summary>
+    ''' Deselects every feature of the plan's tables, and the first and second selected features.
+    ''' </summary>
+    Friend Sub ClearSelection()
+        Try
+            For Each tableName As structCanvasTable In _mListOfTableNames
+                If objTables.ContainsKey(tableName.Name) Then objTables(tableName.Name).SetSelectedAllFeatures(False)
+            Next
+            _mFirstSelectedTable = String.Empty
+            _mFirstSelectedIndex = -1
+            _mSecondSelectedTable = String.Empty
+            _mSecondSelectedIndex = -1
+            DirectCast(My.Application.OpenForms("unEdMDIForm"), unEdMDIForm).PublicRedrawAll(0, Nothing)
+        Catch ex As Exception
+            GlobalWriteError("unEdCanvas:ClearSelection", ex, "", "unEd")
+        End Try
+    End Sub
+
+    ''' <summary>
+    ''' Writes the geometry of the objects in edit back to their features, updates their connections
+    ''' by the connectivity rules, and highlights the last one.
+    ''' </summary>
+    Friend Sub EditSave()
+        Try
+            If Not objTables.ContainsKey(_mEditedTable) Then Exit Sub
+            For t As Integer = 0 To _mListOfEditedObjects.Count - 1
+                Dim f As IFeature = objTables(_mEditedTable).Features(_mListOfEditedObjects(t).EditedObject)
+                SetValueOfGraphicObjectVertexes(_mListOfEditedObjects(t).GraphicObject.Vertexes, f, True)
+                DirectCast(f, clsFeature).UpdateListOfConnectedFeatures_ByConnectivityRules(False, True)
+                _mJustEditedTable = _mEditedTable
+                _mJustEditedIndex = f.Index
+            Next
+        Catch ex As Exception
+            GlobalWriteError("unEdCanvas:EditSave", ex, "", "unEd")
+        End Try
+    End Sub
+
+    ''' <summary>
+    ''' Inserts a vertex on the segment of an object in edit nearest to the pixel point pt, the
+    ''' closing segment of a region included.
+    ''' </summary>
+    Friend Sub EditInsertPoint(ByVal picPic As PictureBox, ByVal pt As Point)
+        Try
+            If Not objTables.ContainsKey(_mEditedTable) Then Exit Sub
+            Dim p As New unEdPoint
+            RecalculatePixelsToUnits(pt.X, pt.Y, p.X, p.Y, _mvarZoomRect, _mvarMarginXY, _mdblScaleRate)
+            Dim closing As Integer = If(objTables(_mEditedTable).FeatureType = enumFeatureType.Region, 1, 0)
+            Dim go As IGraphicObject = Nothing
+            Dim seg As Integer = -1
+            Dim best As Double = Double.MaxValue
+            Dim cp As New unEdPoint
+            Dim foot As New unEdPoint
+            For Each eo As structEditedObject In _mListOfEditedObjects
+                Dim v As List(Of unEdPoint) = eo.GraphicObject.Vertexes
+                For i As Integer = 0 To v.Count - 2 + closing
+                    Dim d As Double = Math.Abs(PointToLineDistance(v(i), v((i + 1) Mod v.Count), p, cp))
+                    If d < best Then
+                        best = d
+                        go = eo.GraphicObject
+                        seg = i
+                        foot.Copy(cp)
+                    End If
+                Next
+            Next
+            If go Is Nothing Then Exit Sub
+            go.Vertexes.Insert(seg + 1, foot)
+            go.ExtendsRefresh()
+            Redraw(picPic.Width, picPic.Height, 0, Nothing, False)
+            picPic.Refresh()
+        Catch ex As Exception
+            GlobalWriteError("unEdCanvas:EditInsertPoint", ex, "", "unEd")
+        End Try
+    End Sub
+
+    ''' <summary>
+    ''' Removes the vertex of an object in edit nearest to the pixel point pt, unless a line would
+    ''' keep fewer than two vertexes or a region fewer than three.
+    ''' </summary>
+    Friend Sub EditDeletePoint(ByVal picPic As PictureBox, ByVal pt As Point)
+        Try
+            If Not objTables.ContainsKey(_mEditedTable) Then Exit Sub
+            Dim p As New unEdPoint
+            RecalculatePixelsToUnits(pt.X, pt.Y, p.X, p.Y, _mvarZoomRect, _mvarMarginXY, _mdblScaleRate)
+            Dim minimum As Integer = If(objTables(_mEditedTable).FeatureType = enumFeatureType.Region, 3, 2)
+            Dim go As IGraphicObject = Nothing
+            Dim index As Integer = -1
+            Dim best As Double = Double.MaxValue
+            For Each eo As structEditedObject In _mListOfEditedObjects
+                For i As Integer = 0 To eo.GraphicObject.NumberOfVertexes - 1
+                    If PointToPointDistance(eo.GraphicObject.Vertex(i), p) < best Then
+                        best = PointToPointDistance(eo.GraphicObject.Vertex(i), p)
+                        go = eo.GraphicObject
+                        index = i
+                    End If
+                Next
+            Next
+            If go Is Nothing OrElse go.NumberOfVertexes <= minimum Then Exit Sub
+            go.VertexRemove(index)
+            go.ExtendsRefresh()
+            Redraw(picPic.Width, picPic.Height, 0, Nothing, False)
+            picPic.Refresh()
+        Catch ex As Exception
+            GlobalWriteError("unEdCanvas:EditDeletePoint", ex, "", "unEd")
+        End Try
+    End Sub
+
+    ''' <summary>
+    ''' Turns the lines in edit round, their vertexes and their start and end connections.
+    ''' </summary>
+    Friend Sub EditReverse()
+        Try
+            If Not objTables.ContainsKey(_mEditedTable) Then Exit Sub
+            For t As Integer = 0 To _mListOfEditedObjects.Count - 1
+                DirectCast(objTables(_mEditedTable).Features(_mListOfEditedObjects(t).EditedObject), clsFeature).SwapConnections()
+            Next
+        Catch ex As Exception
+            GlobalWriteError("unEdCanvas:EditReverse", ex, "", "unEd")
+        End Try
+    End Sub
+
+    ''' <summary>
+    ''' Asks for the new length of the line in edit, offering its present one.
+    ''' </summary>
+    Friend Sub EditSetLength()
+        Try
+            If _mListOfEditedObjects.Count = 0 OrElse Not objTables.ContainsKey(_mEditedTable) Then Exit Sub
+            If objTables(_mEditedTable).FeatureType <> enumFeatureType.Edge Then Exit Sub
+            Dim f As IFeature = objTables(_mEditedTable).Features(_mListOfEditedObjects(0).EditedObject)
+            Dim new_length As Single
+            If Single.TryParse(InputBox(unEdLanguage.UpdateLanguageOfItem("unEdFrmPlan.ctxMenuEditSetLength.Text"), , _
+                                        Math.Round(LengthOfPolyline(f.GraphicObject), 2).ToString), new_length) AndAlso new_length > 0 Then
+                DirectCast(f, clsFeature).SetLineLength(new_length, True)
+            End If
+        Catch ex As Exception
+            GlobalWriteError("unEdCanvas:EditSetLength", ex, "", "unEd")
+        End Try
+    End Sub
+
+    Friend Function GetJustEditedObject() As IFeature
+        If _mJustEditedIndex > -1 AndAlso objTables.ContainsKey(_mJustEditedTable) AndAlso _mJustEditedIndex < objTables(_mJustEditedTable).Features.Count Then
+            Return objTables(_mJustEditedTable).Features(_mJustEditedIndex)
+        End If
+        Return Nothing
+    End Function
+
+    ''' <summary>
+    ''' IsJustEdited highlights the feature; False removes its highlight, if it is the one shown.
+    ''' </summary>
+    Friend Sub SetJustEditedObject(ByVal picPic As PictureBox, ByVal table_name As String, ByVal object_index As Integer, Optional ByVal IsJustEdited As Boolean = False)
+        Try
+            If IsJustEdited Then
+                _mJustEditedTable = table_name
+                _mJustEditedIndex = object_index
+            ElseIf String.Equals(_mJustEditedTable, table_name) AndAlso _mJustEditedIndex = object_index Then
+                _mJustEditedTable = ""
+                _mJustEditedIndex = -1
+            Else
+                Exit Sub
+            End If
+            Redraw(picPic.Width, picPic.Height, 0, Nothing, False)
+            picPic.Refresh()
+        Catch ex As Exception
+            GlobalWriteError("unEdCanvas:SetJustEditedObject", ex, "", "unEd")
+        End Try
+    End Sub
 
 End Class

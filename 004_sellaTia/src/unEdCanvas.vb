@@ -62,6 +62,10 @@ Partial Friend Class unEdCanvas
     Private _mToFeature As String = ""
     Private _mToFeatureID As String = ""
 
+    'vertexes being entered (new feature, measure, selection polygon, base point of a move)
+    Private _mHelpPolygon As New List(Of unEdPoint)
+    Private _mAddGraphicObjectType As enumGraphicObjectType = enumGraphicObjectType.None
+
     'specialedit (first selected and second selected object)
     Private _mFirstSelectedTable As String = ""
     Private _mFirstSelectedIndex As Integer = -1
@@ -293,8 +297,8 @@ Partial Friend Class unEdCanvas
                         Case enumWorkingMode.InfoMeasure
                             MouseUp_InfoMeasure(picPic, pozice, info_status)
 
-                        Case enumWorkingMode.wmSelect, enumWorkingMode.wmSelect, _
-                             enumWorkingMode.wmSelect, enumWorkingMode.wmSelect
+                        Case enumWorkingMode.wmSelect, enumWorkingMode.wmSelectBetween, _
+                             enumWorkingMode.wmSelectTreeUp, enumWorkingMode.wmSelectTreeDown
                             MouseUp_Select(picPic, pozice)
 
                         Case enumWorkingMode.SelectFeatureByPolygon
@@ -688,6 +692,8 @@ Partial Friend Class unEdCanvas
                 End If
             End If
 
+            If _exist = False Then RaiseEvent RefreshListOfTables(_mListOfTableNames)
+
         Catch ex As Exception
             unEdMain.GlobalWriteError("unEdCanvas:TableAdd", ex, "", "unEd")
         End Try
@@ -709,6 +715,8 @@ Partial Friend Class unEdCanvas
             If _m_list_of_names.Contains(strTableName) = True Then
                 _m_list_of_names.Remove(strTableName)
             End If
+
+            RaiseEvent RefreshListOfTables(_mListOfTableNames)
 
         Catch ex As Exception
             unEdMain.GlobalWriteError("unEdCanvas:TableRemove", ex, "", "unEd")
@@ -732,5 +740,606 @@ Partial Friend Class unEdCanvas
         Return bmp
 
     End Function
+
+    'zoom
+
+    Friend Function GetNoPixelsInMM() As Double
+        Return _mNoPixelsInMM
+    End Function
+
+    ''' <summary>
+    ''' Fits the zoom rectangle to the px_width x px_height box, widening one axis around its centre.
+    ''' A DemandedScale gives the rate instead: the status bar shows 1 : 10 x DemandedScale.
+    ''' </summary>
+    Private Sub ScaleRateRecalcul(ByVal px_width As Integer, ByVal px_height As Integer, ByVal hDc As Graphics, ByVal DemandedScale As Integer)
+        Try
+            Dim w As Double = _mvarZoomRect.Right - _mvarZoomRect.Left
+            Dim h As Double = _mvarZoomRect.Top - _mvarZoomRect.Bottom
+            If w <= 0 OrElse h <= 0 OrElse px_width <= 0 OrElse px_height <= 0 Then Exit Sub
+
+            If DemandedScale > 0 Then
+                _mdblScaleRate = _mNoPixelsInMM / DemandedScale
+            Else
+                _mdblScaleRate = Math.Min(px_width / w, px_height / h)
+            End If
+            _mdblCurrentScale = 10 * _mNoPixelsInMM / _mdblScaleRate
+
+            Dim cx As Double = (_mvarZoomRect.Left + _mvarZoomRect.Right) / 2
+            Dim cy As Double = (_mvarZoomRect.Top + _mvarZoomRect.Bottom) / 2
+            w = px_width / _mdblScaleRate / 2
+            h = px_height / _mdblScaleRate / 2
+            _mvarZoomRect = Rectangle.FromLTRB(CInt(cx - w), CInt(cy + h), CInt(cx + w), CInt(cy - h))
+        Catch ex As Exception
+            unEdMain.GlobalWriteError("unEdCanvas:ScaleRateRecalcul", ex, "", "unEd")
+        End Try
+    End Sub
+
+    Friend Sub PublicZoomAll(ByVal picPic As PictureBox)
+        Try
+            unEdGraphicObject.ZoomAll(_mListOfTableNames, _mvarZoomRect)
+            Redraw(picPic.Width, picPic.Height, 0, Nothing, False)
+            picPic.Refresh()
+        Catch ex As Exception
+            unEdMain.GlobalWriteError("unEdCanvas:PublicZoomAll", ex, "", "unEd")
+        End Try
+    End Sub
+
+    ''' <summary>
+    ''' Zooms to the selected features of the shown tables, with a margin of a tenth and at least one
+    ''' unit. Nothing selected leaves the view.
+    ''' </summary>
+    Friend Sub PublicZoomSelected(ByVal picPic As PictureBox)
+        Try
+            Dim ext As New clsExtends
+            Dim found As Boolean = False
+            For Each tbl As structCanvasTable In _mListOfTableNames
+                If tbl.Show AndAlso objTables.ContainsKey(tbl.Name) Then
+                    Dim lst As List(Of IFeature) = objTables(tbl.Name).GetSelectedFeatures
+                    If lst IsNot Nothing Then
+                        For Each f As IFeature In lst
+                            ext.Enlarge(f.GraphicObject.Extends)
+                            found = True
+                        Next
+                    End If
+                End If
+            Next
+            If Not found Then Exit Sub
+
+            _mvarZoomRect = Rectangle.FromLTRB(CInt(100 * ext.Xmin), CInt(100 * ext.Ymax), CInt(100 * ext.Xmax), CInt(100 * ext.Ymin))
+            Dim m As Integer = Math.Max(100, Math.Max(_mvarZoomRect.Right - _mvarZoomRect.Left, _mvarZoomRect.Top - _mvarZoomRect.Bottom) \ 10)
+            unEdGraphicObject.ChangeZoomByValue(-m, -m, m, m, _mvarZoomRect)
+            Redraw(picPic.Width, picPic.Height, 0, Nothing, False)
+            picPic.Refresh()
+        Catch ex As Exception
+            unEdMain.GlobalWriteError("unEdCanvas:PublicZoomSelected", ex, "", "unEd")
+        End Try
+    End Sub
+
+    Private Sub MouseDown_ZoomIn(ByVal picPic As PictureBox, ByVal x As Integer, ByVal y As Integer)
+        _mHlpZoom = New Rectangle(x, y, 0, 0)
+    End Sub
+
+    Private Sub MouseDown_ZoomPan(ByVal picPic As PictureBox, ByVal x As Integer, ByVal y As Integer)
+        _mHlpZoom = New Rectangle(x, y, 0, 0)
+    End Sub
+
+    Private Sub MouseMove_ZoomIn(ByVal g As Graphics, ByVal x As Integer, ByVal y As Integer)
+        ' A width of -100 means no drag has started.
+        If _mHlpZoom.Width = -100 Then Exit Sub
+        _mHlpZoom.Width = If(x - _mHlpZoom.X = -100, -99, x - _mHlpZoom.X)
+        _mHlpZoom.Height = y - _mHlpZoom.Y
+        g.DrawImageUnscaled(_mMemBmp, 0, 0)
+        g.DrawRectangle(_mEditSimplePen, Math.Min(_mHlpZoom.Left, _mHlpZoom.Right), Math.Min(_mHlpZoom.Top, _mHlpZoom.Bottom), Math.Abs(_mHlpZoom.Width), Math.Abs(_mHlpZoom.Height))
+    End Sub
+
+    ''' <summary>
+    ''' The dragged rectangle becomes the view; a click without a drag zooms in twice around it.
+    ''' </summary>
+    Private Sub MouseUp_ZoomIn(ByVal picPic As PictureBox)
+        If _mHlpZoom.Width = -100 OrElse _mdblScaleRate = 0 Then Exit Sub
+        Dim r As Rectangle = Rectangle.FromLTRB(Math.Min(_mHlpZoom.Left, _mHlpZoom.Right), Math.Min(_mHlpZoom.Top, _mHlpZoom.Bottom), _
+                                                Math.Max(_mHlpZoom.Left, _mHlpZoom.Right), Math.Max(_mHlpZoom.Top, _mHlpZoom.Bottom))
+        _mHlpZoom.Width = -100
+        If r.Width < 5 OrElse r.Height < 5 Then r.Inflate(picPic.Width \ 4, picPic.Height \ 4)
+
+        _mvarZoomRect = Rectangle.FromLTRB(CInt(_mvarZoomRect.Left + (r.Left - _mvarMarginXY.X) / _mdblScaleRate), _
+                                           CInt(_mvarZoomRect.Top - (r.Top - _mvarMarginXY.Y) / _mdblScaleRate), _
+                                           CInt(_mvarZoomRect.Left + (r.Right - _mvarMarginXY.X) / _mdblScaleRate), _
+                                           CInt(_mvarZoomRect.Top - (r.Bottom - _mvarMarginXY.Y) / _mdblScaleRate))
+        Redraw(picPic.Width, picPic.Height, 0, Nothing, False)
+        picPic.Refresh()
+    End Sub
+
+    Private Sub MouseMove_ZoomPan(ByVal g As Graphics, ByVal x As Integer, ByVal y As Integer)
+        If _mHlpZoom.Width = -100 Then Exit Sub
+        g.Clear(Color.White)
+        g.DrawImageUnscaled(_mMemBmp, x - _mHlpZoom.X, y - _mHlpZoom.Y)
+    End Sub
+
+    Private Sub MouseUp_ZoomPan(ByVal picPic As PictureBox, ByVal x As Integer, ByVal y As Integer)
+        If _mHlpZoom.Width = -100 OrElse _mdblScaleRate = 0 Then Exit Sub
+        ' The map follows the pointer: a drag to the right moves the view to the left.
+        _mvarZoomRect.Offset(CInt((_mHlpZoom.X - x) / _mdblScaleRate), CInt((y - _mHlpZoom.Y) / _mdblScaleRate))
+        _mHlpZoom.Width = -100
+        Redraw(picPic.Width, picPic.Height, 0, Nothing, False)
+        picPic.Refresh()
+    End Sub
+
+    'snap
+
+    ''' <summary>
+    ''' The closest vertex or edge of a snapping table within 5 pixels; with perpendicular snap, the
+    ''' foot of the perpendicular from the last entered vertex to the snapped segment.
+    ''' </summary>
+    Private Sub MouseMove_Snap(ByVal g As Graphics, ByVal location As unEdPoint)
+        Dim pt As New unEdPoint
+        Dim index As Integer = -1
+        Dim table_name As String = ""
+
+        _mSnapTableName = ""
+        _mSnapIndex = -1
+        _mSnapPoint.Copy(location)
+        If _mdblScaleRate = 0 Then Exit Sub
+
+        Dim tolerance As Double = 5 / (100 * _mdblScaleRate)
+        Dim d As Double = GetClosestDistance(location, pt, index, table_name, tolerance, True)
+        If index < 0 OrElse Math.Abs(d) > tolerance Then Exit Sub
+        _mSnapTableName = table_name
+        _mSnapIndex = index
+        _mSnapPoint.Copy(pt)
+
+        Dim v As List(Of unEdPoint) = objTables(table_name).Features(index).GraphicObject.Vertexes
+        If _mSnapModePerpendicular AndAlso _mHelpPolygon.Count > 0 AndAlso v.Count > 1 Then
+            Dim seg As Integer = 0
+            Dim best As Double = Double.MaxValue
+            For i As Integer = 0 To v.Count - 2
+                d = Math.Abs(PointToLineDistance(v(i), v(i + 1), _mSnapPoint, pt))
+                If d < best Then
+                    best = d
+                    seg = i
+                End If
+            Next
+            PointToLineDistance(v(seg), v(seg + 1), _mHelpPolygon(_mHelpPolygon.Count - 1), _mSnapPoint)
+        End If
+    End Sub
+
+    ''' <summary>
+    ''' bRepaint is False when the mode handler has just drawn over the screen; the mark then goes on
+    ''' top. Otherwise the screen is repainted from the bitmap only when a mark is to be drawn or
+    ''' wiped.
+    ''' </summary>
+    Private Sub MouseMove_DrawSnap(ByVal g As Graphics, ByVal bRepaint As Boolean)
+        Static bMarked As Boolean
+        If bRepaint AndAlso (bMarked OrElse _mSnapTableName.Length > 0) Then g.DrawImageUnscaled(_mMemBmp, 0, 0)
+        bMarked = _mSnapTableName.Length > 0
+        If bMarked Then
+            Dim p As Point = UnitsToPixels(_mSnapPoint)
+            g.DrawRectangle(_mEditSimplePen, p.X - 5, p.Y - 5, 10, 10)
+        End If
+    End Sub
+
+    Private Function UnitsToPixels(ByVal p As unEdPoint) As Point
+        Dim px As Point
+        unEdGraphicObject.RecalculateUnitsToPixels(p.X, p.Y, px.X, px.Y, _mvarZoomRect, _mvarMarginXY, _mdblScaleRate)
+        Return px
+    End Function
+
+    ''' <summary>
+    ''' The snapped point when the pointer snaps, else a copy of p.
+    ''' </summary>
+    Private Function SnapOrPoint(ByVal p As unEdPoint) As unEdPoint
+        If _mSnapTableName.Length > 0 Then Return New unEdPoint(_mSnapPoint)
+        Return New unEdPoint(p)
+    End Function
+
+    ''' <summary>
+    ''' Repaints the screen from the bitmap and draws the rubber lines through the points.
+    ''' </summary>
+    Private Sub DrawRubberLines(ByVal g As Graphics, ByVal ParamArray pts() As unEdPoint)
+        g.DrawImageUnscaled(_mMemBmp, 0, 0)
+        If pts.Length > 1 Then g.DrawLines(_mEditSimplePen, pts.Select(Function(q) UnitsToPixels(q)).ToArray())
+    End Sub
+
+    Private Function MouseMove_AddNew(ByVal g As Graphics, ByVal location As unEdPoint) As Boolean
+        If _mHelpPolygon.Count = 0 OrElse Not objTables.ContainsKey(_mEditedTable) Then Return False
+        If objTables(_mEditedTable).FeatureType = enumFeatureType.Region Then
+            DrawRubberLines(g, _mHelpPolygon(_mHelpPolygon.Count - 1), SnapOrPoint(location), _mHelpPolygon(0))
+        Else
+            DrawRubberLines(g, _mHelpPolygon(_mHelpPolygon.Count - 1), SnapOrPoint(location))
+        End If
+        Return True
+    End Function
+
+    Private Function MouseMove_InfoMeasure(ByVal g As Graphics, ByVal location As unEdPoint, ByVal info_status As ToolStripStatusLabel) As Boolean
+        If _mHelpPolygon.Count = 0 Then Return False
+        Dim c As unEdPoint = SnapOrPoint(location)
+        DrawRubberLines(g, _mHelpPolygon(_mHelpPolygon.Count - 1), c)
+        info_status.Text = String.Format("L={0:f2}", LengthOfPolyline(_mHelpPolygon) + PointToPointDistance(_mHelpPolygon(_mHelpPolygon.Count - 1), c))
+        Return True
+    End Function
+
+    Private Function MouseMove_SelectByPolygon(ByVal g As Graphics, ByVal x As Integer, ByVal y As Integer) As Boolean
+        If _mHelpPolygon.Count = 0 Then Return False
+        Dim c As New unEdPoint
+        unEdGraphicObject.RecalculatePixelsToUnits(x, y, c.X, c.Y, _mvarZoomRect, _mvarMarginXY, _mdblScaleRate)
+        DrawRubberLines(g, _mHelpPolygon(_mHelpPolygon.Count - 1), c, _mHelpPolygon(0))
+        Return True
+    End Function
+
+    Private Function MouseMove_SelectedMove(ByVal g As Graphics, ByVal location As unEdPoint) As Boolean
+        If _mHelpPolygon.Count = 0 Then Return False
+        DrawRubberLines(g, _mHelpPolygon(0), SnapOrPoint(location))
+        Return True
+    End Function
+
+    ''' <summary>
+    ''' While a vertex is chosen, rubber lines join its neighbours to the pointer.
+    ''' </summary>
+    Private Function MouseMove_Edit(ByVal g As Graphics, ByVal location As unEdPoint) As Boolean
+        For Each eo As structEditedObject In _mListOfEditedObjects
+            If eo.EditedVertex > -1 Then
+                Dim v As List(Of unEdPoint) = eo.GraphicObject.Vertexes
+                Dim pts As New List(Of unEdPoint)
+                If eo.EditedVertex > 0 Then pts.Add(v(eo.EditedVertex - 1))
+                pts.Add(SnapOrPoint(location))
+                If eo.EditedVertex < v.Count - 1 Then pts.Add(v(eo.EditedVertex + 1))
+                DrawRubberLines(g, pts.ToArray())
+                Return True
+            End If
+        Next
+        Return False
+    End Function
+
+    ''' <summary>
+    ''' The closest feature of the shown tables within 5 pixels: its properties are shown and it is
+    ''' highlighted in every plan. A click beside every feature clears the property grid.
+    ''' </summary>
+    Private Sub MouseUp_FeatureInfo(ByVal picPic As PictureBox, ByVal pozice As unEdPoint)
+        Dim pt As New unEdPoint
+        Dim index As Integer = -1
+        Dim table_name As String = ""
+        If _mdblScaleRate = 0 Then Exit Sub
+        Dim tolerance As Double = 5 / (100 * _mdblScaleRate)
+        Dim d As Double = GetClosestDistance(pozice, pt, index, table_name, tolerance, False, True)
+        If index > -1 AndAlso Math.Abs(d) <= tolerance Then
+            unEdProperiesEditor.TableName = table_name
+            unEdProperiesEditor.FeatureIndex = index
+            unEdProperiesEditor.FillPropertyGrid()
+            DirectCast(My.Application.OpenForms("unEdMDIForm"), unEdMDIForm).PublicSetJustEditedObject(table_name, index, True)
+        Else
+            unEdProperiesEditor.ClearPropertyGrid()
+        End If
+    End Sub
+
+    ''' <summary>
+    ''' A left click adds a vertex and shows the length so far; a right click (NaN) ends the
+    ''' measure, adding the area when it has three vertexes.
+    ''' </summary>
+    Private Sub MouseUp_InfoMeasure(ByVal picPic As PictureBox, ByVal pozice As unEdPoint, ByVal info_status As ToolStripStatusLabel)
+        If Double.IsNaN(pozice.X) Then
+            If _mHelpPolygon.Count > 2 Then info_status.Text &= String.Format(" A={0:f2}", AreaOfPolygon(_mHelpPolygon))
+            _mHelpPolygon.Clear()
+        Else
+            _mHelpPolygon.Add(SnapOrPoint(pozice))
+            info_status.Text = String.Format("L={0:f2}", LengthOfPolyline(_mHelpPolygon))
+        End If
+        Redraw(picPic.Width, picPic.Height, 0, Nothing, False)
+        picPic.Refresh()
+    End Sub
+
+    ''' <summary>
+    ''' Select toggles the clicked feature. Tree up or down selects it with all features up or down
+    ''' the network from it. Between takes a first feature, and the second click selects both with
+    ''' the features between them.
+    ''' </summary>
+    Private Sub MouseUp_Select(ByVal picPic As PictureBox, ByVal pozice As unEdPoint)
+        Dim pt As New unEdPoint
+        Dim index As Integer = -1
+        Dim table_name As String = ""
+        If _mdblScaleRate = 0 Then Exit Sub
+        Dim tolerance As Double = 5 / (100 * _mdblScaleRate)
+        Dim d As Double = GetClosestDistance(pozice, pt, index, table_name, tolerance, False, True)
+        If index < 0 OrElse Math.Abs(d) > tolerance Then Exit Sub
+
+        Dim f As IFeature = objTables(table_name).Features(index)
+        Dim lst As List(Of IFeature) = Nothing
+        Select Case _mvarWorkingMode
+            Case enumWorkingMode.wmSelectTreeUp, enumWorkingMode.wmSelectTreeDown
+                lst = GetNetworkFeatures(f, _mvarWorkingMode = enumWorkingMode.wmSelectTreeUp)
+            Case enumWorkingMode.wmSelectBetween
+                If _mFirstSelectedIndex < 0 Then
+                    _mFirstSelectedTable = table_name
+                    _mFirstSelectedIndex = index
+                    Redraw(picPic.Width, picPic.Height, 0, Nothing, False)
+                    picPic.Refresh()
+                    Exit Sub
+                End If
+                Dim first As IFeature = objTables(_mFirstSelectedTable).Features(_mFirstSelectedIndex)
+                _mFirstSelectedTable = ""
+                _mFirstSelectedIndex = -1
+                lst = GetNetworkFeatures(first, False).Intersect(GetNetworkFeatures(f, True)).ToList()
+                If lst.Count = 0 Then lst = GetNetworkFeatures(first, True).Intersect(GetNetworkFeatures(f, False)).ToList()
+            Case Else
+                f.Selected = Not f.Selected
+        End Select
+        If lst IsNot Nothing Then
+            For Each lf As IFeature In lst
+                lf.Selected = True
+            Next
+        End If
+        DirectCast(My.Application.OpenForms("unEdMDIForm"), unEdMDIForm).PublicRedrawAll(0, Nothing)
+    End Sub
+
+    ''' <summary>
+    ''' The feature with every feature reached from it up (or down) the network.
+    ''' </summary>
+    Private Function GetNetworkFeatures(ByVal f As IFeature, ByVal upstream As Boolean) As List(Of IFeature)
+        Dim lst As New List(Of IFeature) From {f}
+        Dim i As Integer = 0
+        While i < lst.Count
+            Dim cf As clsFeature = DirectCast(lst(i), clsFeature)
+            For Each nf As IFeature In If(upstream, cf.GetNextUpstreamFeatures(), cf.GetNextDownstreamFeatures())
+                If Not lst.Contains(nf) Then lst.Add(nf)
+            Next
+            i += 1
+        End While
+        Return lst
+    End Function
+
+    ''' <summary>
+    ''' Left clicks add the polygon's vertexes; a right click (NaN) selects the features of the
+    ''' shown tables that lie wholly inside it.
+    ''' </summary>
+    Private Sub MouseUp_SelectByPolygon(ByVal picPic As PictureBox, ByVal pozice As unEdPoint)
+        If Not Double.IsNaN(pozice.X) Then
+            _mHelpPolygon.Add(New unEdPoint(pozice))
+            Redraw(picPic.Width, picPic.Height, 0, Nothing, False)
+            picPic.Refresh()
+            Exit Sub
+        End If
+
+        If _mHelpPolygon.Count > 2 Then
+            For Each tbl As structCanvasTable In _mListOfTableNames
+                If tbl.Show AndAlso objTables.ContainsKey(tbl.Name) Then
+                    For Each f As IFeature In objTables(tbl.Name).Features
+                        If f.Enabled AndAlso PolygonContainsPolyline(_mHelpPolygon, f.GraphicObject.Vertexes) Then f.Selected = True
+                    Next
+                End If
+            Next
+        End If
+        _mHelpPolygon.Clear()
+        DirectCast(My.Application.OpenForms("unEdMDIForm"), unEdMDIForm).PublicRedrawAll(0, Nothing)
+    End Sub
+
+    ''' <summary>
+    ''' The first click takes the base point, the second moves the selected features of the shown
+    ''' tables by the difference; the move ends the mode.
+    ''' </summary>
+    Private Sub MouseUp_SelectedMove(ByVal picPic As PictureBox, ByVal pozice As unEdPoint)
+        If _mHelpPolygon.Count = 0 Then
+            _mHelpPolygon.Add(SnapOrPoint(pozice))
+            Exit Sub
+        End If
+
+        Dim target As unEdPoint = SnapOrPoint(pozice)
+        Dim dx As Double = target.X - _mHelpPolygon(0).X
+        Dim dy As Double = target.Y - _mHelpPolygon(0).Y
+        _mHelpPolygon.Clear()
+        For Each tbl As structCanvasTable In _mListOfTableNames
+            If tbl.Show AndAlso objTables.ContainsKey(tbl.Name) Then
+                Dim lst As List(Of IFeature) = objTables(tbl.Name).GetSelectedFeatures
+                If lst IsNot Nothing Then
+                    For Each f As IFeature In lst
+                        Dim go As IGraphicObject = f.GraphicObject
+                        For i As Integer = -1 To go.NumberOfParts - 1
+                            For Each q As unEdPoint In If(i < 0, go, go.Part(i)).Vertexes
+                                q.X += dx
+                                q.Y += dy
+                            Next
+                        Next
+                        SetValueOfGraphicObjectVertexes(go.Vertexes, f, True)
+                    Next
+                End If
+            End If
+        Next
+        RaiseEvent ReSetWorkingMode(enumWorkingMode.wmNoMode)
+        DirectCast(My.Application.OpenForms("unEdMDIForm"), unEdMDIForm).PublicRedrawAll(0, Nothing)
+    End Sub
+
+    'add
+
+    ''' <summary>
+    ''' Starts a new feature: the vertexes entered so far are dropped.
+    ''' </summary>
+    Friend Sub AddNew(ByVal picPic As PictureBox)
+        AddStorno(picPic, False)
+    End Sub
+
+    Friend Sub AddNewCorrectGraphicObjectType(ByVal graphic_object_type As enumGraphicObjectType)
+        _mAddGraphicObjectType = graphic_object_type
+    End Sub
+
+    ''' <summary>
+    ''' Drops the feature being entered and, with ClearEdited, the objects in edit.
+    ''' </summary>
+    Friend Sub AddStorno(ByVal picPic As PictureBox, ByVal ClearEdited As Boolean)
+        Try
+            _mHelpPolygon.Clear()
+            _mFromFeature = ""
+            _mFromFeatureID = ""
+            _mToFeature = ""
+            _mToFeatureID = ""
+            If ClearEdited Then _mListOfEditedObjects.Clear()
+            Redraw(picPic.Width, picPic.Height, 0, Nothing, False)
+            picPic.Refresh()
+        Catch ex As Exception
+            unEdMain.GlobalWriteError("unEdCanvas:AddStorno", ex, "", "unEd")
+        End Try
+    End Sub
+
+    ''' <summary>
+    ''' The type chosen on the add toolbar, or the edited table's default where it does not fit.
+    ''' </summary>
+    Private Function GetAddGraphicObjectType() As enumGraphicObjectType
+        Dim st As IGraphicObjectStyle = CreateNewGraphicObjectStyle(_mAddGraphicObjectType)
+        If st IsNot Nothing AndAlso st.FeatureType = objTables(_mEditedTable).FeatureType Then Return _mAddGraphicObjectType
+        Return GetDefaultGraphicObjectType(objTables(_mEditedTable).FeatureType)
+    End Function
+
+    ''' <summary>
+    ''' Adds a vertex; a line remembers the point features its first and last vertexes snap to. A
+    ''' point or text is inserted at once, a rectangle or ellipse at its second corner.
+    ''' </summary>
+    Private Sub MouseUp_AddNew(ByVal picPic As PictureBox, ByVal pozice As unEdPoint)
+        If Not objTables.ContainsKey(_mEditedTable) Then Exit Sub
+        If objTables(_mEditedTable).FeatureType = enumFeatureType.Edge Then
+            _mToFeature = ""
+            _mToFeatureID = ""
+            If _mSnapTableName.Length > 0 AndAlso objTables(_mSnapTableName).FeatureType = enumFeatureType.Point Then
+                _mToFeature = _mSnapTableName
+                _mToFeatureID = objTables(_mSnapTableName).Features(_mSnapIndex).sellaTiaID
+            End If
+            If _mHelpPolygon.Count = 0 Then
+                _mFromFeature = _mToFeature
+                _mFromFeatureID = _mToFeatureID
+            End If
+        End If
+        _mHelpPolygon.Add(SnapOrPoint(pozice))
+
+        Dim got As enumGraphicObjectType = GetAddGraphicObjectType()
+        If (_mHelpPolygon.Count = 1 AndAlso got <= enumGraphicObjectType.enumText) OrElse _
+           (_mHelpPolygon.Count = 2 AndAlso (got = enumGraphicObjectType.BOX OrElse got = enumGraphicObjectType.ELLIPSE)) Then
+            AddInsert()
+            DirectCast(My.Application.OpenForms("unEdMDIForm"), unEdMDIForm).PublicRedrawAll(0, Nothing)
+        Else
+            Redraw(picPic.Width, picPic.Height, 0, Nothing, False)
+            picPic.Refresh()
+        End If
+    End Sub
+
+    ''' <summary>
+    ''' Inserts the entered vertexes as a new feature of the edited table, with the chosen sub type
+    ''' and, for a line, its end connections; its attributes are then shown for entry. A text asks
+    ''' for its text; a line needs two vertexes and a polygon three.
+    ''' </summary>
+    Friend Sub AddInsert()
+        Try
+            If _mHelpPolygon.Count = 0 OrElse Not objTables.ContainsKey(_mEditedTable) Then Exit Sub
+            Dim tbl As clsFeatureTable = objTables(_mEditedTable)
+            Dim got As enumGraphicObjectType = GetAddGraphicObjectType()
+            If (tbl.FeatureType = enumFeatureType.Edge AndAlso _mHelpPolygon.Count < 2) OrElse _
+               (got = enumGraphicObjectType.enumPolygon AndAlso _mHelpPolygon.Count < 3) Then Exit Sub
+
+            Dim f As IFeature = New clsFeature(New clsGraphicObject(got, _mHelpPolygon))
+            _mHelpPolygon.Clear()
+            If tbl.FeatureType = enumFeatureType.enumText Then
+                Dim st As IGraphicObjectTextStyle = clsFeature.GetCopyOfStyle(tbl.DefaultStyle)
+                st.Text = InputBox(tbl.Description, , st.Text)
+                If st.Text.Length = 0 Then Exit Sub
+                f.Style = st
+            End If
+            f.SubType = _mEditedSubType
+            If tbl.FeatureType = enumFeatureType.Edge Then
+                f.FromConnection = New clsFeatureConnection(_mFromFeature, _mFromFeatureID)
+                f.ToConnection = New clsFeatureConnection(_mToFeature, _mToFeatureID)
+            End If
+            tbl.FeatureAdd(f)
+
+            _mJustEditedTable = _mEditedTable
+            _mJustEditedIndex = f.Index
+            unEdProperiesEditor.TableName = _mEditedTable
+            unEdProperiesEditor.FeatureIndex = f.Index
+            unEdProperiesEditor.FillPropertyGrid()
+        Catch ex As Exception
+            unEdMain.GlobalWriteError("unEdCanvas:AddInsert", ex, "", "unEd")
+        End Try
+    End Sub
+
+    'delete and edit
+
+    Private Sub MouseUp_Delete(ByVal picPic As PictureBox, ByVal pozice As unEdPoint)
+        Dim pt As New unEdPoint
+        Dim index As Integer = -1
+        If Not objTables.ContainsKey(_mEditedTable) OrElse _mdblScaleRate = 0 Then Exit Sub
+        Dim tolerance As Double = 5 / (100 * _mdblScaleRate)
+        Dim d As Double = objTables(_mEditedTable).GetClosestDistance(pozice, tolerance, pt, index, False)
+        If index > -1 AndAlso Math.Abs(d) <= tolerance Then
+            ' As for the selected rows in SetEdited, a deleted feature is only disabled.
+            objTables(_mEditedTable).Features(index).Enabled = False
+            DirectCast(My.Application.OpenForms("unEdMDIForm"), unEdMDIForm).PublicRedrawAll(0, Nothing)
+        End If
+    End Sub
+
+    ''' <summary>
+    ''' Clicks work on the vertexes of the objects in edit; any other click takes the clicked feature
+    ''' of the edited table into edit instead.
+    ''' </summary>
+    Private Sub MouseUp_Edit(ByVal picPic As PictureBox, ByVal pozice As unEdPoint)
+        Dim pt As New unEdPoint
+        Dim index As Integer = -1
+        If MouseUp_Edit_Vertex(picPic, pozice) Then Exit Sub
+        If Not objTables.ContainsKey(_mEditedTable) OrElse _mdblScaleRate = 0 Then Exit Sub
+        Dim tolerance As Double = 5 / (100 * _mdblScaleRate)
+        Dim d As Double = objTables(_mEditedTable).GetClosestDistance(pozice, tolerance, pt, index, False)
+        If index > -1 AndAlso Math.Abs(d) <= tolerance Then
+            _mListOfEditedObjects.Clear()
+            SetEdited(_mEditedTable, _mEditedSubType, index)
+            Redraw(picPic.Width, picPic.Height, 0, Nothing, False)
+            picPic.Refresh()
+        End If
+    End Sub
+
+    ''' <summary>
+    ''' A chosen vertex moves to the click; else a click within 5 pixels of a vertex of an object in
+    ''' edit chooses it. Returns False when the click did neither.
+    ''' </summary>
+    Private Function MouseUp_Edit_Vertex(ByVal picPic As PictureBox, ByVal pozice As unEdPoint) As Boolean
+        If _mdblScaleRate = 0 Then Return False
+        Dim tolerance As Double = 5 / (100 * _mdblScaleRate)
+        For i As Integer = 0 To _mListOfEditedObjects.Count - 1
+            Dim eo As structEditedObject = _mListOfEditedObjects(i)
+            If eo.EditedVertex > -1 Then
+                eo.GraphicObject.Vertex(eo.EditedVertex) = SnapOrPoint(pozice)
+                eo.EditedVertex = -1
+            Else
+                For v As Integer = 0 To eo.GraphicObject.NumberOfVertexes - 1
+                    If PointToPointDistance(eo.GraphicObject.Vertex(v), pozice) <= tolerance Then
+                        eo.EditedVertex = v
+                        Exit For
+                    End If
+                Next
+                If eo.EditedVertex < 0 Then Continue For
+            End If
+            _mListOfEditedObjects(i) = eo
+            Redraw(picPic.Width, picPic.Height, 0, Nothing, False)
+            picPic.Refresh()
+            Return True
+        Next
+        Return False
+    End Function
+
+    ''' <summary>
+    ''' The first click takes the first feature, the second the second; a third starts again.
+    ''' </summary>
+    Private Sub MouseUp_SpecEdit_FirstSecond(ByVal picPic As PictureBox, ByVal pozice As unEdPoint)
+        Dim pt As New unEdPoint
+        Dim index As Integer = -1
+        Dim table_name As String = ""
+        If _mdblScaleRate = 0 Then Exit Sub
+        Dim tolerance As Double = 5 / (100 * _mdblScaleRate)
+        Dim d As Double = GetClosestDistance(pozice, pt, index, table_name, tolerance, False, True)
+        If index < 0 OrElse Math.Abs(d) > tolerance Then Exit Sub
+        If _mFirstSelectedIndex < 0 OrElse _mSecondSelectedIndex > -1 Then
+            _mFirstSelectedTable = table_name
+            _mFirstSelectedIndex = index
+            _mSecondSelectedTable = ""
+            _mSecondSelectedIndex = -1
+        Else
+            _mSecondSelectedTable = table_name
+            _mSecondSelectedIndex = index
+        End If
+        Redraw(picPic.Width, picPic.Height, 0, Nothing, False)
+        picPic.Refresh()
+    End Sub
 
 End Class

@@ -606,6 +606,26 @@ CheckPrimaryKey:
         Return cmd
     End Function
 
+    ''' <summary>
+    ''' A new parameter bound like the source one: same column, type and row version.
+    ''' </summary>
+    Private Function GetCopyOfOleDbParameter(ByVal param_name As String, ByVal src_param As OleDbParameter) As OleDbParameter
+        Dim ret_parameter As New OleDbParameter(param_name, src_param.Value)
+        With src_param
+            ret_parameter.DbType = .DbType
+            ret_parameter.Direction = .Direction
+            ret_parameter.IsNullable = .IsNullable
+            ret_parameter.OleDbType = .OleDbType
+            ret_parameter.Precision = .Precision
+            ret_parameter.Scale = .Scale
+            ret_parameter.Size = .Size
+            ret_parameter.SourceColumn = .SourceColumn
+            ret_parameter.SourceColumnNullMapping = .SourceColumnNullMapping
+            ret_parameter.SourceVersion = .SourceVersion
+        End With
+        Return ret_parameter
+    End Function
+
 
 #End Region
 

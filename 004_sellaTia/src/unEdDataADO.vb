@@ -2,12 +2,12 @@ Imports System.Data.OleDb
 
 Partial Friend Module unEdDataADO
     '
-    Private Sub LoadConnectivityRulesTable(ByVal dbCon As OleDbConnection)
+    Private Sub LoadConnectivityRulesTable(ByVal dbCon As Common.DbConnection)
         '
         Try
             Dim rowsStructureDataTable As New DataTable()
             Dim sqlStringSelect As String = "SELECT * FROM unEd_ConnectivityRules order by prim_key"
-            Dim daRowsStructure As New OleDbDataAdapter(New OleDbCommand(sqlStringSelect, dbCon))
+            Dim daRowsStructure As Common.DbDataAdapter = GetDataAdapter(sqlStringSelect, dbCon)
             Dim current_structConnectivityRules As structConnectivityRules
             Dim i As Integer
             '
@@ -95,12 +95,12 @@ Partial Friend Module unEdDataADO
         '
     End Sub
     '
-    Private Sub LoadLayoutGridsTable(ByVal dbCon As OleDbConnection, ByVal f As unEdMDIForm)
+    Private Sub LoadLayoutGridsTable(ByVal dbCon As Common.DbConnection, ByVal f As unEdMDIForm)
         '
         Try
             Dim rowsStructureDataTable As New DataTable()
             Dim sqlStringSelect As String = "SELECT * FROM unEd_Grids order by prim_key"
-            Dim daRowsStructure As New OleDbDataAdapter(New OleDbCommand(sqlStringSelect, dbCon))
+            Dim daRowsStructure As Common.DbDataAdapter = GetDataAdapter(sqlStringSelect, dbCon)
             Dim current_structGrid As structGrid
             Dim i As Integer
             '
@@ -138,7 +138,7 @@ Partial Friend Module unEdDataADO
                     ' carica le features della griglia
                     Dim rowsGridTable As New DataTable()
                     Dim sqlStringSelectGrid As String = "SELECT * FROM  unEd_GridObjects"
-                    Dim daGridStructure As New OleDbDataAdapter(New OleDbCommand(sqlStringSelectGrid, dbCon))
+                    Dim daGridStructure As Common.DbDataAdapter = GetDataAdapter(sqlStringSelectGrid, dbCon)
                     daGridStructure.FillSchema(rowsGridTable, SchemaType.Source)
                     daGridStructure.Fill(rowsGridTable)
                     ' estrae tutte le righe 
@@ -202,12 +202,12 @@ Partial Friend Module unEdDataADO
         '
     End Sub
     '
-    Private Sub LoadReportLayoutsTable(ByVal dbCon As OleDbConnection, ByVal f As unEdMDIForm)
+    Private Sub LoadReportLayoutsTable(ByVal dbCon As Common.DbConnection, ByVal f As unEdMDIForm)
         '
         Try
             Dim layoutsStructureDataTable As New DataTable()
             Dim layoutsStructureString As String = "SELECT * FROM unEd_Layouts order by prim_key"
-            Dim layoutsStructureAdapter As New OleDbDataAdapter(New OleDbCommand(layoutsStructureString, dbCon))
+            Dim layoutsStructureAdapter As Common.DbDataAdapter = GetDataAdapter(layoutsStructureString, dbCon)
             '
             layoutsStructureAdapter.FillSchema(layoutsStructureDataTable, SchemaType.Source)
             layoutsStructureAdapter.Fill(layoutsStructureDataTable)
@@ -297,7 +297,7 @@ Partial Friend Module unEdDataADO
                     '
                     Dim rowsLayoutObjectsDataTable As New DataTable()
                     Dim rowsLayoutObjectsString As String = "SELECT * FROM  unEd_LayoutObjects"
-                    Dim daLayoutObjects As New OleDbDataAdapter(New OleDbCommand(rowsLayoutObjectsString, dbCon))
+                    Dim daLayoutObjects As Common.DbDataAdapter = GetDataAdapter(rowsLayoutObjectsString, dbCon)
                     daLayoutObjects.FillSchema(rowsLayoutObjectsDataTable, SchemaType.Source)
                     daLayoutObjects.Fill(rowsLayoutObjectsDataTable)
                     '
@@ -408,6 +408,177 @@ Partial Friend Module unEdDataADO
             '
         Catch ex As Exception
             GlobalWriteError("unEdDataADO:LoadReportLayouts", ex, "", "unEd")
+        End Try
+        '
+    End Sub
+    '
+    Friend boolReferenceFilesAfterLoading As Boolean = False
+    '
+    Public Sub LoadDataAdoFile(ByVal strFileName As String)
+        '
+        Dim dbCon As OleDbConnection = Nothing
+        '
+        Try
+            NullProjectObjects()
+            dbCon = GetOleDBConnection(strFileName, False)
+            If dbCon IsNot Nothing Then
+                LoadDatabaseTables(dbCon)
+            End If
+        Catch ex As Exception
+            GlobalWriteError("unEdDataADO:LoadDataAdoFile", ex, strFileName, "unEd")
+        Finally
+            If dbCon IsNot Nothing Then
+                dbCon.Close()
+                dbCon.Dispose()
+            End If
+        End Try
+        '
+    End Sub
+    '
+    ''' <summary>
+    ''' Reads the tables that SaveDataAdoFile (or SaveSQLiteDataFile) writes, in the order of
+    ''' LoadFeatureStructureFile, into the emptied project. A file without these tables ends the load
+    ''' at the first one, with the error logged.
+    ''' </summary>
+    Friend Sub LoadDatabaseTables(ByVal dbCon As Common.DbConnection)
+        '
+        Dim f As unEdMDIForm = CType(My.Application.OpenForms.Item("unEdMDIForm"), unEdMDIForm)
+        '
+        Try
+            boolReferenceFilesAfterLoading = False
+            ' versione e modello
+            For Each r As DataRow In GetDataTable("SELECT * FROM unEd_Settings", dbCon).Rows
+                ProjectInfo.Version = CInt(r("version"))
+                ProjectInfo.Model = CInt(r("model"))
+                ProjectInfo.Application = r("application").ToString
+            Next
+            ' datasets
+            For Each r As DataRow In GetDataTable("SELECT * FROM unEd_DatasetList order by prim_key", dbCon).Rows
+                Dim current_dataset As New structDatasets
+                current_dataset.name = r("name").ToString
+                current_dataset.parent = r("parent").ToString
+                current_dataset.description = r("description").ToString
+                current_dataset.expanded = CBool(r("expanded"))
+                objDataSets.Add(current_dataset)
+            Next
+            ' tabelle con i loro dati (solo quelle interne)
+            For Each r As DataRow In GetDataTable("SELECT * FROM unEd_TableList order by prim_key", dbCon).Rows
+                Dim name As String = r("name").ToString
+                CreateNewTable(name, r("dataset").ToString, CInt(r("feature_type")), r("description").ToString)
+                With objTables(name)
+                    .DataSourceType = CInt(r("source_type"))
+                    .DataSourceName = r("source_name").ToString
+                    .DataSourceReference = r("source_reference").ToString
+                    If TypeOf r("STYLE") Is Byte() Then .DefaultStyle = GetGraphicObjectStyleFromByteArray(r("STYLE"))
+                    If .DataSourceType = TypeLib.enumDataSourceType.unEd Then
+                        Dim dt As DataTable = .DataTable
+                        Using da As Common.DbDataAdapter = GetDataAdapter("SELECT * FROM [" & name & "]", dbCon)
+                            da.Fill(dt)
+                        End Using
+                        .SetDataTable(dt)
+                        .RegenerateGraphicsFromDataTable()
+                    ElseIf .DataSourceType = TypeLib.enumDataSourceType.FILE Then
+                        boolReferenceFilesAfterLoading = True
+                    End If
+                End With
+            Next
+            For Each r As DataRow In GetDataTable("SELECT * FROM unEd_ColumnCaption", dbCon).Rows
+                If objTables.ContainsKey(r("table_name").ToString) AndAlso objTables(r("table_name").ToString).DataTable.Columns.Contains(r("column_name").ToString) Then
+                    objTables(r("table_name").ToString).DataTable.Columns(r("column_name").ToString).Caption = r("description").ToString
+                End If
+            Next
+            ' relazioni
+            For Each r As DataRow In GetDataTable("SELECT * FROM unEd_DataRelation order by prim_key", dbCon).Rows
+                Dim current_relation As New structDataRelations
+                current_relation.src_table = r("src_table").ToString
+                current_relation.src_column = r("src_column").ToString
+                current_relation.rel_table = r("rel_table").ToString
+                current_relation.rel_column = r("rel_column").ToString
+                current_relation.show_column = r("show_column").ToString
+                current_relation.order_column = r("order_column").ToString
+                objDataRelations.Add(current_relation)
+            Next
+            ' definizioni di etichette
+            For Each r As DataRow In GetDataTable("SELECT * FROM unEd_LabelDefinition order by prim_key", dbCon).Rows
+                Dim current_label As New structLabelDef
+                current_label.description = r("description").ToString
+                current_label.source_table = r("source_table").ToString
+                current_label.target_table = r("target_table").ToString
+                current_label.target_value = r("target_value").ToString
+                current_label.Font = New Style.clsFont
+                current_label.Font.Name = r("font_name").ToString
+                current_label.Font.Size = CSng(r("font_size"))
+                current_label.Font.Bold = CBool(r("font_bold"))
+                current_label.Font.Italic = CBool(r("font_italic"))
+                current_label.Font.Orientation = CSng(r("font_orientation"))
+                current_label.Font.Alignment = CInt(r("alignment"))
+                current_label.Font.LineAlignment = CInt(r("line_alignment"))
+                current_label.offset = New PointF(CSng(r("offset_x")), CSng(r("offset_y")))
+                objLabelDefinition.Add(current_label)
+            Next
+            ' regole di connettività
+            LoadConnectivityRulesTable(dbCon)
+            ' temi
+            Dim rowsRanges As DataTable = GetDataTable("SELECT * FROM unEd_ThematicMapRanges", dbCon)
+            For Each r As DataRow In GetDataTable("SELECT * FROM unEd_ThematicMaps order by prim_key", dbCon).Rows
+                Dim current_thema As New structThematicMap
+                current_thema.name = r("name").ToString
+                current_thema.src_table = r("src_table").ToString
+                current_thema.src_column = r("src_column").ToString
+                current_thema.thema_type = CInt(r("thema_type"))
+                Dim rowsOfRanges() As DataRow = rowsRanges.Select("thematic_map_prim_key=" & r("prim_key").ToString, "prim_key")
+                current_thema.num_ranges = rowsOfRanges.Length
+                ReDim current_thema.RangeArray(rowsOfRanges.Length - 1)
+                For k As Integer = 0 To rowsOfRanges.Length - 1
+                    current_thema.RangeArray(k).description = rowsOfRanges(k)("description").ToString
+                    current_thema.RangeArray(k).single_value = rowsOfRanges(k)("single_value").ToString
+                    current_thema.RangeArray(k).min_value = CDbl(rowsOfRanges(k)("min_value"))
+                    current_thema.RangeArray(k).max_value = CDbl(rowsOfRanges(k)("max_value"))
+                    If TypeOf rowsOfRanges(k)("STYLE") Is Byte() Then current_thema.RangeArray(k).Style = GetGraphicObjectStyleFromByteArray(rowsOfRanges(k)("STYLE"))
+                Next
+                objThematicMaps.Add(current_thema)
+            Next
+            ' mappe raster
+            For Each r As DataRow In GetDataTable("SELECT * FROM unEd_RasterMaps order by prim_key", dbCon).Rows
+                Dim current_raster As New unEdGDALRaster
+                current_raster.Name = r("name").ToString
+                current_raster.DataSourceFileName = r("file_name").ToString
+                current_raster.LoadRasterFile()
+                current_raster.UpperLeftCorner = New TypeLib.unEdPoint(CDbl(r("ulx")), CDbl(r("uly")), 0)
+                current_raster.LowerRightCorner = New TypeLib.unEdPoint(CDbl(r("lrx")), CDbl(r("lry")), 0)
+                objRasters.Add(current_raster.Name, current_raster)
+            Next
+            ' griglie e layout
+            LoadLayoutGridsTable(dbCon, f)
+            LoadReportLayoutsTable(dbCon, f)
+            ' piani, aperti nelle finestre se non servono solo ai layout
+            Dim rowsPlanTables As DataTable = GetDataTable("SELECT * FROM unEd_PlanTables", dbCon)
+            For Each r As DataRow In GetDataTable("SELECT * FROM unEd_OpenForms order by prim_key", dbCon).Rows
+                If CInt(r("form_type")) = enumFormTypes.PLAN_WINDOW Then
+                    Dim current_plan As New unEdPlan
+                    current_plan.Name = r("caption").ToString
+                    current_plan.WindowRect = CType(ByteArrayToObject(r("window_rect")), Rectangle)
+                    current_plan.ZoomRect = CType(ByteArrayToObject(r("zoom_rect")), Rectangle)
+                    current_plan.IsLayoutObjectOnly = CBool(r("is_report_layout_object"))
+                    For Each t As DataRow In rowsPlanTables.Select("plan_prim_key=" & r("prim_key").ToString, "prim_key")
+                        current_plan.TableAdd(t("name").ToString, CBool(t("show")), CBool(t("snap_mouse")), CBool(t("draw_vertex")), CBool(t("draw_default")), CBool(t("draw_direction_array")), t("thematic_name").ToString)
+                    Next
+                    objPlans.Add(current_plan.Name, current_plan)
+                    If Not current_plan.IsLayoutObjectOnly Then
+                        Dim frmPlan As unEdFrmPlan = f.GetNewPlanWindow()
+                        If frmPlan IsNot Nothing Then
+                            frmPlan.PlanName = current_plan.Name
+                            frmPlan.IsShown = True
+                        End If
+                    End If
+                End If
+            Next
+            For Each kvp As KeyValuePair(Of String, clsFeatureTable) In objTables
+                If IsSystemFeatureTable(kvp.Key) Then kvp.Value.RefreshSubTypeStyles()
+            Next
+            '
+        Catch ex As Exception
+            GlobalWriteError("unEdDataADO:LoadDatabaseTables", ex, "", "unEd")
         End Try
         '
     End Sub
@@ -615,6 +786,210 @@ Partial Friend Module unEdDataADO
         End Try
         '
     End Sub
-
+    '
+    ''' <summary>
+    ''' An adapter of the connection's own provider (OleDb or SQLite) for a SELECT.
+    ''' </summary>
+    Private Function GetDataAdapter(ByVal sqlString As String, ByVal dbCon As Common.DbConnection) As Common.DbDataAdapter
+        Dim da As Common.DbDataAdapter = Common.DbProviderFactories.GetFactory(dbCon).CreateDataAdapter()
+        da.SelectCommand = dbCon.CreateCommand()
+        da.SelectCommand.CommandText = sqlString
+        Return da
+    End Function
+    '
+    Friend Function GetDataTable(ByVal sqlString As String, ByVal dbCon As Common.DbConnection) As DataTable
+        Dim dt As New DataTable()
+        Using da As Common.DbDataAdapter = GetDataAdapter(sqlString, dbCon)
+            da.Fill(dt)
+        End Using
+        Return dt
+    End Function
+    '
+    ''' <summary>
+    ''' Opens an .mdb/.hdb file with Jet 4.0 or an .accdb file with ACE 12.0, exclusively when asked;
+    ''' when that fails the other provider is tried once. Nothing when neither opens or the extension
+    ''' is another; the errors are logged.
+    ''' </summary>
+    Friend Function GetOleDBConnection(ByVal strFileName As String, ByVal boolExclusive As Boolean) As OleDbConnection
+        Dim position As Integer = strFileName.LastIndexOf(".")
+        If position > 0 Then
+            Dim extension As String = strFileName.Substring(position + 1).ToLower
+            Dim strMode As String = If(boolExclusive, "Mode=Share Exclusive;", "")
+            Dim dbCon As New OleDbConnection
+            If extension.Equals("mdb") OrElse extension.Equals("hdb") Then
+                dbCon.ConnectionString = String.Format("Provider=Microsoft.Jet.OLEDB.4.0;Data Source='{0}';{1}", strFileName, strMode)
+            ElseIf extension.Equals("accdb") Then
+                dbCon.ConnectionString = String.Format("Provider=Microsoft.ACE.OLEDB.12.0;Data Source='{0}';{1}", strFileName, strMode)
+            End If
+            If dbCon.ConnectionString.Length > 0 Then
+                Try
+                    dbCon.Open()
+                Catch ex As Exception
+                    GlobalWriteError("unEdDataADO:GetOleDBConnection", ex, strFileName, "unEd")
+                End Try
+                If dbCon.State <> ConnectionState.Open Then
+                    Try
+                        If dbCon.ConnectionString.Contains("Microsoft.Jet.OLEDB.4.0") Then
+                            dbCon.ConnectionString = String.Format("Provider=Microsoft.ACE.OLEDB.12.0;Data Source='{0}';{1}", strFileName, strMode)
+                        Else
+                            dbCon.ConnectionString = String.Format("Provider=Microsoft.Jet.OLEDB.4.0;Data Source='{0}';{1}", strFileName, strMode)
+                        End If
+                        dbCon.Open()
+                    Catch ex As Exception
+                        GlobalWriteError("unEdDataADO:GetOleDBConnection", ex, strFileName, "unEd")
+                    End Try
+                End If
+                If dbCon.State = ConnectionState.Open Then
+                    Return dbCon
+                End If
+            End If
+        End If
+        Return Nothing
+    End Function
+    '
+    Friend Function GetListOfUserTables(ByVal dbCon As OleDbConnection) As List(Of String)
+        Dim tables As New List(Of String)
+        Try
+            Dim dt As DataTable = dbCon.GetOleDbSchemaTable(OleDbSchemaGuid.Tables, New Object() {Nothing, Nothing, Nothing, "TABLE"})
+            For Each r As DataRow In dt.Rows
+                tables.Add(r("TABLE_NAME").ToString)
+            Next
+        Catch ex As Exception
+            GlobalWriteError("unEdDataADO:GetListOfUserTables", ex, "", "unEd")
+        End Try
+        Return tables
+    End Function
+    '
+    ''' <summary>
+    ''' The columns of a table in their order, with OleDbType and text length (0 for other types).
+    ''' </summary>
+    Private Function GetListOfColumns(ByVal dbCon As OleDbConnection, ByVal table_name As String) As List(Of structColumnInfo)
+        Dim columns As New List(Of structColumnInfo)
+        Dim dt As DataTable = dbCon.GetOleDbSchemaTable(OleDbSchemaGuid.Columns, New Object() {Nothing, Nothing, table_name})
+        For Each r As DataRow In dt.Select("", "ORDINAL_POSITION")
+            Dim current_column As New structColumnInfo
+            current_column.COLUMN_NAME = r("COLUMN_NAME").ToString
+            current_column.DATA_TYPE = CInt(r("DATA_TYPE"))
+            If r("CHARACTER_MAXIMUM_LENGTH").GetType IsNot GetType(DBNull) Then current_column.CHARACTER_MAXIMUM_LENGTH = CInt(r("CHARACTER_MAXIMUM_LENGTH"))
+            columns.Add(current_column)
+        Next
+        Return columns
+    End Function
+    '
+    Friend Sub FillListsOfColumnNamesAndTypes(ByVal dbCon As OleDbConnection, ByVal table_name As String, ByRef column_names As List(Of String), ByRef column_types As List(Of OleDbType))
+        column_names = New List(Of String)
+        column_types = New List(Of OleDbType)
+        Try
+            For Each c As structColumnInfo In GetListOfColumns(dbCon, table_name)
+                column_names.Add(c.COLUMN_NAME)
+                column_types.Add(CType(c.DATA_TYPE, OleDbType))
+            Next
+        Catch ex As Exception
+            GlobalWriteError("unEdDataADO:FillListsOfColumnNamesAndTypes", ex, table_name, "unEd")
+        End Try
+    End Sub
+    '
+    ''' <summary>
+    ''' The .NET type that UpdateGeneralTable matches with each OleDbType; Object for the others.
+    ''' </summary>
+    Friend Function GetSystemTypeFromOleDbType(ByVal column_type As OleDbType) As Type
+        Select Case column_type
+            Case OleDbType.BSTR, OleDbType.Char, OleDbType.WChar, OleDbType.VarChar, _
+                 OleDbType.LongVarChar, OleDbType.VarWChar, OleDbType.LongVarWChar
+                Return GetType(System.String)
+            Case OleDbType.BigInt
+                Return GetType(System.Int64)
+            Case OleDbType.Integer
+                Return GetType(System.Int32)
+            Case OleDbType.SmallInt
+                Return GetType(System.Int16)
+            Case OleDbType.Double
+                Return GetType(System.Double)
+            Case OleDbType.Single
+                Return GetType(System.Single)
+            Case OleDbType.Boolean
+                Return GetType(System.Boolean)
+            Case OleDbType.Date, OleDbType.Filetime, OleDbType.DBDate, OleDbType.DBTimeStamp
+                Return GetType(DateTime)
+            Case OleDbType.UnsignedTinyInt
+                Return GetType(System.Byte)
+            Case OleDbType.Binary, OleDbType.VarBinary, OleDbType.LongVarBinary
+                Return GetType(System.Byte())
+            Case OleDbType.Decimal, OleDbType.Numeric, OleDbType.VarNumeric
+                Return GetType(System.Decimal)
+        End Select
+        Return GetType(System.Object)
+    End Function
+    '
+    ''' <summary>
+    ''' CREATE TABLE for the columns, in type names that Jet and SQLite both read back as the column's
+    ''' type; text without a length up to 255 is MEMO.
+    ''' </summary>
+    Friend Function GetSqlStringOfCreateTable(ByVal table_name As String, ByVal columns As DataColumnCollection, ByVal primary_key() As DataColumn) As String
+        Dim listOfColumns As New List(Of String)
+        For Each c As DataColumn In columns
+            Dim type_name As String
+            Select Case c.DataType.FullName
+                Case "System.String"
+                    type_name = If(c.MaxLength > 0 AndAlso c.MaxLength <= 255, "VARCHAR(" & c.MaxLength & ")", "MEMO")
+                Case "System.Int16"
+                    type_name = "SMALLINT"
+                Case "System.Int32"
+                    type_name = "INT"
+                Case "System.Int64"
+                    type_name = "BIGINT"
+                Case "System.Single"
+                    type_name = "REAL"
+                Case "System.Double"
+                    type_name = "FLOAT"
+                Case "System.Decimal"
+                    type_name = "DECIMAL"
+                Case "System.Boolean"
+                    type_name = "BIT"
+                Case "System.Byte"
+                    type_name = "TINYINT"
+                Case "System.DateTime"
+                    type_name = "DATETIME"
+                Case "System.Byte[]"
+                    type_name = "IMAGE"
+                Case Else
+                    type_name = "MEMO"
+            End Select
+            listOfColumns.Add(String.Format("[{0}] {1}", c.ColumnName, type_name))
+        Next
+        If primary_key IsNot Nothing AndAlso primary_key.Length > 0 Then
+            listOfColumns.Add(String.Format("CONSTRAINT [PK_{0}] PRIMARY KEY ([{1}])", table_name, String.Join("], [", primary_key.Select(Function(c) c.ColumnName))))
+        End If
+        Return String.Format("CREATE TABLE [{0}] ({1});", table_name, String.Join(", ", listOfColumns))
+    End Function
+    '
+    Friend Function ObjectToByteArray(ByVal obj As Object) As Byte()
+        Using ms As New IO.MemoryStream()
+            Dim bf As New Runtime.Serialization.Formatters.Binary.BinaryFormatter()
+            bf.Serialize(ms, obj)
+            Return ms.ToArray()
+        End Using
+    End Function
+    '
+    Private Function ByteArrayToObject(ByVal byteArray() As Byte) As Object
+        Using ms As New IO.MemoryStream(byteArray)
+            Dim bf As New Runtime.Serialization.Formatters.Binary.BinaryFormatter()
+            Return bf.Deserialize(ms)
+        End Using
+    End Function
+    '
+    Friend Function FileToByteArray(ByVal strFileName As String) As Byte()
+        Return My.Computer.FileSystem.ReadAllBytes(strFileName)
+    End Function
+    '
+    Private Function ByteArrayToFile(ByVal strFileName As String, ByVal byteArray() As Byte) As Boolean
+        Try
+            My.Computer.FileSystem.WriteAllBytes(strFileName, byteArray, False)
+            Return True
+        Catch ex As Exception
+            GlobalWriteError("unEdDataADO:ByteArrayToFile", ex, strFileName, "unEd")
+        End Try
+        Return False
+    End Function
 
 End Module

@@ -278,10 +278,10 @@ Module unEdDataXML
                         Case Else
                             defaultStyle = Nothing
                     End Select
-                    ' Every newly created table ends with a fresh style for its feature type,
-                    ' replacing the one read from table_list. Feature types other than point,
-                    ' edge, region and text get Nothing.
-                    objTable.DefaultStyle = defaultStyle
+                    ' A newly created table without a style from table_list gets a fresh style
+                    ' for its feature type. Feature types other than point, edge, region and text
+                    ' get Nothing.
+                    If objTable.DefaultStyle Is Nothing Then objTable.DefaultStyle = defaultStyle
                 End If
             End If
         Catch ex As Exception

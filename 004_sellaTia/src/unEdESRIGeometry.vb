@@ -4,7 +4,7 @@ Module unEdESRIGeometry
             If Not (graphic_object Is Nothing) Then
                 Select Case graphic_object.Type
                     ' Text and symbols are written as points taken from their first vertex.
-                    Case TypeLib.enumGraphicObjectType.enumMarker, TypeLib.enumGraphicObjectType.enumMarker, TypeLib.enumGraphicObjectType.enumText
+                    Case TypeLib.enumGraphicObjectType.POINT, TypeLib.enumGraphicObjectType.enumMarker, TypeLib.enumGraphicObjectType.enumText
                         Return GetByteArrayFromPoint(graphic_object)
                     Case TypeLib.enumGraphicObjectType.UsekObjekt, TypeLib.enumGraphicObjectType.LINESTRING3D, TypeLib.enumGraphicObjectType.UsekObjekt
                         Return GetByteArrayFromEdge(graphic_object)

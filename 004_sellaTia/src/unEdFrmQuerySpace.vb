@@ -63,7 +63,7 @@ Friend Class unEdFrmQuerySpace
                             frmTEdit = CType(frmParent.ShowFreeDockedForm("unEdFrmTableEdit"), unEdFrmTableEdit)
 
                             ' WhatToShow and TableName are set before ShowSelectedOnly is called.
-                            frmTEdit.WhatToShow = enumShowTables.SelectedOnly
+                            frmTEdit.WhatToShow = enumShow.SelectedFeatures
                             frmTEdit.TableName = lstOfTargetTables.Item(i)
                             frmTEdit.ShowSelectedOnly()
                         Next

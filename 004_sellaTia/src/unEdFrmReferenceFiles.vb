@@ -188,7 +188,7 @@ Friend Class unEdFrmReferenceFiles
                 For i = 0 To ListOfPlugins.Count - 1 Step 1
                     ' If the import plug-in is not found, nothing is loaded and no error is
                     ' reported.
-                    If ListOfPlugins(i).AssemblyName.Equals("unEd.Import.dll") Then
+                    If ListOfPlugins(i).AssemblyName.Equals("sellaTia.Import.dll") Then
                         im_plugin = ListOfPlugins(i)
                         Exit For
                     End If

@@ -504,7 +504,7 @@ Friend Class unEdFrmTableDataset
                     'renamovat vse co ma pracovat s touto tabulkou
                     For d As Integer = 0 To objThematicMaps.Count - 1
                         If objThematicMaps(d).src_table.Equals(sTableName) Then
-                            Dim tmItem As TypeLib.structThematicMap = objThematicMaps(d)
+                            Dim tmItem As structThematicMap = objThematicMaps(d)
                             tmItem.src_table = sNewTableName
                             objThematicMaps(d) = tmItem
                         End If

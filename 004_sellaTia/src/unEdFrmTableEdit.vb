@@ -2,8 +2,8 @@ Imports System.ComponentModel
 
 Imports Microsoft.VisualBasic.CallType
 Imports System.Globalization.CultureInfo
-Imports unEd.unEdMain
-Imports unEd.unEdDeclare
+Imports sellaTia.unEdMain
+Imports sellaTia.unEdDeclare
 
 Imports sellaTia.TypeLib
 Imports sellaTia.TypeLib.ogr

@@ -293,7 +293,7 @@ Friend Class unEdFrmTextTableLabel
         Dim tmpValue As String
         Dim tmpStyle As IGraphicObjectStyle
         Dim iVertexCount As Integer
-        Dim tmpvert As VertexCollection
+        Dim tmpvert As List(Of unEdPoint)
         Dim tmpOrientation As Single = 0
 
         Try

@@ -14,6 +14,12 @@ Module unEdGDALGeom
     Private TargetEPSG As Integer = 0
     Private CR_FromSourceToTarget As OSGeo.OSR.CoordinateTransformation = Nothing
     Private CR_FromTargetToSource As OSGeo.OSR.CoordinateTransformation = Nothing
+    'kernel32 (Windows): where the native GDAL libraries are looked up; elsewhere the system's library path serves
+    Private Declare Function kernel32_SetDefaultDllDirectories Lib "kernel32" Alias "SetDefaultDllDirectories" (ByVal DirectoryFlags As UInteger) As Boolean
+    Private Function SetDefaultDllDirectories(ByVal DirectoryFlags As UInteger) As Boolean
+        Return Environment.OSVersion.Platform = PlatformID.Win32NT AndAlso kernel32_SetDefaultDllDirectories(DirectoryFlags)
+    End Function
+    Private Declare Unicode Function AddDllDirectory Lib "kernel32" (ByVal NewDirectory As String) As IntPtr
     Friend Sub SetCoordinateTransformation(ByVal inEPSG As Integer, ByVal outEPSG As Integer)
         ' The transformations are rebuilt only when the EPSG pair changes or none has been built
         ' yet; repeated calls with the same pair reuse the cached objects.

@@ -1149,7 +1149,7 @@ Friend Class unEdMDIForm
         Dim plugin As IPlugin
         ' The plugin is matched by exact, case-sensitive assembly name. Without it the click does
         ' nothing.
-        plugin = ListOfPlugins.Find(Function(item) item.AssemblyName.Equals("unEd.BOBO.dll"))
+        plugin = ListOfPlugins.Find(Function(item) item.AssemblyName.Equals("sellaTia.BOBO.dll"))
         If plugin IsNot Nothing Then
             plugin.RunFunction("ExportAllTS", New Object() {unEdDeclare.ApplicationInfo.DirectoryPath})
         End If

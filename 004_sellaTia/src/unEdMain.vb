@@ -20,7 +20,7 @@ Module unEdMain
         'setup of error log
         CreateErrorLogStreamWriter()
         'load bitmap
-        hBmpPublic = CType(Bitmap.FromFile(My.Application.Info.DirectoryPath & "\src1616.bmp"), Bitmap)
+        hBmpPublic = CType(Bitmap.FromFile(My.Computer.FileSystem.CombinePath(My.Application.Info.DirectoryPath, "src1616.bmp")), Bitmap)
         LoadMemoryBitmapMap()
         'load style
         objStyle = New Style.Style
@@ -671,9 +671,9 @@ Module unEdMain
         Return String.Empty
     End Function
     Public Function GetListOfUsedLibraries() As List(Of String)
-        Dim list_of_used_libraries As List(Of String) = {"unEd.exe",
-                                      "unEd.TypeLib.dll",
-                                      "unEd.Style.dll"}.ToList
+        Dim list_of_used_libraries As List(Of String) = {"sellaTia.exe",
+                                      "sellaTia.TypeLib.dll",
+                                      "sellaTia.Style.dll"}.ToList
         'plugin
         If Not ListOfPlugins Is Nothing AndAlso ListOfPlugins.Count > 0 Then
             For i = 0 To ListOfPlugins.Count - 1
@@ -681,8 +681,8 @@ Module unEdMain
             Next i
         End If
         If ApplicationInfo.ProductName.ToUpper.Contains("BRARAREX") Then
-            list_of_used_libraries.AddRange({"unEd.Common.dll",
-                                      "unEd.LongProfile.dll",
+            list_of_used_libraries.AddRange({"sellaTia.Common.dll",
+                                      "sellaTia.LongProfile.dll",
                                       "HydraVyp.Profile.dll"})
         ElseIf ApplicationInfo.ProductName.ToUpper.Contains("DESIRE") Then
             list_of_used_libraries.Add("unEd.Desire.dll")

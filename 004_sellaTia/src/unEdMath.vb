@@ -2866,6 +2866,70 @@ Module unEdMath
     End Sub
 #End Region
 
+#Region "Copy of vertexes, points of arc and ellipse"
+    ''' <summary>
+    ''' Builds a new list with a new unEdPoint from each source point, so edits of the copy leave the
+    ''' source untouched.
+    ''' </summary>
+    Public Function GetHardCopyOfListOfVertexes(ByVal source_list As List(Of unEdPoint)) As List(Of unEdPoint)
+        Dim l As New List(Of unEdPoint)
+        For i As Integer = 0 To source_list.Count - 1
+            l.Add(New unEdPoint(source_list.Item(i)))
+        Next 'i
+        Return l
+    End Function
+
+    ''' <summary>
+    ''' point_count points from angle_start to angle_end (degrees, both ends included), anticlockwise
+    ''' unless told otherwise; an arc whose start angle is larger wraps past 360. A point_count below
+    ''' 3 is one point per 5 units of arc length, at least 4. The list is replaced, Z is 0.
+    ''' </summary>
+    Public Sub GetPointsOf_ARC(ByVal center As unEdPoint, ByVal width As Double, ByVal height As Double, _
+                               ByVal angle_start As Double, ByVal angle_end As Double, _
+                               ByRef sVertexes As List(Of unEdPoint), _
+                               Optional ByVal point_count As Integer = 0, _
+                               Optional ByVal is_anticlockwise As Boolean = True)
+        Dim segment_angle As Double
+        If is_anticlockwise Then
+            segment_angle = If(angle_start > angle_end, (360 - angle_start) + angle_end, angle_end - angle_start)
+        Else
+            segment_angle = If(angle_start > angle_end, angle_end - angle_start, (360 - angle_start) + angle_end)
+        End If
+        If point_count < 3 Then
+            point_count = CInt(Math.Abs(Math.PI * (width + height) * (segment_angle / 360)) / 5)
+            If point_count < 4 Then point_count = 4
+        End If
+        Dim dAngle As Double = segment_angle / (point_count - 1)
+        sVertexes = New List(Of unEdPoint)
+        For i As Integer = 0 To point_count - 1
+            Dim a As Double = (angle_start + i * dAngle) * Math.PI / 180
+            sVertexes.Add(New unEdPoint(center.X + width * Math.Cos(a), center.Y + height * Math.Sin(a), 0.0))
+        Next
+    End Sub
+
+    ''' <summary>
+    ''' About 51 points of the ellipse around center, width and height acting as radii, turned by
+    ''' angle (degrees); the last point lies near the first. The list is replaced, Z is 0.
+    ''' </summary>
+    Public Sub GetPointsOf_ELLIPSE(ByVal center As unEdPoint, ByVal width As Double, ByVal height As Double, ByVal angle As Double, _
+                                   ByRef OutXY As List(Of unEdPoint))
+        OutXY = New List(Of unEdPoint)()
+        Dim pointCount As Integer = 50
+        angle = angle * Math.PI / 180
+        Dim sinVal As Double = Math.Sin(angle)
+        Dim cosVal As Double = Math.Cos(angle)
+        Dim t As Double = 0.0
+        Dim step_ As Double = (Math.PI * 2) / pointCount
+        Do
+            Dim x As Double = width * Math.Cos(t)
+            Dim y As Double = height * Math.Sin(t)
+            OutXY.Add(New unEdPoint(center.X + x * cosVal + y * sinVal, center.Y - x * sinVal + y * cosVal, 0))
+            t += step_
+        Loop While t < Math.PI * 2 + step_ / 2
+        OutXY.Reverse()
+    End Sub
+#End Region
+
 #End Region
 
 End Module

@@ -466,7 +466,7 @@ Public Class unEdServis
   'Podprogram: Table
   'Popis: vrací/nastavuje objekt dane tabulky
   '****************************************************************************
-  Default Public Property Table(TableName As String) As TypeLib.IFeatureTable
+  Public Property Table(TableName As String) As TypeLib.IFeatureTable
     Get
       Dim t As TypeLib.IFeatureTable = Nothing
       Try
@@ -710,7 +710,7 @@ Public Class unEdServis
 #Region "ThematicMaps"
   Public Function GetThemaMapIndex(thematic_map_name As String, table_name As String) As Integer
     Dim iIndexReturn As Integer = -1
-    Dim tm As clsThematicMap
+    Dim tm As structThematicMap
     If Not objThematicMaps Is Nothing Then
       If objThematicMaps.Count > 0 Then
         For i As Integer = 0 To objThematicMaps.Count - 1

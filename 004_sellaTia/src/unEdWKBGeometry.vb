@@ -53,6 +53,28 @@ Module unEdWKBGeometry
         wkbTinZM = 3016
     End Enum
 
+    ''' <summary>
+    ''' The WKB of the graphic object, its type in the spare last byte so that a rectangle or an
+    ''' ellipse reads back as such. Unsupported types give an empty array.
+    ''' </summary>
+    Public Function GetWKBByteArrayFromGraphicObject(ByVal graphic_object As TypeLib.IGraphicObject) As Byte()
+        Dim byte_array() As Byte = New Byte() {}
+        Try
+            Select Case graphic_object.Type
+                Case TypeLib.enumGraphicObjectType.POINT To TypeLib.enumGraphicObjectType.enumText
+                    byte_array = GetByteArrayFromPoint(graphic_object)
+                Case TypeLib.enumGraphicObjectType.UsekObjekt To TypeLib.enumGraphicObjectType.GRIP
+                    byte_array = GetByteArrayFromEdge(graphic_object)
+                Case TypeLib.enumGraphicObjectType.enumPolygon To TypeLib.enumGraphicObjectType.ELLIPSE
+                    byte_array = GetByteArrayFromRegion(graphic_object)
+            End Select
+            If byte_array.Length > 0 Then byte_array(byte_array.Length - 1) = CByte(graphic_object.Type)
+        Catch ex As Exception
+            GlobalWriteError("unEdWKBGeometry:GetWKBByteArrayFromGraphicObject", ex, "", "unEd")
+        End Try
+        Return byte_array
+    End Function
+
     Private Function GetByteArrayFromPoint(ByVal graphic_object As TypeLib.IGraphicObject) As Byte()
         Try
 

@@ -79,7 +79,7 @@ Namespace HydraVypProfile
         Public Sub PressureFlow_ByWaterDepthAndSlope_ClosesEnergyBalance(shape As String)
             Dim calc As clsCalc = NewCalculation()
             calc.Kf = 0.5
-            Dim profile As Object = CallByName(calc, shape, CallType.Get)
+            Dim profile As Object = CallByName(calc, shape, Microsoft.VisualBasic.CallType.Get)
             Dim S, R, hv_in, Q, V_out, hv_out, hm, hf As Double
             profile.ProfileCharacteristics_Capacity_GetValues(S, R)
 
