@@ -754,7 +754,8 @@ Partial Friend Class unEdCanvas
     Private Sub ScaleRateRecalcul(ByVal px_width As Integer, ByVal px_height As Integer, ByVal hDc As Graphics, ByVal DemandedScale As Integer)
         Try
             Dim w As Double = _mvarZoomRect.Right - _mvarZoomRect.Left
-            Dim h As Double = _mvarZoomRect.Top - _mvarZoomRect.Bottom
+            ' A rectangle given upright (the default, the screen's bounds) is turned map-up below.
+            Dim h As Double = Math.Abs(_mvarZoomRect.Top - _mvarZoomRect.Bottom)
             If w <= 0 OrElse h <= 0 OrElse px_width <= 0 OrElse px_height <= 0 Then Exit Sub
 
             If DemandedScale > 0 Then

@@ -106,7 +106,14 @@ Module unEdGDALGeom
                 GlobalWriteError("unEdGDALGeom:StartUsingGdal", Nothing, String.Format("GDAL native wrapper file not found at '{0}'", System.IO.Path.Combine(gdalPath, "gdal_wrap.dll")), "unEd")
             End If
         Else
-            GlobalWriteError("unEdGDALGeom:StartUsingGdal", Nothing, String.Format("GDAL native directory not found at '{0}'", gdalPath), "unEd")
+            ' No gdal folder beside the exe: the system's GDAL library serves, with its own data and PROJ paths.
+            Try
+                OSGeo.OGR.Ogr.RegisterAll()
+                OSGeo.GDAL.Gdal.AllRegister()
+                bStarted = True
+            Catch ex As Exception
+                GlobalWriteError("unEdGDALGeom:StartUsingGdal", ex, String.Format("GDAL native directory not found at '{0}'", gdalPath), "unEd")
+            End Try
         End If
         Return bStarted
     End Function

@@ -20,6 +20,8 @@ Friend Class unEdMDIForm
     Public Sub New()
         ' This call is required by the designer.
         InitializeComponent()
+        ' DockPanelSuite 3 shows no docked window without a theme.
+        Me.dockPanel.Theme = New DockPanelTheme.PlainTheme()
         ' Runs after InitializeComponent so all controls exist when help attributes are set.
         Call unEdMain.SetHelpNavigatorAttributes(hlp, Me)
         ' Add any initialization after the InitializeComponent() call.
@@ -262,9 +264,9 @@ Friend Class unEdMDIForm
                 progress.Value = 0
                 'delete project file if exists
                 If My.Computer.FileSystem.FileExists(ApplicationInfo.ProjectName) Then
-                    ' The existing file goes to the recycle bin first, so the save starts with no
-                    ' file at that path.
-                    My.Computer.FileSystem.DeleteFile(ApplicationInfo.ProjectName, Microsoft.VisualBasic.FileIO.UIOption.OnlyErrorDialogs, Microsoft.VisualBasic.FileIO.RecycleOption.SendToRecycleBin)
+                    ' The existing file is deleted first, so the save starts with no file at that
+                    ' path (the recycle-bin overload throws under Mono).
+                    My.Computer.FileSystem.DeleteFile(ApplicationInfo.ProjectName)
                 End If
                 'save project file
                 Select Case My.Computer.FileSystem.GetFileInfo(ApplicationInfo.ProjectName).Extension.ToUpper
@@ -1641,8 +1643,9 @@ Friend Class unEdMDIForm
 
         Try
             Select Case form_name
-                ' Names are accepted with or without the "unEd." prefix, but prefixed names do not
-                ' get Me as MdiParent. Any other name returns Nothing.
+                ' Names are accepted with or without the "unEd." prefix. Any other name returns
+                ' Nothing. No window gets Me as MdiParent: DockPanelSuite 3 takes it off again as it
+                ' shows the window, which throws under Mono.
                 Case "unEdFrmTableEdit", "unEd.unEdFrmTableEdit"
                     lib_form = New unEdFrmTableEdit
                 Case "unEdFrmSheet", "unEd.unEdFrmSheet"
@@ -1666,9 +1669,6 @@ Friend Class unEdMDIForm
             End Select
 
             If lib_form IsNot Nothing Then
-                If Not form_name.Contains("unEd.") Then
-                    lib_form.MdiParent = Me
-                End If
                 lib_form.ShowIcon = True
             End If
 

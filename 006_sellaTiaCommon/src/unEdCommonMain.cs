@@ -37,7 +37,7 @@ namespace sellaTia.Common
                 if (unEdService == null)
                 {
                     // ziskam referenci na aktivní knihovnu(assembly)
-                    Assembly assembly = Assembly.Load("unEd");
+                    Assembly assembly = Assembly.Load("sellaTia");
                     if (assembly != null)
                     {
                         Type[] types = assembly.GetTypes();
@@ -1068,7 +1068,7 @@ namespace sellaTia.Common
                         data_list.Add(row_Y.ToList());
                     }
                     break;
-                case enumDataType.TimePattern:
+                case enumDataType.Pattern:
                     {
                         // Pattern times as fractions of a day at 0, 1, 2 and 3 hours. 60/24/60 is
                         // one hour, 1/24 of a day.
@@ -1167,7 +1167,7 @@ namespace sellaTia.Common
 
                     switch (data_type)
                     {
-                        case enumDataType.Geometry:
+                        case enumDataType.enumObjectGeometry:
                             {
                                 if ((unEdCommonMain.unEdService.GetProjectModelType() == (int)enumModelType.mike1d) || (unEdCommonMain.unEdService.GetProjectModelType() == (int)enumModelType.mike1dmike2d))
                                 {
@@ -1226,7 +1226,7 @@ namespace sellaTia.Common
                                 return true;
                             }
                             break;
-                        case enumDataType.TimePattern:
+                        case enumDataType.Pattern:
                         case enumDataType.TimeSeries:
                             if (unEdCommonMain.GetRelationDataFromDataRowCell(foundRows[0]["h1"], ref x, ref y))
                             {
@@ -1277,7 +1277,7 @@ namespace sellaTia.Common
             double[] y = new double[0];
             switch (data_type)
             {
-                case enumDataType.Geometry:
+                case enumDataType.enumObjectGeometry:
                     {
                         if ((unEdCommonMain.unEdService.GetProjectModelType() == (int)enumModelType.mike1d) || (unEdCommonMain.unEdService.GetProjectModelType() == (int)enumModelType.mike1dmike2d))
                         {
@@ -1336,7 +1336,7 @@ namespace sellaTia.Common
                     }
                     break;
                 case enumDataType.TimeSeries:
-                case enumDataType.TimePattern:
+                case enumDataType.Pattern:
                     if (data_list.Count == 2)
                     {
                         if ((data_list[0].Count > 1) && (data_list[0].Count == data_list[1].Count))
@@ -1890,13 +1890,13 @@ namespace sellaTia.Common
                 string strSelectedID = null;
 
                 // otevru seznam pro pripojeni priloh
-                unEdList MyUnedList = new unEdList();
+                sellaTiaList MyUnedList = new sellaTiaList();
                 MyUnedList.Text = unEdCommonMain.unEdService.GetLanguageCorrectTextOfItem("unEd.Common.list_of_data_reports");
                 MyUnedList.ListDataReports();
                 MyUnedList.ShowDialog(unEdCommonMain.unEdService.GetMainForm());
                 if ((MyUnedList.DialogResult == DialogResult.OK) && (MyUnedList.SelectedIndex > -1))
                 {
-                    strSelectedID = MyUnedList.SelectedUnedID;
+                    strSelectedID = MyUnedList.SelectedSellatiaID;
                 }
                 MyUnedList.Close();
                 MyUnedList.Dispose();
@@ -1993,9 +1993,9 @@ namespace sellaTia.Common
             }
         }
 
-        internal static Forms.unEdSheet ShowFreeDockedSheetForm()
+        internal static unEdSheet ShowFreeDockedSheetForm()
         {
-            return (Forms.unEdSheet)unEdCommonMain.ShowFreeDockedForm("unEdSheet");
+            return (unEdSheet)unEdCommonMain.ShowFreeDockedForm("unEdSheet");
         }
 
         /// <summary>
@@ -2013,7 +2013,7 @@ namespace sellaTia.Common
 
                 if (form_type == "unEdSheet")
                 {
-                    frmActive = new Forms.unEdSheet();
+                    frmActive = new unEdSheet();
                 }
 
                 if (frmActive != null)

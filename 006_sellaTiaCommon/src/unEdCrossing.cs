@@ -368,7 +368,7 @@ namespace sellaTia.Common
 		private void btnFromNode_Click(object sender, System.EventArgs e)
 		{
 			try {
-				sellaTia.Common.unEdList tDialog = new unEdList();
+				sellaTia.Common.sellaTiaList tDialog = new sellaTiaList();
 				tDialog.Text = unEdCommonMain.unEdService.GetLanguageCorrectTextOfItem("unEd.Common.list_of_tables");
 				// Only line-type tables are offered, and the current name is preselected when
 				// there is one.

@@ -5,11 +5,11 @@ namespace sellaTia.Common
     /// </summary>
     public enum enumDataType
     {
-        Geometry = 1,
+        enumObjectGeometry = 1,
         dHQ = 2,
         HQ = 3,
         TimeSeries = 4,
-        TimePattern = 5
+        Pattern = 5
     }
 
     public enum enumWKBGeometry

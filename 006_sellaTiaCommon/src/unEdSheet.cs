@@ -112,7 +112,7 @@ namespace sellaTia.Common
         {
             try
             {
-                string file_name = unEdCommonMain.ShowSaveFileDialogue(fileType: 0, defaultName: "obvebex4_report.xls", supressMessage: true);
+                string file_name = unEdCommonMain.ShowSaveFileDialogue(0, "obvebex4_report.xls");
                 this.Cursor = Cursors.WaitCursor;
                 if (file_name.Length > 0)
                 {

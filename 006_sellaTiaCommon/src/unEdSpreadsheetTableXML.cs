@@ -79,7 +79,7 @@ namespace sellaTia.Common
                                 // progress.
                                 if (strArrFilter[i].Length > 0)
                                 {
-                                    lstOfFeatureRows = unEdCommonMain.GetTableFeaturesByQueryInTheRightOrder(strPrimaryTable, strArrFilter[i], false);
+                                    lstOfFeatureRows = unEdCommonMain.GetTableFeaturesByQueryInTheRightOrder(dictOfTables[strPrimaryTable].table.Name, strArrFilter[i], false);
                                     if (lstOfFeatureRows != null && lstOfFeatureRows.Count > 0)
                                     {
                                         dataTable = GetSpreadsheetReportDataTable(strPrimaryTable, lstOfFeatureRows, dictOfTables, dictOfRows, listOfSpreadsheetSet);
@@ -146,7 +146,7 @@ namespace sellaTia.Common
                 //Check if we have the primary feature table and the qctual filter still exist with some features otherwise exit
                 if (dictOfTables[strPrimaryTable].table != null && dictOfTables[strPrimaryTable].select_string.Length > 0)
                 {
-                    List<IFeature> listOfFeatureRows = unEdCommonMain.GetTableFeaturesByQueryInTheRightOrder(strPrimaryTable, dictOfTables[strPrimaryTable].select_string, false);
+                    List<IFeature> listOfFeatureRows = unEdCommonMain.GetTableFeaturesByQueryInTheRightOrder(dictOfTables[strPrimaryTable].table.Name, dictOfTables[strPrimaryTable].select_string, false);
                     if (listOfFeatureRows != null && listOfFeatureRows.Count > 0)
                     {
                         DataTable dataTable = GetSpreadsheetReportDataTable(strPrimaryTable, listOfFeatureRows, dictOfTables, dictOfRows, listOfSpreadsheetSet);

@@ -140,7 +140,7 @@ namespace sellaTia.Common
 
                 if (datasetList != null && datasetList.Count > 0)
                 {
-                    unEdList listForm = new unEdList();
+                    sellaTiaList listForm = new sellaTiaList();
                     listForm.Text = unEdCommonMain.unEdService.GetLanguageCorrectTextOfItem("unEd.Common.trench_patterns_data");
                     listForm.ListData_ListOfString(datasetList);
 

@@ -202,7 +202,7 @@ namespace sellaTia.Common
 
                 //2.Create list of acceptable column names
                 var table = lstFeatures[0].Parent.DataTable;
-                var cols = lstFeatures[0].Parent.ColumnNames();
+                var cols = lstFeatures[0].Parent.ColumnNames;
                 for (int i = 0, loopTo = cols.Length; i < loopTo; i++)
                 {
                     // A column is offered for sorting when its type is any integer, floating or
@@ -240,7 +240,7 @@ namespace sellaTia.Common
 
                 System.Data.DataTable count_table = null;
                 count_table = this.lstFeatures[0].Parent.DataTable;
-                string[] arr = this.lstFeatures[0].Parent.ColumnNames();
+                string[] arr = this.lstFeatures[0].Parent.ColumnNames;
 
                 for (int i = 0, loopTo = arr.Length; i < loopTo; i++)
                 {

@@ -162,7 +162,7 @@ namespace sellaTia.Brararex.Hydro
                 if (source_rain_gauge.SubType == 2)
                 {
                     List<List<double>> xAndYData = new List<List<double>>();
-                    if (new sellaTia.Common.CommonData().GetRelationData(tsName, sellaTia.Common.enumDataType.Events, ref xAndYData))
+                    if (new sellaTia.Common.CommonData().GetRelationData(tsName, sellaTia.Common.enumDataType.TimeSeries, ref xAndYData))
                     {
                         PointPairList ppList = new PointPairList();
                         ppList.Add(xAndYData[0].ToArray(), xAndYData[1].ToArray());

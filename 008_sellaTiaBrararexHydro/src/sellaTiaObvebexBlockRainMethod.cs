@@ -232,11 +232,11 @@ namespace sellaTia.Brararex.Hydro
                         double[] x_array = null;
                         double[] y_array = null;
                         // The curve is stored as WKB geometry, with X as duration and Y as
-                        // intensity. Only a result of eWKBMultiline is accepted. For any other
+                        // intensity. Only a result of WKBLineString is accepted. For any other
                         // type, the definition in memory is not replaced.
                         enumWKBGeometry geomType = sellaTiaObvebexMain.CommonData.GetWKBObjectFromByteArray(ref x_array, ref y_array, shapeBytes);
                         //[linestring]
-                        if (geomType == enumWKBGeometry.eWKBMultiline)
+                        if (geomType == enumWKBGeometry.WKBLineString)
                         {
                             RationalMethodBlockRainDefinition = new List<PointF>();
                             for (int i = 0, count = x_array.Length; i < count; i++)

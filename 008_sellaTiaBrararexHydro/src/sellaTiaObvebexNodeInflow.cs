@@ -127,7 +127,7 @@ namespace sellaTia.Brararex.Hydro
             // Removes the highlight that GetNodeInflowData put on the current inflow.
             if (_mSellaTiaID.Length > 0)
             {
-                sellaTiaObvebexMain.sellaTiaService.HighlightFeature("uzlovy_vtok", sellaTiaObvebexMain.sellaTiaService.Table("uzlovy_vtok").Feature(_mSellaTiaID).Index, false);
+                sellaTiaObvebexMain.sellaTiaService.HighlightFeature("uzlovy_vtok", sellaTiaObvebexMain.sellaTiaService.get_Table("uzlovy_vtok").get_Feature(_mSellaTiaID).Index, false);
             }
         }
 
@@ -177,14 +177,14 @@ namespace sellaTia.Brararex.Hydro
 
             if (_mSellaTiaID.Length > 0)
             {
-                IFeature f = sellaTiaObvebexMain.sellaTiaService.Table("uzlovy_vtok").Feature(_mSellaTiaID);
+                IFeature f = sellaTiaObvebexMain.sellaTiaService.get_Table("uzlovy_vtok").get_Feature(_mSellaTiaID);
                 if ((f != null) && (f.ToConnection != null) && f.ToConnection.IsValid)
                 {
                     ftname = f.ToConnection.FeatureTable;
                 }
             }
 
-            if (MessageBox.Show(string.Format(sellaTiaObvebexMain.UpdateLanguageOfTextItem("prompt_connect_node_inflow"), sellaTiaObvebexMain.sellaTiaService.Table(ftname).Description), sellaTiaObvebexMain.UpdateLanguageOfTextItem("title_attention"), MessageBoxButtons.YesNo, MessageBoxIcon.Question) != DialogResult.Yes)
+            if (MessageBox.Show(string.Format(sellaTiaObvebexMain.UpdateLanguageOfTextItem("prompt_connect_node_inflow"), sellaTiaObvebexMain.sellaTiaService.get_Table(ftname).Description), sellaTiaObvebexMain.UpdateLanguageOfTextItem("title_attention"), MessageBoxButtons.YesNo, MessageBoxIcon.Question) != DialogResult.Yes)
             {
                 // Answering anything but Yes switches the table. "k_uzel" becomes "v_uzel", and
                 // any other table becomes "k_uzel".
@@ -246,7 +246,7 @@ namespace sellaTia.Brararex.Hydro
                 {
                     // SelectedIndex is used directly as a row index into the "c_oblast" DataTable.
                     // The list must therefore show that table's rows in the same order.
-                    this.txtDistrict.Text = sellaTiaObvebexMain.sellaTiaService.Table("c_oblast").DataTable.Rows[list.SelectedIndex]["nazev"].ToString();
+                    this.txtDistrict.Text = sellaTiaObvebexMain.sellaTiaService.get_Table("c_oblast").DataTable.Rows[list.SelectedIndex]["nazev"].ToString();
                 }
                 else
                 {
@@ -261,7 +261,7 @@ namespace sellaTia.Brararex.Hydro
 
         private void btnTimePattern_Click(object sender, EventArgs e)
         {
-            System.Data.DataRow[] rows = sellaTiaObvebexMain.sellaTiaService.Table("c_data").DataTable.Select("typ=5");
+            System.Data.DataRow[] rows = sellaTiaObvebexMain.sellaTiaService.get_Table("c_data").DataTable.Select("typ=5");
             if ((rows != null) && (rows.Length > 0))
             {
                 List<string> list_of_data = new List<string>();
@@ -326,7 +326,7 @@ namespace sellaTia.Brararex.Hydro
             {
                 // Selects every feature matching the filter of the current grid fill, not only the
                 // rows visible on screen.
-                List<IFeature> list_of_features = sellaTiaObvebexMain.sellaTiaService.Table("uzlovy_vtok").SelectFeatures(_mSqlDataGrid);
+                List<IFeature> list_of_features = sellaTiaObvebexMain.sellaTiaService.get_Table("uzlovy_vtok").SelectFeatures(_mSqlDataGrid);
                 if ((list_of_features != null) && (list_of_features.Count > 0))
                 {
                     int cnt = list_of_features.Count;
@@ -344,7 +344,7 @@ namespace sellaTia.Brararex.Hydro
         {
             if (_mSqlDataGrid.Length > 0)
             {
-                List<IFeature> list_of_features = sellaTiaObvebexMain.sellaTiaService.Table("uzlovy_vtok").SelectFeatures(_mSqlDataGrid);
+                List<IFeature> list_of_features = sellaTiaObvebexMain.sellaTiaService.get_Table("uzlovy_vtok").SelectFeatures(_mSqlDataGrid);
                 if ((list_of_features != null) && (list_of_features.Count > 0))
                 {
                     List<string> rename_connected = null;
@@ -399,7 +399,7 @@ namespace sellaTia.Brararex.Hydro
         {
             if (_mSellaTiaID.Length > 0)
             {
-                IFeature f = sellaTiaObvebexAttributes.GetNodeInflowConnectedNode(sellaTiaObvebexMain.sellaTiaService.Table("uzlovy_vtok").Feature(_mSellaTiaID));
+                IFeature f = sellaTiaObvebexAttributes.GetNodeInflowConnectedNode(sellaTiaObvebexMain.sellaTiaService.get_Table("uzlovy_vtok").get_Feature(_mSellaTiaID));
                 if (f != null)
                 {
                     f.Selected = true;
@@ -415,7 +415,7 @@ namespace sellaTia.Brararex.Hydro
             {
                 // Removes the highlight from the current inflow before the grid is cleared or
                 // refilled.
-                sellaTiaObvebexMain.sellaTiaService.HighlightFeature("uzlovy_vtok", sellaTiaObvebexMain.sellaTiaService.Table("uzlovy_vtok").Feature(_mSellaTiaID).Index, false);
+                sellaTiaObvebexMain.sellaTiaService.HighlightFeature("uzlovy_vtok", sellaTiaObvebexMain.sellaTiaService.get_Table("uzlovy_vtok").get_Feature(_mSellaTiaID).Index, false);
             }
 
             if (_mIsQuery)
@@ -657,17 +657,17 @@ namespace sellaTia.Brararex.Hydro
             }
 
             this.cbSubType.Items.Clear();
-            this.cbSubType.DataSource = sellaTiaObvebexMain.sellaTiaService.Table("c_uzlovy_vtok_subtype").DataTable;
+            this.cbSubType.DataSource = sellaTiaObvebexMain.sellaTiaService.get_Table("c_uzlovy_vtok_subtype").DataTable;
             this.cbSubType.ValueMember = "hodnota";
             this.cbSubType.DisplayMember = "nazev";
 
             this.cbCategory.Items.Clear();
-            this.cbCategory.DataSource = sellaTiaObvebexMain.sellaTiaService.Table("c_kategorie").DataTable;
+            this.cbCategory.DataSource = sellaTiaObvebexMain.sellaTiaService.get_Table("c_kategorie").DataTable;
             this.cbCategory.ValueMember = "hodnota";
             this.cbCategory.DisplayMember = "nazev";
 
             this.cbState.Items.Clear();
-            this.cbState.DataSource = sellaTiaObvebexMain.sellaTiaService.Table("c_stav").DataTable;
+            this.cbState.DataSource = sellaTiaObvebexMain.sellaTiaService.get_Table("c_stav").DataTable;
             this.cbState.ValueMember = "hodnota";
             this.cbState.DisplayMember = "nazev";
 
@@ -704,7 +704,7 @@ namespace sellaTia.Brararex.Hydro
                 _mSqlDataGrid = _mSqlDataGrid + " and " + _mQuery;
             }
 
-            IFeatureTable ft = sellaTiaObvebexMain.sellaTiaService.Table("uzlovy_vtok");
+            IFeatureTable ft = sellaTiaObvebexMain.sellaTiaService.get_Table("uzlovy_vtok");
 
             List<IFeature> list_of_features = ft.SelectFeatures(_mSqlDataGrid);
 
@@ -729,9 +729,9 @@ namespace sellaTia.Brararex.Hydro
                 dgvcmb.Name = "SUB_TYPE";
                 dgvcmb.HeaderText = ft.DataTable.Columns["SUB_TYPE"].Caption;
                 dgvcmb.SortMode = DataGridViewColumnSortMode.NotSortable;
-                dgvcmb.DataSource = sellaTiaObvebexMain.sellaTiaService.Table("c_uzlovy_vtok_subtype").DataTable;
+                dgvcmb.DataSource = sellaTiaObvebexMain.sellaTiaService.get_Table("c_uzlovy_vtok_subtype").DataTable;
                 dgvcmb.ValueMember = "hodnota";
-                dgvcmb.ValueType = sellaTiaObvebexMain.sellaTiaService.Table("c_uzlovy_vtok_subtype").DataTable.Columns["hodnota"].DataType;
+                dgvcmb.ValueType = sellaTiaObvebexMain.sellaTiaService.get_Table("c_uzlovy_vtok_subtype").DataTable.Columns["hodnota"].DataType;
                 dgvcmb.DisplayMember = "nazev";
                 dgvcmb.DisplayStyle = DataGridViewComboBoxDisplayStyle.DropDownButton;
                 dgvcmb.FlatStyle = FlatStyle.Flat;
@@ -742,7 +742,7 @@ namespace sellaTia.Brararex.Hydro
                 // Cell values must have the same integer type as the lookup's "hodnota" column.
                 // Otherwise the combo cell cannot match them to an item.
                 var type = false;
-                if (sellaTiaObvebexMain.sellaTiaService.Table("c_uzlovy_vtok_subtype").DataTable.Columns["hodnota"].DataType == typeof(long))
+                if (sellaTiaObvebexMain.sellaTiaService.get_Table("c_uzlovy_vtok_subtype").DataTable.Columns["hodnota"].DataType == typeof(long))
                 {
                     type = true;
                 }
@@ -808,7 +808,7 @@ namespace sellaTia.Brararex.Hydro
                 _mRowIndex = row_index;
 
                 _mSellaTiaID = this.DataGrid.Rows[row_index].Cells["UNEDID"].Value.ToString();
-                IFeature feat = sellaTiaObvebexMain.sellaTiaService.Table("uzlovy_vtok").Feature(_mSellaTiaID);
+                IFeature feat = sellaTiaObvebexMain.sellaTiaService.get_Table("uzlovy_vtok").get_Feature(_mSellaTiaID);
 
                 sellaTiaObvebexMain.sellaTiaService.HighlightFeature("uzlovy_vtok", feat.Index, true);
 
@@ -886,7 +886,7 @@ namespace sellaTia.Brararex.Hydro
                 return;
             }
 
-            IFeature feat = sellaTiaObvebexMain.sellaTiaService.Table("uzlovy_vtok").Feature(_mSellaTiaID);
+            IFeature feat = sellaTiaObvebexMain.sellaTiaService.get_Table("uzlovy_vtok").get_Feature(_mSellaTiaID);
 
             // The connection is always replaced. With no node chosen, an empty connection is
             // written.
@@ -1024,7 +1024,7 @@ namespace sellaTia.Brararex.Hydro
                 {
                     sellatia = this.DataGrid.Rows[i].Cells["UNEDID"].Value.ToString();
 
-                    feat = sellaTiaObvebexMain.sellaTiaService.Table("uzlovy_vtok").Feature(sellatia);
+                    feat = sellaTiaObvebexMain.sellaTiaService.get_Table("uzlovy_vtok").get_Feature(sellatia);
                     if (feat != null)
                     {
                         if (list_of_features == null)

@@ -160,7 +160,7 @@ namespace sellaTia.Brararex.Hydro
                 case (int)sellaTiaObvebexMain.sellaTiaRainGaugeSubType.urgstCasovyRadKlimatDataOut:
                     sellaTia.Common.sellaTiaList dlgList1 = new sellaTia.Common.sellaTiaList();
                     dlgList1.Text = sellaTiaObvebexMain.UpdateLanguageOfTextItem("list_of_TS");
-                    dlgList1.ListAllFeatures("c_data", "nazev", "typ=" + (int)sellaTiaObvebexMain.sellaTiaDataType.udtClimatAndWaterGauge);
+                    dlgList1.ListAllFeatures("c_data", "nazev", "typ=" + (int)sellaTia.Common.enumDataType.TimeSeries);
                     if (txtTS.Text.Length > 0)
                     {
                         dlgList1.SetSelectedByListedText(txtTS.Text);

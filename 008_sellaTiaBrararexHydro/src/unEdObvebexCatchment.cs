@@ -54,7 +54,7 @@ namespace sellaTia.Brararex.Hydro
                 DataGrid.Tag = "DONOTTRANSLATE";
 
                 // get language dependent strings
-                unEdObvebexMain.UpdateLanguageOfForm(this);
+                sellaTiaObvebexMain.UpdateLanguageOfForm(this);
 
                 PrepareDialogueBeforeDisplay();
 
@@ -77,7 +77,7 @@ namespace sellaTia.Brararex.Hydro
                 }
             }
             catch (Exception ex)
-            { unEdObvebexMain.GlobalWriteError("unEdObvebexCatchment:unEdObvebexCatchment_Load", ex, ""); }
+            { sellaTiaObvebexMain.GlobalWriteError("unEdObvebexCatchment:unEdObvebexCatchment_Load", ex, ""); }
         }
 
         private void unEdObvebexCatchment_Resize(object sender, EventArgs e)
@@ -90,7 +90,7 @@ namespace sellaTia.Brararex.Hydro
                 SplitContainer1.Height = TableLayoutPanel1.Top - SplitContainer1.Top - 5;
             }
             catch (Exception ex)
-            { unEdObvebexMain.GlobalWriteError("unEdObvebexCatchment:unEdObvebexCatchment_Resize", ex, ""); }
+            { sellaTiaObvebexMain.GlobalWriteError("unEdObvebexCatchment:unEdObvebexCatchment_Resize", ex, ""); }
         }
 
         private void unEdObvebexCatchment_FormClosing(object sender, FormClosingEventArgs e)
@@ -101,12 +101,12 @@ namespace sellaTia.Brararex.Hydro
                 // the dialogue.
                 if (_mUnEdID.Length > 0)
                 {
-                    IFeature objF = unEdObvebexMain.unEdService.get_Table("povodi").get_Feature(_mUnEdID);
-                    if (!(objF == null)) { unEdObvebexMain.unEdService.HighlightFeature("povodi", objF.Index, false); }
+                    IFeature objF = sellaTiaObvebexMain.sellaTiaService.get_Table("povodi").get_Feature(_mUnEdID);
+                    if (!(objF == null)) { sellaTiaObvebexMain.sellaTiaService.HighlightFeature("povodi", objF.Index, false); }
                 }
             }
             catch (Exception ex)
-            { unEdObvebexMain.GlobalWriteError("unEdObvebexCatchment:unEdObvebexCatchment_FormClosing", ex, ""); }
+            { sellaTiaObvebexMain.GlobalWriteError("unEdObvebexCatchment:unEdObvebexCatchment_FormClosing", ex, ""); }
         }
 
         /// <summary>
@@ -117,7 +117,7 @@ namespace sellaTia.Brararex.Hydro
             if (!(_mUnEdID == null) && _mUnEdID.Length > 0)
             {
                 SetCatchmentData();
-                unEdObvebexMain.unEdService.UpdatePropertyGrid();
+                sellaTiaObvebexMain.sellaTiaService.UpdatePropertyGrid();
             }
         }
 
@@ -146,7 +146,7 @@ namespace sellaTia.Brararex.Hydro
         {
             if (e.KeyCode == Keys.C && e.Control)
             {
-                unEdObvebexMain.DataGridViewCopyData(DataGrid);
+                sellaTiaObvebexMain.DataGridViewCopyData(DataGrid);
             }
         }
 
@@ -163,25 +163,25 @@ namespace sellaTia.Brararex.Hydro
 
         private void btnToNode_Click(object sender, EventArgs e)
         {
-            unEdList objList = new unEdList();
-            objList.Text = unEdObvebexMain.UpdateLanguageOfTextItem("list_of_manholes");
+            sellaTiaList objList = new sellaTiaList();
+            objList.Text = sellaTiaObvebexMain.UpdateLanguageOfTextItem("list_of_manholes");
             objList.ListAllFeatures("k_uzel", "UNEDID", null, null);
 
             // select actual feature 
             if (txtToNode.Text.Length > 0)
-            { objList.SetSelectedByUnEdId(txtToNode.Text); }
+            { objList.SetSelectedBySellaTiaId(txtToNode.Text); }
 
             // ShowDialog
             objList.ShowDialog(this);
 
             if (objList.DialogResult == DialogResult.OK)
             {
-                if (objList.SelectedUnedID.Length > 0)
+                if (objList.SelectedSellatiaID.Length > 0)
                 {
                     // Both Text and Tag are set, so SetCatchmentData uses the picked ID without
                     // looking it up again.
-                    txtToNode.Text = objList.SelectedUnedID;
-                    txtToNode.Tag = objList.SelectedUnedID;
+                    txtToNode.Text = objList.SelectedSellatiaID;
+                    txtToNode.Tag = objList.SelectedSellatiaID;
                 }
             }
 
@@ -195,11 +195,11 @@ namespace sellaTia.Brararex.Hydro
             // get attribute of object
             if (_mUnEdID.Length > 0)
             {
-                IFeature objPovodi = unEdObvebexMain.unEdService.get_Table("povodi").get_Feature(_mUnEdID);
+                IFeature objPovodi = sellaTiaObvebexMain.sellaTiaService.get_Table("povodi").get_Feature(_mUnEdID);
 
                 // This only fills the text box, rounded to 3 places. The value is stored when OK
                 // is pressed.
-                double dArea = unEdObvebexMain.AreaOfPolygon(objPovodi.GraphicObject.Vertexes);
+                double dArea = sellaTiaObvebexMain.AreaOfPolygon(objPovodi.GraphicObject.Vertexes);
                 dArea = Math.Abs(dArea);
                 dArea = dArea / 10000; // m2 -> ha
                 txtPlocha.Text = Math.Round(dArea,3).ToString();
@@ -274,14 +274,14 @@ namespace sellaTia.Brararex.Hydro
             {
                 // The catchments listed in the grid are added to the map selection; the existing
                 // selection is not cleared here.
-                List<IFeature> lstIFeature = unEdObvebexMain.unEdService.get_Table("povodi").SelectFeatures(_mSqlDataGrid);
+                List<IFeature> lstIFeature = sellaTiaObvebexMain.sellaTiaService.get_Table("povodi").SelectFeatures(_mSqlDataGrid);
                 if ((lstIFeature != null) && (lstIFeature.Count > 0))
                 {
                     int ipoc = lstIFeature.Count;
                     for (int i = 0; i < ipoc; i++)
                     { lstIFeature[i].Selected = true; }
                 }
-                unEdObvebexMain.unEdService.Redraw();
+                sellaTiaObvebexMain.sellaTiaService.Redraw();
             }
         }
 
@@ -304,11 +304,11 @@ namespace sellaTia.Brararex.Hydro
         {
             if (!(_mSqlDataGrid == null) && _mSqlDataGrid.Length > 0)
             {
-                List<IFeature> lstIFeatureNew = unEdObvebexMain.unEdService.get_Table("povodi").SelectFeatures(_mSqlDataGrid);
+                List<IFeature> lstIFeatureNew = sellaTiaObvebexMain.sellaTiaService.get_Table("povodi").SelectFeatures(_mSqlDataGrid);
                 if ((lstIFeatureNew != null) && (lstIFeatureNew.Count > 0))
                 {
                     List<string> lstOldUnEdID = null;
-                    unEdObvebexMain.RenameListOfFeatures(this, ref lstIFeatureNew, ref lstOldUnEdID);
+                    sellaTiaObvebexMain.RenameListOfFeatures(this, ref lstIFeatureNew, ref lstOldUnEdID);
 
                     if (!(lstOldUnEdID == null))
                     {
@@ -347,7 +347,7 @@ namespace sellaTia.Brararex.Hydro
                         { GetCatchmentData(_mRowIndex); }
                     }
                 }
-                unEdObvebexMain.unEdService.Redraw();
+                sellaTiaObvebexMain.sellaTiaService.Redraw();
             }
         }
 
@@ -355,15 +355,15 @@ namespace sellaTia.Brararex.Hydro
         {
             if (_mUnEdID.Length > 0)
             {
-                IFeature objPovodi = unEdObvebexMain.unEdService.get_Table("povodi").get_Feature(_mUnEdID);
+                IFeature objPovodi = sellaTiaObvebexMain.sellaTiaService.get_Table("povodi").get_Feature(_mUnEdID);
                 if (!(objPovodi == null))
                 {
-                    IFeature objNode = unEdObvebexAttributes.GetCatchmentConnectedNode(objPovodi);
+                    IFeature objNode = sellaTiaObvebexAttributes.GetCatchmentConnectedNode(objPovodi);
 
                     if (!(objNode == null))
                     {
                         objNode.Selected = true;
-                        unEdObvebexMain.unEdService.Redraw();
+                        sellaTiaObvebexMain.sellaTiaService.Redraw();
                     }
                 }
             }
@@ -378,13 +378,13 @@ namespace sellaTia.Brararex.Hydro
                 string sSQL = string.Format("ENABLED=True AND c_povodi='{0}'",
                     _mUnEdID.Replace("'", "''"));
 
-                List<IFeature> lstIFeature = unEdObvebexMain.unEdService.get_Table("k_usek").SelectFeatures(sSQL);
+                List<IFeature> lstIFeature = sellaTiaObvebexMain.sellaTiaService.get_Table("k_usek").SelectFeatures(sSQL);
                 if ((lstIFeature != null) && (lstIFeature.Count > 0))
                 {
                     int ipoc = lstIFeature.Count;
                     for (int i = 0; i < ipoc; i++)
                     { lstIFeature[i].Selected = true; }
-                    unEdObvebexMain.unEdService.Redraw();
+                    sellaTiaObvebexMain.sellaTiaService.Redraw();
                 }
             }
         }
@@ -394,7 +394,7 @@ namespace sellaTia.Brararex.Hydro
         {
             // The current catchment is unhighlighted before the grid is cleared or refilled in
             // either direction.
-            if (_mUnEdID.Length > 0) { unEdObvebexMain.unEdService.HighlightFeature("povodi", unEdObvebexMain.unEdService.get_Table("povodi").get_Feature(_mUnEdID).Index, false); }
+            if (_mUnEdID.Length > 0) { sellaTiaObvebexMain.sellaTiaService.HighlightFeature("povodi", sellaTiaObvebexMain.sellaTiaService.get_Table("povodi").get_Feature(_mUnEdID).Index, false); }
 
             if (_mIsQuery)
             {
@@ -623,28 +623,28 @@ namespace sellaTia.Brararex.Hydro
             // combo subtype
 
             cbSubType.Items.Clear();
-            cbSubType.DataSource = unEdObvebexMain.unEdService.get_Table("c_povodi_subtype").DataTable;
+            cbSubType.DataSource = sellaTiaObvebexMain.sellaTiaService.get_Table("c_povodi_subtype").DataTable;
             cbSubType.ValueMember = "hodnota";
             cbSubType.DisplayMember = "nazev";
 
             // combo system
 
             cbSystem.Items.Clear();
-            cbSystem.DataSource = unEdObvebexMain.unEdService.get_Table("c_system_odvodneni").DataTable;
+            cbSystem.DataSource = sellaTiaObvebexMain.sellaTiaService.get_Table("c_system_odvodneni").DataTable;
             cbSystem.ValueMember = "hodnota";
             cbSystem.DisplayMember = "nazev";
             
             // combo state
 
             cbState.Items.Clear();
-            cbState.DataSource = unEdObvebexMain.unEdService.get_Table("c_stav").DataTable;
+            cbState.DataSource = sellaTiaObvebexMain.sellaTiaService.get_Table("c_stav").DataTable;
             cbState.ValueMember = "hodnota";
             cbState.DisplayMember = "nazev";
 
             // combo zástavby
 
             cbDevelopmentType.Items.Clear();
-            cbDevelopmentType.DataSource = unEdObvebexMain.unEdService.get_Table("c_zastavba_typ").DataTable;
+            cbDevelopmentType.DataSource = sellaTiaObvebexMain.sellaTiaService.get_Table("c_zastavba_typ").DataTable;
             cbDevelopmentType.ValueMember = "hodnota";
             cbDevelopmentType.DisplayMember = "nazev";
 
@@ -656,7 +656,7 @@ namespace sellaTia.Brararex.Hydro
         /// </summary>
         private void FillGridByTableData_BindingSource(bool boolSelectedRecords = false)
         {
-            IFeatureTable objIFeatureTable = unEdObvebexMain.unEdService.get_Table("povodi");
+            IFeatureTable objIFeatureTable = sellaTiaObvebexMain.sellaTiaService.get_Table("povodi");
             // clear grid
             DataGrid.DataSource = null;
             DataGrid.ColumnCount = 0;
@@ -714,7 +714,7 @@ namespace sellaTia.Brararex.Hydro
             // The query is AND-ed to the base filter, e.g. "ENABLED=True and plocha>2.5".
             if (_mQuery.Length > 0) { _mSqlDataGrid = _mSqlDataGrid + " and " + _mQuery; }
 
-            IFeatureTable objIFeatureTable = unEdObvebexMain.unEdService.get_Table("povodi");
+            IFeatureTable objIFeatureTable = sellaTiaObvebexMain.sellaTiaService.get_Table("povodi");
             List<IFeature> lstIFeature = objIFeatureTable.SelectFeatures(_mSqlDataGrid);
 
             if (lstIFeature != null && lstIFeature.Count > 0)
@@ -742,9 +742,9 @@ namespace sellaTia.Brararex.Hydro
                 colKnihovnaTypuSystemu.Name = "c_system_odvodneni";
                 colKnihovnaTypuSystemu.HeaderText = objIFeatureTable.DataTable.Columns["c_system_odvodneni"].Caption;
                 colKnihovnaTypuSystemu.SortMode = DataGridViewColumnSortMode.NotSortable;
-                colKnihovnaTypuSystemu.DataSource = unEdObvebexMain.unEdService.get_Table("c_system_odvodneni").DataTable;
+                colKnihovnaTypuSystemu.DataSource = sellaTiaObvebexMain.sellaTiaService.get_Table("c_system_odvodneni").DataTable;
                 colKnihovnaTypuSystemu.ValueMember = "hodnota";
-                colKnihovnaTypuSystemu.ValueType = unEdObvebexMain.unEdService.get_Table("c_system_odvodneni").DataTable.Columns["hodnota"].DataType;
+                colKnihovnaTypuSystemu.ValueType = sellaTiaObvebexMain.sellaTiaService.get_Table("c_system_odvodneni").DataTable.Columns["hodnota"].DataType;
                 colKnihovnaTypuSystemu.DisplayMember = "nazev";
                 colKnihovnaTypuSystemu.DisplayStyle = DataGridViewComboBoxDisplayStyle.DropDownButton;
                 colKnihovnaTypuSystemu.FlatStyle = FlatStyle.Flat;
@@ -757,7 +757,7 @@ namespace sellaTia.Brararex.Hydro
                 // otherwise the grid cannot match them to an item and raises DataError. This is
                 // why the values are converted to Int64 or Int32.
                 bool b_isLong = false;
-                if (unEdObvebexMain.unEdService.get_Table("c_system_odvodneni").DataTable.Columns["hodnota"].DataType == typeof(Int64))
+                if (sellaTiaObvebexMain.sellaTiaService.get_Table("c_system_odvodneni").DataTable.Columns["hodnota"].DataType == typeof(Int64))
                 { b_isLong = true; }
 
                 // Data
@@ -775,7 +775,7 @@ namespace sellaTia.Brararex.Hydro
                     { DataGrid["c_system_odvodneni", i].Value = Convert.ToInt32(lstIFeature[i].DataRow["c_system_odvodneni"]); }
 
                     // runoff coeff.
-                    f_value = unEdObvebexAttributes.GetCatchmentRunoffCoeff(lstIFeature[i]);
+                    f_value = sellaTiaObvebexAttributes.GetCatchmentRunoffCoeff(lstIFeature[i]);
                     // The GetCatchment... getters return 2147483647f for a value that is not set,
                     // and such cells stay empty. SetCatchmentData writes the same value back for
                     // an empty or unparseable field, so "not set" survives a round trip.
@@ -785,7 +785,7 @@ namespace sellaTia.Brararex.Hydro
                     { DataGrid["kf", i].Value = null; }
 
                     // area
-                    f_value = unEdObvebexAttributes.GetCatchmentArea(lstIFeature[i]);
+                    f_value = sellaTiaObvebexAttributes.GetCatchmentArea(lstIFeature[i]);
                     if (f_value != 2147483647f)
                     { DataGrid["plocha", i].Value = f_value.ToString("N5"); }
                     else
@@ -819,13 +819,13 @@ namespace sellaTia.Brararex.Hydro
                 _mRowIndex = row_index;
                 _mUnEdID = DataGrid.Rows[row_index].Cells["UNEDID"].Value.ToString();
 
-                IFeature objPovodi = unEdObvebexMain.unEdService.get_Table("povodi").get_Feature(_mUnEdID);
+                IFeature objPovodi = sellaTiaObvebexMain.sellaTiaService.get_Table("povodi").get_Feature(_mUnEdID);
 
                 // highlight feature
-                unEdObvebexMain.unEdService.HighlightFeature("povodi", objPovodi.Index, true);
+                sellaTiaObvebexMain.sellaTiaService.HighlightFeature("povodi", objPovodi.Index, true);
 
                 // Node
-                IFeature objNode = unEdObvebexAttributes.GetCatchmentConnectedNode(objPovodi);
+                IFeature objNode = sellaTiaObvebexAttributes.GetCatchmentConnectedNode(objPovodi);
                 if (objNode != null)
                 {
                     txtToNode.Text = objNode.sellaTiaID;
@@ -849,21 +849,21 @@ namespace sellaTia.Brararex.Hydro
                 cbSubType.SelectedValue = iValue;
 
                 // Connected network system
-                iValue = unEdObvebexAttributes.GetCatchmentNetType(objPovodi);
+                iValue = sellaTiaObvebexAttributes.GetCatchmentNetType(objPovodi);
                 if (iValue != int.MaxValue)
                 { cbSystem.SelectedValue = iValue; }
                 else
                 { cbSystem.SelectedValue = -1; }
 
                 // Catchment State
-                iValue = unEdObvebexAttributes.GetCatchmentState(objPovodi);
+                iValue = sellaTiaObvebexAttributes.GetCatchmentState(objPovodi);
                 if (iValue != int.MaxValue)
                 { cbState.SelectedValue = iValue; }
                 else
                 { cbState.SelectedValue = -1; }
 
                 // Type of development
-                iValue = unEdObvebexAttributes.GetCatchmentTypeOfDevelopment(objPovodi);
+                iValue = sellaTiaObvebexAttributes.GetCatchmentTypeOfDevelopment(objPovodi);
                 // This must be set before txtPotreba and txtVyska for the same reason: the
                 // SelectedIndexChanged handler fills both boxes from the lookup row, and the
                 // stored values below then replace those defaults.
@@ -873,63 +873,63 @@ namespace sellaTia.Brararex.Hydro
                 { cbDevelopmentType.SelectedValue = -1; }
 
                 // Area
-                float fValue = unEdObvebexAttributes.GetCatchmentArea(objPovodi);
+                float fValue = sellaTiaObvebexAttributes.GetCatchmentArea(objPovodi);
                 if (fValue != 2147483647f)
                 { txtPlocha.Text = fValue.ToString("N5");}
                 else
                 { txtPlocha.Text = string.Empty; }
 
                 // Run-off coeff.
-                fValue = unEdObvebexAttributes.GetCatchmentRunoffCoeff(objPovodi);
+                fValue = sellaTiaObvebexAttributes.GetCatchmentRunoffCoeff(objPovodi);
                 if (fValue != 2147483647f)
                 { txtKf.Text = fValue.ToString("N3"); }
                 else
                 { txtKf.Text = string.Empty; }
 
                 // Length
-                fValue = unEdObvebexAttributes.GetCatchmentLength(objPovodi);
+                fValue = sellaTiaObvebexAttributes.GetCatchmentLength(objPovodi);
                 if (fValue != 2147483647f)
                 { txtLength.Text = fValue.ToString("N2"); }
                 else
                 { txtLength.Text = string.Empty; }
 
                 // Slope
-                fValue = unEdObvebexAttributes.GetCatchmentSlope(objPovodi);
+                fValue = sellaTiaObvebexAttributes.GetCatchmentSlope(objPovodi);
                 if (fValue != 2147483647f)
                 { txtSlope.Text = fValue.ToString("N2"); }
                 else
                 { txtSlope.Text = string.Empty; }
 
                 // Toc
-                fValue = unEdObvebexAttributes.GetCatchmentToc(objPovodi);
+                fValue = sellaTiaObvebexAttributes.GetCatchmentToc(objPovodi);
                 if (fValue != 2147483647f)
                 { txtToc.Text = fValue.ToString("N1"); }
                 else
                 { txtToc.Text = string.Empty; }
 
                 // inhabitant
-                iValue = unEdObvebexAttributes.GetCatchmentInhabitant(objPovodi);
+                iValue = sellaTiaObvebexAttributes.GetCatchmentInhabitant(objPovodi);
                 if (iValue != int.MaxValue)
                 { txtObyvatel.Text = iValue.ToString() ; }
                 else
                 { txtObyvatel.Text = string.Empty; }
 
                 // Water demand
-                fValue = unEdObvebexAttributes.GetCatchmentWaterDemand(objPovodi);
+                fValue = sellaTiaObvebexAttributes.GetCatchmentWaterDemand(objPovodi);
                 if (fValue != 2147483647f)
                 { txtPotreba.Text = fValue.ToString("N3"); }
                 else
                 { txtPotreba.Text = string.Empty; }
 
                 // Height of development
-                fValue = unEdObvebexAttributes.GetCatchmentDevelopmentHeight(objPovodi);
+                fValue = sellaTiaObvebexAttributes.GetCatchmentDevelopmentHeight(objPovodi);
                 if (fValue != 2147483647f)
                 { txtVyska.Text = fValue.ToString("N3"); }
                 else
                 { txtVyska.Text = string.Empty; }
 
                 // Note
-                txtNote.Text = unEdObvebexAttributes.GetCatchmentNote(objPovodi);
+                txtNote.Text = sellaTiaObvebexAttributes.GetCatchmentNote(objPovodi);
             }
         }
 
@@ -940,10 +940,10 @@ namespace sellaTia.Brararex.Hydro
         {
             // Load ítem based on ID
             if (_mUnEdID.Length < 1) { return; }
-            IFeature objPovodi = unEdObvebexMain.unEdService.get_Table("povodi").get_Feature(_mUnEdID);
+            IFeature objPovodi = sellaTiaObvebexMain.sellaTiaService.get_Table("povodi").get_Feature(_mUnEdID);
            
             // ID of manhole
-            IFeatureConnection objFConnection = unEdObvebexMain.objFactory.GetNewFeatureConnection(string.Empty, string.Empty);
+            IFeatureConnection objFConnection = sellaTiaObvebexMain.objFactory.GetNewFeatureConnection(string.Empty, string.Empty);
             if (txtToNode.Text.Length > 0)
             {
                 // When Tag is set it takes precedence over the text. It holds an ID loaded from
@@ -956,7 +956,7 @@ namespace sellaTia.Brararex.Hydro
                 }
                 else
                 {
-                    if (unEdObvebexMain.unEdService.get_Table("k_uzel").get_Feature(txtToNode.Text) != null)
+                    if (sellaTiaObvebexMain.sellaTiaService.get_Table("k_uzel").get_Feature(txtToNode.Text) != null)
                     {
                         objFConnection.FeatureTable = "k_uzel";
                         objFConnection.FeatureID = txtToNode.Text.ToString();
@@ -999,19 +999,19 @@ namespace sellaTia.Brararex.Hydro
             iValue = -1;
             if (cbSystem.SelectedItem != null && cbSystem.ValueMember.Length > 0 && !int.TryParse(((DataRowView)cbSystem.SelectedItem).Row[cbSystem.ValueMember].ToString(), out iValue))
             {  iValue = -1; }
-            unEdObvebexAttributes.SetCatchmentNetType(objPovodi, iValue);
+            sellaTiaObvebexAttributes.SetCatchmentNetType(objPovodi, iValue);
 
             // catchment state
             iValue = -1;
             if (cbState.SelectedItem != null && cbState.ValueMember.Length > 0 && !int.TryParse(((DataRowView)cbState.SelectedItem).Row[cbState.ValueMember].ToString(), out iValue))
             { iValue = -1; }
-            unEdObvebexAttributes.SetCatchmentState(objPovodi, iValue);
+            sellaTiaObvebexAttributes.SetCatchmentState(objPovodi, iValue);
 
             // type of development
             iValue = -1;
             if (cbDevelopmentType.SelectedItem != null && cbDevelopmentType.ValueMember.Length > 0 && !int.TryParse(((DataRowView)cbDevelopmentType.SelectedItem).Row[cbDevelopmentType.ValueMember].ToString(), out iValue))
             { iValue = -1; }
-            unEdObvebexAttributes.SetCatchmentTypeOfDevelopment(objPovodi, iValue);
+            sellaTiaObvebexAttributes.SetCatchmentTypeOfDevelopment(objPovodi, iValue);
 
             // float.TryParse uses the current culture and accepts thousands separators, so text
             // produced by ToString("N5") and similar formats parses back. OK writes every field at
@@ -1021,57 +1021,57 @@ namespace sellaTia.Brararex.Hydro
 
             // Area
             if (txtPlocha.Text.Length > 0 && float.TryParse(txtPlocha.Text, out fValue))
-            { unEdObvebexAttributes.SetCatchmentArea(objPovodi, fValue); }
+            { sellaTiaObvebexAttributes.SetCatchmentArea(objPovodi, fValue); }
             else
-            { unEdObvebexAttributes.SetCatchmentArea(objPovodi, 2147483647f); }
+            { sellaTiaObvebexAttributes.SetCatchmentArea(objPovodi, 2147483647f); }
 
             // Run-off coeff.
             if (txtKf.Text.Length > 0 && float.TryParse(txtKf.Text, out fValue))
-            { unEdObvebexAttributes.SetCatchmentRunoffCoeff(objPovodi, fValue); }
+            { sellaTiaObvebexAttributes.SetCatchmentRunoffCoeff(objPovodi, fValue); }
             else
-            { unEdObvebexAttributes.SetCatchmentRunoffCoeff(objPovodi, 2147483647f); }
+            { sellaTiaObvebexAttributes.SetCatchmentRunoffCoeff(objPovodi, 2147483647f); }
 
             // Length
             if (txtLength.Text.Length > 0 && float.TryParse(txtLength.Text, out fValue))
-            { unEdObvebexAttributes.SetCatchmentLength(objPovodi, fValue); }
+            { sellaTiaObvebexAttributes.SetCatchmentLength(objPovodi, fValue); }
             else
-            { unEdObvebexAttributes.SetCatchmentLength(objPovodi, 2147483647f); }
+            { sellaTiaObvebexAttributes.SetCatchmentLength(objPovodi, 2147483647f); }
 
             // Slope
             if (txtSlope.Text.Length > 0 && float.TryParse(txtSlope.Text, out fValue))
-            { unEdObvebexAttributes.SetCatchmentSlope(objPovodi, fValue); }
+            { sellaTiaObvebexAttributes.SetCatchmentSlope(objPovodi, fValue); }
             else
-            { unEdObvebexAttributes.SetCatchmentSlope(objPovodi, 2147483647f); }
+            { sellaTiaObvebexAttributes.SetCatchmentSlope(objPovodi, 2147483647f); }
 
             // Toc
             if (txtToc.Text.Length > 0 && float.TryParse(txtToc.Text, out fValue))
-            { unEdObvebexAttributes.SetCatchmentToc(objPovodi, fValue); }
+            { sellaTiaObvebexAttributes.SetCatchmentToc(objPovodi, fValue); }
             else
-            { unEdObvebexAttributes.SetCatchmentToc(objPovodi, 2147483647f); }
+            { sellaTiaObvebexAttributes.SetCatchmentToc(objPovodi, 2147483647f); }
 
             // Inhabitant
             if(txtObyvatel.Text.Length > 0 && int.TryParse(txtObyvatel.Text, out iValue))
-            { unEdObvebexAttributes.SetCatchmentInhabitant(objPovodi, iValue); }
+            { sellaTiaObvebexAttributes.SetCatchmentInhabitant(objPovodi, iValue); }
             else
-            { unEdObvebexAttributes.SetCatchmentInhabitant(objPovodi, int.MaxValue);}
+            { sellaTiaObvebexAttributes.SetCatchmentInhabitant(objPovodi, int.MaxValue);}
 
             // Water demand
             if (txtPotreba.Text.Length > 0 && float.TryParse(txtPotreba.Text, out fValue))
-            { unEdObvebexAttributes.SetCatchmentWaterDemand(objPovodi, fValue); }
+            { sellaTiaObvebexAttributes.SetCatchmentWaterDemand(objPovodi, fValue); }
             else
-            { unEdObvebexAttributes.SetCatchmentWaterDemand(objPovodi, 2147483647f); }
+            { sellaTiaObvebexAttributes.SetCatchmentWaterDemand(objPovodi, 2147483647f); }
 
             // Height of development
             if (txtVyska.Text.Length > 0 && float.TryParse(txtVyska.Text, out fValue))
-            { unEdObvebexAttributes.SetCatchmentDevelopmentHeight(objPovodi, fValue); }
+            { sellaTiaObvebexAttributes.SetCatchmentDevelopmentHeight(objPovodi, fValue); }
             else
-            { unEdObvebexAttributes.SetCatchmentDevelopmentHeight(objPovodi, 2147483647f); }
+            { sellaTiaObvebexAttributes.SetCatchmentDevelopmentHeight(objPovodi, 2147483647f); }
 
             // Note
             if (txtNote.Text.Length > 0)
-            { unEdObvebexAttributes.SetCatchmentNote(objPovodi, txtNote.Text); }
+            { sellaTiaObvebexAttributes.SetCatchmentNote(objPovodi, txtNote.Text); }
             else
-            { unEdObvebexAttributes.SetCatchmentNote(objPovodi, string.Empty); }
+            { sellaTiaObvebexAttributes.SetCatchmentNote(objPovodi, string.Empty); }
 
             // The row is reloaded so the fields show the values as stored, in display format.
             ShowFeature(_mUnEdID);
@@ -1085,7 +1085,7 @@ namespace sellaTia.Brararex.Hydro
             // Set data grid data to selection
             if (!(_mSqlDataGrid == null) && _mSqlDataGrid.Length > 0)
             {
-                List<IFeature> lstIFeatureNew = unEdObvebexMain.unEdService.get_Table("povodi").SelectFeatures(_mSqlDataGrid);
+                List<IFeature> lstIFeatureNew = sellaTiaObvebexMain.sellaTiaService.get_Table("povodi").SelectFeatures(_mSqlDataGrid);
                 if ((lstIFeatureNew != null) && (lstIFeatureNew.Count > 0))
                 {
                     foreach (IFeature objPovodi in lstIFeatureNew)
@@ -1112,24 +1112,24 @@ namespace sellaTia.Brararex.Hydro
                     if (_mRowIndex > -1)
                     { GetCatchmentData(_mRowIndex); }
                 }
-                unEdObvebexMain.unEdService.Redraw();
+                sellaTiaObvebexMain.sellaTiaService.Redraw();
             }
 
         }
 
         private void RecalculateSelected_Area(IFeature povodi)
         {
-            double dArea = unEdObvebexMain.AreaOfPolygon(povodi.GraphicObject.Vertexes);
+            double dArea = sellaTiaObvebexMain.AreaOfPolygon(povodi.GraphicObject.Vertexes);
             dArea = Math.Abs(dArea);
             dArea = dArea / 10000; // m2 -> ha
             // The area is written directly, rounded to 5 places like the N5 grid display. Abs
             // keeps it non-negative whatever sign AreaOfPolygon returns; 25 000 m² gives 2.5 ha.
-            unEdObvebexAttributes.SetCatchmentArea(povodi, (float)Math.Round(dArea, 5));
+            sellaTiaObvebexAttributes.SetCatchmentArea(povodi, (float)Math.Round(dArea, 5));
         }
 
         private void RecalculateSelected_LengthSlope(IFeature povodi)
         {
-            IFeature objNode = unEdObvebexAttributes.GetCatchmentConnectedNode(povodi);
+            IFeature objNode = sellaTiaObvebexAttributes.GetCatchmentConnectedNode(povodi);
 
             // A catchment without a connected manhole has no reference point, so it is skipped and
             // keeps its stored values.
@@ -1149,7 +1149,7 @@ namespace sellaTia.Brararex.Hydro
                         // The first vertex of the connected node is the outlet point. The length
                         // is the straight distance to the farthest polygon vertex, not a path
                         // along the boundary.
-                        d = unEdObvebexMain.PointToPointDistance(objNode.GraphicObject.Vertexes[0], lstPointsOfPolygon[i]);
+                        d = sellaTiaObvebexMain.PointToPointDistance(objNode.GraphicObject.Vertexes[0], lstPointsOfPolygon[i]);
                         if (d > fMaxLength)
                         {
                             fMaxLength = Convert.ToSingle(d);
@@ -1163,7 +1163,7 @@ namespace sellaTia.Brararex.Hydro
                     if (iIndex > -1 && fMaxLength > 0f)
                     {
                         // Node terrain level
-                        double dNodeTerrainLevel = unEdObvebexAttributes.GetNodeTerrainLevel(objNode);
+                        double dNodeTerrainLevel = sellaTiaObvebexAttributes.GetNodeTerrainLevel(objNode);
 
                         if (dNodeTerrainLevel != 2147483647)
                         {
@@ -1180,10 +1180,10 @@ namespace sellaTia.Brararex.Hydro
                                 float fSlope = Convert.ToSingle((dPolygonVertexLevel - dNodeTerrainLevel) / fMaxLength);
 
                                 // write lenght to database
-                                unEdObvebexAttributes.SetCatchmentLength(povodi, fMaxLength);
+                                sellaTiaObvebexAttributes.SetCatchmentLength(povodi, fMaxLength);
 
                                 // write slope to database
-                                unEdObvebexAttributes.SetCatchmentSlope(povodi, fSlope * 1000);
+                                sellaTiaObvebexAttributes.SetCatchmentSlope(povodi, fSlope * 1000);
                             }
                         }
                     }
@@ -1193,10 +1193,10 @@ namespace sellaTia.Brararex.Hydro
 
         private void RecalculateSelected_Toc(IFeature povodi)
         {
-            float fMaxLength = unEdObvebexAttributes.GetCatchmentLength(povodi);
+            float fMaxLength = sellaTiaObvebexAttributes.GetCatchmentLength(povodi);
             if (fMaxLength != 2147483647f)
             {
-                float fSlope = unEdObvebexAttributes.GetCatchmentSlope(povodi);
+                float fSlope = sellaTiaObvebexAttributes.GetCatchmentSlope(povodi);
                 if (fSlope != 2147483647f)
                 {
                     // The slope is stored in per mille; dividing by 1000 gives m/m.
@@ -1213,7 +1213,7 @@ namespace sellaTia.Brararex.Hydro
                     // Example: length 100 m and slope 10 ‰ give 0.0194 × 100^0.77 (≈34.67) ×
                     // 0.01^-0.385 (≈5.89) ≈ 3.96 min. This reads the stored length and slope, so
                     // recalculate those first if the geometry changed.
-                    unEdObvebexAttributes.SetCatchmentToc(povodi, Convert.ToSingle(dToc));
+                    sellaTiaObvebexAttributes.SetCatchmentToc(povodi, Convert.ToSingle(dToc));
                 }
             }
         }
@@ -1226,13 +1226,13 @@ namespace sellaTia.Brararex.Hydro
         {
             string sSQL = string.Format("ENABLED=True AND c_povodi='{0}'", old_name == null ? null : old_name.Replace("'", "''"));
 
-            List<IFeature> lstIFeatureNew = unEdObvebexMain.unEdService.get_Table("k_usek").SelectFeatures(sSQL);
+            List<IFeature> lstIFeatureNew = sellaTiaObvebexMain.sellaTiaService.get_Table("k_usek").SelectFeatures(sSQL);
 
             if ((lstIFeatureNew != null) && (lstIFeatureNew.Count > 0))
             {
                 int ipoc = lstIFeatureNew.Count;
                 for (int i = 0; i < ipoc; i++)
-                { unEdObvebexAttributes.SetPipeConnectedCatchment(lstIFeatureNew[i], new_name); }
+                { sellaTiaObvebexAttributes.SetPipeConnectedCatchment(lstIFeatureNew[i], new_name); }
             }
         }
 
@@ -1248,7 +1248,7 @@ namespace sellaTia.Brararex.Hydro
                 for (int i = 0, ipoc = DataGrid.RowCount; i < ipoc; i++)
                 {
                     sUnEdID = DataGrid.Rows[i].Cells["UNEDID"].Value.ToString();
-                    objF = unEdObvebexMain.unEdService.get_Table("povodi").get_Feature(sUnEdID);
+                    objF = sellaTiaObvebexMain.sellaTiaService.get_Table("povodi").get_Feature(sUnEdID);
                     if (objF != null)
                     {
                         if (lst == null) { lst = new List<IFeature>(); }

@@ -38,15 +38,15 @@ namespace sellaTia.Brararex.Hydro
         {
             // Setup runs only while the shared service is still null. A second instance made after
             // that adds no menus or buttons and keeps the built-in plug-in name.
-            if (unEdObvebexMain.unEdService == null)
+            if (sellaTiaObvebexMain.sellaTiaService == null)
             {
-                unEdObvebexMain.CreateInstanceOfUnEdService();
-                if (unEdObvebexMain.unEdService != null)
+                sellaTiaObvebexMain.CreateInstanceOfUnEdService();
+                if (sellaTiaObvebexMain.sellaTiaService != null)
                 {
                     // The key has the form "unEd.unEdMDIForm.PlugIn_OBVEBEX_HYDRO.Text".
-                    this.strPluginName = unEdObvebexMain.unEdService.GetLanguageCorrectTextOfItem(string.Format("unEd.unEdMDIForm.{0}.Text", this.strBaseName));
+                    this.strPluginName = sellaTiaObvebexMain.sellaTiaService.GetLanguageCorrectTextOfItem(string.Format("unEd.unEdMDIForm.{0}.Text", this.strBaseName));
 
-                    foreach (Control c in unEdObvebexMain.unEdService.GetMainForm().Controls)
+                    foreach (Control c in sellaTiaObvebexMain.sellaTiaService.GetMainForm().Controls)
                     {
                         // Exact type comparison, so controls derived from MenuStrip or ToolStrip
                         // are not matched here.
@@ -91,7 +91,7 @@ namespace sellaTia.Brararex.Hydro
                     }
                     // Settings are loaded only on this first-instance path, after the menus and
                     // buttons exist.
-                    unEdObvebexMain.LoadApplicationSettings();  // NACITANI HODNOT Z KONFIG. SOUBORU
+                    sellaTiaObvebexMain.LoadApplicationSettings();  // NACITANI HODNOT Z KONFIG. SOUBORU
                 }
             }
         }
@@ -169,7 +169,7 @@ namespace sellaTia.Brararex.Hydro
 
             try
             {
-                if (unEdObvebexMain.unEdService != null)
+                if (sellaTiaObvebexMain.sellaTiaService != null)
                 {
                     // Only a left click in info mode opens a dialogue. Other buttons and modes
                     // fall through with false.
@@ -189,12 +189,12 @@ namespace sellaTia.Brararex.Hydro
                         // then catchment. The first hit wins, even if a lower-priority feature is
                         // nearer.
                         if (list_of_tables.Contains("rain_gauge"))
-                            dClosest = unEdObvebexMain.unEdService.GetClosestDistance("rain_gauge", coor, dMaxDistanceInMap, ref poHandle, ref iFeatureIndex, false);
+                            dClosest = sellaTiaObvebexMain.sellaTiaService.GetClosestDistance("rain_gauge", coor, dMaxDistanceInMap, ref poHandle, ref iFeatureIndex, false);
                         // Both conditions are needed. The distance alone does not prove a feature
                         // index was returned.
                         if (dClosest < dMaxDistanceInMap && iFeatureIndex > -1)
                         {  // vrstva rain_gauge je v editaci
-                            unEdObvebexMain.ShowDialogueOfObject("rain_gauge", iFeatureIndex);
+                            sellaTiaObvebexMain.ShowDialogueOfObject("rain_gauge", iFeatureIndex);
                             bMouseUp = true;
                         }
                         else
@@ -204,10 +204,10 @@ namespace sellaTia.Brararex.Hydro
                             dClosest = 1000 * dMaxDistanceInMap;
                             iFeatureIndex = -1;
                             if (list_of_tables.Contains("uzlovy_vtok"))
-                                dClosest = unEdObvebexMain.unEdService.GetClosestDistance("uzlovy_vtok", coor, dMaxDistanceInMap, ref poHandle, ref iFeatureIndex, false);
+                                dClosest = sellaTiaObvebexMain.sellaTiaService.GetClosestDistance("uzlovy_vtok", coor, dMaxDistanceInMap, ref poHandle, ref iFeatureIndex, false);
                             if (dClosest < dMaxDistanceInMap && iFeatureIndex > -1)
                             {  // vrstva uzlovy_vtok je v editaci
-                                unEdObvebexMain.ShowDialogueOfObject("uzlovy_vtok", iFeatureIndex);
+                                sellaTiaObvebexMain.ShowDialogueOfObject("uzlovy_vtok", iFeatureIndex);
                                 bMouseUp = true;
                             }
                             else
@@ -215,10 +215,10 @@ namespace sellaTia.Brararex.Hydro
                                 dClosest = 1000 * dMaxDistanceInMap;
                                 iFeatureIndex = -1;
                                 if (list_of_tables.Contains("povodi"))
-                                    dClosest = unEdObvebexMain.unEdService.GetClosestDistance("povodi", coor, dMaxDistanceInMap, ref poHandle, ref iFeatureIndex, false);
+                                    dClosest = sellaTiaObvebexMain.sellaTiaService.GetClosestDistance("povodi", coor, dMaxDistanceInMap, ref poHandle, ref iFeatureIndex, false);
                                 if (dClosest < dMaxDistanceInMap && iFeatureIndex > -1)
                                 {  // vrstva povodi je v editaci
-                                    unEdObvebexMain.ShowDialogueOfObject("povodi", iFeatureIndex);
+                                    sellaTiaObvebexMain.ShowDialogueOfObject("povodi", iFeatureIndex);
                                     bMouseUp = true;
                                 }
                             }
@@ -229,7 +229,7 @@ namespace sellaTia.Brararex.Hydro
             catch (Exception vyjimka)
             {
                 // Errors are logged and swallowed; the event then reports false.
-                unEdObvebexMain.GlobalWriteError("unEdObvebexHydro:Event_MouseUp", vyjimka, "");
+                sellaTiaObvebexMain.GlobalWriteError("unEdObvebexHydro:Event_MouseUp", vyjimka, "");
             }
             return bMouseUp;
         }
@@ -287,7 +287,7 @@ namespace sellaTia.Brararex.Hydro
                         // match.
                         if (strUNEDID.Length > 0)
                         {
-                            unEdObvebexMain.RefreshDialogueOfObject(strTableName, strUNEDID);
+                            sellaTiaObvebexMain.RefreshDialogueOfObject(strTableName, strUNEDID);
                             bResult = true;
                         }
                     }
@@ -319,10 +319,10 @@ namespace sellaTia.Brararex.Hydro
                             // The feature is looked up by ID to get its index. The index is then
                             // used to read the Features list and compare IDs again, so the
                             // dialogue opens only when index and ID refer to the same feature.
-                            int iIndex = unEdObvebexMain.unEdService.get_Table(strTableName).get_Feature(strUNEDID).Index;
-                            if (unEdObvebexMain.unEdService.get_Table(strTableName).Features[iIndex].sellaTiaID.Equals(strUNEDID))
+                            int iIndex = sellaTiaObvebexMain.sellaTiaService.get_Table(strTableName).get_Feature(strUNEDID).Index;
+                            if (sellaTiaObvebexMain.sellaTiaService.get_Table(strTableName).Features[iIndex].sellaTiaID.Equals(strUNEDID))
                             {  // prvek pod podle jeho indexu má totožné jméno
-                                unEdObvebexMain.ShowDialogueOfObject(strTableName, iIndex);
+                                sellaTiaObvebexMain.ShowDialogueOfObject(strTableName, iIndex);
                                 bResult = true;
                             }
                         }
@@ -407,7 +407,7 @@ namespace sellaTia.Brararex.Hydro
             }
             catch (Exception vyjimka)
             {
-                unEdObvebexMain.GlobalWriteError("unEdObvebexSrazky:AddMenuItems", vyjimka, "");
+                sellaTiaObvebexMain.GlobalWriteError("unEdObvebexSrazky:AddMenuItems", vyjimka, "");
             }
         }
 
@@ -446,7 +446,7 @@ namespace sellaTia.Brararex.Hydro
             }
             catch (Exception vyjimka)
             {
-                unEdObvebexMain.GlobalWriteError("unEdObvebexHydro:AddButtonItems", vyjimka, "");
+                sellaTiaObvebexMain.GlobalWriteError("unEdObvebexHydro:AddButtonItems", vyjimka, "");
             }
         }
 
@@ -462,7 +462,7 @@ namespace sellaTia.Brararex.Hydro
             {
                 // Every button and menu action is gated on the licence. Without it, clicks
                 // silently do nothing.
-                if (unEdObvebexMain.unEdService != null && unEdObvebexMain.unEdService.IsModuleLicenced((long)enumModuleIDs.BrararexHydro))
+                if (sellaTiaObvebexMain.sellaTiaService != null && sellaTiaObvebexMain.sellaTiaService.IsModuleLicenced((int)enumModuleIDs.BrararexHydro))
                 {
                     string strButtonName = string.Empty;
                     // Only these three sender types give a name. Any other sender leaves the name
@@ -489,25 +489,25 @@ namespace sellaTia.Brararex.Hydro
                         {
                             case "_Catchment":
                                 // Index -1 opens the dialogue with no feature chosen from the map.
-                                unEdObvebexMain.ShowDialogueOfObject("povodi", -1);
+                                sellaTiaObvebexMain.ShowDialogueOfObject("povodi", -1);
                                 break;
                             case "_NodeInflow":
-                                unEdObvebexMain.ShowDialogueOfObject("uzlovy_vtok", -1);
+                                sellaTiaObvebexMain.ShowDialogueOfObject("uzlovy_vtok", -1);
                                 break;                   
                             case "_RainGauge":
-                                unEdObvebexMain.ShowDialogueOfObject("rain_gauge", -1);
+                                sellaTiaObvebexMain.ShowDialogueOfObject("rain_gauge", -1);
                                 break;
                             case "_BlockRainDB":
-                                unEdObvebexBlockRainDatabase formBlockRain = new unEdObvebexBlockRainDatabase();
+                                sellaTiaObvebexBlockRainDatabase formBlockRain = new sellaTiaObvebexBlockRainDatabase();
                                 // Shown modally over the main form, so this handler returns only
                                 // after that form closes.
-                                formBlockRain.ShowDialog(unEdObvebexMain.unEdService.GetMainForm());
+                                formBlockRain.ShowDialog(sellaTiaObvebexMain.sellaTiaService.GetMainForm());
                                 break;
                             case "_SFIsolines_Dialogue":
-                                unEdObvebexARF.OpenAndRunARFDialogue();
+                                sellaTiaObvebexARF.OpenAndRunARFDialogue();
                                 break;
                             case "_SFIsolines_Assignment":
-                                unEdObvebexARF.AssignARFIsolineToCatchment();
+                                sellaTiaObvebexARF.AssignARFIsolineToCatchment();
                                 break;
                         }
                     }
@@ -518,7 +518,7 @@ namespace sellaTia.Brararex.Hydro
             {
                 // The sender's text is logged with the error so the clicked item can be
                 // identified.
-                unEdObvebexMain.GlobalWriteError("unEdObvebexHydro:ButtonAndMenuItem_Click", vyjimka, sender.ToString());
+                sellaTiaObvebexMain.GlobalWriteError("unEdObvebexHydro:ButtonAndMenuItem_Click", vyjimka, sender.ToString());
             }
         }
         #endregion

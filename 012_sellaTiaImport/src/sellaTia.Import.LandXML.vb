@@ -48,7 +48,7 @@ Module unEdImportLandXML
 
                 Dim root As XmlNode = xmlD.DocumentElement
                 If Not (String.Equals(root.Name, "LandXML")) Then
-                    MessageBox.Show(String.Format(unEdService.GetLanguageCorrectTextOfItem("prompt_not_LandXML_file"), strFileName, vbCrLf),
+                    MessageBox.Show(String.Format(unEdService.GetLanguageCorrectTextOfItem("unEd.Import.prompt_not_LandXML_file"), strFileName, vbCrLf),
                                     unEdService.GetLanguageCorrectTextOfItem("unEd.Import.prompt_error"),
                                       MessageBoxButtons.OK, MessageBoxIcon.Error)
                     Exit Sub

@@ -196,7 +196,7 @@ Public Class unEdImport
         If unEdImportMain.unEdService.IsModuleLicenced(30) Then
           ' These items need both the module licence checked above and a loaded Kanal plugin.
           ' EPANET below needs the Voda plugin instead.
-          If unEdImportMain.unEdService.GetPlugIn("unEd.Brararex.Kanal.dll") IsNot Nothing Then
+          If unEdImportMain.unEdService.GetPlugIn("sellaTia.Brararex.Kanal.dll") IsNot Nothing Then
             mnuPlugIn.DropDownItems.Add("Data SWMM", Nothing, AddressOf Me.MenuItem_Click)
             mnuPlugIn.DropDownItems(mnuPlugIn.DropDownItems.Count - 1).Name = strBaseName & "_ImportSWMM"
             mnuPlugIn.DropDownItems.Add("Data MOUSE", Nothing, AddressOf Me.MenuItem_Click)
@@ -216,14 +216,14 @@ Public Class unEdImport
             mnuPlugIn.DropDownItems(mnuPlugIn.DropDownItems.Count - 1).Name = strBaseName & "_ImportMIKE11"
             Dim strAssemblyPath As String = Reflection.Assembly.GetExecutingAssembly().Location
             Dim fiFileInfoKOM As System.IO.FileInfo = My.Computer.FileSystem.GetFileInfo(strAssemblyPath)
-            strAssemblyPath = My.Computer.FileSystem.CombinePath(fiFileInfoKOM.DirectoryName, "mike.sdk\unEd.M1D.exe")
+            strAssemblyPath = My.Computer.FileSystem.CombinePath(fiFileInfoKOM.DirectoryName, "mike.sdk\sellaTia.M1D.exe")
             If My.Computer.FileSystem.FileExists(strAssemblyPath) Then
               mnuPlugIn.DropDownItems.Add("Mike1D result files", Nothing, AddressOf Me.MenuItem_Click)
               mnuPlugIn.DropDownItems(mnuPlugIn.DropDownItems.Count - 1).Name = strBaseName & "_ImportMike1DResult"
             End If
           End If
 
-          If unEdImportMain.unEdService.GetPlugIn("unEd.Brararex.Voda.dll") IsNot Nothing Then
+          If unEdImportMain.unEdService.GetPlugIn("sellaTia.Brararex.Voda.dll") IsNot Nothing Then
             mnuPlugIn.DropDownItems.Add("Data EPANET", Nothing, AddressOf Me.MenuItem_Click)
             mnuPlugIn.DropDownItems(mnuPlugIn.DropDownItems.Count - 1).Name = strBaseName & "_ImportEPANET"
           End If
@@ -799,6 +799,8 @@ Public Class unEdImport
               _boolImportOK = unEdImportStructZALBETOR.OpenZALBETORSewerSurveyTextFiles(strExcelFileTXT)
             ElseIf strExcelFileXLS.Length > 0 AndAlso _frmImportSewerStructureSurveyZALBETOR.rbnExcelFileOdbc.Checked Then
               _boolImportOK = unEdImportStructZALBETOR.OpenZALBETORSewerSurveyExcelFile_OLEDB(strExcelFileXLS)
+            ElseIf strExcelFileXLS.Length > 0 Then
+              _boolImportOK = unEdImportStructZALBETOR.OpenZALBETORSewerSurveyExcelFile(strExcelFileXLS)
             End If
             unEdImportMain.unEdService.GlobalStopRedrawing = False
             unEdImportMain.unEdService.Redraw()
@@ -835,6 +837,8 @@ Public Class unEdImport
           For j As Int32 = 0 To _frmImportSewerStructureSurveyZALBETOR.ListOfExcelFiles.Count - 1
             If _frmImportSewerStructureSurveyZALBETOR.rbnMultipleExcelFileOdbc.Checked Then
               _tempImportOK = unEdImportStructZALBETOR.OpenZALBETORSewerSurveyExcelFile_OLEDB(_frmImportSewerStructureSurveyZALBETOR.ListOfExcelFiles(j))
+            Else
+              _tempImportOK = unEdImportStructZALBETOR.OpenZALBETORSewerSurveyExcelFile(_frmImportSewerStructureSurveyZALBETOR.ListOfExcelFiles(j))
             End If
             If _boolImportOK AndAlso Not _tempImportOK Then
               _boolImportOK = False

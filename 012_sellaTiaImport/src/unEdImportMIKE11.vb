@@ -1035,7 +1035,7 @@ Partial Module unEdImportMIKE11
     ''' </summary>
     Private Sub CreateNodes(ByRef list_of_point_names As List(Of String))
         Try
-            Dim solObject As sellaTia.TypeLib.IFeatureTable = unEdImportMain.unEdService.get_Table("k_uzel")
+            Dim solObject As sellaTia.TypeLib.IFeatureTable = unEdImportMain.unEdService.Table("k_uzel")
             For i As Integer = 0 To list_of_point_names.Count - 1
                 'create new empty list of points
                 Dim listOfPoints As New List(Of sellaTia.TypeLib.unEdPoint)
@@ -1074,8 +1074,8 @@ Partial Module unEdImportMIKE11
     Private Sub CreateLines()
         Try
             'get target tables
-            Dim solObject As sellaTia.TypeLib.IFeatureTable = unEdImportMain.unEdService.get_Table("k_usek")
-            Dim solNodes As sellaTia.TypeLib.IFeatureTable = unEdImportMain.unEdService.get_Table("k_uzel")
+            Dim solObject As sellaTia.TypeLib.IFeatureTable = unEdImportMain.unEdService.Table("k_usek")
+            Dim solNodes As sellaTia.TypeLib.IFeatureTable = unEdImportMain.unEdService.Table("k_uzel")
             Dim strUpstrConnNode As String = String.Empty
             Dim strDwnstrConnNode As String = String.Empty
             Dim intFeatureCount As Integer = 0

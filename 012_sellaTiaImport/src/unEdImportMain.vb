@@ -811,6 +811,12 @@ Module unEdImportMain
         Dim FieldName, Description As String
     End Structure
 
+    ''' <summary> GDB_GeomColumns.ShapeType codes of a personal geodatabase (the ArcGIS reader's 1, 3, 4). </summary>
+    Friend Enum esriGeometryType
+        esriGeometryPoint = 1
+        esriGeometryPolygon = 4
+    End Enum
+
 #End Region
 
 #Region "Creates new unEdService instance"
@@ -823,7 +829,7 @@ Module unEdImportMain
     Friend Sub CreateInstanceOfUnEdService()
         Try
             If IsNothing(unEdService) Then
-                Dim assembly As System.Reflection.Assembly = System.Reflection.Assembly.Load("unEd")
+                Dim assembly As System.Reflection.Assembly = System.Reflection.Assembly.Load("sellaTia")
                 If assembly IsNot Nothing Then
                     Dim typesInAsm() As System.Type = assembly.GetTypes
                     For i As Integer = 0 To typesInAsm.Length - 1

@@ -80,7 +80,7 @@ Module unEdImportMike1D
             fi = My.Computer.FileSystem.GetFileInfo(strexefn)
             ' The converter is looked up in the mike.sdk folder next to this assembly, not next to
             ' the result file.
-            strexefn = My.Computer.FileSystem.CombinePath(fi.DirectoryName, "mike.sdk\unEd.M1D.exe")
+            strexefn = My.Computer.FileSystem.CombinePath(fi.DirectoryName, "mike.sdk\sellaTia.M1D.exe")
             Dim p As New Process()
             p.StartInfo.FileName = strexefn
             ' The path is quoted so that a path containing spaces stays one argument.

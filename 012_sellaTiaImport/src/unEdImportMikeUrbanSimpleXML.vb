@@ -2487,7 +2487,7 @@ Module unEdImportMikeUrbanSimpleXML
             ' Only point, line string and polygon are handled; any other WKB type returns Nothing.
             Select Case iGeomType
 
-                Case enumWKBGeometryType.wkbPoint
+                Case sellaTia.Common.enumWKBGeometry.WKBPoint
 
                     Dim pt As unEdPoint = GetWKBPointFromByteArray(bWKB)
                     If Not pt Is Nothing Then
@@ -2496,7 +2496,7 @@ Module unEdImportMikeUrbanSimpleXML
                         geom = objFactory.GetNewGraphicObject(enumGraphicObjectType.POINT, pts)
                     End If
 
-                Case enumWKBGeometryType.wkbLineString
+                Case sellaTia.Common.enumWKBGeometry.WKBLineString
 
                     pts = GetWKBLineStringFromByteArray(bWKB)
                     ' A line needs at least two points and a polygon at least three. Fewer points
@@ -2505,7 +2505,7 @@ Module unEdImportMikeUrbanSimpleXML
                         geom = objFactory.GetNewGraphicObject(enumGraphicObjectType.UsekObjekt, pts)
                     End If
 
-                Case enumWKBGeometryType.wkbPolygon
+                Case sellaTia.Common.enumWKBGeometry.WKBPolygon
 
                     pts = GetWKBPolygonFromByteArray(bWKB)
                     If Not pts Is Nothing AndAlso pts.Count > 2 Then

@@ -546,8 +546,8 @@ Module unEdImportObvebex3
                                                     CDbl(dt.Rows(iRow).Item("y_dolni")), 0.0)
                         o_po_listPoints.Add(endPoint)
                         Dim o_po_NewGraphicObject As IGraphicObject = objFactory.GetNewGraphicObject(enumGraphicObjectType.UsekObjekt, o_po_listPoints)
-                        Dim startVertex As IVertex = o_po_NewGraphicObject.Vertex(0)
-                        Dim endVertex As IVertex = o_po_NewGraphicObject.Vertex(o_po_NewGraphicObject.Vertexes.Count - 1)
+                        Dim startVertex As unEdPoint = o_po_NewGraphicObject.Vertex(0)
+                        Dim endVertex As unEdPoint = o_po_NewGraphicObject.Vertex(o_po_NewGraphicObject.Vertexes.Count - 1)
                         'Novy Style
                         Dim o_ds_GraphicObjectStyle As IGraphicObjectStyle = objFactory.GetNewGraphicObjectStyle(enumGraphicObjectType.UsekObjekt)
                         'Nova entita feature

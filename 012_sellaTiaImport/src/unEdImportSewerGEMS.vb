@@ -1,4 +1,4 @@
-Imports System.Data.SQLite
+Imports Mono.Data.Sqlite
 Imports HydraVyp.Profile
 Imports sellaTia.TypeLib
 

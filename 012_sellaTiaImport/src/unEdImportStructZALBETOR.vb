@@ -1022,6 +1022,73 @@ Module unEdImportStructZALBETOR
     End Function
 
     ''' <summary>
+    ''' The Excel-file option of the form: the same import as OpenZALBETORSewerSurveyExcelFile_OLEDB, with
+    ''' the workbook (.xlsx) read by ClosedXML. A sheet's used range is read cell by cell as the text
+    ''' the cell shows, the header row included, as HDR=NO and IMEX=1 read it.
+    ''' </summary>
+    Friend Function OpenZALBETORSewerSurveyExcelFile(ByVal strExcelFile As String) As Boolean
+        Dim bln_result As Boolean = False
+        Try
+            Using workbook As New ClosedXML.Excel.XLWorkbook(strExcelFile)
+                Dim manhole_sheet As ClosedXML.Excel.IXLWorksheet = Nothing
+                Dim pipe_sheet As ClosedXML.Excel.IXLWorksheet = Nothing
+                For Each sheet As ClosedXML.Excel.IXLWorksheet In workbook.Worksheets
+                    If sheet.Name.ToLower.Contains("manhole") Then
+                        If manhole_sheet Is Nothing Then manhole_sheet = sheet
+                    ElseIf sheet.Name.ToLower.Contains("pipe") Then
+                        If pipe_sheet Is Nothing Then pipe_sheet = sheet
+                    End If
+                Next
+
+                If manhole_sheet IsNot Nothing AndAlso pipe_sheet IsNot Nothing Then
+                    Dim str_sewer_pipe_name As String = CheckAndGetSewerPipeLineName(strExcelFile)
+                    If str_sewer_pipe_name.Length > 0 Then
+                        Dim arrFileLines() As String = Nothing
+                        Dim sheet_datatable As DataTable = GetSheetDataTable(manhole_sheet)
+                        If sheet_datatable.Columns.Count >= 8 Then
+                            ReDim arrFileLines(sheet_datatable.Rows.Count)
+                            ReadDataTableIntoStringArray(sheet_datatable, arrFileLines)
+                            bln_result = ReadStringArray_ZALBETORSewerSurvey_Manhole(arrFileLines)
+                            If Not bln_result Then GlobalWriteError("unEdImportStructTXT:OpenZALBETORSewerSurveyExcelFile", Nothing,
+                                                                    str_sewer_pipe_name & ": " & unEdService.GetLanguageCorrectTextOfItem("unEd.Import.status_errors_during_manhole_data_import"))
+                        End If
+
+                        sheet_datatable = GetSheetDataTable(pipe_sheet)
+                        If sheet_datatable.Columns.Count >= 9 Then
+                            ReDim arrFileLines(sheet_datatable.Rows.Count)
+                            ReadDataTableIntoStringArray(sheet_datatable, arrFileLines)
+                            bln_result = ReadStringArray_ZALBETORSewerSurvey_Pipe(arrFileLines, str_sewer_pipe_name)
+                            If Not bln_result Then GlobalWriteError("unEdImportStructTXT:OpenZALBETORSewerSurveyExcelFile", Nothing,
+                                                                    str_sewer_pipe_name & ": " & unEdService.GetLanguageCorrectTextOfItem("unEd.Import.status_errors_during_pipe_data_import"))
+                        End If
+                    End If
+                End If
+            End Using
+        Catch ex As Exception
+            GlobalWriteError("unEdImportStructTXT:OpenZALBETORSewerSurveyExcelFile", ex)
+        End Try
+
+        Return bln_result
+    End Function
+
+    Private Function GetSheetDataTable(ByVal sheet As ClosedXML.Excel.IXLWorksheet) As DataTable
+        Dim sheet_datatable As New DataTable
+        Dim used_range As ClosedXML.Excel.IXLRange = sheet.RangeUsed()
+        If used_range Is Nothing Then Return sheet_datatable
+        For c As Integer = 1 To used_range.ColumnCount
+            sheet_datatable.Columns.Add()
+        Next
+        For r As Integer = 1 To used_range.RowCount
+            Dim values(used_range.ColumnCount - 1) As Object
+            For c As Integer = 1 To used_range.ColumnCount
+                values(c - 1) = used_range.Cell(r, c).GetFormattedString()
+            Next
+            sheet_datatable.Rows.Add(values)
+        Next
+        Return sheet_datatable
+    End Function
+
+    ''' <summary>
     ''' Method checks and gets a sewer pipe line name.
     ''' </summary>
     ''' <param name="strFileName">Text file name.</param>

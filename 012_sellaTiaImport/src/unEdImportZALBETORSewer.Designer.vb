@@ -177,7 +177,6 @@ Partial Class unEdImportZALBETORSewer
         'rbnExcelFileExcel
         '
         Me.rbnExcelFileExcel.AutoSize = True
-        Me.rbnExcelFileExcel.Enabled = False
         Me.rbnExcelFileExcel.FlatAppearance.CheckedBackColor = System.Drawing.Color.White
         Me.rbnExcelFileExcel.FlatStyle = System.Windows.Forms.FlatStyle.Flat
         Me.rbnExcelFileExcel.Location = New System.Drawing.Point(6, 29)

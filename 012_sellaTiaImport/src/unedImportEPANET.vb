@@ -31,6 +31,24 @@ Module unEdImportEPANET
     ''' </summary>
     Private FlowUnits As String = "LPS"
 
+    ''' <summary> SUB_TYPE of v_uzel (1 to 3), v_nadrz (1, 2) and uzlovy_vtok (2), as the EPANET export reads them. </summary>
+    Friend Enum enumFeatureSubTypeBod
+        uzel = 1
+        uzel_s_potrebou = 2
+        uzel_s_vydatnimu = 3
+        nadrz = 1
+        nadrz_vypocet = 2
+        uzel_s_vtokem = 2
+    End Enum
+
+    ''' <summary> SUB_TYPE of v_potrubi (pipe 1, valve 2) and v_cerpadlo (POWER 1, HEAD 2), as the EPANET export reads them. </summary>
+    Friend Enum enumFeatureSubTypeLiniovy
+        potrubi_soustavy = 1
+        regulacni_element = 2
+        cerpadlo = 1
+        cerpadlo_sveho_typu_SQ = 2
+    End Enum
+
     ''' <summary>
     ''' Imports one .inp file. Any exception is logged and ends the import, and the tables are
     ''' then not assigned back through unEdService.Table.
@@ -1333,23 +1351,23 @@ Module unEdImportEPANET
             Dim lstData As List(Of List(Of Double)) = Nothing
             Select Case strType
                 Case "PUMP", "EFFICIENCY"
-                    lstData = cCommonData.CreateNewRelationData(enumDataType.dtQH, 1, 1, 0)
+                    lstData = cCommonData.CreateNewRelationData(enumDataType.HQ, 1, 1, 0)
                     lstData = New List(Of List(Of Double))
                     lstData.Add(lstOfY)
                     lstData.Add(lstOfX)
-                    cCommonData.SetRelationData(strUnEdID, enumDataType.dtQH, lstData)
+                    cCommonData.SetRelationData(strUnEdID, enumDataType.HQ, lstData)
                 Case "VOLUME"
                     lstData = cCommonData.CreateNewObjectGeometryData(1, 1, 1, 1)
                     lstData = New List(Of List(Of Double))
                     lstData.Add(lstOfX)
                     lstData.Add(lstOfY)
-                    cCommonData.SetRelationData(strUnEdID, enumDataType.dtHV, lstData)
+                    cCommonData.SetRelationData(strUnEdID, enumDataType.enumObjectGeometry, lstData)
                 Case "HEADLOSS"
-                    lstData = cCommonData.CreateNewRelationData(enumDataType.dtQH2, 1, 1, 0)
+                    lstData = cCommonData.CreateNewRelationData(enumDataType.dHQ, 1, 1, 0)
                     lstData = New List(Of List(Of Double))
                     lstData.Add(lstOfY)
                     lstData.Add(lstOfX)
-                    cCommonData.SetRelationData(strUnEdID, enumDataType.dtQH2, lstData)
+                    cCommonData.SetRelationData(strUnEdID, enumDataType.dHQ, lstData)
             End Select
         Catch ex As Exception
             GlobalWriteError("unEdImportEPANET:InsertNewCurve", ex, "")
@@ -1359,11 +1377,11 @@ Module unEdImportEPANET
     Private Sub InsertNewPattern(ByVal strUnEdID As String, ByRef lstOfX As List(Of Double), ByRef lstOfY As List(Of Double))
         Try
             Dim cCommonData As New CommonData
-            Dim lstData As List(Of List(Of Double)) = cCommonData.CreateNewRelationData(enumDataType.dtPatterns, 1, 1, 0)
+            Dim lstData As List(Of List(Of Double)) = cCommonData.CreateNewRelationData(enumDataType.Pattern, 1, 1, 0)
             lstData = New List(Of List(Of Double))
             lstData.Add(lstOfX)
             lstData.Add(lstOfY)
-            cCommonData.SetRelationData(strUnEdID, enumDataType.dtPatterns, lstData)
+            cCommonData.SetRelationData(strUnEdID, enumDataType.Pattern, lstData)
         Catch ex As Exception
             GlobalWriteError("unEdImportEPANET:InsertNewPattern", ex, "")
         End Try
@@ -1473,7 +1491,7 @@ Module unEdImportEPANET
                                 EpanetPath = xmlRoot.ChildNodes.Item(i).Attributes("value").Value
                             End If
                         Case "DefaultPattern"
-                            If New CommonData().IsRelationDataDefined(xmlRoot.ChildNodes.Item(i).Attributes("value").Value, enumDataType.dtPatterns) Then
+                            If New CommonData().IsRelationDataDefined(xmlRoot.ChildNodes.Item(i).Attributes("value").Value, enumDataType.Pattern) Then
                                 DefaultPattern = xmlRoot.ChildNodes.Item(i).Attributes("value").Value
                             End If
                         Case "CalcDuration"

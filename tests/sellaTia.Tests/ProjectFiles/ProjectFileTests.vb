@@ -82,7 +82,7 @@ Namespace ProjectFiles
             thema.RangeArray(1) = New structThematicMapRange With {.description = "deep", .min_value = 2, .max_value = 10, .single_value = "",
                                                                    .Style = CreateNewGraphicObjectStyle(enumFeatureType.Region)}
             objThematicMaps.Add(thema)
-            Dim plan As New unEdPlan With {.Name = "Map 1", .ZoomRect = New Rectangle(-10, -10, 150, 100)}
+            Dim plan As New unEdPlan With {.Name = "Map 1", .ZoomRect = Rectangle.FromLTRB(-10, 90, 140, -10)}
             plan.TableAdd("regions")
             plan.TableAdd("points", True, True)
             objPlans.Add(plan.Name, plan)
@@ -116,7 +116,7 @@ Namespace ProjectFiles
             Next
             If with_thematic_maps_and_plans Then
                 For Each p As unEdPlan In objPlans.Values
-                    sb.AppendLine(String.Join(" ", "plan", p.Name, p.ZoomRect, String.Join(",", p.Canvas.Tables.Select(Function(t) t.Name & t.SnapMouse))))
+                    sb.AppendLine(String.Join(" ", "plan", p.Name, (p.ZoomRect.Left + p.ZoomRect.Right) \ 2, (p.ZoomRect.Top + p.ZoomRect.Bottom) \ 2, String.Join(",", p.Canvas.Tables.Select(Function(t) t.Name & t.SnapMouse))))
                 Next
                 For Each m As structThematicMap In objThematicMaps
                     sb.AppendLine(String.Join(" ", "thema", m.name, m.src_table, m.src_column, m.thema_type, m.num_ranges))

@@ -1,0 +1,201 @@
+using System;
+using System.Collections.Generic;
+using System.Data;
+using System.Globalization;
+using System.IO;
+using System.Linq;
+using System.Reflection;
+using System.Threading;
+using System.Windows.Forms;
+using sellaTia.Common;
+using sellaTia.TypeLib;
+using Xunit;
+
+namespace sellaTia.CSharp.Tests.Common
+{
+    /// <summary>
+    /// The library as a plug-in uses it: the host's main window is loaded (not shown), then
+    /// CommonData finds the host's unEdServis; tables come from the host's object factory.
+    /// </summary>
+    public class CommonTests
+    {
+        private static readonly Form MainForm = OpenMainForm();
+        private static readonly CommonData Data = new CommonData();
+        private static readonly unEdServis Service = new unEdServis();
+
+        private static Form OpenMainForm()
+        {
+            Thread.CurrentThread.CurrentCulture = CultureInfo.InvariantCulture;
+            Type type = typeof(unEdServis).Assembly.GetType("sellaTia.unEdMDIForm");
+            Form form = (Form)Activator.CreateInstance(type, true);
+            type.GetMethod("OnLoad", BindingFlags.Instance | BindingFlags.NonPublic).Invoke(form, new object[] { EventArgs.Empty });
+            return form;
+        }
+
+        /// <summary>
+        /// A table of the host registered under name; the columns are numbers, a name ending in
+        /// "$" is text (written without the "$").
+        /// </summary>
+        private static IFeatureTable NewTable(enumFeatureType type, string name, params string[] columns)
+        {
+            IFeatureTable table = Service.GetObjectFactory().GetNewFeatureTable(type, name);
+            foreach (string column in columns)
+            {
+                table.ColumnAdd(column.EndsWith("$") ? new DataColumn(column.TrimEnd('$'), typeof(string)) : new DataColumn(column, typeof(double)));
+            }
+            Service.set_Table(name, table);
+            return table;
+        }
+
+        private static IFeature AddFeature(IFeatureTable table, string id, params double[] xy)
+        {
+            List<unEdPoint> points = new List<unEdPoint>();
+            for (int i = 0; i < xy.Length; i += 2) points.Add(new unEdPoint(xy[i], xy[i + 1], 0));
+            enumGraphicObjectType type = points.Count == 1 ? enumGraphicObjectType.POINT : enumGraphicObjectType.UsekObjekt;
+            IFeature feature = Service.GetObjectFactory().GetNewFeature(Service.GetObjectFactory().GetNewGraphicObject(type, points), 0, id);
+            table.FeatureAdd(ref feature);
+            return feature;
+        }
+
+        [Fact]
+        public void Trench_OfAPipeBetweenTwoManholes_MatchesHandValues()
+        {
+            IFeatureTable nodes = NewTable(enumFeatureType.Point, "k_uzel", "teren", "dno", "delka");
+            IFeatureTable pipes = NewTable(enumFeatureType.Edge, "k_usek", "sirka", "c_trench$");
+            foreach (string name in new[] { "v_potrubi", "v_uzel", "v_nadrz" }) NewTable(enumFeatureType.Point, name);
+            DataTable trench_pipes = NewTable(enumFeatureType.ftNonSpatial, "trench_pipes", "OBJECTID", "FEATURE$", "FEATURE_ID$", "length_axis", "length_pipe",
+                "trench_length", "pipe_depth_from", "pipe_depth_to", "pipe_depth_avrg", "trench_depth", "trench_bottom_width", "trench_top_width", "trench_area", "trench_volume").DataTable;
+            DataTable trench_nodes = NewTable(enumFeatureType.ftNonSpatial, "trench_nodes", "OBJECTID", "FEATURE$", "FEATURE_ID$", "depth_node", "depth", "width", "length", "trench_volume").DataTable;
+            DataTable patterns = NewTable(enumFeatureType.ftNonSpatial, "trench_patterns", "name$", "dataset$", "bedding_coef", "haunch_coef", "cover_depth").DataTable;
+            foreach (string name in new[] { "haunch_angle", "trench_angle_left", "trench_angle_right" }) patterns.Columns.Add(name, typeof(int));
+            foreach (string name in new[] { "trench_support", "base_fret", "drainage" }) patterns.Columns.Add(name, typeof(bool));
+            DataTable sizes = NewTable(enumFeatureType.ftNonSpatial, "trench_patterns_data", "dataset$", "sqn", "dn_max", "width_add", "bedding_depth").DataTable;
+            sizes.Columns.Add("ENABLED", typeof(bool));
+            // Unsupported walls: the left one at 45 degrees, the right one vertical.
+            patterns.Rows.Add("T1", "D1", 0, 0, 0, 0, 45, 90, false, false, false);
+            sizes.Rows.Add("D1", 2, 0.5, 0.6, 0.1, true);
+            sizes.Rows.Add("D1", 1, 0.2, 0.4, 0.05, true);
+
+            // U1: depth 2, U2: depth 3; both 1 m long; the pipe is 20 m long and 0.3 m wide.
+            IFeature u1 = AddFeature(nodes, "U1", 0, 0);
+            u1.DataRow["teren"] = 102.0; u1.DataRow["dno"] = 100.0; u1.DataRow["delka"] = 1.0;
+            IFeature u2 = AddFeature(nodes, "U2", 20, 0);
+            u2.DataRow["teren"] = 102.0; u2.DataRow["dno"] = 99.0; u2.DataRow["delka"] = 1.0;
+            IFeature pipe = AddFeature(pipes, "S1", 0, 0, 20, 0);
+            pipe.DataRow["sirka"] = 0.3; pipe.DataRow["c_trench"] = "T1";
+            pipe.FromConnection = Service.GetObjectFactory().GetNewFeatureConnection("k_uzel", "U1");
+            pipe.ToConnection = Service.GetObjectFactory().GetNewFeatureConnection("k_uzel", "U2");
+
+            Data.TrenchesComputation();
+
+            DataRow row = Assert.Single(trench_pipes.Select("FEATURE_ID='S1'"));
+            Assert.Equal(16.76, (double)row["trench_length"], 3);           // 20 - 2 x (0.5 + 0.12 + 1.0)
+            Assert.Equal(2.5, (double)row["pipe_depth_avrg"], 3);
+            Assert.Equal(2.6, (double)row["trench_depth"], 3);              // 2.5 + bedding 0.1 of the 0.5 row
+            Assert.Equal(0.9, (double)row["trench_bottom_width"], 3);       // 0.3 + 0.6, no support
+            Assert.Equal(3.5, (double)row["trench_top_width"], 3);          // + 2.6 x tan 45
+            Assert.Equal(5.72 * 16.76, (double)row["trench_volume"], 2);    // (0.9 x 2.6 + 2.6 x 2.6 / 2) x length
+            DataRow node = Assert.Single(trench_nodes.Select("FEATURE_ID='U2'"));
+            Assert.Equal(3.24 * 3.24 * 3.45, (double)node["trench_volume"], 3); // (1 + 2.24)^2 x (3 + 0.45)
+        }
+
+        [Fact]
+        public void Wkb_PolylineRoundTrips_AndAProfilePolygonComesBackClosed()
+        {
+            double[] x = { 0.0, 1.5, 3.0 }, y = { 10.0, 11.0, 9.5 };
+            int position = 0;
+            byte[] bytes = null;
+            Data.SetWKBLineStringToByteArray(x, y, ref position, ref bytes);
+            double[] x2 = null, y2 = null;
+            Assert.Equal(57, position);
+            Assert.Equal(enumWKBGeometry.WKBLineString, Data.GetWKBObjectFromByteArray(ref x2, ref y2, bytes));
+            Assert.Equal(x, x2);
+            Assert.Equal(y, y2);
+
+            // The profile editor stores an open outline as a polygon; the plug-ins read it back closed.
+            DataTable profiles = NewTable(enumFeatureType.ftNonSpatial, "c_profil_nazev", "OBJECTID", "nazev$", "popis$", "sirka", "vyska").DataTable;
+            profiles.Columns.Add("SHAPE", typeof(byte[]));
+            profiles.Rows.Add(7, "P7");
+            string name = "BOX", old_name = null;
+            double width = unEdCommonMain.NULL_VALUE, height = unEdCommonMain.NULL_VALUE;
+            unEdCommonMain.SetProfileParameters("7", ref name, "", enumWKBGeometry.WKBPolygon, new[] { -0.5, 0.5, 0.5, -0.5 }, new[] { 0.0, 0.0, 0.8, 0.8 }, ref old_name, ref width, ref height);
+            enumWKBGeometry type = enumWKBGeometry.WKBNotSet;
+
+            Assert.True(Data.GetProfileParameters("BOX", ref width, ref height, ref type, ref x2, ref y2));
+            Assert.Equal(enumWKBGeometry.WKBPolygon, type);
+            Assert.Equal(new[] { -0.5, 0.5, 0.5, -0.5, -0.5 }, x2);
+            Assert.Equal(new[] { 0.0, 0.0, 0.8, 0.8, 0.0 }, y2);
+            Assert.Equal(1.0, width);
+            Assert.Equal(0.8, height, 9);
+            Assert.Equal("P7", old_name);
+        }
+
+        [Fact]
+        public void TimeSeries_MouseFile_SkipsAndReportsTheMalformedLine()
+        {
+            string file = Path.GetTempFileName();
+            File.WriteAllText(file, string.Join(Environment.NewLine, "2004 05 17 12 45 00   49.150", "2004 05 17 12 50 00   49.250",
+                "2004 13 17 12 55 00   49.300", "2004 05 17 13 00 00   49.400", "2004 05 17 13 05 00   49.500"));
+            List<double> x = null, y = null;
+            DateTime start = DateTime.Now.AddSeconds(-1);
+
+            Assert.True(Data.OpenFileOfTimeSeries(file, ref x, ref y));
+            Assert.Equal(new[] { 49.15, 49.25, 49.4, 49.5 }, y);
+            Assert.Equal(new DateTime(2004, 5, 17, 13, 0, 0).ToOADate(), x[2], 9);
+            // Month 13 goes to the host's error log.
+            Assert.Contains(Directory.GetFiles(Service.GetDirectoryName_SpecialFolderMyDocuments(), "_error_*.log").Where(f => File.GetLastWriteTime(f) >= start), ReportsTheLine);
+        }
+
+        private static bool ReportsTheLine(string log)
+        {
+            using (StreamReader reader = new StreamReader(new FileStream(log, FileMode.Open, FileAccess.Read, FileShare.ReadWrite)))
+            {
+                return reader.ReadToEnd().Contains("unEdTimeSeries:ProcessTextLineOfTimeSeries_MOUSE");
+            }
+        }
+
+        [Fact]
+        public void RelationData_HqCurve_IsStoredListedAndReadBack()
+        {
+            NewTable(enumFeatureType.ftNonSpatial, "c_data", "OBJECTID", "nazev$", "typ").DataTable.Columns.Add("ENABLED", typeof(bool));
+            foreach (string h in new[] { "h1", "h2", "h3", "h4", "h5" }) Service.get_Table("c_data").DataTable.Columns.Add(h, typeof(byte[]));
+            List<List<double>> curve = Data.CreateNewRelationData(enumDataType.HQ, 2.0, 250.0, 0.5);
+
+            Data.SetRelationData("REG_1", enumDataType.HQ, curve);
+            List<List<double>> read = null;
+
+            Assert.True(Data.GetRelationData("REG_1", enumDataType.HQ, ref read));
+            Assert.Equal(new[] { 250.0, 252.0 }, read[0]);   // levels
+            Assert.Equal(new[] { 0.0, 0.5 }, read[1]);       // flows
+            Assert.Equal(new[] { "REG_1" }, Data.GetListOfRelationData(enumDataType.HQ));
+            Assert.False(Data.IsRelationDataDefined("REG_1", enumDataType.dHQ));
+        }
+
+        [Fact]
+        public void SheetReport_IsFilledFromAFeatureTable_InADockedSheet()
+        {
+            IFeatureTable nodes = NewTable(enumFeatureType.Point, "report_nodes", "dno");
+            AddFeature(nodes, "P1", 0, 0).DataRow["dno"] = 250.0;
+            AddFeature(nodes, "P2", 5, 0).DataRow["dno"] = 100.5;
+            string file = Path.GetTempFileName();
+            File.WriteAllText(file, @"<obvebex4_spreadsheet_report>
+  <primary_feature_table name=""report_nodes"" table_alias=""n"" select=""ENABLED=true""/>
+  <spreadsheet_set name=""Nodes"">
+    <item table_alias=""n"" column=""UNEDID"" caption=""ID""/>
+    <item table_alias=""n"" column=""dno"" caption=""Invert""/>
+    <item column_alias=""twice"" caption=""2 x invert"" formula=""[dno]*2"" denominator=""1"" format=""0.0""/>
+  </spreadsheet_set>
+</obvebex4_spreadsheet_report>");
+
+            Data.OpenSpreadsheetReportTable(file);
+
+            unEdSheet sheet = Service.GetMainDockPanel().Contents.OfType<unEdSheet>().Last();
+            SpreadsheetGear.IWorksheet cells = ((SpreadsheetGear.Windows.Forms.WorkbookView)sheet.Controls["dataGrid"]).ActiveWorksheet;
+            Assert.Equal("Nodes", sheet.Text);
+            Assert.Equal("ID", cells.EvaluateValue("A1"));
+            Assert.Equal("P2", cells.EvaluateValue("A3"));
+            Assert.Equal(250.0, cells.EvaluateValue("B2"));
+            Assert.Equal(201.0, cells.EvaluateValue("C3"));
+        }
+    }
+}

@@ -1,0 +1,324 @@
+using System;
+using System.Collections.Generic;
+using System.Data;
+using System.Globalization;
+using System.IO;
+using System.Linq;
+using System.Reflection;
+using System.Threading;
+using System.Windows.Forms;
+using sellaTia.Brararex.Hydro;
+using sellaTia.Common;
+using sellaTia.TypeLib;
+using Xunit;
+
+namespace sellaTia.CSharp.Tests.Hydro
+{
+    /// <summary>
+    /// The plug-in as the program joins it: the host's main window is loaded (not shown) and the
+    /// plug-in is created on it; a project is built in the host's tables. The menu actions wait
+    /// for the licence, which refuses here, so the jobs are run through what their handlers call.
+    /// </summary>
+    public class HydroTests : IDisposable
+    {
+        private static readonly Form MainForm = OpenMainForm();
+        private static readonly IPlugin Plugin = new unEdObvebexHydro();
+        private static readonly unEdServis Service = new unEdServis();
+
+        /// <summary>
+        /// The host finds its main window among the open forms by name (one loaded by another test
+        /// class is taken as it is); the docked properties window, which the editors refresh, is
+        /// joined as the window's Shown does.
+        /// </summary>
+        private static Form OpenMainForm()
+        {
+            Thread.CurrentThread.CurrentCulture = CultureInfo.InvariantCulture;
+            Type type = typeof(unEdServis).Assembly.GetType("sellaTia.unEdMDIForm");
+            Form form = Application.OpenForms["unEdMDIForm"];
+            if (form == null)
+            {
+                form = (Form)Activator.CreateInstance(type, true);
+                type.GetMethod("OnLoad", BindingFlags.Instance | BindingFlags.NonPublic).Invoke(form, new object[] { EventArgs.Empty });
+            }
+            foreach (string step in new[] { "ShowProjectExplorerAndPropertiesDockedForms", "ConnectPropertyGrid" })
+                type.GetMethod(step, BindingFlags.Instance | BindingFlags.NonPublic).Invoke(form, null);
+            return form;
+        }
+
+        public void Dispose()
+        {
+            foreach (Form form in Application.OpenForms.Cast<Form>().Where(f => f.Name != "unEdMDIForm").ToList()) form.Close();
+        }
+
+        /// <summary>
+        /// A table of the host registered under name; a column is a number, or by the end of its
+        /// name ("$" text, "#" integer, "@" date, "%" bytes, "?" yes/no, written without the sign).
+        /// </summary>
+        private static IFeatureTable NewTable(enumFeatureType type, string name, params string[] columns)
+        {
+            IFeatureTable table = Service.GetObjectFactory().GetNewFeatureTable(type, name);
+            foreach (string column in columns)
+            {
+                int sign = "$#@%?".IndexOf(column[column.Length - 1]);
+                Type column_type = sign < 0 ? typeof(double) : new[] { typeof(string), typeof(int), typeof(DateTime), typeof(byte[]), typeof(bool) }[sign];
+                table.ColumnAdd(new DataColumn(sign < 0 ? column : column.Substring(0, column.Length - 1), column_type));
+            }
+            Service.set_Table(name, table);
+            return table;
+        }
+
+        private static IFeature AddFeature(IFeatureTable table, string id, params double[] xy)
+        {
+            List<unEdPoint> points = new List<unEdPoint>();
+            for (int i = 0; i < xy.Length; i += 2) points.Add(new unEdPoint(xy[i], xy[i + 1], 0));
+            enumGraphicObjectType type = table.FeatureType == enumFeatureType.Region ? enumGraphicObjectType.enumPolygon : enumGraphicObjectType.POINT;
+            IFeature feature = Service.GetObjectFactory().GetNewFeature(Service.GetObjectFactory().GetNewGraphicObject(type, points), 0, id);
+            table.FeatureAdd(ref feature);
+            return feature;
+        }
+
+        /// <summary>
+        /// The three edited layers with their code lists: catchments (squares of 100 m), point
+        /// inflows and rain gauges, each with a feature X1 and X2.
+        /// </summary>
+        private static void BuildProject()
+        {
+            foreach (string name in new[] { "c_povodi_subtype", "c_system_odvodneni", "c_stav", "c_zastavba_typ", "c_uzlovy_vtok_subtype", "c_kategorie", "c_rain_gauge_subtype" })
+            {
+                DataTable codes = NewTable(enumFeatureType.ftNonSpatial, name, "hodnota#", "nazev$", "kf", "potreba", "vyska").DataTable;
+                DataRow row = codes.NewRow();
+                row["hodnota"] = 1; row["nazev"] = "one"; row["kf"] = 0.5; row["potreba"] = 100; row["vyska"] = 10;
+                codes.Rows.Add(row);
+            }
+            NewTable(enumFeatureType.Point, "k_uzel", "teren");
+            NewTable(enumFeatureType.Edge, "k_usek", "c_povodi$");
+            IFeatureTable catchments = NewTable(enumFeatureType.Region, "povodi", "c_system_odvodneni#", "c_stav#", "c_zastavba_typ#", "plocha", "kf", "delka", "sklon",
+                "doba_koncentrace", "obyvatel#", "potreba", "vyska", "poznamka$", "sc_raingage$");
+            IFeatureTable inflows = NewTable(enumFeatureType.Point, "uzlovy_vtok", "q_konst", "c_ts_nazev$", "c_kategorie#", "c_stav#", "c_oblast#", "poznamka$");
+            IFeatureTable gauges = NewTable(enumFeatureType.Point, "rain_gauge", "c_ts_nazev$", "poznamka$");
+            for (int i = 1; i <= 2; i++)
+            {
+                IFeature catchment = AddFeature(catchments, "X" + i, 200 * i, 0, 200 * i + 100, 0, 200 * i + 100, 100, 200 * i, 100);
+                catchment.DataRow["plocha"] = 1.0;
+                catchment.DataRow["c_system_odvodneni"] = 1;
+                AddFeature(inflows, "X" + i, 200 * i, 300);
+                AddFeature(gauges, "X" + i, 200 * i, 600);
+            }
+        }
+
+        private static T Control<T>(Form form, string name) where T : Control
+        {
+            return (T)form.Controls.Find(name, true).Single();
+        }
+
+        /// <summary>
+        /// Runs a form's event handler, as a click on the button or tool item does.
+        /// </summary>
+        private static void Click(Form form, string handler)
+        {
+            form.GetType().GetMethod(handler, BindingFlags.Instance | BindingFlags.NonPublic).Invoke(form, new object[] { null, EventArgs.Empty });
+        }
+
+        /// <summary>
+        /// Answers the next modal window that matches, once it is shown, on the modal loop.
+        /// </summary>
+        private static void AnswerModal(Func<Form, bool> which, Action<Form> answer)
+        {
+            System.Windows.Forms.Timer timer = new System.Windows.Forms.Timer { Interval = 100 };
+            timer.Tick += (sender, e) =>
+            {
+                Form form = Application.OpenForms.Cast<Form>().FirstOrDefault(f => f.Visible && which(f));
+                if (form == null) return;
+                timer.Stop();
+                answer(form);
+            };
+            timer.Start();
+        }
+
+        [Fact]
+        public void PlugIn_AddsItsMenus_ItsActionsWaitForTheLicence_AndAMapClickOpensTheNearestGauge()
+        {
+            BuildProject();
+            MenuStrip menu = Service.GetMainForm().Controls.OfType<MenuStrip>().First();
+            ToolStripMenuItem edit = (ToolStripMenuItem)menu.Items["mnuEdit"];
+            ToolStripMenuItem tools = (ToolStripMenuItem)menu.Items["mnuTools"];
+            foreach (string item in new[] { "_Catchment", "_NodeInflow", "_RainGauge" }) Assert.True(edit.DropDownItems.ContainsKey("PlugIn_OBVEBEX_HYDRO" + item));
+            Assert.True(tools.DropDownItems.ContainsKey("PlugIn_OBVEBEX_HYDRO_BlockRainDB"));
+            Assert.Equal(2, ((ToolStripMenuItem)tools.DropDownItems["PlugIn_OBVEBEX_HYDRO_SFIsolines"]).DropDownItems.Count);
+
+            // No key: the menu action opens nothing.
+            edit.DropDownItems["PlugIn_OBVEBEX_HYDRO_RainGauge"].PerformClick();
+            Assert.Empty(Application.OpenForms.OfType<sellaTiaObvebexRainGauge>());
+
+            // Info mode, 2 px a metre: X2 at (400, 600) is 1.5 m from the click, within 5 px.
+            List<string> layers = new List<string> { "rain_gauge", "uzlovy_vtok", "povodi" };
+            Assert.False(Plugin.Event_MouseUp(null, new MouseEventArgs(MouseButtons.Left, 1, 0, 0, 0), enumWorkingMode.wmSelect, 2, new unEdPoint(401.5, 600, 0), layers));
+            Assert.False(Plugin.Event_MouseUp(null, new MouseEventArgs(MouseButtons.Left, 1, 0, 0, 0), enumWorkingMode.wmInfo, 2, new unEdPoint(404, 600, 0), layers));
+            Assert.True(Plugin.Event_MouseUp(null, new MouseEventArgs(MouseButtons.Left, 1, 0, 0, 0), enumWorkingMode.wmInfo, 2, new unEdPoint(401.5, 600, 0), layers));
+            Assert.Equal("X2", Control<TextBox>(Application.OpenForms.OfType<sellaTiaObvebexRainGauge>().Single(), "tbSellaTiaId").Text);
+        }
+
+        [Theory]
+        [InlineData("povodi", "txtNote")]
+        [InlineData("uzlovy_vtok", "txtNote")]
+        [InlineData("rain_gauge", "txtDescription")]
+        public void Editor_OpensOnAFeature_AndSavesItsValuesToTheFeatureTable(string table, string note_box)
+        {
+            BuildProject();
+            Assert.True(Plugin.RunFunction("CanBeEditedByDialogue", table));
+            Assert.False(Plugin.RunFunction("CanBeEditedByDialogue", "k_uzel"));
+            Assert.True(Plugin.RunFunction("EditByDialogue", table, "X2"));
+            Form form = Application.OpenForms.Cast<Form>().Single(f => f.Name != "unEdMDIForm");
+            Assert.Equal("", Control<TextBox>(form, note_box).Text);
+
+            Control<TextBox>(form, note_box).Text = "new note";
+            Click(form, "bApply_Click");
+            IFeature feature = Service.get_Table(table).get_Feature("X2");
+            Assert.Equal("new note", feature.DataRow["poznamka"]);
+            Assert.Equal(DBNull.Value, Service.get_Table(table).get_Feature("X1").DataRow["poznamka"]);
+
+            // A change made in the property grid is shown by the open dialogue.
+            feature.DataRow["poznamka"] = "from the grid";
+            Assert.True(Plugin.RunFunction("UpdateData_FromPropertyGrid", table, "X2"));
+            Assert.Equal("from the grid", Control<TextBox>(form, note_box).Text);
+        }
+
+        [Fact]
+        public void Catchment_WithNoArea_ShowsNone_UntilTheAreaIsRecalculatedFromItsPolygon()
+        {
+            BuildProject();
+            IFeature catchment = Service.get_Table("povodi").get_Feature("X2");
+            catchment.DataRow["plocha"] = DBNull.Value;
+            Assert.True(Plugin.RunFunction("EditByDialogue", "povodi", "X2"));
+            unEdObvebexCatchment form = Application.OpenForms.OfType<unEdObvebexCatchment>().Single();
+            DataGridView grid = Control<DataGridView>(form, "DataGrid");
+            Assert.Equal("1.00000", grid["plocha", 0].Value);
+            Assert.Null(grid["plocha", 1].Value);
+            Assert.Equal("", Control<TextBox>(form, "txtPlocha").Text);
+
+            // Saving keeps it empty; the area tool of the listed catchments fills it: 100 m x 100 m = 1 ha.
+            Click(form, "bApply_Click");
+            Assert.Equal(DBNull.Value, catchment.DataRow["plocha"]);
+            Click(form, "toolArea_Click");
+            Assert.Equal(1.0, Convert.ToDouble(catchment.DataRow["plocha"]), 5);
+            Assert.Equal("1.00000", Control<TextBox>(form, "txtPlocha").Text);
+        }
+
+        [Fact]
+        public void BlockRainDatabase_GivesTheIntensityOfADurationAndReturnPeriod()
+        {
+            // Two return periods; the 5-year table lies on i = 2000 / (t + 5)^0.8 (t in minutes), at
+            // the durations t, 2t, 3t for which the curve through three points is fitted.
+            string folder = Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.Personal), "BraraRex 4.x", "RationalMethod");
+            string file = Path.Combine(folder, "BlockRainDatabase.xml");
+            byte[] kept = File.Exists(file) ? File.ReadAllBytes(file) : null;
+            Directory.CreateDirectory(folder);
+            Func<double, double> idf = t => 2000 / Math.Pow(t + 5, 0.8);
+            File.WriteAllText(file, "<database><block_rain_set name=\"Praha\">"
+                + "<periodicity value=\"2\"><duration value=\"10\">150</duration><duration value=\"20\">100</duration><duration value=\"30\">75</duration></periodicity>"
+                + "<periodicity value=\"5\">" + string.Concat(new[] { 10, 20, 30 }.Select(t => string.Format(CultureInfo.InvariantCulture, "<duration value=\"{0}\">{1:0.000}</duration>", t, idf(t))))
+                + "</periodicity></block_rain_set></database>");
+            try
+            {
+                NewTable(enumFeatureType.ftNonSpatial, "rm_settings", "nazev_deste$", "SHAPE%");
+                sellaTiaObvebexBlockRainMethod.BlockRainDatabase = null;
+                sellaTiaObvebexBlockRainDatabase form = new sellaTiaObvebexBlockRainDatabase();
+                form.Show();
+                Click(form, "toolLoad_Click");
+                form.tvBlockRainDatabase.SelectedNode = form.tvBlockRainDatabase.Nodes["nDatabase"].Nodes["Praha"].Nodes["p=5, Praha"];
+
+                Assert.Equal(3, form.gridIDFCurve.RowCount);
+                ZedGraph.IPointList detailed = form.zgIDFCurve.GraphPane.CurveList[1].Points;
+                Assert.Equal(180, detailed.Count);
+                foreach (int minute in new[] { 10, 15, 20, 30, 60 }) Assert.Equal(idf(minute), detailed[minute - 1].Y, 1);
+            }
+            finally
+            {
+                if (kept != null) File.WriteAllBytes(file, kept); else File.Delete(file);
+            }
+        }
+
+        [Fact]
+        public void StormEvents_RunUntilADrySpellOfAtLeastTheGap()
+        {
+            // 10-minute steps: rain, a 10-minute break (within the 15-minute gap), rain, 30 dry minutes, rain to the end.
+            double[] rain = { 0, 0, 2, 3, 0, 1, 0, 0, 0, 4, 4 };
+            ZedGraph.PointPairList series = new ZedGraph.PointPairList();
+            for (int i = 0; i < rain.Length; i++) series.Add(new DateTime(2020, 6, 1).AddMinutes(10 * i).ToOADate(), rain[i]);
+
+            List<System.Drawing.Point> events = sellaTiaObvebexARF.IdentifyEventsInTS_ByNonZeroValueAndGap(series, 15 * 60);
+            Assert.Equal(new[] { new System.Drawing.Point(1, 6), new System.Drawing.Point(8, 10) }, events);
+
+            // Events shorter than 30 minutes are dropped: the first lasts 50, the last 20.
+            sellaTiaObvebexARF.CheckAndUpdateEventsInTS_ByEventLength(series, 30 * 60, ref events);
+            Assert.Equal(new[] { new System.Drawing.Point(1, 6) }, events);
+        }
+
+        [Fact]
+        public void ArfWorkflow_FindsStormEvents_AndWritesItsTablesIsolinesAndCatchmentFactors()
+        {
+            BuildProject();
+            // Gauge RG0 and four neighbours 1000 m away; each storm gives them half of RG0's rain, 10 minutes later.
+            IFeatureTable gauges = NewTable(enumFeatureType.Point, "rain_gauge", "c_ts_nazev$", "poznamka$");
+            NewTable(enumFeatureType.ftNonSpatial, "c_data", "OBJECTID#", "ENABLED?", "nazev$", "typ#", "h1%", "h2%", "h3%", "h4%", "h5%");
+            NewTable(enumFeatureType.Edge, "rg_direction_vectors", "length", "area", "angle", "arf_start", "arf_end");
+            NewTable(enumFeatureType.ftNonSpatial, "rg_storm_events", "event_id$", "start_date@", "end_date@");
+            DataTable events_data = NewTable(enumFeatureType.ftNonSpatial, "rg_storm_events_data", "event_id$", "rain_gauge$", "start_date@", "end_date@", "rainfall_depth").DataTable;
+            IFeatureTable arf_points = NewTable(enumFeatureType.Point, "rg_arf_points", "vector_id$", "event_id$", "arf_value", "vector_angle", "angle", "area");
+            IFeatureTable catchments = Service.get_Table("povodi");
+            AddFeature(catchments, "NEAR", -50, -50, 50, -50, 50, 50, -50, 50);
+            AddFeature(catchments, "FAR", 650, -50, 750, -50, 750, 50, 650, 50);
+            double[][] xy = { new double[] { 0, 0 }, new double[] { 1000, 0 }, new double[] { 0, 1000 }, new double[] { -1000, 0 }, new double[] { 0, -1000 } };
+            for (int g = 0; g < xy.Length; g++)
+            {
+                IFeature gauge = AddFeature(gauges, "RG" + g, xy[g]);
+                gauge.SubType = 2;
+                gauge.Selected = true;
+                gauge.DataRow["c_ts_nazev"] = "TS" + g;
+                List<double> time = new List<double>(), value = new List<double>();
+                for (int k = 0; k < 36; k++)
+                {
+                    int step = g == 0 ? k : k - 1;
+                    time.Add(new DateTime(2020, 6, 1).AddMinutes(10 * k).ToOADate());
+                    value.Add((step >= 3 && step <= 8) || (step >= 21 && step <= 26) ? (g == 0 ? 2.0 : 1.0) : 0.0);
+                }
+                new CommonData().SetRelationData("TS" + g, enumDataType.TimeSeries, new List<List<double>> { time, value });
+            }
+
+            sellaTiaObvebexARF.OpenAndRunARFDialogue();
+            sellaTiaObvebexARFDialogue form = Application.OpenForms.OfType<sellaTiaObvebexARFDialogue>().Single();
+            Click(form, "btnClearTables_Click");
+            Click(form, "bApply_Click");
+            Click(form, "btnListOfSelectedRaingauges_Click");
+            AnswerModal(f => f is sellaTiaList, f => { ((sellaTiaList)f).SetSelectedBySellaTiaId("RG0"); f.DialogResult = DialogResult.OK; });
+            Click(form, "btnExaminatedRaingauge_Click");
+            Click(form, "btnCreateDirectionalVectors_Click");
+            Click(form, "bApply_Click");
+            foreach (string step in new[] { "btnLoadExaminatedTS_Click", "btnSelectEvents_Click", "btnSaveSelectedEvents_Click", "bApply_Click",
+                "btnLoadPairedTS_Click", "btnIdentifyEventsOfPairedTS_Click", "btnEvaluatePairedTS_Click", "btnSavePairedEvents_Click", "bApply_Click" })
+                Click(form, step);
+            // "Allow ARF over 1?" No.
+            AnswerModal(f => f.GetType().Name == "MessageBoxForm", f => f.DialogResult = DialogResult.No);
+            Click(form, "btnCreateARFPoints_Click");
+            Click(form, "btnCreateARFIsolines_Click");
+            Click(form, "btnScaleFactorForCatchments_Click");
+
+            IFeatureTable vectors = Service.get_Table("rg_direction_vectors");
+            Assert.Equal(new[] { "RG0_RG1", "RG0_RG2", "RG0_RG3", "RG0_RG4" }, vectors.Features.Select(f => f.sellaTiaID));
+            Assert.Equal(new[] { 0.0, 90, 180, 270 }, vectors.Features.Select(f => Math.Round((double)f.DataRow["angle"], 3)));
+            Assert.Equal(new[] { "RG0_20200601_0020", "RG0_20200601_0320" }, Service.get_Table("rg_storm_events").DataTable.Rows.Cast<DataRow>().Select(r => r["event_id"]));
+            // Rain of 2 for six 10-minute steps at RG0: 7.2; half as much at each neighbour.
+            Assert.Equal(10, events_data.Rows.Count);
+            Assert.Equal(new[] { 7.2, 3.6, 3.6, 3.6, 3.6 }, events_data.Select("event_id='RG0_20200601_0320'").Select(r => Math.Round((double)r["rainfall_depth"], 3)));
+
+            // Along each vector the factor falls from 1 at RG0 to 0.5 at the neighbour: 0.7 at 600 m, 0.6 at 800 m.
+            IFeature arf_07 = arf_points.SelectFeatures("vector_id='RG0_RG1' and arf_value>0.69 and arf_value<0.71").Single();
+            Assert.Equal(600, arf_07.GraphicObject.Vertexes[0].X, 3);
+            IFeatureTable isolines = Service.get_Table("AVERAGE_ARF_Isolines");
+            Assert.Contains(0.6, isolines.Features.Select(f => Math.Round((double)f.DataRow["arf_value"], 3)));
+            // NEAR lies within every isoline, FAR (700 m east) between those of 0.7 and 0.6.
+            Assert.Equal("SF1", catchments.get_Feature("NEAR").DataRow["poznamka"]);
+            Assert.Equal("SF0.7", catchments.get_Feature("FAR").DataRow["poznamka"]);
+        }
+    }
+}

@@ -1,0 +1,262 @@
+Imports System.Data
+Imports System.IO
+Imports System.Windows.Forms
+Imports sellaTia.TypeLib
+Imports sellaTia.Import
+
+Namespace Import
+
+    ''' <summary>
+    ''' The import plug-in as the program joins it: created with the main window loaded, each import run on a
+    ''' file the test writes, its tables read back. The model imports sit behind IsModuleLicenced(30), which
+    ''' refuses here: the tests call what the menu handlers call after the check.
+    ''' </summary>
+    Public Class ImportTests
+        Implements IDisposable
+
+        Private Shared ReadOnly plugin As IPlugin = OpenPlugin()
+        Private ReadOnly folder As String = Path.Combine(Path.GetTempPath(), "sellaTia_import_" & Guid.NewGuid.ToString("N"))
+
+        Private Class LoadedMainForm
+            Inherits unEdMDIForm
+            Public Sub New()
+                OnLoad(EventArgs.Empty)
+                CreateHandle()
+            End Sub
+        End Class
+
+        Private Shared Function OpenPlugin() As IPlugin
+            Dim main_form As New LoadedMainForm
+            Return New unEdImport()
+        End Function
+
+        Public Sub New()
+            Directory.CreateDirectory(folder)
+            NullProjectObjects()
+        End Sub
+
+        Public Sub Dispose() Implements IDisposable.Dispose
+            Directory.Delete(folder, True)
+        End Sub
+
+        Private Function WriteFile(name As String, ParamArray lines() As String) As String
+            Dim file_name As String = Path.Combine(folder, name)
+            File.WriteAllLines(file_name, lines)
+            Return file_name
+        End Function
+
+        ''' <summary> A project table; a column named "name$" holds text, the others numbers. </summary>
+        Private Shared Sub NewTable(name As String, type As enumFeatureType, ParamArray columns() As String)
+            CreateNewTable(name, "test", type)
+            For Each column As String In columns
+                objTables(name).ColumnAdd(If(column.EndsWith("$"), New DataColumn(column.TrimEnd("$"c), GetType(String)), New DataColumn(column, GetType(Double))))
+            Next
+        End Sub
+
+        Private Shared Function TableEndingWith(suffix As String) As clsFeatureTable
+            Return objTables.Values.Single(Function(t) t.Name.EndsWith(suffix))
+        End Function
+
+        <Fact>
+        Public Sub ModelImports_StayHiddenWithoutTheLicence()
+            Assert.False(unEdImportMain.unEdService.IsModuleLicenced(30))
+            Dim menu As ToolStripMenuItem = CType(CType(unEdImportMain.unEdService.GetMainForm().Controls.OfType(Of MenuStrip).First.Items("mnuFile"), ToolStripMenuItem).DropDownItems("PlugIn_IMPORT"), ToolStripMenuItem)
+            Assert.Equal({"PlugIn_IMPORT_ImportVectorFile", "PlugIn_IMPORT_ImportTextFile", "PlugIn_IMPORT_ImportLandXML", "PlugIn_IMPORT_ImportGeodatabase", "PlugIn_IMPORT_ImportObvebex"},
+                         menu.DropDownItems.Cast(Of ToolStripItem).Select(Function(i) i.Name).ToArray)
+        End Sub
+
+
+        ''' <summary> A point shapefile (.shp, .shx, .dbf) with a text attribute "name". </summary>
+        Private Function WritePointShapefile(name As String, points(,) As Double, names() As String) As String
+            Dim n As Integer = names.Length
+            Dim big As Func(Of Integer, Byte()) = Function(v) BitConverter.GetBytes(v).Reverse().ToArray()
+            For Each ext As String In {".shp", ".shx"}
+                Using w As New BinaryWriter(File.Create(Path.Combine(folder, name & ext)))
+                    w.Write(big(9994)) : w.Write(New Byte(19) {})
+                    w.Write(big(If(ext = ".shp", 50 + 14 * n, 50 + 4 * n))) : w.Write(1000) : w.Write(1)
+                    For Each v As Double In {points(0, 0), points(0, 1), points(n - 1, 0), points(n - 1, 1), 0, 0, 0, 0}
+                        w.Write(v)
+                    Next
+                    For i As Integer = 0 To n - 1
+                        If ext = ".shp" Then
+                            w.Write(big(i + 1)) : w.Write(big(10)) : w.Write(1) : w.Write(points(i, 0)) : w.Write(points(i, 1))
+                        Else
+                            w.Write(big(50 + 14 * i)) : w.Write(big(10))
+                        End If
+                    Next
+                End Using
+            Next
+            Using w As New BinaryWriter(File.Create(Path.Combine(folder, name & ".dbf")))
+                w.Write(CByte(3)) : w.Write(New Byte() {124, 1, 1}) : w.Write(n) : w.Write(CShort(65)) : w.Write(CShort(11)) : w.Write(New Byte(19) {})
+                w.Write(Text.Encoding.ASCII.GetBytes("name".PadRight(11, ChrW(0)))) : w.Write(CByte(AscW("C"c))) : w.Write(0) : w.Write(CByte(10)) : w.Write(New Byte(14) {})
+                w.Write(CByte(13))
+                For i As Integer = 0 To n - 1
+                    w.Write(Text.Encoding.ASCII.GetBytes(" " & names(i).PadRight(10)))
+                Next
+                w.Write(CByte(26))
+            End Using
+            Return Path.Combine(folder, name & ".shp")
+        End Function
+
+        ''' <summary> As the host's reference files call it: the empty table that names the file as its source is filled. </summary>
+        <Fact>
+        Public Sub VectorFile_ImportFunction_FillsTheReferenceTableFromAShapefile()
+            Dim shp As String = WritePointShapefile("wells", New Double(,) {{10, 20}, {30.5, 40.25}}, {"W1", "W2"})
+            NewTable("wells", enumFeatureType.Point)
+            objTables("wells").DataSourceName = shp
+            objTables("wells").DataSourceType = enumDataSourceType.FILE
+            Assert.True(plugin.RunFunction("IMPORT", shp, enumDataSourceType.FILE, False))
+            Dim points As clsFeatureTable = objTables("wells")
+            Assert.Equal(2, points.Features.Count)
+            Assert.Equal({30.5, 40.25}, {points.Features(1).GraphicObject.Vertex(0).X, points.Features(1).GraphicObject.Vertex(0).Y})
+            Assert.Equal("W2", points.Features(1).DataRow("name").ToString.Trim)
+            Assert.False(plugin.RunFunction("IMPORT", shp, enumDataSourceType.FILE))
+            Assert.False(plugin.RunFunction("IMPORT", Path.Combine(folder, "missing.shp"), enumDataSourceType.FILE, False))
+        End Sub
+
+        <Fact>
+        Public Sub DxfFile_OwnReader_CreatesPointAndLineTables()
+            Dim dxf As String = WriteFile("plan.dxf", "0", "SECTION", "2", "HEADER", "9", "$EXTMIN", "10", "0", "20", "0", "30", "0",
+                                          "9", "$EXTMAX", "10", "10", "20", "5", "30", "0", "0", "ENDSEC",
+                                          "0", "SECTION", "2", "ENTITIES",
+                                          "0", "POINT", "8", "wells", "10", "3.5", "20", "4.5", "30", "0",
+                                          "0", "LINE", "8", "roads", "10", "0", "20", "0", "30", "0", "11", "10", "21", "5", "31", "0",
+                                          "0", "ENDSEC", "0", "EOF")
+            unEdImportDXF.OpenDXFFile(dxf, enumDataSourceType.FILE, True)
+            Dim points As clsFeatureTable = TableEndingWith("_POINT")
+            Assert.Equal(1, points.Features.Count)
+            Assert.Equal({3.5, 4.5}, {points.Features(0).GraphicObject.Vertex(0).X, points.Features(0).GraphicObject.Vertex(0).Y})
+            Dim lines As clsFeatureTable = TableEndingWith("_POLYLINE")
+            Assert.Equal(1, lines.Features.Count)
+            Assert.Equal(10.0, lines.Features(0).GraphicObject.Vertex(1).X)
+        End Sub
+
+        <Fact>
+        Public Sub TextFile_SurveyPoints_CreatesAPointTable()
+            Dim txt As String = WriteFile("survey.csv", "id;x;y;z", "P1;100.5;200.25;10", "P2;110;210;11.5")
+            Using form As New unEdImportTXT() With {.FileName = txt}
+                form.Show()
+                form.rbnDelimSemiColon.Checked = True
+                form.chkFirstLine.Checked = True
+                form.chbTopologySurveyData.Checked = True
+                form.OK_Button.PerformClick()
+            End Using
+            Dim points As clsFeatureTable = objTables("survey")
+            Assert.Equal(2, points.Features.Count)
+            Assert.Equal("P2", points.Features(1).sellaTiaID)
+            Assert.Equal({110.0, 210.0, 11.5}, {points.Features(1).GraphicObject.Vertex(0).X, points.Features(1).GraphicObject.Vertex(0).Y, points.Features(1).GraphicObject.Vertex(0).Z})
+        End Sub
+
+        <Fact>
+        Public Sub LandXml_CgPoints_CreatesAPointTable()
+            Dim xml As String = WriteFile("site.xml", "<?xml version=""1.0""?>", "<LandXML xmlns=""http://www.landxml.org/schema/LandXML-1.2"">",
+                                          "<CgPoints><CgPoint name=""A"" code=""tree"">5000.0 3000.0 12.5</CgPoint><CgPoint name=""B"">5010 3020 13</CgPoint></CgPoints>",
+                                          "</LandXML>")
+            unEdImportLandXML.LoadLandXmlFile(xml)
+            Dim points As clsFeatureTable = TableEndingWith("_CgPoints")
+            Assert.Equal(2, points.Features.Count)
+            Dim a As unEdPoint = points.Features(0).GraphicObject.Vertex(0)
+            Assert.Equal({3000.0, 5000.0, 12.5}, {a.X, a.Y, a.Z})
+        End Sub
+
+
+        Private Shared Sub NewSewerTables()
+            NewTable("k_uzel", enumFeatureType.Point, "teren", "dno", "c_tvar", "sirka", "delka", "poznamka$", "c_district", "c_oblast")
+            NewTable("k_usek", enumFeatureType.Edge, "delka", "sklon", "vtok", "vytok", "c_profil_typ", "vyska", "sirka", "c_profil_nazev$", "c_stoka$", "poznamka$", "c_district", "c_oblast")
+            NewTable("c_stoka", enumFeatureType.ftNonSpatial, "nazev$", "popis$")
+            NewTable("c_profil_nazev", enumFeatureType.ftNonSpatial, "nazev$", "popis$", "sirka", "vyska", "c_profil_typ")
+        End Sub
+
+        ''' <summary> The manhole line 12001C lacks its last column (the note): it is passed over. </summary>
+        <Fact>
+        Public Sub ZalbetorSurvey_TextFilesAndWorkbook_FillManholesAndPipes()
+            NewSewerTables()
+            Dim manholes() As String = {"ID;X;Y;TERRAIN;DEPTH;SHAPE;WIDTH;LENGTH;NOTE", "12001A;100;200;250.5;2.5;circle;1;1;", "12001B;140;200;250;3;circle;1;1;flap", "12001C;150;210;249;2"}
+            Dim pipes() As String = {"ID;FROM;TO;DEPTH_FROM;DEPTH_TO;SHAPE;WIDTH;HEIGHT;NOTE", "12001P;12001A;12001B;2.5;3;circle;0.3;0.3;"}
+            WriteFile("manholes.csv", manholes)
+            WriteFile("pipes.csv", pipes)
+            Assert.True(unEdImportStructZALBETOR.OpenZALBETORSewerSurveyTextFiles(folder))
+            Assert.Equal({"12001A", "12001B"}, objTables("k_uzel").Features.Select(Function(f) f.sellaTiaID).ToArray)
+            Assert.Equal(248.0, objTables("k_uzel").Feature("12001A").DataRow("dno"))
+            Assert.Equal(300, objTables("k_uzel").Feature("12001B").SubType)
+            Dim pipe As IFeature = objTables("k_usek").Feature("12001P")
+            Assert.Equal({248.0, 247.0, 0.3}, {CDbl(pipe.DataRow("vtok")), CDbl(pipe.DataRow("vytok")), CDbl(pipe.DataRow("vyska"))})
+            Assert.Equal("pipes", pipe.DataRow("c_stoka"))
+
+            NullProjectObjects()
+            NewSewerTables()
+            Dim xlsx As String = Path.Combine(folder, "line7.xlsx")
+            Using workbook As New ClosedXML.Excel.XLWorkbook()
+                For Each sheet As KeyValuePair(Of String, String()) In {New KeyValuePair(Of String, String())("manhole", manholes.Take(3).ToArray), New KeyValuePair(Of String, String())("pipe", pipes)}
+                    Dim ws As ClosedXML.Excel.IXLWorksheet = workbook.Worksheets.Add(sheet.Key)
+                    For r As Integer = 0 To sheet.Value.Length - 1
+                        Dim cells() As String = sheet.Value(r).Split(";"c)
+                        For c As Integer = 0 To cells.Length - 1
+                            If cells(c).Length > 0 Then ws.Cell(r + 1, c + 1).Value = cells(c)
+                        Next
+                    Next
+                Next
+                workbook.SaveAs(xlsx)
+            End Using
+            Assert.True(unEdImportStructZALBETOR.OpenZALBETORSewerSurveyExcelFile(xlsx))
+            Assert.Equal(2, objTables("k_uzel").Features.Count)
+            Assert.Equal("line7", objTables("k_usek").Feature("12001P").DataRow("c_stoka"))
+            ' the same workbook again: its sewer line name is taken, nothing is imported
+            Assert.False(unEdImportStructZALBETOR.OpenZALBETORSewerSurveyExcelFile(xlsx))
+        End Sub
+
+        <Fact>
+        Public Sub Epanet_Inp_FillsTheWaterNetworkTables()
+            NewTable("v_uzel", enumFeatureType.Point, "dno", "teren", "potreba", "c_potreba_vzor$", "poznamka$", "vydatnost")
+            NewTable("v_nadrz", enumFeatureType.Point, "dno", "tlak_vyska", "c_tlak_vyska_vzor$", "poznamka$", "hloubka_start", "hloubka_min", "hloubka_max", "prumer", "objem_min", "c_objem_krivka$")
+            NewTable("v_potrubi", enumFeatureType.Edge, "delka", "prumer", "mz", "c_material$", "c_status", "poznamka$")
+            NewTable("v_cerpadlo", enumFeatureType.Edge, "q_konst", "c_qh_nazev$", "rychlost", "c_vzor$", "poznamka$")
+            NewTable("uzlovy_vtok", enumFeatureType.Point, "q_konst", "c_ts_nazev$", "c_kategorie")
+            NewTable("c_material", enumFeatureType.ftNonSpatial, "nazev$", "popis$", "k", "n")
+            NewTable("c_kategorie", enumFeatureType.ftNonSpatial, "hodnota", "nazev$")
+            objTables("c_material").ColumnAdd(New DataColumn("ENABLED", GetType(Boolean)))
+            Dim inp As String = WriteFile("net.inp", "[OPTIONS]", "UNITS LPS", "", "[JUNCTIONS]", "J1 100 2.5", "J2 95",
+                                          "[RESERVOIRS]", "R1 120", "[PIPES]", "P1 R1 J1 500 150 100 0 Open", "P2 J1 J2 300 100 100 0 Open", "P3 J1 X9 300 100 100 0 Open",
+                                          "[COORDINATES]", "R1 0 0", "J1 100 0", "J2 100 50", "[END]")
+            unEdImportEPANET.OpenINPFile(inp)
+            Assert.Equal({"J1", "J2"}, objTables("v_uzel").Features.Select(Function(f) f.sellaTiaID).ToArray)
+            Assert.Equal(2, objTables("v_uzel").Feature("J1").SubType)
+            Assert.Equal(95.0, objTables("v_uzel").Feature("J2").DataRow("dno"))
+            Assert.Equal(1, objTables("v_nadrz").Features.Count)
+            ' P3 ends at a node the file does not hold: it is passed over
+            Assert.Equal({"P1", "P2"}, objTables("v_potrubi").Features.Select(Function(f) f.sellaTiaID).ToArray)
+            Assert.Equal({100.0, 50.0}, {objTables("v_potrubi").Feature("P2").GraphicObject.Vertex(1).X, objTables("v_potrubi").Feature("P2").GraphicObject.Vertex(1).Y})
+        End Sub
+
+
+        <Fact>
+        Public Sub Mike11_Simulation_CreatesTheNetworkPointTable()
+            Dim sim As String = WriteFile("river.sim11", "[Input]", "   nwk = |.\river.nwk11|".Replace("|", "'"), "EndSect")
+            WriteFile("river.nwk11", "[POINTS]", "   point = 1, 100.5, 200, 1, 0", "   point = 2, 150, 260.25, 1, 78.1", "EndSect")
+            unEdImportMIKE11.OpenSIM11File(sim)
+            Dim points As clsFeatureTable = objTables("m11_points")
+            Assert.Equal(2, points.Features.Count)
+            Assert.Equal({150.0, 260.25}, {points.Feature("2").GraphicObject.Vertex(0).X, points.Feature("2").GraphicObject.Vertex(0).Y})
+        End Sub
+
+        <Fact>
+        Public Sub HecRas_Project_AddsTheReachOfItsGeometry()
+            NewTable("usek_toku", enumFeatureType.Edge, "c_tok$")
+            NewTable("segment_toku", enumFeatureType.Edge, "usek_toku_id$")
+            NewTable("profil", enumFeatureType.Edge, "usek_toku_id$")
+            NewTable("stycnik", enumFeatureType.Point, "usek_toku_id$", "staniceni")
+            Dim prj As String = WriteFile("brook.prj", "Proj Title=brook", "Current Plan=p01", "SI Units")
+            WriteFile("brook.p01", "Plan Title=plan", "Geom File=g01", "Flow File=f01")
+            WriteFile("brook.g01", "Geom Title=geometry", "River Reach=Brook           ,Upper           ", "Reach XY= 3 ",
+                      String.Concat({100, 200, 300, 200}.Select(Function(v) v.ToString.PadLeft(16))), 400.ToString.PadLeft(16) & 260.ToString.PadLeft(16),
+                      "", "Rch Text X Y=250,200", "", "")
+            unEdImportHecRas.OpenHecRasPrjFile(prj, folder, "brook")
+            Dim reach As IFeature = objTables("usek_toku").Features.Single
+            Assert.Equal("Brook", reach.DataRow("c_tok"))
+            Assert.Equal(3, reach.GraphicObject.Vertexes.Count)
+            Assert.Equal({400.0, 260.0}, {reach.GraphicObject.Vertex(2).X, reach.GraphicObject.Vertex(2).Y})
+        End Sub
+
+    End Class
+
+End Namespace
