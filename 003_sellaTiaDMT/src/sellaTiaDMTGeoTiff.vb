@@ -165,11 +165,11 @@ Friend Module sellaTiaDMTGeoTiff
             Dim pta_i_array(,) As Integer = New Integer(rows, columns) {}
 
             p = 0
-            sellaTiaService.ProgressValue(p)
+            unEdService.ProgressValue(p)
             For i = 0 To rows ' for each row of the grid
                 If CInt(100 * i / ImageLength) <> p Then
                     p = CInt(100 * i / ImageLength)
-                    sellaTiaService.ProgressValue(p)
+                    unEdService.ProgressValue(p)
                 End If
 
                 For j = 0 To columns ' for each column (contains id of the point ref to list of points)
@@ -178,11 +178,11 @@ Friend Module sellaTiaDMTGeoTiff
             Next
 
             p = 0
-            sellaTiaService.ProgressValue(p)
+            unEdService.ProgressValue(p)
             For i = 0 To rows ' for each row of the grid
                 If CInt(100 * i / ImageLength) <> p Then
                     p = CInt(100 * i / ImageLength)
-                    sellaTiaService.ProgressValue(p)
+                    unEdService.ProgressValue(p)
                 End If
 
                 For j = 0 To columns ' for each column (contains id of the point ref to list of points)
@@ -196,11 +196,11 @@ Friend Module sellaTiaDMTGeoTiff
 
             'Stage B - make triangles
             p = 0
-            sellaTiaService.ProgressValue(p)
+            unEdService.ProgressValue(p)
             For i = 0 To rows
                 If CInt(100 * i / ImageLength) <> p Then
                     p = CInt(100 * i / ImageLength)
-                    sellaTiaService.ProgressValue(p)
+                    unEdService.ProgressValue(p)
                 End If
 
                 For j = 0 To columns
@@ -262,11 +262,11 @@ Friend Module sellaTiaDMTGeoTiff
 
             '----------------------------------
             Dim p As Integer = 0
-            sellaTiaService.ProgressValue(p)
+            unEdService.ProgressValue(p)
             For entries As Integer = 0 To ListOfDE.Count - 1
                 If CInt(100 * entries / ListOfDE.Count) <> p Then
                     p = CInt(100 * entries / ListOfDE.Count)
-                    sellaTiaService.ProgressValue(p)
+                    unEdService.ProgressValue(p)
                 End If
 
                 Read_ContentOfDirectoryEntry(bufferReadHeader, ListOfDE(entries))
@@ -308,11 +308,11 @@ Friend Module sellaTiaDMTGeoTiff
 
                 ' for each line of the grid
                 n_offsets_length = Math.Min(StripOffsets.Length, StripByteCounts.Length) - 1
-                sellaTiaService.ProgressValue(p)
+                unEdService.ProgressValue(p)
                 For i = 0 To n_offsets_length
                     If CInt(100 * i / (n_offsets_length + 1)) <> p Then
                         p = CInt(100 * i / (n_offsets_length + 1))
-                        sellaTiaService.ProgressValue(p)
+                        unEdService.ProgressValue(p)
                     End If
 
                     de_strip_tile.ValuesOffset = StripOffsets(i)
@@ -345,11 +345,11 @@ Friend Module sellaTiaDMTGeoTiff
 
             ElseIf TileOffsets IsNot Nothing AndAlso TileByteCounts IsNot Nothing Then ' the entry contains tiles
                 n_offsets_length = Math.Min(TileOffsets.Length, TileByteCounts.Length) - 1
-                sellaTiaService.ProgressValue(p)
+                unEdService.ProgressValue(p)
                 For i = 0 To n_offsets_length
                     If CInt(100 * i / (n_offsets_length + 1)) <> p Then
                         p = CInt(100 * i / (n_offsets_length + 1))
-                        sellaTiaService.ProgressValue(p)
+                        unEdService.ProgressValue(p)
                     End If
 
                     de_strip_tile.ValuesOffset = TileOffsets(i)
@@ -705,7 +705,7 @@ Friend Module sellaTiaDMTGeoTiff
         Dim strLine As String = Nothing
         Dim singleValue() As String = Nothing
 
-        sellaTiaService.ProgressValue(p)
+        unEdService.ProgressValue(p)
         strLine = r.ReadLine()
 
         Do Until strLine Is Nothing
@@ -727,13 +727,13 @@ Friend Module sellaTiaDMTGeoTiff
                             If nCurrentRow < pt_array.GetLength(0) AndAlso pt_array.GetLength(1) = ImageWidth Then
                                 If CInt(100 * nCurrentRow / ImageLength) <> p Then
                                     p = CInt(100 * nCurrentRow / ImageLength)
-                                    sellaTiaService.ProgressValue(p)
+                                    unEdService.ProgressValue(p)
                                 End If
 
                                 For j As Integer = 0 To ImageWidth - 1
                                     Dim pt As New unEdPoint
                                     pt.X = ModelTiepoint(1).X + j * ModelPixelScale.X
-                                    pt.Y = ModelTiepoint(1).Y - nCurrentRow * ModelPixelScale.Y
+                                    pt.Y = ModelTiepoint(1).Y + (ImageLength - nCurrentRow) * ModelPixelScale.Y
                                     pt.Z = Double.Parse(StringToNumber(singleValue(j)))
                                     pt_array(nCurrentRow, j) = pt
                                 Next

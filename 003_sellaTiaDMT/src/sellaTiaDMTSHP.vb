@@ -18,12 +18,12 @@ Module sellaTiaDMTSHP
 					' 25, 50 and 75.
 					nEntities = nEntities - 1
 					Dim nProgressvalue As Integer = 0
-					sellaTiaDMTMain.sellaTiaService.ProgressValue(nProgressvalue)
+					unEdDMTMain.unEdService.ProgressValue(nProgressvalue)
 					For iFeat As Integer = 0 To nEntities
 						' Progress is reported only when the whole percentage changes.
 						If CInt((100 * iFeat) / (nEntities + 1)) <> nProgressvalue Then
 							nProgressvalue = CInt((100 * iFeat) / (nEntities + 1))
-							sellaTiaDMTMain.sellaTiaService.ProgressValue(nProgressvalue)
+							unEdDMTMain.unEdService.ProgressValue(nProgressvalue)
 						End If
 						ReadTriangleFromShapeFile(ShapeLib.SHPReadObject(hSHP, iFeat))
 					Next
@@ -32,7 +32,7 @@ Module sellaTiaDMTSHP
 			End If
 			ShapeLib.SHPClose(hSHP)
 		Catch ex As Exception
-			sellaTiaDMTMain.GlobalWriteError("sellaTiaDMTSHP:OpenSHPFile", ex, "")
+			unEdDMTMain.GlobalWriteError("sellaTiaDMTSHP:OpenSHPFile", ex, "")
 		End Try
 	End Sub
 #End Region
@@ -58,7 +58,7 @@ Module sellaTiaDMTSHP
 			oT.vv2 = GetVertexIndex(X(2), Y(2), Z(2))
 			sellaTiaDMTTin.ListOfTriangles.Add(oT)
 		Catch ex As Exception
-			sellaTiaDMTMain.GlobalWriteError("sellaTiaDMTSHP:FillGraphicObjectFromShapeFile", ex, "")
+			unEdDMTMain.GlobalWriteError("sellaTiaDMTSHP:FillGraphicObjectFromShapeFile", ex, "")
 		End Try
 	End Sub
 	Private Function GetVertexIndex(ByVal x As Double, ByVal y As Double, ByVal z As Double) As Integer

@@ -21,47 +21,47 @@ Module sellaTiaDMTTin
                 ' The extension is compared after ToUpper, so ".tif" and ".TIF" both match. Any
                 ' extension not listed leaves the current model unchanged.
                 Case ".TRJ"
-                    Dim theAtlas As New sellaTiaDMTAtlas
+                    Dim theAtlas As New unEdDMTAtlas
                     If theAtlas IsNot Nothing Then
-                        sellaTiaService.StatusValue(sellaTiaService.GetLanguageCorrectTextOfItem("sellaTia.DMT.status_loading_atlas_model"))
-                        sellaTiaService.StartProgress()
+                        unEdService.StatusValue(unEdService.GetLanguageCorrectTextOfItem("unEd.DMT.status_loading_atlas_model"))
+                        unEdService.StartProgress()
                         ' The lists are filled only when the atlas files were read successfully.
                         If theAtlas.ReadAtlasTinFilesDirectly(strFileName) Then
                             theAtlas.FillTinData(ListOfPoints, ListOfTriangles)
                         End If
-                        sellaTiaService.EndProgress()
-                        sellaTiaService.StatusValue(sellaTiaService.GetLanguageCorrectTextOfItem("sellaTia.DMT.status_atlas_model_loaded"))
+                        unEdService.EndProgress()
+                        unEdService.StatusValue(unEdService.GetLanguageCorrectTextOfItem("unEd.DMT.status_atlas_model_loaded"))
                     End If
                     theAtlas = Nothing
                 Case ".XML"
-                    sellaTiaService.StatusValue(sellaTiaService.GetLanguageCorrectTextOfItem("sellaTia.DMT.status_loading_landxml_surface"))
-                    sellaTiaService.StartProgress()
+                    unEdService.StatusValue(unEdService.GetLanguageCorrectTextOfItem("unEd.DMT.status_loading_landxml_surface"))
+                    unEdService.StartProgress()
                     LoadLandXmlFile(strFileName)
-                    sellaTiaService.EndProgress()
-                    sellaTiaService.StatusValue(sellaTiaService.GetLanguageCorrectTextOfItem("sellaTia.DMT.status_landxml_surface_loaded"))
+                    unEdService.EndProgress()
+                    unEdService.StatusValue(unEdService.GetLanguageCorrectTextOfItem("unEd.DMT.status_landxml_surface_loaded"))
                 Case ".SHP"
-                    sellaTiaService.StatusValue(sellaTiaService.GetLanguageCorrectTextOfItem("sellaTia.DMT.status_loading_shp_surface"))
-                    sellaTiaService.StartProgress()
+                    unEdService.StatusValue(unEdService.GetLanguageCorrectTextOfItem("unEd.DMT.status_loading_shp_surface"))
+                    unEdService.StartProgress()
                     OpenSHPFile(strFileName)
-                    sellaTiaService.EndProgress()
-                    sellaTiaService.StatusValue(sellaTiaService.GetLanguageCorrectTextOfItem("sellaTia.DMT.status_shp_surface_loaded"))
+                    unEdService.EndProgress()
+                    unEdService.StatusValue(unEdService.GetLanguageCorrectTextOfItem("unEd.DMT.status_shp_surface_loaded"))
                 Case ".TIF", ".TIFF"
-                    sellaTiaService.StatusValue(sellaTiaService.GetLanguageCorrectTextOfItem("sellaTia.DMT.status_loading_geotiff"))
-                    sellaTiaService.StartProgress()
+                    unEdService.StatusValue(unEdService.GetLanguageCorrectTextOfItem("unEd.DMT.status_loading_geotiff"))
+                    unEdService.StartProgress()
                     OpenGeoTiffFile(strFileName)
-                    sellaTiaService.EndProgress()
-                    sellaTiaService.StatusValue(sellaTiaService.GetLanguageCorrectTextOfItem("sellaTia.DMT.status_geotiff_loaded"))
+                    unEdService.EndProgress()
+                    unEdService.StatusValue(unEdService.GetLanguageCorrectTextOfItem("unEd.DMT.status_geotiff_loaded"))
 
                 Case ".TXT"
-                    sellaTiaService.StatusValue(sellaTiaService.GetLanguageCorrectTextOfItem("sellaTia.DMT.status_loading_source_text_file_data"))
-                    sellaTiaService.StartProgress()
+                    unEdService.StatusValue(unEdService.GetLanguageCorrectTextOfItem("unEd.DMT.status_loading_source_text_file_data"))
+                    unEdService.StartProgress()
                     ' The loader clears both lists first and catches its own errors, so points
                     ' parsed before a failure stay in the list and are triangulated.
                     LoadListOfPointsFromTextFile(strFileName)
                     If ListOfPoints.Count > 0 Then
-                        sellaTiaService.EndProgress()
-                        sellaTiaService.StatusValue(sellaTiaService.GetLanguageCorrectTextOfItem("sellaTia.DMT.status_creating_dem"))
-                        sellaTiaService.StartProgress()
+                        unEdService.EndProgress()
+                        unEdService.StatusValue(unEdService.GetLanguageCorrectTextOfItem("unEd.DMT.status_creating_dem"))
+                        unEdService.StartProgress()
                         ' Deduplicate and sort before Triangulate. Triangles store indices into
                         ' ListOfPoints, so removing or reordering points afterwards would make
                         ' them refer to the wrong vertices.
@@ -69,11 +69,11 @@ Module sellaTiaDMTTin
                         ListOfPoints.Sort(AddressOf CompareSellaTiaPointsByX)
                         Dim theDelaunay As New sellaTiaDMTDelaunay
                         theDelaunay.Triangulate(ListOfPoints, ListOfTriangles)
-                        sellaTiaService.EndProgress()
-                        sellaTiaService.StatusValue(sellaTiaService.GetLanguageCorrectTextOfItem("sellaTia.DMT.status_tin_created"))
+                        unEdService.EndProgress()
+                        unEdService.StatusValue(unEdService.GetLanguageCorrectTextOfItem("unEd.DMT.status_tin_created"))
                     Else
-                        sellaTiaService.EndProgress()
-                        sellaTiaService.StatusValue(sellaTiaService.GetLanguageCorrectTextOfItem("sellaTia.DMT.status_tin_not_created"))
+                        unEdService.EndProgress()
+                        unEdService.StatusValue(unEdService.GetLanguageCorrectTextOfItem("unEd.DMT.status_tin_not_created"))
                     End If
             End Select
 
@@ -113,7 +113,7 @@ Module sellaTiaDMTTin
 
                     '2.1 display progress message
                     percent = CInt((100 * (i + 1)) / (lines_cnt + 1))
-                    sellaTiaService.ProgressValue(percent)
+                    unEdService.ProgressValue(percent)
 
                     columns = arrList(i).Split(separators, StringSplitOptions.RemoveEmptyEntries)
 
@@ -231,12 +231,12 @@ Module sellaTiaDMTTin
             Dim maximum_y As Double = ListOfPoints.Max(Function(p) p.Y)
 
             If ListOfTriangles.Count > 0 Then
-                result = String.Format(sellaTiaService.GetLanguageCorrectTextOfItem("sellaTia.DMT.dmt_info_0"), vbNewLine, ListOfPoints.Count, minimum_x, maximum_x, minimum_y, maximum_y, ListOfTriangles.Count)
+                result = String.Format(unEdService.GetLanguageCorrectTextOfItem("unEd.DMT.dmt_info_0"), vbNewLine, ListOfPoints.Count, minimum_x, maximum_x, minimum_y, maximum_y, ListOfTriangles.Count)
             Else
-                result = String.Format(sellaTiaService.GetLanguageCorrectTextOfItem("sellaTia.DMT.dmt_info_1"), vbNewLine, ListOfPoints.Count, minimum_x, maximum_x, minimum_y, maximum_y)
+                result = String.Format(unEdService.GetLanguageCorrectTextOfItem("unEd.DMT.dmt_info_1"), vbNewLine, ListOfPoints.Count, minimum_x, maximum_x, minimum_y, maximum_y)
             End If
         Else
-            result = sellaTiaService.GetLanguageCorrectTextOfItem("sellaTia.DMT.dmt_info_2")
+            result = unEdService.GetLanguageCorrectTextOfItem("unEd.DMT.dmt_info_2")
         End If
 
         Return result
@@ -255,7 +255,7 @@ Module sellaTiaDMTTin
         Try
 
             If ListOfPoints.Count > 0 AndAlso ListOfTriangles.Count > 0 Then
-                For i = 1 To ListOfTriangles.Count - 1
+                For i = 0 To ListOfTriangles.Count - 1
                     ' On a shared edge either neighbour gives the same Z, since both planes pass
                     ' through that edge's two vertices.
                     If IsInTriangle(x, y, ListOfTriangles(i)) Then Return Math.Round(PlanePoint(x, y, ListOfPoints(ListOfTriangles(i).vv0), ListOfPoints(ListOfTriangles(i).vv1), ListOfPoints(ListOfTriangles(i).vv2)), 2)
@@ -583,6 +583,7 @@ Module sellaTiaDMTTin
             ' this check is added because the interpolation can cause duplicates
             If Not list_of_points.Contains(line_point) Then list_of_points.Add(line_point)
         End If
+        line_point = New unEdPoint
 
         If IntersectionOfTwoLines(ListOfPoints(ListOfTriangles(index).vv0), ListOfPoints(ListOfTriangles(index).vv2), p_start, p_end, line_point, True, True) Then
             ' Interpolate and add the positions.
@@ -590,6 +591,7 @@ Module sellaTiaDMTTin
             ' this check is added because the interpolation can cause duplicates
             If Not list_of_points.Contains(line_point) Then list_of_points.Add(line_point)
         End If
+        line_point = New unEdPoint
 
         If IntersectionOfTwoLines(ListOfPoints(ListOfTriangles(index).vv2), ListOfPoints(ListOfTriangles(index).vv1), p_start, p_end, line_point, True, True) Then
             ' Interpolate and add the positions.

@@ -64,11 +64,11 @@ Partial Public Class unEdDMT
                     ' Redraw so RedrawBackground picks up the new state at once.
                     unEdDMTMain.unEdService.Redraw()
                 Case strBaseName & "_Info"
-                    MessageBox.Show(unEdDMTTin.GetDMTInfo(), unEdDMTMain.unEdService.GetLanguageCorrectTextOfItem("unEd.DMT.prompt_dmt_info"), MessageBoxButtons.OK, MessageBoxIcon.Information)
+                    MessageBox.Show(sellaTiaDMTTin.GetDMTInfo(), unEdDMTMain.unEdService.GetLanguageCorrectTextOfItem("unEd.DMT.prompt_dmt_info"), MessageBoxButtons.OK, MessageBoxIcon.Information)
                 Case strBaseName & "_LoadData"
                     Dim dmtFileName As String = unEdDMTMain.ShowOpenFileDialogue(0)
                     ' Loading runs only when the chosen path names an existing file.
-                    If My.Computer.FileSystem.FileExists(dmtFileName) Then unEdDMTTin.LoadDMTModel(dmtFileName)
+                    If My.Computer.FileSystem.FileExists(dmtFileName) Then sellaTiaDMTTin.LoadDMTModel(dmtFileName)
                 Case strBaseName & "_Tools"
                     Dim frmDMTTools As New unEdDMTTools
                     frmDMTTools.ShowDialog(unEdDMTMain.unEdService.GetMainForm)

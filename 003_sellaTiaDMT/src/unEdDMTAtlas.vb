@@ -96,7 +96,7 @@ Friend Class unEdDMTAtlas
     ''' <param name="ListOfPoints">List of Points</param>
     ''' <param name="ListOfTriangles">List of Triangles, wchih contains vertices....</param>
     ''' <remarks>triangles contains information as vv0, vv1, vv2 - when draw it will call ListOfPoints(i).X or .Y   ....  </remarks>
-    Public Sub FillTinData(ByRef ListOfPoints As List(Of unEdPoint), ByRef ListOfTriangles As List(Of unEdDMTTin.cTriangle))
+    Public Sub FillTinData(ByRef ListOfPoints As List(Of unEdPoint), ByRef ListOfTriangles As List(Of sellaTiaDMTTin.cTriangle))
         Try
             ' The lists are cleared first, so a failure below leaves them empty or partly filled.
             ListOfPoints.Clear()
@@ -128,7 +128,7 @@ Friend Class unEdDMTAtlas
                         unEdDMTMain.unEdService.ProgressValue(progress_value)
 
                         With _mPoleTrojuhelniku(j)
-                            Dim t As New unEdDMTTin.cTriangle
+                            Dim t As New sellaTiaDMTTin.cTriangle
 
                             ' The first edge gives two vertices; the third is the end of the
                             ' second edge not shared with the first. Example: edges (5, 8) and (8,

@@ -8,12 +8,12 @@ Partial Public Class unEdDMT
     ''' serves as the lower and Top as the upper Y bound. No points gives False.
     ''' </summary>
     Private Function DMTIntersectsCanvasZoomRectangle(ByVal canvasZoomRect As Rectangle) As Boolean
-        If Not unEdDMTTin.ListOfPoints Is Nothing AndAlso unEdDMTTin.ListOfPoints.Count > 0 Then
-            If unEdDMTTin.ListOfPoints.Max(Function(p) p.X) < canvasZoomRect.Left / 100 Then Return False
-            If unEdDMTTin.ListOfPoints.Max(Function(p) p.Y) < canvasZoomRect.Bottom / 100 Then Return False
+        If Not sellaTiaDMTTin.ListOfPoints Is Nothing AndAlso sellaTiaDMTTin.ListOfPoints.Count > 0 Then
+            If sellaTiaDMTTin.ListOfPoints.Max(Function(p) p.X) < canvasZoomRect.Left / 100 Then Return False
+            If sellaTiaDMTTin.ListOfPoints.Max(Function(p) p.Y) < canvasZoomRect.Bottom / 100 Then Return False
 
-            If unEdDMTTin.ListOfPoints.Min(Function(p) p.X) > canvasZoomRect.Right / 100 Then Return False
-            If unEdDMTTin.ListOfPoints.Min(Function(p) p.Y) > canvasZoomRect.Top / 100 Then Return False
+            If sellaTiaDMTTin.ListOfPoints.Min(Function(p) p.X) > canvasZoomRect.Right / 100 Then Return False
+            If sellaTiaDMTTin.ListOfPoints.Min(Function(p) p.Y) > canvasZoomRect.Top / 100 Then Return False
 
             Return True
         Else
@@ -31,15 +31,15 @@ Partial Public Class unEdDMT
 
     Private Sub RedrawDMT(ByVal hDc As System.Drawing.Graphics, ByVal drawRect As Rectangle, ByVal canvasZoomRect As Rectangle, ByVal canvasMarginXY As System.Drawing.Point, ByVal canvasScaleRate As Double)
         Dim apiPoint() As System.Drawing.Point = Nothing
-        Dim pointsCount As Integer = RecalculateVertexesToPoints(unEdDMTTin.ListOfPoints, apiPoint, canvasZoomRect, canvasMarginXY, canvasScaleRate)
+        Dim pointsCount As Integer = RecalculateVertexesToPoints(sellaTiaDMTTin.ListOfPoints, apiPoint, canvasZoomRect, canvasMarginXY, canvasScaleRate)
 
         ' Triangles index apiPoint by vv0..vv2, so every point needs a pixel position; vertex
         ' indexes must lie in 0 to Count - 1.
-        If pointsCount > 0 AndAlso pointsCount = unEdDMTTin.ListOfPoints.Count Then
+        If pointsCount > 0 AndAlso pointsCount = sellaTiaDMTTin.ListOfPoints.Count Then
 
             'draw triangles
-            For i As Integer = 0 To unEdDMTTin.ListOfTriangles.Count - 1
-                With unEdDMTTin.ListOfTriangles.Item(i)
+            For i As Integer = 0 To sellaTiaDMTTin.ListOfTriangles.Count - 1
+                With sellaTiaDMTTin.ListOfTriangles.Item(i)
                     hDc.DrawLine(Pens.LightGray, apiPoint(.vv0), apiPoint(.vv1))
                     hDc.DrawLine(Pens.LightGray, apiPoint(.vv1), apiPoint(.vv2))
                     hDc.DrawLine(Pens.LightGray, apiPoint(.vv2), apiPoint(.vv0))
@@ -48,10 +48,10 @@ Partial Public Class unEdDMT
 
             'draw vertexes
             Dim recVert As Rectangle = Rectangle.FromLTRB(-3, -3, 3, 3)
-            For i As Integer = 0 To unEdDMTTin.ListOfPoints.Count - 1
+            For i As Integer = 0 To sellaTiaDMTTin.ListOfPoints.Count - 1
                 ' Only vertices inside the visible area get markers; triangle edges are drawn for
                 ' all.
-                If PointInCanvasZoomRectangle(unEdDMTTin.ListOfPoints(i), canvasZoomRect) Then
+                If PointInCanvasZoomRectangle(sellaTiaDMTTin.ListOfPoints(i), canvasZoomRect) Then
                     ' Moves the 6 x 6 box so circle and cross centre on the vertex.
                     recVert.X = apiPoint(i).X - 3
                     recVert.Y = apiPoint(i).Y - 3

@@ -3,7 +3,7 @@ Imports System.Xml
 Imports System.Windows.Forms
 Imports sellaTia.TypeLib
 ''' <summary>
-''' Reads one TIN surface from a LandXML file into unEdDMTTin.ListOfPoints and ListOfTriangles.
+''' Reads one TIN surface from a LandXML file into sellaTiaDMTTin.ListOfPoints and ListOfTriangles.
 ''' </summary>
 Module unEdDMTLandXML
 
@@ -75,13 +75,13 @@ Module unEdDMTLandXML
                 If String.Equals(GetElementAttributeValue(definition, "surfType"), "TIN") Then
                     'LOAD POINTS
                     Dim dict_of_point_indexes As New Dictionary(Of Integer, Integer)
-                    unEdDMTTin.ListOfPoints.Clear()
+                    sellaTiaDMTTin.ListOfPoints.Clear()
                     ' Points must load before faces, because faces are translated through the id
                     ' map this pass fills.
                     Call LoadSurfacePoints(definition, nsm, dict_of_point_indexes)
 
                     'LOAD FACES
-                    unEdDMTTin.ListOfTriangles.Clear()
+                    sellaTiaDMTTin.ListOfTriangles.Clear()
                     Call LoadSurfaceFaces(definition, nsm, dict_of_point_indexes)
                 End If
             End If
@@ -124,7 +124,7 @@ Module unEdDMTLandXML
                                 paramPoint.Y = StringToNumber(str_line.Substring(0, index_first_space))
                                 paramPoint.X = StringToNumber(str_line.Substring(index_first_space + 1, index_second_space - index_first_space - 1))
                                 paramPoint.Z = StringToNumber(str_line.Substring(index_second_space + 1))
-                                unEdDMTTin.ListOfPoints.Add(paramPoint)
+                                sellaTiaDMTTin.ListOfPoints.Add(paramPoint)
                                 ' str_line and index_first_space are reused here for the id text
                                 ' and the parsed id.
                                 str_line = GetElementAttributeValue(listOfPoints(loopIter), "id")
@@ -172,7 +172,7 @@ Module unEdDMTLandXML
                         If index_first_space > 0 Then
                             index_second_space = str_line.IndexOf(" ", index_first_space + 1)
                             If index_second_space > 0 Then
-                                Dim paramTriangle As New unEdDMTTin.cTriangle
+                                Dim paramTriangle As New sellaTiaDMTTin.cTriangle
                                 ' Non-numeric text throws here, and an id absent from the map
                                 ' throws below; either ends face loading with earlier triangles
                                 ' kept.
@@ -184,7 +184,7 @@ Module unEdDMTLandXML
                                     paramTriangle.vv1 = dict_of_point_indexes(paramTriangle.vv1)
                                     paramTriangle.vv2 = dict_of_point_indexes(paramTriangle.vv2)
                                 End If
-                                unEdDMTTin.ListOfTriangles.Add(paramTriangle)
+                                sellaTiaDMTTin.ListOfTriangles.Add(paramTriangle)
                             End If
                         End If
                     Next

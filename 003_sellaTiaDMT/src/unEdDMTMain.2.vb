@@ -16,7 +16,7 @@ Module unEdDMTMain
     Friend strApplicationPath As String = Environment.GetFolderPath(Environment.SpecialFolder.Personal)
 
     ''' <summary>
-    ''' Acts only while the service is Nothing: loads the "unEd" assembly and creates the first type
+    ''' Acts only while the service is Nothing: loads the "sellaTia" assembly and creates the first type
     ''' whose simple name is exactly "unEdServis" through its parameterless constructor. If none
     ''' matches, the field stays Nothing, and errors caught here are dropped because
     ''' GlobalWriteError needs the service.
@@ -24,7 +24,7 @@ Module unEdDMTMain
     Friend Sub CreateInstanceOfUnEdService()
         Try
             If IsNothing(unEdService) Then
-                Dim mainAssembly As Assembly = Assembly.Load("unEd")
+                Dim mainAssembly As Assembly = Assembly.Load("sellaTia")
                 If ((Not mainAssembly Is Nothing)) Then
                     Dim allTypes() As System.Type
                     allTypes = mainAssembly.GetTypes

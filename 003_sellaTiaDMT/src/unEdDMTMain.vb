@@ -16,8 +16,8 @@ Partial Public Class unEdDMT
             ' model.
             Case "is_dmt"
                 'returns logical true/false
-                If Not unEdDMTTin.ListOfPoints Is Nothing AndAlso unEdDMTTin.ListOfPoints.Count > 0 _
-                    AndAlso Not unEdDMTTin.ListOfTriangles Is Nothing AndAlso unEdDMTTin.ListOfTriangles.Count > 0 Then
+                If Not sellaTiaDMTTin.ListOfPoints Is Nothing AndAlso sellaTiaDMTTin.ListOfPoints.Count > 0 _
+                    AndAlso Not sellaTiaDMTTin.ListOfTriangles Is Nothing AndAlso sellaTiaDMTTin.ListOfTriangles.Count > 0 Then
                     Return True
                 Else
                     Return False
@@ -27,14 +27,14 @@ Partial Public Class unEdDMT
                 ' the List(Of unEdPoint) passed on for the breaks. A wrong type throws
                 ' InvalidCastException, which nothing here catches. The caller reads the outcome
                 ' from the list; this branch leaves the Boolean result False.
-                If Not unEdDMTTin.ListOfPoints Is Nothing AndAlso unEdDMTTin.ListOfPoints.Count > 0 _
-                    AndAlso Not unEdDMTTin.ListOfTriangles Is Nothing AndAlso unEdDMTTin.ListOfTriangles.Count > 0 _
+                If Not sellaTiaDMTTin.ListOfPoints Is Nothing AndAlso sellaTiaDMTTin.ListOfPoints.Count > 0 _
+                    AndAlso Not sellaTiaDMTTin.ListOfTriangles Is Nothing AndAlso sellaTiaDMTTin.ListOfTriangles.Count > 0 _
                     AndAlso parameters.Length = 3 Then
 
                     Dim P0 As unEdPoint = DirectCast(parameters(0), unEdPoint)
                     Dim Ps As unEdPoint = DirectCast(parameters(1), unEdPoint)
                     Dim ListOfTerainBreaks As List(Of unEdPoint) = DirectCast(parameters(2), List(Of unEdPoint))
-                    unEdDMTTin.GetLineIntersectionsWithTriangles(P0, Ps, ListOfTerainBreaks)
+                    sellaTiaDMTTin.GetLineIntersectionsWithTriangles(P0, Ps, ListOfTerainBreaks)
                 End If
 
             Case Else

@@ -6,7 +6,7 @@ Imports System.Xml
 Imports sellaTia.TypeLib
 ''' <summary>
 ''' Fills missing manhole ground levels in the msm_Node table from the TIN currently held in
-''' unEdDMTTin.
+''' sellaTiaDMTTin.
 ''' </summary>
 Module unEdDMTMikeUrban
 
@@ -116,7 +116,7 @@ Module unEdDMTMikeUrban
                     If pr_row_update AndAlso TypeOf sDataTable.Rows(loopIter).Item("SHAPE") Is Byte() Then
                         paramPoint = GetPointFromByteArray(CType(sDataTable.Rows(loopIter).Item("SHAPE"), Byte()))
                         If (Not paramPoint Is Nothing) AndAlso (Not Double.IsNaN(paramPoint.X)) Then
-                            dbl = unEdDMTTin.GetZValue(paramPoint.X, paramPoint.Y)
+                            dbl = sellaTiaDMTTin.GetZValue(paramPoint.X, paramPoint.Y)
                             ' Assigning marks the row Modified, which is what the later Update
                             ' writes.
                             sDataTable.Rows(loopIter).Item("GroundLevel") = dbl

@@ -1,0 +1,104 @@
+Imports System.Data
+Imports System.IO
+Imports sellaTia.DMT
+Imports sellaTia.TypeLib
+
+Namespace DMT
+
+    ''' <summary>
+    ''' The terrain plug-in as the main program creates it. Its menu actions refuse without a licence, so each
+    ''' test starts with what an action calls after the check. The terrain is the plane z = 1 + x + 2y.
+    ''' </summary>
+    Public Class DMTTests
+
+        Private Shared ReadOnly plugin As IPlugin = OpenMainFormAndPlugin()
+
+        Private Class LoadedMainForm
+            Inherits unEdMDIForm
+            Public Sub New()
+                OnLoad(EventArgs.Empty)
+            End Sub
+        End Class
+
+        Private Shared Function OpenMainFormAndPlugin() As IPlugin
+            Dim mainForm As New LoadedMainForm
+            Return New unEdDMT
+        End Function
+
+        ''' <summary>
+        ''' The square 0..10 x 0..10 as two triangles, or its lower-left half alone.
+        ''' </summary>
+        Private Shared Sub UseSquareTin(Optional lower_left_half_only As Boolean = False)
+            sellaTiaDMTTin.ListOfPoints = New List(Of unEdPoint) From {New unEdPoint(0, 0, 1), New unEdPoint(10, 0, 11), New unEdPoint(0, 10, 21), New unEdPoint(10, 10, 31)}
+            sellaTiaDMTTin.ListOfTriangles = New List(Of sellaTiaDMTTin.cTriangle) From {New sellaTiaDMTTin.cTriangle With {.vv0 = 0, .vv1 = 1, .vv2 = 2}}
+            If Not lower_left_half_only Then sellaTiaDMTTin.ListOfTriangles.Add(New sellaTiaDMTTin.cTriangle With {.vv0 = 1, .vv1 = 3, .vv2 = 2})
+        End Sub
+
+        <Fact>
+        Public Sub LoadDMTModel_TextPoints_AreTriangulated()
+            Dim file As String = Path.Combine(Path.GetTempPath(), "sellaTia_dmt_points.txt")
+            IO.File.WriteAllLines(file, {"X Y Z", "0 0 1", "10 0 11", "0 10 21", "5 5 16", "10 10 31", "5 5 16"})
+            sellaTiaDMTTin.LoadDMTModel(file)
+            ' The header is skipped and the repeated point dropped; the square and its centre give four triangles.
+            Assert.Equal(5, sellaTiaDMTTin.ListOfPoints.Count)
+            Assert.Equal(4, sellaTiaDMTTin.ListOfTriangles.Count)
+            Assert.True(plugin.RunFunction("is_dmt"))
+            Assert.Equal(9, sellaTiaDMTTin.GetZValue(2, 3), 6)
+        End Sub
+
+        <Fact>
+        Public Sub LoadDMTModel_AsciiGrid_CellCentresLieAboveTheLowerLeftCorner()
+            Dim file As String = Path.Combine(Path.GetTempPath(), "sellaTia_dmt_grid.tif")
+            IO.File.WriteAllLines(file, {"ncols 2", "nrows 2", "xllcorner 100", "yllcorner 200", "cellsize 10", "1 2", "3 4"})
+            sellaTiaDMTTin.ListOfPoints.Clear()
+            sellaTiaDMTTin.ListOfTriangles.Clear()
+            sellaTiaDMTTin.LoadDMTModel(file)
+            Assert.Equal({"105 215 1", "115 215 2", "105 205 3", "115 205 4"}, sellaTiaDMTTin.ListOfPoints.Select(Function(p) $"{p.X} {p.Y} {p.Z}"))
+            Assert.Equal(2, sellaTiaDMTTin.ListOfTriangles.Count)
+        End Sub
+
+        <Fact>
+        Public Sub GetZValue_InsideATriangleIsThePlaneHeight_OutsideZero()
+            UseSquareTin(True)
+            Assert.Equal(9, sellaTiaDMTTin.GetZValue(2, 3), 6)
+            Assert.Equal(0, sellaTiaDMTTin.GetZValue(8, 8), 6)
+        End Sub
+
+        <Fact>
+        Public Sub ToolsApply_FillsHeightsIntoColumnAndVertexes_OfAPointTable()
+            UseSquareTin()
+            CreateNewTable("dmt_points", "unassigned", enumFeatureType.Point)
+            Dim table As clsFeatureTable = objTables("dmt_points")
+            table.ColumnAdd(New DataColumn("height", GetType(Double)))
+            For Each xy As Double() In {New Double() {2, 3}, New Double() {50, 50}}
+                Dim f As IFeature = objFactory.GetNewFeature(objFactory.GetNewGraphicObject(enumGraphicObjectType.POINT, New List(Of unEdPoint) From {New unEdPoint(xy(0), xy(1), 7)}), table.Features.Count, "P" & table.Features.Count)
+                table.FeatureAdd(f)
+                f.DataRow("height") = 7.0
+            Next
+            Using tools As New unEdDMTTools
+                tools.Show()
+                tools.cbTable.SelectedItem = "dmt_points"
+                tools.cbColumn.SelectedItem = "height"
+                tools.chbColumn.Checked = True
+                tools.chbGraphicObject.Checked = True
+                tools.cmdApply.PerformClick()
+            End Using
+            Dim inside As IFeature = table.Features(0), outside As IFeature = table.Features(1)
+            Assert.Equal({9.0, 9.0}, {CDbl(inside.DataRow("height")), inside.GraphicObject.Vertexes(0).Z})
+            ' Outside the model the height is the 0 that GetZValue returns when no triangle holds the point.
+            Assert.Equal({0.0, 0.0}, {CDbl(outside.DataRow("height")), outside.GraphicObject.Vertexes(0).Z})
+            objTables.Remove("dmt_points")
+        End Sub
+
+        <Fact>
+        Public Sub GetTerrainBreaks_GivesEveryEdgeCrossedWithItsHeight()
+            UseSquareTin()
+            Dim breaks As New List(Of unEdPoint)
+            plugin.RunFunction("get_terrain_breaks", New unEdPoint(-5, 5, 0), New unEdPoint(15, 5, 0), breaks)
+            ' The left edge, the diagonal (found from both triangles) and the right edge.
+            Assert.Equal({"0 5 11", "5 5 16", "10 5 21"}, breaks.OrderBy(Function(p) p.X).Select(Function(p) $"{p.X} {p.Y} {p.Z}").Distinct)
+        End Sub
+
+    End Class
+
+End Namespace
