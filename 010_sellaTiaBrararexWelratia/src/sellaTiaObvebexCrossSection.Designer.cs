@@ -3,6 +3,7 @@ using System.Diagnostics;
 using System.Windows.Forms;
 using System.ComponentModel;
 using ZedGraph;
+using Label = System.Windows.Forms.Label;
 
 namespace sellaTia.Brararex.Welratia
 {

@@ -152,7 +152,7 @@ namespace sellaTia.Brararex.Welratia
         private void btnRiver_Click(Object sender, EventArgs e)
         {
             // Only enabled rivers are offered; with none the list is not shown.
-            List<String> rivers = sellaTiaObvebexFindSelect.GetListOfRiverNames("ENABLED=true");
+            List<String> rivers = unEdObvebexFindSelect.GetListOfRiverNames("ENABLED=true");
             if (rivers != null && rivers.Count > 0)
             {
                 sellaTiaList dlg = new sellaTiaList();
@@ -736,8 +736,8 @@ namespace sellaTia.Brararex.Welratia
             this.tbSellaTiaId.Text = crossSection.sellaTiaID;
             Int32 subtype = crossSection.SubType;
             this.cbSubType.SelectedValue = subtype;
-            this.tbRiver.Text = sellaTiaObvebexAttributes.GetCrossSectionRiverName(crossSection);
-            float s = sellaTiaObvebexAttributes.GetCrossSectionStationing(crossSection);
+            this.tbRiver.Text = unEdObvebexAttributes.GetCrossSectionRiverName(crossSection);
+            float s = unEdObvebexAttributes.GetCrossSectionStationing(crossSection);
             // The float is compared with Int32.MaxValue converted to float (2147483648f), the
             // marker SetCrossSectionData stores when chainage is empty or unparsable, so such a
             // section shows an empty field rather than a huge number.
@@ -752,7 +752,7 @@ namespace sellaTia.Brararex.Welratia
             {
                 this.tbStationing.Text = String.Empty;
             }
-            this.tbDescription.Text = sellaTiaObvebexAttributes.GetCrossSectionDescription(crossSection);
+            this.tbDescription.Text = unEdObvebexAttributes.GetCrossSectionDescription(crossSection);
             // data příčného profilu
             if (this.FillXYZDRTData(crossSection))
             {
@@ -801,18 +801,18 @@ namespace sellaTia.Brararex.Welratia
             {
                 cs.SubType = itmp;
             }
-            sellaTiaObvebexAttributes.SetCrossSectionRiverName(cs, this.tbRiver.Text);
-            sellaTiaObvebexAttributes.SetCrossSectionDescription(cs, this.tbDescription.Text);
+            unEdObvebexAttributes.SetCrossSectionRiverName(cs, this.tbRiver.Text);
+            unEdObvebexAttributes.SetCrossSectionDescription(cs, this.tbDescription.Text);
             Single stmp = 0;
             // An empty or unparsable chainage is stored as Int32.MaxValue, which
             // GetCrossSectionData shows as an empty field.
             if (this.tbStationing.Text.Length > 0 && Single.TryParse(this.tbStationing.Text, out stmp))
             {
-                sellaTiaObvebexAttributes.SetCrossSectionStationing(cs, stmp);
+                unEdObvebexAttributes.SetCrossSectionStationing(cs, stmp);
             }
             else
             {
-                sellaTiaObvebexAttributes.SetCrossSectionStationing(cs, Int32.MaxValue);
+                unEdObvebexAttributes.SetCrossSectionStationing(cs, Int32.MaxValue);
             }
             // data příčného profilu
             List<unEdPoint> l_vertexes = sellaTiaObvebexMain.GetHardCopyOfListOfVertexes(cs.GraphicObject.Vertexes);
@@ -833,11 +833,11 @@ namespace sellaTia.Brararex.Welratia
                             // level, all others as terrain level.
                             if (junction.SubType == 1 || junction.SubType == 2)
                             {
-                                sellaTiaObvebexAttributes.SetJunctionInvertLevel(junction, _mZ[i]);
+                                unEdObvebexAttributes.SetJunctionInvertLevel(junction, _mZ[i]);
                             }
                             else
                             {
-                                sellaTiaObvebexAttributes.SetJunctionTerrainLevel(junction, _mZ[i]);
+                                unEdObvebexAttributes.SetJunctionTerrainLevel(junction, _mZ[i]);
                             }
                         }
                     }
@@ -862,7 +862,7 @@ namespace sellaTia.Brararex.Welratia
                 _mX = new double[l_cnt];
                 _mY = new double[l_cnt];
                 _mRoughness = new double[l_cnt];
-                sellaTiaObvebexAttributes.FillCrossSectionSpecification(cross_section, ref _mDistance, ref _mZ, ref _mJunction, ref _mType);
+                unEdObvebexAttributes.FillCrossSectionSpecification(cross_section, ref _mDistance, ref _mZ, ref _mJunction, ref _mType);
                 for (Int32 i = 0; i < l_cnt; i++)
                 {
                     _mX[i] = cross_section.GraphicObject.Vertexes[i].X;
@@ -1071,13 +1071,13 @@ namespace sellaTia.Brararex.Welratia
                 // and does not undo this.
                 sellaTiaObvebexMain.SetValueOfGraphicObjectVertexes(new List<unEdPoint>() { new unEdPoint(l_cs.GraphicObject.Vertexes[this._mXYZRowIndex]) }, ref l_junction, true);
                 l_junction.SubType = junction_sub_type;
-                sellaTiaObvebexAttributes.SetJunctionCrossSectionName(l_junction, this._mSellaTiaID);
-                sellaTiaObvebexAttributes.SetJunctionRiverName(l_junction, sellaTiaObvebexAttributes.GetCrossSectionRiverName(l_cs));
+                unEdObvebexAttributes.SetJunctionCrossSectionName(l_junction, this._mSellaTiaID);
+                unEdObvebexAttributes.SetJunctionRiverName(l_junction, unEdObvebexAttributes.GetCrossSectionRiverName(l_cs));
                 if (junction_sub_type == 1 || junction_sub_type == 2)
                 {
-                    sellaTiaObvebexAttributes.SetJunctionInvertLevel(l_junction, (float)l_cs.GraphicObject.Vertexes[_mXYZRowIndex].Z);
-                    sellaTiaObvebexAttributes.SetJunctionTerrainLevel(l_junction, (float)sellaTiaObvebexAttributes.GetCrossSectionHigherLevel(l_cs));
-                    sellaTiaObvebexAttributes.SetJunctionWidth(l_junction, (float)sellaTiaObvebexAttributes.GetCrossSectionLength(l_cs));
+                    unEdObvebexAttributes.SetJunctionInvertLevel(l_junction, (float)l_cs.GraphicObject.Vertexes[_mXYZRowIndex].Z);
+                    unEdObvebexAttributes.SetJunctionTerrainLevel(l_junction, (float)unEdObvebexAttributes.GetCrossSectionHigherLevel(l_cs));
+                    unEdObvebexAttributes.SetJunctionWidth(l_junction, (float)unEdObvebexAttributes.GetCrossSectionLength(l_cs));
                 }
 
                 // The first vertex that held this subtype is freed, so the moved junction is not

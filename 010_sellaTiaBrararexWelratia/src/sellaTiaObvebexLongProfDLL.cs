@@ -11,6 +11,12 @@ using sellaTia.TypeLib;
 namespace sellaTia.Brararex.Welratia
 {
     /// <summary>
+    /// Types of the cross-section points that mark the invert: the junction subtypes 1 and 2, as
+    /// FillCrossSectionSpecification gives them.
+    /// </summary>
+    internal enum EditableCrossSectionPointType { LeftInvert = 1, RightInvert = 2 }
+
+    /// <summary>
     /// Dialog that draws the longitudinal profile of the links passed to OpenLongProf. It forwards
     /// picture box input to sellaTiaLP and writes edits made in the profile back to the map
     /// features.
@@ -269,7 +275,7 @@ namespace sellaTia.Brararex.Welratia
                 IFeature objJunction = sellaTiaObvebexMain.sellaTiaService.get_Table(this.m_edited_object_table).get_Feature(this.m_edited_object_id);
                 if (objJunction != null)
                 {
-                    string cross_section_name = sellaTiaObvebexAttributes.GetJunctionCrossSectionName(objJunction);
+                    string cross_section_name = unEdObvebexAttributes.GetJunctionCrossSectionName(objJunction);
                     if (cross_section_name.Length > 0)
                     {
                         IFeature objCrossSection = sellaTiaObvebexMain.sellaTiaService.get_Table("r_cross_section").get_Feature(cross_section_name);
@@ -280,7 +286,7 @@ namespace sellaTia.Brararex.Welratia
                             string[] k = null;
                             int[] t = null;
 
-                            sellaTiaObvebexAttributes.FillCrossSectionSpecification(objCrossSection, ref p, ref h, ref k, ref t);
+                            unEdObvebexAttributes.FillCrossSectionSpecification(objCrossSection, ref p, ref h, ref k, ref t);
 
                             // The invert vertex is the first point whose type is 1, or else the
                             // first point whose type is 2.
@@ -326,7 +332,7 @@ namespace sellaTia.Brararex.Welratia
                                         // reset and repaint.
                                         sellaTiaObvebexMain.SetValueOfGraphicObjectVertexes(point_list, ref objCrossSection, true);
 
-                                        sellaTiaObvebexAttributes.SetJunctionInvertLevel(objJunction, invert_level);
+                                        unEdObvebexAttributes.SetJunctionInvertLevel(objJunction, invert_level);
                                         sellaTiaObvebexLongitudinalSection.UpdateNodeToLongProfile(ref this.sellaTiaLP, objJunction, null, null);
                                         this.sellaTiaLP.SetDrawingArea(picPic.ClientRectangle.Width, (float)picPic.ClientRectangle.Height);
                                         this.picPic.Refresh();
@@ -448,7 +454,7 @@ namespace sellaTia.Brararex.Welratia
                 }
                 sellaTiaObvebexMain.sellaTiaService.HighlightFeature(object_table, obj.Index, false);
 
-                List<IFeature> connected_ups = sellaTiaObvebexFindSelect.GetNodeConnectedLineFeatureLeadingIn(obj, "r_reach");
+                List<IFeature> connected_ups = unEdObvebexFindSelect.GetNodeConnectedLineFeatureLeadingIn(obj, "r_reach");
                 if (connected_ups != null && connected_ups.Count > 0)
                 {
                     if (whether_to_show_access_form)
@@ -462,7 +468,7 @@ namespace sellaTia.Brararex.Welratia
                 }
                 else
                 {
-                    connected_ups = sellaTiaObvebexFindSelect.GetNodeConnectedLineFeatureLeadingIn(obj, "k_usek");
+                    connected_ups = unEdObvebexFindSelect.GetNodeConnectedLineFeatureLeadingIn(obj, "k_usek");
                     if (connected_ups != null && connected_ups.Count > 0)
                     {
                         sellaTiaObvebexMain.sellaTiaService.ShowFeatureProperties("k_usek", connected_ups[0].Index);
@@ -549,15 +555,15 @@ namespace sellaTia.Brararex.Welratia
             if (junction != null)
             {
                 float new_invert_level = float.NaN;
-                float ground_level = sellaTiaObvebexAttributes.GetJunctionTerrainLevel(junction);
+                float ground_level = unEdObvebexAttributes.GetJunctionTerrainLevel(junction);
                 switch (property_name)
                 {
                     case "z":
                         if (float.TryParse(property_value.ToString(), out new_invert_level))
                         {
-                            float old_invert_level = sellaTiaObvebexAttributes.GetJunctionInvertLevel(junction);
-                            sellaTiaObvebexAttributes.SetJunctionTerrainLevel(junction, new_invert_level);
-                            sellaTiaObvebexAttributes.SetJunctionInvertLevel(junction, new_invert_level - old_invert_level);
+                            float old_invert_level = unEdObvebexAttributes.GetJunctionInvertLevel(junction);
+                            unEdObvebexAttributes.SetJunctionTerrainLevel(junction, new_invert_level);
+                            unEdObvebexAttributes.SetJunctionInvertLevel(junction, new_invert_level - old_invert_level);
                         }
                         break;
                     // The depth is measured down from the terrain level. Example: terrain 250.0
@@ -565,7 +571,7 @@ namespace sellaTia.Brararex.Welratia
                     case "depth":
                         if (float.TryParse(property_value.ToString(), out new_invert_level))
                         {
-                            sellaTiaObvebexAttributes.SetJunctionInvertLevel(junction, ground_level - new_invert_level);
+                            unEdObvebexAttributes.SetJunctionInvertLevel(junction, ground_level - new_invert_level);
                         }
                         break;
                     case "cross_section":
@@ -573,7 +579,7 @@ namespace sellaTia.Brararex.Welratia
                         List<cCrossSectionPoint> user_list = (List<cCrossSectionPoint>)property_value;
                         if (user_list != null && user_list.Count > 0)
                         {
-                            string cross_section_name = sellaTiaObvebexAttributes.GetJunctionCrossSectionName(junction);
+                            string cross_section_name = unEdObvebexAttributes.GetJunctionCrossSectionName(junction);
                             if (cross_section_name.Length > 0)
                             {
                                 IFeature cs_feature = sellaTiaObvebexMain.sellaTiaService.get_Table("r_cross_section").get_Feature(cross_section_name);
@@ -600,7 +606,7 @@ namespace sellaTia.Brararex.Welratia
 
                                         if (!float.IsNaN(new_invert_level))
                                         {
-                                            sellaTiaObvebexAttributes.SetJunctionInvertLevel(junction, new_invert_level);
+                                            unEdObvebexAttributes.SetJunctionInvertLevel(junction, new_invert_level);
                                         }
                                     }
                                 }
@@ -778,13 +784,13 @@ namespace sellaTia.Brararex.Welratia
                 {
                     this.m_ListOfLinks[i].Selected = true;
 
-                    node = sellaTiaObvebexAttributes.GetLineUpstreamNode(this.m_ListOfLinks[i]);
+                    node = unEdObvebexAttributes.GetLineUpstreamNode(this.m_ListOfLinks[i]);
                     if (node != null)
                     {
                         node.Selected = true;
                     }
 
-                    node = sellaTiaObvebexAttributes.GetLineDownstreamNode(this.m_ListOfLinks[i]);
+                    node = unEdObvebexAttributes.GetLineDownstreamNode(this.m_ListOfLinks[i]);
                     if (node != null)
                     {
                         node.Selected = true;

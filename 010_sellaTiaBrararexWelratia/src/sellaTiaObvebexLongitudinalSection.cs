@@ -30,7 +30,7 @@ namespace sellaTia.Brararex.Welratia
 				sellaTiaObvebexMain.sellaTiaService.StartProgress();
 				// Null here means there is no usable selection, or the selection could not be
 				// ordered into a chain.
-				List<IFeature> ListOfSelectedTokRad = GetLineFeaturesSelectionInTheRightOrder(sellaTiaObvebexFindSelect.GetListOfLineSystemFeatureTableNames("river"));
+				List<IFeature> ListOfSelectedTokRad = GetLineFeaturesSelectionInTheRightOrder(unEdObvebexFindSelect.GetListOfLineSystemFeatureTableNames("river"));
 				if (ListOfSelectedTokRad != null)
 				{
 					sellaTiaObvebexLongProfDLL frmLongProfWithChart = new sellaTiaObvebexLongProfDLL
@@ -84,7 +84,7 @@ namespace sellaTia.Brararex.Welratia
 				}
 
 				List<IFeature> lst_selection_ordered = null;
-				if (!sellaTiaObvebexFindSelect.GetEnumerableInTheRightOrder(lst_selection, ref lst_selection_ordered))
+				if (!unEdObvebexFindSelect.GetEnumerableInTheRightOrder(lst_selection, ref lst_selection_ordered))
 				{
 					MessageBox.Show(sellaTiaObvebexMain.sellaTiaService.GetLanguageCorrectTextOfItem("sellaTia.Brararex.Welratia.prompt_selection_not_consistent"), sellaTiaObvebexMain.sellaTiaService.GetLanguageCorrectTextOfItem("sellaTia.Brararex.Welratia.prompt_error"), MessageBoxButtons.OK, MessageBoxIcon.Warning);
 					sellaTiaObvebexMain.GlobalWriteError(string.Empty, null, string.Format(sellaTiaObvebexMain.sellaTiaService.GetLanguageCorrectTextOfItem("sellaTia.Brararex.Welratia.prompt_selection_not_consistent_tables"), string.Join("', '", table_names)));
@@ -123,7 +123,7 @@ namespace sellaTia.Brararex.Welratia
 					// For the first link only, the node at its start is inserted too; every later
 					// link reuses the end node already inserted for its predecessor, so each
 					// shared node is added once.
-					node = sellaTiaObvebexAttributes.GetLineDownstreamNode(ListOfLinks[i]);
+					node = unEdObvebexAttributes.GetLineDownstreamNode(ListOfLinks[i]);
 					if (node != null)
 					{
 						//list of rset links connected to js-node
@@ -165,7 +165,7 @@ namespace sellaTia.Brararex.Welratia
 				}
 
 				//insert down stream js-node of the link
-				node = sellaTiaObvebexAttributes.GetLineUpstreamNode(ListOfLinks[i]);
+				node = unEdObvebexAttributes.GetLineUpstreamNode(ListOfLinks[i]);
 				if (node != null)
 				{
 					lst_to_connected = table_rreach.SelectFeatures(string.Format("TO_FEATURE='{0}' and TO_FEATURE_ID='{1}'", node.Parent.Name, node.sellaTiaID));
@@ -255,23 +255,23 @@ namespace sellaTia.Brararex.Welratia
 			bool bResult = false;
 			if (node != null)
 			{
-				double terrain_level = sellaTiaObvebexAttributes.GetJunctionTerrainLevel(node);
-				double invert_level = sellaTiaObvebexAttributes.GetJunctionInvertLevel(node);
+				double terrain_level = unEdObvebexAttributes.GetJunctionTerrainLevel(node);
+				double invert_level = unEdObvebexAttributes.GetJunctionInvertLevel(node);
 
 				double node_leng = double.NaN;
 				string note = string.Empty;
 				if (node.Parent.Name.Equals("k_uzel"))
-					node_leng = sellaTiaObvebexAttributes.GetNodeLength(node);
+					node_leng = unEdObvebexAttributes.GetNodeLength(node);
 
 				// Nodes outside k_uzel get type 3; k_uzel shape 2 maps to 2 and every other shape
 				// value maps to 0.
 				int nodeType = 3;
 				if (node.Parent.Name.Equals("k_uzel"))
 				{
-					note = sellaTiaObvebexAttributes.GetNodeNote(node);
+					note = unEdObvebexAttributes.GetNodeNote(node);
 
 					//0 = hydro_junction, 1 = pipe, 2 = channel
-					nodeType = sellaTiaObvebexAttributes.GetNodeShape(node);
+					nodeType = unEdObvebexAttributes.GetNodeShape(node);
 					if (nodeType == 1)
 						nodeType = 0;
 					else if (nodeType == 2)
@@ -296,7 +296,7 @@ namespace sellaTia.Brararex.Welratia
 					{
 						foreach (IFeature connected_link in lst_of_to_connected)
 						{
-							link = sellaTiaObvebexAttributes.GetLineUpstreamNode(connected_link);
+							link = unEdObvebexAttributes.GetLineUpstreamNode(connected_link);
 							if (bAdd)
 							{
 								if (AddNodeToLongProfile(ref sellaTiaLP, link, null, null))
@@ -313,7 +313,7 @@ namespace sellaTia.Brararex.Welratia
 					{
 						foreach (IFeature connected_link in lst_of_from_connected)
 						{
-							link = sellaTiaObvebexAttributes.GetLineDownstreamNode(connected_link);
+							link = unEdObvebexAttributes.GetLineDownstreamNode(connected_link);
 							if (bAdd)
 							{
 								if (AddNodeToLongProfile(ref sellaTiaLP, link, null, null))
@@ -331,7 +331,7 @@ namespace sellaTia.Brararex.Welratia
 					if (node.Parent.Name.Equals("r_junction"))
 					{
 						//get cross section
-						string cs_name = sellaTiaObvebexAttributes.GetJunctionCrossSectionName(node);
+						string cs_name = unEdObvebexAttributes.GetJunctionCrossSectionName(node);
 						if (cs_name.Length > 0)
 						{
 							IFeature cs = sellaTiaObvebexMain.sellaTiaService.get_Table("r_cross_section").get_Feature(cs_name);
@@ -343,7 +343,7 @@ namespace sellaTia.Brararex.Welratia
 								float[] csh = null;
 								string[] csdesc = null;
 								int[] cstype = null;
-								sellaTiaObvebexAttributes.FillCrossSectionSpecification(cs, ref csy, ref csh, ref csdesc, ref cstype);
+								unEdObvebexAttributes.FillCrossSectionSpecification(cs, ref csy, ref csh, ref csdesc, ref cstype);
 
 								List<int> cstype_lst = cstype.ToList();
 
@@ -423,7 +423,7 @@ namespace sellaTia.Brararex.Welratia
 								v_d_node = Convert.ToSingle(node.DataRow[lst_attrs[i]]);
 						}
 						if (v_d_node == int.MaxValue)
-							v_d_node = Convert.ToSingle(sellaTiaObvebexAttributes.GetJunctionInvertLevel(node));
+							v_d_node = Convert.ToSingle(unEdObvebexAttributes.GetJunctionInvertLevel(node));
 
 						v_h_node = int.MaxValue;
                         an_h_node = sellaTiaLP.GetNodeOptionalAttributName_Out(lst_attrs[i]);
@@ -438,7 +438,7 @@ namespace sellaTia.Brararex.Welratia
 								v_h_node = Convert.ToSingle(node.DataRow[lst_attrs[i]]);
 						}
 						if (v_h_node == int.MaxValue)
-							v_h_node = Convert.ToSingle(sellaTiaObvebexAttributes.GetJunctionInvertLevel(node));
+							v_h_node = Convert.ToSingle(unEdObvebexAttributes.GetJunctionInvertLevel(node));
 
 						bResult = sellaTiaLP.NodeDataUpdate(node.sellaTiaID, lst_attrs[i], v_d_node, v_h_node);
 					}
@@ -466,22 +466,22 @@ namespace sellaTia.Brararex.Welratia
 			bool bResult = false;
 			if (link != null)
 			{
-				IFeature node_up = sellaTiaObvebexAttributes.GetLineUpstreamNode(link);
-				IFeature node_dn = sellaTiaObvebexAttributes.GetLineDownstreamNode(link);
+				IFeature node_up = unEdObvebexAttributes.GetLineUpstreamNode(link);
+				IFeature node_dn = unEdObvebexAttributes.GetLineDownstreamNode(link);
 
 				if (node_up != null && node_dn != null)
 				{
-					double up_terrain_lev = sellaTiaObvebexAttributes.GetJunctionTerrainLevel(node_up);
-					double dn_terrain_lev = sellaTiaObvebexAttributes.GetJunctionTerrainLevel(node_dn);
+					double up_terrain_lev = unEdObvebexAttributes.GetJunctionTerrainLevel(node_up);
+					double dn_terrain_lev = unEdObvebexAttributes.GetJunctionTerrainLevel(node_dn);
 					double up_level = 0, dn_level = 0, profile_h = 0, profile_w = 0;
 					int pr_type = 3;
 					if (link.Parent.Name.Equals("k_usek"))
 					{
-						up_level = sellaTiaObvebexAttributes.GetPipeUpstreamLevel(link, false);
-						dn_level = sellaTiaObvebexAttributes.GetPipeDownstreamLevel(link, false);
-						profile_h = sellaTiaObvebexAttributes.GetPipeProfileHeight(link);
-						profile_w = sellaTiaObvebexAttributes.GetPipeProfileWidth(link);
-						pr_type = sellaTiaObvebexAttributes.GetPipeProfileType(link);
+						up_level = unEdObvebexAttributes.GetPipeUpstreamLevel(link, false);
+						dn_level = unEdObvebexAttributes.GetPipeDownstreamLevel(link, false);
+						profile_h = unEdObvebexAttributes.GetPipeProfileHeight(link);
+						profile_w = unEdObvebexAttributes.GetPipeProfileWidth(link);
+						pr_type = unEdObvebexAttributes.GetPipeProfileType(link);
 						// Pipe profile types map as 1 to 0, 2 and 3 to 1, 4 to 2, and anything
 						// else to 0; river reaches keep type 3.
 						if (pr_type == 1)
@@ -497,11 +497,11 @@ namespace sellaTia.Brararex.Welratia
 					}
 					else
 					{
-						up_level = sellaTiaObvebexAttributes.GetJunctionInvertLevel(node_up);
-						dn_level = sellaTiaObvebexAttributes.GetJunctionInvertLevel(node_dn);
+						up_level = unEdObvebexAttributes.GetJunctionInvertLevel(node_up);
+						dn_level = unEdObvebexAttributes.GetJunctionInvertLevel(node_dn);
 						//rset
 						profile_h = up_terrain_lev - up_level;
-						profile_w = sellaTiaObvebexAttributes.GetJunctionWidth(node_up);
+						profile_w = unEdObvebexAttributes.GetJunctionWidth(node_up);
 					}
 
 					int AddFtype = -1;

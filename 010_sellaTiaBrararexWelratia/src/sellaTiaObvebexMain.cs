@@ -19,7 +19,7 @@ namespace sellaTia.Brararex.Welratia
     {
         #region ************ DEKLARACE PROMENNYCH ************
         static internal string strApplicationPath = Environment.GetFolderPath(Environment.SpecialFolder.Personal);
-        static internal sellaTiaServis sellaTiaService = null;
+        static internal unEdServis sellaTiaService = null;
         static internal IObjectFactory objFactory = null;
         static internal CommonData CommonData = new CommonData();
 
@@ -131,7 +131,7 @@ namespace sellaTia.Brararex.Welratia
 
         #endregion ********* : DEKLARACE PROMENNYCH ************
         /// <summary>
-        /// Loads the "sellaTia" assembly by name and creates the first type named sellaTiaServis,
+        /// Loads the "sellaTia" assembly by name and creates the first type named unEdServis,
         /// then takes the object factory from it. It runs only while sellaTiaService is still null,
         /// so repeated calls are harmless. If the type is not found, both statics stay null, and
         /// most other members here then throw or silently do nothing.
@@ -142,19 +142,19 @@ namespace sellaTia.Brararex.Welratia
             {
                 if (sellaTiaService == null)
                 {
-                    // NACTENI ASSEMBLY sellaTia.sellaTiaServis
+                    // NACTENI ASSEMBLY sellaTia.unEdServis
                     System.Reflection.Assembly Ass = System.Reflection.Assembly.Load("sellaTia");
                     // Assembly.Load throws rather than returning null when the assembly is
                     // missing, so that failure reaches the catch. GlobalWriteError reports nothing
                     // there, because the service is still null.
                     if (Ass != null)
                     {
-                        // VYTVORENI OBJEKTU SE SLUZBAMI sellaTiaServis
+                        // VYTVORENI OBJEKTU SE SLUZBAMI unEdServis
                         foreach (Type T in Ass.GetTypes())
                         {
-                            if (string.Equals(T.Name, "sellaTiaServis"))
+                            if (string.Equals(T.Name, "unEdServis"))
                             {
-                                sellaTiaService = (sellaTiaServis)Activator.CreateInstance(T);
+                                sellaTiaService = (unEdServis)Activator.CreateInstance(T);
                                 objFactory = sellaTiaService.GetObjectFactory();
                                 break;
                             }
@@ -163,7 +163,7 @@ namespace sellaTia.Brararex.Welratia
                     }
                     else
                     {
-                        MessageBox.Show("sellaTia.sellaTiaServis not available", "ERROR", MessageBoxButtons.OK, MessageBoxIcon.Error);
+                        MessageBox.Show("sellaTia.unEdServis not available", "ERROR", MessageBoxButtons.OK, MessageBoxIcon.Error);
                     }
                 }
             }
@@ -485,7 +485,7 @@ namespace sellaTia.Brararex.Welratia
                 {
                     case "r_junction":
                         {
-                            foreach (sellaTiaObvebexJunction dlg in System.Windows.Forms.Application.OpenForms.OfType<sellaTiaObvebexJunction>())
+                            foreach (unEdObvebexJunction dlg in System.Windows.Forms.Application.OpenForms.OfType<unEdObvebexJunction>())
                             {
                                 if (feature_index > -1)
                                 {
@@ -503,7 +503,7 @@ namespace sellaTia.Brararex.Welratia
                             }
                             if (bAlreadyOpen == false)
                             {
-                                sellaTiaObvebexJunction dlg = new sellaTiaObvebexJunction();
+                                unEdObvebexJunction dlg = new unEdObvebexJunction();
                                 if (feature_index > -1)
                                 {
                                     if (AccelerateDialogueLoad)
@@ -523,7 +523,7 @@ namespace sellaTia.Brararex.Welratia
 
                     case "r_reach":
                         {
-                            foreach (sellaTiaObvebexReach dlg in System.Windows.Forms.Application.OpenForms.OfType<sellaTiaObvebexReach>())
+                            foreach (unEdObvebexReach dlg in System.Windows.Forms.Application.OpenForms.OfType<unEdObvebexReach>())
                             {
                                 if (feature_index > -1)
                                 {
@@ -538,7 +538,7 @@ namespace sellaTia.Brararex.Welratia
                             }
                             if (bAlreadyOpen == false)
                             {
-                                sellaTiaObvebexReach dlg = new sellaTiaObvebexReach();
+                                unEdObvebexReach dlg = new unEdObvebexReach();
                                 if (feature_index > -1)
                                 {
                                     if (AccelerateDialogueLoad)
@@ -589,7 +589,7 @@ namespace sellaTia.Brararex.Welratia
 
                     case "c_r_river":
                         {
-                            foreach (sellaTiaObvebexRivers dlg in System.Windows.Forms.Application.OpenForms.OfType<sellaTiaObvebexRivers>())
+                            foreach (unEdObvebexRivers dlg in System.Windows.Forms.Application.OpenForms.OfType<unEdObvebexRivers>())
                             {
                                 dlg.Select();
                                 bAlreadyOpen = true;
@@ -597,7 +597,7 @@ namespace sellaTia.Brararex.Welratia
                             }
                             if (bAlreadyOpen == false)
                             {
-                                sellaTiaObvebexRivers dlg = new sellaTiaObvebexRivers();
+                                unEdObvebexRivers dlg = new unEdObvebexRivers();
                                 dlg.Show((IWin32Window)sellaTiaService.GetMainForm());
                             }
                             break;
@@ -673,7 +673,7 @@ namespace sellaTia.Brararex.Welratia
             {
                 case "r_junction":
                     {
-                        foreach (sellaTiaObvebexJunction dlg in System.Windows.Forms.Application.OpenForms.OfType<sellaTiaObvebexJunction>())
+                        foreach (unEdObvebexJunction dlg in System.Windows.Forms.Application.OpenForms.OfType<unEdObvebexJunction>())
                         {
                             dlg.RefreshFeatureData(feature_name);
                         }
@@ -682,7 +682,7 @@ namespace sellaTia.Brararex.Welratia
 
                 case "r_reach":
                     {
-                        foreach (sellaTiaObvebexReach dlg in System.Windows.Forms.Application.OpenForms.OfType<sellaTiaObvebexReach>())
+                        foreach (unEdObvebexReach dlg in System.Windows.Forms.Application.OpenForms.OfType<unEdObvebexReach>())
                         {
                             dlg.RefreshFeatureData(feature_name);
                         }
@@ -2109,7 +2109,7 @@ namespace sellaTia.Brararex.Welratia
         internal static void RenameListOfFeatures(Form parent_form, ref List<IFeature> lstFeatures, ref List<string> list_of_old_names)
         {
             sellaTiaService.GlobalStopRedrawing = true;
-            sellatiaRename RenameForm = new sellatiaRename();
+            unedRename RenameForm = new unedRename();
             RenameForm.Name = "sellatiaRename";
             RenameForm.ListofFeaturesToRename = lstFeatures;
             if (RenameForm.ShowDialog(parent_form) == DialogResult.OK)

@@ -2,7 +2,6 @@ using System.Collections.Generic;
 using System.Windows.Forms;
 using System.Drawing;
 using sellaTia.TypeLib;
-using sellaTia.Common.Service;
 using System;
 using System.Linq;
 
@@ -378,7 +377,7 @@ namespace sellaTia.Brararex.Welratia
 				sellaTiaObvebexMain.sellaTiaService.StartProgress();
 				sellaTiaObvebexMain.sellaTiaService.StatusValue(string.Format(sellaTiaObvebexMain.UpdateLanguageOfItem("status_selecting"), rbSelectJunctionConectedToSelectedReaches.Text));
 				sellaTiaObvebexMain.sellaTiaService.ProgressValue(0);
-				ITable tableReach = sellaTiaObvebexMain.sellaTiaService.get_Table("r_reach");
+				IFeatureTable tableReach = sellaTiaObvebexMain.sellaTiaService.get_Table("r_reach");
 				List<IFeature> lineReach = tableReach.SelectFeatures("ENABLED=true and SELECTED=true");
 				if (lineReach != null && lineReach.Count > 0) {
 					List<IFeature> listFeature = null;
@@ -394,7 +393,7 @@ namespace sellaTia.Brararex.Welratia
 						//
 						if (index == 0 | index == 1 | index == 3)
 						{
-							sellaTiaObvebexAttributes.GetReachUpstreamJunction(lineReach[pomR]).Selected = true;
+							unEdObvebexAttributes.GetReachUpstreamJunction(lineReach[pomR]).Selected = true;
 						}
 						//
 						// add downstream junctions
@@ -402,7 +401,7 @@ namespace sellaTia.Brararex.Welratia
 
 						if (index == 0 | index == 2 | index == 3)
 						{
-							sellaTiaObvebexAttributes.GetReachDownstreamJunction(lineReach[pomR]).Selected = true;
+							unEdObvebexAttributes.GetReachDownstreamJunction(lineReach[pomR]).Selected = true;
 						}
 
 						if (index == 3)
@@ -432,7 +431,7 @@ namespace sellaTia.Brararex.Welratia
 			sellaTiaObvebexMain.sellaTiaService.StartProgress();
 			sellaTiaObvebexMain.sellaTiaService.StatusValue(string.Format(sellaTiaObvebexMain.UpdateLanguageOfItem("status_selecting"), rbSelectReachesWithoutConnectedJunction.Text));
 			sellaTiaObvebexMain.sellaTiaService.ProgressValue(0);
-			ITable tableReach = sellaTiaObvebexMain.sellaTiaService.get_Table("r_reach");
+			IFeatureTable tableReach = sellaTiaObvebexMain.sellaTiaService.get_Table("r_reach");
 			List<IFeature> line = tableReach.SelectFeatures("ENABLED=true"); 
 			if (line != null && line.Count > 0) {
 				int countReach = line.Count;
@@ -444,7 +443,7 @@ namespace sellaTia.Brararex.Welratia
 					//
 					// upstream junction
 					//
-					feature = sellaTiaObvebexAttributes.GetReachUpstreamJunction(line[pomR]);
+					feature = unEdObvebexAttributes.GetReachUpstreamJunction(line[pomR]);
 					if (feature == null) {
 						line[pomR].Selected = true;
 					} else {
@@ -459,7 +458,7 @@ namespace sellaTia.Brararex.Welratia
 					//
 					// downstream junction
 					//
-					feature = sellaTiaObvebexAttributes.GetReachDownstreamJunction(line[pomR]);
+					feature = unEdObvebexAttributes.GetReachDownstreamJunction(line[pomR]);
 					if (feature == null) {
 						line[pomR].Selected = true;
 					} else {
@@ -485,7 +484,7 @@ namespace sellaTia.Brararex.Welratia
 			sellaTiaObvebexMain.sellaTiaService.ProgressValue(0);
 			// Unlike the outlet and inflow checks, no ENABLED filter is passed for the river names
 			// here.
-			List<string> listRiverName = sellaTiaObvebexFindSelect.GetListOfRiverNames("");
+			List<string> listRiverName = unEdObvebexFindSelect.GetListOfRiverNames("");
 			if (listRiverName != null && listRiverName.Count > 0) {
 				List<IFeature> line  = null;
 				bool notConsistent = false;
@@ -495,7 +494,7 @@ namespace sellaTia.Brararex.Welratia
 				for ( int pomR = 0; pomR < countRiver; pomR++) {
 					r = (100 * pomR) / (countRiver + 1);
 					sellaTiaObvebexMain.sellaTiaService.ProgressValue(r);
-					line = sellaTiaObvebexFindSelect.GetLineOfRiverReachesInTheRightOrder(listRiverName[pomR], ref notConsistent);
+					line = unEdObvebexFindSelect.GetLineOfRiverReachesInTheRightOrder(listRiverName[pomR], ref notConsistent);
 					if (line != null && line.Count > 0) {
 						// Reaches are selected when GetLineOfRiverReachesInTheRightOrder leaves
 						// the flag false. The outlet and inflow checks use only rivers where it is
@@ -538,7 +537,7 @@ namespace sellaTia.Brararex.Welratia
 					// Here the divisor is the plain count, so 4 items give 0, 25, 50 and 75.
 					r = (100 * pomL) / (countLine);
 					sellaTiaObvebexMain.sellaTiaService.ProgressValue(r);
-					sellaTiaID = sellaTiaObvebexAttributes.GetJunctionCrossSectionName(line[pomL]);
+					sellaTiaID = unEdObvebexAttributes.GetJunctionCrossSectionName(line[pomL]);
 					if (sellaTiaID.Length > 0) {
 						feature = sellaTiaObvebexMain.sellaTiaService.get_Table("r_cross_section").get_Feature(sellaTiaID);
 						if ((feature != null) && feature.Enabled) {
@@ -574,7 +573,7 @@ namespace sellaTia.Brararex.Welratia
 				for (int pomL = 0; pomL < countLine; pomL++) {
 					r = (100 * pomL) / (countLine);
 					sellaTiaObvebexMain.sellaTiaService.ProgressValue(r);
-					sellaTiaObvebexAttributes.FillCrossSectionSpecification(line[pomL], ref _chainage, ref _longProfileValue, ref _sellaTiaID, ref _specificationCode);
+					unEdObvebexAttributes.FillCrossSectionSpecification(line[pomL], ref _chainage, ref _longProfileValue, ref _sellaTiaID, ref _specificationCode);
 					//
 					// convert array to list
 					//
@@ -649,7 +648,7 @@ namespace sellaTia.Brararex.Welratia
 					//
 					// difference with junction bottom
 					//
-					junctionLevel = sellaTiaObvebexAttributes.GetJunctionInvertLevel(_line[0]);
+					junctionLevel = unEdObvebexAttributes.GetJunctionInvertLevel(_line[0]);
 					// The junction's invert level must match the Z of the vertex right after
 					// downsal within 0.01. For example, a level of 245.30 against a Z of 245.315
 					// differs by 0.015, so the section is selected. A level equal to the constant
@@ -708,7 +707,7 @@ namespace sellaTia.Brararex.Welratia
 							// still accepted if it names an existing, enabled cross section.
 							// Otherwise it is selected.
 							if (subTypeIs3or4) { // junction 3 or 4
-								string crossName = sellaTiaObvebexAttributes.GetJunctionCrossSectionName(line[pomL]);
+								string crossName = unEdObvebexAttributes.GetJunctionCrossSectionName(line[pomL]);
 								if (crossName.Length > 0) {
 									IFeature feature = sellaTiaObvebexMain.sellaTiaService.get_Table("r_cross_section").get_Feature(crossName);
 									if (feature ==  null || !(feature.Enabled)) {
@@ -737,7 +736,7 @@ namespace sellaTia.Brararex.Welratia
 			sellaTiaObvebexMain.sellaTiaService.StartProgress();
 			sellaTiaObvebexMain.sellaTiaService.StatusValue(string.Format(sellaTiaObvebexMain.UpdateLanguageOfItem("status_selecting"), rbSelectOutletJunction.Text));
 			sellaTiaObvebexMain.sellaTiaService.ProgressValue(0);
-			List<string> listOfRiverName = sellaTiaObvebexFindSelect.GetListOfRiverNames("ENABLED=true");
+			List<string> listOfRiverName = unEdObvebexFindSelect.GetListOfRiverNames("ENABLED=true");
 			if (listOfRiverName != null && listOfRiverName.Count > 0) {
 				bool notConsistent = false;
 				List<IFeature> linesReach;
@@ -749,13 +748,13 @@ namespace sellaTia.Brararex.Welratia
 					r = (100 * pomR) / (countRiver);
 					sellaTiaObvebexMain.sellaTiaService.ProgressValue(r);
 
-					linesReach = sellaTiaObvebexFindSelect.GetLineOfRiverReachesInTheRightOrder(listOfRiverName[pomR], ref notConsistent);
+					linesReach = unEdObvebexFindSelect.GetLineOfRiverReachesInTheRightOrder(listOfRiverName[pomR], ref notConsistent);
 
 					if ((linesReach != null && linesReach.Count > 0) & (notConsistent)) {
 						// The first reach in the ordered list gives the downstream end. The
 						// junction is selected only if nothing lies downstream of it and it
 						// belongs to r_junction.
-						feature = sellaTiaObvebexAttributes.GetReachDownstreamJunction(linesReach[0]);
+						feature = unEdObvebexAttributes.GetReachDownstreamJunction(linesReach[0]);
 						lines = sellaTiaObvebexMain.sellaTiaService.GetListOfDownstreamFeatures(feature);
 						if (lines == null || lines.Count < 1) {
 							if (feature.Parent.Name.Equals("r_junction")) {
@@ -778,7 +777,7 @@ namespace sellaTia.Brararex.Welratia
 			sellaTiaObvebexMain.sellaTiaService.StartProgress();
 			sellaTiaObvebexMain.sellaTiaService.StatusValue(string.Format(sellaTiaObvebexMain.UpdateLanguageOfItem("status_selecting"), rbSelectUpstreamRiverJunction.Text));
 			sellaTiaObvebexMain.sellaTiaService.ProgressValue(0);
-			List<string> listOfRiverName = sellaTiaObvebexFindSelect.GetListOfRiverNames("ENABLED=true");
+			List<string> listOfRiverName = unEdObvebexFindSelect.GetListOfRiverNames("ENABLED=true");
 			if (listOfRiverName != null && listOfRiverName.Count > 0) {
 				bool notConsistent = false;
 				List<IFeature> linesReach;
@@ -791,14 +790,14 @@ namespace sellaTia.Brararex.Welratia
 					r = (100 * pomR) / (countRiver);
 					sellaTiaObvebexMain.sellaTiaService.ProgressValue(r);
 
-					linesReach = sellaTiaObvebexFindSelect.GetLineOfRiverReachesInTheRightOrder(listOfRiverName[pomR], ref notConsistent);
+					linesReach = unEdObvebexFindSelect.GetLineOfRiverReachesInTheRightOrder(listOfRiverName[pomR], ref notConsistent);
 
 					if ((linesReach != null && linesReach.Count > 0) & (notConsistent)) {
 						lastReach = (linesReach.Count - 1);
 						// The last reach in the ordered list gives the upstream end. The junction
 						// is selected only if nothing lies upstream of it and it belongs to
 						// r_junction.
-						feature = sellaTiaObvebexAttributes.GetReachUpstreamJunction(linesReach[lastReach]);
+						feature = unEdObvebexAttributes.GetReachUpstreamJunction(linesReach[lastReach]);
 						lines = sellaTiaObvebexMain.sellaTiaService.GetListOfUpstreamFeatures(feature);
 						if (lines == null || lines.Count < 1) {
 							if (feature.Parent.Name.Equals("r_junction")) {
@@ -833,7 +832,7 @@ namespace sellaTia.Brararex.Welratia
 					sellaTiaObvebexMain.sellaTiaService.ProgressValue(r);
 					// An enabled junction is selected when its cross-section name is empty, the
 					// named section does not exist, or the section is disabled.
-					sellaTiaID = sellaTiaObvebexAttributes.GetJunctionCrossSectionName(line[pomL]);
+					sellaTiaID = unEdObvebexAttributes.GetJunctionCrossSectionName(line[pomL]);
 					if (sellaTiaID.Length > 0) {
 						feature = sellaTiaObvebexMain.sellaTiaService.get_Table("r_cross_section").get_Feature(sellaTiaID);
 						if (feature != null) {

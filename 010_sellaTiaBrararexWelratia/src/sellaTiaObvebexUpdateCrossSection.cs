@@ -146,11 +146,11 @@ namespace sellaTia.Brararex.Welratia
                     this._mX = new float[_l_VertexCount];
                     string[] TrashArray = new string[_l_VertexCount];
                     int[] _l_MatIdent = new int[_l_VertexCount];
-                    sellaTiaObvebexAttributes.FillCrossSectionSpecification(this._mCrossSection, ref this._mX, ref this._mZ, ref TrashArray, ref _l_MatIdent);
+                    unEdObvebexAttributes.FillCrossSectionSpecification(this._mCrossSection, ref this._mX, ref this._mZ, ref TrashArray, ref _l_MatIdent);
 
                     this.XZGrid.RowCount = _l_VertexCount;
                     for (int Index = 0; Index < _l_VertexCount; Index++) {
-                        this.XZGrid["x", Index].Value = this._mX[Index];
+                        this.XZGrid["X", Index].Value = this._mX[Index];
                         // Only Z is rounded to three decimals for display; X is shown as stored.
                         this.XZGrid["z", Index].Value = Math.Round(this._mZ[Index], 3);
                     }
@@ -239,7 +239,7 @@ namespace sellaTia.Brararex.Welratia
                     // Values are parsed with the current culture and rounded to three decimals,
                     // for example 12.34567 becomes 12.346. A cell with a null value or text that
                     // cannot be parsed throws here.
-                    this._mX[Index] = Convert.ToSingle(Math.Round(Double.Parse(this.XZGrid["x", Index].Value.ToString()), 3));
+                    this._mX[Index] = Convert.ToSingle(Math.Round(Double.Parse(this.XZGrid["X", Index].Value.ToString()), 3));
                     this._mZ[Index] = Convert.ToSingle(Math.Round(Double.Parse(this.XZGrid["z", Index].Value.ToString()), 3));
                 }
             }
@@ -258,7 +258,7 @@ namespace sellaTia.Brararex.Welratia
                     string[] TrashArray = new string[_l_VertexCount];
                     int[] _l_MatIdent = new int[_l_VertexCount];
 
-                    sellaTiaObvebexAttributes.FillCrossSectionSpecification(this._mCrossSection, ref _l_Trash, ref _l_TrashZ, ref TrashArray, ref _l_MatIdent);
+                    unEdObvebexAttributes.FillCrossSectionSpecification(this._mCrossSection, ref _l_Trash, ref _l_TrashZ, ref TrashArray, ref _l_MatIdent);
                 }
             }
         }

@@ -44,7 +44,7 @@ namespace sellaTia.Brararex.Welratia
                 if (sellaTiaObvebexMain.sellaTiaService != null)
                 {
                     // jazyková korektura názvu pluginu
-                    strPluginName = sellaTiaObvebexMain.sellaTiaService.GetLanguageCorrectTextOfItem(string.Format("sellaTia.sellaTiaMDIForm.{0}.Text", strBaseName));
+                    strPluginName = sellaTiaObvebexMain.sellaTiaService.GetLanguageCorrectTextOfItem(string.Format("unEd.unEdMDIForm.{0}.Text", strBaseName));
 
                     // pro všechny kotroly hlavní formuláře aplikace sellaTia
                     foreach (Control mainFormControl in sellaTiaObvebexMain.sellaTiaService.GetMainForm().Controls)

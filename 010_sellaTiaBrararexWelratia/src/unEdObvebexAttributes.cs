@@ -152,7 +152,7 @@ namespace sellaTia.Brararex.Welratia
                     }
                     else
                     {
-                        dist = unEdObvebexMain.PointToPointDistance(cross_section.GraphicObject.Vertexes[i], cross_section.GraphicObject.Vertexes[i - 1]);
+                        dist = sellaTiaObvebexMain.PointToPointDistance(cross_section.GraphicObject.Vertexes[i], cross_section.GraphicObject.Vertexes[i - 1]);
                         // Rounding each cumulative step keeps distances at millimetre precision.
                         // Example: 0 + 1.23456 gives 1.235, then + 2.0001 gives 3.235.
                         x[i] = Convert.ToSingle(Math.Round(x[i - 1] + dist, 3));
@@ -177,7 +177,7 @@ namespace sellaTia.Brararex.Welratia
                 junction_names = new string[vec_count];
                 junction_types = new int[vec_count];
                 // obtain related junction
-                List<IFeature> junctions = unEdObvebexMain.unEdService.get_Table("r_junction").SelectFeatures(string.Format("ENABLED=true and c_r_cross_section='{0}'", cross_section.sellaTiaID?.Replace("'", "''")));
+                List<IFeature> junctions = sellaTiaObvebexMain.sellaTiaService.get_Table("r_junction").SelectFeatures(string.Format("ENABLED=true and c_r_cross_section='{0}'", cross_section.sellaTiaID?.Replace("'", "''")));
                 // loop over vertexes
                 double dist = 0.0d;
                 float terrain_level = 0.0f;
@@ -198,7 +198,7 @@ namespace sellaTia.Brararex.Welratia
                     }
                     else
                     {
-                        dist = unEdObvebexMain.PointToPointDistance(cross_section.GraphicObject.Vertexes[i], cross_section.GraphicObject.Vertexes[i - 1]);
+                        dist = sellaTiaObvebexMain.PointToPointDistance(cross_section.GraphicObject.Vertexes[i], cross_section.GraphicObject.Vertexes[i - 1]);
                         x_distances[i] = Convert.ToSingle(Math.Round(x_distances[i - 1] + dist, 3));
                     }
                     // relevant junctions
@@ -211,7 +211,7 @@ namespace sellaTia.Brararex.Welratia
                         {
                             // Matching is in plan only, within 0.1 map units of the junction's
                             // first vertex; Z is ignored.
-                            dist = unEdObvebexMain.PointToPointDistance(cross_section.GraphicObject.Vertexes[i].X, cross_section.GraphicObject.Vertexes[i].Y, junctions[j].GraphicObject.Vertexes[0].X, junctions[j].GraphicObject.Vertexes[0].Y);
+                            dist = sellaTiaObvebexMain.PointToPointDistance(cross_section.GraphicObject.Vertexes[i].X, cross_section.GraphicObject.Vertexes[i].Y, junctions[j].GraphicObject.Vertexes[0].X, junctions[j].GraphicObject.Vertexes[0].Y);
                             // Only the first junction within tolerance is considered for this
                             // vertex, because every path through this block ends in a break.
                             if (dist < 0.1f)
@@ -324,7 +324,7 @@ namespace sellaTia.Brararex.Welratia
         {
             // Single quotes are doubled so the id can sit inside the DataTable.Select filter
             // literal. Only the first matching row is used.
-            System.Data.DataRow[] rows = unEdObvebexMain.unEdService.get_Table("r_reach").DataTable.Select(string.Format("unedid='{0}'", r_reach?.Replace("'", "''")));
+            System.Data.DataRow[] rows = sellaTiaObvebexMain.sellaTiaService.get_Table("r_reach").DataTable.Select(string.Format("unedid='{0}'", r_reach?.Replace("'", "''")));
             if ((rows != null) && rows.Length >= 1)            
                 return (string)rows[0]["c_r_river"];            
             return string.Empty;
@@ -332,7 +332,7 @@ namespace sellaTia.Brararex.Welratia
 
         internal static void SetReachRiverName(string r_reach, string value = "")
         {
-            System.Data.DataRow[] rows = unEdObvebexMain.unEdService.get_Table("r_reach").DataTable.Select(string.Format("unedid='{0}'", r_reach?.Replace("'", "''")));
+            System.Data.DataRow[] rows = sellaTiaObvebexMain.sellaTiaService.get_Table("r_reach").DataTable.Select(string.Format("unedid='{0}'", r_reach?.Replace("'", "''")));
             // Does nothing when no reach row has this id.
             if ((rows != null) && (rows.Length >= 1))
             {
@@ -367,7 +367,7 @@ namespace sellaTia.Brararex.Welratia
             if (reach.DataRow["length"] != DBNull.Value)
                 return Convert.ToSingle(reach.DataRow["length"]);
             if (!direct_value)
-                return Convert.ToSingle(unEdObvebexMain.LengthOfPolyline(reach.GraphicObject.Vertexes));
+                return Convert.ToSingle(sellaTiaObvebexMain.LengthOfPolyline(reach.GraphicObject.Vertexes));
             return NULL_VALUE;
         }
 
@@ -386,14 +386,14 @@ namespace sellaTia.Brararex.Welratia
         internal static IFeature GetReachUpstreamJunction(IFeature reach)
         {
             if ((reach.FromConnection != null) && (reach.FromConnection.FeatureID.Length > 0))
-                return unEdObvebexMain.unEdService.get_Table(reach.FromConnection.FeatureTable).get_Feature(reach.FromConnection.FeatureID);
+                return sellaTiaObvebexMain.sellaTiaService.get_Table(reach.FromConnection.FeatureTable).get_Feature(reach.FromConnection.FeatureID);
             return null;
         }
 
         internal static IFeature GetReachDownstreamJunction(IFeature reach)
         {
             if ((reach.ToConnection != null) && (reach.ToConnection.FeatureID.Length > 0))
-                return unEdObvebexMain.unEdService.get_Table(reach.ToConnection.FeatureTable).get_Feature(reach.ToConnection.FeatureID);
+                return sellaTiaObvebexMain.sellaTiaService.get_Table(reach.ToConnection.FeatureTable).get_Feature(reach.ToConnection.FeatureID);
             return null;
         }
 
@@ -511,14 +511,14 @@ namespace sellaTia.Brararex.Welratia
             // Returns null for a null line or for a connection that is missing or has an empty
             // table or id.
             if ((line != null) && (line.FromConnection != null) && (line.FromConnection.FeatureTable.Length > 0) && (line.FromConnection.FeatureID.Length > 0))
-                return unEdObvebexMain.unEdService.get_Table(line.FromConnection.FeatureTable).get_Feature(line.FromConnection.FeatureID);
+                return sellaTiaObvebexMain.sellaTiaService.get_Table(line.FromConnection.FeatureTable).get_Feature(line.FromConnection.FeatureID);
             return null;
         }
 
         internal static IFeature GetLineDownstreamNode(IFeature line)
         {
             if ((line != null) && (line.ToConnection != null) && (line.ToConnection.FeatureTable.Length > 0) && (line.ToConnection.FeatureID.Length > 0))
-                return unEdObvebexMain.unEdService.get_Table(line.ToConnection.FeatureTable).get_Feature(line.ToConnection.FeatureID);
+                return sellaTiaObvebexMain.sellaTiaService.get_Table(line.ToConnection.FeatureTable).get_Feature(line.ToConnection.FeatureID);
             return null;
         }
 
@@ -559,7 +559,7 @@ namespace sellaTia.Brararex.Welratia
             }
             catch (Exception ex)
             {
-                unEdObvebexMain.GlobalWriteError("unEdObvebexAttributes:GetNodeNote", ex);
+                sellaTiaObvebexMain.GlobalWriteError("unEdObvebexAttributes:GetNodeNote", ex);
             }
             return string.Empty;
         }

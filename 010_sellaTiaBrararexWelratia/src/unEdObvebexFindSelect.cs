@@ -21,7 +21,7 @@ namespace sellaTia.Brararex.Welratia
             // Returns distinct non-empty names, or null rather than an empty list when none exist.
             string riv_name = string.Empty;
             List<string> lstRivNames = null;
-            DataRow[] dRows = unEdObvebexMain.unEdService.get_Table("c_river").DataTable.Select("not name is null and Len(name)>0");
+            DataRow[] dRows = sellaTiaObvebexMain.sellaTiaService.get_Table("c_river").DataTable.Select("not name is null and Len(name)>0");
             if ((dRows != null) && (dRows.Length > 0))
                 for (int i = dRows.Length, x = 0; x < i; x++)
                 {
@@ -41,7 +41,7 @@ namespace sellaTia.Brararex.Welratia
         /// </summary>
         internal static List<IFeature> GetLineOfRiverReachesInTheRightOrder(string river_name, ref bool is_in_the_right_order)
         {
-            List<IFeature> lstRivRes = unEdObvebexMain.unEdService.get_Table("r_reach").SelectFeatures(string.Format("ENABLED=true and c_r_river='{0}'", river_name?.Replace("'", "''")));
+            List<IFeature> lstRivRes = sellaTiaObvebexMain.sellaTiaService.get_Table("r_reach").SelectFeatures(string.Format("ENABLED=true and c_r_river='{0}'", river_name?.Replace("'", "''")));
             if ((lstRivRes != null) && (lstRivRes.Count > 0))
             {
                 List<IFeature> lstRivResInTheOrder = null;
@@ -103,7 +103,7 @@ namespace sellaTia.Brararex.Welratia
             }
             catch (Exception ex)
             {
-                unEdObvebexMain.GlobalWriteError("unEdObvebexFindSelect:GetEnumerableInTheRightOrder", ex);
+                sellaTiaObvebexMain.GlobalWriteError("unEdObvebexFindSelect:GetEnumerableInTheRightOrder", ex);
             }
             // Reached for empty input or after an error; ListOfFeatures is left unchanged in that
             // case.
@@ -150,7 +150,7 @@ namespace sellaTia.Brararex.Welratia
         /// </summary>
         internal static List<IFeature> GetNodeConnectedLineFeatureLeadingIn(IFeature node, string line_feature_table_name)
         {
-            List<IFeature> fs = unEdObvebexMain.unEdService.GetListOfUpstreamFeatures(node);
+            List<IFeature> fs = sellaTiaObvebexMain.sellaTiaService.GetListOfUpstreamFeatures(node);
             if ((fs != null) && (fs.Count > 0))
             {
                 List<IFeature> fs_sel = null;
@@ -167,7 +167,7 @@ namespace sellaTia.Brararex.Welratia
 
         internal static List<IFeature> GetNodeConnectedLineFeatureLeadingOut(IFeature node, string line_feature_table_name)
         {
-            List<IFeature> fs = unEdObvebexMain.unEdService.GetListOfDownstreamFeatures(node);
+            List<IFeature> fs = sellaTiaObvebexMain.sellaTiaService.GetListOfDownstreamFeatures(node);
             if ((fs != null) && (fs.Count > 0))
             {
                 List<IFeature> fs_sel = null;
@@ -187,12 +187,12 @@ namespace sellaTia.Brararex.Welratia
         /// </summary>
         internal static List<string> GetListOfLineSystemFeatureTableNames(string dataset_name = "river")
         {
-            List<string> tbl_names = unEdObvebexMain.unEdService.GetListOfSystemFeatureTableNames(dataset_name);
+            List<string> tbl_names = sellaTiaObvebexMain.sellaTiaService.GetListOfSystemFeatureTableNames(dataset_name);
             if ((tbl_names != null) && (tbl_names.Count > 0))
             {
                 List<string> line_tbl_names = null;
                 for (int i = tbl_names.Count, x = 0; x<i; x++)
-                    if (unEdObvebexMain.unEdService.get_Table(tbl_names[x]).FeatureType == enumFeatureType.Edge)
+                    if (sellaTiaObvebexMain.sellaTiaService.get_Table(tbl_names[x]).FeatureType == enumFeatureType.Edge)
                     {
                         if (line_tbl_names == null) line_tbl_names = new List<string>();
                         line_tbl_names.Add(tbl_names[x]);

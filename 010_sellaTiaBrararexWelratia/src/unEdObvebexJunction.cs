@@ -55,7 +55,7 @@ namespace sellaTia.Brararex.Welratia
 				DataGrid.Tag = "DONOTTRANSLATE";
 
 				// update language of this dialogue
-				unEdObvebexMain.UpdateLanguageOfForm(this);
+				sellaTiaObvebexMain.UpdateLanguageOfForm(this);
 
 				// fill values in comboboxes on form
 				// values from classificator are used, so it is called when the form
@@ -88,7 +88,7 @@ namespace sellaTia.Brararex.Welratia
 			}
 			catch (Exception ex)
 			{
-				unEdObvebexMain.GlobalWriteError("unEdObvebexJunction:unEdObvebexJunction_Load", ex);
+				sellaTiaObvebexMain.GlobalWriteError("unEdObvebexJunction:unEdObvebexJunction_Load", ex);
 			}
 		}
 
@@ -107,7 +107,7 @@ namespace sellaTia.Brararex.Welratia
 			}
 			catch (Exception ex)
 			{
-				unEdObvebexMain.GlobalWriteError("unEdObvebexJunction:unEdObvebexJunction_Resize", ex);
+				sellaTiaObvebexMain.GlobalWriteError("unEdObvebexJunction:unEdObvebexJunction_Resize", ex);
 			}
 		}
 		private void unEdObvebexJunction_FormClosing(object sender, System.Windows.Forms.FormClosingEventArgs e)
@@ -119,14 +119,14 @@ namespace sellaTia.Brararex.Welratia
 				{
 					// Turns off the highlight that GetJunctionData set for the last shown
 					// junction. With no junction shown, _mUnEdID is empty and nothing is done.
-					unEdObvebexMain.unEdService.HighlightFeature("r_junction",
-						unEdObvebexMain.unEdService.get_Table("r_junction").get_Feature(_mUnEdID).Index,
+					sellaTiaObvebexMain.sellaTiaService.HighlightFeature("r_junction",
+						sellaTiaObvebexMain.sellaTiaService.get_Table("r_junction").get_Feature(_mUnEdID).Index,
 						false);
 				}	// if there is theme of focused feature and unedid of original feature
 			}
 			catch (Exception ex)
 			{
-				unEdObvebexMain.GlobalWriteError("unEdObvebexJunction:unEdObvebexJunction_FormClosing", ex);
+				sellaTiaObvebexMain.GlobalWriteError("unEdObvebexJunction:unEdObvebexJunction_FormClosing", ex);
 			}
 		}
 
@@ -136,7 +136,7 @@ namespace sellaTia.Brararex.Welratia
 			{
 				// Writes the form back to the feature; the dialog stays open.
 				SetJunctionData();
-				unEdObvebexMain.unEdService.UpdatePropertyGrid();
+				sellaTiaObvebexMain.sellaTiaService.UpdatePropertyGrid();
 			}
 		}
 
@@ -172,18 +172,18 @@ namespace sellaTia.Brararex.Welratia
 			// With no enabled river the list is not opened and the text box stays as it is.
 			if(list_of_rivers != null && list_of_rivers.Count > 0)
 			{
-				unEdList frmList = new unEdList();
-				frmList.Text = unEdObvebexMain.unEdService.GetLanguageCorrectTextOfItem(
-					"unEd.Brararex.Welratia.list_of_rivers");
+				sellaTiaList frmList = new sellaTiaList();
+				frmList.Text = sellaTiaObvebexMain.sellaTiaService.GetLanguageCorrectTextOfItem(
+					"sellaTia.Brararex.Welratia.list_of_rivers");
 				frmList.ListData_ListOfString(list_of_rivers);
 
-				if(tbRiver.Text.Length > 0) frmList.SetSelectedByUnEdId(tbRiver.Text);
+				if(tbRiver.Text.Length > 0) frmList.SetSelectedBySellaTiaId(tbRiver.Text);
 
 				frmList.ShowDialog(this);
 
-				if(frmList.DialogResult == DialogResult.OK && frmList.SelectedUnedID.Length > 0)
+				if(frmList.DialogResult == DialogResult.OK && frmList.SelectedSellatiaID.Length > 0)
 				{
-					tbRiver.Text = frmList.SelectedUnedID;
+					tbRiver.Text = frmList.SelectedSellatiaID;
 				}	// if a value has been selected
 
 				frmList.Close();
@@ -193,9 +193,9 @@ namespace sellaTia.Brararex.Welratia
 
 		private void btnReach_Click(object sender, EventArgs e)
 		{
-			unEdList frmList = new unEdList();
-			frmList.Text = unEdObvebexMain.unEdService.GetLanguageCorrectTextOfItem(
-				"unEd.Brararex.Welratia.list_of_reaches");
+			sellaTiaList frmList = new sellaTiaList();
+			frmList.Text = sellaTiaObvebexMain.sellaTiaService.GetLanguageCorrectTextOfItem(
+				"sellaTia.Brararex.Welratia.list_of_reaches");
 
 			// list reaches of entered river
 			if (tbRiver.Text.Length > 0)
@@ -203,11 +203,11 @@ namespace sellaTia.Brararex.Welratia
 				// Only reaches of the entered river are offered. When it has none, or no river is
 				// entered, all reaches are listed.
 				List<IFeature> list_of_reaches =
-						unEdObvebexMain.unEdService.get_Table("r_reach").SelectFeatures(
+						sellaTiaObvebexMain.sellaTiaService.get_Table("r_reach").SelectFeatures(
 					"ENABLED=true and c_r_river='" + tbRiver.Text.Replace("'", "''") + "'");
 				if (list_of_reaches != null && list_of_reaches.Count > 0)
 				{
-					frmList.ListData_UnEdIDsOfListOfFeatures(list_of_reaches);
+					frmList.ListData_SellaTiaIDsOfListOfFeatures(list_of_reaches);
 				}
 				else frmList.ListAllFeatures("r_reach", "UNEDID");
 			}	// if user selected some river in textbox.
@@ -215,9 +215,9 @@ namespace sellaTia.Brararex.Welratia
 
 			frmList.ShowDialog(this);
 
-			if(frmList.DialogResult == DialogResult.OK && frmList.SelectedUnedID.Length > 0)
+			if(frmList.DialogResult == DialogResult.OK && frmList.SelectedSellatiaID.Length > 0)
 			{
-				tbReach.Text = frmList.SelectedUnedID;
+				tbReach.Text = frmList.SelectedSellatiaID;
 			}	// if a value has been selected
 
 			frmList.Close();
@@ -226,19 +226,19 @@ namespace sellaTia.Brararex.Welratia
 
 		private void btnCrossSection_Click(object sender, EventArgs e)
 		{
-			unEdList frmList = new unEdList();
-			frmList.Text = unEdObvebexMain.unEdService.GetLanguageCorrectTextOfItem(
-				"unEd.Brararex.Welratia.list_of_cross_sections");
+			sellaTiaList frmList = new sellaTiaList();
+			frmList.Text = sellaTiaObvebexMain.sellaTiaService.GetLanguageCorrectTextOfItem(
+				"sellaTia.Brararex.Welratia.list_of_cross_sections");
 
 			// list cross sections of entered river
 			if (tbRiver.Text.Length > 0)
 			{
-				List<IFeature> list_of_cross_sections = unEdObvebexMain.unEdService.get_Table(
+				List<IFeature> list_of_cross_sections = sellaTiaObvebexMain.sellaTiaService.get_Table(
 					"r_cross_section").SelectFeatures(
 					"ENABLED=true and c_r_river='" + tbRiver.Text.Replace("'", "''") + "'");
 				if (list_of_cross_sections != null && list_of_cross_sections.Count > 0)
 				{
-					frmList.ListData_UnEdIDsOfListOfFeatures(list_of_cross_sections);
+					frmList.ListData_SellaTiaIDsOfListOfFeatures(list_of_cross_sections);
 				}
 				else frmList.ListAllFeatures("r_cross_section", "UNEDID");
 			}	// if user selected some river in textbox.
@@ -246,9 +246,9 @@ namespace sellaTia.Brararex.Welratia
 
 			frmList.ShowDialog(this);
 
-			if (frmList.DialogResult == DialogResult.OK && frmList.SelectedUnedID.Length > 0)
+			if (frmList.DialogResult == DialogResult.OK && frmList.SelectedSellatiaID.Length > 0)
 			{
-				tbCrossSection.Text = frmList.SelectedUnedID;
+				tbCrossSection.Text = frmList.SelectedSellatiaID;
 			}	// if a value has been selected
 
 			frmList.Close();
@@ -277,7 +277,7 @@ namespace sellaTia.Brararex.Welratia
 			{
 				// Only sets Selected on the listed junctions; junctions selected earlier stay
 				// selected.
-				List<IFeature> list_of_junctions = unEdObvebexMain.unEdService.get_Table("r_junction").SelectFeatures(
+				List<IFeature> list_of_junctions = sellaTiaObvebexMain.sellaTiaService.get_Table("r_junction").SelectFeatures(
 						_mSqlDataGrid);
 
 				// call selection
@@ -286,7 +286,7 @@ namespace sellaTia.Brararex.Welratia
 					for (int i = 0, n = list_of_junctions.Count; i < n; ++i) list_of_junctions[i].Selected = true;
 				}
 
-				unEdObvebexMain.unEdService.Redraw();	// reflect selection
+				sellaTiaObvebexMain.sellaTiaService.Redraw();	// reflect selection
 			}	// if the same filter is in data grid, as it was in the last search,
 			// records can be selected, otherwise (for instance select 'SELECTED=True'
 			// from 'SELECTED=True and ENABLED=True') another query must be called
@@ -298,7 +298,7 @@ namespace sellaTia.Brararex.Welratia
 			// if there is not any condition, selection was not called yet
 			if (_mSqlDataGrid.Length > 0)
 			{
-				List<IFeature> list_of_junctions = unEdObvebexMain.unEdService.get_Table("r_junction").SelectFeatures(
+				List<IFeature> list_of_junctions = sellaTiaObvebexMain.sellaTiaService.get_Table("r_junction").SelectFeatures(
 						_mSqlDataGrid);
 
 				// call selection
@@ -307,7 +307,7 @@ namespace sellaTia.Brararex.Welratia
 					List<string> old_uneds = null;
 
 					// rename junctions and fill list of old unedids
-					unEdObvebexMain.RenameListOfFeatures(this, ref list_of_junctions, ref old_uneds);
+					sellaTiaObvebexMain.RenameListOfFeatures(this, ref list_of_junctions, ref old_uneds);
 
 					// test return values
 					if(old_uneds != null)
@@ -352,7 +352,7 @@ namespace sellaTia.Brararex.Welratia
 					}	// if some values can be changed
 				}
 
-				unEdObvebexMain.unEdService.Redraw();	// reflect selection
+				sellaTiaObvebexMain.sellaTiaService.Redraw();	// reflect selection
 			}
 			
 		}
@@ -364,7 +364,7 @@ namespace sellaTia.Brararex.Welratia
 			{
 				// Works on the set last listed in the grid, read again through _mSqlDataGrid, not
 				// on the grid rows themselves.
-				List<IFeature> list_of_junctions = unEdObvebexMain.unEdService.get_Table("r_junction").SelectFeatures(
+				List<IFeature> list_of_junctions = sellaTiaObvebexMain.sellaTiaService.get_Table("r_junction").SelectFeatures(
 						_mSqlDataGrid);
 				// call selection
 				if (list_of_junctions != null && list_of_junctions.Count > 0)
@@ -381,7 +381,7 @@ namespace sellaTia.Brararex.Welratia
 					bool[] assigned = new bool[nCount_j];	// junction is assigned to cross section
 
 					// list of cross sections
-					List<IFeature> list_of_1d = unEdObvebexMain.unEdService.get_Table("r_cross_section").SelectFeatures(
+					List<IFeature> list_of_1d = sellaTiaObvebexMain.sellaTiaService.get_Table("r_cross_section").SelectFeatures(
 						"ENABLED=True");
 					if(list_of_1d != null && list_of_1d.Count > 0)
 					{
@@ -401,7 +401,7 @@ namespace sellaTia.Brararex.Welratia
 									if (list_of_1d[j] != null)
 									{
 										// test distance
-										if(unEdObvebexMain.PointToPolylineDistance(list_of_1d[j].GraphicObject.Vertexes, v, ref pt_locus, ref x_dist, true) < 0.1)
+										if(sellaTiaObvebexMain.PointToPolylineDistance(list_of_1d[j].GraphicObject.Vertexes, v, ref pt_locus, ref x_dist, true) < 0.1)
 										{
 											// write name of cross section to junction
 											unEdObvebexAttributes.SetJunctionCrossSectionName(list_of_junctions[i],
@@ -413,12 +413,12 @@ namespace sellaTia.Brararex.Welratia
 											assigned[i] = true;
 
 											// test position of junction on the beginning or end of cross section
-											if (unEdObvebexMain.PointToPointDistance(v,
+											if (sellaTiaObvebexMain.PointToPointDistance(v,
 												list_of_1d[j].GraphicObject.Vertexes[0]) < 0.1)
 											{
 												list_of_junctions[i].SubType = 101;	// on the beginning
 											}	// if junction is positioned on the beginning
-											else if(unEdObvebexMain.PointToPointDistance(v,
+											else if(sellaTiaObvebexMain.PointToPointDistance(v,
 												list_of_1d[j].GraphicObject.Vertexes[list_of_1d[j].GraphicObject.Vertexes.Count - 1]) < 0.1)
 											{
 												list_of_junctions[i].SubType = 102;	// on the end
@@ -433,7 +433,7 @@ namespace sellaTia.Brararex.Welratia
 					}
 
 					// list of reaches
-					list_of_1d = unEdObvebexMain.unEdService.get_Table("r_reach").SelectFeatures(
+					list_of_1d = sellaTiaObvebexMain.sellaTiaService.get_Table("r_reach").SelectFeatures(
 						"ENABLED=True");
 					if (list_of_1d != null && list_of_1d.Count > 0)
 					{
@@ -448,7 +448,7 @@ namespace sellaTia.Brararex.Welratia
 									if (list_of_1d[j] != null)
 									{
 										// test distance
-										if (unEdObvebexMain.PointToPolylineDistance(list_of_1d[j].GraphicObject.Vertexes, v, ref pt_locus, ref x_dist, true) < 0.1)
+										if (sellaTiaObvebexMain.PointToPolylineDistance(list_of_1d[j].GraphicObject.Vertexes, v, ref pt_locus, ref x_dist, true) < 0.1)
 										{
 											// write name of reach to junction
 											unEdObvebexAttributes.SetJunctionReachName(list_of_junctions[i],
@@ -477,7 +477,7 @@ namespace sellaTia.Brararex.Welratia
 					if (_mRowIndex > -1) GetJunctionData(_mRowIndex);
 				}
 
-				unEdObvebexMain.unEdService.Redraw();	// reflect selection
+				sellaTiaObvebexMain.sellaTiaService.Redraw();	// reflect selection
 			}	// if accurate query was not started from other part of this dialog
 		}
 
@@ -486,8 +486,8 @@ namespace sellaTia.Brararex.Welratia
 			// The highlight of the shown junction is removed before either mode switch.
 			if (_mUnEdID.Length > 0)
 			{
-				unEdObvebexMain.unEdService.HighlightFeature("r_junction",
-					unEdObvebexMain.unEdService.get_Table("r_junction").get_Feature(_mUnEdID).Index,
+				sellaTiaObvebexMain.sellaTiaService.HighlightFeature("r_junction",
+					sellaTiaObvebexMain.sellaTiaService.get_Table("r_junction").get_Feature(_mUnEdID).Index,
 					false);
 			}
 
@@ -702,7 +702,7 @@ namespace sellaTia.Brararex.Welratia
 			cbSubType.Items.Clear();
 
 			// tuple gates
-			cbSubType.DataSource = unEdObvebexMain.unEdService.get_Table("c_r_junction_subtype").DataTable;
+			cbSubType.DataSource = sellaTiaObvebexMain.sellaTiaService.get_Table("c_r_junction_subtype").DataTable;
 			cbSubType.ValueMember = "figure";
 			cbSubType.DisplayMember = "name";
 
@@ -715,7 +715,7 @@ namespace sellaTia.Brararex.Welratia
 			// Data in text boxes for text queries are not changed by this function,
 			// when set data, select comparision symbol and text to data.
 
-			IFeatureTable list_of_junctions = unEdObvebexMain.unEdService.get_Table("r_junction");
+			IFeatureTable list_of_junctions = sellaTiaObvebexMain.sellaTiaService.get_Table("r_junction");
 			DataGrid.DataSource = null;
 			DataGrid.ColumnCount = 0;
 			DataGrid.RowCount = 0;
@@ -772,7 +772,7 @@ namespace sellaTia.Brararex.Welratia
 			if (_mQuery.Length > 0) _mSqlDataGrid += " and " + _mQuery;
 
 
-			IFeatureTable ft_r_junction = unEdObvebexMain.unEdService.get_Table("r_junction");
+			IFeatureTable ft_r_junction = sellaTiaObvebexMain.sellaTiaService.get_Table("r_junction");
 			List<IFeature> list_of_junctions = ft_r_junction.SelectFeatures(_mSqlDataGrid);
 
 			if (list_of_junctions != null && list_of_junctions.Count > 0)
@@ -805,9 +805,9 @@ namespace sellaTia.Brararex.Welratia
 				dgvc_combo_box.SortMode = DataGridViewColumnSortMode.NotSortable;
 
 				// tuple gates
-				dgvc_combo_box.DataSource = unEdObvebexMain.unEdService.get_Table("c_r_junction_subtype").DataTable;
+				dgvc_combo_box.DataSource = sellaTiaObvebexMain.sellaTiaService.get_Table("c_r_junction_subtype").DataTable;
 				dgvc_combo_box.ValueMember = "figure";
-				dgvc_combo_box.ValueType = unEdObvebexMain.unEdService.get_Table("c_r_junction_subtype").DataTable.Columns["figure"].DataType;
+				dgvc_combo_box.ValueType = sellaTiaObvebexMain.sellaTiaService.get_Table("c_r_junction_subtype").DataTable.Columns["figure"].DataType;
 				dgvc_combo_box.DisplayMember = "name";
 				dgvc_combo_box.DisplayStyle = DataGridViewComboBoxDisplayStyle.DropDownButton;
 				dgvc_combo_box.FlatStyle = FlatStyle.Flat;
@@ -822,7 +822,7 @@ namespace sellaTia.Brararex.Welratia
 				// above and the Int64 or Int32 conversion below.
 				bool b_data_type_is_bigint = false;
 				// test data type of subtype column in classificator
-				if (unEdObvebexMain.unEdService.get_Table("c_r_junction_subtype").DataTable.Columns["figure"].DataType == typeof(Int64))
+				if (sellaTiaObvebexMain.sellaTiaService.get_Table("c_r_junction_subtype").DataTable.Columns["figure"].DataType == typeof(Int64))
 				{
 					b_data_type_is_bigint = true;
 				}
@@ -877,11 +877,11 @@ namespace sellaTia.Brararex.Welratia
 				_mUnEdID = DataGrid.Rows[row_index].Cells["UNEDID"].Value.ToString();
 				// The feature is looked up by the name in the grid cell, so the row must still
 				// hold the current name.
-				IFeature i_feature = unEdObvebexMain.unEdService.get_Table("r_junction").get_Feature(
+				IFeature i_feature = sellaTiaObvebexMain.sellaTiaService.get_Table("r_junction").get_Feature(
 					_mUnEdID);
 
 				// highlight vertex in view
-				unEdObvebexMain.unEdService.HighlightFeature("r_junction",
+				sellaTiaObvebexMain.sellaTiaService.HighlightFeature("r_junction",
 					i_feature.Index, true);
 
 				tbUnEdId.Text = i_feature.sellaTiaID;
@@ -930,7 +930,7 @@ namespace sellaTia.Brararex.Welratia
 		{
 			if (_mUnEdID.Length < 1) return;
 
-			IFeature i_feature = unEdObvebexMain.unEdService.get_Table("r_junction").get_Feature(_mUnEdID);
+			IFeature i_feature = sellaTiaObvebexMain.sellaTiaService.get_Table("r_junction").get_Feature(_mUnEdID);
 			string s_uned_id = i_feature.sellaTiaID;
 			i_feature.sellaTiaID = tbUnEdId.Text;
 			_mUnEdID = i_feature.sellaTiaID;
@@ -993,7 +993,7 @@ namespace sellaTia.Brararex.Welratia
 
 
 			// vertex position
-			List<unEdPoint> list_v = unEdObvebexMain.GetHardCopyOfListOfVertexes(
+			List<unEdPoint> list_v = sellaTiaObvebexMain.GetHardCopyOfListOfVertexes(
 				i_feature.GraphicObject.Vertexes);	// own list of vertices
 
 			// Z is taken from the current first vertex; only X and Y are editable. The list is a
@@ -1014,11 +1014,11 @@ namespace sellaTia.Brararex.Welratia
 			// The vertex is moved only when the shift is more than 0.1. Example: a shown X 0.05
 			// away from the vertex writes nothing. An unparsable X or Y leaves that axis at its
 			// current value.
-			if (unEdObvebexMain.PointToPointDistance(list_v[0], o_point) > 0.1)
+			if (sellaTiaObvebexMain.PointToPointDistance(list_v[0], o_point) > 0.1)
 			{
 				list_v[0].Copy(o_point);
 
-				unEdObvebexMain.SetValueOfGraphicObjectVertexes(list_v, ref i_feature, true);	// set new value
+				sellaTiaObvebexMain.SetValueOfGraphicObjectVertexes(list_v, ref i_feature, true);	// set new value
 			}
 
 			// Reloads the shown values from the feature, so the text boxes show what was stored,
@@ -1070,7 +1070,7 @@ namespace sellaTia.Brararex.Welratia
 				for (int i = DataGrid.RowCount, j = 0; j < i; ++j)
 				{
 					s_unedid = DataGrid.Rows[j].Cells["UNEDID"].Value.ToString();
-					tmp_feature = unEdObvebexMain.unEdService.get_Table("r_junction").get_Feature(s_unedid);
+					tmp_feature = sellaTiaObvebexMain.sellaTiaService.get_Table("r_junction").get_Feature(s_unedid);
 					if (tmp_feature != null)
 					{
 						if (f_list == null) f_list = new List<IFeature>();

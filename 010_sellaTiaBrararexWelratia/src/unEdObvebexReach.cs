@@ -44,7 +44,7 @@ namespace sellaTia.Brararex.Welratia
             try
             {
                 this.DataGrid.Tag = "DONOTTRANSLATE";
-                unEdObvebexMain.UpdateLanguageOfForm(this);
+                sellaTiaObvebexMain.UpdateLanguageOfForm(this);
 
                 this.PrepareDialogueBeforeDisplay();
                 // A normal load must call SetQueryState before filling, because SetQueryState
@@ -68,7 +68,7 @@ namespace sellaTia.Brararex.Welratia
             }
             catch (System.Exception ex)
             {
-                unEdObvebexMain.GlobalWriteError("unEdObvebexReach:unEdObvebexReach_Load", ex, "");
+                sellaTiaObvebexMain.GlobalWriteError("unEdObvebexReach:unEdObvebexReach_Load", ex, "");
             }
         }
         private void unEdObvebexReach_Resize(object sender, System.EventArgs e)
@@ -80,7 +80,7 @@ namespace sellaTia.Brararex.Welratia
             }
             catch (System.Exception ex)
             {
-                unEdObvebexMain.GlobalWriteError("unEdObvebexReach:unEdObvebexReach_Resize", ex, "");
+                sellaTiaObvebexMain.GlobalWriteError("unEdObvebexReach:unEdObvebexReach_Resize", ex, "");
             }
         }
         private void unEdObvebexReach_FormClosing(object sender, System.Windows.Forms.FormClosingEventArgs e)
@@ -91,12 +91,12 @@ namespace sellaTia.Brararex.Welratia
                 // the dialog closes.
                 if (_mUnEdID.Length > 0)
                 {
-                    unEdObvebexMain.unEdService.HighlightFeature("r_reach", unEdObvebexMain.unEdService.get_Table("r_reach").get_Feature(_mUnEdID).Index, false);
+                    sellaTiaObvebexMain.sellaTiaService.HighlightFeature("r_reach", sellaTiaObvebexMain.sellaTiaService.get_Table("r_reach").get_Feature(_mUnEdID).Index, false);
                 }
             }
             catch (System.Exception ex)
             {
-                unEdObvebexMain.GlobalWriteError("unEdObvebexReach:unEdObvebexReach_FormClosing", ex, "");
+                sellaTiaObvebexMain.GlobalWriteError("unEdObvebexReach:unEdObvebexReach_FormClosing", ex, "");
             }
         }
         private void bApply_Click(object sender, System.EventArgs e)
@@ -105,7 +105,7 @@ namespace sellaTia.Brararex.Welratia
             if (_mUnEdID != null && _mUnEdID.Length > 0)
             {
                 this.SetReachData();
-                unEdObvebexMain.unEdService.UpdatePropertyGrid();
+                sellaTiaObvebexMain.sellaTiaService.UpdatePropertyGrid();
             }
         }
         private void bCancel_Click(object sender, System.EventArgs e)
@@ -133,39 +133,39 @@ namespace sellaTia.Brararex.Welratia
         }
         private void btnFromNode_Click(object sender, System.EventArgs e)
         {
-            sellaTia.Common.unEdList list = new sellaTia.Common.unEdList();
-            list.Text = unEdObvebexMain.UpdateLanguageOfItem("list_of_junctions");
+            sellaTia.Common.sellaTiaList list = new sellaTia.Common.sellaTiaList();
+            list.Text = sellaTiaObvebexMain.UpdateLanguageOfItem("list_of_junctions");
             list.ListAllFeatures("r_junction", "UNEDID", null, null);
             // The junction already shown is preselected in the picker.
             if (this.txtFromNode.Text.Length > 0)
             {
-                list.SetSelectedByUnEdId(this.txtFromNode.Text);
+                list.SetSelectedBySellaTiaId(this.txtFromNode.Text);
             }
             list.ShowDialog(this);
-            if (list.DialogResult == System.Windows.Forms.DialogResult.OK && list.SelectedUnedID.Length > 0)
+            if (list.DialogResult == System.Windows.Forms.DialogResult.OK && list.SelectedSellatiaID.Length > 0)
             {
-                this.txtFromNode.Text = list.SelectedUnedID;
+                this.txtFromNode.Text = list.SelectedSellatiaID;
                 // Tag holds the junction id confirmed in the picker. SetReachData builds a
                 // connection only when both Text and Tag are set.
-                this.txtFromNode.Tag = list.SelectedUnedID;
+                this.txtFromNode.Tag = list.SelectedSellatiaID;
             }
             list.Close();
             list.Dispose();
         }
         private void btnToNode_Click(object sender, System.EventArgs e)
         {
-            sellaTia.Common.unEdList list = new sellaTia.Common.unEdList();
-            list.Text = unEdObvebexMain.UpdateLanguageOfItem("list_of_junctions");
+            sellaTia.Common.sellaTiaList list = new sellaTia.Common.sellaTiaList();
+            list.Text = sellaTiaObvebexMain.UpdateLanguageOfItem("list_of_junctions");
             list.ListAllFeatures("r_junction", "UNEDID", null, null);
             if (this.txtToNode.Text.Length > 0)
             {
-                list.SetSelectedByUnEdId(this.txtToNode.Text);
+                list.SetSelectedBySellaTiaId(this.txtToNode.Text);
             }
             list.ShowDialog(this);
-            if (list.DialogResult == System.Windows.Forms.DialogResult.OK && list.SelectedUnedID.Length > 0)
+            if (list.DialogResult == System.Windows.Forms.DialogResult.OK && list.SelectedSellatiaID.Length > 0)
             {
-                this.txtToNode.Text = list.SelectedUnedID;
-                this.txtToNode.Tag = list.SelectedUnedID;
+                this.txtToNode.Text = list.SelectedSellatiaID;
+                this.txtToNode.Tag = list.SelectedSellatiaID;
             }
             list.Close();
             list.Dispose();
@@ -188,17 +188,17 @@ namespace sellaTia.Brararex.Welratia
             List<string> list_of_rivers = unEdObvebexFindSelect.GetListOfRiverNames("ENABLED=true");
             if (list_of_rivers != null && list_of_rivers.Count > 0)
             {
-                sellaTia.Common.unEdList list = new sellaTia.Common.unEdList();
-                list.Text = unEdObvebexMain.UpdateLanguageOfItem("list_of_rivers");
+                sellaTia.Common.sellaTiaList list = new sellaTia.Common.sellaTiaList();
+                list.Text = sellaTiaObvebexMain.UpdateLanguageOfItem("list_of_rivers");
                 list.ListData_ListOfString(list_of_rivers);
                 if (this.tbRiver.Text.Length > 0)
                 {
-                    list.SetSelectedByUnEdId(this.tbRiver.Text);
+                    list.SetSelectedBySellaTiaId(this.tbRiver.Text);
                 }
                 list.ShowDialog(this);
-                if (list.DialogResult == System.Windows.Forms.DialogResult.OK && list.SelectedUnedID.Length > 0)
+                if (list.DialogResult == System.Windows.Forms.DialogResult.OK && list.SelectedSellatiaID.Length > 0)
                 {
-                    this.tbRiver.Text = list.SelectedUnedID;
+                    this.tbRiver.Text = list.SelectedSellatiaID;
                 }
                 list.Close();
                 list.Dispose();
@@ -217,7 +217,7 @@ namespace sellaTia.Brararex.Welratia
             // from the rows. Earlier selections are not cleared.
             if (_mSqlDataGrid.Length > 0)
             {
-                List<IFeature> selected = unEdObvebexMain.unEdService.get_Table("r_reach").SelectFeatures(_mSqlDataGrid);
+                List<IFeature> selected = sellaTiaObvebexMain.sellaTiaService.get_Table("r_reach").SelectFeatures(_mSqlDataGrid);
                 if (selected != null && selected.Count > 0)
                 {
                     for (int i = selected.Count, j = 0; j < i; j++)
@@ -225,20 +225,20 @@ namespace sellaTia.Brararex.Welratia
                         selected[j].Selected = true;
                     }
                 }
-                unEdObvebexMain.unEdService.Redraw();
+                sellaTiaObvebexMain.sellaTiaService.Redraw();
             }
         }
         private void toolDataRename_Click(object sender, System.EventArgs e)
         {
             if (_mSqlDataGrid.Length > 0)
             {
-                List<IFeature> selected = unEdObvebexMain.unEdService.get_Table("r_reach").SelectFeatures(_mSqlDataGrid);
+                List<IFeature> selected = sellaTiaObvebexMain.sellaTiaService.get_Table("r_reach").SelectFeatures(_mSqlDataGrid);
                 if (selected != null && selected.Count > 0)
                 {
                     List<string> originalNames = null;
                     // The code treats originalNames as parallel to selected: originalNames[i] is
                     // the old id of selected[i], which was renamed in place.
-                    unEdObvebexMain.RenameListOfFeatures(this, ref selected, ref originalNames);
+                    sellaTiaObvebexMain.RenameListOfFeatures(this, ref selected, ref originalNames);
                     if (originalNames != null)
                     {
                         if (_mUnEdID.Length > 0)
@@ -271,14 +271,14 @@ namespace sellaTia.Brararex.Welratia
                         }
                     }
                 }
-                unEdObvebexMain.unEdService.Redraw();
+                sellaTiaObvebexMain.sellaTiaService.Redraw();
             }
         }
         private void toolDataRecalculateAll_Click(object sender, System.EventArgs e)
         {
             if (_mSqlDataGrid.Length > 0)
             {
-                List<IFeature> selected = unEdObvebexMain.unEdService.get_Table("r_reach").SelectFeatures(_mSqlDataGrid);
+                List<IFeature> selected = sellaTiaObvebexMain.sellaTiaService.get_Table("r_reach").SelectFeatures(_mSqlDataGrid);
                 if (selected != null && selected.Count > 0)
                 {
                     double dbl_length = 0.0;
@@ -286,20 +286,20 @@ namespace sellaTia.Brararex.Welratia
                     // so digits beyond about seven significant ones are lost.
                     for (int i = selected.Count, j = 0; j < i; j++)
                     {
-                        dbl_length = unEdObvebexMain.LengthOfPolyline(selected[j].GraphicObject.Vertexes);
+                        dbl_length = sellaTiaObvebexMain.LengthOfPolyline(selected[j].GraphicObject.Vertexes);
                         unEdObvebexAttributes.SetReachLength(selected[j], Convert.ToSingle(dbl_length));
                     }
                     // When no row has been chosen, _mRowIndex is -1 and this refresh does nothing.
                     this.GetReachData(_mRowIndex);
                 }
-                unEdObvebexMain.unEdService.Redraw();
+                sellaTiaObvebexMain.sellaTiaService.Redraw();
             }
         }
         private void toolDataZoomSelected_Click(object sender, System.EventArgs e)
         {
             // This uses the id of the reach shown last in the fields.
-            IFeature feature = unEdObvebexMain.unEdService.get_Table("r_reach").get_Feature(_mUnEdID);
-            unEdObvebexMain.unEdService.ZoomToFeature(feature);
+            IFeature feature = sellaTiaObvebexMain.sellaTiaService.get_Table("r_reach").get_Feature(_mUnEdID);
+            sellaTiaObvebexMain.sellaTiaService.ZoomToFeature(feature);
         }
         private void toolQuery_Click(object sender, System.EventArgs e)
         {
@@ -307,7 +307,7 @@ namespace sellaTia.Brararex.Welratia
             // shows.
             if (_mUnEdID.Length > 0)
             {
-                unEdObvebexMain.unEdService.HighlightFeature("r_reach", unEdObvebexMain.unEdService.get_Table("r_reach").get_Feature(_mUnEdID).Index, false);
+                sellaTiaObvebexMain.sellaTiaService.HighlightFeature("r_reach", sellaTiaObvebexMain.sellaTiaService.get_Table("r_reach").get_Feature(_mUnEdID).Index, false);
             }
 
             if (_mIsQuery)
@@ -479,14 +479,14 @@ namespace sellaTia.Brararex.Welratia
             // Items are cleared before binding so that only the subtype table rows are listed.
             // "figure" is the value stored as SUB_TYPE.
             this.cbSubType.Items.Clear();
-            this.cbSubType.DataSource = unEdObvebexMain.unEdService.get_Table("c_r_reach_subtype").DataTable;
+            this.cbSubType.DataSource = sellaTiaObvebexMain.sellaTiaService.get_Table("c_r_reach_subtype").DataTable;
             this.cbSubType.ValueMember = "figure";
             this.cbSubType.DisplayMember = "name";
             is_loaded = true;
         }
         private void FillGridByTableData_BindingSource(bool boolSelectedRecords = false)
         {
-            IFeatureTable table = unEdObvebexMain.unEdService.get_Table("r_reach");
+            IFeatureTable table = sellaTiaObvebexMain.sellaTiaService.get_Table("r_reach");
             this.DataGrid.DataSource = null;
 
             this.DataGrid.ColumnCount = 0;
@@ -549,7 +549,7 @@ namespace sellaTia.Brararex.Welratia
             {
                 _mSqlDataGrid += " and " + _mQuery;
             }
-            IFeatureTable table = unEdObvebexMain.unEdService.get_Table("r_reach");
+            IFeatureTable table = sellaTiaObvebexMain.sellaTiaService.get_Table("r_reach");
             // If nothing matches, the grid keeps zero columns. Callers rely on that through the
             // UNEDID column check.
             List<IFeature> indexed_features = table.SelectFeatures(_mSqlDataGrid);
@@ -578,9 +578,9 @@ namespace sellaTia.Brararex.Welratia
                 tempColumn.Name = "SUB_TYPE";
                 tempColumn.HeaderText = table.DataTable.Columns["SUB_TYPE"].Caption;
                 tempColumn.SortMode = DataGridViewColumnSortMode.NotSortable;
-                tempColumn.DataSource = unEdObvebexMain.unEdService.get_Table("c_r_reach_subtype").DataTable;
+                tempColumn.DataSource = sellaTiaObvebexMain.sellaTiaService.get_Table("c_r_reach_subtype").DataTable;
                 tempColumn.ValueMember = "figure";
-                tempColumn.ValueType = unEdObvebexMain.unEdService.get_Table("c_r_reach_subtype").DataTable.Columns["figure"].DataType;
+                tempColumn.ValueType = sellaTiaObvebexMain.sellaTiaService.get_Table("c_r_reach_subtype").DataTable.Columns["figure"].DataType;
                 tempColumn.DisplayMember = "name";
                 tempColumn.DisplayStyle = DataGridViewComboBoxDisplayStyle.DropDownButton;
                 tempColumn.FlatStyle = FlatStyle.Flat;
@@ -591,7 +591,7 @@ namespace sellaTia.Brararex.Welratia
                 // Cell values are converted to the exact CLR type of "figure", because a boxed int
                 // never equals a boxed long and the combo cell would not find its item.
                 bool isLong = false;
-                if (unEdObvebexMain.unEdService.get_Table("c_r_reach_subtype").DataTable.Columns["figure"].DataType == typeof(long))
+                if (sellaTiaObvebexMain.sellaTiaService.get_Table("c_r_reach_subtype").DataTable.Columns["figure"].DataType == typeof(long))
                 {
                     isLong = true;
                 }
@@ -642,8 +642,8 @@ namespace sellaTia.Brararex.Welratia
                 _mRowIndex = row_index;
                 _mUnEdID = DataGrid.Rows[row_index].Cells["UNEDID"].Value.ToString();
 
-                IFeature reach = unEdObvebexMain.unEdService.get_Table("r_reach").get_Feature(_mUnEdID);
-                unEdObvebexMain.unEdService.HighlightFeature("r_reach", reach.Index, true);
+                IFeature reach = sellaTiaObvebexMain.sellaTiaService.get_Table("r_reach").get_Feature(_mUnEdID);
+                sellaTiaObvebexMain.sellaTiaService.HighlightFeature("r_reach", reach.Index, true);
 
                 this.tbUnEdId.Text = reach.sellaTiaID;
 
@@ -652,7 +652,7 @@ namespace sellaTia.Brararex.Welratia
 
                 this.tbRiver.Text = unEdObvebexAttributes.GetReachRiverName(reach);
 
-                double dbl_length = unEdObvebexMain.LengthOfPolyline(reach.GraphicObject.Vertexes);
+                double dbl_length = sellaTiaObvebexMain.LengthOfPolyline(reach.GraphicObject.Vertexes);
                 // The computed length is shown rounded to three decimals, so 1234.56789 becomes
                 // "1234.568".
                 this.txtCLength.Text = Math.Round(dbl_length, 3).ToString();
@@ -703,11 +703,11 @@ namespace sellaTia.Brararex.Welratia
                 return;
             }
 
-            IFeature reach = unEdObvebexMain.unEdService.get_Table("r_reach").get_Feature(_mUnEdID);
+            IFeature reach = sellaTiaObvebexMain.sellaTiaService.get_Table("r_reach").get_Feature(_mUnEdID);
 
             // A reach without a chosen junction gets a fresh empty connection, so an existing link
             // is replaced rather than kept.
-            IFeatureConnection connection = unEdObvebexMain.objFactory.GetNewFeatureConnection("", "");
+            IFeatureConnection connection = sellaTiaObvebexMain.objFactory.GetNewFeatureConnection("", "");
             if (this.txtFromNode.Text.Length > 0 && this.txtFromNode.Tag != null)
             {
                 connection.FeatureTable = "r_junction";
@@ -715,7 +715,7 @@ namespace sellaTia.Brararex.Welratia
             }
             reach.FromConnection = connection;
 
-            connection = unEdObvebexMain.objFactory.GetNewFeatureConnection("", "");
+            connection = sellaTiaObvebexMain.objFactory.GetNewFeatureConnection("", "");
             if (this.txtToNode.Text.Length > 0 && this.txtToNode.Tag != null)
             {
                 connection.FeatureTable = "r_junction";
@@ -766,7 +766,7 @@ namespace sellaTia.Brararex.Welratia
             }
             else
             {
-                unEdObvebexAttributes.SetJunctionWidth(reach, no_data_float);
+                unEdObvebexAttributes.SetReachLength(reach, no_data_float);
             }
 
             // This reloads the fields from the stored feature by reselecting its grid row through
@@ -775,7 +775,7 @@ namespace sellaTia.Brararex.Welratia
         }
         private void DoRenamingInConnectedObjects(string old_name, string new_name)
         {
-            unEdObvebexMain.RenameFeature_Reach(old_name, new_name);
+            sellaTiaObvebexMain.RenameFeature_Reach(old_name, new_name);
         }
         private List<IFeature> GetListOfDisplayedFeatures()
         {
@@ -787,7 +787,7 @@ namespace sellaTia.Brararex.Welratia
                 for (int i = DataGrid.RowCount, j = 0; j < i; j++)
                 {
                     str_uned_id = DataGrid.Rows[j].Cells["UNEDID"].Value.ToString();
-                    reach = unEdObvebexMain.unEdService.get_Table("r_reach").get_Feature(str_uned_id);
+                    reach = sellaTiaObvebexMain.sellaTiaService.get_Table("r_reach").get_Feature(str_uned_id);
                     if (reach != null)
                     {
                         if (result_list == null)

@@ -30,7 +30,7 @@ namespace sellaTia.Brararex.Welratia
         // ------------------------------------------------------------------------------------------------------------
         private void unEdObvebexRivers_Load(object sender, EventArgs e)
         {
-            unEdObvebexMain.UpdateLanguageOfForm(this);
+            sellaTiaObvebexMain.UpdateLanguageOfForm(this);
             PrepareDialogueBeforeDisplay();
             // The combo items must exist before the list is filled, because selecting the first
             // river runs GetRiverData, which sets the combo's SelectedIndex to 0, 1 or 2.
@@ -55,7 +55,7 @@ namespace sellaTia.Brararex.Welratia
             {
                 // Layout errors are logged and swallowed, so a failed resize never closes the
                 // dialog.
-                unEdObvebexMain.GlobalWriteError("unEdObvebexRivers:unEdObvebexRivers_Resize", ex, "");
+                sellaTiaObvebexMain.GlobalWriteError("unEdObvebexRivers:unEdObvebexRivers_Resize", ex, "");
             }
         }
 
@@ -80,14 +80,14 @@ namespace sellaTia.Brararex.Welratia
             if ((SelectedIndex > -1) && (SelectedRiverName.Length > 0))
             {
                 // zastaví vykreslování na mapě
-                unEdObvebexMain.unEdService.GlobalStopRedrawing = true;
+                sellaTiaObvebexMain.sellaTiaService.GlobalStopRedrawing = true;
 
                 // reachy
                 string strSELECT = string.Format("ENABLED=true and c_r_river='{0}'", SelectedRiverName.Replace("'", "''"));
                 // Quotes in the name are doubled so that a name like O'Brien stays one literal.
                 // The same filter is reused for all three tables, so each needs ENABLED and
                 // c_r_river columns.
-                List<IFeature> colFeatures = unEdObvebexMain.unEdService.get_Table("r_reach").SelectFeatures(strSELECT);
+                List<IFeature> colFeatures = sellaTiaObvebexMain.sellaTiaService.get_Table("r_reach").SelectFeatures(strSELECT);
                 if ((colFeatures != null) && (colFeatures.Count > 0))
                 {
                     int intFeatureCount = colFeatures.Count;
@@ -99,7 +99,7 @@ namespace sellaTia.Brararex.Welratia
                 }
 
                 // profily
-                colFeatures = unEdObvebexMain.unEdService.get_Table("r_cross_section").SelectFeatures(strSELECT);
+                colFeatures = sellaTiaObvebexMain.sellaTiaService.get_Table("r_cross_section").SelectFeatures(strSELECT);
                 if ((colFeatures != null) && (colFeatures.Count > 0))
                 {
                     int intFeatureCount = colFeatures.Count;
@@ -111,7 +111,7 @@ namespace sellaTia.Brararex.Welratia
                 }
 
                 // křižovatky
-                colFeatures = unEdObvebexMain.unEdService.get_Table("r_junction").SelectFeatures(strSELECT);
+                colFeatures = sellaTiaObvebexMain.sellaTiaService.get_Table("r_junction").SelectFeatures(strSELECT);
                 if ((colFeatures != null) && (colFeatures.Count > 0))
                 {
                     int intFeatureCount = colFeatures.Count;
@@ -122,8 +122,8 @@ namespace sellaTia.Brararex.Welratia
                     }
                 }
 
-                unEdObvebexMain.unEdService.GlobalStopRedrawing = false;
-                unEdObvebexMain.unEdService.Redraw();
+                sellaTiaObvebexMain.sellaTiaService.GlobalStopRedrawing = false;
+                sellaTiaObvebexMain.sellaTiaService.Redraw();
             }
         }
 
@@ -135,17 +135,17 @@ namespace sellaTia.Brararex.Welratia
                 // kontroluje nazvy
                 if (lbRivers.Items.Contains(strCurrentName))
                 {
-                    MessageBox.Show(string.Format(unEdObvebexMain.UpdateLanguageOfItem("prompt_river_name_already_exists"), strCurrentName),
-                        unEdObvebexMain.UpdateLanguageOfItem("prompt_attention"),
+                    MessageBox.Show(string.Format(sellaTiaObvebexMain.UpdateLanguageOfItem("prompt_river_name_already_exists"), strCurrentName),
+                        sellaTiaObvebexMain.UpdateLanguageOfItem("prompt_attention"),
                         MessageBoxButtons.OK,
                         MessageBoxIcon.Error);
                     return;
                 }
 
-                unEdObvebexMain.unEdService.GlobalStopRedrawing = true;
+                sellaTiaObvebexMain.sellaTiaService.GlobalStopRedrawing = true;
 
                 // prejmenuje vsechny reach, r_cross_section, r_junction tohoto toku
-                unEdObvebexMain.RenameFeature_River(SelectedRiverName, strCurrentName);
+                sellaTiaObvebexMain.RenameFeature_River(SelectedRiverName, strCurrentName);
                 // The field and list item must be updated before GetRiverData, which reads the
                 // name back from the list item.
                 SelectedRiverName = strCurrentName;
@@ -154,14 +154,14 @@ namespace sellaTia.Brararex.Welratia
                 // zobrazeni zmenene data v dialogu
                 GetRiverData(SelectedIndex);
 
-                MessageBox.Show(unEdObvebexMain.UpdateLanguageOfItem("status_completed"),
-                                unEdObvebexMain.UpdateLanguageOfItem("prompt_attention"),
+                MessageBox.Show(sellaTiaObvebexMain.UpdateLanguageOfItem("status_completed"),
+                                sellaTiaObvebexMain.UpdateLanguageOfItem("prompt_attention"),
                                 MessageBoxButtons.OK,
                                 MessageBoxIcon.Information);
 
                 // Map redrawing stays suspended until the message box is closed.
-                unEdObvebexMain.unEdService.GlobalStopRedrawing = false;
-                unEdObvebexMain.unEdService.Redraw();
+                sellaTiaObvebexMain.sellaTiaService.GlobalStopRedrawing = false;
+                sellaTiaObvebexMain.sellaTiaService.Redraw();
             }
         }
 
@@ -196,9 +196,9 @@ namespace sellaTia.Brararex.Welratia
             cbBasicTypeDescription.Items.Clear();
             // The order of these three items is relied on: GetRiverData uses index 0 for no
             // reaches, 1 for reaches out of order and 2 for reaches in order.
-            cbBasicTypeDescription.Items.Add(unEdObvebexMain.UpdateLanguageOfItem("river_exists_no"));
-            cbBasicTypeDescription.Items.Add(unEdObvebexMain.UpdateLanguageOfItem("river_exists_not_consistent"));
-            cbBasicTypeDescription.Items.Add(unEdObvebexMain.UpdateLanguageOfItem("river_exists_consistent"));
+            cbBasicTypeDescription.Items.Add(sellaTiaObvebexMain.UpdateLanguageOfItem("river_exists_no"));
+            cbBasicTypeDescription.Items.Add(sellaTiaObvebexMain.UpdateLanguageOfItem("river_exists_not_consistent"));
+            cbBasicTypeDescription.Items.Add(sellaTiaObvebexMain.UpdateLanguageOfItem("river_exists_consistent"));
         }
 
         private void FillListByData()
