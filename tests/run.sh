@@ -2,6 +2,7 @@
 # Builds the solution and runs every test assembly under Mono and Xvfb; prints "N passed, N failed".
 set -uo pipefail
 cd "$(dirname "$0")/.."
+[ -d stubs/epanet/node_modules ] || (cd stubs/epanet && npm install --no-audit --no-fund >/dev/null) || exit 1
 dotnet build sellaTia.sln -nologo -v q -clp:ErrorsOnly || exit 1
 runner="$(dotnet nuget locals global-packages -l | sed 's/^global-packages: //')/xunit.runner.console/2.9.3/tools/net48/xunit.console.exe"
 export MONO_IOMAP=all

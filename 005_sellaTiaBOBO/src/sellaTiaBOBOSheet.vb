@@ -83,7 +83,7 @@ Friend Class sellaTiaBOBOSheet
     Private Sub mnuExportToExcel_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles mnuExportToExcel.Click
         Try
 
-            Dim dialog_file_name As String = ShowSaveFileDialogue(0, sellaTiaService.GetLanguageCorrectTextOfItem("sellaTia.BOBO.dialogue_save_as"))
+            Dim dialog_file_name As String = ShowSaveFileDialogue(0, unEdService.GetLanguageCorrectTextOfItem("unEd.BOBO.dialogue_save_as"))
 
             ' The wait cursor is set only after the dialog closes; Finally restores the default
             ' cursor on every path.
@@ -205,7 +205,7 @@ Friend Class sellaTiaBOBOSheet
 
         Try
             With dataGrid
-                .ActiveWorksheet.Name = sellaTiaService.GetLanguageCorrectTextOfItem("sellaTia.BOBO.sellaTiaBOBOSheet.bobo_settings")
+                .ActiveWorksheet.Name = unEdService.GetLanguageCorrectTextOfItem("unEd.BOBO.sellaTiaBOBOSheet.bobo_settings")
                 Const col_count_settings As Integer = 2
                 Const row_count_settings As Integer = 6
 
@@ -214,22 +214,22 @@ Friend Class sellaTiaBOBOSheet
                 Dim rnRange As SpreadsheetGear.IRange = .ActiveWorksheet.Cells(0, 0, row_count_settings - 1, col_count_settings - 1)
                 Dim mobjMatrix(row_count_settings - 1, col_count_settings - 1) As Object
 
-                mobjMatrix(0, 0) = sellaTiaService.GetLanguageCorrectTextOfItem("sellaTia.BOBO.sellaTiaBOBOSettings.lblWaterLevelLimit.Text")
+                mobjMatrix(0, 0) = unEdService.GetLanguageCorrectTextOfItem("unEd.BOBO.sellaTiaBOBOSettings.lblWaterLevelLimit.Text")
                 mobjMatrix(0, 1) = WaterLevelLimit
 
-                mobjMatrix(1, 0) = sellaTiaService.GetLanguageCorrectTextOfItem("sellaTia.BOBO.sellaTiaBOBOSettings.lblDischargeLimit.Text")
+                mobjMatrix(1, 0) = unEdService.GetLanguageCorrectTextOfItem("unEd.BOBO.sellaTiaBOBOSettings.lblDischargeLimit.Text")
                 mobjMatrix(1, 1) = DischargeLimit
 
-                mobjMatrix(2, 0) = sellaTiaService.GetLanguageCorrectTextOfItem("sellaTia.BOBO.sellaTiaBOBOSettings.lblTimeLimit.Text")
+                mobjMatrix(2, 0) = unEdService.GetLanguageCorrectTextOfItem("unEd.BOBO.sellaTiaBOBOSettings.lblTimeLimit.Text")
                 mobjMatrix(2, 1) = TimeLimit
 
-                mobjMatrix(3, 0) = sellaTiaService.GetLanguageCorrectTextOfItem("sellaTia.BOBO.sellaTiaBOBOSettings.lblTimeGap.Text")
+                mobjMatrix(3, 0) = unEdService.GetLanguageCorrectTextOfItem("unEd.BOBO.sellaTiaBOBOSettings.lblTimeGap.Text")
                 mobjMatrix(3, 1) = TimeGap
 
-                mobjMatrix(4, 0) = sellaTiaService.GetLanguageCorrectTextOfItem("sellaTia.BOBO.sellaTiaBOBOSettings.lblLTSGap.Text")
+                mobjMatrix(4, 0) = unEdService.GetLanguageCorrectTextOfItem("unEd.BOBO.sellaTiaBOBOSettings.lblLTSGap.Text")
                 mobjMatrix(4, 1) = LTSGap
 
-                mobjMatrix(5, 0) = sellaTiaService.GetLanguageCorrectTextOfItem("sellaTia.BOBO.sellaTiaBOBOSettings.chkBothSides.Text") & ":"
+                mobjMatrix(5, 0) = unEdService.GetLanguageCorrectTextOfItem("unEd.BOBO.sellaTiaBOBOSettings.chkBothSides.Text") & ":"
                 mobjMatrix(5, 1) = boolBothSides.ToString
 
                 rnRange.Value = mobjMatrix
@@ -253,7 +253,7 @@ Friend Class sellaTiaBOBOSheet
 
                 With dataGrid
 
-                    .ActiveWorksheet.Name = sellaTiaService.GetLanguageCorrectTextOfItem("sellaTia.BOBO.sellaTiaBOBOSheet.num_overload_q")
+                    .ActiveWorksheet.Name = unEdService.GetLanguageCorrectTextOfItem("unEd.BOBO.sellaTiaBOBOSheet.num_overload_q")
 
                     Const c_iConstantColumns As Integer = 5 '5 base columns without events
                     ' There are 5 fixed columns plus one per event, clipped to the worksheet's
@@ -269,11 +269,11 @@ Friend Class sellaTiaBOBOSheet
                     Dim rnRange As SpreadsheetGear.IRange = .ActiveWorksheet.Cells(0, 0, row_count - 1, col_count - 1)
                     Dim mobjMatrix(row_count - 1, col_count - 1) As Object
 
-                    mobjMatrix(0, 0) = sellaTiaService.GetLanguageCorrectTextOfItem("sellaTia.BOBO.sellaTiaBOBOSheet.header_id")
-                    mobjMatrix(0, 1) = sellaTiaService.GetLanguageCorrectTextOfItem("sellaTia.BOBO.sellaTiaBOBOSheet.header_name")
-                    mobjMatrix(0, 2) = sellaTiaService.GetLanguageCorrectTextOfItem("sellaTia.BOBO.sellaTiaBOBOSheet.header_length")
-                    mobjMatrix(0, 3) = sellaTiaService.GetLanguageCorrectTextOfItem("sellaTia.BOBO.sellaTiaBOBOSheet.header_height")
-                    mobjMatrix(0, 4) = sellaTiaService.GetLanguageCorrectTextOfItem("sellaTia.BOBO.sellaTiaBOBOSheet.header_region")
+                    mobjMatrix(0, 0) = unEdService.GetLanguageCorrectTextOfItem("unEd.BOBO.sellaTiaBOBOSheet.header_id")
+                    mobjMatrix(0, 1) = unEdService.GetLanguageCorrectTextOfItem("unEd.BOBO.sellaTiaBOBOSheet.header_name")
+                    mobjMatrix(0, 2) = unEdService.GetLanguageCorrectTextOfItem("unEd.BOBO.sellaTiaBOBOSheet.header_length")
+                    mobjMatrix(0, 3) = unEdService.GetLanguageCorrectTextOfItem("unEd.BOBO.sellaTiaBOBOSheet.header_height")
+                    mobjMatrix(0, 4) = unEdService.GetLanguageCorrectTextOfItem("unEd.BOBO.sellaTiaBOBOSheet.header_region")
 
                     For i = 0 To ListOfEvents.Count - 1
                         ' This stops at the same column limit as col_count, so no index goes past
@@ -324,7 +324,7 @@ Friend Class sellaTiaBOBOSheet
 
                 With dataGrid
 
-                    .ActiveWorksheet.Name = sellaTiaService.GetLanguageCorrectTextOfItem("sellaTia.BOBO.sellaTiaBOBOSheet.num_overload_h")
+                    .ActiveWorksheet.Name = unEdService.GetLanguageCorrectTextOfItem("unEd.BOBO.sellaTiaBOBOSheet.num_overload_h")
 
                     Const c_iConstantColumns As Integer = 5 '5 base columns without events
                     Dim col_count As Integer = c_iConstantColumns + ListOfEvents.Count
@@ -336,11 +336,11 @@ Friend Class sellaTiaBOBOSheet
                     Dim rnRange As SpreadsheetGear.IRange = .ActiveWorksheet.Cells(0, 0, row_count - 1, col_count - 1)
                     Dim mobjMatrix(row_count - 1, col_count - 1) As Object
 
-                    mobjMatrix(0, 0) = sellaTiaService.GetLanguageCorrectTextOfItem("sellaTia.BOBO.sellaTiaBOBOSheet.header_id")
-                    mobjMatrix(0, 1) = sellaTiaService.GetLanguageCorrectTextOfItem("sellaTia.BOBO.sellaTiaBOBOSheet.header_name")
-                    mobjMatrix(0, 2) = sellaTiaService.GetLanguageCorrectTextOfItem("sellaTia.BOBO.sellaTiaBOBOSheet.header_length")
-                    mobjMatrix(0, 3) = sellaTiaService.GetLanguageCorrectTextOfItem("sellaTia.BOBO.sellaTiaBOBOSheet.header_height")
-                    mobjMatrix(0, 4) = sellaTiaService.GetLanguageCorrectTextOfItem("sellaTia.BOBO.sellaTiaBOBOSheet.header_region")
+                    mobjMatrix(0, 0) = unEdService.GetLanguageCorrectTextOfItem("unEd.BOBO.sellaTiaBOBOSheet.header_id")
+                    mobjMatrix(0, 1) = unEdService.GetLanguageCorrectTextOfItem("unEd.BOBO.sellaTiaBOBOSheet.header_name")
+                    mobjMatrix(0, 2) = unEdService.GetLanguageCorrectTextOfItem("unEd.BOBO.sellaTiaBOBOSheet.header_length")
+                    mobjMatrix(0, 3) = unEdService.GetLanguageCorrectTextOfItem("unEd.BOBO.sellaTiaBOBOSheet.header_height")
+                    mobjMatrix(0, 4) = unEdService.GetLanguageCorrectTextOfItem("unEd.BOBO.sellaTiaBOBOSheet.header_region")
 
                     For i = 0 To ListOfEvents.Count - 1
                         If i + c_iConstantColumns + 1 > dataGrid.ActiveWorksheet.Cells.ColumnCount Then Exit For
@@ -388,7 +388,7 @@ Friend Class sellaTiaBOBOSheet
 
                 With dataGrid
 
-                    .ActiveWorksheet.Name = sellaTiaService.GetLanguageCorrectTextOfItem("sellaTia.BOBO.sellaTiaBOBOSheet.num_overload_v")
+                    .ActiveWorksheet.Name = unEdService.GetLanguageCorrectTextOfItem("unEd.BOBO.sellaTiaBOBOSheet.num_overload_v")
 
                     Const c_iConstantColumns As Integer = 5 '5 base columns without events
                     Dim col_count As Integer = c_iConstantColumns + ListOfEvents.Count
@@ -400,11 +400,11 @@ Friend Class sellaTiaBOBOSheet
                     Dim rnRange As SpreadsheetGear.IRange = .ActiveWorksheet.Cells(0, 0, row_count - 1, col_count - 1)
                     Dim mobjMatrix(row_count - 1, col_count - 1) As Object
 
-                    mobjMatrix(0, 0) = sellaTiaService.GetLanguageCorrectTextOfItem("sellaTia.BOBO.sellaTiaBOBOSheet.header_id")
-                    mobjMatrix(0, 1) = sellaTiaService.GetLanguageCorrectTextOfItem("sellaTia.BOBO.sellaTiaBOBOSheet.header_name")
-                    mobjMatrix(0, 2) = sellaTiaService.GetLanguageCorrectTextOfItem("sellaTia.BOBO.sellaTiaBOBOSheet.header_length")
-                    mobjMatrix(0, 3) = sellaTiaService.GetLanguageCorrectTextOfItem("sellaTia.BOBO.sellaTiaBOBOSheet.header_height")
-                    mobjMatrix(0, 4) = sellaTiaService.GetLanguageCorrectTextOfItem("sellaTia.BOBO.sellaTiaBOBOSheet.header_region")
+                    mobjMatrix(0, 0) = unEdService.GetLanguageCorrectTextOfItem("unEd.BOBO.sellaTiaBOBOSheet.header_id")
+                    mobjMatrix(0, 1) = unEdService.GetLanguageCorrectTextOfItem("unEd.BOBO.sellaTiaBOBOSheet.header_name")
+                    mobjMatrix(0, 2) = unEdService.GetLanguageCorrectTextOfItem("unEd.BOBO.sellaTiaBOBOSheet.header_length")
+                    mobjMatrix(0, 3) = unEdService.GetLanguageCorrectTextOfItem("unEd.BOBO.sellaTiaBOBOSheet.header_height")
+                    mobjMatrix(0, 4) = unEdService.GetLanguageCorrectTextOfItem("unEd.BOBO.sellaTiaBOBOSheet.header_region")
 
                     For i = 0 To ListOfEvents.Count - 1
                         If i + c_iConstantColumns + 1 > dataGrid.ActiveWorksheet.Cells.ColumnCount Then Exit For
@@ -590,7 +590,7 @@ Friend Class sellaTiaBOBOSheet
                                                ByVal EndOfAllEvents As DateTime, _
                                                ByVal NumOfRanges As Integer)
         Try
-            If AddToGridNewWorkSheet(sellaTiaService.GetLanguageCorrectTextOfItem("sellaTia.BOBO.sellaTiaBOBOSheet.determine_no_intervals")) Then
+            If AddToGridNewWorkSheet(unEdService.GetLanguageCorrectTextOfItem("unEd.BOBO.sellaTiaBOBOSheet.determine_no_intervals")) Then
                 With dataGrid
                     Const col_count As Integer = 3
                     Const row_count As Integer = 5
@@ -598,19 +598,19 @@ Friend Class sellaTiaBOBOSheet
                     Dim rnRange As SpreadsheetGear.IRange = .ActiveWorksheet.Cells(0, 0, row_count - 1, col_count - 1)
                     Dim mobjMatrix(row_count - 1, col_count - 1) As Object
 
-                    mobjMatrix(0, 0) = sellaTiaService.GetLanguageCorrectTextOfItem("sellaTia.BOBO.sellaTiaBOBOSheet.header_determine_no_intervals")
+                    mobjMatrix(0, 0) = unEdService.GetLanguageCorrectTextOfItem("unEd.BOBO.sellaTiaBOBOSheet.header_determine_no_intervals")
 
-                    mobjMatrix(2, 0) = sellaTiaService.GetLanguageCorrectTextOfItem("sellaTia.BOBO.sellaTiaBOBOSheet.header_events_start")
+                    mobjMatrix(2, 0) = unEdService.GetLanguageCorrectTextOfItem("unEd.BOBO.sellaTiaBOBOSheet.header_events_start")
                     mobjMatrix(2, 1) = StartOfAllEvents.ToString
                     ' The years are shown beside the dates so the interval count can be checked as
                     ' end year - start year + 1.
                     mobjMatrix(2, 2) = StartOfAllEvents.Year
 
-                    mobjMatrix(3, 0) = sellaTiaService.GetLanguageCorrectTextOfItem("sellaTia.BOBO.sellaTiaBOBOSheet.header_events_end")
+                    mobjMatrix(3, 0) = unEdService.GetLanguageCorrectTextOfItem("unEd.BOBO.sellaTiaBOBOSheet.header_events_end")
                     mobjMatrix(3, 1) = EndOfAllEvents.ToString
                     mobjMatrix(3, 2) = EndOfAllEvents.Year
 
-                    mobjMatrix(4, 0) = sellaTiaService.GetLanguageCorrectTextOfItem("sellaTia.BOBO.sellaTiaBOBOSheet.header_no_intervals")
+                    mobjMatrix(4, 0) = unEdService.GetLanguageCorrectTextOfItem("unEd.BOBO.sellaTiaBOBOSheet.header_no_intervals")
                     mobjMatrix(4, 2) = NumOfRanges
 
                     rnRange.Value = mobjMatrix
@@ -807,7 +807,7 @@ Friend Class sellaTiaBOBOSheet
 
     Private Sub WriteRegionMPSFrequencyClassToNewSheet(ByVal RegionEventsMPS As structMPSRegion)
         Try
-            If AddToGridNewWorkSheet(sellaTiaService.GetLanguageCorrectTextOfItem("sellaTia.BOBO.sellaTiaBOBOSheet.frequency_class_for") & " " & RegionEventsMPS.Name) Then
+            If AddToGridNewWorkSheet(unEdService.GetLanguageCorrectTextOfItem("unEd.BOBO.sellaTiaBOBOSheet.frequency_class_for") & " " & RegionEventsMPS.Name) Then
                 With dataGrid
 
                     Const col_count As Integer = 10
@@ -818,23 +818,23 @@ Friend Class sellaTiaBOBOSheet
                     Dim rnRange As SpreadsheetGear.IRange = .ActiveWorksheet.Cells(0, 0, row_count - 1, col_count - 1)
                     Dim mobjMatrix(row_count - 1, col_count - 1) As Object
 
-                    mobjMatrix(0, 0) = sellaTiaService.GetLanguageCorrectTextOfItem("sellaTia.BOBO.sellaTiaBOBOSheet.header_def_intervals")
+                    mobjMatrix(0, 0) = unEdService.GetLanguageCorrectTextOfItem("unEd.BOBO.sellaTiaBOBOSheet.header_def_intervals")
 
-                    mobjMatrix(2, 0) = sellaTiaService.GetLanguageCorrectTextOfItem("sellaTia.BOBO.sellaTiaBOBOSheet.header_q")
-                    mobjMatrix(2, 3) = sellaTiaService.GetLanguageCorrectTextOfItem("sellaTia.BOBO.sellaTiaBOBOSheet.header_h")
-                    mobjMatrix(2, 6) = sellaTiaService.GetLanguageCorrectTextOfItem("sellaTia.BOBO.sellaTiaBOBOSheet.header_v")
+                    mobjMatrix(2, 0) = unEdService.GetLanguageCorrectTextOfItem("unEd.BOBO.sellaTiaBOBOSheet.header_q")
+                    mobjMatrix(2, 3) = unEdService.GetLanguageCorrectTextOfItem("unEd.BOBO.sellaTiaBOBOSheet.header_h")
+                    mobjMatrix(2, 6) = unEdService.GetLanguageCorrectTextOfItem("unEd.BOBO.sellaTiaBOBOSheet.header_v")
 
-                    mobjMatrix(3, 0) = sellaTiaService.GetLanguageCorrectTextOfItem("sellaTia.BOBO.sellaTiaBOBOSheet.header_min")
-                    mobjMatrix(3, 1) = sellaTiaService.GetLanguageCorrectTextOfItem("sellaTia.BOBO.sellaTiaBOBOSheet.header_max")
-                    mobjMatrix(3, 2) = sellaTiaService.GetLanguageCorrectTextOfItem("sellaTia.BOBO.sellaTiaBOBOSheet.header_range")
+                    mobjMatrix(3, 0) = unEdService.GetLanguageCorrectTextOfItem("unEd.BOBO.sellaTiaBOBOSheet.header_min")
+                    mobjMatrix(3, 1) = unEdService.GetLanguageCorrectTextOfItem("unEd.BOBO.sellaTiaBOBOSheet.header_max")
+                    mobjMatrix(3, 2) = unEdService.GetLanguageCorrectTextOfItem("unEd.BOBO.sellaTiaBOBOSheet.header_range")
 
-                    mobjMatrix(3, 3) = sellaTiaService.GetLanguageCorrectTextOfItem("sellaTia.BOBO.sellaTiaBOBOSheet.header_min")
-                    mobjMatrix(3, 4) = sellaTiaService.GetLanguageCorrectTextOfItem("sellaTia.BOBO.sellaTiaBOBOSheet.header_max")
-                    mobjMatrix(3, 5) = sellaTiaService.GetLanguageCorrectTextOfItem("sellaTia.BOBO.sellaTiaBOBOSheet.header_range")
+                    mobjMatrix(3, 3) = unEdService.GetLanguageCorrectTextOfItem("unEd.BOBO.sellaTiaBOBOSheet.header_min")
+                    mobjMatrix(3, 4) = unEdService.GetLanguageCorrectTextOfItem("unEd.BOBO.sellaTiaBOBOSheet.header_max")
+                    mobjMatrix(3, 5) = unEdService.GetLanguageCorrectTextOfItem("unEd.BOBO.sellaTiaBOBOSheet.header_range")
 
-                    mobjMatrix(3, 6) = sellaTiaService.GetLanguageCorrectTextOfItem("sellaTia.BOBO.sellaTiaBOBOSheet.header_min")
-                    mobjMatrix(3, 7) = sellaTiaService.GetLanguageCorrectTextOfItem("sellaTia.BOBO.sellaTiaBOBOSheet.header_max")
-                    mobjMatrix(3, 8) = sellaTiaService.GetLanguageCorrectTextOfItem("sellaTia.BOBO.sellaTiaBOBOSheet.header_range")
+                    mobjMatrix(3, 6) = unEdService.GetLanguageCorrectTextOfItem("unEd.BOBO.sellaTiaBOBOSheet.header_min")
+                    mobjMatrix(3, 7) = unEdService.GetLanguageCorrectTextOfItem("unEd.BOBO.sellaTiaBOBOSheet.header_max")
+                    mobjMatrix(3, 8) = unEdService.GetLanguageCorrectTextOfItem("unEd.BOBO.sellaTiaBOBOSheet.header_range")
 
                     With RegionEventsMPS.FrequencyClassForQ.DefinitionOfFrequencyClass
                         mobjMatrix(4, 0) = .min_of_all_values
@@ -852,25 +852,25 @@ Friend Class sellaTiaBOBOSheet
                         mobjMatrix(4, 8) = Math.Round(.extent_of_interval, 2)
                     End With
 
-                    mobjMatrix(6, 0) = sellaTiaService.GetLanguageCorrectTextOfItem("sellaTia.BOBO.sellaTiaBOBOSheet.header_def_ranges")
+                    mobjMatrix(6, 0) = unEdService.GetLanguageCorrectTextOfItem("unEd.BOBO.sellaTiaBOBOSheet.header_def_ranges")
 
-                    mobjMatrix(8, 0) = sellaTiaService.GetLanguageCorrectTextOfItem("sellaTia.BOBO.sellaTiaBOBOSheet.header_classes")
-                    mobjMatrix(8, 1) = sellaTiaService.GetLanguageCorrectTextOfItem("sellaTia.BOBO.sellaTiaBOBOSheet.header_q")
-                    mobjMatrix(8, 4) = sellaTiaService.GetLanguageCorrectTextOfItem("sellaTia.BOBO.sellaTiaBOBOSheet.header_h")
-                    mobjMatrix(8, 7) = sellaTiaService.GetLanguageCorrectTextOfItem("sellaTia.BOBO.sellaTiaBOBOSheet.header_v")
-                    mobjMatrix(9, 0) = sellaTiaService.GetLanguageCorrectTextOfItem("sellaTia.BOBO.sellaTiaBOBOSheet.header_of_frequency")
+                    mobjMatrix(8, 0) = unEdService.GetLanguageCorrectTextOfItem("unEd.BOBO.sellaTiaBOBOSheet.header_classes")
+                    mobjMatrix(8, 1) = unEdService.GetLanguageCorrectTextOfItem("unEd.BOBO.sellaTiaBOBOSheet.header_q")
+                    mobjMatrix(8, 4) = unEdService.GetLanguageCorrectTextOfItem("unEd.BOBO.sellaTiaBOBOSheet.header_h")
+                    mobjMatrix(8, 7) = unEdService.GetLanguageCorrectTextOfItem("unEd.BOBO.sellaTiaBOBOSheet.header_v")
+                    mobjMatrix(9, 0) = unEdService.GetLanguageCorrectTextOfItem("unEd.BOBO.sellaTiaBOBOSheet.header_of_frequency")
 
-                    mobjMatrix(9, 1) = sellaTiaService.GetLanguageCorrectTextOfItem("sellaTia.BOBO.sellaTiaBOBOSheet.header_min")
-                    mobjMatrix(9, 2) = sellaTiaService.GetLanguageCorrectTextOfItem("sellaTia.BOBO.sellaTiaBOBOSheet.header_max")
-                    mobjMatrix(9, 3) = sellaTiaService.GetLanguageCorrectTextOfItem("sellaTia.BOBO.sellaTiaBOBOSheet.header_mean")
+                    mobjMatrix(9, 1) = unEdService.GetLanguageCorrectTextOfItem("unEd.BOBO.sellaTiaBOBOSheet.header_min")
+                    mobjMatrix(9, 2) = unEdService.GetLanguageCorrectTextOfItem("unEd.BOBO.sellaTiaBOBOSheet.header_max")
+                    mobjMatrix(9, 3) = unEdService.GetLanguageCorrectTextOfItem("unEd.BOBO.sellaTiaBOBOSheet.header_mean")
 
-                    mobjMatrix(9, 4) = sellaTiaService.GetLanguageCorrectTextOfItem("sellaTia.BOBO.sellaTiaBOBOSheet.header_min")
-                    mobjMatrix(9, 5) = sellaTiaService.GetLanguageCorrectTextOfItem("sellaTia.BOBO.sellaTiaBOBOSheet.header_max")
-                    mobjMatrix(9, 6) = sellaTiaService.GetLanguageCorrectTextOfItem("sellaTia.BOBO.sellaTiaBOBOSheet.header_mean")
+                    mobjMatrix(9, 4) = unEdService.GetLanguageCorrectTextOfItem("unEd.BOBO.sellaTiaBOBOSheet.header_min")
+                    mobjMatrix(9, 5) = unEdService.GetLanguageCorrectTextOfItem("unEd.BOBO.sellaTiaBOBOSheet.header_max")
+                    mobjMatrix(9, 6) = unEdService.GetLanguageCorrectTextOfItem("unEd.BOBO.sellaTiaBOBOSheet.header_mean")
 
-                    mobjMatrix(9, 7) = sellaTiaService.GetLanguageCorrectTextOfItem("sellaTia.BOBO.sellaTiaBOBOSheet.header_min")
-                    mobjMatrix(9, 8) = sellaTiaService.GetLanguageCorrectTextOfItem("sellaTia.BOBO.sellaTiaBOBOSheet.header_max")
-                    mobjMatrix(9, 9) = sellaTiaService.GetLanguageCorrectTextOfItem("sellaTia.BOBO.sellaTiaBOBOSheet.header_mean")
+                    mobjMatrix(9, 7) = unEdService.GetLanguageCorrectTextOfItem("unEd.BOBO.sellaTiaBOBOSheet.header_min")
+                    mobjMatrix(9, 8) = unEdService.GetLanguageCorrectTextOfItem("unEd.BOBO.sellaTiaBOBOSheet.header_max")
+                    mobjMatrix(9, 9) = unEdService.GetLanguageCorrectTextOfItem("unEd.BOBO.sellaTiaBOBOSheet.header_mean")
 
                     'ListOfFrequencyClassRange is same in each structure
                     For i = 0 To RegionEventsMPS.FrequencyClassForQ.ListOfFrequencyClassRange.Count - 1
@@ -905,7 +905,7 @@ Friend Class sellaTiaBOBOSheet
 
     Private Sub WriteRegionMPSDataToNewSheet(ByVal RegionEventsMPS As structMPSRegion)
         Try
-            If AddToGridNewWorkSheet(sellaTiaService.GetLanguageCorrectTextOfItem("sellaTia.BOBO.sellaTiaBOBOSheet.mps_for") & " " & RegionEventsMPS.Name) Then
+            If AddToGridNewWorkSheet(unEdService.GetLanguageCorrectTextOfItem("unEd.BOBO.sellaTiaBOBOSheet.mps_for") & " " & RegionEventsMPS.Name) Then
                 With dataGrid
 
                     Const col_count As Integer = 8
@@ -915,19 +915,19 @@ Friend Class sellaTiaBOBOSheet
                     Dim rnRange As SpreadsheetGear.IRange = .ActiveWorksheet.Cells(0, 0, row_count - 1, col_count - 1)
                     Dim mobjMatrix(row_count - 1, col_count - 1) As Object
 
-                    mobjMatrix(0, 0) = sellaTiaService.GetLanguageCorrectTextOfItem("sellaTia.BOBO.sellaTiaBOBOSheet.header_event")
-                    mobjMatrix(1, 0) = sellaTiaService.GetLanguageCorrectTextOfItem("sellaTia.BOBO.sellaTiaBOBOSheet.header_start")
-                    mobjMatrix(1, 1) = sellaTiaService.GetLanguageCorrectTextOfItem("sellaTia.BOBO.sellaTiaBOBOSheet.header_end")
+                    mobjMatrix(0, 0) = unEdService.GetLanguageCorrectTextOfItem("unEd.BOBO.sellaTiaBOBOSheet.header_event")
+                    mobjMatrix(1, 0) = unEdService.GetLanguageCorrectTextOfItem("unEd.BOBO.sellaTiaBOBOSheet.header_start")
+                    mobjMatrix(1, 1) = unEdService.GetLanguageCorrectTextOfItem("unEd.BOBO.sellaTiaBOBOSheet.header_end")
 
-                    mobjMatrix(0, 2) = sellaTiaService.GetLanguageCorrectTextOfItem("sellaTia.BOBO.sellaTiaBOBOSheet.header_overloading_by_mps")
-                    mobjMatrix(1, 2) = sellaTiaService.GetLanguageCorrectTextOfItem("sellaTia.BOBO.sellaTiaBOBOSheet.header_q")
-                    mobjMatrix(1, 3) = sellaTiaService.GetLanguageCorrectTextOfItem("sellaTia.BOBO.sellaTiaBOBOSheet.header_h")
-                    mobjMatrix(1, 4) = sellaTiaService.GetLanguageCorrectTextOfItem("sellaTia.BOBO.sellaTiaBOBOSheet.header_v")
+                    mobjMatrix(0, 2) = unEdService.GetLanguageCorrectTextOfItem("unEd.BOBO.sellaTiaBOBOSheet.header_overloading_by_mps")
+                    mobjMatrix(1, 2) = unEdService.GetLanguageCorrectTextOfItem("unEd.BOBO.sellaTiaBOBOSheet.header_q")
+                    mobjMatrix(1, 3) = unEdService.GetLanguageCorrectTextOfItem("unEd.BOBO.sellaTiaBOBOSheet.header_h")
+                    mobjMatrix(1, 4) = unEdService.GetLanguageCorrectTextOfItem("unEd.BOBO.sellaTiaBOBOSheet.header_v")
 
-                    mobjMatrix(0, 5) = sellaTiaService.GetLanguageCorrectTextOfItem("sellaTia.BOBO.sellaTiaBOBOSheet.header_frequency_class")
-                    mobjMatrix(1, 5) = sellaTiaService.GetLanguageCorrectTextOfItem("sellaTia.BOBO.sellaTiaBOBOSheet.header_q")
-                    mobjMatrix(1, 6) = sellaTiaService.GetLanguageCorrectTextOfItem("sellaTia.BOBO.sellaTiaBOBOSheet.header_h")
-                    mobjMatrix(1, 7) = sellaTiaService.GetLanguageCorrectTextOfItem("sellaTia.BOBO.sellaTiaBOBOSheet.header_v")
+                    mobjMatrix(0, 5) = unEdService.GetLanguageCorrectTextOfItem("unEd.BOBO.sellaTiaBOBOSheet.header_frequency_class")
+                    mobjMatrix(1, 5) = unEdService.GetLanguageCorrectTextOfItem("unEd.BOBO.sellaTiaBOBOSheet.header_q")
+                    mobjMatrix(1, 6) = unEdService.GetLanguageCorrectTextOfItem("unEd.BOBO.sellaTiaBOBOSheet.header_h")
+                    mobjMatrix(1, 7) = unEdService.GetLanguageCorrectTextOfItem("unEd.BOBO.sellaTiaBOBOSheet.header_v")
 
                     For i = 0 To RegionEventsMPS.ListOfEventMPS.Count - 1
 
@@ -958,7 +958,7 @@ Friend Class sellaTiaBOBOSheet
 
     Private Sub WriteRegionMPSSelectedRepresentants(ByVal RegionEventsMPS As structMPSRegion)
         Try
-            If AddToGridNewWorkSheet(sellaTiaService.GetLanguageCorrectTextOfItem("sellaTia.BOBO.sellaTiaBOBOSheet.class_repre_for") & " " & RegionEventsMPS.Name) Then
+            If AddToGridNewWorkSheet(unEdService.GetLanguageCorrectTextOfItem("unEd.BOBO.sellaTiaBOBOSheet.class_repre_for") & " " & RegionEventsMPS.Name) Then
                 With dataGrid
 
                     Const col_count As Integer = 10
@@ -968,25 +968,25 @@ Friend Class sellaTiaBOBOSheet
                     Dim rnRange As SpreadsheetGear.IRange = .ActiveWorksheet.Cells(0, 0, row_count - 1, col_count - 1)
                     Dim mobjMatrix(row_count - 1, col_count - 1) As Object
 
-                    mobjMatrix(0, 0) = sellaTiaService.GetLanguageCorrectTextOfItem("sellaTia.BOBO.sellaTiaBOBOSheet.header_representatives")
+                    mobjMatrix(0, 0) = unEdService.GetLanguageCorrectTextOfItem("unEd.BOBO.sellaTiaBOBOSheet.header_representatives")
 
-                    mobjMatrix(2, 0) = sellaTiaService.GetLanguageCorrectTextOfItem("sellaTia.BOBO.sellaTiaBOBOSheet.header_classes")
-                    mobjMatrix(3, 0) = sellaTiaService.GetLanguageCorrectTextOfItem("sellaTia.BOBO.sellaTiaBOBOSheet.header_of_frequency")
+                    mobjMatrix(2, 0) = unEdService.GetLanguageCorrectTextOfItem("unEd.BOBO.sellaTiaBOBOSheet.header_classes")
+                    mobjMatrix(3, 0) = unEdService.GetLanguageCorrectTextOfItem("unEd.BOBO.sellaTiaBOBOSheet.header_of_frequency")
 
-                    mobjMatrix(2, 1) = sellaTiaService.GetLanguageCorrectTextOfItem("sellaTia.BOBO.sellaTiaBOBOSheet.header_by_q")
-                    mobjMatrix(3, 1) = sellaTiaService.GetLanguageCorrectTextOfItem("sellaTia.BOBO.sellaTiaBOBOSheet.header_start")
-                    mobjMatrix(3, 2) = sellaTiaService.GetLanguageCorrectTextOfItem("sellaTia.BOBO.sellaTiaBOBOSheet.header_end")
-                    mobjMatrix(3, 3) = sellaTiaService.GetLanguageCorrectTextOfItem("sellaTia.BOBO.sellaTiaBOBOSheet.header_mps")
+                    mobjMatrix(2, 1) = unEdService.GetLanguageCorrectTextOfItem("unEd.BOBO.sellaTiaBOBOSheet.header_by_q")
+                    mobjMatrix(3, 1) = unEdService.GetLanguageCorrectTextOfItem("unEd.BOBO.sellaTiaBOBOSheet.header_start")
+                    mobjMatrix(3, 2) = unEdService.GetLanguageCorrectTextOfItem("unEd.BOBO.sellaTiaBOBOSheet.header_end")
+                    mobjMatrix(3, 3) = unEdService.GetLanguageCorrectTextOfItem("unEd.BOBO.sellaTiaBOBOSheet.header_mps")
 
-                    mobjMatrix(2, 4) = sellaTiaService.GetLanguageCorrectTextOfItem("sellaTia.BOBO.sellaTiaBOBOSheet.header_by_h")
-                    mobjMatrix(3, 4) = sellaTiaService.GetLanguageCorrectTextOfItem("sellaTia.BOBO.sellaTiaBOBOSheet.header_start")
-                    mobjMatrix(3, 5) = sellaTiaService.GetLanguageCorrectTextOfItem("sellaTia.BOBO.sellaTiaBOBOSheet.header_end")
-                    mobjMatrix(3, 6) = sellaTiaService.GetLanguageCorrectTextOfItem("sellaTia.BOBO.sellaTiaBOBOSheet.header_mps")
+                    mobjMatrix(2, 4) = unEdService.GetLanguageCorrectTextOfItem("unEd.BOBO.sellaTiaBOBOSheet.header_by_h")
+                    mobjMatrix(3, 4) = unEdService.GetLanguageCorrectTextOfItem("unEd.BOBO.sellaTiaBOBOSheet.header_start")
+                    mobjMatrix(3, 5) = unEdService.GetLanguageCorrectTextOfItem("unEd.BOBO.sellaTiaBOBOSheet.header_end")
+                    mobjMatrix(3, 6) = unEdService.GetLanguageCorrectTextOfItem("unEd.BOBO.sellaTiaBOBOSheet.header_mps")
 
-                    mobjMatrix(2, 7) = sellaTiaService.GetLanguageCorrectTextOfItem("sellaTia.BOBO.sellaTiaBOBOSheet.header_by_v")
-                    mobjMatrix(3, 7) = sellaTiaService.GetLanguageCorrectTextOfItem("sellaTia.BOBO.sellaTiaBOBOSheet.header_start")
-                    mobjMatrix(3, 8) = sellaTiaService.GetLanguageCorrectTextOfItem("sellaTia.BOBO.sellaTiaBOBOSheet.header_end")
-                    mobjMatrix(3, 9) = sellaTiaService.GetLanguageCorrectTextOfItem("sellaTia.BOBO.sellaTiaBOBOSheet.header_mps")
+                    mobjMatrix(2, 7) = unEdService.GetLanguageCorrectTextOfItem("unEd.BOBO.sellaTiaBOBOSheet.header_by_v")
+                    mobjMatrix(3, 7) = unEdService.GetLanguageCorrectTextOfItem("unEd.BOBO.sellaTiaBOBOSheet.header_start")
+                    mobjMatrix(3, 8) = unEdService.GetLanguageCorrectTextOfItem("unEd.BOBO.sellaTiaBOBOSheet.header_end")
+                    mobjMatrix(3, 9) = unEdService.GetLanguageCorrectTextOfItem("unEd.BOBO.sellaTiaBOBOSheet.header_mps")
 
                     'ListOfFrequencyClassRange is same in each structure
 
@@ -1094,9 +1094,9 @@ Friend Class sellaTiaBOBOSheet
                 ' FillGridByListOfMPSAndListOfEvents.
                 .GetLock()
                 ' Set the worksheet name of the results.
-                .ActiveWorksheet.Name = String.Format(sellaTiaService.GetLanguageCorrectTextOfItem("sellaTia.BOBO.sellaTiaBOBOSheet.epanet_node"), uzel.sellaTiaID, .ActiveWorksheet.Workbook.Sheets.Count)
+                .ActiveWorksheet.Name = String.Format(unEdService.GetLanguageCorrectTextOfItem("unEd.BOBO.sellaTiaBOBOSheet.epanet_node"), uzel.sellaTiaID, .ActiveWorksheet.Workbook.Sheets.Count)
 
-                Me.Text = sellaTiaService.GetLanguageCorrectTextOfItem("sellaTia.BOBO.sellaTiaBOBOSheet.remaining_capacity_analysis")
+                Me.Text = unEdService.GetLanguageCorrectTextOfItem("unEd.BOBO.sellaTiaBOBOSheet.remaining_capacity_analysis")
 
                 Const col_count_settings As Integer = 4
                 ' Rows 0 to 6 hold the summary and two header rows; nodes start at row 7.
@@ -1104,18 +1104,18 @@ Friend Class sellaTiaBOBOSheet
                 Dim rnRange As SpreadsheetGear.IRange = .ActiveWorksheet.Cells(0, 0, row_count_settings - 1, col_count_settings - 1)
                 Dim mobjMatrix(row_count_settings - 1, col_count_settings - 1) As Object
 
-                mobjMatrix(0, 0) = sellaTiaService.GetLanguageCorrectTextOfItem("sellaTia.BOBO.sellaTiaBOBOSheet.header_analysed_node")
+                mobjMatrix(0, 0) = unEdService.GetLanguageCorrectTextOfItem("unEd.BOBO.sellaTiaBOBOSheet.header_analysed_node")
                 mobjMatrix(0, 1) = uzel.sellaTiaID
 
-                mobjMatrix(1, 0) = sellaTiaService.GetLanguageCorrectTextOfItem("sellaTia.BOBO.sellaTiaBOBOSheet.header_entered_value")
+                mobjMatrix(1, 0) = unEdService.GetLanguageCorrectTextOfItem("unEd.BOBO.sellaTiaBOBOSheet.header_entered_value")
                 mobjMatrix(1, 1) = dDemandValue.ToString
 
-                mobjMatrix(2, 0) = sellaTiaService.GetLanguageCorrectTextOfItem("sellaTia.BOBO.sellaTiaBOBOSheet.header_value_including_multiplier")
+                mobjMatrix(2, 0) = unEdService.GetLanguageCorrectTextOfItem("unEd.BOBO.sellaTiaBOBOSheet.header_value_including_multiplier")
                 ' Example: an entered 2.5 with N = 1.2 gives 3 after rounding to 3 decimals.
                 mobjMatrix(2, 1) = Math.Round(dDemandValue * DemandMultiplier, 3)
                 mobjMatrix(2, 2) = String.Format("N = {0}", DemandMultiplier)
 
-                mobjMatrix(3, 0) = sellaTiaService.GetLanguageCorrectTextOfItem("sellaTia.BOBO.sellaTiaBOBOSheet.header_calculated_remaining_capacity")
+                mobjMatrix(3, 0) = unEdService.GetLanguageCorrectTextOfItem("unEd.BOBO.sellaTiaBOBOSheet.header_calculated_remaining_capacity")
                 ' Integer.MaxValue marks a missing value in the passed lists and is shown as "-".
                 ' The overall result shows "-" only when no entry is below the marker. Min throws
                 ' on an empty list, which ends in the Catch with False.
@@ -1125,15 +1125,15 @@ Friend Class sellaTiaBOBOSheet
                     mobjMatrix(3, 1) = Math.Round(ListOfCorrespondingDemands.Min, 3)
                 End If
 
-                mobjMatrix(5, 0) = sellaTiaService.GetLanguageCorrectTextOfItem("sellaTia.BOBO.sellaTiaBOBOSheet.header_nodes_in_range")
-                mobjMatrix(5, 1) = sellaTiaService.GetLanguageCorrectTextOfItem("sellaTia.BOBO.sellaTiaBOBOSheet.header_compared")
-                mobjMatrix(5, 2) = sellaTiaService.GetLanguageCorrectTextOfItem("sellaTia.BOBO.sellaTiaBOBOSheet.header_min_pressure_head")
-                mobjMatrix(5, 3) = sellaTiaService.GetLanguageCorrectTextOfItem("sellaTia.BOBO.sellaTiaBOBOSheet.header_corresponding_demand")
+                mobjMatrix(5, 0) = unEdService.GetLanguageCorrectTextOfItem("unEd.BOBO.sellaTiaBOBOSheet.header_nodes_in_range")
+                mobjMatrix(5, 1) = unEdService.GetLanguageCorrectTextOfItem("unEd.BOBO.sellaTiaBOBOSheet.header_compared")
+                mobjMatrix(5, 2) = unEdService.GetLanguageCorrectTextOfItem("unEd.BOBO.sellaTiaBOBOSheet.header_min_pressure_head")
+                mobjMatrix(5, 3) = unEdService.GetLanguageCorrectTextOfItem("unEd.BOBO.sellaTiaBOBOSheet.header_corresponding_demand")
 
                 mobjMatrix(6, 0) = "300 [m]"
-                mobjMatrix(6, 1) = sellaTiaService.GetLanguageCorrectTextOfItem("sellaTia.BOBO.sellaTiaBOBOSheet.header_pressure_head")
-                mobjMatrix(6, 2) = sellaTiaService.GetLanguageCorrectTextOfItem("sellaTia.BOBO.sellaTiaBOBOSheet.header_by_calculation")
-                mobjMatrix(6, 3) = sellaTiaService.GetLanguageCorrectTextOfItem("sellaTia.BOBO.sellaTiaBOBOSheet.header_fall_under_compared_pressure_head")
+                mobjMatrix(6, 1) = unEdService.GetLanguageCorrectTextOfItem("unEd.BOBO.sellaTiaBOBOSheet.header_pressure_head")
+                mobjMatrix(6, 2) = unEdService.GetLanguageCorrectTextOfItem("unEd.BOBO.sellaTiaBOBOSheet.header_by_calculation")
+                mobjMatrix(6, 3) = unEdService.GetLanguageCorrectTextOfItem("unEd.BOBO.sellaTiaBOBOSheet.header_fall_under_compared_pressure_head")
 
                 ' ComparedPressureValueList, PressureValueList and ListOfCorrespondingDemands are
                 ' read with the same index as ListOfSelectedNodes, so each must be at least as

@@ -28,8 +28,8 @@ Module sellaTiaBOBOTimeSeries
 
                 ' The root element name is compared case-sensitively.
                 If (Not String.Equals(xmlRoot.Name, "sellaTia.Bobo.TSCompare")) Then
-                    MessageBox.Show(String.Format(sellaTiaService.GetLanguageCorrectTextOfItem("sellaTia.BOBO.message_file_no_ts_compare_definition"), strFileName, vbNewLine),
-                                    sellaTiaService.GetLanguageCorrectTextOfItem("sellaTia.BOBO.message_error"), MessageBoxButtons.OK, MessageBoxIcon.Error)
+                    MessageBox.Show(String.Format(unEdService.GetLanguageCorrectTextOfItem("unEd.BOBO.message_file_no_ts_compare_definition"), strFileName, vbNewLine),
+                                    unEdService.GetLanguageCorrectTextOfItem("unEd.BOBO.message_error"), MessageBoxButtons.OK, MessageBoxIcon.Error)
                     Exit Sub
                 End If
 
@@ -312,8 +312,8 @@ Module sellaTiaBOBOTimeSeries
                         If kvp.Value.basic_TS_file_name.Length > 0 Then
                             If System.IO.File.Exists(kvp.Value.basic_TS_file_name) Then
 
-                                sellaTiaService.StatusValue(String.Format(sellaTiaService.GetLanguageCorrectTextOfItem("sellaTia.BOBO.status_loading_ts_file"), TSCompareHeader.measured_TS, kvp.Key))
-                                sellaTiaService.ProgressValue(0)
+                                unEdService.StatusValue(String.Format(unEdService.GetLanguageCorrectTextOfItem("unEd.BOBO.status_loading_ts_file"), TSCompareHeader.measured_TS, kvp.Key))
+                                unEdService.ProgressValue(0)
 
                                 Dim lstMeasuredX As List(Of Double) = Nothing
                                 Dim lstMeasuredY As List(Of Double) = Nothing
@@ -515,7 +515,7 @@ Module sellaTiaBOBOTimeSeries
 
                 ' This is the percentage of lines read; row 50 of 100 lines gives 50.
                 G = CInt(100 * iRow / (i + 1))
-                sellaTiaService.ProgressValue(G)
+                unEdService.ProgressValue(G)
 
                 sRowArray = sArray(iRow).Split(sSeperator, StringSplitOptions.RemoveEmptyEntries)
 
@@ -547,7 +547,7 @@ Module sellaTiaBOBOTimeSeries
             For iRow As Integer = 0 To i
 
                 G = CInt(100 * iRow / (i + 1))
-                sellaTiaService.ProgressValue(G)
+                unEdService.ProgressValue(G)
 
                 strTrimLine = arrFileLines(iRow).Trim
                 If strTrimLine.Length > 0 Then
@@ -612,7 +612,7 @@ Module sellaTiaBOBOTimeSeries
             For iRow As Integer = 3 To i
 
                 G = CInt(100 * iRow / (i + 1))
-                sellaTiaService.ProgressValue(G)
+                unEdService.ProgressValue(G)
 
                 sRowArray = sArray(iRow).Split(sSeperator, StringSplitOptions.RemoveEmptyEntries)
 
@@ -651,7 +651,7 @@ Module sellaTiaBOBOTimeSeries
             For iRow As Integer = iStartLine To i
 
                 G = CInt(100 * iRow / (i + 1))
-                sellaTiaService.ProgressValue(G)
+                unEdService.ProgressValue(G)
 
                 sRowArray = sArray(iRow).Split(sSeperator, StringSplitOptions.RemoveEmptyEntries)
 
@@ -686,7 +686,7 @@ Module sellaTiaBOBOTimeSeries
 
                     For iRow As Integer = 2 To I
                         G = CInt(100 * iRow / (I + 1))
-                        sellaTiaService.ProgressValue(G)
+                        unEdService.ProgressValue(G)
 
                         sRowArray = sArray(iRow).Split(sSeperator, StringSplitOptions.RemoveEmptyEntries)
 
@@ -714,7 +714,7 @@ Module sellaTiaBOBOTimeSeries
 
             For iRow As Integer = 1 To i
                 G = CInt(100 * iRow / (i + 1))
-                sellaTiaService.ProgressValue(G)
+                unEdService.ProgressValue(G)
 
                 Dim sa() As String = sArray(iRow).Split(sSeperator, StringSplitOptions.RemoveEmptyEntries)
 
@@ -743,7 +743,7 @@ Module sellaTiaBOBOTimeSeries
             Dim dtTemp As Date
             For iRow As Integer = 1 To i
                 G = CInt(100 * iRow / (i + 1))
-                sellaTiaService.ProgressValue(G)
+                unEdService.ProgressValue(G)
 
                 sRowArray = sArray(iRow).Split(sSeperator, StringSplitOptions.RemoveEmptyEntries)
 
@@ -940,7 +940,7 @@ Module sellaTiaBOBOTimeSeries
             ' Progress is reported only when the whole percentage changes.
             If CInt(100 * iItem / iItemCount) <> i_proz Then
                 i_proz = CInt(100 * iItem / iItemCount)
-                sellaTiaService.ProgressValue(i_proz)
+                unEdService.ProgressValue(i_proz)
             End If
 
             If dictComparedName.ContainsKey(dhiTSObject.Item(iItem).Name) Then

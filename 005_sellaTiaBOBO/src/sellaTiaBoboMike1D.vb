@@ -28,8 +28,8 @@ Module sellaTiaBoboMike1D
 
     ' The converter runs only when no .M1Dres exists yet. An existing one is reused as it is.
     If Not My.Computer.FileSystem.FileExists(strM1DresFilename) Then
-      sellaTiaService.StatusValue(sellaTiaService.GetLanguageCorrectTextOfItem("sellaTia.BOBO.status_converting_file"))
-      sellaTiaService.ProgressValue(0)
+      unEdService.StatusValue(unEdService.GetLanguageCorrectTextOfItem("unEd.BOBO.status_converting_file"))
+      unEdService.ProgressValue(0)
 
       strAppPath = Assembly.GetExecutingAssembly().Location
       fiRes1DFileName = My.Computer.FileSystem.GetFileInfo(strAppPath)
@@ -62,8 +62,8 @@ Module sellaTiaBoboMike1D
     ' counts, times, then node, reach and catchment blocks.
     brs_M1Dres = New BinaryReader(New FileStream(strM1DresFilename, FileMode.Open))
     If Not brs_M1Dres Is Nothing Then
-      sellaTiaService.StatusValue(sellaTiaService.GetLanguageCorrectTextOfItem("sellaTia.BOBO.status_loading_result_file"))
-      sellaTiaService.ProgressValue(0)
+      unEdService.StatusValue(unEdService.GetLanguageCorrectTextOfItem("unEd.BOBO.status_loading_result_file"))
+      unEdService.ProgressValue(0)
 
       brs_M1Dres.ReadInt32() 'start_of_block - 1. radek
       count_nodes = brs_M1Dres.ReadInt32()
@@ -109,14 +109,14 @@ Module sellaTiaBoboMike1D
 
     ' Lowering the count lets For 0 To n-1 read n values. A count of 0 runs no iterations.
     count_of_times -= 1 'posunu index na (číslo posl prvku) - 1
-    sellaTiaService.ProgressValue(0)
+    unEdService.ProgressValue(0)
     For i As Integer = 0 To count_of_times
       ' For example, i = 1 of 3 gives CInt(33.33) = 33. Progress is only sent when the whole
       ' percent changes.
       act_Percent = CInt((100 * i) / (count_of_times + 1))
       If act_Percent <> prev_Percent Then
         prev_Percent = act_Percent
-        sellaTiaService.ProgressValue(prev_Percent)
+        unEdService.ProgressValue(prev_Percent)
       End If
       act_time = brs_M1Dres.ReadDouble()
       TSTimeResult.Add(act_time)
@@ -130,12 +130,12 @@ Module sellaTiaBoboMike1D
     Dim prev_Percent As Integer = 0
     Dim act_Percent As Integer
     Dim act_Node_ID As String = String.Empty
-    sellaTiaService.ProgressValue(0)
+    unEdService.ProgressValue(0)
     For i As Integer = 0 To count_nodes
       act_Percent = CInt((100 * i) / (count_nodes + 1))
       If act_Percent <> prev_Percent Then
         prev_Percent = act_Percent
-        sellaTiaService.ProgressValue(prev_Percent)
+        unEdService.ProgressValue(prev_Percent)
       End If
       act_Node_ID = brs_M1Dres.ReadString()
       Dim key_ts_location As New structTSLocation(enumStructType.Node, act_Node_ID)
@@ -165,12 +165,12 @@ Module sellaTiaBoboMike1D
     Dim act_Percent As Integer
     Dim act_Reach_type As enumReachType = enumReachType.rt_Reach
     Dim act_Reach_ID As String = String.Empty
-    sellaTiaService.ProgressValue(0)
+    unEdService.ProgressValue(0)
     For i As Integer = 0 To count_reaches
       act_Percent = CInt((100 * i) / (count_reaches + 1))
       If act_Percent <> prev_Percent Then
         prev_Percent = act_Percent
-        sellaTiaService.ProgressValue(prev_Percent)
+        unEdService.ProgressValue(prev_Percent)
       End If
       act_Reach_ID = brs_M1Dres.ReadString()
       ' This byte sets the key's structure type and how many series follow: four for a reach, one
@@ -263,12 +263,12 @@ Module sellaTiaBoboMike1D
     Dim prev_Percent As Integer = 0
     Dim act_Percent As Integer
     Dim act_Catchment_ID As String = String.Empty
-    sellaTiaService.ProgressValue(0)
+    unEdService.ProgressValue(0)
     For i As Integer = 0 To count_catchments
       act_Percent = CInt((100 * i) / (count_catchments + 1))
       If act_Percent <> prev_Percent Then
         prev_Percent = act_Percent
-        sellaTiaService.ProgressValue(prev_Percent)
+        unEdService.ProgressValue(prev_Percent)
       End If
       act_Catchment_ID = brs_M1Dres.ReadString()
       Dim key_ts_location As New structTSLocation(enumStructType.Catchment, act_Catchment_ID)
@@ -354,11 +354,11 @@ Module sellaTiaBoboMike1D
     Dim ift As IFeatureTable = Nothing
     Select Case key_ts_location.StructType
       Case enumStructType.Weir
-        ift = sellaTiaService.Table("k_preliv")
+        ift = unEdService.Table("k_preliv")
       Case enumStructType.Pump
-        ift = sellaTiaService.Table("k_cerpadlo")
+        ift = unEdService.Table("k_cerpadlo")
       Case enumStructType.Orifice
-        ift = sellaTiaService.Table("k_otvor")
+        ift = unEdService.Table("k_otvor")
       Case Else
     End Select
     If ift IsNot Nothing Then

@@ -253,7 +253,7 @@ Public Class unEdBOBO
                 If sender.GetType Is GetType(ToolStripMenuItem) Then
                     Select Case CType(sender, ToolStripMenuItem).Name
                         Case "PlugIn_BOBO_Settings"
-                            Dim f_Settings As New unEdBOBOSettings
+                            Dim f_Settings As New sellaTiaBOBOSettings
                             f_Settings.ShowDialog(unEdService.GetMainForm())
                         Case "PlugIn_BOBO_StandardEvaluation"
                             Dim f_standard As New unEdBOBOStandard

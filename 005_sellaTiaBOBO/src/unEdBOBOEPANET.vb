@@ -556,10 +556,10 @@ Friend Module unEdBoboEpanet
                     For i = 0 To NoOfPumpsEnergy - 1
                         ReadEnergyUseSection(pos, byte_arr)
                     Next
-
-                    ' one value (garbage) at the end of section
-                    GetSingleFromByteArray(pos, byte_arr)
                 End If
+
+                ' one value (garbage) at the end of section, also without pumps
+                GetSingleFromByteArray(pos, byte_arr)
 
                 ' =======================================================
                 ' KONTROLA CISLA BAJTU
@@ -592,8 +592,8 @@ Friend Module unEdBoboEpanet
 
                 Dim dateToday As Date = Date.Today
                 ' No date is read from the file. The time axis starts from today's date, with the
-                ' start time of day, step and last period index taken from the prolog.
-                TSTimeResult = unEdBOBOTimeSeries.GetListOfTimeDate(dateToday.ToOADate, TimeStart, TimeStep, iChangeOfResultSetPosition)
+                ' start time of day and step taken from the prolog, one time per period read below.
+                TSTimeResult = sellaTiaBOBOTimeSeries.GetListOfTimeDate(dateToday.ToOADate, TimeStart, TimeStep, iChangeOfResultSetPosition + 1)
 
                 ' 2. part - prepare array of results
                 If TSDataResult Is Nothing Then TSDataResult = New Dictionary(Of structTSLocation, clsResultTSData)

@@ -357,7 +357,7 @@ Friend Class unEdBOBOEpanetAnalysis
 
                     If IsSingleEvent OrElse ValueOfMinimum <> Integer.MaxValue Then
 
-                        Dim frmSheet As unEdBOBOSheet = ShowFreeDockedSheetForm()
+                        Dim frmSheet As sellaTiaBOBOSheet = ShowFreeDockedSheetForm()
 
                         Me.Cursor = Cursors.WaitCursor
 
@@ -385,7 +385,7 @@ Friend Class unEdBOBOEpanetAnalysis
 
                         IsUnderCapacity = True
 
-                        Dim frmSheet As unEdBOBOSheet = ShowFreeDockedSheetForm()
+                        Dim frmSheet As sellaTiaBOBOSheet = ShowFreeDockedSheetForm()
 
                         Me.Cursor = Cursors.WaitCursor
 
@@ -521,6 +521,9 @@ Friend Class unEdBOBOEpanetAnalysis
                     End If
 
                 Next
+                ' A node that never falls to its limit gets the marker too, so the list keeps one
+                ' entry per node.
+                If TimeIndex = -1 Then SimulationPressureValueList.Add(Integer.MaxValue)
 
             Else
                 ' A node with no time series gets the Integer.MaxValue marker in place of a
@@ -688,7 +691,7 @@ Friend Class unEdBOBOEpanetAnalysis
         Dim boolResult As Boolean
 
         Dim pl As TypeLib.IPlugin
-        pl = unEdService.GetPlugIn("unEd.Export.dll")
+        pl = unEdService.GetPlugIn("sellaTia.Export.dll")
 
         If pl IsNot Nothing Then
 

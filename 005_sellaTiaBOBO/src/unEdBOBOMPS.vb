@@ -74,7 +74,7 @@ Public Class unEdBOBOMPS
     End Sub
 
     Private Sub btnShow_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnShow.Click
-        Dim unEdBOBOSheet As unEdBOBOSheet
+        Dim unEdBOBOSheet As sellaTiaBOBOSheet
         Try
             unEdBOBOSheet = ShowFreeDockedSheetForm()
 
@@ -254,7 +254,7 @@ Public Class unEdBOBOMPS
                         CurrentBaseIndex = ListOfEvents.Count
                         ' Missing files are skipped. The returned result is that of the last
                         ' existing file, because earlier outcomes are overwritten.
-                        lCalculationOK = unEdBoboMike1D.OpenMouseMike1DResultFile(Me.lstExtremPRF.Items(i).ToString)
+                        lCalculationOK = sellaTiaBoboMike1D.OpenMouseMike1DResultFile(Me.lstExtremPRF.Items(i).ToString)
 
                         If lCalculationOK Then
                             FillListOfEvents(evaluation_type)

@@ -166,7 +166,7 @@ Module unEdBOBOMain
             If IsNothing(unEdService) Then
                 ' Dynamically load the assembly containing the commands
                 ' I done this to make future code modifications much easier
-                Dim Asm = System.Reflection.Assembly.Load("unEd")
+                Dim Asm = System.Reflection.Assembly.Load("sellaTia")
                 If Not Asm Is Nothing Then
                     For Each Typ In Asm.GetTypes
                         ' are there any classes defined in this assembly 
@@ -553,7 +553,7 @@ Module unEdBOBOMain
         Try
             If Not root Is Nothing AndAlso root.Attributes.Count > 0 Then
                 Dim xmlAttr As Xml.XmlAttribute
-                xmlAttr = root.Attributes.Item(strAttributeName)
+                xmlAttr = root.Attributes.ItemOf(strAttributeName)
                 If Not xmlAttr Is Nothing Then
                     Return xmlAttr.Value
                 End If
@@ -1310,7 +1310,7 @@ Module unEdBOBOMain
         End If
     End Function
 
-    Friend Function ShowFreeDockedSheetForm() As unEdBOBOSheet
+    Friend Function ShowFreeDockedSheetForm() As sellaTiaBOBOSheet
         Return ShowFreeDockedForm("unEdBOBOSheet")
     End Function
 
@@ -1327,10 +1327,10 @@ Module unEdBOBOMain
             mdpMain.SuspendLayout(True)
             Select Case form_type
                 Case "unEdBOBOSheet"
-                    frmTmpForm = New unEdBOBOSheet()
+                    frmTmpForm = New sellaTiaBOBOSheet()
             End Select
             If Not frmTmpForm Is Nothing Then
-                frmTmpForm.MdiParent = mfMain
+                ' No MdiParent: DockPanelSuite 3 takes it off again as it shows the window, which throws under Mono.
                 frmTmpForm.ShowIcon = True
                 frmTmpForm.Show(mdpMain)
                 ' DocumentsCount is read after Show, so the count in the title includes the new

@@ -34,7 +34,7 @@ Public Class unEdBOBOStandard
         ' A missing file is reported as a failed analysis, not as an error.
         If My.Computer.FileSystem.FileExists(Me.txtBaseFlowPRF.Text) Then
           Success = OpenMouseMike1DResultFile(Me.txtBaseFlowPRF.Text)
-          If Success Then Success = SewerResultEvaluation(enumEvaluationType.BaseFlow)
+          If Success Then Success = SewerResultEvaluation(enumEvaluationType.BaseFlow, Me.cbWeirPump.Checked)
         End If
 
         unEdBOBOMain.unEdService.EndProgress()

@@ -52,7 +52,7 @@ Public Class unEdBOBOTSCompare
         If Not (TSCompareDef Is Nothing) Then
             If (TSCompareDef.Count > 0) Then
                 If (TSDataMeasured Is Nothing) Then
-                    Call unEdBOBOTimeSeries.LoadMeasuredData()
+                    Call sellaTiaBOBOTimeSeries.LoadMeasuredData()
                 End If
 
                 If Not (TSDataMeasured Is Nothing) AndAlso TSDataMeasured.Count > 0 Then
@@ -92,7 +92,7 @@ Public Class unEdBOBOTSCompare
 
                     ' Measured data is loaded lazily here if it has not been loaded yet.
                     If (TSDataMeasured Is Nothing) Then
-                        Call unEdBOBOTimeSeries.LoadMeasuredData()
+                        Call sellaTiaBOBOTimeSeries.LoadMeasuredData()
                     End If
 
                     Dim frm1 As New unEdBOBOGraph
@@ -151,11 +151,11 @@ Public Class unEdBOBOTSCompare
             unEdService.StartProgress()
 
             Me.txtCompareXML.Text = lsFile.Item(0)
-            Call unEdBOBOTimeSeries.LoadCompareDefinitionFile(Me.txtCompareXML.Text)
+            Call sellaTiaBOBOTimeSeries.LoadCompareDefinitionFile(Me.txtCompareXML.Text)
 
             Call RefreshListOfItems()
 
-            Call unEdBOBOTimeSeries.LoadMeasuredData()
+            Call sellaTiaBOBOTimeSeries.LoadMeasuredData()
 
             unEdService.EndProgress()
             unEdService.StatusValue(String.Empty)
@@ -166,7 +166,7 @@ Public Class unEdBOBOTSCompare
     Private Sub toolSaveCompareXML_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles toolSaveCompareXML.Click
         Dim sFile As String = unEdBOBOMain.ShowSaveFileDialogue(1, unEdService.GetLanguageCorrectTextOfItem("unEd.BOBO.unEdBOBOTSCompare.toolSaveCompareXML.Text"))
         If (sFile.Length > 0) Then
-            Call unEdBOBOTimeSeries.SaveCompareDefinitionFile(sFile)
+            Call sellaTiaBOBOTimeSeries.SaveCompareDefinitionFile(sFile)
 
             Me.txtCompareXML.Text = sFile
         End If
