@@ -23,6 +23,23 @@ Friend Module sellaTiaObvebexAttributes
     ''' </summary>
     Public Const NULL_VALUE As Integer = Integer.MaxValue
 
+    ''' <summary>
+    ''' The values of HydraulicCalculationAuthor, the index of the settings dialogue's combo:
+    ''' STOKA (Colebrook-White) reads the roughness k, CHEZY (Manning) and BERNOULLI the coefficient n.
+    ''' </summary>
+    Friend Enum CalculationAuthor
+        STOKA = 0
+        CHEZY = 1
+        BERNOULLI = 2
+    End Enum
+
+    ''' <summary>
+    ''' Node types of the auto-CSO tool, in the order of its divider combo.
+    ''' </summary>
+    Friend Enum NodeObvebexType
+        CSO_ZBERATEL = 0
+    End Enum
+
     ' materiály
     Friend Function GetMaterialRoughnessParameters(ByVal c_material As String, ByRef k As Double, ByRef n As Double) As Boolean
         ' Looks up k and n for a material by its name in c_material. Returns False when no row
@@ -2436,3 +2453,13 @@ Friend Module sellaTiaObvebexAttributes
     End Sub
 
 End Module
+
+Namespace generics
+    ''' <summary>
+    ''' Values of c_system_odvodneni, as the importers write them: 1 sanitary, 2 storm, 3 combined.
+    ''' </summary>
+    Friend Enum PipeType
+        ODPADNI = 1
+        DESZOVA = 2
+    End Enum
+End Namespace

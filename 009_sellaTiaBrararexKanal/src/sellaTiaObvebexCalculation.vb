@@ -1455,18 +1455,18 @@ Module sellaTiaObvebexCalculation
         ' Types 0, 1 and 2 choose the calculation author. Any other value keeps the author set by
         ' the previous call.
         If vyp_drsnost_typ = 0 Then 'staré MATH výpočet
-            oProfile.Calculation.Author = CalcAuthor.MATH
+            oProfile.Calculation.Author = CalcAuthor.Colebrook
         ElseIf vyp_drsnost_typ = 1 Then 'tabulková hodnota
             'POZOR tabulková drsnost je definována jako kst=1/ksk
             If drsnost <> Double.NaN AndAlso drsnost > 1D Then drsnost = 1D / drsnost
-            oProfile.Calculation.Author = CalcAuthor.HYDRA
+            oProfile.Calculation.Author = CalcAuthor.Manning
         ElseIf vyp_drsnost_typ = 2 Then 'pouze hc je drsnost
             'POZOR 25-45-65 drsnost je definována jako kst=1/ksk
             If drsnost <> Double.NaN AndAlso drsnost > 1D Then drsnost = 1D / drsnost
-            oProfile.Calculation.Author = CalcAuthor.KARLHYD_1
+            oProfile.Calculation.Author = CalcAuthor.Pavlovski
         End If
-        If drsnost <> Double.NaN Then oProfile.Calculation.Roughness = drsnost
-        If kf <> Double.NaN Then oProfile.Calculation.Kf = kf
+        If Not Double.IsNaN(drsnost) Then oProfile.Calculation.Roughness = drsnost
+        If Not Double.IsNaN(kf) Then oProfile.Calculation.Kf = kf
     End Sub
     ''' <summary>
     ''' Circle uses only vyska, as its diameter. Egg and mouth use only sirka. Rectangle uses both,

@@ -38,7 +38,7 @@ Public Class sellaTiaObvebexKanal
             'prevzeti id pluginu
             If Not sellaTiaObvebexMain.sellaTiaService Is Nothing Then
                 'prevezme z XML id tohoto pluginu pro lokalizaci
-                strPluginName = sellaTiaObvebexMain.sellaTiaService.GetLanguageCorrectTextOfItem(String.Format("sellaTia.sellaTiaMDIForm.{0}.Text", strBaseName))
+                strPluginName = sellaTiaObvebexMain.sellaTiaService.GetLanguageCorrectTextOfItem(String.Format("unEd.unEdMDIForm.{0}.Text", strBaseName))
                 'add objects (Menu, ToolStrip) to MainForm
                 For Each ctrl In sellaTiaObvebexMain.sellaTiaService.GetMainForm.Controls
                     ' Exact type match: a control derived from MenuStrip or ToolStrip is not
@@ -593,9 +593,9 @@ Public Class sellaTiaObvebexKanal
                             dlgRKD.Name = "sellaTiaRelationData"
                             dlgRKD.Show(sellaTiaObvebexMain.sellaTiaService.GetMainForm)
                         Case strBaseName & "_TrenchDialogue"
-                            Dim dlgSep As sellaTia.Common.sellaTiaTrench
-                            dlgSep = New sellaTia.Common.sellaTiaTrench()
-                            dlgSep.Name = "sellaTiaTrench"
+                            Dim dlgSep As sellaTia.Common.unEdTrench
+                            dlgSep = New sellaTia.Common.unEdTrench()
+                            dlgSep.Name = "unEdTrench"
                             dlgSep.Show(sellaTiaObvebexMain.sellaTiaService.GetMainForm)
                         Case strBaseName & "_TrenchComputation"
                             Dim cd As sellaTia.Common.CommonData
@@ -607,26 +607,26 @@ Public Class sellaTiaObvebexKanal
                             ' cases above leave their window open beside the main form.
                             dlg.ShowDialog(sellaTiaObvebexMain.sellaTiaService.GetMainForm)
                         Case strBaseName & "_Settings"
-                            Dim dlgSt As sellaTiaObvebexSettings
-                            dlgSt = New sellaTiaObvebexSettings()
+                            Dim dlgSt As unEdObvebexSettings
+                            dlgSt = New unEdObvebexSettings()
                             dlgSt.ShowDialog(sellaTiaObvebexMain.sellaTiaService.GetMainForm)
                         Case strBaseName & "_DataCheck"
-                            Dim dlgCh As sellaTiaObvebexDataCheck
-                            dlgCh = New sellaTiaObvebexDataCheck()
+                            Dim dlgCh As unEdObvebexDataCheck
+                            dlgCh = New unEdObvebexDataCheck()
                             dlgCh.ShowDialog(sellaTiaObvebexMain.sellaTiaService.GetMainForm)
                         Case strBaseName & "_Tools"
                             dlgT = New sellaTiaObvebexTools()
                             dlgT.ShowDialog(sellaTiaObvebexMain.sellaTiaService.GetMainForm)
                         Case strBaseName & "_Crossing_Settings"
-                            Dim dlgCr As sellaTia.Common.sellaTiaCrossing
-                            dlgCr = New sellaTia.Common.sellaTiaCrossing()
-                            dlgCr.Name = "sellaTiaCrossing"
+                            Dim dlgCr As sellaTia.Common.unEdCrossing
+                            dlgCr = New sellaTia.Common.unEdCrossing()
+                            dlgCr.Name = "unEdCrossing"
                             dlgCr.Show(sellaTiaObvebexMain.sellaTiaService.GetMainForm)
                         Case strBaseName & "_Crossing_Calc"
                             sellaTiaObvebexMain.RunCrossingComputation()
                         Case strBaseName & "_Computation"
-                            Dim dlgVp As sellaTiaObvebexComputation
-                            dlgVp = New sellaTiaObvebexComputation()
+                            Dim dlgVp As unEdObvebexComputation
+                            dlgVp = New unEdObvebexComputation()
                             dlgVp.ShowDialog(sellaTiaObvebexMain.sellaTiaService.GetMainForm)
                         Case strBaseName & "_DataReport"
                             sellaTiaObvebexMain.CommonData.ShowSpreadsheetOfDataReport()

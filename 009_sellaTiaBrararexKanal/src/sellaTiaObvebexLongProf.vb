@@ -477,7 +477,7 @@ Friend Class sellaTiaObvebexLongProf
 
         If _mListOfUsek Is Nothing OrElse _mListOfUsek.Count < 2 Then Exit Sub
 
-        Dim frmSheet As sellaTia.Common.sellaTiaSheet = sellaTiaObvebexMain.CommonData.ShowFreeDockedSheetForm()
+        Dim frmSheet As sellaTia.Common.unEdSheet = sellaTiaObvebexMain.CommonData.ShowFreeDockedSheetForm()
         If frmSheet Is Nothing Then Exit Sub
         frmSheet.Cursor = Windows.Forms.Cursors.WaitCursor
         frmSheet.Text = sellaTiaObvebexMain.UpdateLanguageOfTextItem("report_stationing_water_level")

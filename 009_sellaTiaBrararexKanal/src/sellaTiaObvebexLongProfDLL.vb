@@ -144,7 +144,7 @@ Friend Class sellaTiaObvebexLongProfDLL
         If Not m_ListOfUsek Is Nothing AndAlso m_ListOfUsek.Count > 0 Then
             ' Nothing is exported when the dialog returns an empty path. An existing file at that
             ' path is deleted before writing.
-            Dim str_dxf_file As String = sellaTiaObvebexMain.ShowSaveFileDialogue(ObvebexFileType.DXF, Me.Text, True)
+            Dim str_dxf_file As String = sellaTiaObvebexMain.ShowSaveFileDialogue(3, Me.Text, True)
             If str_dxf_file.Length > 0 Then
                 If My.Computer.FileSystem.FileExists(str_dxf_file) Then
                     My.Computer.FileSystem.DeleteFile(str_dxf_file)
@@ -159,7 +159,7 @@ Friend Class sellaTiaObvebexLongProfDLL
     Private Sub toolToTable_Click(sender As Object, e As EventArgs) Handles toolToTable.Click
         If Not m_ListOfUsek Is Nothing AndAlso m_ListOfUsek.Count > 0 Then
             ' The sheet form must contain a WorkbookView under the control name dataGrid.
-            Dim frmSheet As sellaTiaSheet = CommonData.ShowFreeDockedSheetForm()
+            Dim frmSheet As unEdSheet = CommonData.ShowFreeDockedSheetForm()
             If Not frmSheet Is Nothing Then
                 frmSheet.Cursor = Cursors.WaitCursor
                 frmSheet.Text = UpdateLanguageOfTextItem("report_stationing_water_level")
@@ -291,7 +291,7 @@ Friend Class sellaTiaObvebexLongProfDLL
         Dim dataNode As IFeature = sellaTiaService.Table(object_table).Feature(object_id)
         If Not dataNode Is Nothing Then
             sellaTiaService.HighlightFeature(object_table, dataNode.Index, False)
-            Dim lstConnectedLinks As List(Of IFeature) = sellaTiaObvebexFindSelect.GetNodeConnectedPipesLeadingIn(dataNode)
+            Dim lstConnectedLinks As List(Of IFeature) = unEdObvebexFindSelect.GetNodeConnectedPipesLeadingIn(dataNode)
             If Not lstConnectedLinks Is Nothing AndAlso lstConnectedLinks.Count = 1 Then
                 If object_table = "k_uzel" Then
                     If String.Equals(lstConnectedLinks(0).Parent.Name, "k_usek") Then
@@ -505,7 +505,7 @@ Friend Class sellaTiaObvebexLongProfDLL
                         ' 12345.678 the step is about 0.001. Convert.ToSingle reads strings in the
                         ' current culture.
                         dbl_stationing = Convert.ToSingle(str_stationing)
-                        dataNode = sellaTiaObvebexFindSelect.GetNodeFromListOfLinksByName(m_ListOfUsek, lstNodeNames(i))
+                        dataNode = unEdObvebexFindSelect.GetNodeFromListOfLinksByName(m_ListOfUsek, lstNodeNames(i))
                         If Not dataNode Is Nothing Then
                             sellaTiaObvebexAttributes.SetNodeStationing(dataNode, dbl_stationing)
                         Else

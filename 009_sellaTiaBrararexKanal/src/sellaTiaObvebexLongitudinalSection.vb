@@ -18,7 +18,7 @@ Module sellaTiaObvebexLongitudinalSection
             sellaTiaObvebexMain.sellaTiaService.StartProgress()
 
             ' Ziskani seznamu objektu ze systemove tabulky
-            Dim ListOfFeatures As List(Of IFeature) = GetLineFeaturesSelectionInTheRightOrder(sellaTiaObvebexFindSelect.GetListOfLineSystemFeatureTableNames("kanal"))
+            Dim ListOfFeatures As List(Of IFeature) = GetLineFeaturesSelectionInTheRightOrder(unEdObvebexFindSelect.GetListOfLineSystemFeatureTableNames("kanal"))
 
             ' Nothing comes back for an empty, broken or branched selection; the inconsistent case
             ' has already shown its own message.
@@ -68,7 +68,7 @@ Module sellaTiaObvebexLongitudinalSection
         Try
             If String.Equals(table_name, "k_usek") Then
                 ' SELECT TABULKY kanal
-                Dim ListOfFeatures As List(Of IFeature) = GetLineFeaturesByQueryInTheRightOrder(sellaTiaObvebexFindSelect.GetListOfLineSystemFeatureTableNames("kanal"), filter)
+                Dim ListOfFeatures As List(Of IFeature) = GetLineFeaturesByQueryInTheRightOrder(unEdObvebexFindSelect.GetListOfLineSystemFeatureTableNames("kanal"), filter)
 
                 If ListOfFeatures IsNot Nothing Then
                     Return (From f As IFeature In ListOfFeatures Where String.Equals(f.Parent.Name, "k_usek") Select f).ToList
@@ -726,16 +726,16 @@ Module sellaTiaObvebexLongitudinalSection
                         If uzel.SubType < 200 Then
                             ' Hladiny na uzlech
                             If uzel.SubType = 110 Then ' uzel čerpadla
-                                sellaTiaLP.NodeSubTypeUpdate(uzel.sellaTiaID, eNodeSubType.sellaTiaLPNodeSubTypeHydroPump)
+                                sellaTiaLP.NodeSubTypeUpdate(uzel.sellaTiaID, eNodeSubType.SewerChamber)
                             ElseIf uzel.SubType = 151 Then 'PRŮTOK CENTROVÝM BODEM
-                                sellaTiaLP.NodeSubTypeUpdate(uzel.sellaTiaID, eNodeSubType.sellaTiaLPNodeSubTypeDischarge)
+                                sellaTiaLP.NodeSubTypeUpdate(uzel.sellaTiaID, eNodeSubType.SewerManholeWithDischargeValve)
                             ElseIf uzel.SubType = 152 Then '======================== TERÉNNÍ VÝŠKA =============================
-                                sellaTiaLP.NodeSubTypeUpdate(uzel.sellaTiaID, eNodeSubType.sellaTiaLPNodeSubTypeWaterLevel)
+                                sellaTiaLP.NodeSubTypeUpdate(uzel.sellaTiaID, eNodeSubType.SewerManhole)
                             Else
-                                sellaTiaLP.NodeSubTypeUpdate(uzel.sellaTiaID, eNodeSubType.sellaTiaLPNodeSubTypePoint)
+                                sellaTiaLP.NodeSubTypeUpdate(uzel.sellaTiaID, eNodeSubType.SewerManhole)
                             End If
                         ElseIf uzel.SubType > 199 AndAlso uzel.SubType < 300 Then
-                            sellaTiaLP.NodeSubTypeUpdate(uzel.sellaTiaID, eNodeSubType.sellaTiaLPNodeSubTypeUnlinked)
+                            sellaTiaLP.NodeSubTypeUpdate(uzel.sellaTiaID, eNodeSubType.SewerChamber)
                         End If
                     End If
                 Next i
@@ -805,13 +805,13 @@ Module sellaTiaObvebexLongitudinalSection
                     profileType = 0
                 End If
 
-                ' Only k_usek subtype 50 is flagged as a pump link; every non-pipe link is sent
+                ' Only k_usek subtype 50, the house connection, is flagged as such a link; every non-pipe link is sent
                 ' with subtype 1.
                 If link.Parent.Name.Equals("k_usek") Then
                     If link.SubType = 50 Then
-                        linkSubtype = eLinkSubType.sellaTiaLPLinkSubTypePump
+                        linkSubtype = 3 ' HouseConnection of the LongProfile's eLinkType
                     Else
-                        linkSubtype = eLinkSubType.sellaTiaLPLinkSubTypeNone
+                        linkSubtype = 0 ' Duct
                     End If
                 Else
                     linkSubtype = 1
@@ -831,7 +831,7 @@ Module sellaTiaObvebexLongitudinalSection
 
                 ' MODIFICATION OF BOLLARDS PERMANENTLY DONE
                 ' Je pridano, protoze bolardovy usek neni v herni ani v Podel. profilu
-                If linkSubtype = eLinkSubType.sellaTiaLPLinkSubTypePump Then
+                If linkSubtype = 3 Then
                     ' For pump links the pipe's note is written onto the downstream node so it
                     ' shows at that node.
                     Dim note As String = GetPipeNote(link)
@@ -913,9 +913,9 @@ Module sellaTiaObvebexLongitudinalSection
 
                 If link.Parent.Name.Equals("k_usek") Then
                     If link.SubType = 50 Then
-                        linkSubtype = eLinkSubType.sellaTiaLPLinkSubTypePump
+                        linkSubtype = 3 ' HouseConnection of the LongProfile's eLinkType
                     Else
-                        linkSubtype = eLinkSubType.sellaTiaLPLinkSubTypeNone
+                        linkSubtype = 0 ' Duct
                     End If
                 Else
                     linkSubtype = 1
@@ -933,7 +933,7 @@ Module sellaTiaObvebexLongitudinalSection
 
                 ' MODIFICATION OF BOLLARDS PERMANENTLY DONE
                 ' Je pridano, protoze bolardovy usek neni v herni ani v Podel. profilu
-                If linkSubtype = eLinkSubType.sellaTiaLPLinkSubTypePump Then
+                If linkSubtype = 3 Then
                     Dim note As String = GetPipeNote(link)
                     sellaTiaLP.NodeUpdate(downstream_node.sellaTiaID, Nothing, Nothing, Nothing, Single.NaN, Single.NaN, -1, note, String.Empty, -1)
                 End If
@@ -1422,7 +1422,7 @@ Module sellaTiaObvebexLongitudinalSection
         FindAndInsertTerrainBreakes = False
         If ListOfUsek IsNot Nothing AndAlso ListOfUsek.Count > 0 Then
             Dim plugin_dem As IPlugin = sellaTiaObvebexMain.sellaTiaService.GetPlugIn("sellaTia.DMT.dll")
-            If plugin_dem IsNot Nothing AndAlso plugin_dem.RunFunction("is_dem") Then
+            If plugin_dem IsNot Nothing AndAlso plugin_dem.RunFunction("is_dmt") Then
                 Dim terrain_points As New List(Of unEdPoint)
                 Dim node_counter As Int32 = 0
                 For i As Int32 = 0 To ListOfUsek.Count - 1

@@ -14,7 +14,7 @@ Module sellaTiaObvebexMain
     Friend CommonData As New CommonData
     Friend dictOfPageSetup As New Dictionary(Of String, String)
 
-    Friend sellaTiaService As sellaTiaServis
+    Friend sellaTiaService As unEdServis
     Friend objFactory As IObjectFactory
 
     ''' <summary>
@@ -52,15 +52,15 @@ Module sellaTiaObvebexMain
                 Dim sellatiaAsm As Reflection.Assembly = Reflection.Assembly.Load("sellaTia")
                 If Not sellatiaAsm Is Nothing Then
                     For Each objType As Type In sellatiaAsm.GetTypes
-                        If String.Equals(objType.Name, "sellaTiaServis") Then
-                            sellaTiaService = CType(Activator.CreateInstance(objType), sellaTiaServis)
+                        If String.Equals(objType.Name, "unEdServis") Then
+                            sellaTiaService = CType(Activator.CreateInstance(objType), unEdServis)
                             objFactory = sellaTiaService.GetObjectFactory
                             Exit For
                         End If
                     Next 'objType
                     sellatiaAsm = Nothing
                 Else
-                    MessageBox.Show("sellaTia.sellaTiaServis not available", "ERROR", _
+                    MessageBox.Show("sellaTia.unEdServis not available", "ERROR", _
                                     MessageBoxButtons.OK, MessageBoxIcon.Error)
                 End If
             End If
@@ -1055,8 +1055,8 @@ Module sellaTiaObvebexMain
             ' Redrawing stays off while the dialog is open. Finally turns it back on and
             ' redraws, even on cancel or error.
             sellaTiaService.GlobalStopRedrawing = True
-            Dim frmRename As New sellatiaRename
-            frmRename.Name = "sellatiaRename"
+            Dim frmRename As New unedRename
+            frmRename.Name = "unedRename"
             frmRename.ListofFeaturesToRename = lstFeatures
             If frmRename.ShowDialog(parent_form) = DialogResult.OK Then
                 ' The caller's list changes only on OK. On cancel it keeps what it held.
@@ -1335,7 +1335,7 @@ Module sellaTiaObvebexMain
             Dim arr_cross_soube_table As List(Of structCrossingSideRun) = GetCrossingSideRunDefinition()
             If arr_cross_soube_table IsNot Nothing AndAlso arr_cross_soube_table.Count > 0 Then
                 Dim list_of_selected_features As List(Of IFeature) = Nothing
-                Dim slSystemNames As List(Of String) = sellaTiaObvebexFindSelect.GetListOfLineSystemFeatureTableNames("kanal")
+                Dim slSystemNames As List(Of String) = unEdObvebexFindSelect.GetListOfLineSystemFeatureTableNames("kanal")
                 Dim j_max As Integer = slSystemNames.Count - 1
                 Dim i_max As Integer = 0
                 Dim progress_value As Integer = 0
@@ -1389,7 +1389,7 @@ Module sellaTiaObvebexMain
         Try
             Dim selected_sewer_lines_FirstSet As List(Of IFeature) = Nothing
             Dim selected_sewer_lines_SecondSet As List(Of IFeature) = Nothing
-            Dim slSystemNames As List(Of String) = sellaTiaObvebexFindSelect.GetListOfLineSystemFeatureTableNames("kanal")
+            Dim slSystemNames As List(Of String) = unEdObvebexFindSelect.GetListOfLineSystemFeatureTableNames("kanal")
             Dim i_max As Integer = slSystemNames.Count - 1
             Dim j_max As Integer = slSystemNames.Count - 1
             For i As Integer = 0 To i_max
@@ -1424,8 +1424,8 @@ Module sellaTiaObvebexMain
         Try
             Dim selected_sewer_lines As List(Of IFeature) = Nothing
             Dim selected_water_lines As List(Of IFeature) = Nothing
-            Dim slSystemNamesKanal As List(Of String) = sellaTiaObvebexFindSelect.GetListOfLineSystemFeatureTableNames("kanal")
-            Dim slSystemNamesVoda As List(Of String) = sellaTiaObvebexFindSelect.GetListOfLineSystemFeatureTableNames("voda")
+            Dim slSystemNamesKanal As List(Of String) = unEdObvebexFindSelect.GetListOfLineSystemFeatureTableNames("kanal")
+            Dim slSystemNamesVoda As List(Of String) = unEdObvebexFindSelect.GetListOfLineSystemFeatureTableNames("voda")
 
             Dim i_max As Integer = slSystemNamesKanal.Count - 1
             Dim j_max As Integer = slSystemNamesVoda.Count - 1

@@ -1,4 +1,3 @@
-Imports SpreadsheetGear
 Imports sellaTia.Common
 Imports sellaTia.TypeLib
 Imports System.Data.OleDb

@@ -87,7 +87,7 @@ Friend Module sellaTiaObvebexRationalMethod
                         Dim bytWKBPolyline() As Byte = .Item("SHAPE")
                         Dim dblGeomX() As Double = Nothing, dblGeomY() As Double = Nothing
                         Dim enPrvek As enumWKBGeometry = CommonData.GetWKBObjectFromByteArray(dblGeomX, dblGeomY, bytWKBPolyline)
-                        If enPrvek = enumWKBGeometry.LineString Then
+                        If enPrvek = enumWKBGeometry.WKBLineString Then
                             RationalMethodBlockRainDefinition = New List(Of PointF)
                             For i As Integer = 0 To dblGeomX.Length - 1
                                 RationalMethodBlockRainDefinition.Add(New PointF(dblGeomX(i), dblGeomY(i)))
@@ -656,7 +656,7 @@ Friend Module sellaTiaObvebexRationalMethod
                 For i As Integer = 0 To iLast
                     q_dest_inf = 0 : q_spl_inf = 0 : q_bal_inf = 0
 
-                    lstNodeInflows = sellaTiaObvebexFindSelect.GetNodeConnectedNodeInflows(.Item(i))
+                    lstNodeInflows = unEdObvebexFindSelect.GetNodeConnectedNodeInflows(.Item(i))
                     If lstNodeInflows IsNot Nothing AndAlso lstNodeInflows.Count > 0 Then
                         For ii As Integer = 0 To lstNodeInflows.Count - 1
                             inflow = sellaTiaObvebexAttributes.GetNodeInflowValue(lstNodeInflows.Item(ii))

@@ -222,7 +222,7 @@ Module sellaTiaObvebexSXML
                     list_of_house_connections = sellaTiaObvebexMain.sellaTiaService.Table("k_uzel").SelectFeatures(String.Format("TO_FEATURE_ID='{0}' AND SUB_TYPE=199", ListOfUsek(i).sellaTiaID))
                     If list_of_house_connections IsNot Nothing AndAlso list_of_house_connections.Count > 0 Then
                         For u As Integer = 0 To list_of_house_connections.Count - 1
-                            list_of_node = sellaTiaObvebexFindSelect.GetNodeConnectedPipesLeadingIn(list_of_house_connections(u))
+                            list_of_node = unEdObvebexFindSelect.GetNodeConnectedPipesLeadingIn(list_of_house_connections(u))
                             ' Only a connection node with exactly one pipe leading into it is
                             ' exported; nodes with none or several are skipped silently. The
                             ' side is judged from that pipe's first vertex against the

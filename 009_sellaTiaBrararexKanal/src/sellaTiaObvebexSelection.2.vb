@@ -236,7 +236,7 @@ Partial Friend Class sellaTiaObvebexSelection
             sellaTiaService.StatusValue(sellaTiaObvebexMain.UpdateLanguageOfTextItem("status_selecting_manholes"))
             sellaTiaService.StartProgress()
 
-            Dim Nodes = sellaTiaObvebexFindSelect.GetInputUpstreamNodes_AsListOfIFeature(IsWatershedDividingNode, True)
+            Dim Nodes = unEdObvebexFindSelect.GetInputUpstreamNodes_AsListOfIFeature(IsWatershedDividingNode, True)
             ' A Nothing or empty result leaves the selection as it was, but progress is still
             ' ended and the map redrawn.
             If Nodes IsNot Nothing AndAlso Nodes.Count > 0 Then
@@ -267,7 +267,7 @@ Partial Friend Class sellaTiaObvebexSelection
             sellaTiaService.StatusValue(sellaTiaObvebexMain.UpdateLanguageOfTextItem("status_selecting_manholes"))
             sellaTiaService.StartProgress()
 
-            Dim Nodes = sellaTiaObvebexFindSelect.GetOutputDownstreamNodes_AsListOfIFeature(True)
+            Dim Nodes = unEdObvebexFindSelect.GetOutputDownstreamNodes_AsListOfIFeature(True)
             If Nodes.Count > 0 Then
                 Dim max As Integer = Nodes.Count - 1
                 Dim val As Integer = 0

@@ -1,8 +1,5 @@
-Imports SpreadsheetGear
-Imports SpreadsheetGear.Shapes
 Imports ZedGraph
 Imports sellaTia.TypeLib
-Imports sellaTia.TypeLib.Managers
 Imports sellaTia.Common
 Imports sellaTia.LongProfile
 Imports System.Runtime.InteropServices
@@ -290,7 +287,7 @@ Partial Class sellaTiaObvebexSelection
     ''' </summary>
     Private Sub SaveSewer_XML(ByVal strFileName As String, ByVal c_stoka As String)
         Try
-            Dim list_of_pipe_layers = sellaTiaObvebexFindSelect.GetListOfLineSystemFeatureTableNames("kanal")
+            Dim list_of_pipe_layers = unEdObvebexFindSelect.GetListOfLineSystemFeatureTableNames("kanal")
             Dim list_of_selected_pipes = sellaTiaObvebexLongitudinalSection.GetLineFeaturesByQueryInTheRightOrder(list_of_pipe_layers,
                                                                                                            String.Format("ENABLED=True and c_stoka='{0}'",
                                                                                                                          c_stoka))
@@ -359,7 +356,7 @@ Partial Class sellaTiaObvebexSelection
     ''' </summary>
     Private Sub SaveSewer_MUS(ByVal strFileName As String, ByVal c_stoka As String)
         Try
-            Dim list_of_pipe_layers = sellaTiaObvebexFindSelect.GetListOfLineSystemFeatureTableNames("kanal")
+            Dim list_of_pipe_layers = unEdObvebexFindSelect.GetListOfLineSystemFeatureTableNames("kanal")
             Dim list_of_selected_pipes = sellaTiaObvebexLongitudinalSection.GetLineFeaturesByQueryInTheRightOrder(list_of_pipe_layers,
                                                                                                            String.Format("ENABLED=True and c_stoka='{0}'",
                                                                                                                          c_stoka))

@@ -207,7 +207,7 @@ Partial Public Class sellaTiaObvebexSewer
                                                         MessageBoxButtons.YesNo, MessageBoxIcon.Question) = DialogResult.Yes Then
 
                     ' Shortening long profiles - nove vytvorena stoka obsahuje vybrane useky
-                    lstOfUsek = sellaTiaObvebexLongitudinalSection.GetLineFeaturesSelectionInTheRightOrder(sellaTiaObvebexFindSelect.GetListOfLineSystemFeatureTableNames("kanal"))
+                    lstOfUsek = sellaTiaObvebexLongitudinalSection.GetLineFeaturesSelectionInTheRightOrder(unEdObvebexFindSelect.GetListOfLineSystemFeatureTableNames("kanal"))
                 End If
 
                 Dim StrName As String = InputBox(sellaTiaObvebexMain.UpdateLanguageOfTextItem("prompt_enter_sewer_pipeline_name"), _
@@ -295,7 +295,7 @@ Partial Public Class sellaTiaObvebexSewer
                         If Not (draSewer(0).Item("nazev").GetType Is GetType(System.DBNull)) Then
 
                             ' Shortening long profiles - vyber useku vybrane stoky
-                            Dim ListOfLayers As Generic.List(Of String) = sellaTiaObvebexFindSelect.GetListOfLineSystemFeatureTableNames("kanal")
+                            Dim ListOfLayers As Generic.List(Of String) = unEdObvebexFindSelect.GetListOfLineSystemFeatureTableNames("kanal")
                             ' Unlike the profile and export functions, this filter has no ENABLED
                             ' condition, so disabled segments are selected too.
                             Dim Ltmp As Generic.List(Of sellaTia.TypeLib.IFeature) = sellaTiaObvebexLongitudinalSection.GetLineFeaturesByQueryInTheRightOrder(ListOfLayers, String.Format("c_stoka='{0}'", draSewer(0).Item("nazev").ToString))
@@ -328,7 +328,7 @@ Partial Public Class sellaTiaObvebexSewer
                         ' Shortening long profiles - only the atributes, which type is not DBnull
                         If Not (draSewer(0).Item("nazev").GetType Is GetType(System.DBNull)) Then
                             'CREATE LIST OF USEKY
-                            Dim ListOfLayers As Generic.List(Of String) = sellaTiaObvebexFindSelect.GetListOfLineSystemFeatureTableNames("kanal")
+                            Dim ListOfLayers As Generic.List(Of String) = unEdObvebexFindSelect.GetListOfLineSystemFeatureTableNames("kanal")
                             ' Only enabled segments go into the profile, in the order returned by
                             ' GetLineFeaturesByQueryInTheRightOrder.
                             Dim Ltmp As Generic.List(Of sellaTia.TypeLib.IFeature) = sellaTiaObvebexLongitudinalSection.GetLineFeaturesByQueryInTheRightOrder(ListOfLayers, String.Format("ENABLED=True and c_stoka='{0}'", draSewer(0).Item("nazev").ToString))
@@ -374,7 +374,7 @@ Partial Public Class sellaTiaObvebexSewer
         If lstList.Items.Count > 0 Then
             If Not _mObjectID Is Nothing AndAlso _mObjectID.Length > 0 Then
                 'OPEN DIALOG FOR FOLDER SELECTION TO SAVE 
-                Dim ListOfLayers As Generic.List(Of String) = sellaTiaObvebexFindSelect.GetListOfLineSystemFeatureTableNames("kanal")
+                Dim ListOfLayers As Generic.List(Of String) = unEdObvebexFindSelect.GetListOfLineSystemFeatureTableNames("kanal")
 
                 Dim dra() As DataRow = Nothing
                 Dim lstUseksTmp As Generic.List(Of sellaTia.TypeLib.IFeature) = Nothing
@@ -538,7 +538,7 @@ Partial Public Class sellaTiaObvebexSewer
                     sellaTiaObvebexMain.sellaTiaService.StatusValue(sellaTiaObvebexMain.UpdateLanguageOfTextItem("status_creating_sewer_pipeline_table"))
                     sellaTiaObvebexMain.sellaTiaService.StartProgress()
 
-                    Dim lstOfSystemLayer As Generic.List(Of String) = sellaTiaObvebexFindSelect.GetListOfLineSystemFeatureTableNames("kanal")
+                    Dim lstOfSystemLayer As Generic.List(Of String) = unEdObvebexFindSelect.GetListOfLineSystemFeatureTableNames("kanal")
                     Dim graphicObject As sellaTia.TypeLib.IGraphicObject = Nothing
                     Dim graphicObjectStyle As sellaTia.TypeLib.IGraphicObjectStyle = Nothing
                     Dim feature As sellaTia.TypeLib.IFeature = Nothing
@@ -774,7 +774,7 @@ Partial Public Class sellaTiaObvebexSewer
 
             ' Matches on the old name without an ENABLED condition, so disabled segments are
             ' renamed as well.
-            Dim lstUseks As Generic.List(Of sellaTia.TypeLib.IFeature) = sellaTiaObvebexLongitudinalSection.GetLineFeaturesByQueryInTheRightOrder(sellaTiaObvebexFindSelect.GetListOfLineSystemFeatureTableNames("kanal"), String.Format("c_stoka='{0}'", strExistingName))
+            Dim lstUseks As Generic.List(Of sellaTia.TypeLib.IFeature) = sellaTiaObvebexLongitudinalSection.GetLineFeaturesByQueryInTheRightOrder(unEdObvebexFindSelect.GetListOfLineSystemFeatureTableNames("kanal"), String.Format("c_stoka='{0}'", strExistingName))
             ' 1.2.2013 - only if atrribut has to be changed
             If Not (lstUseks Is Nothing) AndAlso lstUseks.Count > 0 Then
                 For i As Integer = 0 To lstUseks.Count - 1
@@ -791,7 +791,7 @@ Partial Public Class sellaTiaObvebexSewer
         Try
 
             ' Matches without an ENABLED condition, so disabled segments are cleared as well.
-            Dim lstUseks As Generic.List(Of sellaTia.TypeLib.IFeature) = sellaTiaObvebexLongitudinalSection.GetLineFeaturesByQueryInTheRightOrder(sellaTiaObvebexFindSelect.GetListOfLineSystemFeatureTableNames("kanal"), String.Format("c_stoka='{0}'", strName))
+            Dim lstUseks As Generic.List(Of sellaTia.TypeLib.IFeature) = sellaTiaObvebexLongitudinalSection.GetLineFeaturesByQueryInTheRightOrder(unEdObvebexFindSelect.GetListOfLineSystemFeatureTableNames("kanal"), String.Format("c_stoka='{0}'", strName))
             ' 1.2.2013 - only if atrribut has to be changed
             If Not (lstUseks Is Nothing) AndAlso lstUseks.Count > 0 Then
                 For i As Integer = 0 To lstUseks.Count - 1
@@ -831,7 +831,7 @@ Partial Public Class sellaTiaObvebexSewer
                 ' One profile object serves all sewers of a run; CreateLonSectionAndExportToDXF
                 ' clears it before each profile.
                 Dim sellaTiaLP As New sellaTia.LongProfile.sellaTiaLongProfile(DXFFormatFileName)
-                Dim ListOfLayers As Generic.List(Of String) = sellaTiaObvebexFindSelect.GetListOfLineSystemFeatureTableNames("kanal")
+                Dim ListOfLayers As Generic.List(Of String) = unEdObvebexFindSelect.GetListOfLineSystemFeatureTableNames("kanal")
                 Dim dra() As DataRow = Nothing
                 Dim lstUseks As Generic.List(Of sellaTia.TypeLib.IFeature) = Nothing
                 Dim SelectedDirectory As String = sellaTiaObvebexMain.ShowFolderBrowserDialog(sellaTiaObvebexMain.UpdateLanguageOfTextItem("save_long_profile_select_directory"))

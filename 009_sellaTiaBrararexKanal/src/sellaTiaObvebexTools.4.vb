@@ -2,13 +2,8 @@
 Imports sellaTia
 Imports sellaTia.TypeLib
 Imports sellaTia.Common
-Imports SpreadsheetGear
 Imports System.Data
-Imports clipper.Functions
-Imports Cls
-Imports sellaTia.Brararex.Common
 Imports HydraVyp.Profile
-Imports sellaTia.Brararex.Common.sellaTiaObvebexConst
 
 #End Region
 

@@ -2,13 +2,10 @@ Imports Microsoft.VisualBasic.FileIO.FileSystem
 Imports sellaTia
 Imports sellaTia.TypeLib
 Imports sellaTia.Common
-Imports sellaTia.sellaTiaExtensionMethods
 Imports sellaTia.Brararex.Kanal.sellaTiaObvebexMain
 Imports sellaTia.Brararex.Kanal.sellaTiaObvebexAttributes
 Imports sellaTia.Brararex.Kanal.sellaTiaObvebexMath
-Imports sellaTia.Brararex.Kanal.sellaTiaObvebexDialogInterpreter
 Imports System.Xml.XPath
-Imports SpreadsheetGear
 Imports System.Drawing.Printing
 Imports System.Math
 
@@ -514,7 +511,7 @@ Partial Friend Class sellaTiaObvebexTools
         SetNodeState(new_tank, 2)
         new_tank.DataRow("DATUM") = DateTime.Now
         Dim newData As List(Of List(Of Double)) = CommonData.CreateNewObjectGeometryData((terrain_level - invert_level), invert_level, node_width, node_width)
-        CommonData.SetRelationData(new_tank.sellaTiaID, enumDataType.DATA_TYPE_TVAR, newData)
+        CommonData.SetRelationData(new_tank.sellaTiaID, enumDataType.enumObjectGeometry, newData)
     End Sub
 
     ''' <summary>
@@ -547,10 +544,10 @@ Partial Friend Class sellaTiaObvebexTools
             If relation_data Is Nothing OrElse relation_data.Length < 1 Then
                 ' Values are divided by 1000, so 6 gives 0.006. Both entries of the second row get
                 ' that value.
-                Dim newData As List(Of List(Of Double)) = CommonData.CreateNewRelationData(enumDataType.DATA_TYPE_REG_V, 1000.0R, 0.0R, reg_discharge / 1000.0R)
+                Dim newData As List(Of List(Of Double)) = CommonData.CreateNewRelationData(enumDataType.HQ, 1000.0R, 0.0R, reg_discharge / 1000.0R)
                 newData(1)(0) = reg_discharge / 1000.0R
                 newData(1)(1) = reg_discharge / 1000.0R
-                CommonData.SetRelationData(reg_name, enumDataType.DATA_TYPE_REG_V, newData)
+                CommonData.SetRelationData(reg_name, enumDataType.HQ, newData)
             End If
 
             Dim regNewRow As System.Data.DataRow = sTableReg.DataTable.NewRow

@@ -234,7 +234,7 @@ Partial Friend Class sellaTiaObvebexTools
             ' Otherwise it is refused with an error message.
             If chkSimplificationSelectedLongProf.Checked Then
                 'Supported only for edit of longitudinal survey!!! - not in classic BRARAREX survey!
-                Dim lstFeatures As List(Of sellaTia.TypeLib.IFeature) = sellaTiaObvebexLongitudinalSection.GetLineFeaturesSelectionInTheRightOrder(sellaTiaObvebexFindSelect.GetListOfLineSystemFeatureTableNames("kanal"))
+                Dim lstFeatures As List(Of sellaTia.TypeLib.IFeature) = sellaTiaObvebexLongitudinalSection.GetLineFeaturesSelectionInTheRightOrder(unEdObvebexFindSelect.GetListOfLineSystemFeatureTableNames("kanal"))
                 If lstFeatures IsNot Nothing AndAlso lstFeatures.Count > 1 Then
                     ' The split and merge below take each list entry as lying directly downstream
                     ' of the one before it, so the order after this reverse matters.
@@ -275,7 +275,7 @@ Partial Friend Class sellaTiaObvebexTools
                     ' pipe, so a junction node never lies inside a part and is never merged away.
                     ' With five pipes and a junction after pipe 1, the parts are pipes 0 to 1 and
                     ' pipes 2 to 4.
-                    If sellaTiaObvebexFindSelect.GetNodeConnectedPipesLeadingIn(sellaTiaObvebexAttributes.GetPipeDownstreamNode(lstOfFeatures(index))).Count > 1 Then
+                    If unEdObvebexFindSelect.GetNodeConnectedPipesLeadingIn(sellaTiaObvebexAttributes.GetPipeDownstreamNode(lstOfFeatures(index))).Count > 1 Then
                         lstNew = New List(Of sellaTia.TypeLib.IFeature)
                         For indexPipe As Integer = iStart To index
                             lstNew.Add(lstOfFeatures(indexPipe))

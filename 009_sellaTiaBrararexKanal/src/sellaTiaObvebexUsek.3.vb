@@ -1,7 +1,6 @@
 Imports sellaTia.Common
 Imports sellaTia.TypeLib
 Imports sellaTia.Brararex
-Imports sellaTia.Brararex.Common
 
 Partial Friend Class sellaTiaObvebexUsek
     Inherits System.Windows.Forms.Form
@@ -634,11 +633,11 @@ Partial Friend Class sellaTiaObvebexUsek
             Dim dRm As Double = -1
             sellaTiaObvebexAttributes.GetMaterialRoughnessParameters(Me.txtMaterial.Text, dRm, dRn)
             Select Case sellaTiaObvebexMain.HydraulicCalculationAuthor
-                Case enumHydraulicCalculationAuthor.PROSTOR 'PROSTOR 
+                Case CalculationAuthor.STOKA 'PROSTOR 
                     If (dRm <= 0) Then Exit Try '"prevest na deafultni postup"
                     Return dRm
 
-                Case enumHydraulicCalculationAuthor.STOKERA, enumHydraulicCalculationAuthor.STOKERB 'STOKER
+                Case CalculationAuthor.CHEZY, CalculationAuthor.BERNOULLI 'STOKER
                     If (dRn <= 0) Then Exit Try '"prevest na deafultni postup"
                     ' A value above 1 is taken as its reciprocal. For example, 80 becomes 0.0125.
                     If (dRn > 1) Then dRn = 1 / dRn

@@ -1,4 +1,3 @@
-Imports sellaTia.TypeLib.PresodyTypes
 Partial Class sellaTiaObvebexUsek
     Inherits System.Windows.Forms.Form
 

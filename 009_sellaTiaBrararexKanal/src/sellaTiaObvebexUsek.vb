@@ -9,19 +9,10 @@ Partial Friend Class sellaTiaObvebexUsek
     Private components As System.ComponentModel.IContainer
 
     ''' <summary>
-    ''' These fields start at their language defaults until assigned. The Integers are 0, the
-    ''' Booleans are False, and the Strings are Nothing rather than an empty string. Code that
-    ''' reads _mSellaTiaID, _mQuery or _mSqlDataGrid before setting them sees Nothing, and
-    ''' calling string methods on it throws.
+    ''' The other state fields are declared with their initial values in unEdObvebexUsek.vb.
+    ''' _mQuery is Nothing until a query is built, and calling string methods on it before then throws.
     ''' </summary>
-    Private _mRowIndex As Integer
-    Private _mSellaTiaID As String
-    Private _mIsFillingGrid As Boolean
-    Private _mFirstVisibleColumnIndex As Integer
-    Private _mIsQuery As Boolean
     Private _mQuery As String
-    Private _mSqlDataGrid As String
-    Private _mAcceleratedLoad As Boolean
 
     'Form overrides dispose to clean up the component list.
     <System.Diagnostics.DebuggerNonUserCode()> _

@@ -22,15 +22,15 @@ Friend Class unEdObvebexComputation
         If tcTab.SelectedTab Is tpBasic Then
             'Zakladni tab
             Call RunBasicComputation()
-            Call unEdObvebexMain.unEdService.UpdatePropertyGrid()
+            Call sellaTiaObvebexMain.sellaTiaService.UpdatePropertyGrid()
         ElseIf tcTab.SelectedTab Is tpOverSystem Then
             'Nad stokovym systemem
             Call RunComputationOverSewerSystem()
-            Call unEdObvebexMain.unEdService.UpdatePropertyGrid()
+            Call sellaTiaObvebexMain.sellaTiaService.UpdatePropertyGrid()
         ElseIf tcTab.SelectedTab Is tpRationalMethod Then
             'Racionalni metoda
             Call RunRationalMethodComputation()
-            Call unEdObvebexMain.unEdService.UpdatePropertyGrid()
+            Call sellaTiaObvebexMain.sellaTiaService.UpdatePropertyGrid()
         End If
     End Sub
 
@@ -109,8 +109,8 @@ Friend Class unEdObvebexComputation
             ElseIf rbMinQVHRTuI.Checked Then
                 ComputationName = rbMinQVHRTuI.Text
             End If
-            unEdObvebexMain.unEdService.StatusValue(String.Format(UpdateLanguageOfTextItem("running_computation"), ComputationName))
-            unEdObvebexMain.unEdService.StartProgress()
+            sellaTiaObvebexMain.sellaTiaService.StatusValue(String.Format(UpdateLanguageOfTextItem("running_computation"), ComputationName))
+            sellaTiaObvebexMain.sellaTiaService.StartProgress()
 
             'Proved basic vypocet
             If rbLengthSlope.Checked Then
@@ -131,8 +131,8 @@ Friend Class unEdObvebexComputation
             End If
 
             'Dokonci vypocet
-            unEdObvebexMain.unEdService.EndProgress()
-            unEdObvebexMain.unEdService.StatusValue(String.Format(UpdateLanguageOfTextItem("computation_finished"), ComputationName))
+            sellaTiaObvebexMain.sellaTiaService.EndProgress()
+            sellaTiaObvebexMain.sellaTiaService.StatusValue(String.Format(UpdateLanguageOfTextItem("computation_finished"), ComputationName))
         Catch ex As Exception
             ' Exceptions are logged here and not rethrown, so the dialog stays open.
             GlobalWriteError("unEdObvebexComputation:RunBasicComputation", ex, "")
@@ -158,8 +158,8 @@ Friend Class unEdObvebexComputation
             ElseIf rbSumLinkAttrib.Checked Then
                 ComputationName = String.Format(" {0} {1}", UpdateLanguageOfTextItem("attribute_summary"), rbSumLinkAttrib.Text)
             End If
-            unEdObvebexMain.unEdService.StatusValue(String.Format(UpdateLanguageOfTextItem("running_what"), ComputationName))
-            unEdObvebexMain.unEdService.StartProgress()
+            sellaTiaObvebexMain.sellaTiaService.StatusValue(String.Format(UpdateLanguageOfTextItem("running_what"), ComputationName))
+            sellaTiaObvebexMain.sellaTiaService.StartProgress()
 
             'Proved sumarizaci
             Dim erCode As Integer = 1
@@ -183,13 +183,13 @@ Friend Class unEdObvebexComputation
 
 
             'Dokonci vypocet
-            unEdObvebexMain.unEdService.EndProgress()
+            sellaTiaObvebexMain.sellaTiaService.EndProgress()
             ' 0 means success. erCode starts at 1, so a run where no branch executed reports the
             ' error status.
             If erCode = 0 Then
-                unEdObvebexMain.unEdService.StatusValue(String.Format(UpdateLanguageOfTextItem("computation_finished"), ComputationName))
+                sellaTiaObvebexMain.sellaTiaService.StatusValue(String.Format(UpdateLanguageOfTextItem("computation_finished"), ComputationName))
             Else
-                unEdObvebexMain.unEdService.StatusValue(String.Format(UpdateLanguageOfTextItem("error_occured_during_computation"), ComputationName))
+                sellaTiaObvebexMain.sellaTiaService.StatusValue(String.Format(UpdateLanguageOfTextItem("error_occured_during_computation"), ComputationName))
             End If
         Catch ex As Exception
             GlobalWriteError("unEdObvebexComputation:RunComputationOverSewerSystem", ex, "")
@@ -225,8 +225,8 @@ Friend Class unEdObvebexComputation
             ' Settings are saved before the reset and the computation run, so they persist even if
             ' either of those later throws.
             SaveRationalMethodSettings()
-            unEdObvebexMain.unEdService.StatusValue(String.Format(UpdateLanguageOfTextItem("running_what"), rmName))
-            unEdObvebexMain.unEdService.StartProgress()
+            sellaTiaObvebexMain.sellaTiaService.StatusValue(String.Format(UpdateLanguageOfTextItem("running_what"), rmName))
+            sellaTiaObvebexMain.sellaTiaService.StartProgress()
 
             'Reset objektu
             ResetStructuresDataForRationaMethodComputation()
@@ -235,11 +235,11 @@ Friend Class unEdObvebexComputation
             Dim erCode As Integer = RationalMethodComputation()
 
             'Dokonci vypocet
-            unEdObvebexMain.unEdService.EndProgress()
+            sellaTiaObvebexMain.sellaTiaService.EndProgress()
             If erCode = 0 Then
-                unEdObvebexMain.unEdService.StatusValue(String.Format(UpdateLanguageOfTextItem("computation_finished"), rmName))
+                sellaTiaObvebexMain.sellaTiaService.StatusValue(String.Format(UpdateLanguageOfTextItem("computation_finished"), rmName))
             Else
-                unEdObvebexMain.unEdService.StatusValue(String.Format(UpdateLanguageOfTextItem("error_occured_during_computation"), rmName))
+                sellaTiaObvebexMain.sellaTiaService.StatusValue(String.Format(UpdateLanguageOfTextItem("error_occured_during_computation"), rmName))
             End If
         Catch ex As Exception
             GlobalWriteError("unEdObvebexComputation:RunRationalMethodComputation", ex, "")
@@ -258,7 +258,7 @@ Friend Class unEdObvebexComputation
         ' keep their size and their rm_ columns. For example, 0.8 sets both width and length to
         ' 0.8 m.
         If cbNodeWidthLengthReset.Checked AndAlso Single.TryParse(StringToNumber(txtNodeWidthLengthReset.Text), tmpVal) Then
-            Dim tmpFeatureTable As IFeatureTable = unEdObvebexMain.unEdService.Table("k_uzel")
+            Dim tmpFeatureTable As IFeatureTable = sellaTiaObvebexMain.sellaTiaService.Table("k_uzel")
             ' Only enabled features with c_stav=2 are changed. All other features keep their data.
             Dim tmpFeatures As List(Of IFeature) = tmpFeatureTable.SelectFeatures("ENABLED=true AND c_stav=2")
             If tmpFeatures Is Nothing = False AndAlso tmpFeatures.Count > 0 Then
@@ -268,8 +268,8 @@ Friend Class unEdObvebexComputation
                 Dim c As Integer = tmpColNames.Count - 1
                 For r = 0 To tmpMaxRow
                     'Zmena sirky a delky 
-                    unEdObvebexAttributes.SetNodeWidth(tmpFeatures(r), tmpVal)
-                    unEdObvebexAttributes.SetNodeLength(tmpFeatures(r), tmpVal)
+                    sellaTiaObvebexAttributes.SetNodeWidth(tmpFeatures(r), tmpVal)
+                    sellaTiaObvebexAttributes.SetNodeLength(tmpFeatures(r), tmpVal)
 
                     'Reset slozek
                     For i = 0 To c
@@ -286,7 +286,7 @@ Friend Class unEdObvebexComputation
 
         'Potrubi
         If cbPipeWidthHeightReset.Checked AndAlso Single.TryParse(StringToNumber(txtPipeWidthHeightReset.Text), tmpVal) Then
-            Dim tmpFeatureTable As IFeatureTable = unEdObvebexMain.unEdService.Table("k_usek")
+            Dim tmpFeatureTable As IFeatureTable = sellaTiaObvebexMain.sellaTiaService.Table("k_usek")
             Dim tmpFeatures As List(Of IFeature) = tmpFeatureTable.SelectFeatures("ENABLED=true AND c_stav=2")
             If tmpFeatures Is Nothing = False AndAlso tmpFeatures.Count > 0 Then
                 'Projektovany stav, vypnuty svrchni modul => nastavim sirku a vysku potrubi
@@ -296,22 +296,22 @@ Friend Class unEdObvebexComputation
                 Dim profileType As Integer = 0
                 For r = 0 To tmpMaxRow
                     'Zmena sirky a vysky 
-                    unEdObvebexAttributes.SetPipeProfileWidth(tmpFeatures(r), tmpVal)
-                    unEdObvebexAttributes.SetPipeProfileHeight(tmpFeatures(r), tmpVal)
+                    sellaTiaObvebexAttributes.SetPipeProfileWidth(tmpFeatures(r), tmpVal)
+                    sellaTiaObvebexAttributes.SetPipeProfileHeight(tmpFeatures(r), tmpVal)
 
                     'Reset nazvu profilu
-                    profileType = unEdObvebexAttributes.GetPipeProfileType(tmpFeatures(r))
+                    profileType = sellaTiaObvebexAttributes.GetPipeProfileType(tmpFeatures(r))
                     If profileType = 1 Then
                         ' The value in metres is written in millimetres with N0 grouping from the
                         ' current culture. For example, 0.1 gives "DN100", and 1.2 gives "DN1,200"
                         ' under en-US. Profile types outside 1 to 4 keep their name.
-                        unEdObvebexAttributes.SetPipeProfileName(tmpFeatures(r), String.Format("DN{0:N0}", 1000 * tmpVal))
+                        sellaTiaObvebexAttributes.SetPipeProfileName(tmpFeatures(r), String.Format("DN{0:N0}", 1000 * tmpVal))
                     ElseIf profileType = 2 OrElse profileType = 3 Then
                         ' Width and height are equal, so both halves show the same number, for
                         ' example "100/100".
-                        unEdObvebexAttributes.SetPipeProfileName(tmpFeatures(r), String.Format("{0:N0}/{0:N0}", 1000 * tmpVal))
+                        sellaTiaObvebexAttributes.SetPipeProfileName(tmpFeatures(r), String.Format("{0:N0}/{0:N0}", 1000 * tmpVal))
                     ElseIf profileType = 4 Then
-                        unEdObvebexAttributes.SetPipeProfileName(tmpFeatures(r), String.Format("OBD*{0:N0}/{0:N0}", 1000 * tmpVal))
+                        sellaTiaObvebexAttributes.SetPipeProfileName(tmpFeatures(r), String.Format("OBD*{0:N0}/{0:N0}", 1000 * tmpVal))
                     End If
 
                     'Reset slozek
@@ -327,7 +327,7 @@ Friend Class unEdObvebexComputation
         'Preliv
         If cbWeirDesignDataReset.Checked Then
             'Preliv
-            Dim tmpFeatureTable As IFeatureTable = unEdObvebexMain.unEdService.Table("k_preliv")
+            Dim tmpFeatureTable As IFeatureTable = sellaTiaObvebexMain.sellaTiaService.Table("k_preliv")
             Dim tmpFeatures As List(Of IFeature) = tmpFeatureTable.SelectFeatures("ENABLED=true AND c_stav=2")
             If tmpFeatures Is Nothing = False AndAlso tmpFeatures.Count > 0 Then
                 Dim tmpColNames() As String = tmpFeatureTable.ColumnNames
@@ -335,8 +335,8 @@ Friend Class unEdObvebexComputation
                 Dim c As Integer = tmpColNames.Count - 1
                 For r = 0 To tmpMaxRow
                     'Zmena urovne a sirky prelivne hrany
-                    unEdObvebexAttributes.SetWeirCrestLevel(tmpFeatures(r), 2 ^ 31 - 1)
-                    unEdObvebexAttributes.SetWeirOverflowWidth(tmpFeatures(r), 2 ^ 31 - 1)
+                    sellaTiaObvebexAttributes.SetWeirCrestLevel(tmpFeatures(r), 2 ^ 31 - 1)
+                    sellaTiaObvebexAttributes.SetWeirOverflowWidth(tmpFeatures(r), 2 ^ 31 - 1)
 
                     'Reset slozek
                     For i = 0 To c
@@ -348,7 +348,7 @@ Friend Class unEdObvebexComputation
             End If
 
             'Otvor
-            tmpFeatureTable = unEdObvebexMain.unEdService.Table("k_otvor")
+            tmpFeatureTable = sellaTiaObvebexMain.sellaTiaService.Table("k_otvor")
             tmpFeatures = tmpFeatureTable.SelectFeatures("ENABLED=true AND c_stav=2")
             If tmpFeatures Is Nothing = False AndAlso tmpFeatures.Count > 0 Then
                 Dim tmpColNames() As String = tmpFeatureTable.ColumnNames
@@ -356,8 +356,8 @@ Friend Class unEdObvebexComputation
                 Dim c As Integer = tmpColNames.Count - 1
                 For r = 0 To tmpMaxRow
                     'Zmena sirky a vysky 
-                    unEdObvebexAttributes.SetPipeProfileWidth(tmpFeatures(r), tmpVal)
-                    unEdObvebexAttributes.SetPipeProfileHeight(tmpFeatures(r), tmpVal)
+                    sellaTiaObvebexAttributes.SetPipeProfileWidth(tmpFeatures(r), tmpVal)
+                    sellaTiaObvebexAttributes.SetPipeProfileHeight(tmpFeatures(r), tmpVal)
 
                     'Reset slozek
                     For i = 0 To c
@@ -375,7 +375,7 @@ Friend Class unEdObvebexComputation
 #Region "Privat functions"
     Private Sub FillCombosForNodes()
         'Uzlove atributy:
-        Dim listAttrib As List(Of String) = unEdObvebexMain.unEdService.GetListOfTableAttributes("k_uzel", True)
+        Dim listAttrib As List(Of String) = sellaTiaObvebexMain.sellaTiaService.GetListOfTableAttributes("k_uzel", True)
         Dim listCnt As Integer = listAttrib.Count - 1
         With Me.cbSumAttribFrom.Items
             .Clear()
@@ -412,7 +412,7 @@ Friend Class unEdObvebexComputation
 
     Private Sub FillCombosForLinks()
         'Atributy useku:
-        Dim listAttrib As List(Of String) = unEdObvebexMain.unEdService.GetListOfTableAttributes("k_usek", True)
+        Dim listAttrib As List(Of String) = sellaTiaObvebexMain.sellaTiaService.GetListOfTableAttributes("k_usek", True)
         Dim listCnt As Integer = listAttrib.Count - 1
         With Me.cbSumAttribFrom.Items
             .Clear()
@@ -431,8 +431,8 @@ Friend Class unEdObvebexComputation
     End Sub
 
     Private Sub FillCombosForNodesAndLinks()
-        Dim listAttribNode As List(Of String) = unEdObvebexMain.unEdService.GetListOfTableAttributes("k_uzel", True)
-        Dim listAttribLink As List(Of String) = unEdObvebexMain.unEdService.GetListOfTableAttributes("k_usek", True)
+        Dim listAttribNode As List(Of String) = sellaTiaObvebexMain.sellaTiaService.GetListOfTableAttributes("k_uzel", True)
+        Dim listAttribLink As List(Of String) = sellaTiaObvebexMain.sellaTiaService.GetListOfTableAttributes("k_usek", True)
         Dim listCnt As Integer = listAttribNode.Count - 1
         With Me.cbSumAttribFrom.Items
             .Clear()

@@ -86,11 +86,11 @@ Public Class unEdObvebexDataCheck
         ' Exit Sub inside the Try still runs Finally. Progress is ended, the status is reset and
         ' the map is redrawn even when the table returns Nothing.
         Try
-            unEdService.StatusValue(UpdateLanguageOfTextItem("status_checking_manholes"))
-            unEdService.StartProgress()
+            sellaTiaService.StatusValue(UpdateLanguageOfTextItem("status_checking_manholes"))
+            sellaTiaService.StartProgress()
 
             '--- default values
-            nodeList = unEdService.Table("k_uzel").SelectFeatures("ENABLED=True")
+            nodeList = sellaTiaService.Table("k_uzel").SelectFeatures("ENABLED=True")
 
             ' When the table returns Nothing, no feature is visited and every existing selection
             ' is left as it was.
@@ -105,7 +105,7 @@ Public Class unEdObvebexDataCheck
                     ' The percentage uses floating division and CInt's round-half-to-even. With 3
                     ' features it reports 0, 33 and 67. Because i never reaches Count, the loop
                     ' never reports 100, and EndProgress closes the bar.
-                    unEdService.ProgressValue(progress)
+                    sellaTiaService.ProgressValue(progress)
                     '-------------------------------------------------------------------
 
                     boolResult = False
@@ -122,7 +122,7 @@ Public Class unEdObvebexDataCheck
                     '----- control nete type
                     If cbNodeNetType.Checked AndAlso boolResult = False Then
 
-                        nodeValue = unEdObvebexAttributes.GetNodeNetType(nodeList(i))
+                        nodeValue = sellaTiaObvebexAttributes.GetNodeNetType(nodeList(i))
                         If nodeValue < 1 OrElse 3 < nodeValue Then
                             boolResult = True
                         End If
@@ -132,7 +132,7 @@ Public Class unEdObvebexDataCheck
                     '----- control state type
                     If cbNodeState.Checked AndAlso boolResult = False Then
 
-                        nodeValue = unEdObvebexAttributes.GetNodeState(nodeList(i))
+                        nodeValue = sellaTiaObvebexAttributes.GetNodeState(nodeList(i))
                         If nodeValue < 1 OrElse 3 < nodeValue Then
                             boolResult = True
                         End If
@@ -142,7 +142,7 @@ Public Class unEdObvebexDataCheck
                     '----- control invert level
                     If cbNodeInvert.Checked AndAlso boolResult = False Then
 
-                        nodeRealValue = unEdObvebexAttributes.GetNodeInvertLevel(nodeList(i))
+                        nodeRealValue = sellaTiaObvebexAttributes.GetNodeInvertLevel(nodeList(i))
 
                         ' The attribute getters return Integer.MaxValue as the marker for a
                         ' missing value. The Double comparison is exact because that integer is
@@ -173,7 +173,7 @@ Public Class unEdObvebexDataCheck
                     '----- control terrain level
                     If cbNodeTerrain.Checked AndAlso boolResult = False Then
 
-                        nodeRealValue = unEdObvebexAttributes.GetNodeTerrainLevel(nodeList(i))
+                        nodeRealValue = sellaTiaObvebexAttributes.GetNodeTerrainLevel(nodeList(i))
 
                         If nodeRealValue = Integer.MaxValue Then
                             boolResult = True
@@ -199,13 +199,13 @@ Public Class unEdObvebexDataCheck
                         ' minBound and maxBound hold the invert and terrain levels here, not the
                         ' text-box bounds. Every range rule parses its own text boxes before use,
                         ' so this reuse does not carry over into them.
-                        minBound = unEdObvebexAttributes.GetNodeInvertLevel(nodeList(i))
+                        minBound = sellaTiaObvebexAttributes.GetNodeInvertLevel(nodeList(i))
 
                         If minBound = Integer.MaxValue Then
                             boolResult = True
                         Else
 
-                            maxBound = unEdObvebexAttributes.GetNodeTerrainLevel(nodeList(i))
+                            maxBound = sellaTiaObvebexAttributes.GetNodeTerrainLevel(nodeList(i))
 
                             If maxBound = Integer.MaxValue Then
                                 boolResult = True
@@ -229,7 +229,7 @@ Public Class unEdObvebexDataCheck
                             ' The row is matched on nazev = unEdID and typ = 1. Single quotes are
                             ' doubled because DataTable.Select filters use quoted literals, and an
                             ' ID containing an apostrophe would otherwise end the literal.
-                            rowData = unEdService.Table("c_data").DataTable.Select(String.Format("nazev='{0}' and typ={1}", Replace(nodeList(i).sellaTiaID, "'", "''"), 1))
+                            rowData = sellaTiaService.Table("c_data").DataTable.Select(String.Format("nazev='{0}' and typ={1}", Replace(nodeList(i).sellaTiaID, "'", "''"), 1))
                             If rowData.Length < 1 Then
                                 boolResult = True
                             End If
@@ -261,9 +261,9 @@ Public Class unEdObvebexDataCheck
             Call GlobalWriteError("unEdObvebexDataCheck:CheckNodes", ex, "")
         Finally
             ' This runs on every exit path, including the early Exit Sub and an exception.
-            unEdService.EndProgress()
-            unEdService.StatusValue(UpdateLanguageOfTextItem("status_checking_finished"))
-            unEdService.Redraw()
+            sellaTiaService.EndProgress()
+            sellaTiaService.StatusValue(UpdateLanguageOfTextItem("status_checking_finished"))
+            sellaTiaService.Redraw()
         End Try
 
     End Sub
@@ -287,11 +287,11 @@ Public Class unEdObvebexDataCheck
         Dim validMaterialNames As List(Of String)
 
         Try
-            unEdService.StatusValue(UpdateLanguageOfTextItem("status_checking_pipes"))
-            unEdService.StartProgress()
+            sellaTiaService.StatusValue(UpdateLanguageOfTextItem("status_checking_pipes"))
+            sellaTiaService.StartProgress()
 
             '--- default values
-            pipeList = unEdService.Table("k_usek").SelectFeatures("ENABLED=True")
+            pipeList = sellaTiaService.Table("k_usek").SelectFeatures("ENABLED=True")
 
             If pipeList Is Nothing Then
                 Exit Sub
@@ -300,13 +300,13 @@ Public Class unEdObvebexDataCheck
             If pipeList.Count > 0 Then
                 ' The valid subtype and material lists are loaded once per run, and only when
                 ' there are pipes to check.
-                validSubTypes = unEdObvebexAttributes.GetListOfPipeSubtypes
-                validMaterialNames = unEdObvebexAttributes.GetListOfMaterials
+                validSubTypes = sellaTiaObvebexAttributes.GetListOfPipeSubtypes
+                validMaterialNames = sellaTiaObvebexAttributes.GetListOfMaterials
 
                 For i = 0 To pipeList.Count - 1
                     '-------------------------------------------------------------------
                     progress = CInt((100 * i) / (pipeList.Count))
-                    unEdService.ProgressValue(progress)
+                    sellaTiaService.ProgressValue(progress)
                     '-------------------------------------------------------------------
 
                     boolResult = False
@@ -316,13 +316,13 @@ Public Class unEdObvebexDataCheck
                     If cbPipeConnectivity.Checked AndAlso boolResult = False Then
                         ' cbPipeConnectivity is checked and disabled in the designer, so this rule
                         ' always runs first. A pipe without both end nodes fails here.
-                        nodeUpstream = unEdObvebexAttributes.GetPipeUpstreamNode(pipeList(i))
+                        nodeUpstream = sellaTiaObvebexAttributes.GetPipeUpstreamNode(pipeList(i))
 
                         If nodeUpstream Is Nothing Then
                             boolResult = True
                         Else
 
-                            nodeDownstream = unEdObvebexAttributes.GetPipeDownstreamNode(pipeList(i))
+                            nodeDownstream = sellaTiaObvebexAttributes.GetPipeDownstreamNode(pipeList(i))
 
                             If nodeDownstream Is Nothing Then
                                 boolResult = True
@@ -345,7 +345,7 @@ Public Class unEdObvebexDataCheck
                     '----- net type
                     If cbPipeNetType.Checked AndAlso boolResult = False Then
 
-                        pipeValue = unEdObvebexAttributes.GetPipeNetType(pipeList(i))
+                        pipeValue = sellaTiaObvebexAttributes.GetPipeNetType(pipeList(i))
 
                         If pipeValue < 1 OrElse 3 < pipeValue Then
                             boolResult = True
@@ -356,7 +356,7 @@ Public Class unEdObvebexDataCheck
                     '----- state type
                     If cbPipeState.Checked AndAlso boolResult = False Then
 
-                        pipeValue = unEdObvebexAttributes.GetPipeState(pipeList(i))
+                        pipeValue = sellaTiaObvebexAttributes.GetPipeState(pipeList(i))
 
                         If pipeValue < 1 OrElse 3 < pipeValue Then
                             boolResult = True
@@ -367,7 +367,7 @@ Public Class unEdObvebexDataCheck
                     '----- confirm that the material
                     If cbPipeMaterial.Checked AndAlso boolResult = False Then
 
-                        pipeBound = unEdObvebexAttributes.GetPipeMaterialName(pipeList(i))
+                        pipeBound = sellaTiaObvebexAttributes.GetPipeMaterialName(pipeList(i))
 
                         ' An empty name fails. Otherwise List.Contains uses default string
                         ' equality, so case and any spaces must match the material table exactly.
@@ -386,24 +386,24 @@ Public Class unEdObvebexDataCheck
 
                         ' A negative profile type means the type is not set. Name, width and
                         ' height are then each required, and the first one missing stops the rule.
-                        pipeValue = unEdObvebexAttributes.GetPipeProfileType(pipeList(i))
+                        pipeValue = sellaTiaObvebexAttributes.GetPipeProfileType(pipeList(i))
 
                         If pipeValue < 0 Then
                             boolResult = True
                         Else
-                            pipeBound = unEdObvebexAttributes.GetPipeProfileName(pipeList(i))
+                            pipeBound = sellaTiaObvebexAttributes.GetPipeProfileName(pipeList(i))
 
                             If pipeBound.Length < 1 Then
                                 boolResult = True
                             Else
                                 '-----
                                 '----- Width
-                                pipeRealValue = unEdObvebexAttributes.GetPipeProfileWidth(pipeList(i))
+                                pipeRealValue = sellaTiaObvebexAttributes.GetPipeProfileWidth(pipeList(i))
 
                                 If pipeRealValue = Integer.MaxValue Then
                                     boolResult = True
                                 Else
-                                    pipeRealValue = unEdObvebexAttributes.GetPipeProfileHeight(pipeList(i))
+                                    pipeRealValue = sellaTiaObvebexAttributes.GetPipeProfileHeight(pipeList(i))
 
                                     If pipeRealValue = Integer.MaxValue Then
                                         boolResult = True
@@ -419,15 +419,15 @@ Public Class unEdObvebexDataCheck
                     '----- confirm that the user profile exist in the data table
                     If cbPipeUserProfile.Checked AndAlso boolResult = False Then
 
-                        pipeValue = unEdObvebexAttributes.GetPipeProfileType(pipeList(i))
+                        pipeValue = sellaTiaObvebexAttributes.GetPipeProfileType(pipeList(i))
 
                         ' Only profile type 0 is looked up in the user profile table. Other types
                         ' pass this rule whatever their name.
                         If pipeValue = 0 Then
 
-                            pipeBound = unEdObvebexAttributes.GetPipeProfileName(pipeList(i))
+                            pipeBound = sellaTiaObvebexAttributes.GetPipeProfileName(pipeList(i))
 
-                            If unEdObvebexMain.CommonData.IsUserProfileDefined(pipeBound) = False Then
+                            If sellaTiaObvebexMain.CommonData.IsUserProfileDefined(pipeBound) = False Then
                                 boolResult = True
                             End If
                         End If
@@ -437,7 +437,7 @@ Public Class unEdObvebexDataCheck
                     '----- confirm that the pipe length is defined and set
                     If cbPipeLength.Checked AndAlso boolResult = False Then
 
-                        pipeRealValue = unEdObvebexAttributes.GetPipeLength(pipeList(i), True)
+                        pipeRealValue = sellaTiaObvebexAttributes.GetPipeLength(pipeList(i), True)
 
                         If pipeRealValue = Integer.MaxValue Then
                             boolResult = True
@@ -459,7 +459,7 @@ Public Class unEdObvebexDataCheck
                     '----- confirm that the slope is defined and set
                     If cbPipeSlope.Checked AndAlso boolResult = False Then
 
-                        pipeRealValue = unEdObvebexAttributes.GetPipeSlope(pipeList(i), True)
+                        pipeRealValue = sellaTiaObvebexAttributes.GetPipeSlope(pipeList(i), True)
 
                         If pipeRealValue = Integer.MaxValue Then
                             boolResult = True
@@ -485,14 +485,14 @@ Public Class unEdObvebexDataCheck
 
                         ' The end nodes are fetched again so that this rule stands on its own. A
                         ' missing end fails it.
-                        nodeUpstream = unEdObvebexAttributes.GetPipeUpstreamNode(pipeList(i))
-                        nodeDownstream = unEdObvebexAttributes.GetPipeDownstreamNode(pipeList(i))
+                        nodeUpstream = sellaTiaObvebexAttributes.GetPipeUpstreamNode(pipeList(i))
+                        nodeDownstream = sellaTiaObvebexAttributes.GetPipeDownstreamNode(pipeList(i))
                         If nodeUpstream Is Nothing OrElse nodeDownstream Is Nothing Then
                             boolResult = True
                         Else
 
                             '----- get profile height
-                            pipeRealValue = unEdObvebexAttributes.GetPipeProfileHeight(pipeList(i))
+                            pipeRealValue = sellaTiaObvebexAttributes.GetPipeProfileHeight(pipeList(i))
 
                             ' The crown level is the end's connection level plus the profile
                             ' height. For example, an upstream level of 201.40 with height 0.60
@@ -503,13 +503,13 @@ Public Class unEdObvebexDataCheck
                             Else
                                 '-----
                                 '---- check terrain upstream
-                                pipeRealValue2 = unEdObvebexAttributes.GetPipeUpstreamLevel(pipeList(i), False)
+                                pipeRealValue2 = sellaTiaObvebexAttributes.GetPipeUpstreamLevel(pipeList(i), False)
 
                                 If pipeRealValue2 = Integer.MaxValue Then
                                     boolResult = True
                                 Else
 
-                                    pipeSlopeBound = unEdObvebexAttributes.GetNodeTerrainLevel(nodeUpstream)
+                                    pipeSlopeBound = sellaTiaObvebexAttributes.GetNodeTerrainLevel(nodeUpstream)
 
                                     If pipeSlopeBound = Integer.MaxValue Then
                                         boolResult = True
@@ -522,7 +522,7 @@ Public Class unEdObvebexDataCheck
                                 End If
 
                                 '---- check terrain downstream
-                                pipeRealValue2 = unEdObvebexAttributes.GetPipeDownstreamLevel(pipeList(i), False)
+                                pipeRealValue2 = sellaTiaObvebexAttributes.GetPipeDownstreamLevel(pipeList(i), False)
 
                                 ' The downstream end is checked even when the upstream end has
                                 ' already failed. It can only set boolResult to True again, so the
@@ -531,7 +531,7 @@ Public Class unEdObvebexDataCheck
                                     boolResult = True
                                 Else
 
-                                    pipeSlopeBound = unEdObvebexAttributes.GetNodeTerrainLevel(nodeDownstream)
+                                    pipeSlopeBound = sellaTiaObvebexAttributes.GetNodeTerrainLevel(nodeDownstream)
 
                                     If pipeSlopeBound = Integer.MaxValue Then
                                         boolResult = True
@@ -558,9 +558,9 @@ Public Class unEdObvebexDataCheck
         Catch ex As Exception
             Call GlobalWriteError("unEdObvebexDataCheck:CheckPipes", ex, "")
         Finally
-            unEdService.EndProgress()
-            unEdService.StatusValue(UpdateLanguageOfTextItem("status_checking_finished"))
-            unEdService.Redraw()
+            sellaTiaService.EndProgress()
+            sellaTiaService.StatusValue(UpdateLanguageOfTextItem("status_checking_finished"))
+            sellaTiaService.Redraw()
         End Try
 
     End Sub
@@ -584,24 +584,24 @@ Public Class unEdObvebexDataCheck
         Dim validComputationsTypes As List(Of Integer)
 
         Try
-            unEdService.StatusValue(UpdateLanguageOfTextItem("status_checking_pumps"))
-            unEdService.StartProgress()
+            sellaTiaService.StatusValue(UpdateLanguageOfTextItem("status_checking_pumps"))
+            sellaTiaService.StartProgress()
 
             '--- default values
-            pumpList = unEdService.Table("k_cerpadlo").SelectFeatures("ENABLED=True")
+            pumpList = sellaTiaService.Table("k_cerpadlo").SelectFeatures("ENABLED=True")
 
             If pumpList Is Nothing Then
                 Exit Sub
             End If
 
             If pumpList.Count > 0 Then
-                validSubTypes = unEdObvebexAttributes.GetListOfPumpSubtypes
-                validComputationsTypes = unEdObvebexAttributes.GetListOfPumpComputationTypes
+                validSubTypes = sellaTiaObvebexAttributes.GetListOfPumpSubtypes
+                validComputationsTypes = sellaTiaObvebexAttributes.GetListOfPumpComputationTypes
 
                 For i = 0 To pumpList.Count - 1
                     '-------------------------------------------------------------------
                     progress = CInt((100 * i) / (pumpList.Count))
-                    unEdService.ProgressValue(progress)
+                    sellaTiaService.ProgressValue(progress)
                     '-------------------------------------------------------------------
 
                     boolResult = False
@@ -613,7 +613,7 @@ Public Class unEdObvebexDataCheck
                         ' upstream node must have subtype 239 to 249 inclusive, so 238 and 250
                         ' fail. The downstream node must exist and have subtype 299 or lower.
                         ' cbPumpConnectivity is forced on in the designer.
-                        nodeUpstream = unEdObvebexAttributes.GetPipeUpstreamNode(pumpList(i))
+                        nodeUpstream = sellaTiaObvebexAttributes.GetPipeUpstreamNode(pumpList(i))
 
                         If nodeUpstream Is Nothing Then
                             boolResult = True
@@ -622,7 +622,7 @@ Public Class unEdObvebexDataCheck
                             If nodeUpstream.SubType < 239 OrElse 249 < nodeUpstream.SubType Then
                                 boolResult = True
                             Else
-                                nodeDownstream = unEdObvebexAttributes.GetPipeDownstreamNode(pumpList(i))
+                                nodeDownstream = sellaTiaObvebexAttributes.GetPipeDownstreamNode(pumpList(i))
 
                                 If nodeDownstream Is Nothing Then
                                     boolResult = True
@@ -647,7 +647,7 @@ Public Class unEdObvebexDataCheck
                     '----- net type
                     If cbPumpNetType.Checked AndAlso boolResult = False Then
 
-                        pumpValue = unEdObvebexAttributes.GetPumpNetType(pumpList(i))
+                        pumpValue = sellaTiaObvebexAttributes.GetPumpNetType(pumpList(i))
 
                         If pumpValue < 1 OrElse 3 < pumpValue Then
                             boolResult = True
@@ -658,7 +658,7 @@ Public Class unEdObvebexDataCheck
                     '----- state type
                     If cbPumpState.Checked AndAlso boolResult = False Then
 
-                        pumpValue = unEdObvebexAttributes.GetPumpState(pumpList(i))
+                        pumpValue = sellaTiaObvebexAttributes.GetPumpState(pumpList(i))
 
                         If pumpValue < 1 OrElse 3 < pumpValue Then
                             boolResult = True
@@ -679,7 +679,7 @@ Public Class unEdObvebexDataCheck
                         ' Features rather than the enabled selection, so disabled pipes count too.
                         ' String.Equals matches ordinally and case-sensitively. The query is lazy
                         ' and is evaluated by Count below.
-                        pumpConnectedPipeList = unEdService.Table("k_usek").Features.Where(Function(f) (f.ToConnection IsNot Nothing AndAlso String.Equals(f.ToConnection.FeatureID, pumpBound))).Select(Function(f) f)
+                        pumpConnectedPipeList = sellaTiaService.Table("k_usek").Features.Where(Function(f) (f.ToConnection IsNot Nothing AndAlso String.Equals(f.ToConnection.FeatureID, pumpBound))).Select(Function(f) f)
 
                         If pumpConnectedPipeList Is Nothing OrElse pumpConnectedPipeList.Count < 1 Then
                             boolResult = True
@@ -693,27 +693,27 @@ Public Class unEdObvebexDataCheck
                         ' and terrain, inclusive. For example, with invert 200.00 and terrain
                         ' 203.50, a start of 202.00 passes and a stop of 199.80 fails. The stop
                         ' level is read only after the start level passes.
-                        pumpRealValue = unEdObvebexAttributes.GetPumpStartLevel(pumpList(i))
+                        pumpRealValue = sellaTiaObvebexAttributes.GetPumpStartLevel(pumpList(i))
 
                         If pumpRealValue = Integer.MaxValue Then
                             boolResult = True
                         Else
 
                             '----- get upstream node
-                            nodeUpstream = unEdObvebexAttributes.GetPipeUpstreamNode(pumpList(i))
+                            nodeUpstream = sellaTiaObvebexAttributes.GetPipeUpstreamNode(pumpList(i))
 
                             If nodeUpstream Is Nothing Then
                                 boolResult = True
                             Else
                                 '----- get invert level
-                                pumpRealValue2 = unEdObvebexAttributes.GetNodeInvertLevel(nodeUpstream)
+                                pumpRealValue2 = sellaTiaObvebexAttributes.GetNodeInvertLevel(nodeUpstream)
 
                                 If pumpRealValue2 = Integer.MaxValue Then
                                     boolResult = True
                                 Else
 
                                     '----- get terrain level
-                                    minBound = unEdObvebexAttributes.GetNodeTerrainLevel(nodeUpstream)
+                                    minBound = sellaTiaObvebexAttributes.GetNodeTerrainLevel(nodeUpstream)
 
                                     ' minBound holds the terrain level here, not a text-box bound.
                                     If minBound = Integer.MaxValue Then
@@ -722,7 +722,7 @@ Public Class unEdObvebexDataCheck
                                         If pumpRealValue < pumpRealValue2 OrElse minBound < pumpRealValue Then
                                             boolResult = True
                                         Else
-                                            pumpRealValue = unEdObvebexAttributes.GetPumpStopLevel(pumpList(i))
+                                            pumpRealValue = sellaTiaObvebexAttributes.GetPumpStopLevel(pumpList(i))
 
                                             If pumpRealValue = Integer.MaxValue Then
                                                 boolResult = True
@@ -745,13 +745,13 @@ Public Class unEdObvebexDataCheck
 
                         ' minBound holds the start level and maxBound the stop level. The stop
                         ' must be strictly below the start, so start 202.0 with stop 202.0 fails.
-                        minBound = unEdObvebexAttributes.GetPumpStartLevel(pumpList(i))
+                        minBound = sellaTiaObvebexAttributes.GetPumpStartLevel(pumpList(i))
 
                         If minBound = Integer.MaxValue Then
                             boolResult = True
                         Else
 
-                            maxBound = unEdObvebexAttributes.GetPumpStopLevel(pumpList(i))
+                            maxBound = sellaTiaObvebexAttributes.GetPumpStopLevel(pumpList(i))
 
                             If maxBound = Integer.MaxValue Then
                                 boolResult = True
@@ -765,7 +765,7 @@ Public Class unEdObvebexDataCheck
                     '----- computation type
                     If cbPumpComputationType.Checked AndAlso boolResult = False Then
 
-                        pumpValue = unEdObvebexAttributes.GetPumpComputationType(pumpList(i))
+                        pumpValue = sellaTiaObvebexAttributes.GetPumpComputationType(pumpList(i))
 
                         ' The code must be in the loaded list and must not be negative.
                         If validComputationsTypes.Contains(pumpValue) = False OrElse pumpValue < 0 Then
@@ -777,14 +777,14 @@ Public Class unEdObvebexDataCheck
                     '----- constant value typed value
                     If cbPumpConstantFlow.Checked AndAlso boolResult = False Then
 
-                        pumpValue = unEdObvebexAttributes.GetPumpComputationType(pumpList(i))
+                        pumpValue = sellaTiaObvebexAttributes.GetPumpComputationType(pumpList(i))
 
                         ' Only computation type 2 needs a constant flow. Every other type passes
                         ' this rule.
                         If pumpValue = 2 Then
                             '--- control
 
-                            pumpRealValue = unEdObvebexAttributes.GetPumpConstantFlow(pumpList(i))
+                            pumpRealValue = sellaTiaObvebexAttributes.GetPumpConstantFlow(pumpList(i))
 
                             If pumpRealValue = Integer.MaxValue Then
                                 boolResult = True
@@ -797,13 +797,13 @@ Public Class unEdObvebexDataCheck
                     '----- check qh curve values if the type value is 3
                     If cbPumpQHCurve.Checked AndAlso boolResult = False Then
 
-                        pumpValue = unEdObvebexAttributes.GetPumpComputationType(pumpList(i))
+                        pumpValue = sellaTiaObvebexAttributes.GetPumpComputationType(pumpList(i))
 
                         ' Only computation type 3 is checked for a curve. Every other type passes
                         ' this rule.
                         If pumpValue = 3 Then
 
-                            pumpBound = unEdObvebexAttributes.GetPumpCurveName(pumpList(i))
+                            pumpBound = sellaTiaObvebexAttributes.GetPumpCurveName(pumpList(i))
 
                             If pumpBound.Length < 1 Then
                                 boolResult = True
@@ -818,7 +818,7 @@ Public Class unEdObvebexDataCheck
                                     relationDataType = CType(2, sellaTia.Common.enumDataType)
                                 End If
 
-                                If unEdObvebexMain.CommonData.IsRelationDataDefined(pumpBound, relationDataType) = False Then
+                                If sellaTiaObvebexMain.CommonData.IsRelationDataDefined(pumpBound, relationDataType) = False Then
                                     boolResult = True
                                 End If
 
@@ -836,9 +836,9 @@ Public Class unEdObvebexDataCheck
         Catch ex As Exception
             Call GlobalWriteError("unEdObvebexDataCheck:CheckPumps", ex, "")
         Finally
-            unEdService.EndProgress()
-            unEdService.StatusValue(UpdateLanguageOfTextItem("status_checking_finished"))
-            unEdService.Redraw()
+            sellaTiaService.EndProgress()
+            sellaTiaService.StatusValue(UpdateLanguageOfTextItem("status_checking_finished"))
+            sellaTiaService.Redraw()
         End Try
 
     End Sub
@@ -862,24 +862,24 @@ Public Class unEdObvebexDataCheck
         Dim validComputationsTypes As List(Of Integer)
 
         Try
-            unEdService.StatusValue(UpdateLanguageOfTextItem("status_checking_weirs"))
-            unEdService.StartProgress()
+            sellaTiaService.StatusValue(UpdateLanguageOfTextItem("status_checking_weirs"))
+            sellaTiaService.StartProgress()
 
             '--- default values
-            weirsList = unEdService.Table("k_preliv").SelectFeatures("ENABLED=True")
+            weirsList = sellaTiaService.Table("k_preliv").SelectFeatures("ENABLED=True")
 
             If weirsList Is Nothing Then
                 Exit Sub
             End If
 
             If weirsList.Count > 0 Then
-                validSubTypes = unEdObvebexAttributes.GetListOfWeirSubtypes
-                validComputationsTypes = unEdObvebexAttributes.GetListOfWeirComputationTypes
+                validSubTypes = sellaTiaObvebexAttributes.GetListOfWeirSubtypes
+                validComputationsTypes = sellaTiaObvebexAttributes.GetListOfWeirComputationTypes
 
                 For i = 0 To weirsList.Count - 1
                     '-------------------------------------------------------------------
                     progress = CInt((100 * i) / (weirsList.Count))
-                    unEdService.ProgressValue(progress)
+                    sellaTiaService.ProgressValue(progress)
                     '-------------------------------------------------------------------
 
                     boolResult = False
@@ -890,7 +890,7 @@ Public Class unEdObvebexDataCheck
                         ' The upstream node must have subtype 229 to 239 inclusive. Subtype 239 is
                         ' also accepted as a pump's upstream node. The downstream node must exist
                         ' and have subtype 299 or lower.
-                        nodeUpstream = unEdObvebexAttributes.GetPipeUpstreamNode(weirsList(i))
+                        nodeUpstream = sellaTiaObvebexAttributes.GetPipeUpstreamNode(weirsList(i))
 
                         If nodeUpstream Is Nothing Then
                             boolResult = True
@@ -899,7 +899,7 @@ Public Class unEdObvebexDataCheck
                             If nodeUpstream.SubType < 229 OrElse 239 < nodeUpstream.SubType Then
                                 boolResult = True
                             Else
-                                nodeDownstream = unEdObvebexAttributes.GetPipeDownstreamNode(weirsList(i))
+                                nodeDownstream = sellaTiaObvebexAttributes.GetPipeDownstreamNode(weirsList(i))
 
                                 If nodeDownstream Is Nothing Then
                                     boolResult = True
@@ -924,7 +924,7 @@ Public Class unEdObvebexDataCheck
                     '----- net type
                     If cbWeirNetType.Checked AndAlso boolResult = False Then
 
-                        weirValue = unEdObvebexAttributes.GetWeirNetType(weirsList(i))
+                        weirValue = sellaTiaObvebexAttributes.GetWeirNetType(weirsList(i))
 
                         If weirValue < 1 OrElse 3 < weirValue Then
                             boolResult = True
@@ -935,7 +935,7 @@ Public Class unEdObvebexDataCheck
                     '----- state type
                     If cbWeirState.Checked AndAlso boolResult = False Then
 
-                        weirValue = unEdObvebexAttributes.GetWeirState(weirsList(i))
+                        weirValue = sellaTiaObvebexAttributes.GetWeirState(weirsList(i))
 
                         If weirValue < 1 OrElse 3 < weirValue Then
                             boolResult = True
@@ -952,7 +952,7 @@ Public Class unEdObvebexDataCheck
                         ' step.
                         weirBound = weirsList(i).sellaTiaID
 
-                        weirConnectedPipeList = unEdService.Table("k_usek").Features.Where(Function(f) (f.FromConnection IsNot Nothing AndAlso String.Equals(f.FromConnection.FeatureID, weirBound))).Select(Function(f) f)
+                        weirConnectedPipeList = sellaTiaService.Table("k_usek").Features.Where(Function(f) (f.FromConnection IsNot Nothing AndAlso String.Equals(f.FromConnection.FeatureID, weirBound))).Select(Function(f) f)
 
                         If weirConnectedPipeList Is Nothing OrElse weirConnectedPipeList.Count < 1 Then
                             boolResult = True
@@ -962,7 +962,7 @@ Public Class unEdObvebexDataCheck
                     '----- computation type
                     If cbWeirComputation.Checked AndAlso boolResult = False Then
 
-                        weirValue = unEdObvebexAttributes.GetWeirComputationType(weirsList(i))
+                        weirValue = sellaTiaObvebexAttributes.GetWeirComputationType(weirsList(i))
 
                         If validComputationsTypes.Contains(weirValue) = False OrElse weirValue < 0 Then
                             boolResult = True
@@ -973,7 +973,7 @@ Public Class unEdObvebexDataCheck
                     '----- constant value
                     If cbWeirCompValue.Checked AndAlso boolResult = False Then
 
-                        weirValue = unEdObvebexAttributes.GetWeirComputationType(weirsList(i))
+                        weirValue = sellaTiaObvebexAttributes.GetWeirComputationType(weirsList(i))
 
                         ' Computation types 1 to 3 require a computation value. Types 0 and 4 or
                         ' higher pass here, because the rule above already decides whether the
@@ -981,7 +981,7 @@ Public Class unEdObvebexDataCheck
                         If weirValue > 0 AndAlso weirValue < 4 Then
                             '--- control
 
-                            weirRealValue = unEdObvebexAttributes.GetWeirComputationValue(weirsList(i))
+                            weirRealValue = sellaTiaObvebexAttributes.GetWeirComputationValue(weirsList(i))
 
                             If weirRealValue = Integer.MaxValue Then
                                 boolResult = True
@@ -994,7 +994,7 @@ Public Class unEdObvebexDataCheck
                     '----- overflow shape
                     If cbWeirOverflowShape.Checked AndAlso boolResult = False Then
 
-                        weirValue = unEdObvebexAttributes.GetWeirOverflowShape(weirsList(i))
+                        weirValue = sellaTiaObvebexAttributes.GetWeirOverflowShape(weirsList(i))
 
                         ' The overflow shape must be 1 to 3.
                         If weirValue < 1 OrElse 3 < weirValue Then
@@ -1008,27 +1008,27 @@ Public Class unEdObvebexDataCheck
                         ' The crest must lie within the invert and terrain of the weir's
                         ' downstream node, inclusive. For example, with invert 198.00 and terrain
                         ' 202.00, a crest of 202.00 passes and 202.10 fails.
-                        weirRealValue = unEdObvebexAttributes.GetWeirCrestLevel(weirsList(i))
+                        weirRealValue = sellaTiaObvebexAttributes.GetWeirCrestLevel(weirsList(i))
 
                         If weirRealValue = Integer.MaxValue Then
                             boolResult = True
                         Else
 
                             '----- get downstream node
-                            nodeDownstream = unEdObvebexAttributes.GetPipeDownstreamNode(weirsList(i))
+                            nodeDownstream = sellaTiaObvebexAttributes.GetPipeDownstreamNode(weirsList(i))
 
                             If nodeDownstream Is Nothing Then
                                 boolResult = True
                             Else
                                 '----- get invert level
-                                weirRealValue2 = unEdObvebexAttributes.GetNodeInvertLevel(nodeDownstream)
+                                weirRealValue2 = sellaTiaObvebexAttributes.GetNodeInvertLevel(nodeDownstream)
 
                                 If weirRealValue2 = Integer.MaxValue Then
                                     boolResult = True
                                 Else
 
                                     '----- get terrain level
-                                    minBound = unEdObvebexAttributes.GetNodeTerrainLevel(nodeDownstream)
+                                    minBound = sellaTiaObvebexAttributes.GetNodeTerrainLevel(nodeDownstream)
 
                                     If minBound = Integer.MaxValue Then
                                         boolResult = True
@@ -1045,12 +1045,12 @@ Public Class unEdObvebexDataCheck
                     If cbWeirOverflowWidthHeight.Checked AndAlso boolResult = False Then
 
                         ' The height is read only when the width is set.
-                        weirRealValue = unEdObvebexAttributes.GetWeirOverflowWidth(weirsList(i))
+                        weirRealValue = sellaTiaObvebexAttributes.GetWeirOverflowWidth(weirsList(i))
 
                         If weirRealValue = Integer.MaxValue Then
                             boolResult = True
                         Else
-                            weirRealValue = unEdObvebexAttributes.GetWeirOverflowHeight(weirsList(i))
+                            weirRealValue = sellaTiaObvebexAttributes.GetWeirOverflowHeight(weirsList(i))
 
                             If weirRealValue = Integer.MaxValue Then
                                 boolResult = True
@@ -1067,9 +1067,9 @@ Public Class unEdObvebexDataCheck
         Catch ex As Exception
             Call GlobalWriteError("unEdObvebexDataCheck:CheckWeirs", ex, "")
         Finally
-            unEdService.EndProgress()
-            unEdService.StatusValue(UpdateLanguageOfTextItem("status_checking_finished"))
-            unEdService.Redraw()
+            sellaTiaService.EndProgress()
+            sellaTiaService.StatusValue(UpdateLanguageOfTextItem("status_checking_finished"))
+            sellaTiaService.Redraw()
         End Try
 
     End Sub
@@ -1091,11 +1091,11 @@ Public Class unEdObvebexDataCheck
         Dim pipeList As List(Of sellaTia.TypeLib.IFeature)
 
         Try
-            unEdService.StatusValue(UpdateLanguageOfTextItem("status_checking_catchments"))
-            unEdService.StartProgress()
+            sellaTiaService.StatusValue(UpdateLanguageOfTextItem("status_checking_catchments"))
+            sellaTiaService.StartProgress()
 
             '--- default values
-            catchmentList = unEdService.Table("povodi").SelectFeatures("ENABLED=True")
+            catchmentList = sellaTiaService.Table("povodi").SelectFeatures("ENABLED=True")
 
             If catchmentList Is Nothing Then
                 Exit Sub
@@ -1103,12 +1103,12 @@ Public Class unEdObvebexDataCheck
 
             If catchmentList.Count > 0 Then
 
-                catchmentSubTypes = unEdObvebexAttributes.GetListOfCatchmentSubtypes
+                catchmentSubTypes = sellaTiaObvebexAttributes.GetListOfCatchmentSubtypes
 
                 For i = 0 To catchmentList.Count - 1
                     '-------------------------------------------------------------------
                     progress = CInt((100 * i) / (catchmentList.Count))
-                    unEdService.ProgressValue(progress)
+                    sellaTiaService.ProgressValue(progress)
                     '-------------------------------------------------------------------
 
                     boolResult = False
@@ -1119,7 +1119,7 @@ Public Class unEdObvebexDataCheck
                         ' The catchment's node is found with the pipe downstream helper. The node
                         ' must exist and have subtype 199 or lower, so any node of 200 and above
                         ' fails. This rule is not forced on in the designer.
-                        nodeDownstream = unEdObvebexAttributes.GetPipeDownstreamNode(catchmentList(i))
+                        nodeDownstream = sellaTiaObvebexAttributes.GetPipeDownstreamNode(catchmentList(i))
 
                         If nodeDownstream Is Nothing Then
                             boolResult = True
@@ -1135,7 +1135,7 @@ Public Class unEdObvebexDataCheck
                         ' The catchment needs at least one enabled k_usek pipe whose c_povodi
                         ' equals its ID. Quotes are doubled so the ID stays one literal in the
                         ' filter.
-                        pipeList = unEdService.Table("k_usek").SelectFeatures(String.Format("ENABLED=True AND c_povodi='{0}'", Replace(catchmentList(i).sellaTiaID, "'", "''")))
+                        pipeList = sellaTiaService.Table("k_usek").SelectFeatures(String.Format("ENABLED=True AND c_povodi='{0}'", Replace(catchmentList(i).sellaTiaID, "'", "''")))
 
                         If pipeList Is Nothing OrElse pipeList.Count = 0 Then
                             boolResult = True
@@ -1155,7 +1155,7 @@ Public Class unEdObvebexDataCheck
                     '----- net type
                     If cbCatchmentNetType.Checked AndAlso boolResult = False Then
 
-                        catchmentValue = unEdObvebexAttributes.GetCatchmentNetType(catchmentList(i))
+                        catchmentValue = sellaTiaObvebexAttributes.GetCatchmentNetType(catchmentList(i))
 
                         If catchmentValue < 1 OrElse 3 < catchmentValue Then
                             boolResult = True
@@ -1166,7 +1166,7 @@ Public Class unEdObvebexDataCheck
                     '----- state type
                     If cbCatchmentState.Checked AndAlso boolResult = False Then
 
-                        catchmentValue = unEdObvebexAttributes.GetCatchmentState(catchmentList(i))
+                        catchmentValue = sellaTiaObvebexAttributes.GetCatchmentState(catchmentList(i))
 
                         If catchmentValue < 1 OrElse 3 < catchmentValue Then
                             boolResult = True
@@ -1177,7 +1177,7 @@ Public Class unEdObvebexDataCheck
                     ' confirm that the area level is defined and set
                     If cbCatchmentArea.Checked AndAlso boolResult = False Then
 
-                        catchmentRealValue = unEdObvebexAttributes.GetCatchmentArea(catchmentList(i))
+                        catchmentRealValue = sellaTiaObvebexAttributes.GetCatchmentArea(catchmentList(i))
 
                         ' The default bounds are area 1 to 100000, coefficient 0 to 1, inhabitants
                         ' 0 to 1000 and water demand 0 to 500. All are inclusive, so a coefficient
@@ -1204,7 +1204,7 @@ Public Class unEdObvebexDataCheck
                     ' confirm that the coeff is defined and set
                     If cbCatchmentCoeff.Checked AndAlso boolResult = False Then
 
-                        catchmentRealValue = unEdObvebexAttributes.GetCatchmentRunoffCoeff(catchmentList(i))
+                        catchmentRealValue = sellaTiaObvebexAttributes.GetCatchmentRunoffCoeff(catchmentList(i))
 
                         If catchmentRealValue = Integer.MaxValue Then
                             boolResult = True
@@ -1228,7 +1228,7 @@ Public Class unEdObvebexDataCheck
                     '----- inhabitant value 
                     If cbCatchmentInhabitant.Checked AndAlso boolResult = False Then
 
-                        catchmentRealValue = unEdObvebexAttributes.GetCatchmentInhabitant(catchmentList(i))
+                        catchmentRealValue = sellaTiaObvebexAttributes.GetCatchmentInhabitant(catchmentList(i))
 
                         If catchmentRealValue = Integer.MaxValue Then
                             boolResult = True
@@ -1252,7 +1252,7 @@ Public Class unEdObvebexDataCheck
                     '----- water demand 
                     If cbCatchmentWaterDemand.Checked AndAlso boolResult = False Then
 
-                        catchmentRealValue = unEdObvebexAttributes.GetCatchmentWaterDemand(catchmentList(i))
+                        catchmentRealValue = sellaTiaObvebexAttributes.GetCatchmentWaterDemand(catchmentList(i))
 
                         If catchmentRealValue = Integer.MaxValue Then
                             boolResult = True
@@ -1281,9 +1281,9 @@ Public Class unEdObvebexDataCheck
         Catch ex As Exception
             Call GlobalWriteError("unEdObvebexDataCheck:CheckCatchments", ex, "")
         Finally
-            unEdService.EndProgress()
-            unEdService.StatusValue(UpdateLanguageOfTextItem("status_checking_finished"))
-            unEdService.Redraw()
+            sellaTiaService.EndProgress()
+            sellaTiaService.StatusValue(UpdateLanguageOfTextItem("status_checking_finished"))
+            sellaTiaService.Redraw()
         End Try
 
     End Sub
@@ -1331,12 +1331,12 @@ Public Class unEdObvebexDataCheck
         Dim stLogRecords As New List(Of String)
 
         Try
-            unEdService.StatusValue(UpdateLanguageOfTextItem("status_checking_manholes"))
-            unEdService.StartProgress()
+            sellaTiaService.StatusValue(UpdateLanguageOfTextItem("status_checking_manholes"))
+            sellaTiaService.StartProgress()
 
             '===============================================================
             '===============================================================
-            nodeList = unEdService.Table(node_table).SelectFeatures("ENABLED=True")
+            nodeList = sellaTiaService.Table(node_table).SelectFeatures("ENABLED=True")
 
             If nodeList Is Nothing Then
                 Exit Sub
@@ -1346,7 +1346,7 @@ Public Class unEdObvebexDataCheck
                 For i = 0 To nodeList.Count - 1
                     '-------------------------------------------------------------------
                     progress = CInt((100 * i) / (nodeList.Count))
-                    unEdService.ProgressValue(progress)
+                    sellaTiaService.ProgressValue(progress)
                     '-------------------------------------------------------------------
 
                     boolConnectResult = False
@@ -1357,7 +1357,7 @@ Public Class unEdObvebexDataCheck
                         ' When the node invert or a pipe level is missing (Integer.MaxValue), the
                         ' comparison is skipped. Missing data is never flagged on this tab,
                         ' whereas the other tabs fail a feature for it.
-                        nodeInvert = unEdObvebexAttributes.GetNodeInvertLevel(nodeList(i))
+                        nodeInvert = sellaTiaObvebexAttributes.GetNodeInvertLevel(nodeList(i))
 
                         If nodeInvert <> Integer.MaxValue Then
                             pipeInList = unEdObvebexFindSelect.GetNodeConnectedLineFeatureLeadingIn(nodeList(i), "k_usek")
@@ -1365,7 +1365,7 @@ Public Class unEdObvebexDataCheck
                             If pipeInList IsNot Nothing AndAlso pipeInList.Count > 0 Then
 
                                 For j = 0 To pipeInList.Count - 1
-                                    pipeInDownstreamInvert = unEdObvebexAttributes.GetPipeDownstreamLevel(pipeInList(j), True)
+                                    pipeInDownstreamInvert = sellaTiaObvebexAttributes.GetPipeDownstreamLevel(pipeInList(j), True)
 
                                     ' An error is raised when the node invert is above the pipe's
                                     ' downstream level. For example, node 200.50 with a pipe end
@@ -1380,7 +1380,7 @@ Public Class unEdObvebexDataCheck
                                         ' aligned. Doubles are formatted with the current culture.
                                         pipeInList(j).Selected = True
                                         '--- record error to log
-                                        stLogRecords.Add(String.Format("ERROR{0}{1}{0}{2}{0}{3}{0}{4}{0}{5}{0}{6}{0}{7}{0}{8}", vbTab, cbConnectionsInvertInflow.Text, nodeList(i).sellaTiaID, nodeInvert, pipeInList(j).sellaTiaID, pipeInDownstreamInvert, String.Empty, String.Empty, unEdObvebexAttributes.GetPipeSewerName(pipeInList(j))))
+                                        stLogRecords.Add(String.Format("ERROR{0}{1}{0}{2}{0}{3}{0}{4}{0}{5}{0}{6}{0}{7}{0}{8}", vbTab, cbConnectionsInvertInflow.Text, nodeList(i).sellaTiaID, nodeInvert, pipeInList(j).sellaTiaID, pipeInDownstreamInvert, String.Empty, String.Empty, sellaTiaObvebexAttributes.GetPipeSewerName(pipeInList(j))))
                                     End If
                                 Next
                             End If
@@ -1390,7 +1390,7 @@ Public Class unEdObvebexDataCheck
                     '   condition that upstream node has a lower invert
                     '-----------------------------------------------------------------------------------------------
                     If cbConnectionsInvertOutflow.Checked Then
-                        nodeInvert = unEdObvebexAttributes.GetNodeInvertLevel(nodeList(i))
+                        nodeInvert = sellaTiaObvebexAttributes.GetNodeInvertLevel(nodeList(i))
 
                         If nodeInvert <> Integer.MaxValue Then
                             pipeOutList = unEdObvebexFindSelect.GetNodeConnectedLineFeatureLeadingOut(nodeList(i), "k_usek")
@@ -1398,7 +1398,7 @@ Public Class unEdObvebexDataCheck
                             If pipeOutList IsNot Nothing AndAlso pipeOutList.Count > 0 Then
 
                                 For j = 0 To pipeOutList.Count - 1
-                                    pipeOutUpstreamInvert = unEdObvebexAttributes.GetPipeUpstreamLevel(pipeOutList(j), True)
+                                    pipeOutUpstreamInvert = sellaTiaObvebexAttributes.GetPipeUpstreamLevel(pipeOutList(j), True)
 
                                     ' An error is raised when the node invert is above the
                                     ' upstream level of an outflow pipe. Equal levels pass.
@@ -1409,7 +1409,7 @@ Public Class unEdObvebexDataCheck
                                         ' The other rules take it from the inflow pipe.
                                         pipeOutList(j).Selected = True
                                         '--- record error to log
-                                        stLogRecords.Add(String.Format("ERROR{0}{1}{0}{2}{0}{3}{0}{4}{0}{5}{0}{6}{0}{7}{0}{8}", vbTab, cbConnectionsInvertOutflow.Text, nodeList(i).sellaTiaID, nodeInvert, String.Empty, String.Empty, pipeOutList(j).sellaTiaID, pipeOutUpstreamInvert, unEdObvebexAttributes.GetPipeSewerName(pipeOutList(j))))
+                                        stLogRecords.Add(String.Format("ERROR{0}{1}{0}{2}{0}{3}{0}{4}{0}{5}{0}{6}{0}{7}{0}{8}", vbTab, cbConnectionsInvertOutflow.Text, nodeList(i).sellaTiaID, nodeInvert, String.Empty, String.Empty, pipeOutList(j).sellaTiaID, pipeOutUpstreamInvert, sellaTiaObvebexAttributes.GetPipeSewerName(pipeOutList(j))))
                                     End If
                                 Next
                             End If
@@ -1432,11 +1432,11 @@ Public Class unEdObvebexDataCheck
                                 ' is raised when the inflow end lies below the outflow start, for
                                 ' example inflow 201.20 against outflow 201.35. Equal levels pass.
                                 For j = 0 To pipeInList.Count - 1
-                                    pipeInDownstreamInvert = unEdObvebexAttributes.GetPipeDownstreamLevel(pipeInList(j), True)
+                                    pipeInDownstreamInvert = sellaTiaObvebexAttributes.GetPipeDownstreamLevel(pipeInList(j), True)
 
                                     If pipeInDownstreamInvert <> Integer.MaxValue Then
                                         For k = 0 To pipeOutList.Count - 1
-                                            pipeOutUpstreamInvert = unEdObvebexAttributes.GetPipeUpstreamLevel(pipeOutList(k), True)
+                                            pipeOutUpstreamInvert = sellaTiaObvebexAttributes.GetPipeUpstreamLevel(pipeOutList(k), True)
 
                                             If pipeOutUpstreamInvert <> Integer.MaxValue AndAlso pipeInDownstreamInvert < pipeOutUpstreamInvert Then
                                                 '--- set both to result
@@ -1444,7 +1444,7 @@ Public Class unEdObvebexDataCheck
                                                 pipeInList(j).Selected = True
                                                 pipeOutList(k).Selected = True
                                                 '--- record error to log
-                                                stLogRecords.Add(String.Format("WARNING{0}{1}{0}{2}{0}{3}{0}{4}{0}{5}{0}{6}{0}{7}{0}{8}", vbTab, cbConnectionsInflowOutflow.Text, nodeList(i).sellaTiaID, String.Empty, pipeInList(j).sellaTiaID, pipeInDownstreamInvert, pipeOutList(k).sellaTiaID, pipeOutUpstreamInvert, unEdObvebexAttributes.GetPipeSewerName(pipeInList(j))))
+                                                stLogRecords.Add(String.Format("WARNING{0}{1}{0}{2}{0}{3}{0}{4}{0}{5}{0}{6}{0}{7}{0}{8}", vbTab, cbConnectionsInflowOutflow.Text, nodeList(i).sellaTiaID, String.Empty, pipeInList(j).sellaTiaID, pipeInDownstreamInvert, pipeOutList(k).sellaTiaID, pipeOutUpstreamInvert, sellaTiaObvebexAttributes.GetPipeSewerName(pipeInList(j))))
                                             End If
                                         Next
                                     End If
@@ -1469,11 +1469,11 @@ Public Class unEdObvebexDataCheck
                                     ' The invert variables are reused to hold profile heights, so
                                     ' the value columns of these log rows contain heights, not
                                     ' levels.
-                                    pipeInDownstreamInvert = unEdObvebexAttributes.GetPipeProfileHeight(pipeInList(j))
+                                    pipeInDownstreamInvert = sellaTiaObvebexAttributes.GetPipeProfileHeight(pipeInList(j))
 
                                     If pipeInDownstreamInvert <> Integer.MaxValue Then
                                         For k = 0 To pipeOutList.Count - 1
-                                            pipeOutUpstreamInvert = unEdObvebexAttributes.GetPipeProfileHeight(pipeOutList(k))
+                                            pipeOutUpstreamInvert = sellaTiaObvebexAttributes.GetPipeProfileHeight(pipeOutList(k))
 
                                             ' A warning is raised when the inflow profile is
                                             ' taller than the outflow profile. Equal heights pass.
@@ -1483,7 +1483,7 @@ Public Class unEdObvebexDataCheck
                                                 pipeInList(j).Selected = True
                                                 pipeOutList(k).Selected = True
                                                 '--- record error to log
-                                                stLogRecords.Add(String.Format("WARNING{0}{1}{0}{2}{0}{3}{0}{4}{0}{5}{0}{6}{0}{7}{0}{8}", vbTab, cbConnectionsDiameter.Text, nodeList(i).sellaTiaID, String.Empty, pipeInList(j).sellaTiaID, pipeInDownstreamInvert, pipeOutList(k).sellaTiaID, pipeOutUpstreamInvert, unEdObvebexAttributes.GetPipeSewerName(pipeInList(j))))
+                                                stLogRecords.Add(String.Format("WARNING{0}{1}{0}{2}{0}{3}{0}{4}{0}{5}{0}{6}{0}{7}{0}{8}", vbTab, cbConnectionsDiameter.Text, nodeList(i).sellaTiaID, String.Empty, pipeInList(j).sellaTiaID, pipeInDownstreamInvert, pipeOutList(k).sellaTiaID, pipeOutUpstreamInvert, sellaTiaObvebexAttributes.GetPipeSewerName(pipeInList(j))))
                                             End If
                                         Next
                                     End If
@@ -1509,7 +1509,7 @@ Public Class unEdObvebexDataCheck
 
                 ' This is called once for each node table that has records. If it returns Nothing,
                 ' that table's rows are dropped without a message.
-                stForm = unEdObvebexMain.CommonData.ShowFreeDockedSheetForm()
+                stForm = sellaTiaObvebexMain.CommonData.ShowFreeDockedSheetForm()
                 If stForm IsNot Nothing Then
                     '--- set cursor
                     stForm.Cursor = Cursors.WaitCursor
@@ -1530,9 +1530,9 @@ Public Class unEdObvebexDataCheck
             ' Both node tables log exceptions under this one name.
             Call GlobalWriteError("unEdObvebexDataCheck:CheckConnections", ex, "")
         Finally
-            unEdService.EndProgress()
-            unEdService.StatusValue(UpdateLanguageOfTextItem("status_checking_finished"))
-            unEdService.Redraw()
+            sellaTiaService.EndProgress()
+            sellaTiaService.StatusValue(UpdateLanguageOfTextItem("status_checking_finished"))
+            sellaTiaService.Redraw()
         End Try
 
     End Sub

@@ -10,15 +10,15 @@ Module unEdObvebexFindSelect
         ' Errors are logged rather than rethrown, so a failure on one table leaves later tables
         ' still selected.
         Try
-            Dim strListOfTables As List(Of String) = unEdObvebexMain.unEdService.GetListOfSystemFeatureTableNames("kanal")
+            Dim strListOfTables As List(Of String) = sellaTiaObvebexMain.sellaTiaService.GetListOfSystemFeatureTableNames("kanal")
             If strListOfTables IsNot Nothing AndAlso strListOfTables.Count > 0 Then
                 For i As Integer = 0 To strListOfTables.Count - 1
-                    unEdObvebexMain.unEdService.ClearSelection(strListOfTables.Item(i))
+                    sellaTiaObvebexMain.sellaTiaService.ClearSelection(strListOfTables.Item(i))
                 Next
             End If
             ' Redraw runs once after all tables are cleared, and also when the dataset has no
             ' tables.
-            unEdObvebexMain.unEdService.Redraw()
+            sellaTiaObvebexMain.sellaTiaService.Redraw()
         Catch ex As Exception
             GlobalWriteError("unEdObvebexFindSelect:ClearSelectionOfBrararexStructureData", ex, "")
         End Try
@@ -30,7 +30,7 @@ Module unEdObvebexFindSelect
     ''' </summary>
     Friend Function GetNodeConnectedLineFeatureLeadingIn(ByVal uzel As sellaTia.TypeLib.IFeature, ByVal line_feature_table_name As String) As Generic.List(Of sellaTia.TypeLib.IFeature)
         Try
-            Dim vodojemy As List(Of sellaTia.TypeLib.IFeature) = unEdObvebexMain.unEdService.GetListOfUpstreamFeatures(uzel)
+            Dim vodojemy As List(Of sellaTia.TypeLib.IFeature) = sellaTiaObvebexMain.sellaTiaService.GetListOfUpstreamFeatures(uzel)
             If vodojemy IsNot Nothing AndAlso vodojemy.Count > 0 Then
                 Dim list_of_pipes As List(Of sellaTia.TypeLib.IFeature) = Nothing
                 For i As Integer = 0 To vodojemy.Count - 1
@@ -52,7 +52,7 @@ Module unEdObvebexFindSelect
     ''' </summary>
     Friend Function GetNodeConnectedLineFeatureLeadingOut(ByVal uzel As sellaTia.TypeLib.IFeature, ByVal line_feature_table_name As String) As Generic.List(Of sellaTia.TypeLib.IFeature)
         Try
-            Dim vodojemy As List(Of sellaTia.TypeLib.IFeature) = unEdObvebexMain.unEdService.GetListOfDownstreamFeatures(uzel)
+            Dim vodojemy As List(Of sellaTia.TypeLib.IFeature) = sellaTiaObvebexMain.sellaTiaService.GetListOfDownstreamFeatures(uzel)
             If vodojemy IsNot Nothing AndAlso vodojemy.Count > 0 Then
                 Dim list_of_pipes As List(Of sellaTia.TypeLib.IFeature) = Nothing
                 For i As Integer = 0 To vodojemy.Count - 1
@@ -98,7 +98,7 @@ Module unEdObvebexFindSelect
     ''' </summary>
     Friend Function GetNodeConnectedCatchments(ByVal uzel As sellaTia.TypeLib.IFeature) As Generic.List(Of sellaTia.TypeLib.IFeature)
         Try
-            Dim vodojemy As List(Of sellaTia.TypeLib.IFeature) = unEdObvebexMain.unEdService.GetListOfUpstreamFeatures(uzel)
+            Dim vodojemy As List(Of sellaTia.TypeLib.IFeature) = sellaTiaObvebexMain.sellaTiaService.GetListOfUpstreamFeatures(uzel)
             If vodojemy IsNot Nothing AndAlso vodojemy.Count > 0 Then
                 Dim list_of_cathments As List(Of sellaTia.TypeLib.IFeature) = Nothing
                 For i As Integer = 0 To vodojemy.Count - 1
@@ -120,7 +120,7 @@ Module unEdObvebexFindSelect
     ''' </summary>
     Friend Function GetNodeConnectedNodeInflows(ByVal uzel As sellaTia.TypeLib.IFeature) As Generic.List(Of sellaTia.TypeLib.IFeature)
         Try
-            Dim vodojemy As List(Of sellaTia.TypeLib.IFeature) = unEdObvebexMain.unEdService.GetListOfUpstreamFeatures(uzel)
+            Dim vodojemy As List(Of sellaTia.TypeLib.IFeature) = sellaTiaObvebexMain.sellaTiaService.GetListOfUpstreamFeatures(uzel)
             If vodojemy IsNot Nothing AndAlso vodojemy.Count > 0 Then
                 Dim list_of_inflows As List(Of sellaTia.TypeLib.IFeature) = Nothing
                 For i As Integer = 0 To vodojemy.Count - 1
@@ -167,16 +167,16 @@ Module unEdObvebexFindSelect
     ''' </summary>
     Friend Function GetListOfInputUpstreamNodes(Optional ByVal boolShowProgress As Boolean = True) As List(Of sellaTia.TypeLib.IFeature)
         Try
-            Dim uzly As List(Of sellaTia.TypeLib.IFeature) = unEdObvebexMain.unEdService.Table("k_uzel").SelectFeatures("ENABLED=True") 'all nodes
+            Dim uzly As List(Of sellaTia.TypeLib.IFeature) = sellaTiaObvebexMain.sellaTiaService.Table("k_uzel").SelectFeatures("ENABLED=True") 'all nodes
             If uzly IsNot Nothing AndAlso uzly.Count > 0 Then
                 Dim Vstupy As List(Of sellaTia.TypeLib.IFeature) = Nothing
                 Dim list_of_input_nodes As List(Of sellaTia.TypeLib.IFeature) = Nothing
                 Dim BOOLvstup As Boolean = False
                 Dim MAX As Integer = uzly.Count - 1
                 Dim PROGRESS As Integer = 0
-                If boolShowProgress Then unEdObvebexMain.unEdService.ProgressValue(PROGRESS)
+                If boolShowProgress Then sellaTiaObvebexMain.sellaTiaService.ProgressValue(PROGRESS)
                 For i As Integer = 0 To MAX
-                    list_of_input_nodes = unEdObvebexMain.unEdService.GetListOfUpstreamFeatures(uzly.Item(i))
+                    list_of_input_nodes = sellaTiaObvebexMain.sellaTiaService.GetListOfUpstreamFeatures(uzly.Item(i))
                     If list_of_input_nodes IsNot Nothing AndAlso list_of_input_nodes.Count > 0 Then
                         BOOLvstup = True
                         For j As Integer = 0 To list_of_input_nodes.Count - 1
@@ -200,7 +200,7 @@ Module unEdObvebexFindSelect
                         ' here. With 4 nodes the values are 0, 25, 50, 75. "/" is floating
                         ' division, and CInt rounds the result to the nearest integer.
                         PROGRESS = CInt((100 * i) / (MAX + 1))
-                        unEdObvebexMain.unEdService.ProgressValue(PROGRESS)
+                        sellaTiaObvebexMain.sellaTiaService.ProgressValue(PROGRESS)
                     End If
                 Next i
                 If Vstupy IsNot Nothing Then Return Vstupy
@@ -229,16 +229,16 @@ Module unEdObvebexFindSelect
     ''' </summary>
     Friend Function GetListOfOutputDownstreamNodes(Optional ByVal boolShowProgress As Boolean = True) As List(Of sellaTia.TypeLib.IFeature)
         Try
-            Dim uzly As List(Of sellaTia.TypeLib.IFeature) = unEdObvebexMain.unEdService.Table("k_uzel").SelectFeatures("ENABLED=True") 'all nodes
+            Dim uzly As List(Of sellaTia.TypeLib.IFeature) = sellaTiaObvebexMain.sellaTiaService.Table("k_uzel").SelectFeatures("ENABLED=True") 'all nodes
             If uzly IsNot Nothing AndAlso uzly.Count > 0 Then
                 Dim Vystupy As List(Of sellaTia.TypeLib.IFeature) = Nothing
                 Dim list_of_output_nodes As List(Of sellaTia.TypeLib.IFeature) = Nothing
                 Dim boolVystup As Boolean = False
                 Dim MAX As Integer = uzly.Count - 1
                 Dim PROGRESS As Integer = 0
-                If boolShowProgress Then unEdObvebexMain.unEdService.ProgressValue(PROGRESS)
+                If boolShowProgress Then sellaTiaObvebexMain.sellaTiaService.ProgressValue(PROGRESS)
                 For i As Integer = 0 To MAX
-                    list_of_output_nodes = unEdObvebexMain.unEdService.GetListOfDownstreamFeatures(uzly.Item(i))
+                    list_of_output_nodes = sellaTiaObvebexMain.sellaTiaService.GetListOfDownstreamFeatures(uzly.Item(i))
                     If list_of_output_nodes IsNot Nothing AndAlso list_of_output_nodes.Count > 0 Then
                         boolVystup = True
                         For j As Integer = 0 To list_of_output_nodes.Count - 1
@@ -257,7 +257,7 @@ Module unEdObvebexFindSelect
                     End If
                     If boolShowProgress Then
                         PROGRESS = CInt((100 * i) / (MAX + 1))
-                        unEdObvebexMain.unEdService.ProgressValue(PROGRESS)
+                        sellaTiaObvebexMain.sellaTiaService.ProgressValue(PROGRESS)
                     End If
                 Next i
                 If Vystupy IsNot Nothing Then Return Vystupy
@@ -273,17 +273,17 @@ Module unEdObvebexFindSelect
     ''' </summary>
     Friend Function GetListOfNotConnectedNodes(Optional ByVal boolShowProgress As Boolean = True) As List(Of sellaTia.TypeLib.IFeature)
         Try
-            Dim uzly As List(Of sellaTia.TypeLib.IFeature) = unEdObvebexMain.unEdService.Table("k_uzel").SelectFeatures("ENABLED=True") 'all nodes
+            Dim uzly As List(Of sellaTia.TypeLib.IFeature) = sellaTiaObvebexMain.sellaTiaService.Table("k_uzel").SelectFeatures("ENABLED=True") 'all nodes
             If uzly IsNot Nothing AndAlso uzly.Count > 0 Then
                 Dim list_of_not_connected_nodes As List(Of sellaTia.TypeLib.IFeature) = Nothing
                 Dim Vstupy As List(Of sellaTia.TypeLib.IFeature) = Nothing
                 Dim BOOLvstup As Boolean = False
                 Dim MAX As Integer = uzly.Count - 1
                 Dim PROGRESS As Integer = 0
-                If boolShowProgress Then unEdObvebexMain.unEdService.ProgressValue(PROGRESS)
+                If boolShowProgress Then sellaTiaObvebexMain.sellaTiaService.ProgressValue(PROGRESS)
                 For i As Integer = 0 To MAX
                     BOOLvstup = True
-                    Vstupy = unEdObvebexMain.unEdService.GetListOfUpstreamFeatures(uzly.Item(i))
+                    Vstupy = sellaTiaObvebexMain.sellaTiaService.GetListOfUpstreamFeatures(uzly.Item(i))
                     If Vstupy IsNot Nothing AndAlso Vstupy.Count > 0 Then
                         For j As Integer = 0 To Vstupy.Count - 1
                             If Vstupy.Item(j).Parent.FeatureType = sellaTia.TypeLib.enumFeatureType.Edge Then
@@ -296,7 +296,7 @@ Module unEdObvebexFindSelect
                     ' one service call for every connected node.
                     If BOOLvstup Then
                         ' Vstupy is reused here to hold the downstream features.
-                        Vstupy = unEdObvebexMain.unEdService.GetListOfDownstreamFeatures(uzly.Item(i))
+                        Vstupy = sellaTiaObvebexMain.sellaTiaService.GetListOfDownstreamFeatures(uzly.Item(i))
                         If Vstupy IsNot Nothing AndAlso Vstupy.Count > 0 Then
                             For j As Integer = 0 To Vstupy.Count - 1
                                 If Vstupy.Item(j).Parent.FeatureType = sellaTia.TypeLib.enumFeatureType.Edge Then
@@ -312,7 +312,7 @@ Module unEdObvebexFindSelect
                     End If
                     If boolShowProgress Then
                         PROGRESS = CInt((100 * i) / (MAX + 1))
-                        unEdObvebexMain.unEdService.ProgressValue(PROGRESS)
+                        sellaTiaObvebexMain.sellaTiaService.ProgressValue(PROGRESS)
                     End If
                 Next i
                 If list_of_not_connected_nodes IsNot Nothing Then Return list_of_not_connected_nodes
@@ -329,11 +329,11 @@ Module unEdObvebexFindSelect
     ''' table exists.
     ''' </summary>
     Friend Function GetListOfLineSystemFeatureTableNames(Optional ByVal dataset_name As String = "kanal") As Generic.List(Of String)
-        Dim tablenames As List(Of String) = unEdObvebexMain.unEdService.GetListOfSystemFeatureTableNames(dataset_name)
+        Dim tablenames As List(Of String) = sellaTiaObvebexMain.sellaTiaService.GetListOfSystemFeatureTableNames(dataset_name)
         If tablenames IsNot Nothing AndAlso tablenames.Count > 0 Then
             Dim FTnames As List(Of String) = Nothing
             For i As Integer = 0 To tablenames.Count - 1
-                If unEdObvebexMain.unEdService.Tables.Item(tablenames.Item(i)).FeatureType = sellaTia.TypeLib.enumFeatureType.Edge Then
+                If sellaTiaObvebexMain.sellaTiaService.Tables.Item(tablenames.Item(i)).FeatureType = sellaTia.TypeLib.enumFeatureType.Edge Then
                     If FTnames Is Nothing Then FTnames = New List(Of String)
                     FTnames.Add(tablenames.Item(i))
                 End If

@@ -8,19 +8,12 @@ Imports System.Text.RegularExpressions
 
 #End Region
 
-Partial Friend Class unEdObvebexSelection
+Partial Friend Class sellaTiaObvebexSelection
     Inherits System.Windows.Forms.Form
 
     ''' <summary>
     ''' Holds file paths, one per item. Each item's text is opened as a path.
     ''' </summary>
-    Friend WithEvents lstFileIn As System.Windows.Forms.ListBox
-    Friend WithEvents chkSetSelected As System.Windows.Forms.CheckBox
-    Friend WithEvents chkSetName As System.Windows.Forms.CheckBox
-    Friend WithEvents txtSetName As System.Windows.Forms.TextBox
-    Friend WithEvents rbSetNameNew As System.Windows.Forms.RadioButton
-    Friend WithEvents rbSetNamePoznamka As System.Windows.Forms.RadioButton
-    Friend WithEvents rbSetNameLongProf As System.Windows.Forms.RadioButton
 
 #Region "select"
 
@@ -34,10 +27,10 @@ Partial Friend Class unEdObvebexSelection
     Private Sub SelectWeirsOrificesPumpsConectedToSelectedNodes()
         Try
 
-            unEdService.StatusValue(UpdateLanguageOfTextItem("status_selecting_other_lines_connected_to_selected_manholes"))
-            unEdService.StartProgress()
+            sellaTiaService.StatusValue(UpdateLanguageOfTextItem("status_selecting_other_lines_connected_to_selected_manholes"))
+            sellaTiaService.StartProgress()
 
-            Dim oMNTable As IFeatureTable = unEdService.Table("k_uzel")
+            Dim oMNTable As IFeatureTable = sellaTiaService.Table("k_uzel")
 
             ' The query is deferred, so each Count and each NodesSelected(i) runs it again over
             ' the whole table. The loop relies on the node selection not changing while it runs,
@@ -52,7 +45,7 @@ Partial Friend Class unEdObvebexSelection
 
                 Dim LineConnectTo As Integer = NodesSelected.Count - 1
                 Dim LineConnectCount As Integer = 0
-                unEdService.ProgressValue(LineConnectCount)
+                sellaTiaService.ProgressValue(LineConnectCount)
 
                 For LineConnectTo_i As Integer = 0 To LineConnectTo
 
@@ -60,7 +53,7 @@ Partial Friend Class unEdObvebexSelection
                     ' 0, 33, 67, since CType rounds 66.67 up. 100 is never reported here;
                     ' EndProgress closes the bar.
                     LineConnectCount = CType((100 * LineConnectTo_i) / (LineConnectTo + 1), Integer)
-                    unEdService.ProgressValue(LineConnectCount)
+                    sellaTiaService.ProgressValue(LineConnectCount)
 
                     ' The query yields IDs, so the node feature is looked up again by unEdID for
                     ' each of the six searches.
@@ -124,13 +117,13 @@ Partial Friend Class unEdObvebexSelection
                 Next
             End If
 
-            unEdService.EndProgress()
-            unEdService.StatusValue(UpdateLanguageOfTextItem("status_selection_finished"))
-            unEdService.Redraw()
+            sellaTiaService.EndProgress()
+            sellaTiaService.StatusValue(UpdateLanguageOfTextItem("status_selection_finished"))
+            sellaTiaService.Redraw()
 
         Catch ex As Exception
 
-            GlobalWriteError("unEdObvebexSelection:SelectWeirsOrificesPumpsConectedToSelectedNodes", ex)
+            GlobalWriteError("sellaTiaObvebexSelection:SelectWeirsOrificesPumpsConectedToSelectedNodes", ex)
 
         End Try
     End Sub
@@ -142,10 +135,10 @@ Partial Friend Class unEdObvebexSelection
     Private Sub SelectCatchmentConectedToSelectedNodes()
         Try
 
-            unEdService.StatusValue(UpdateLanguageOfTextItem("status_selecting_catchm_connected_to_selected_manholes"))
-            unEdService.StartProgress()
+            sellaTiaService.StatusValue(UpdateLanguageOfTextItem("status_selecting_catchm_connected_to_selected_manholes"))
+            sellaTiaService.StartProgress()
 
-            Dim oMNTable As IFeatureTable = unEdService.Table("k_uzel")
+            Dim oMNTable As IFeatureTable = sellaTiaService.Table("k_uzel")
 
             ' Stays Nothing when no catchment is found, which skips the selection pass below.
             Dim oSelArrPo As List(Of IFeature) = Nothing
@@ -159,9 +152,9 @@ Partial Friend Class unEdObvebexSelection
                 Dim maxSelArr As Integer = arrNodeSelected.Count - 1
                 arr_up = Nothing
                 Dim oSelArrUz_pos As Integer = 0
-                unEdService.ProgressValue(oSelArrUz_pos)
+                sellaTiaService.ProgressValue(oSelArrUz_pos)
                 For oSelArrUz_i As Integer = 0 To maxSelArr
-                    arr_up = unEdService.GetListOfUpstreamFeatures(arrNodeSelected(oSelArrUz_i))
+                    arr_up = sellaTiaService.GetListOfUpstreamFeatures(arrNodeSelected(oSelArrUz_i))
 
                     If Not arr_up Is Nothing Then
                         If arr_up.Count > 0 Then
@@ -180,7 +173,7 @@ Partial Friend Class unEdObvebexSelection
                         End If
                     End If
                     oSelArrUz_pos = CInt((100 * oSelArrUz_i) / (maxSelArr + 1))
-                    unEdService.ProgressValue(oSelArrUz_pos)
+                    sellaTiaService.ProgressValue(oSelArrUz_pos)
                 Next
             End If
             ' Selection is applied in a second pass after all nodes are searched, with its own
@@ -188,21 +181,21 @@ Partial Friend Class unEdObvebexSelection
             If Not oSelArrPo Is Nothing AndAlso oSelArrPo.Count > 0 Then
                 Dim oSelRemovePo_pos As Integer = 0
                 Dim maxRemovePo As Integer = oSelArrPo.Count - 1
-                unEdService.ProgressValue(oSelRemovePo_pos)
+                sellaTiaService.ProgressValue(oSelRemovePo_pos)
                 For oSelRemovePo_i As Integer = 0 To maxRemovePo
                     oSelRemovePo_pos = CInt((100 * oSelRemovePo_i) / (maxRemovePo + 1))
-                    unEdService.ProgressValue(oSelRemovePo_pos)
+                    sellaTiaService.ProgressValue(oSelRemovePo_pos)
                     oSelArrPo(oSelRemovePo_i).Selected = True
                 Next
             End If
 
-            unEdService.EndProgress()
-            unEdService.StatusValue(UpdateLanguageOfTextItem("status_selection_finished"))
-            unEdService.Redraw()
+            sellaTiaService.EndProgress()
+            sellaTiaService.StatusValue(UpdateLanguageOfTextItem("status_selection_finished"))
+            sellaTiaService.Redraw()
 
         Catch ex As Exception
 
-            GlobalWriteError("unEdObvebexSelection:SelectCatchmentConectedToSelectedNodes", ex)
+            GlobalWriteError("sellaTiaObvebexSelection:SelectCatchmentConectedToSelectedNodes", ex)
 
         End Try
     End Sub
@@ -214,10 +207,10 @@ Partial Friend Class unEdObvebexSelection
     Private Sub SelectNodeInflowsConectedToSelectedNodes()
         Try
 
-            unEdService.StatusValue(UpdateLanguageOfTextItem("status_selecting_node_inflows_connected_to_selected_manholes"))
-            unEdService.StartProgress()
+            sellaTiaService.StatusValue(UpdateLanguageOfTextItem("status_selecting_node_inflows_connected_to_selected_manholes"))
+            sellaTiaService.StartProgress()
 
-            Dim oMNTable As IFeatureTable = unEdService.Table("k_uzel")
+            Dim oMNTable As IFeatureTable = sellaTiaService.Table("k_uzel")
 
             Dim oSelArrIn As List(Of IFeature) = Nothing
 
@@ -230,9 +223,9 @@ Partial Friend Class unEdObvebexSelection
                 Dim maxSelArr As Integer = arrNodeSelected.Count - 1
                 arr_up = Nothing
                 Dim oSelArrUz_pos As Integer = 0
-                unEdService.ProgressValue(oSelArrUz_pos)
+                sellaTiaService.ProgressValue(oSelArrUz_pos)
                 For oSelArrUz_i As Integer = 0 To maxSelArr
-                    arr_up = unEdService.GetListOfUpstreamFeatures(arrNodeSelected(oSelArrUz_i))
+                    arr_up = sellaTiaService.GetListOfUpstreamFeatures(arrNodeSelected(oSelArrUz_i))
 
                     If Not arr_up Is Nothing Then
                         If arr_up.Count > 0 Then
@@ -249,29 +242,29 @@ Partial Friend Class unEdObvebexSelection
                         End If
                     End If
                     oSelArrUz_pos = CInt((100 * oSelArrUz_i) / (maxSelArr + 1))
-                    unEdService.ProgressValue(oSelArrUz_pos)
+                    sellaTiaService.ProgressValue(oSelArrUz_pos)
                 Next
             End If
             If Not oSelArrIn Is Nothing AndAlso oSelArrIn.Count > 0 Then
 
                 Dim oSelRemoveIn_pos As Integer = 0
                 Dim maxRemoveIn As Integer = oSelArrIn.Count - 1
-                unEdService.ProgressValue(oSelRemoveIn_pos)
+                sellaTiaService.ProgressValue(oSelRemoveIn_pos)
                 For oSelRemoveIn_i As Integer = 0 To maxRemoveIn
                     oSelRemoveIn_pos = CInt((100 * oSelRemoveIn_i) / (maxRemoveIn + 1))
-                    unEdService.ProgressValue(oSelRemoveIn_pos)
+                    sellaTiaService.ProgressValue(oSelRemoveIn_pos)
                     oSelArrIn(oSelRemoveIn_i).Selected = True
                 Next
 
             End If
 
-            unEdService.EndProgress()
-            unEdService.StatusValue(UpdateLanguageOfTextItem("status_selection_finished"))
-            unEdService.Redraw()
+            sellaTiaService.EndProgress()
+            sellaTiaService.StatusValue(UpdateLanguageOfTextItem("status_selection_finished"))
+            sellaTiaService.Redraw()
 
         Catch ex As Exception
 
-            GlobalWriteError("unEdObvebexSelection:SelectNodeInflowsConectedToSelectedNodes", ex)
+            GlobalWriteError("sellaTiaObvebexSelection:SelectNodeInflowsConectedToSelectedNodes", ex)
 
         End Try
     End Sub
@@ -289,8 +282,8 @@ Partial Friend Class unEdObvebexSelection
             ' With no files listed nothing runs, not even the status and progress calls.
             If lstFileIn.Items.Count > 0 Then
 
-                unEdService.StatusValue(UpdateLanguageOfTextItem("status_loading_selection"))
-                unEdService.StartProgress()
+                sellaTiaService.StatusValue(UpdateLanguageOfTextItem("status_loading_selection"))
+                sellaTiaService.StartProgress()
 
                 ' An empty field name means features are only selected, not tagged. It stays empty
                 ' when naming is off or the new name box is blank.
@@ -311,7 +304,7 @@ Partial Friend Class unEdObvebexSelection
                 Dim oFI As System.IO.FileInfo
                 For [iF] As Integer = 0 To Me.lstFileIn.Items.Count - 1
                     oFI = My.Computer.FileSystem.GetFileInfo(lstFileIn.Items([iF]).ToString)
-                    unEdService.StatusValue("Načítám " & oFI.Name)
+                    sellaTiaService.StatusValue("Načítám " & oFI.Name)
                     ' ToUpper makes the extension match case-insensitive. Files with any other
                     ' extension are passed over.
                     Select Case oFI.Extension.ToUpper
@@ -326,14 +319,14 @@ Partial Friend Class unEdObvebexSelection
                             LoadDataSelection_XML(lstFileIn.Items([iF]).ToString, oFI.Name.Substring(0, oFI.Name.IndexOf(".")), sFieldName, chkSetSelected.Checked, rbSetNameLongProf.Checked)
                     End Select
                 Next
-                unEdService.EndProgress()
-                unEdService.StatusValue(UpdateLanguageOfTextItem("status_selection_loaded"))
-                unEdService.Redraw()
+                sellaTiaService.EndProgress()
+                sellaTiaService.StatusValue(UpdateLanguageOfTextItem("status_selection_loaded"))
+                sellaTiaService.Redraw()
 
             End If
         Catch ex As Exception
 
-            GlobalWriteError("unEdObvebexSelection:LoadSelection", ex)
+            GlobalWriteError("sellaTiaObvebexSelection:LoadSelection", ex)
 
         End Try
     End Sub
@@ -350,7 +343,7 @@ Partial Friend Class unEdObvebexSelection
             If set_as_sewer Then
                 ' Apostrophes are doubled for the DataTable.Select filter syntax, e.g. Main's
                 ' becomes nazev='Main''s'.
-                Dim oSelData() As DataRow = unEdService.Table("c_stoka").DataTable.Select(String.Format("nazev='{0}'", strSelectionName.Replace("'", "''")))
+                Dim oSelData() As DataRow = sellaTiaService.Table("c_stoka").DataTable.Select(String.Format("nazev='{0}'", strSelectionName.Replace("'", "''")))
                 If oSelData.Length > 0 Then
                     ' An enabled pipeline with this name stops the whole file after the warning. A
                     ' disabled one is re-enabled and reused. A missing one is added with the name
@@ -368,19 +361,19 @@ Partial Friend Class unEdObvebexSelection
                     Dim oDict As New Dictionary(Of String, Object)
                     oDict.Add("nazev", strSelectionName)
                     oDict.Add("popis", strSelectionName)
-                    unEdService.Table("c_stoka").RowAdd(oDict)
+                    sellaTiaService.Table("c_stoka").RowAdd(oDict)
                 End If
             End If
             ' When an enabled pipeline already exists, nothing from the file is applied.
             If re_add Then
 
-                Dim oMNTable As IFeatureTable = unEdService.Table("k_uzel")
-                Dim oMUTable As IFeatureTable = unEdService.Table("k_usek")
-                Dim oMOTable As IFeatureTable = unEdService.Table("k_otvor")
-                Dim oMVTable As IFeatureTable = unEdService.Table("k_preliv")
-                Dim oMCTable As IFeatureTable = unEdService.Table("k_cerpadlo")
-                Dim oMPTable As IFeatureTable = unEdService.Table("povodi")
-                Dim oMIPTable As IFeatureTable = unEdService.Table("uzlovy_vtok")
+                Dim oMNTable As IFeatureTable = sellaTiaService.Table("k_uzel")
+                Dim oMUTable As IFeatureTable = sellaTiaService.Table("k_usek")
+                Dim oMOTable As IFeatureTable = sellaTiaService.Table("k_otvor")
+                Dim oMVTable As IFeatureTable = sellaTiaService.Table("k_preliv")
+                Dim oMCTable As IFeatureTable = sellaTiaService.Table("k_cerpadlo")
+                Dim oMPTable As IFeatureTable = sellaTiaService.Table("povodi")
+                Dim oMIPTable As IFeatureTable = sellaTiaService.Table("uzlovy_vtok")
 
                 Dim oSel_IpOut As List(Of IFeature) = Nothing
 
@@ -398,12 +391,12 @@ Partial Friend Class unEdObvebexSelection
                 Dim section_name As String = String.Empty
                 Dim pos As Integer = 0
 
-                unEdService.ProgressValue(pos)
+                sellaTiaService.ProgressValue(pos)
                 For strLine_i As Integer = 0 To strLine.Length - 1
                     ' Dividing by the line count keeps the value below 100, e.g. 4 lines report 0,
                     ' 25, 50, 75.
                     pos = CInt((100 * strLine_i) / (strLine.Length))
-                    unEdService.ProgressValue(pos)
+                    sellaTiaService.ProgressValue(pos)
                     ' Trimming first makes whitespace-only lines count as blank separators.
                     strLine(strLine_i) = strLine(strLine_i).Trim
 
@@ -536,7 +529,7 @@ Partial Friend Class unEdObvebexSelection
 
             ' Any failure is logged and the rest of this file is dropped. LoadSelection still goes
             ' on with the next file, since the exception does not leave this method.
-            GlobalWriteError("unEdObvebexSelection:LoadDataSelection_MUS", ex)
+            GlobalWriteError("sellaTiaObvebexSelection:LoadDataSelection_MUS", ex)
 
         End Try
     End Sub

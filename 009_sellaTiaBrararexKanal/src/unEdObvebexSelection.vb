@@ -1,17 +1,12 @@
 Imports sellaTia.TypeLib
 
-Partial Class unEdObvebexSelection
+Partial Class sellaTiaObvebexSelection
     Inherits System.Windows.Forms.Form
 
     ''' <summary>
     ''' Every routine here only adds to the current selection and never clears it. Features selected
     ''' earlier stay selected.
     ''' </summary>
-    Friend WithEvents cbSelectNotConnectedFeatures_SubType As System.Windows.Forms.ComboBox
-    Private WithEvents chkbSelectNotConnectedFeatures As System.Windows.Forms.CheckBox
-    Friend WithEvents txtSelectPipesForRiders_MaxHeight As System.Windows.Forms.TextBox
-    Friend WithEvents txtSelectPipesForRiders_MinDepth As System.Windows.Forms.TextBox
-    Friend WithEvents txtSelectNodeDeadVolume_MinDepth As System.Windows.Forms.TextBox
 
     ''' <summary>
     ''' Selects enabled manholes whose neighbours, at both ends of every connected pipe, all lie at
@@ -24,9 +19,9 @@ Partial Class unEdObvebexSelection
             Dim PipesDownstream, PipesUpstream As List(Of IFeature)
             Dim OtherNodeLevel As Double
             Dim LevelConstraint As Single
-            unEdObvebexMain.unEdService.StatusValue(unEdObvebexMain.UpdateLanguageOfTextItem("status_selecting_nodes_dead_volume"))
-            unEdObvebexMain.unEdService.StartProgress()
-            Dim NodeTable As IFeatureTable = unEdObvebexMain.unEdService.Table("k_uzel")
+            sellaTiaObvebexMain.sellaTiaService.StatusValue(sellaTiaObvebexMain.UpdateLanguageOfTextItem("status_selecting_nodes_dead_volume"))
+            sellaTiaObvebexMain.sellaTiaService.StartProgress()
+            Dim NodeTable As IFeatureTable = sellaTiaObvebexMain.sellaTiaService.Table("k_uzel")
             Dim Nodes As List(Of IFeature) = NodeTable.SelectFeatures("ENABLED=True")
             If Nodes.Count > 0 Then
                 PipesDownstream = Nothing
@@ -39,18 +34,18 @@ Partial Class unEdObvebexSelection
                 IsFlooded = False
                 ' An unparsable entry becomes 0 and is written back so the box shows the value
                 ' used. With 0, any strictly higher neighbour is enough.
-                If Not Single.TryParse(unEdObvebexMain.StringToNumber(txtSelectNodeDeadVolume_MinDepth.Text), LevelConstraint) Then
+                If Not Single.TryParse(sellaTiaObvebexMain.StringToNumber(txtSelectNodeDeadVolume_MinDepth.Text), LevelConstraint) Then
                     LevelConstraint = CSng(0)
                     txtSelectNodeDeadVolume_MinDepth.Text = LevelConstraint.ToString
                 End If
-                unEdObvebexMain.unEdService.ProgressValue(ProgressValue)
+                sellaTiaObvebexMain.sellaTiaService.ProgressValue(ProgressValue)
                 For ID = 0 To LastID
                     ' The percentage is computed before the item is handled, so it never reaches
                     ' 100 inside the loop. For 3 items it goes 0, 33, 67. The Count check above
                     ' keeps the divisor above zero.
                     ProgressValue = CInt((100.0R * ID) / (LastID + 1))
-                    unEdObvebexMain.unEdService.ProgressValue(ProgressValue)
-                    NodeLevel = unEdObvebexAttributes.GetNodeTerrainLevel(Nodes(ID))
+                    sellaTiaObvebexMain.sellaTiaService.ProgressValue(ProgressValue)
+                    NodeLevel = sellaTiaObvebexAttributes.GetNodeTerrainLevel(Nodes(ID))
                     PipesUpstream = unEdObvebexFindSelect.GetNodeConnectedPipesLeadingIn(Nodes(ID))
                     PipesDownstream = unEdObvebexFindSelect.GetNodeConnectedPipesLeadingOut(Nodes(ID))
                     ' The node needs at least one inflowing and one outflowing pipe and a known
@@ -61,7 +56,7 @@ Partial Class unEdObvebexSelection
                         NodeLevel <> Integer.MaxValue Then
                         IsFlooded = True
                         For OtherID = 0 To PipesUpstream.Count - 1
-                            OtherNodeLevel = unEdObvebexAttributes.GetNodeTerrainLevel(unEdObvebexAttributes.GetPipeUpstreamNode(PipesUpstream(OtherID)))
+                            OtherNodeLevel = sellaTiaObvebexAttributes.GetNodeTerrainLevel(sellaTiaObvebexAttributes.GetPipeUpstreamNode(PipesUpstream(OtherID)))
                             ' A neighbour whose level is Integer.MaxValue is skipped and neither
                             ' passes nor fails the node. If every neighbour is skipped, IsFlooded
                             ' stays True and the node is selected.
@@ -89,7 +84,7 @@ Partial Class unEdObvebexSelection
                         Next
                         If IsFlooded Then
                             For OtherID = 0 To PipesDownstream.Count - 1
-                                OtherNodeLevel = unEdObvebexAttributes.GetNodeTerrainLevel(unEdObvebexAttributes.GetPipeDownstreamNode(PipesDownstream(OtherID)))
+                                OtherNodeLevel = sellaTiaObvebexAttributes.GetNodeTerrainLevel(sellaTiaObvebexAttributes.GetPipeDownstreamNode(PipesDownstream(OtherID)))
                                 If OtherNodeLevel <> Integer.MaxValue Then
                                     If OtherNodeLevel > NodeLevel Then
                                         If Not (LevelConstraint > OtherNodeLevel - NodeLevel) Then
@@ -113,40 +108,40 @@ Partial Class unEdObvebexSelection
             End If
             ' This point is reached only without an exception. On an exception the catch logs it
             ' under the given tag, and EndProgress, the status update and Redraw are skipped.
-            unEdObvebexMain.unEdService.EndProgress()
-            unEdObvebexMain.unEdService.StatusValue(unEdObvebexMain.UpdateLanguageOfTextItem("status_selection_finished"))
-            unEdObvebexMain.unEdService.Redraw()
+            sellaTiaObvebexMain.sellaTiaService.EndProgress()
+            sellaTiaObvebexMain.sellaTiaService.StatusValue(sellaTiaObvebexMain.UpdateLanguageOfTextItem("status_selection_finished"))
+            sellaTiaObvebexMain.sellaTiaService.Redraw()
         Catch ex As Exception
-            GlobalWriteError("unEdObvebexSelection:SelectNodeFloodedFromOutlet", ex, "")
+            GlobalWriteError("sellaTiaObvebexSelection:SelectNodeFloodedFromOutlet", ex, "")
         End Try
     End Sub
     Private Sub SelectPipesConnectedToCatchment()
         Try
-            unEdObvebexMain.unEdService.StatusValue(unEdObvebexMain.UpdateLanguageOfTextItem("status_selecting_pipes_connected_to_catchm"))
-            unEdObvebexMain.unEdService.StartProgress()
+            sellaTiaObvebexMain.sellaTiaService.StatusValue(sellaTiaObvebexMain.UpdateLanguageOfTextItem("status_selecting_pipes_connected_to_catchm"))
+            sellaTiaObvebexMain.sellaTiaService.StartProgress()
             Dim OnlySelectedCatchments As Boolean = False
-            Dim Prompt As String = unEdObvebexMain.UpdateLanguageOfTextItem("prompt_for_selected_catchm_only")
+            Dim Prompt As String = sellaTiaObvebexMain.UpdateLanguageOfTextItem("prompt_for_selected_catchm_only")
             ' The answer is taken once, before the loop. No selects every pipe with a catchment
             ' link, Yes keeps only those whose catchment is selected.
-            Dim Result As DialogResult = MessageBox.Show(Prompt, unEdObvebexMain.UpdateLanguageOfTextItem("prompt_attention"), MessageBoxButtons.YesNo, MessageBoxIcon.Question)
+            Dim Result As DialogResult = MessageBox.Show(Prompt, sellaTiaObvebexMain.UpdateLanguageOfTextItem("prompt_attention"), MessageBoxButtons.YesNo, MessageBoxIcon.Question)
             If Result = Windows.Forms.DialogResult.Yes Then
                 OnlySelectedCatchments = True
             End If
-            Dim PipeTable As IFeatureTable = unEdObvebexMain.unEdService.Table("k_usek")
-            Dim CatchmentTable As IFeatureTable = unEdObvebexMain.unEdService.Table("povodi")
+            Dim PipeTable As IFeatureTable = sellaTiaObvebexMain.sellaTiaService.Table("k_usek")
+            Dim CatchmentTable As IFeatureTable = sellaTiaObvebexMain.sellaTiaService.Table("povodi")
             Dim Catchment As IFeature = Nothing
             Dim Pipes As List(Of IFeature) = PipeTable.SelectFeatures("ENABLED=True AND (not c_povodi is null)")
             If Not (Pipes Is Nothing) AndAlso Pipes.Count > 0 Then
                 Dim ID As Integer
                 Dim LastID As Integer = Pipes.Count - 1
                 Dim ProgressValue As Integer = 0
-                unEdObvebexMain.unEdService.ProgressValue(ProgressValue)
+                sellaTiaObvebexMain.sellaTiaService.ProgressValue(ProgressValue)
                 For ID = 0 To LastID
                     ProgressValue = CInt((100.0R * ID) / (LastID + 1))
-                    unEdObvebexMain.unEdService.ProgressValue(ProgressValue)
+                    sellaTiaObvebexMain.sellaTiaService.ProgressValue(ProgressValue)
                     ' Prompt is reused here to hold the catchment ID. The length check also skips
                     ' pipes whose c_povodi is an empty string, which the query above lets through.
-                    Prompt = unEdObvebexAttributes.GetPipeConnectedCatchment(Pipes(ID))
+                    Prompt = sellaTiaObvebexAttributes.GetPipeConnectedCatchment(Pipes(ID))
                     If Prompt.Length > 0 Then
                         If OnlySelectedCatchments Then
                             Catchment = CatchmentTable.Feature(Prompt)
@@ -161,19 +156,19 @@ Partial Class unEdObvebexSelection
                     End If
                 Next
             End If
-            unEdObvebexMain.unEdService.EndProgress()
-            unEdObvebexMain.unEdService.StatusValue(unEdObvebexMain.UpdateLanguageOfTextItem("status_selection_finished"))
-            unEdObvebexMain.unEdService.Redraw()
+            sellaTiaObvebexMain.sellaTiaService.EndProgress()
+            sellaTiaObvebexMain.sellaTiaService.StatusValue(sellaTiaObvebexMain.UpdateLanguageOfTextItem("status_selection_finished"))
+            sellaTiaObvebexMain.sellaTiaService.Redraw()
         Catch ex As Exception
-            GlobalWriteError("unEdObvebexSelection:SelectPipesConnectedToCatchment", ex, "")
+            GlobalWriteError("sellaTiaObvebexSelection:SelectPipesConnectedToCatchment", ex, "")
         End Try
     End Sub
     Private Sub SelectPipesConectedToSelectedNodes()
         Try
-            unEdObvebexMain.unEdService.StatusValue(unEdObvebexMain.UpdateLanguageOfTextItem("status_selecting_pipes_connected_to_selected_manholes"))
-            unEdObvebexMain.unEdService.StartProgress()
+            sellaTiaObvebexMain.sellaTiaService.StatusValue(sellaTiaObvebexMain.UpdateLanguageOfTextItem("status_selecting_pipes_connected_to_selected_manholes"))
+            sellaTiaObvebexMain.sellaTiaService.StartProgress()
 
-            Dim NodeTable As IFeatureTable = unEdObvebexMain.unEdService.Table("k_uzel")
+            Dim NodeTable As IFeatureTable = sellaTiaObvebexMain.sellaTiaService.Table("k_uzel")
             ' NodeIDs is a deferred query. Count and each NodeIDs(ID) enumerate it again over the
             ' current features. The index stays valid because the loop changes only pipe
             ' selection, never the Enabled or Selected state of nodes.
@@ -183,10 +178,10 @@ Partial Class unEdObvebexSelection
                 Dim ID As Integer
                 Dim LastID As Integer = NodeIDs.Count - 1
                 Dim ProgressValue As Integer = 0
-                unEdObvebexMain.unEdService.ProgressValue(ProgressValue)
+                sellaTiaObvebexMain.sellaTiaService.ProgressValue(ProgressValue)
                 For ID = 0 To LastID
                     ProgressValue = CInt((100.0R * ID) / (LastID + 1))
-                    unEdObvebexMain.unEdService.ProgressValue(ProgressValue)
+                    sellaTiaObvebexMain.sellaTiaService.ProgressValue(ProgressValue)
                     Pipes = unEdObvebexFindSelect.GetNodeConnectedPipesLeadingIn(NodeTable.Feature(NodeIDs(ID)))
                     If Not (Pipes Is Nothing) AndAlso Pipes.Count > 0 Then
                         For PipeID = 0 To Pipes.Count - 1
@@ -207,11 +202,11 @@ Partial Class unEdObvebexSelection
                     End If
                 Next
             End If
-            unEdObvebexMain.unEdService.EndProgress()
-            unEdObvebexMain.unEdService.StatusValue(unEdObvebexMain.UpdateLanguageOfTextItem("status_selection_finished"))
-            unEdObvebexMain.unEdService.Redraw()
+            sellaTiaObvebexMain.sellaTiaService.EndProgress()
+            sellaTiaObvebexMain.sellaTiaService.StatusValue(sellaTiaObvebexMain.UpdateLanguageOfTextItem("status_selection_finished"))
+            sellaTiaObvebexMain.sellaTiaService.Redraw()
         Catch ex As Exception
-            GlobalWriteError("unEdObvebexSelection:SelectPipesConectedToSelectedNodes", ex, "")
+            GlobalWriteError("sellaTiaObvebexSelection:SelectPipesConectedToSelectedNodes", ex, "")
         End Try
     End Sub
     ''' <summary>
@@ -221,18 +216,18 @@ Partial Class unEdObvebexSelection
     Private Sub SelectPipesForRiders()
         Try
             Dim DepthConstraint, HeightConstraint As Single
-            unEdObvebexMain.unEdService.StatusValue(unEdObvebexMain.UpdateLanguageOfTextItem("status_selecting_pipes_for_riders"))
-            unEdObvebexMain.unEdService.StartProgress()
-            Dim PipeTable As IFeatureTable = unEdObvebexMain.unEdService.Table("k_usek")
+            sellaTiaObvebexMain.sellaTiaService.StatusValue(sellaTiaObvebexMain.UpdateLanguageOfTextItem("status_selecting_pipes_for_riders"))
+            sellaTiaObvebexMain.sellaTiaService.StartProgress()
+            Dim PipeTable As IFeatureTable = sellaTiaObvebexMain.sellaTiaService.Table("k_usek")
             Dim Pipes As List(Of IFeature) = PipeTable.SelectFeatures("ENABLED=True")
             If Not (Pipes Is Nothing) AndAlso Pipes.Count > 0 Then
                 ' Unparsable entries fall back to 3 and 0.5 and are written back. This happens
                 ' only when enabled pipes exist.
-                If Not Single.TryParse(unEdObvebexMain.StringToNumber(txtSelectPipesForRiders_MinDepth.Text), DepthConstraint) Then
+                If Not Single.TryParse(sellaTiaObvebexMain.StringToNumber(txtSelectPipesForRiders_MinDepth.Text), DepthConstraint) Then
                     DepthConstraint = CSng(3)
                     txtSelectPipesForRiders_MinDepth.Text = DepthConstraint.ToString
                 End If
-                If Not Single.TryParse(unEdObvebexMain.StringToNumber(txtSelectPipesForRiders_MaxHeight.Text), HeightConstraint) Then
+                If Not Single.TryParse(sellaTiaObvebexMain.StringToNumber(txtSelectPipesForRiders_MaxHeight.Text), HeightConstraint) Then
                     HeightConstraint = CSng(0.5)
                     txtSelectPipesForRiders_MaxHeight.Text = HeightConstraint.ToString
                 End If
@@ -240,26 +235,26 @@ Partial Class unEdObvebexSelection
                 Dim LastID As Integer = Pipes.Count - 1
                 Dim ProgressValue As Integer = 0
                 Dim NetType As Integer = 0
-                unEdObvebexMain.unEdService.ProgressValue(ProgressValue)
+                sellaTiaObvebexMain.sellaTiaService.ProgressValue(ProgressValue)
                 For ID = 0 To LastID
                     ProgressValue = CInt((100.0R * ID) / (LastID + 1))
-                    unEdObvebexMain.unEdService.ProgressValue(ProgressValue)
-                    NetType = unEdObvebexAttributes.GetPipeNetType(Pipes(ID))
+                    sellaTiaObvebexMain.sellaTiaService.ProgressValue(ProgressValue)
+                    NetType = sellaTiaObvebexAttributes.GetPipeNetType(Pipes(ID))
                     If NetType = 1 OrElse NetType = 3 Then
                         ' HeightConstraint is a lower bound despite the text box name. Example
                         ' with the defaults: height 0.6 and depth 3.2 is selected, while height
                         ' 0.4 is not.
-                        If (unEdObvebexAttributes.GetPipeProfileHeight(Pipes(ID)) >= HeightConstraint) AndAlso (unEdObvebexAttributes.GetPipeDepth(Pipes(ID), Integer.MaxValue) >= DepthConstraint) Then
+                        If (sellaTiaObvebexAttributes.GetPipeProfileHeight(Pipes(ID)) >= HeightConstraint) AndAlso (sellaTiaObvebexAttributes.GetPipeDepth(Pipes(ID), Integer.MaxValue) >= DepthConstraint) Then
                             Pipes(ID).Selected = True
                         End If
                     End If
                 Next
             End If
-            unEdObvebexMain.unEdService.EndProgress()
-            unEdObvebexMain.unEdService.StatusValue(unEdObvebexMain.UpdateLanguageOfTextItem("status_selection_finished"))
-            unEdObvebexMain.unEdService.Redraw()
+            sellaTiaObvebexMain.sellaTiaService.EndProgress()
+            sellaTiaObvebexMain.sellaTiaService.StatusValue(sellaTiaObvebexMain.UpdateLanguageOfTextItem("status_selection_finished"))
+            sellaTiaObvebexMain.sellaTiaService.Redraw()
         Catch ex As Exception
-            GlobalWriteError("unEdObvebexSelection:SelectPipesForRiders", ex, "")
+            GlobalWriteError("sellaTiaObvebexSelection:SelectPipesForRiders", ex, "")
         End Try
     End Sub
     ''' <summary>
@@ -267,11 +262,11 @@ Partial Class unEdObvebexSelection
     ''' </summary>
     Private Sub SelectPipesFirstLineOfSewer()
         Try
-            unEdObvebexMain.unEdService.StatusValue(unEdObvebexMain.UpdateLanguageOfTextItem("status_selecting_first_pipes_of_sewers"))
-            unEdObvebexMain.unEdService.StartProgress()
+            sellaTiaObvebexMain.sellaTiaService.StatusValue(sellaTiaObvebexMain.UpdateLanguageOfTextItem("status_selecting_first_pipes_of_sewers"))
+            sellaTiaObvebexMain.sellaTiaService.StartProgress()
             Dim TableNames As List(Of String)
             Dim FeatureCollection As List(Of IFeature)
-            Dim SewerTable As IFeatureTable = unEdObvebexMain.unEdService.Table("c_stoka")
+            Dim SewerTable As IFeatureTable = sellaTiaObvebexMain.sellaTiaService.Table("c_stoka")
             ' The sort by nazev affects only processing order. Each sewer selects its own pipe
             ' independently.
             Dim Rows() As DataRow = SewerTable.DataTable.Select("ENABLED=True", "nazev asc")
@@ -282,24 +277,24 @@ Partial Class unEdObvebexSelection
                     ' Quotes in the sewer name are doubled for the filter literal. Only element 0
                     ' of the returned list is selected, so the result depends on the order that
                     ' call returns.
-                    FeatureCollection = unEdObvebexLongitudinalSection.GetLineFeaturesByQueryInTheRightOrder(TableNames, String.Format("ENABLED=True and c_stoka='{0}'", Rows(ID)("nazev").ToString.Replace("'", "''")))
+                    FeatureCollection = sellaTiaObvebexLongitudinalSection.GetLineFeaturesByQueryInTheRightOrder(TableNames, String.Format("ENABLED=True and c_stoka='{0}'", Rows(ID)("nazev").ToString.Replace("'", "''")))
                     If Not (FeatureCollection Is Nothing) AndAlso FeatureCollection.Count > 0 Then
                         FeatureCollection(0).Selected = True
                     End If
                 Next
             End If
-            unEdObvebexMain.unEdService.EndProgress()
-            unEdObvebexMain.unEdService.StatusValue(unEdObvebexMain.UpdateLanguageOfTextItem("status_selection_finished"))
-            unEdObvebexMain.unEdService.Redraw()
+            sellaTiaObvebexMain.sellaTiaService.EndProgress()
+            sellaTiaObvebexMain.sellaTiaService.StatusValue(sellaTiaObvebexMain.UpdateLanguageOfTextItem("status_selection_finished"))
+            sellaTiaObvebexMain.sellaTiaService.Redraw()
         Catch ex As Exception
-            GlobalWriteError("unEdObvebexSelection:SelectPipesFirstLineOfSewer", ex, "")
+            GlobalWriteError("sellaTiaObvebexSelection:SelectPipesFirstLineOfSewer", ex, "")
         End Try
     End Sub
 
     Private Sub SelectNotConnectedManholes()
         Try
-            unEdObvebexMain.unEdService.StatusValue(unEdObvebexMain.UpdateLanguageOfTextItem("status_selecting_not_connected_manholes"))
-            unEdObvebexMain.unEdService.StartProgress()
+            sellaTiaObvebexMain.sellaTiaService.StatusValue(sellaTiaObvebexMain.UpdateLanguageOfTextItem("status_selecting_not_connected_manholes"))
+            sellaTiaObvebexMain.sellaTiaService.StartProgress()
             Dim Nodes As List(Of IFeature) = unEdObvebexFindSelect.GetListOfNotConnectedNodes(True)
             If Not (Nodes Is Nothing) AndAlso Nodes.Count > 0 Then
                 Dim ID As Integer
@@ -311,10 +306,10 @@ Partial Class unEdObvebexSelection
                 If Me.cbSelectNotConnectedFeatures_SubType.SelectedIndex > -1 Then
                     SubType = CInt(Me.cbSelectNotConnectedFeatures_SubType.SelectedValue)
                 End If
-                unEdObvebexMain.unEdService.ProgressValue(ProgressValue)
+                sellaTiaObvebexMain.sellaTiaService.ProgressValue(ProgressValue)
                 For ID = 0 To LastID
                     ProgressValue = CInt((100.0R * ID) / (LastID + 1))
-                    unEdObvebexMain.unEdService.ProgressValue(ProgressValue)
+                    sellaTiaObvebexMain.sellaTiaService.ProgressValue(ProgressValue)
                     ' The subtype filter applies only when the box is checked and an item is
                     ' chosen. Otherwise every unconnected feature is selected.
                     If Me.chkbSelectNotConnectedFeatures.Checked AndAlso Me.cbSelectNotConnectedFeatures_SubType.SelectedIndex > -1 Then
@@ -326,18 +321,18 @@ Partial Class unEdObvebexSelection
                     End If
                 Next
             End If
-            unEdObvebexMain.unEdService.EndProgress()
-            unEdObvebexMain.unEdService.StatusValue(unEdObvebexMain.UpdateLanguageOfTextItem("status_selection_finished"))
-            unEdObvebexMain.unEdService.Redraw()
+            sellaTiaObvebexMain.sellaTiaService.EndProgress()
+            sellaTiaObvebexMain.sellaTiaService.StatusValue(sellaTiaObvebexMain.UpdateLanguageOfTextItem("status_selection_finished"))
+            sellaTiaObvebexMain.sellaTiaService.Redraw()
         Catch ex As Exception
-            GlobalWriteError("unEdObvebexSelection:SelectNotConnectedManholes", ex, "")
+            GlobalWriteError("sellaTiaObvebexSelection:SelectNotConnectedManholes", ex, "")
         End Try
     End Sub
     Private Sub SelectNotConnectedPipes()
         Try
-            unEdObvebexMain.unEdService.StatusValue(unEdObvebexMain.UpdateLanguageOfTextItem("status_selecting_not_connected_pipes"))
-            unEdObvebexMain.unEdService.StartProgress()
-            Dim PipeTable As IFeatureTable = unEdObvebexMain.unEdService.Table("k_usek")
+            sellaTiaObvebexMain.sellaTiaService.StatusValue(sellaTiaObvebexMain.UpdateLanguageOfTextItem("status_selecting_not_connected_pipes"))
+            sellaTiaObvebexMain.sellaTiaService.StartProgress()
+            Dim PipeTable As IFeatureTable = sellaTiaObvebexMain.sellaTiaService.Table("k_usek")
             ' Deferred query, enumerated again on every index. A pipe counts as unconnected when
             ' either end is missing or invalid. The loop only sets Selected, which the filter does
             ' not read, so the list keeps its length and order.
@@ -353,10 +348,10 @@ Partial Class unEdObvebexSelection
                 If Me.cbSelectNotConnectedFeatures_SubType.SelectedIndex > -1 Then
                     SubType = CInt(Me.cbSelectNotConnectedFeatures_SubType.SelectedValue)
                 End If
-                unEdObvebexMain.unEdService.ProgressValue(ProgressValue)
+                sellaTiaObvebexMain.sellaTiaService.ProgressValue(ProgressValue)
                 For ID = 0 To LastID
                     ProgressValue = CInt((100.0R * ID) / (LastID + 1))
-                    unEdObvebexMain.unEdService.ProgressValue(ProgressValue)
+                    sellaTiaObvebexMain.sellaTiaService.ProgressValue(ProgressValue)
                     If Me.chkbSelectNotConnectedFeatures.Checked AndAlso Me.cbSelectNotConnectedFeatures_SubType.SelectedIndex > -1 Then
                         If PipeTable.Feature(PipeIDs(ID)).SubType = SubType Then
                             PipeTable.Feature(PipeIDs(ID)).Selected = True
@@ -366,18 +361,18 @@ Partial Class unEdObvebexSelection
                     End If
                 Next
             End If
-            unEdObvebexMain.unEdService.EndProgress()
-            unEdObvebexMain.unEdService.StatusValue(unEdObvebexMain.UpdateLanguageOfTextItem("status_selection_finished"))
-            unEdObvebexMain.unEdService.Redraw()
+            sellaTiaObvebexMain.sellaTiaService.EndProgress()
+            sellaTiaObvebexMain.sellaTiaService.StatusValue(sellaTiaObvebexMain.UpdateLanguageOfTextItem("status_selection_finished"))
+            sellaTiaObvebexMain.sellaTiaService.Redraw()
         Catch ex As Exception
-            GlobalWriteError("unEdObvebexSelection:SelectNotConnectedPipes", ex, "")
+            GlobalWriteError("sellaTiaObvebexSelection:SelectNotConnectedPipes", ex, "")
         End Try
     End Sub
     Private Sub SelectNotConnectedCatchmentsToNodes()
         Try
-            unEdObvebexMain.unEdService.StatusValue(unEdObvebexMain.UpdateLanguageOfTextItem("status_selecting_catchm_not_connected_to_manhole"))
-            unEdObvebexMain.unEdService.StartProgress()
-            Dim CatchmentTable As IFeatureTable = unEdObvebexMain.unEdService.Table("povodi")
+            sellaTiaObvebexMain.sellaTiaService.StatusValue(sellaTiaObvebexMain.UpdateLanguageOfTextItem("status_selecting_catchm_not_connected_to_manhole"))
+            sellaTiaObvebexMain.sellaTiaService.StartProgress()
+            Dim CatchmentTable As IFeatureTable = sellaTiaObvebexMain.sellaTiaService.Table("povodi")
             ' Deferred query, as with pipes. The loop changes only Selected, so indexes into
             ' CatchmentIDs stay stable.
             Dim CatchmentIDs As IEnumerable(Of String) = (From s As IFeature In CatchmentTable.Features
@@ -391,10 +386,10 @@ Partial Class unEdObvebexSelection
                 If Me.cbSelectNotConnectedFeatures_SubType.SelectedIndex > -1 Then
                     SubType = CInt(Me.cbSelectNotConnectedFeatures_SubType.SelectedValue)
                 End If
-                unEdObvebexMain.unEdService.ProgressValue(ProgressValue)
+                sellaTiaObvebexMain.sellaTiaService.ProgressValue(ProgressValue)
                 For ID = 0 To LastID
                     ProgressValue = CInt((100.0R * ID) / (LastID + 1))
-                    unEdObvebexMain.unEdService.ProgressValue(ProgressValue)
+                    sellaTiaObvebexMain.sellaTiaService.ProgressValue(ProgressValue)
                     If Me.chkbSelectNotConnectedFeatures.Checked AndAlso Me.cbSelectNotConnectedFeatures_SubType.SelectedIndex > -1 Then
                         If CatchmentTable.Feature(CatchmentIDs(ID)).SubType = SubType Then
                             CatchmentTable.Feature(CatchmentIDs(ID)).Selected = True
@@ -404,11 +399,11 @@ Partial Class unEdObvebexSelection
                     End If
                 Next
             End If
-            unEdObvebexMain.unEdService.EndProgress()
-            unEdObvebexMain.unEdService.StatusValue(unEdObvebexMain.UpdateLanguageOfTextItem("status_selection_finished"))
-            unEdObvebexMain.unEdService.Redraw()
+            sellaTiaObvebexMain.sellaTiaService.EndProgress()
+            sellaTiaObvebexMain.sellaTiaService.StatusValue(sellaTiaObvebexMain.UpdateLanguageOfTextItem("status_selection_finished"))
+            sellaTiaObvebexMain.sellaTiaService.Redraw()
         Catch ex As Exception
-            GlobalWriteError("unEdObvebexSelection:SelectNotConnectedCatchmentsToNodes", ex, "")
+            GlobalWriteError("sellaTiaObvebexSelection:SelectNotConnectedCatchmentsToNodes", ex, "")
         End Try
     End Sub
     ''' <summary>
@@ -416,9 +411,9 @@ Partial Class unEdObvebexSelection
     ''' </summary>
     Private Sub SelectNotConnectedCatchmentsToPipes()
         Try
-            unEdObvebexMain.unEdService.StatusValue(unEdObvebexMain.UpdateLanguageOfTextItem("status_selecting_catchm_not_connected_to_pipe"))
-            unEdObvebexMain.unEdService.StartProgress()
-            Dim CatchmentTable As IFeatureTable = unEdObvebexMain.unEdService.Table("povodi")
+            sellaTiaObvebexMain.sellaTiaService.StatusValue(sellaTiaObvebexMain.UpdateLanguageOfTextItem("status_selecting_catchm_not_connected_to_pipe"))
+            sellaTiaObvebexMain.sellaTiaService.StartProgress()
+            Dim CatchmentTable As IFeatureTable = sellaTiaObvebexMain.sellaTiaService.Table("povodi")
             ' Unlike the lookups above, this result is used without a Nothing check.
             Dim Catchments As List(Of IFeature) = CatchmentTable.SelectFeatures("ENABLED=True")
             If Catchments.Count > 0 Then
@@ -430,13 +425,13 @@ Partial Class unEdObvebexSelection
                 If Me.cbSelectNotConnectedFeatures_SubType.SelectedIndex > -1 Then
                     SubType = CInt(Me.cbSelectNotConnectedFeatures_SubType.SelectedValue)
                 End If
-                unEdObvebexMain.unEdService.ProgressValue(ProgressValue)
+                sellaTiaObvebexMain.sellaTiaService.ProgressValue(ProgressValue)
                 For ID = 0 To LastID
                     ProgressValue = CInt((100.0R * ID) / (LastID + 1))
-                    unEdObvebexMain.unEdService.ProgressValue(ProgressValue)
+                    sellaTiaObvebexMain.sellaTiaService.ProgressValue(ProgressValue)
                     ' One pipe query runs per catchment. Quotes in the ID are doubled so they stay
                     ' inside the filter literal. Only enabled pipes count as a connection.
-                    Pipes = unEdObvebexMain.unEdService.Table("k_usek").SelectFeatures(String.Format("ENABLED=True AND c_povodi='{0}'", Replace(Catchments(ID).sellaTiaID, "'", "''")))
+                    Pipes = sellaTiaObvebexMain.sellaTiaService.Table("k_usek").SelectFeatures(String.Format("ENABLED=True AND c_povodi='{0}'", Replace(Catchments(ID).sellaTiaID, "'", "''")))
                     If Pipes Is Nothing OrElse Pipes.Count = 0 Then
                         If Me.chkbSelectNotConnectedFeatures.Checked AndAlso Me.cbSelectNotConnectedFeatures_SubType.SelectedIndex > -1 Then
                             If Catchments(ID).SubType = SubType Then
@@ -448,18 +443,18 @@ Partial Class unEdObvebexSelection
                     End If
                 Next
             End If
-            unEdObvebexMain.unEdService.EndProgress()
-            unEdObvebexMain.unEdService.StatusValue(unEdObvebexMain.UpdateLanguageOfTextItem("status_selection_finished"))
-            unEdObvebexMain.unEdService.Redraw()
+            sellaTiaObvebexMain.sellaTiaService.EndProgress()
+            sellaTiaObvebexMain.sellaTiaService.StatusValue(sellaTiaObvebexMain.UpdateLanguageOfTextItem("status_selection_finished"))
+            sellaTiaObvebexMain.sellaTiaService.Redraw()
         Catch ex As Exception
-            GlobalWriteError("unEdObvebexSelection:SelectNotConnectedCatchmentsToNodes", ex, "")
+            GlobalWriteError("sellaTiaObvebexSelection:SelectNotConnectedCatchmentsToNodes", ex, "")
         End Try
     End Sub
     Private Sub SelectNotConnectedNodeInflows()
         Try
-            unEdObvebexMain.unEdService.StatusValue(unEdObvebexMain.UpdateLanguageOfTextItem("status_selecting_not_connected_node_inflows"))
-            unEdObvebexMain.unEdService.StartProgress()
-            Dim NodeInflowTable As IFeatureTable = unEdObvebexMain.unEdService.Table("uzlovy_vtok")
+            sellaTiaObvebexMain.sellaTiaService.StatusValue(sellaTiaObvebexMain.UpdateLanguageOfTextItem("status_selecting_not_connected_node_inflows"))
+            sellaTiaObvebexMain.sellaTiaService.StartProgress()
+            Dim NodeInflowTable As IFeatureTable = sellaTiaObvebexMain.sellaTiaService.Table("uzlovy_vtok")
             ' Deferred query. Selecting inflows does not change Enabled or ToConnection, so the
             ' indexed list stays the same throughout the loop.
             Dim InflowIDs As IEnumerable(Of String) = (From s As IFeature In NodeInflowTable.Features
@@ -473,10 +468,10 @@ Partial Class unEdObvebexSelection
                 If Me.cbSelectNotConnectedFeatures_SubType.SelectedIndex > -1 Then
                     SubType = CInt(Me.cbSelectNotConnectedFeatures_SubType.SelectedValue)
                 End If
-                unEdObvebexMain.unEdService.ProgressValue(ProgressValue)
+                sellaTiaObvebexMain.sellaTiaService.ProgressValue(ProgressValue)
                 For ID = 0 To LastID
                     ProgressValue = CInt((100.0R * ID) / (LastID + 1))
-                    unEdObvebexMain.unEdService.ProgressValue(ProgressValue)
+                    sellaTiaObvebexMain.sellaTiaService.ProgressValue(ProgressValue)
                     If Me.chkbSelectNotConnectedFeatures.Checked AndAlso Me.cbSelectNotConnectedFeatures_SubType.SelectedIndex > -1 Then
                         If NodeInflowTable.Feature(InflowIDs(ID)).SubType = SubType Then
                             NodeInflowTable.Feature(InflowIDs(ID)).Selected = True
@@ -486,11 +481,11 @@ Partial Class unEdObvebexSelection
                     End If
                 Next
             End If
-            unEdObvebexMain.unEdService.EndProgress()
-            unEdObvebexMain.unEdService.StatusValue(unEdObvebexMain.UpdateLanguageOfTextItem("status_selection_finished"))
-            unEdObvebexMain.unEdService.Redraw()
+            sellaTiaObvebexMain.sellaTiaService.EndProgress()
+            sellaTiaObvebexMain.sellaTiaService.StatusValue(sellaTiaObvebexMain.UpdateLanguageOfTextItem("status_selection_finished"))
+            sellaTiaObvebexMain.sellaTiaService.Redraw()
         Catch ex As Exception
-            GlobalWriteError("unEdObvebexSelection:SelectNotConnectedNodeInflows", ex, "")
+            GlobalWriteError("sellaTiaObvebexSelection:SelectNotConnectedNodeInflows", ex, "")
         End Try
     End Sub
 

@@ -18,7 +18,7 @@ Public Class unEdObvebexSettings
        Private Sub unEdFrmSettings_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Load
 
            ' Překlad obsahu nabídky
-           unEdObvebexMain.UpdateLanguageOfForm(Me)
+           sellaTiaObvebexMain.UpdateLanguageOfForm(Me)
 
            ' Příprava dialogu pro zobrazení
            PrepareDialogueForDisplaying()
@@ -35,52 +35,52 @@ Public Class unEdObvebexSettings
        Private Sub cmdApply_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmdApply.Click
 
            ' Metoda výpočtu
-           unEdObvebexMain.HydraulicCalculationAuthor = cbHydraulicCalculationAuthor.SelectedIndex
+           sellaTiaObvebexMain.HydraulicCalculationAuthor = cbHydraulicCalculationAuthor.SelectedIndex
 
            ' Racionální metoda - charakteristiky odvodňovaného území
-           unEdObvebexRationalMethod.RationalMethodCatchmentName = txtRationalMethodCatchmentName.Text
+           sellaTiaObvebexRationalMethod.RationalMethodCatchmentName = txtRationalMethodCatchmentName.Text
            ' A failed parse, including empty text, writes 0 into the setting, which is then
            ' replaced by 5000.
-           If Integer.TryParse(txtRationalMethodCatchmentInhabitants.Text, unEdObvebexRationalMethod.RationalMethodCatchmentInhabitants) = False Then
+           If Integer.TryParse(txtRationalMethodCatchmentInhabitants.Text, sellaTiaObvebexRationalMethod.RationalMethodCatchmentInhabitants) = False Then
                ' Defaultní hodnota
-               unEdObvebexRationalMethod.RationalMethodCatchmentInhabitants = 5000
+               sellaTiaObvebexRationalMethod.RationalMethodCatchmentInhabitants = 5000
            End If
            ' Index 0 to 2 is stored as 0.001 to 0.003 (index 1 gives 0.002); the load step
            ' reverses this, so the order of the three items must not change.
-           unEdObvebexRationalMethod.RationalMethodCatchmentStorage = (cbRationalMethodCatchmentStorage.SelectedIndex + 1) / 1000
+           sellaTiaObvebexRationalMethod.RationalMethodCatchmentStorage = (cbRationalMethodCatchmentStorage.SelectedIndex + 1) / 1000
            ' Parsing follows the current culture's decimal separator; failed input falls back to
            ' 0.35.
-           If Single.TryParse(txtRationalMethodCatchmentRunoffCoefficient.Text, unEdObvebexRationalMethod.RationalMethodCatchmentRunoffCoefficient) = False Then
+           If Single.TryParse(txtRationalMethodCatchmentRunoffCoefficient.Text, sellaTiaObvebexRationalMethod.RationalMethodCatchmentRunoffCoefficient) = False Then
                ' Defaultní hodnota
-               unEdObvebexRationalMethod.RationalMethodCatchmentRunoffCoefficient = 0.35F
+               sellaTiaObvebexRationalMethod.RationalMethodCatchmentRunoffCoefficient = 0.35F
            End If
 
            ' Akcelerace načítání editačních dialogů
-           unEdObvebexMain.AccelerateDialogueLoad = cbAccelerateDialogueLoad.Checked
+           sellaTiaObvebexMain.AccelerateDialogueLoad = cbAccelerateDialogueLoad.Checked
 
            ' Výškový rozdíl tlakové dráhy nad stokovým systémem
-           unEdObvebexMain.FlowThroughSystemBottomLevelDifference = nudFlowThroughSystemBottomLevelDifference.Value
+           sellaTiaObvebexMain.FlowThroughSystemBottomLevelDifference = nudFlowThroughSystemBottomLevelDifference.Value
 
            ' Tabulka charakteristik
            If cbTableOfCharactericticsDataReport.SelectedIndex > -1 Then
                ' File names are kept in the same order as the descriptions in the combo box. With
                ' nothing selected, the previous template stays in force.
-               unEdObvebexMain.TableOfCharactericticsDataReport = ListOfDataReportFileNames(cbTableOfCharactericticsDataReport.SelectedIndex)
+               sellaTiaObvebexMain.TableOfCharactericticsDataReport = ListOfDataReportFileNames(cbTableOfCharactericticsDataReport.SelectedIndex)
            End If
 
            ' Draw of crossing points
-           unEdObvebexMain.bDrawCrossingPoints = cbDrawCrossingPoints.Checked
+           sellaTiaObvebexMain.bDrawCrossingPoints = cbDrawCrossingPoints.Checked
 
            ' Verze pro podélný profil
-           unEdObvebexMain.LongProfVersion = cbLongProfVersion.SelectedIndex + 5
-           unEdObvebexMain.LongProfFont = txtLongProfFont.Text
-           unEdObvebexMain.LongProfTitle = txtLongProfTitle.Text
+           sellaTiaObvebexMain.LongProfVersion = cbLongProfVersion.SelectedIndex + 5
+           sellaTiaObvebexMain.LongProfFont = txtLongProfFont.Text
+           sellaTiaObvebexMain.LongProfTitle = txtLongProfTitle.Text
 
-           unEdObvebexMain.SaveApplicationSettings()
-           unEdObvebexRationalMethod.SaveRationalMethodSettings()
+           sellaTiaObvebexMain.SaveApplicationSettings()
+           sellaTiaObvebexRationalMethod.SaveRationalMethodSettings()
 
            ' Update of visualisation
-           unEdObvebexMain.unEdService.Redraw()
+           sellaTiaObvebexMain.sellaTiaService.Redraw()
 
        End Sub
 
@@ -179,46 +179,46 @@ Public Class unEdObvebexSettings
            ' Naplnění položek v listboxu
            With lbList.Items
                .Clear()
-               .Add(unEdObvebexMain.UpdateLanguageOfTextItem("settings_computations"))
-               .Add(unEdObvebexMain.UpdateLanguageOfTextItem("settings_long_profile"))
-               .Add(unEdObvebexMain.UpdateLanguageOfTextItem("settings_miscellaneous"))
+               .Add(sellaTiaObvebexMain.UpdateLanguageOfTextItem("settings_computations"))
+               .Add(sellaTiaObvebexMain.UpdateLanguageOfTextItem("settings_long_profile"))
+               .Add(sellaTiaObvebexMain.UpdateLanguageOfTextItem("settings_miscellaneous"))
            End With
            ' Fires the selection handler, which places the computation panel.
            lbList.SelectedIndex = 0
 
            ' Nastavení racionální metody pro stokové výpočty
-           If unEdObvebexRationalMethod.boolRationalMethodSettingsLoaded = False Then unEdObvebexRationalMethod.LoadRationalMethodSettings()
+           If sellaTiaObvebexRationalMethod.boolRationalMethodSettingsLoaded = False Then sellaTiaObvebexRationalMethod.LoadRationalMethodSettings()
 
            ' Metoda výpočtu - drsnost
            colItems = cbHydraulicCalculationAuthor.Items
            colItems.Clear()
-           colItems.Add(unEdObvebexMain.UpdateLanguageOfTextItem("settings_colebrook_white"))
-           colItems.Add(unEdObvebexMain.UpdateLanguageOfTextItem("settings_manning"))
+           colItems.Add(sellaTiaObvebexMain.UpdateLanguageOfTextItem("settings_colebrook_white"))
+           colItems.Add(sellaTiaObvebexMain.UpdateLanguageOfTextItem("settings_manning"))
            ' The stored value is the combo index: 0 is Colebrook-White, 1 is Manning.
-           cbHydraulicCalculationAuthor.SelectedIndex = unEdObvebexMain.HydraulicCalculationAuthor
+           cbHydraulicCalculationAuthor.SelectedIndex = sellaTiaObvebexMain.HydraulicCalculationAuthor
 
            ' Racionální metoda
-           txtRationalMethodCatchmentName.Text = unEdObvebexRationalMethod.RationalMethodCatchmentName
-           txtRationalMethodCatchmentInhabitants.Text = unEdObvebexRationalMethod.RationalMethodCatchmentInhabitants.ToString
+           txtRationalMethodCatchmentName.Text = sellaTiaObvebexRationalMethod.RationalMethodCatchmentName
+           txtRationalMethodCatchmentInhabitants.Text = sellaTiaObvebexRationalMethod.RationalMethodCatchmentInhabitants.ToString
            colItems = cbRationalMethodCatchmentStorage.Items
            colItems.Clear()
-           colItems.Add(unEdObvebexMain.UpdateLanguageOfTextItem("settings_impervious"))
-           colItems.Add(unEdObvebexMain.UpdateLanguageOfTextItem("settings_semi_pervious"))
-           colItems.Add(unEdObvebexMain.UpdateLanguageOfTextItem("settings_pervious"))
+           colItems.Add(sellaTiaObvebexMain.UpdateLanguageOfTextItem("settings_impervious"))
+           colItems.Add(sellaTiaObvebexMain.UpdateLanguageOfTextItem("settings_semi_pervious"))
+           colItems.Add(sellaTiaObvebexMain.UpdateLanguageOfTextItem("settings_pervious"))
            ' Reverses the save step: 0.002 * 1000 - 1 = 1. A stored value outside 0.001 to 0.003
            ' gives an index the combo box rejects.
-           cbRationalMethodCatchmentStorage.SelectedIndex = (unEdObvebexRationalMethod.RationalMethodCatchmentStorage * 1000) - 1
-           txtRationalMethodCatchmentRunoffCoefficient.Text = unEdObvebexRationalMethod.RationalMethodCatchmentRunoffCoefficient.ToString
+           cbRationalMethodCatchmentStorage.SelectedIndex = (sellaTiaObvebexRationalMethod.RationalMethodCatchmentStorage * 1000) - 1
+           txtRationalMethodCatchmentRunoffCoefficient.Text = sellaTiaObvebexRationalMethod.RationalMethodCatchmentRunoffCoefficient.ToString
 
            ' Akcelerace dialogů
-           cbAccelerateDialogueLoad.Checked = unEdObvebexMain.AccelerateDialogueLoad
+           cbAccelerateDialogueLoad.Checked = sellaTiaObvebexMain.AccelerateDialogueLoad
 
            ' Výškový rozdíl proudové dráhy nad stokovým systémem
-           nudFlowThroughSystemBottomLevelDifference.Value = unEdObvebexMain.FlowThroughSystemBottomLevelDifference
+           nudFlowThroughSystemBottomLevelDifference.Value = sellaTiaObvebexMain.FlowThroughSystemBottomLevelDifference
 
            ' Nastavení textových šablon tabulek charakteristik
            Dim ListOfDataReportDescription As List(Of String) = Nothing
-           unEdObvebexMain.CommonData.GetListOfDataReportPatterns(ListOfDataReportFileNames, ListOfDataReportDescription)
+           sellaTiaObvebexMain.CommonData.GetListOfDataReportPatterns(ListOfDataReportFileNames, ListOfDataReportDescription)
            colItems = cbTableOfCharactericticsDataReport.Items
            colItems.Clear()
            ' The file name list must have at least as many entries as the description list.
@@ -230,12 +230,12 @@ Public Class unEdObvebexSettings
                ListOfDataReportFileNames(i) = ListOfDataReportFileNames(i).Substring(ListOfDataReportFileNames(i).LastIndexOf("\") + 1)
                ' Case-sensitive comparison; with no match nothing is selected, and Apply keeps
                ' the old template.
-               If String.Equals(ListOfDataReportFileNames(i), unEdObvebexMain.TableOfCharactericticsDataReport) Then cbTableOfCharactericticsDataReport.SelectedIndex = i
+               If String.Equals(ListOfDataReportFileNames(i), sellaTiaObvebexMain.TableOfCharactericticsDataReport) Then cbTableOfCharactericticsDataReport.SelectedIndex = i
            Next
            colItems = Nothing
 
            ' Draw of crossing points
-           cbDrawCrossingPoints.Checked = unEdObvebexMain.bDrawCrossingPoints
+           cbDrawCrossingPoints.Checked = sellaTiaObvebexMain.bDrawCrossingPoints
 
            ' Verze pro podélný profil a font
            colItems = cbLongProfVersion.Items
@@ -243,9 +243,9 @@ Public Class unEdObvebexSettings
            colItems.Add("5.x")
            colItems.Add("6.x")
            ' Only stored versions 5 and 6 map to a valid index.
-           cbLongProfVersion.SelectedIndex = unEdObvebexMain.LongProfVersion - 5
-           txtLongProfFont.Text = unEdObvebexMain.LongProfFont
-           txtLongProfTitle.Text = unEdObvebexMain.LongProfTitle
+           cbLongProfVersion.SelectedIndex = sellaTiaObvebexMain.LongProfVersion - 5
+           txtLongProfFont.Text = sellaTiaObvebexMain.LongProfFont
+           txtLongProfTitle.Text = sellaTiaObvebexMain.LongProfTitle
 
        End Sub
 

@@ -1,28 +1,20 @@
 Imports sellaTia.TypeLib
 Imports sellaTia.Common
 
-Partial Friend Class unEdObvebexTools
+Partial Friend Class sellaTiaObvebexTools
   Inherits System.Windows.Forms.Form
 
   ''' <summary>
   ''' Inputs for the tools below. Each run reads them again, and each tool handles unparsable text
   ''' in its own way.
   ''' </summary>
-  Friend WithEvents txtSelectedPipesCutByNodeInDistance As System.Windows.Forms.TextBox
-  Friend WithEvents txtFromSelectedManholesAddHouseConnection_MaxDepth As System.Windows.Forms.TextBox
-  Friend WithEvents txtFromSelectedManholesAddHouseConnection_MaxDist As System.Windows.Forms.TextBox
-  Friend WithEvents chkFromSelectedManholesAddHouseConnection As System.Windows.Forms.CheckBox
-  Friend WithEvents txtFromSelectedManholesAddHouseConnection_MaxHeight As System.Windows.Forms.TextBox
-  Friend WithEvents cbSwapSelectedPipesConnections As System.Windows.Forms.ComboBox
-  Friend WithEvents txtSelectedPipesCutInVertexes As System.Windows.Forms.TextBox
-  Friend WithEvents chkSelectedPipesCutInVertexes As System.Windows.Forms.CheckBox
 
   '*** Prohodi se spojeni v trubach
   Private Sub SwapSelectedPipesConnections()
     Try
       'informace o prubehu akce
-      unEdService.StatusValue(UpdateLanguageOfTextItem("status_swapping_connection_elevation_selected_pipes"))
-      unEdService.StartProgress()
+      sellaTiaService.StatusValue(UpdateLanguageOfTextItem("status_swapping_connection_elevation_selected_pipes"))
+      sellaTiaService.StartProgress()
 
       'seznam vybranych linii
       Dim selectedPipes As List(Of IFeature) = GetListOfSelectedFeatures("k_usek")
@@ -40,7 +32,7 @@ Partial Friend Class unEdObvebexTools
         For i = 0 To lngCount
           'procentualni vyjadreni prubehu akce
           intPercent = CInt(100 * i / (lngCount + 1))
-          unEdService.ProgressValue(intPercent)
+          sellaTiaService.ProgressValue(intPercent)
 
           'vysky hladiny - podbehu
           pipeLevelFrom = GetPipeUpstreamLevel(selectedPipes(i), False)
@@ -115,40 +107,40 @@ Partial Friend Class unEdObvebexTools
         MessageBox.Show(String.Format(UpdateLanguageOfTextItem("prompt_no_selection_in_table"), "k_usek"), UpdateLanguageOfTextItem("prompt_error"), MessageBoxButtons.OK, MessageBoxIcon.Warning)
       End If
     Catch ex As Exception
-      GlobalWriteError("unEdObvebexTools:SwapSelectedPipesConnections", ex, "")
+      GlobalWriteError("sellaTiaObvebexTools:SwapSelectedPipesConnections", ex, "")
     Finally
-      unEdService.EndProgress()
-      unEdService.ClearStatus()
+      sellaTiaService.EndProgress()
+      sellaTiaService.ClearStatus()
     End Try
   End Sub
   '*** Zobrazi podelny profil selekce
   Private Sub ShowLongProfileOfSelectionInWinplanModule()
     Try
       'informace o prubehu akce
-      unEdService.StatusValue(UpdateLanguageOfTextItem("status_creating_selection_long_prof"))
-      unEdService.StartProgress()
+      sellaTiaService.StatusValue(UpdateLanguageOfTextItem("status_creating_selection_long_prof"))
+      sellaTiaService.StartProgress()
 
       'seznam linii
       Dim listOfLineFeature As List(Of IFeature) = GetLineFeaturesSelectionInTheRightOrder(GetListOfLineSystemFeatureTableNames("kanal"))
       If listOfLineFeature IsNot Nothing Then
         'ulozim tento stav jako xml
-        SaveAndOpenLongProfFile(listOfLineFeature, "Long-Prof-Of-Selection", My.Computer.FileSystem.GetFileInfo(unEdService.GetProjectName()).DirectoryName, True)
+        SaveAndOpenLongProfFile(listOfLineFeature, "Long-Prof-Of-Selection", My.Computer.FileSystem.GetFileInfo(sellaTiaService.GetProjectName()).DirectoryName, True)
       Else
         MessageBox.Show(UpdateLanguageOfTextItem("prompt_no_selection_in_line_tables"), UpdateLanguageOfTextItem("prompt_error"), MessageBoxButtons.OK, MessageBoxIcon.Warning)
       End If
     Catch ex As Exception
-      GlobalWriteError("unEdObvebexTools:ShowLongProfileOfSelectionInWinplanModule", ex, "")
+      GlobalWriteError("sellaTiaObvebexTools:ShowLongProfileOfSelectionInWinplanModule", ex, "")
     Finally
-      unEdService.EndProgress()
-      unEdService.ClearStatus()
+      sellaTiaService.EndProgress()
+      sellaTiaService.ClearStatus()
     End Try
   End Sub
   '*** Zobrazi podelny profil selekce tabulkove
   Private Sub ShowTableLongProfileOfSelection()
     Try
       'informace o prubehu akce
-      unEdService.StatusValue(UpdateLanguageOfTextItem("status_creating_selection_table_long_prof"))
-      unEdService.StartProgress()
+      sellaTiaService.StatusValue(UpdateLanguageOfTextItem("status_creating_selection_table_long_prof"))
+      sellaTiaService.StartProgress()
 
       'seznam linii
       Dim listOfLineFeature As List(Of IFeature) = GetLineFeaturesSelectionInTheRightOrder(GetListOfLineSystemFeatureTableNames("kanal"))
@@ -168,10 +160,10 @@ Partial Friend Class unEdObvebexTools
         MessageBox.Show(UpdateLanguageOfTextItem("prompt_no_selection_in_line_tables"), UpdateLanguageOfTextItem("prompt_error"), MessageBoxButtons.OK, MessageBoxIcon.Warning)
       End If
     Catch ex As Exception
-      GlobalWriteError("unEdObvebexTools:ShowTableLongProfileOfSelection", ex, "")
+      GlobalWriteError("sellaTiaObvebexTools:ShowTableLongProfileOfSelection", ex, "")
     Finally
-      unEdService.EndProgress()
-      unEdService.ClearStatus()
+      sellaTiaService.EndProgress()
+      sellaTiaService.ClearStatus()
     End Try
   End Sub
 
@@ -179,8 +171,8 @@ Partial Friend Class unEdObvebexTools
   Private Sub ShowWaterLevelTableLongProfileOfSelection()
     Try
       'informace o prubehu akce
-      unEdService.StatusValue(UpdateLanguageOfTextItem("status_extracting_stationing_water_level_long_prof"))
-      unEdService.StartProgress()
+      sellaTiaService.StatusValue(UpdateLanguageOfTextItem("status_extracting_stationing_water_level_long_prof"))
+      sellaTiaService.StartProgress()
 
       'seznam linii
       Dim listOfLineFeature As List(Of IFeature) = GetLineFeaturesSelectionInTheRightOrder(GetListOfLineSystemFeatureTableNames("kanal"))
@@ -200,10 +192,10 @@ Partial Friend Class unEdObvebexTools
         MessageBox.Show(UpdateLanguageOfTextItem("prompt_no_selection_in_line_tables"), UpdateLanguageOfTextItem("prompt_error"), MessageBoxButtons.OK, MessageBoxIcon.Warning)
       End If
     Catch ex As Exception
-      GlobalWriteError("unEdObvebexTools:ShowWaterLevelTableLongProfileOfSelection", ex, "")
+      GlobalWriteError("sellaTiaObvebexTools:ShowWaterLevelTableLongProfileOfSelection", ex, "")
     Finally
-      unEdService.EndProgress()
-      unEdService.ClearStatus()
+      sellaTiaService.EndProgress()
+      sellaTiaService.ClearStatus()
     End Try
   End Sub
 
@@ -211,18 +203,18 @@ Partial Friend Class unEdObvebexTools
   Private Sub ShowTableOfCharacteristic()
     Try
       'informace o prubehu akce
-      unEdService.StatusValue(UpdateLanguageOfTextItem("status_creating_character_table_selection"))
-      unEdService.StartProgress()
+      sellaTiaService.StatusValue(UpdateLanguageOfTextItem("status_creating_character_table_selection"))
+      sellaTiaService.StartProgress()
 
       'report pres tabulky
       Dim reportFolder As String = My.Computer.FileSystem.CombinePath(System.Environment.GetFolderPath(System.Environment.SpecialFolder.Personal), "BraraRex 4.x\Report")
       Dim reportFile As String = My.Computer.FileSystem.CombinePath(reportFolder, TableOfCharactericticsDataReport)
       CommonData.OpenSpreadsheetReportTable(reportFile)
     Catch ex As Exception
-      GlobalWriteError("unEdObvebexTools:ShowTableOfCharacteristic", ex, "")
+      GlobalWriteError("sellaTiaObvebexTools:ShowTableOfCharacteristic", ex, "")
     Finally
-      unEdService.EndProgress()
-      unEdService.ClearStatus()
+      sellaTiaService.EndProgress()
+      sellaTiaService.ClearStatus()
     End Try
   End Sub
 
@@ -230,8 +222,8 @@ Partial Friend Class unEdObvebexTools
   Private Sub CutSelectedPipesByNodeInDistance()
     Try
       'informace o prubehu akce
-      unEdService.StatusValue(UpdateLanguageOfTextItem("status_dividing_selected_pipes"))
-      unEdService.StartProgress()
+      sellaTiaService.StatusValue(UpdateLanguageOfTextItem("status_dividing_selected_pipes"))
+      sellaTiaService.StartProgress()
 
 
       'delka na kterou se to bude stihat
@@ -257,13 +249,13 @@ Partial Friend Class unEdObvebexTools
         Next
       End If
       ' Redraw runs even when no pipes were selected.
-      unEdService.Redraw()
+      sellaTiaService.Redraw()
 
     Catch ex As Exception
-      GlobalWriteError("unEdObvebexTools:CutSelectedPipesByNodeInDistance", ex, "")
+      GlobalWriteError("sellaTiaObvebexTools:CutSelectedPipesByNodeInDistance", ex, "")
     Finally
-      unEdService.EndProgress()
-      unEdService.ClearStatus()
+      sellaTiaService.EndProgress()
+      sellaTiaService.ClearStatus()
     End Try
   End Sub
 
@@ -271,14 +263,14 @@ Partial Friend Class unEdObvebexTools
   Private Sub CutSelectedPipesByNodeInVertexes(boolCreateNewNodeInVertex As Boolean)
     Try
       'informace o prubehu akce
-      unEdService.StatusValue(UpdateLanguageOfTextItem("status_dividing_selected_pipes"))
-      unEdService.StartProgress()
+      sellaTiaService.StatusValue(UpdateLanguageOfTextItem("status_dividing_selected_pipes"))
+      sellaTiaService.StartProgress()
 
       'ziskam seznam vybranych  trub
       Dim listOfPipes As List(Of IFeature) = GetListOfSelectedFeatures("k_usek")
       If listOfPipes IsNot Nothing AndAlso listOfPipes.Count > 0 Then
-        Dim pipeFeatureTable As IFeatureTable = unEdService.Table("k_usek")
-        Dim nodeFeatureTable As IFeatureTable = unEdService.Table("k_uzel")
+        Dim pipeFeatureTable As IFeatureTable = sellaTiaService.Table("k_usek")
+        Dim nodeFeatureTable As IFeatureTable = sellaTiaService.Table("k_uzel")
         'ziskam vsichni povolene uzly
         Dim listOfNodes As List(Of IFeature) = nodeFeatureTable.SelectFeatures("ENABLED=True")
         If listOfNodes IsNot Nothing AndAlso listOfNodes.Count > 0 Then
@@ -295,12 +287,12 @@ Partial Friend Class unEdObvebexTools
           Next
         End If
       End If
-      unEdService.Redraw()
+      sellaTiaService.Redraw()
     Catch ex As Exception
-      GlobalWriteError("unEdObvebexTools:CutSelectedPipesByNodeInVertexes", ex, "")
+      GlobalWriteError("sellaTiaObvebexTools:CutSelectedPipesByNodeInVertexes", ex, "")
     Finally
-      unEdService.EndProgress()
-      unEdService.ClearStatus()
+      sellaTiaService.EndProgress()
+      sellaTiaService.ClearStatus()
     End Try
   End Sub
 
@@ -308,16 +300,16 @@ Partial Friend Class unEdObvebexTools
   Private Sub FromSelectedManholesAddHouseConnection()
     Try
       'informace o prubehu akce
-      unEdService.StatusValue(UpdateLanguageOfTextItem("status_creating_house_connection"))
-      unEdService.StartProgress()
+      sellaTiaService.StatusValue(UpdateLanguageOfTextItem("status_creating_house_connection"))
+      sellaTiaService.StartProgress()
 
       'zpracuju vybrane uzly
-      Dim nodeFeatureTable As IFeatureTable = unEdService.Table("k_uzel")
+      Dim nodeFeatureTable As IFeatureTable = sellaTiaService.Table("k_uzel")
       ' Manholes and target pipes must both be enabled and selected. If either list is empty,
       ' nothing is created.
       Dim listOfNodes As List(Of IFeature) = nodeFeatureTable.SelectFeatures("ENABLED = True AND SELECTED = True")
       If listOfNodes IsNot Nothing AndAlso listOfNodes.Count > 0 Then
-        Dim pipeFeatureTable As IFeatureTable = unEdService.Table("k_usek")
+        Dim pipeFeatureTable As IFeatureTable = sellaTiaService.Table("k_usek")
         Dim listOfPipes As List(Of IFeature) = pipeFeatureTable.SelectFeatures("ENABLED = True AND SELECTED = True")
         If listOfPipes IsNot Nothing AndAlso listOfPipes.Count > 0 Then
           Dim boolSameNetwork As Boolean = chkFromSelectedManholesAddHouseConnection.Checked
@@ -366,7 +358,7 @@ Partial Friend Class unEdObvebexTools
           For i = 0 To lngCount
             'procentualni vyjadreni prubehu akce
             intPercent = CInt(100 * i / (lngCount + 1))
-            unEdService.ProgressValue(intPercent)
+            sellaTiaService.ProgressValue(intPercent)
 
             nodeFrom = listOfNodes(i).GraphicObject.Vertexes(0)
             nodeTo = New unEdPoint
@@ -468,12 +460,12 @@ Partial Friend Class unEdObvebexTools
         End If
       End If
     Catch ex As Exception
-      GlobalWriteError("unEdObvebexTools:FromSelectedManholesAddHouseConnection", ex, "")
+      GlobalWriteError("sellaTiaObvebexTools:FromSelectedManholesAddHouseConnection", ex, "")
     Finally
-      unEdService.EndProgress()
+      sellaTiaService.EndProgress()
       ' Unlike the other tools, this leaves a status message instead of clearing it. The message
       ' shows even after an error or when nothing was selected.
-      unEdService.StatusValue(UpdateLanguageOfTextItem("status_house_connection_created"))
+      sellaTiaService.StatusValue(UpdateLanguageOfTextItem("status_house_connection_created"))
     End Try
   End Sub
   '*** Urceni cisla adresy

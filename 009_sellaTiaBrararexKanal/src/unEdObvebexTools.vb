@@ -5,7 +5,7 @@ Imports sellaTia.TypeLib
 Imports sellaTia.Common
 Imports SpreadsheetGear
 
-Partial Friend Class unEdObvebexTools
+Partial Friend Class sellaTiaObvebexTools
     Inherits System.Windows.Forms.Form
 
     ''' <summary>
@@ -30,17 +30,17 @@ Partial Friend Class unEdObvebexTools
             vertex.X <= ExtendsOfPolygon.Xmax And _
             ExtendsOfPolygon.Ymin <= vertex.Y And _
             vertex.Y <= ExtendsOfPolygon.Ymax Then
-            If unEdObvebexMath.PointInPolygon(catchment.GraphicObject.Vertexes, vertex, including_borders) Then Return True
+            If sellaTiaObvebexMath.PointInPolygon(catchment.GraphicObject.Vertexes, vertex, including_borders) Then Return True
         End If
         Return False
     End Function
 
     Private Sub AddGeometryToObjects()
         Try
-            unEdObvebexMain.unEdService.StatusValue(unEdObvebexMain.UpdateLanguageOfTextItem("status_filling_structure_geometry"))
-            unEdObvebexMain.unEdService.StartProgress()
-            Dim nodeTab As IFeatureTable = unEdObvebexMain.unEdService.Table("k_uzel")
-            Dim dataTab As IFeatureTable = unEdObvebexMain.unEdService.Table("c_data")
+            sellaTiaObvebexMain.sellaTiaService.StatusValue(sellaTiaObvebexMain.UpdateLanguageOfTextItem("status_filling_structure_geometry"))
+            sellaTiaObvebexMain.sellaTiaService.StartProgress()
+            Dim nodeTab As IFeatureTable = sellaTiaObvebexMain.sellaTiaService.Table("k_uzel")
+            Dim dataTab As IFeatureTable = sellaTiaObvebexMain.sellaTiaService.Table("c_data")
             ' Only nodes with SubType 200 to 299 get geometry. The query is deferred, so each
             ' Count and each dataQuery(i) re-runs it over nodeTab. SubType must not change inside
             ' the loop.
@@ -60,7 +60,7 @@ Partial Friend Class unEdObvebexTools
                         ' Progress runs from 0 up to just below 100. For example, 4 items report
                         ' 0, 25, 50 and 75, and EndProgress closes the bar.
                         progress = CInt(100 * i / (max_index + 1))
-                        unEdObvebexMain.unEdService.ProgressValue(progress)
+                        sellaTiaObvebexMain.sellaTiaService.ProgressValue(progress)
                         ' Single quotes are doubled so the ID stays a literal inside the
                         ' DataTable.Select filter.
                         If dataTab.DataTable.Select(String.Format("nazev='{0}' and typ={1}", CStr(dataQuery(i).sellaTiaID).Replace("'", "''"), 1)).Length = 0 OrElse iresult = DialogResult.Yes Then
@@ -92,8 +92,8 @@ Partial Friend Class unEdObvebexTools
                                 length = 2
                                 SetNodeLength(dataQuery(i), length)
                             End If
-                            Dim lst As List(Of List(Of Double)) = unEdObvebexMain.CommonData.CreateNewObjectGeometryData(terainLev - invertLev, invertLev, width, length)
-                            unEdObvebexMain.CommonData.SetRelationData(dataQuery(i).sellaTiaID, CType(1, enumDataType), lst)
+                            Dim lst As List(Of List(Of Double)) = sellaTiaObvebexMain.CommonData.CreateNewObjectGeometryData(terainLev - invertLev, invertLev, width, length)
+                            sellaTiaObvebexMain.CommonData.SetRelationData(dataQuery(i).sellaTiaID, CType(1, enumDataType), lst)
                         End If
                     Next i
                 End If
@@ -101,18 +101,18 @@ Partial Friend Class unEdObvebexTools
         Catch ex As Exception
             ' Any exception ends the whole loop after it is logged. Records written before it
             ' stay, and Finally still resets progress and shows the filled status.
-            unEdObvebexMain.GlobalWriteError("unEdObvebexTools:AddGeometryToObjects", ex, "")
+            sellaTiaObvebexMain.GlobalWriteError("sellaTiaObvebexTools:AddGeometryToObjects", ex, "")
         Finally
-            unEdObvebexMain.unEdService.EndProgress()
-            unEdObvebexMain.unEdService.StatusValue(unEdObvebexMain.UpdateLanguageOfTextItem("status_structure_geometry_filled"))
+            sellaTiaObvebexMain.sellaTiaService.EndProgress()
+            sellaTiaObvebexMain.sellaTiaService.StatusValue(sellaTiaObvebexMain.UpdateLanguageOfTextItem("status_structure_geometry_filled"))
         End Try
     End Sub
     Private Sub AddPumpCurve()
         Try
-            unEdObvebexMain.unEdService.StatusValue(unEdObvebexMain.UpdateLanguageOfTextItem("status_filling_pump_curves"))
-            unEdObvebexMain.unEdService.StartProgress()
-            Dim pumpTab As IFeatureTable = unEdObvebexMain.unEdService.Table("k_cerpadlo")
-            Dim dataTab As IFeatureTable = unEdObvebexMain.unEdService.Table("c_data")
+            sellaTiaObvebexMain.sellaTiaService.StatusValue(sellaTiaObvebexMain.UpdateLanguageOfTextItem("status_filling_pump_curves"))
+            sellaTiaObvebexMain.sellaTiaService.StartProgress()
+            Dim pumpTab As IFeatureTable = sellaTiaObvebexMain.sellaTiaService.Table("k_cerpadlo")
+            Dim dataTab As IFeatureTable = sellaTiaObvebexMain.sellaTiaService.Table("c_data")
             Dim pumpQuery As List(Of IFeature) = pumpTab.SelectFeatures("c_vypocet_typ=3")
             If pumpQuery IsNot Nothing Then
                 If pumpQuery.Count > 0 Then
@@ -123,12 +123,12 @@ Partial Friend Class unEdObvebexTools
                     Dim const_delivery As Double = 0
                     For i As Integer = 0 To max_index
                         progress = CInt(100 * i / (max_index + 1))
-                        unEdObvebexMain.unEdService.ProgressValue(progress)
+                        sellaTiaObvebexMain.sellaTiaService.ProgressValue(progress)
                         new_name = GetPumpCurveName(pumpQuery(i))
                         If new_name.Length < 1 Then
                             ' Each generated name draws a new object ID. The name is then cut to
                             ' 40 characters, so a long unEdID can cut off the ID suffix.
-                            new_name = String.Format("{0}_pump_{1}", pumpQuery(i).sellaTiaID, unEdObvebexMain.CommonData.GetNextObjectIdOfDataTable)
+                            new_name = String.Format("{0}_pump_{1}", pumpQuery(i).sellaTiaID, sellaTiaObvebexMain.CommonData.GetNextObjectIdOfDataTable)
                             If new_name.Length > 40 Then new_name = new_name.Substring(0, 40)
                         End If
                         new_comp_type = GetPumpComputationType(pumpQuery(i))
@@ -158,26 +158,26 @@ Partial Friend Class unEdObvebexTools
                             const_delivery = GetPumpConstantFlow(pumpQuery(i))
                             ' A missing constant flow defaults to 0.01.
                             If const_delivery = Int32.MaxValue Then const_delivery = 0.01
-                            Dim new_data As List(Of List(Of Double)) = unEdObvebexMain.CommonData.CreateNewRelationData(new_comp_type, 10, invert_level, const_delivery)
-                            unEdObvebexMain.CommonData.SetRelationData(new_name, new_comp_type, new_data)				'//fill new data ...
+                            Dim new_data As List(Of List(Of Double)) = sellaTiaObvebexMain.CommonData.CreateNewRelationData(new_comp_type, 10, invert_level, const_delivery)
+                            sellaTiaObvebexMain.CommonData.SetRelationData(new_name, new_comp_type, new_data)				'//fill new data ...
                             SetPumpCurveName(pumpQuery(i), new_name)
                         End If
                     Next i
                 End If
             End If
         Catch ex As Exception
-            unEdObvebexMain.GlobalWriteError("unEdObvebexTools:AddPumpCurve", ex, "")
+            sellaTiaObvebexMain.GlobalWriteError("sellaTiaObvebexTools:AddPumpCurve", ex, "")
         Finally
-            unEdObvebexMain.unEdService.EndProgress()
-            unEdObvebexMain.unEdService.StatusValue(unEdObvebexMain.UpdateLanguageOfTextItem("status_pump_curves_filled"))
+            sellaTiaObvebexMain.sellaTiaService.EndProgress()
+            sellaTiaObvebexMain.sellaTiaService.StatusValue(sellaTiaObvebexMain.UpdateLanguageOfTextItem("status_pump_curves_filled"))
         End Try
     End Sub
     Private Sub AddPumpLevels()
         Try
-            unEdObvebexMain.unEdService.StatusValue(unEdObvebexMain.UpdateLanguageOfTextItem("status_filling_pump_levels"))
-            unEdObvebexMain.unEdService.StartProgress()
-            Dim nodeTab As IFeatureTable = unEdObvebexMain.unEdService.Table("k_uzel")
-            Dim pumpTab As IFeatureTable = unEdObvebexMain.unEdService.Table("k_cerpadlo")
+            sellaTiaObvebexMain.sellaTiaService.StatusValue(sellaTiaObvebexMain.UpdateLanguageOfTextItem("status_filling_pump_levels"))
+            sellaTiaObvebexMain.sellaTiaService.StartProgress()
+            Dim nodeTab As IFeatureTable = sellaTiaObvebexMain.sellaTiaService.Table("k_uzel")
+            Dim pumpTab As IFeatureTable = sellaTiaObvebexMain.sellaTiaService.Table("k_cerpadlo")
             If pumpTab.Features IsNot Nothing Then
                 If pumpTab.Features.Count > 0 Then
                     Dim max_index As Integer = pumpTab.Features.Count - 1
@@ -189,7 +189,7 @@ Partial Friend Class unEdObvebexTools
                     Dim invert_lvl As Double = 0
                     For i As Integer = 0 To max_index
                         progress = CInt(100 * i / (max_index + 1))
-                        unEdObvebexMain.unEdService.ProgressValue(progress)
+                        sellaTiaObvebexMain.sellaTiaService.ProgressValue(progress)
                         pumpFeature = pumpTab.Features(i)
                         If pumpFeature IsNot Nothing AndAlso pumpFeature.Enabled Then
                             start_lvl = GetPumpStartLevel(pumpFeature) : stop_lvl = GetPumpStopLevel(pumpFeature)
@@ -216,19 +216,19 @@ Partial Friend Class unEdObvebexTools
                 End If
             End If
         Catch ex As Exception
-            unEdObvebexMain.GlobalWriteError("unEdObvebexTools:AddPumpLevels", ex, "")
+            sellaTiaObvebexMain.GlobalWriteError("sellaTiaObvebexTools:AddPumpLevels", ex, "")
         Finally
-            unEdObvebexMain.unEdService.EndProgress()
-            unEdObvebexMain.unEdService.StatusValue(unEdObvebexMain.UpdateLanguageOfTextItem("status_pump_levels_filled"))
+            sellaTiaObvebexMain.sellaTiaService.EndProgress()
+            sellaTiaObvebexMain.sellaTiaService.StatusValue(sellaTiaObvebexMain.UpdateLanguageOfTextItem("status_pump_levels_filled"))
         End Try
     End Sub
 
 	Private Sub AddWeirCurve()
         Try
-            unEdObvebexMain.unEdService.StatusValue(unEdObvebexMain.UpdateLanguageOfTextItem("status_filling_cso_qh_curves"))
-            unEdObvebexMain.unEdService.StartProgress()
-            Dim weirTab As IFeatureTable = unEdObvebexMain.unEdService.Table("k_preliv")
-            Dim dataTab As IFeatureTable = unEdObvebexMain.unEdService.Table("c_data")
+            sellaTiaObvebexMain.sellaTiaService.StatusValue(sellaTiaObvebexMain.UpdateLanguageOfTextItem("status_filling_cso_qh_curves"))
+            sellaTiaObvebexMain.sellaTiaService.StartProgress()
+            Dim weirTab As IFeatureTable = sellaTiaObvebexMain.sellaTiaService.Table("k_preliv")
+            Dim dataTab As IFeatureTable = sellaTiaObvebexMain.sellaTiaService.Table("c_data")
             Dim weirQuery As List(Of IFeature) = weirTab.SelectFeatures("c_vypocet_typ=4")
             If weirQuery IsNot Nothing Then
                 If weirQuery.Count > 0 Then
@@ -237,13 +237,13 @@ Partial Friend Class unEdObvebexTools
                     Dim new_name As String = String.Empty
                     For i As Integer = 0 To max_index
                         progress = CInt(100 * i / (max_index + 1))
-                        unEdObvebexMain.unEdService.ProgressValue(progress)
+                        sellaTiaObvebexMain.sellaTiaService.ProgressValue(progress)
                         new_name = GetWeirCurveName(weirQuery(i))
                         ' The generated name is used only if the curve is actually created. When
                         ' the crest level is missing, the weir stays unnamed but an object ID is
                         ' still consumed.
                         If new_name.Length < 1 Then
-                            new_name = String.Format("{0}_weir_{1}", weirQuery(i).sellaTiaID, unEdObvebexMain.CommonData.GetNextObjectIdOfDataTable)
+                            new_name = String.Format("{0}_weir_{1}", weirQuery(i).sellaTiaID, sellaTiaObvebexMain.CommonData.GetNextObjectIdOfDataTable)
                             If new_name.Length > 40 Then new_name = new_name.Substring(0, 40)
                         End If
                         ' Weir curves are always data type 3. An existing curve with this name is
@@ -251,8 +251,8 @@ Partial Friend Class unEdObvebexTools
                         If dataTab.DataTable.Select(String.Format("nazev='{0}' and typ={1}", new_name.Replace("'", "''"), 3)).Length = 0 Then
                             Dim crest_level As Double = GetWeirCrestLevel(weirQuery(i))
                             If crest_level <> Int32.MaxValue Then
-                                Dim new_data As List(Of List(Of Double)) = unEdObvebexMain.CommonData.CreateNewRelationData(CType(3, enumDataType), 10, crest_level, 0)
-                                unEdObvebexMain.CommonData.SetRelationData(new_name, CType(3, enumDataType), new_data)				'//fill new data ...
+                                Dim new_data As List(Of List(Of Double)) = sellaTiaObvebexMain.CommonData.CreateNewRelationData(CType(3, enumDataType), 10, crest_level, 0)
+                                sellaTiaObvebexMain.CommonData.SetRelationData(new_name, CType(3, enumDataType), new_data)				'//fill new data ...
                                 SetWeirCurveName(weirQuery(i), new_name)
                             End If
                         End If
@@ -260,18 +260,18 @@ Partial Friend Class unEdObvebexTools
                 End If
             End If
         Catch ex As Exception
-            unEdObvebexMain.GlobalWriteError("unEdObvebexTools:AddWeirCurve", ex, "")
+            sellaTiaObvebexMain.GlobalWriteError("sellaTiaObvebexTools:AddWeirCurve", ex, "")
         Finally
-            unEdObvebexMain.unEdService.EndProgress()
-            unEdObvebexMain.unEdService.StatusValue(unEdObvebexMain.UpdateLanguageOfTextItem("status_cso_qh_curves_filled"))
+            sellaTiaObvebexMain.sellaTiaService.EndProgress()
+            sellaTiaObvebexMain.sellaTiaService.StatusValue(sellaTiaObvebexMain.UpdateLanguageOfTextItem("status_cso_qh_curves_filled"))
         End Try
     End Sub
     Private Sub AddWeirCrestData()
         Try
-            unEdObvebexMain.unEdService.StatusValue(unEdObvebexMain.UpdateLanguageOfTextItem("status_filling_cso_weir_data"))
-            unEdObvebexMain.unEdService.StartProgress()
-            Dim nodeTab As IFeatureTable = unEdObvebexMain.unEdService.Table("k_uzel")
-            Dim weirTab As IFeatureTable = unEdObvebexMain.unEdService.Table("k_preliv")
+            sellaTiaObvebexMain.sellaTiaService.StatusValue(sellaTiaObvebexMain.UpdateLanguageOfTextItem("status_filling_cso_weir_data"))
+            sellaTiaObvebexMain.sellaTiaService.StartProgress()
+            Dim nodeTab As IFeatureTable = sellaTiaObvebexMain.sellaTiaService.Table("k_uzel")
+            Dim weirTab As IFeatureTable = sellaTiaObvebexMain.sellaTiaService.Table("k_preliv")
             If weirTab.Features IsNot Nothing Then
                 If weirTab.Features.Count > 0 Then
                     Dim max_index As Integer = weirTab.Features.Count - 1
@@ -284,7 +284,7 @@ Partial Friend Class unEdObvebexTools
                     Dim node_level As Double = 0
                     For i As Integer = 0 To max_index
                         progress = CInt(100 * i / (max_index + 1))
-                        unEdObvebexMain.unEdService.ProgressValue(progress)
+                        sellaTiaObvebexMain.sellaTiaService.ProgressValue(progress)
                         weirFeature = weirTab.Features(i)
                         If weirFeature IsNot Nothing AndAlso weirFeature.Enabled Then
                             overf_width = GetWeirOverflowWidth(weirFeature)
@@ -326,24 +326,24 @@ Partial Friend Class unEdObvebexTools
                 End If
             End If
         Catch ex As Exception
-            unEdObvebexMain.GlobalWriteError("unEdObvebexTools:AddWeirCrestData", ex, "")
+            sellaTiaObvebexMain.GlobalWriteError("sellaTiaObvebexTools:AddWeirCrestData", ex, "")
         Finally
-            unEdObvebexMain.unEdService.EndProgress()
-            unEdObvebexMain.unEdService.StatusValue(unEdObvebexMain.UpdateLanguageOfTextItem("status_cso_weir_data_filled"))
+            sellaTiaObvebexMain.sellaTiaService.EndProgress()
+            sellaTiaObvebexMain.sellaTiaService.StatusValue(sellaTiaObvebexMain.UpdateLanguageOfTextItem("status_cso_weir_data_filled"))
         End Try
     End Sub
 
 	Private Sub AddNodeWidthByPipeProfile()
 		Try
-			unEdObvebexMain.unEdService.StatusValue(unEdObvebexMain.UpdateLanguageOfTextItem("status_filling_manholes_width"))
-			unEdObvebexMain.unEdService.StartProgress()
+			sellaTiaObvebexMain.sellaTiaService.StatusValue(sellaTiaObvebexMain.UpdateLanguageOfTextItem("status_filling_manholes_width"))
+			sellaTiaObvebexMain.sellaTiaService.StartProgress()
 
-			Dim nodeTab As IFeatureTable = unEdObvebexMain.unEdService.Table("k_uzel")
+			Dim nodeTab As IFeatureTable = sellaTiaObvebexMain.sellaTiaService.Table("k_uzel")
 			If nodeTab.Features.Count > 0 Then
-				Dim query As String = unEdObvebexMain.UpdateLanguageOfTextItem("prompt_for_selected_manholes_only")
+				Dim query As String = sellaTiaObvebexMain.UpdateLanguageOfTextItem("prompt_for_selected_manholes_only")
 				' Yes limits the run to enabled, selected manholes, and No takes all enabled ones.
 				' Both filters are strings passed to SelectFeatures.
-				Dim ret As DialogResult = MessageBox.Show(query, unEdObvebexMain.UpdateLanguageOfTextItem("prompt_attention"), MessageBoxButtons.YesNo, MessageBoxIcon.Question)
+				Dim ret As DialogResult = MessageBox.Show(query, sellaTiaObvebexMain.UpdateLanguageOfTextItem("prompt_attention"), MessageBoxButtons.YesNo, MessageBoxIcon.Question)
 				If ret = DialogResult.Yes Then
 					query = "ENABLED = True AND SELECTED = True"
 				Else
@@ -353,8 +353,8 @@ Partial Friend Class unEdObvebexTools
 				If lstNodes IsNot Nothing Then
 					If lstNodes.Count > 0 Then
 						Dim bRewrite As Boolean = False
-						If MessageBox.Show(unEdObvebexMain.UpdateLanguageOfTextItem("prompt_rewrite_existing_records"), _
-									  unEdObvebexMain.UpdateLanguageOfTextItem("prompt_attention"), _
+						If MessageBox.Show(sellaTiaObvebexMain.UpdateLanguageOfTextItem("prompt_rewrite_existing_records"), _
+									  sellaTiaObvebexMain.UpdateLanguageOfTextItem("prompt_attention"), _
 									  MessageBoxButtons.YesNo, MessageBoxIcon.Question) = DialogResult.Yes Then bRewrite = True
 
                         Dim newWidth As Double = 0
@@ -366,7 +366,7 @@ Partial Friend Class unEdObvebexTools
 						Dim progress As Integer = 0
 						For i As Integer = 0 To max_index
 							progress = CInt(100 * i / (max_index + 1))
-							unEdObvebexMain.unEdService.ProgressValue(progress)
+							sellaTiaObvebexMain.sellaTiaService.ProgressValue(progress)
 							nodeFeature = lstNodes(i)
 
 							If nodeFeature IsNot Nothing AndAlso nodeFeature.Enabled Then
@@ -402,10 +402,10 @@ Partial Friend Class unEdObvebexTools
 				End If
 			End If
 		Catch ex As Exception
-			unEdObvebexMain.GlobalWriteError("unEdObvebexTools:AddNodeWidthByPipeProfile", ex, "")
+			sellaTiaObvebexMain.GlobalWriteError("sellaTiaObvebexTools:AddNodeWidthByPipeProfile", ex, "")
 		Finally
-			unEdObvebexMain.unEdService.EndProgress()
-			unEdObvebexMain.unEdService.StatusValue(unEdObvebexMain.UpdateLanguageOfTextItem("status_manholes_width_filled"))
+			sellaTiaObvebexMain.sellaTiaService.EndProgress()
+			sellaTiaObvebexMain.sellaTiaService.StatusValue(sellaTiaObvebexMain.UpdateLanguageOfTextItem("status_manholes_width_filled"))
 		End Try
 	End Sub
 	''' <summary>

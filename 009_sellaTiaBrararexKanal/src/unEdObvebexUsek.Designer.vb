@@ -1,4 +1,4 @@
-Partial Class unEdObvebexUsek
+Partial Class sellaTiaObvebexUsek
     Inherits System.Windows.Forms.Form
 
     'NOTE: The following procedure is required by the Windows Form Designer
@@ -7,7 +7,7 @@ Partial Class unEdObvebexUsek
     <System.Diagnostics.DebuggerStepThrough()> _
     Private Sub InitializeComponent()
         Me.components = New System.ComponentModel.Container
-        Dim resources As System.ComponentModel.ComponentResourceManager = New System.ComponentModel.ComponentResourceManager(GetType(unEdObvebexUsek))
+        Dim resources As System.ComponentModel.ComponentResourceManager = New System.ComponentModel.ComponentResourceManager(GetType(sellaTiaObvebexUsek))
         Me.TableLayoutPanel1 = New TableLayoutPanel
         Me.btnApply = New System.Windows.Forms.Button
         Me.btnCancel = New System.Windows.Forms.Button
@@ -35,7 +35,7 @@ Partial Class unEdObvebexUsek
         Me.lblProfiletype = New System.Windows.Forms.Label
         Me.cbSubType = New System.Windows.Forms.ComboBox
         Me.lblSubType = New System.Windows.Forms.Label
-        Me.txtUnEdID = New System.Windows.Forms.TextBox
+        Me.txtSellaTiaID = New System.Windows.Forms.TextBox
         Me.lblName = New System.Windows.Forms.Label
         Me.txtCLength = New System.Windows.Forms.TextBox
         Me.txtLength = New System.Windows.Forms.TextBox
@@ -424,12 +424,12 @@ Partial Class unEdObvebexUsek
         Me.lblSubType.TabIndex = 17
         Me.lblSubType.Text = "Typ:"
         '
-        'txtUnEdID
+        'txtSellaTiaID
         '
-        Me.txtUnEdID.Location = New System.Drawing.Point(93, 56)
-        Me.txtUnEdID.Name = "txtUnEdID"
-        Me.txtUnEdID.Size = New System.Drawing.Size(100, 20)
-        Me.txtUnEdID.TabIndex = 13
+        Me.txtSellaTiaID.Location = New System.Drawing.Point(93, 56)
+        Me.txtSellaTiaID.Name = "txtSellaTiaID"
+        Me.txtSellaTiaID.Size = New System.Drawing.Size(100, 20)
+        Me.txtSellaTiaID.TabIndex = 13
         '
         'lblName
         '
@@ -1150,7 +1150,7 @@ Partial Class unEdObvebexUsek
         Me.tpBasic.Controls.Add(Me.bLength)
         Me.tpBasic.Controls.Add(Me.lblName)
         Me.tpBasic.Controls.Add(Me.bSlope)
-        Me.tpBasic.Controls.Add(Me.txtUnEdID)
+        Me.tpBasic.Controls.Add(Me.txtSellaTiaID)
         Me.tpBasic.Controls.Add(Me.btnSewer)
         Me.tpBasic.Controls.Add(Me.txtCLength)
         Me.tpBasic.Controls.Add(Me.lblSubType)
@@ -1416,7 +1416,7 @@ Partial Class unEdObvebexUsek
         Me.toolRecomputeSfromL.Size = New System.Drawing.Size(271, 22)
         Me.toolRecomputeSfromL.Text = "Přepočítat sklon podle zadané délky"
         '
-        'unEdObvebexUsek
+        'sellaTiaObvebexUsek
         '
         Me.AutoScaleDimensions = New System.Drawing.SizeF(6.0!, 13.0!)
         Me.AutoScaleMode = System.Windows.Forms.AutoScaleMode.Font
@@ -1427,7 +1427,7 @@ Partial Class unEdObvebexUsek
         Me.Controls.Add(Me.TableLayoutPanel1)
         Me.MaximizeBox = False
         Me.MinimizeBox = False
-        Me.Name = "unEdObvebexUsek"
+        Me.Name = "sellaTiaObvebexUsek"
         Me.ShowIcon = False
         Me.ShowInTaskbar = False
         Me.StartPosition = System.Windows.Forms.FormStartPosition.CenterParent

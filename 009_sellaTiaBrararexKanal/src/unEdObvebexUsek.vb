@@ -1,4 +1,4 @@
-Partial Friend Class unEdObvebexUsek
+Partial Friend Class sellaTiaObvebexUsek
     Inherits System.Windows.Forms.Form
 
     ''' <summary>
@@ -36,7 +36,7 @@ Partial Friend Class unEdObvebexUsek
     ''' An empty ID means no segment is loaded; Apply, closing and renaming all check this before
     ''' using it.
     ''' </summary>
-    Private _mUnEdID As String = String.Empty
+    Private _mSellaTiaID As String = String.Empty
     Private _mIsFillingGrid As Boolean = False
     Private _mFirstVisibleColumnIndex As Integer = -1
     Private _mIsQuery As Boolean = False
@@ -71,7 +71,7 @@ Partial Friend Class unEdObvebexUsek
             ' the split container and the combo box.
             Me.Width = 520
         Catch ex As Exception
-            GlobalWriteError("unEdObvebexUsek:unEdObvebexUsek_Load", ex, "")
+            GlobalWriteError("sellaTiaObvebexUsek:unEdObvebexUsek_Load", ex, "")
         End Try
 
     End Sub
@@ -85,7 +85,7 @@ Partial Friend Class unEdObvebexUsek
             scMain.Height = TableLayoutPanel1.Top - scMain.Top - 5
             cbHWSPR.Width = tcPanel.Width - cbHWSPR.Left - 10
         Catch ex As Exception
-            GlobalWriteError("unEdObvebexUsek:unEdObvebexUsek_Resize", ex, "")
+            GlobalWriteError("sellaTiaObvebexUsek:unEdObvebexUsek_Resize", ex, "")
         End Try
 
     End Sub
@@ -95,11 +95,11 @@ Partial Friend Class unEdObvebexUsek
         Try
             ' Clears the map highlight of the segment being edited. If the feature no longer
             ' exists, the lookup throws and the error is only logged.
-            If _mUnEdID.Length > 0 Then
-                unEdService.HighlightFeature("k_usek", unEdService.Table("k_usek").Feature(_mUnEdID).Index, False)
+            If _mSellaTiaID.Length > 0 Then
+                sellaTiaService.HighlightFeature("k_usek", sellaTiaService.Table("k_usek").Feature(_mSellaTiaID).Index, False)
             End If
         Catch ex As Exception
-            GlobalWriteError("unEdObvebexUsek:unEdObvebexUsek_FormClosing", ex, "")
+            GlobalWriteError("sellaTiaObvebexUsek:unEdObvebexUsek_FormClosing", ex, "")
         End Try
 
     End Sub
@@ -108,12 +108,12 @@ Partial Friend Class unEdObvebexUsek
     Private Sub btnApply_Click(sender As System.Object, e As System.EventArgs) Handles btnApply.Click
 
         ' Nothing is written until a segment has been loaded from the grid.
-        If _mUnEdID Is Nothing OrElse _mUnEdID.Length = 0 Then
+        If _mSellaTiaID Is Nothing OrElse _mSellaTiaID.Length = 0 Then
             Exit Sub
         End If
 
         SetDataUseku()
-        unEdService.UpdatePropertyGrid()
+        sellaTiaService.UpdatePropertyGrid()
 
     End Sub
 
@@ -231,7 +231,7 @@ Partial Friend Class unEdObvebexUsek
                 End If
             End If
         Catch ex As Exception
-            GlobalWriteError("unEdObvebexUsek:bPresentQ_Click", ex, "")
+            GlobalWriteError("sellaTiaObvebexUsek:bPresentQ_Click", ex, "")
         End Try
 
     End Sub
@@ -289,7 +289,7 @@ Partial Friend Class unEdObvebexUsek
                 End If
             End If
         Catch ex As Exception
-            GlobalWriteError("unEdObvebexUsek:bPresentH_Click", ex, "")
+            GlobalWriteError("sellaTiaObvebexUsek:bPresentH_Click", ex, "")
         End Try
 
     End Sub
@@ -313,7 +313,7 @@ Partial Friend Class unEdObvebexUsek
                     Dim Qkap As Double = 0
                     Dim Vkap As Double = 0
 
-                    If unEdObvebexCalculation.GetAttributesOfProfile_Capacity(HydraulicCalculationAuthor, profileType, profileWidth, profileHeight, geometry, vX, vY, Math.Abs(slope), rough, Qkap, Vkap) Then
+                    If sellaTiaObvebexCalculation.GetAttributesOfProfile_Capacity(HydraulicCalculationAuthor, profileType, profileWidth, profileHeight, geometry, vX, vY, Math.Abs(slope), rough, Qkap, Vkap) Then
                         txtQkap.Text = Math.Round(Qkap, 3).ToString
                         txtVkap.Text = Math.Round(Vkap, 3).ToString
                     End If
@@ -321,7 +321,7 @@ Partial Friend Class unEdObvebexUsek
                 End If
             End If
         Catch ex As Exception
-            GlobalWriteError("unEdObvebexUsek:bPresentCapacity_Click", ex, "")
+            GlobalWriteError("sellaTiaObvebexUsek:bPresentCapacity_Click", ex, "")
         End Try
 
     End Sub
@@ -381,7 +381,7 @@ Partial Friend Class unEdObvebexUsek
                                 ' qkap is reset so it now holds the capacity of the designed
                                 ' profile, not the value from the text box.
                                 qkap = 0
-                                If unEdObvebexCalculation.GetAttributesOfProfile_Capacity(HydraulicCalculationAuthor, profileType, profileWidth, profileHeight, geometry, vX, vY, Math.Abs(slope), rough, qkap, kapV) Then
+                                If sellaTiaObvebexCalculation.GetAttributesOfProfile_Capacity(HydraulicCalculationAuthor, profileType, profileWidth, profileHeight, geometry, vX, vY, Math.Abs(slope), rough, qkap, kapV) Then
                                     txtDesignProfileQkap.Text = Math.Round(qkap, 3).ToString
                                     txtDesignProfileVkap.Text = Math.Round(kapV, 3).ToString
                                 End If
@@ -394,7 +394,7 @@ Partial Friend Class unEdObvebexUsek
                                 Dim R As Double = 0
                                 ' Uniform flow is evaluated for the designed profile at the
                                 ' original flow.
-                                If unEdObvebexCalculation.GetAttributesOfProfile_UniformFlow_ByFlow(HydraulicCalculationAuthor, profileType, profileWidth, profileHeight, geometry, vX, vY, Math.Abs(slope), rough, qmax, Vmax, H, S, kapQ, R) Then
+                                If sellaTiaObvebexCalculation.GetAttributesOfProfile_UniformFlow_ByFlow(HydraulicCalculationAuthor, profileType, profileWidth, profileHeight, geometry, vX, vY, Math.Abs(slope), rough, qmax, Vmax, H, S, kapQ, R) Then
                                     txtDesignProfileWaterDepth.Text = Math.Round(H, 2).ToString
                                     txtDesignProfileArea.Text = Math.Round(kapQ, 3).ToString
                                     txtDesignProfileHydraulicRadius.Text = Math.Round(R, 3).ToString
@@ -406,7 +406,7 @@ Partial Friend Class unEdObvebexUsek
                 End If
             End If
         Catch ex As Exception
-            GlobalWriteError("unEdObvebexUsek:bDesign_Click", ex, "")
+            GlobalWriteError("sellaTiaObvebexUsek:bDesign_Click", ex, "")
         End Try
 
     End Sub
@@ -478,7 +478,7 @@ Partial Friend Class unEdObvebexUsek
                 End If
             End If
         Catch ex As Exception
-            GlobalWriteError("unEdObvebexUsek:bCharGraph_Click", ex, "")
+            GlobalWriteError("sellaTiaObvebexUsek:bCharGraph_Click", ex, "")
         End Try
 
     End Sub
@@ -490,18 +490,18 @@ Partial Friend Class unEdObvebexUsek
     Private Sub btnFromNode_Click(sender As System.Object, e As System.EventArgs) Handles btnFromNode.Click
         Try
             'Vybira uzel
-            Dim uff As New sellaTia.Common.unEdList
+            Dim uff As New sellaTia.Common.sellaTiaList
             uff.Text = UpdateLanguageOfTextItem("list_of_manholes")
             uff.ListAllFeatures("k_uzel", "UNEDID", Nothing, Nothing)
             If txtFromNode.Text.Length > 0 Then
                 ' Node pickers select and store by UNEDID; the ID also goes into Tag.
-                uff.SetSelectedByUnEdId(txtFromNode.Text)
+                uff.SetSelectedBySellaTiaId(txtFromNode.Text)
             End If
             uff.ShowDialog(Me)
 
-            If uff.DialogResult = Windows.Forms.DialogResult.OK AndAlso uff.SelectedUnedID.Length > 0 Then
-                txtFromNode.Text = uff.SelectedUnedID
-                txtFromNode.Tag = uff.SelectedUnedID
+            If uff.DialogResult = Windows.Forms.DialogResult.OK AndAlso uff.SelectedSellatiaID.Length > 0 Then
+                txtFromNode.Text = uff.SelectedSellatiaID
+                txtFromNode.Tag = uff.SelectedSellatiaID
             End If
 
             uff.Close()
@@ -509,7 +509,7 @@ Partial Friend Class unEdObvebexUsek
             ' explicitly.
             uff.Dispose()
         Catch ex As Exception
-            GlobalWriteError("unEdObvebexUsek:btnFromNode_Click", ex, "")
+            GlobalWriteError("sellaTiaObvebexUsek:btnFromNode_Click", ex, "")
         End Try
 
     End Sub
@@ -517,23 +517,23 @@ Partial Friend Class unEdObvebexUsek
     Private Sub btnToNode_Click(sender As System.Object, e As System.EventArgs) Handles btnToNode.Click
         Try
             'Vybira uzel
-            Dim uff As New sellaTia.Common.unEdList
+            Dim uff As New sellaTia.Common.sellaTiaList
             uff.Text = UpdateLanguageOfTextItem("list_of_manholes")
             uff.ListAllFeatures("k_uzel", "UNEDID", Nothing, Nothing)
             If txtToNode.Text.Length > 0 Then
-                uff.SetSelectedByUnEdId(txtToNode.Text)
+                uff.SetSelectedBySellaTiaId(txtToNode.Text)
             End If
             uff.ShowDialog(Me)
 
-            If uff.DialogResult = Windows.Forms.DialogResult.OK AndAlso uff.SelectedUnedID.Length > 0 Then
-                txtToNode.Text = uff.SelectedUnedID
-                txtToNode.Tag = uff.SelectedUnedID
+            If uff.DialogResult = Windows.Forms.DialogResult.OK AndAlso uff.SelectedSellatiaID.Length > 0 Then
+                txtToNode.Text = uff.SelectedSellatiaID
+                txtToNode.Tag = uff.SelectedSellatiaID
             End If
 
             uff.Close()
             uff.Dispose()
         Catch ex As Exception
-            GlobalWriteError("unEdObvebexUsek:btnToNode_Click", ex, "")
+            GlobalWriteError("sellaTiaObvebexUsek:btnToNode_Click", ex, "")
         End Try
 
     End Sub
@@ -541,7 +541,7 @@ Partial Friend Class unEdObvebexUsek
     Private Sub btnProfileName_Click(sender As System.Object, e As System.EventArgs) Handles btnProfileName.Click
         Try
             'Vybira profil
-            Dim uff As New sellaTia.Common.unEdList
+            Dim uff As New sellaTia.Common.sellaTiaList
             uff.Text = UpdateLanguageOfTextItem("list_of_user_profiles")
             uff.ListAllFeatures("c_profil_nazev", "nazev", Nothing, Nothing)
 
@@ -555,22 +555,22 @@ Partial Friend Class unEdObvebexUsek
                 ' SelectedIndex is used as a row index into the table's DataTable. The list must
                 ' therefore show every row in table order. Confirming with no selection keeps the
                 ' old values.
-                txtProfileName.Text = unEdService.Table("c_profil_nazev").DataTable.Rows(uff.SelectedIndex)("nazev").ToString
-                txtProfileWidth.Text = unEdService.Table("c_profil_nazev").DataTable.Rows(uff.SelectedIndex)("sirka").ToString
-                txtProfileHeight.Text = unEdService.Table("c_profil_nazev").DataTable.Rows(uff.SelectedIndex)("vyska").ToString
+                txtProfileName.Text = sellaTiaService.Table("c_profil_nazev").DataTable.Rows(uff.SelectedIndex)("nazev").ToString
+                txtProfileWidth.Text = sellaTiaService.Table("c_profil_nazev").DataTable.Rows(uff.SelectedIndex)("sirka").ToString
+                txtProfileHeight.Text = sellaTiaService.Table("c_profil_nazev").DataTable.Rows(uff.SelectedIndex)("vyska").ToString
             End If
 
             uff.Close()
             uff.Dispose()
         Catch ex As Exception
-            GlobalWriteError("unEdObvebexUsek:btnProfileName_Click", ex, "")
+            GlobalWriteError("sellaTiaObvebexUsek:btnProfileName_Click", ex, "")
         End Try
 
     End Sub
 
     Private Sub btnMaterial_Click(sender As System.Object, e As System.EventArgs) Handles btnMaterial.Click
         Try
-            Dim uff As New sellaTia.Common.unEdList
+            Dim uff As New sellaTia.Common.sellaTiaList
             uff.Text = UpdateLanguageOfTextItem("list_of_materials")
             uff.ListAllFeatures("c_material", "nazev", Nothing, Nothing)
 
@@ -584,7 +584,7 @@ Partial Friend Class unEdObvebexUsek
             ' pickers keep the previous value instead.
             If uff.DialogResult = Windows.Forms.DialogResult.OK Then
                 If uff.SelectedIndex > -1 Then
-                    txtMaterial.Text = unEdService.Table("c_material").DataTable.Rows(uff.SelectedIndex)("nazev").ToString
+                    txtMaterial.Text = sellaTiaService.Table("c_material").DataTable.Rows(uff.SelectedIndex)("nazev").ToString
                 Else
                     txtMaterial.Text = String.Empty
                 End If
@@ -593,14 +593,14 @@ Partial Friend Class unEdObvebexUsek
             uff.Close()
             uff.Dispose()
         Catch ex As Exception
-            GlobalWriteError("unEdObvebexUsek:btnMaterial_Click", ex, "")
+            GlobalWriteError("sellaTiaObvebexUsek:btnMaterial_Click", ex, "")
         End Try
 
     End Sub
 
     Private Sub btnCatchment_Click(sender As System.Object, e As System.EventArgs) Handles btnCatchment.Click
         Try
-            Dim uff As New sellaTia.Common.unEdList
+            Dim uff As New sellaTia.Common.sellaTiaList
             uff.Text = UpdateLanguageOfTextItem("list_of_catchments")
             uff.ListAllFeatures("povodi", "UNEDID", Nothing, Nothing)
 
@@ -614,7 +614,7 @@ Partial Friend Class unEdObvebexUsek
                 If uff.SelectedIndex > -1 Then
                     ' The catchment is stored by its UNEDID, read from the row at the picked
                     ' index.
-                    txtCatchment.Text = unEdService.Table("povodi").DataTable.Rows(uff.SelectedIndex)("UNEDID").ToString
+                    txtCatchment.Text = sellaTiaService.Table("povodi").DataTable.Rows(uff.SelectedIndex)("UNEDID").ToString
                 Else
                     txtCatchment.Text = String.Empty
                 End If
@@ -623,7 +623,7 @@ Partial Friend Class unEdObvebexUsek
             uff.Close()
             uff.Dispose()
         Catch ex As Exception
-            GlobalWriteError("unEdObvebexUsek:btnCatchment_Click", ex, "")
+            GlobalWriteError("sellaTiaObvebexUsek:btnCatchment_Click", ex, "")
         End Try
 
     End Sub
@@ -631,7 +631,7 @@ Partial Friend Class unEdObvebexUsek
     Private Sub btnSewer_Click(sender As System.Object, e As System.EventArgs) Handles btnSewer.Click
         Try
 
-            Dim uff As New sellaTia.Common.unEdList
+            Dim uff As New sellaTia.Common.sellaTiaList
             uff.Text = UpdateLanguageOfTextItem("list_of_sewer_pipelines")
             uff.ListAllFeatures("c_stoka", "nazev", Nothing, Nothing)
 
@@ -645,7 +645,7 @@ Partial Friend Class unEdObvebexUsek
                 If uff.SelectedIndex > -1 Then
                     ' The same index-equals-row rule as the profile picker applies to the sewer
                     ' table.
-                    txtSewer.Text = unEdService.Table("c_stoka").DataTable.Rows(uff.SelectedIndex)("nazev").ToString
+                    txtSewer.Text = sellaTiaService.Table("c_stoka").DataTable.Rows(uff.SelectedIndex)("nazev").ToString
                 Else
                     txtSewer.Text = String.Empty
                 End If
@@ -654,7 +654,7 @@ Partial Friend Class unEdObvebexUsek
             uff.Close()
             uff.Dispose()
         Catch ex As Exception
-            GlobalWriteError("unEdObvebexUsek:btnSewer_Click", ex, "")
+            GlobalWriteError("sellaTiaObvebexUsek:btnSewer_Click", ex, "")
         End Try
 
     End Sub
@@ -684,7 +684,7 @@ Partial Friend Class unEdObvebexUsek
     ''' </summary>
     Private Sub lblUpLevel_MouseDoubleClick(sender As Object, e As System.Windows.Forms.MouseEventArgs) Handles lblUpLevel.MouseDoubleClick
         If txtFromNode.Text.Length > 0 Then
-            Dim uzel As sellaTia.TypeLib.IFeature = unEdService.Table("k_uzel").Feature(txtFromNode.Text)
+            Dim uzel As sellaTia.TypeLib.IFeature = sellaTiaService.Table("k_uzel").Feature(txtFromNode.Text)
             If uzel IsNot Nothing Then
                 Dim IL As Double = GetNodeInvertLevel(uzel)
                 Dim TL As Double = GetNodeTerrainLevel(uzel)
@@ -714,7 +714,7 @@ Partial Friend Class unEdObvebexUsek
     ''' </summary>
     Private Sub lblDwnLevel_MouseDoubleClick(sender As Object, e As System.Windows.Forms.MouseEventArgs) Handles lblDwnLevel.MouseDoubleClick
         If txtToNode.Text.Length > 0 Then
-            Dim uzel As sellaTia.TypeLib.IFeature = unEdService.Table("k_uzel").Feature(txtToNode.Text)
+            Dim uzel As sellaTia.TypeLib.IFeature = sellaTiaService.Table("k_uzel").Feature(txtToNode.Text)
             If uzel IsNot Nothing Then
                 Dim IL As Double = GetNodeInvertLevel(uzel)
                 Dim TL As Double = GetNodeTerrainLevel(uzel)
@@ -748,7 +748,7 @@ Partial Friend Class unEdObvebexUsek
             ' Resets the query state and reloads the grid from the table data.
             FillGridByTableData(True)
         Catch ex As Exception
-            GlobalWriteError("unEdObvebexUsek:toolDataIn_Click", ex, "")
+            GlobalWriteError("sellaTiaObvebexUsek:toolDataIn_Click", ex, "")
         End Try
 
     End Sub
@@ -759,7 +759,7 @@ Partial Friend Class unEdObvebexUsek
             ' Nothing happens until the grid has a query. Matching segments are added to the map
             ' selection; existing selections are not cleared.
             If _mSqlDataGrid.Length > 0 Then
-                Dim features As List(Of sellaTia.TypeLib.IFeature) = unEdService.Table("k_usek").SelectFeatures(_mSqlDataGrid)
+                Dim features As List(Of sellaTia.TypeLib.IFeature) = sellaTiaService.Table("k_usek").SelectFeatures(_mSqlDataGrid)
 
                 If features.Count > 0 Then
                     For i As Integer = 0 To features.Count - 1
@@ -768,10 +768,10 @@ Partial Friend Class unEdObvebexUsek
                 End If
 
                 ' Redraw is needed for the new selection to appear on the map.
-                unEdService.Redraw()
+                sellaTiaService.Redraw()
             End If
         Catch ex As Exception
-            GlobalWriteError("unEdObvebexUsek:toolDataOut_Click", ex, "")
+            GlobalWriteError("sellaTiaObvebexUsek:toolDataOut_Click", ex, "")
         End Try
 
     End Sub
@@ -789,12 +789,12 @@ Partial Friend Class unEdObvebexUsek
 
                 If OldID IsNot Nothing Then
 
-                    If _mUnEdID.Length > 0 Then
+                    If _mSellaTiaID.Length > 0 Then
                         ' The ID of the segment being edited is switched first, so the reload at
                         ' the end finds it under its new name.
-                        Dim ibrada As Integer = OldID.IndexOf(_mUnEdID)
+                        Dim ibrada As Integer = OldID.IndexOf(_mSellaTiaID)
                         If ibrada > -1 Then
-                            _mUnEdID = FeaturesFromGrid(ibrada).sellaTiaID
+                            _mSellaTiaID = FeaturesFromGrid(ibrada).sellaTiaID
                         End If
                     End If
 
@@ -819,7 +819,7 @@ Partial Friend Class unEdObvebexUsek
                 End If
             End If
         Catch ex As Exception
-            GlobalWriteError("unEdObvebexUsek:toolRename_Click", ex, "")
+            GlobalWriteError("sellaTiaObvebexUsek:toolRename_Click", ex, "")
         End Try
 
     End Sub

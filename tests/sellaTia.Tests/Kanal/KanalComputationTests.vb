@@ -1,0 +1,54 @@
+Imports sellaTia.TypeLib
+Imports sellaTia.Brararex.Kanal
+
+Namespace Kanal
+
+    ''' <summary>
+    ''' The computations of the Computation dialogue, called as its Apply handler calls them, on the
+    ''' network of SewerNetwork.
+    ''' </summary>
+    Public Class KanalComputationTests
+
+        Private Shared Function Value(table As String, id As String, column As String) As Double
+            Return CDbl(sellaTiaService.Table(table).Feature(id).DataRow(column))
+        End Function
+
+        <Fact>
+        Public Sub CapacityOfCircularPipeFollowsManning()
+            SewerNetwork.Build()
+            HydraulicCalculationAuthor = CalculationAuthor.CHEZY
+            GlobalRecomputePipeValuesOfSlopeAndLength()
+            GlobalRecomputePipeValuesByHydraVyp(HydraulicCalculationAuthor, 1)
+            Assert.Equal(5.0, Value("k_usek", "P2", "sklon"))
+            Dim d As Double = 0.3, area As Double = Math.PI * d * d / 4
+            Assert.Equal(area / 0.013 * Math.Pow(d / 4, 2 / 3) * Math.Sqrt(0.005), Value("k_usek", "P2", "qkap"), 4)
+        End Sub
+
+        <Fact>
+        Public Sub TimeOfConcentrationFromFarthestVertex()
+            SewerNetwork.Build()
+            GlobalRecomputeCatchmentLengthSlopeToc()
+            ' C2 drains to N2 (50, 0), terrain 104.5; its farthest vertex is (100, 130) at 108.
+            Dim length As Double = Math.Sqrt(50 * 50 + 130 * 130), slope As Double = 3.5 / length
+            Assert.Equal(Math.Round(length, 2), Value("povodi", "C2", "delka"))
+            Assert.Equal(Math.Round(slope * 1000, 1), Value("povodi", "C2", "sklon"))
+            Assert.Equal(0.0194 * Math.Pow(length, 0.77) * Math.Pow(slope, -0.385), Value("povodi", "C2", "doba_koncentrace"), 3)
+        End Sub
+
+        <Fact>
+        Public Sub RationalMethodSumsFlowsDownstream()
+            SewerNetwork.Build()
+            GlobalRecomputePipeValuesOfSlopeAndLength()
+            RationalMethodBlockRainDefinition = New List(Of PointF) From {New PointF(10, 160), New PointF(15, 130), New PointF(30, 90)}
+            RationalMethodRunoffMethod = 0
+            RationalMethodDesignRainDuration = 15
+            Assert.Equal(0, RationalMethodComputation())
+            ' Each catchment drains 0.1 ha per pipe number with a runoff coefficient of 0.5.
+            For i As Integer = 1 To 3
+                Dim reduced_area As Double = 0.5 * 0.1 * i * (i + 1) / 2
+                Assert.Equal(reduced_area, Value("k_usek", "P" & i, "rm_sum_plocha_red"), 6)
+                Assert.Equal(reduced_area * 130 / 1000, Value("k_usek", "P" & i, "rm_q_celk"), 4)
+            Next
+        End Sub
+    End Class
+End Namespace

@@ -1,0 +1,37 @@
+Imports System.Windows.Forms
+Imports sellaTia.TypeLib
+Imports sellaTia.Brararex.Kanal
+
+Namespace Kanal
+
+    ''' <summary>
+    ''' The data check and the node editor on the network of SewerNetwork.
+    ''' </summary>
+    Public Class KanalDialogueTests
+
+        <Fact>
+        Public Sub DataCheckSelectsNodeWithInvertAboveTerrain()
+            SewerNetwork.Build()
+            sellaTiaService.Table("k_uzel").Feature("N3").DataRow("dno") = 106.0
+            Using check As New unEdObvebexDataCheck
+                check.Show()
+                check.tcTab.SelectedTab = check.tpNodes
+                check.cbNodeInvertToTerrain.Checked = True
+                check.cmdApply.PerformClick()
+            End Using
+            Assert.Equal({"N3"}, sellaTiaService.Table("k_uzel").SelectFeatures("SELECTED=True").Select(Function(n) n.sellaTiaID))
+        End Sub
+
+        <Fact>
+        Public Sub NodeEditorOpenedByDialogueSavesTerrain()
+            SewerNetwork.Build()
+            Assert.True(SewerNetwork.Plugin.RunFunction("EditByDialogue", "k_uzel", "N2"))
+            Using editor As sellaTiaObvebexUzel = Application.OpenForms.OfType(Of sellaTiaObvebexUzel).Single
+                Assert.Equal("N2", editor.txtSellaTiaID.Text)
+                editor.txtTerrain.Text = "104.9"
+                editor.btnApply.PerformClick()
+            End Using
+            Assert.Equal(104.9, CDbl(sellaTiaService.Table("k_uzel").Feature("N2").DataRow("teren")))
+        End Sub
+    End Class
+End Namespace
