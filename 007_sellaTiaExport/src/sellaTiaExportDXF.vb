@@ -40,7 +40,7 @@ Module sellaTiaExportDXF
             Dim pMax, pMin As New unEdPoint
             'get the max and min points of DXF file
             For i As Integer = 0 To lstOfTables.Count - 1 Step 1
-                sTable = sellaTiaExportMain.sellaTiaService.Table(lstOfTables(i))
+                sTable = unEdExportMain.unEdService.Table(lstOfTables(i))
                 If i = 0 Then
                     pMax.X = sTable.Extends.Xmax
                     pMax.Y = sTable.Extends.Ymax
@@ -79,7 +79,7 @@ Module sellaTiaExportDXF
                 End Using
             End If
         Catch ex As Exception
-            sellaTiaExportMain.GlobalWriteError("sellaTiaExportDXF:SaveDXFFile", ex)
+            unEdExportMain.GlobalWriteError("sellaTiaExportDXF:SaveDXFFile", ex)
         End Try
     End Sub
 
@@ -118,7 +118,7 @@ Module sellaTiaExportDXF
             '
             GetSequenceOfCodes(dxf_sb, 0, "ENDSEC")
         Catch ex As Exception
-            sellaTiaExportMain.GlobalWriteError("sellaTiaExportDXF:GetHeaderSection", ex)
+            unEdExportMain.GlobalWriteError("sellaTiaExportDXF:GetHeaderSection", ex)
         End Try
     End Sub
 
@@ -133,7 +133,7 @@ Module sellaTiaExportDXF
             '
             GetSequenceOfCodes(dxf_sb, 0, "ENDSEC")
         Catch ex As Exception
-            sellaTiaExportMain.GlobalWriteError("sellaTiaExportDXF:GetTablesSection", ex)
+            unEdExportMain.GlobalWriteError("sellaTiaExportDXF:GetTablesSection", ex)
         End Try
     End Sub
 
@@ -177,7 +177,7 @@ Module sellaTiaExportDXF
             GetVPORT_AddGroup_70(dxf_sb)
             GetSequenceOfCodes(dxf_sb, 0, "ENDTAB")
         Catch ex As Exception
-            sellaTiaExportMain.GlobalWriteError("sellaTiaExportDXF:GetTables_VPORT", ex)
+            unEdExportMain.GlobalWriteError("sellaTiaExportDXF:GetTables_VPORT", ex)
         End Try
     End Sub
 
@@ -196,7 +196,7 @@ Module sellaTiaExportDXF
             '
             GetSequenceOfCodes(dxf_sb, 0, "ENDTAB")
         Catch ex As Exception
-            sellaTiaExportMain.GlobalWriteError("sellaTiaExportDXF:GetTables_LTYPE", ex)
+            unEdExportMain.GlobalWriteError("sellaTiaExportDXF:GetTables_LTYPE", ex)
         End Try
     End Sub
 
@@ -218,7 +218,7 @@ Module sellaTiaExportDXF
             '
             GetSequenceOfCodes(dxf_sb, 0, "ENDTAB")
         Catch ex As Exception
-            sellaTiaExportMain.GlobalWriteError("sellaTiaExportDXF:GetTables_LAYER", ex)
+            unEdExportMain.GlobalWriteError("sellaTiaExportDXF:GetTables_LAYER", ex)
         End Try
     End Sub
 
@@ -239,7 +239,7 @@ Module sellaTiaExportDXF
             End If
             GetSequenceOfCodes(dxf_sb, 0, "ENDTAB")
         Catch ex As Exception
-            sellaTiaExportMain.GlobalWriteError("sellaTiaExportDXF:GetTables_STYLE", ex)
+            unEdExportMain.GlobalWriteError("sellaTiaExportDXF:GetTables_STYLE", ex)
         End Try
     End Sub
 
@@ -252,7 +252,7 @@ Module sellaTiaExportDXF
             GetSequenceOfCodes(dxf_sb, 70, "0")
             GetSequenceOfCodes(dxf_sb, 0, "ENDTAB")
         Catch ex As Exception
-            sellaTiaExportMain.GlobalWriteError("sellaTiaExportDXF:GetTables_VIEW", ex)
+            unEdExportMain.GlobalWriteError("sellaTiaExportDXF:GetTables_VIEW", ex)
         End Try
     End Sub
 
@@ -265,7 +265,7 @@ Module sellaTiaExportDXF
             GetSequenceOfCodes(dxf_sb, 70, "0")
             GetSequenceOfCodes(dxf_sb, 0, "ENDTAB")
         Catch ex As Exception
-            sellaTiaExportMain.GlobalWriteError("sellaTiaExportDXF:GetTables_UCS", ex)
+            unEdExportMain.GlobalWriteError("sellaTiaExportDXF:GetTables_UCS", ex)
         End Try
     End Sub
 
@@ -342,7 +342,7 @@ Module sellaTiaExportDXF
             GetSequenceOfCodes(dxf_sb, 0, "ENDTAB")
 
         Catch ex As Exception
-            sellaTiaExportMain.GlobalWriteError("sellaTiaExportDXF:GetTables_DIMSTYLE", ex)
+            unEdExportMain.GlobalWriteError("sellaTiaExportDXF:GetTables_DIMSTYLE", ex)
         End Try
     End Sub
 
@@ -370,10 +370,10 @@ Module sellaTiaExportDXF
             GetSequenceOfCodes(dxf_sb, 2, "*Paper_Space")
 
             ' add to block-records for style sheet
-            Dim dicOfStyleMarks As Dictionary(Of String, clsSellaTiaStyleMark) = sellaTiaExportMain.sellaTiaService.GetSellaTiaStyle_StyleMarks()
+            Dim dicOfStyleMarks As Dictionary(Of String, clsUnEdStyleMark) = unEdExportMain.unEdService.GetUnEdStyle_StyleMarks()
             If Not (dicOfStyleMarks Is Nothing) AndAlso dicOfStyleMarks.Count > 0 Then
                 Dim intCounter As Integer = 1
-                For Each sMark As KeyValuePair(Of String, clsSellaTiaStyleMark) In dicOfStyleMarks
+                For Each sMark As KeyValuePair(Of String, clsUnEdStyleMark) In dicOfStyleMarks
                     GetSequenceOfCodes(dxf_sb, 0, "BLOCK_RECORD")
                     ' Style-mark records get handles 22, 23 and so on, in dictionary order.
                     ' GetBlockSection_sellaTiaStyle derives each block's owner as
@@ -390,7 +390,7 @@ Module sellaTiaExportDXF
 
             GetSequenceOfCodes(dxf_sb, 0, "ENDTAB")
         Catch ex As Exception
-            sellaTiaExportMain.GlobalWriteError("sellaTiaExportDXF:GetTables_BLOCK_RECORD", ex)
+            unEdExportMain.GlobalWriteError("sellaTiaExportDXF:GetTables_BLOCK_RECORD", ex)
         End Try
     End Sub
 
@@ -448,21 +448,21 @@ Module sellaTiaExportDXF
             GetSequenceOfCodes(dxf_sb, 8, "0")
             If dxf_version >= 1014 Then GetSequenceOfCodes(dxf_sb, 100, "AcDbBlockEnd")
         Catch ex As Exception
-            sellaTiaExportMain.GlobalWriteError("sellaTiaExportDXF:GetBlockSection_Space", ex)
+            unEdExportMain.GlobalWriteError("sellaTiaExportDXF:GetBlockSection_Space", ex)
         End Try
     End Sub
 
     Private Sub GetBlockSection_sellaTiaStyle(ByRef dxf_sb As System.Text.StringBuilder)
         Dim EntityHandle As Long = 0
-        Dim dicOfStyleMarks As Dictionary(Of String, clsSellaTiaStyleMark)
+        Dim dicOfStyleMarks As Dictionary(Of String, clsUnEdStyleMark)
 
         Try
-            dicOfStyleMarks = sellaTiaExportMain.sellaTiaService.GetSellaTiaStyle_StyleMarks()
+            dicOfStyleMarks = unEdExportMain.unEdService.GetUnEdStyle_StyleMarks()
             If Not (dicOfStyleMarks Is Nothing) AndAlso dicOfStyleMarks.Count > 0 Then
                 ' scan drawing marks
                 Dim intMark As Integer = 0
                 EntityHandle = 0
-                For Each sMark As KeyValuePair(Of String, clsSellaTiaStyleMark) In dicOfStyleMarks
+                For Each sMark As KeyValuePair(Of String, clsUnEdStyleMark) In dicOfStyleMarks
                     intMark += 1
                     EntityHandle = GetEntityHandle()
 
@@ -547,7 +547,7 @@ Module sellaTiaExportDXF
             End If
 
         Catch ex As Exception
-            sellaTiaExportMain.GlobalWriteError("sellaTiaExportDXF:GetBlockSection_sellaTiaStyle", ex)
+            unEdExportMain.GlobalWriteError("sellaTiaExportDXF:GetBlockSection_sellaTiaStyle", ex)
         End Try
     End Sub
 
@@ -566,7 +566,7 @@ Module sellaTiaExportDXF
             Dim idxOfThemaMap As Integer = -1
             Dim strThemaMap As String = String.Empty
             Dim bTableNotExistsInPlan As Boolean = False
-            Dim lstPlan As List(Of String) = sellaTiaExportMain.sellaTiaService.GetListOfPlanNames()
+            Dim lstPlan As List(Of String) = unEdExportMain.unEdService.GetListOfPlanNames()
             If lstPlan Is Nothing OrElse Not lstPlan.Contains(MapPlanName) Then bTableNotExistsInPlan = True
             '
             'add layers
@@ -575,18 +575,18 @@ Module sellaTiaExportDXF
             ' bDrawAsDefault and idxOfThemaMap are set in every branch on each pass, so no setting
             ' carries over from one table to the next.
             For i As Integer = 0 To lstOfTables.Count - 1 Step 1
-                sTable = sellaTiaExportMain.sellaTiaService.Table(lstOfTables(i))
+                sTable = unEdExportMain.unEdService.Table(lstOfTables(i))
                 If MapPlanName.Length > 0 Then
                     If bTableNotExistsInPlan Then
                         bDrawAsDefault = False
-                        idxOfThemaMap = sellaTiaExportMain.sellaTiaService.GetThemaMapIndex(MapPlanName, lstOfTables(i))
+                        idxOfThemaMap = unEdExportMain.unEdService.GetThemaMapIndex(MapPlanName, lstOfTables(i))
                     Else
-                        strThemaMap = sellaTiaExportMain.sellaTiaService.GetTableInPlan_ThematicMapName(MapPlanName, lstOfTables(i))
+                        strThemaMap = unEdExportMain.unEdService.GetTableInPlan_ThematicMapName(MapPlanName, lstOfTables(i))
                         If strThemaMap.Length > 0 Then
                             bDrawAsDefault = False
-                            idxOfThemaMap = sellaTiaExportMain.sellaTiaService.GetThemaMapIndex(strThemaMap, lstOfTables(i))
+                            idxOfThemaMap = unEdExportMain.unEdService.GetThemaMapIndex(strThemaMap, lstOfTables(i))
                         Else
-                            bDrawAsDefault = sellaTiaExportMain.sellaTiaService.GetTableInPlan_DrawAsDefault(MapPlanName, lstOfTables(i))
+                            bDrawAsDefault = unEdExportMain.unEdService.GetTableInPlan_DrawAsDefault(MapPlanName, lstOfTables(i))
                             idxOfThemaMap = -1
                         End If
                     End If
@@ -611,7 +611,7 @@ Module sellaTiaExportDXF
 
             GetSequenceOfCodes(dxf_sb, 0, "ENDSEC")
         Catch ex As Exception
-            sellaTiaExportMain.GlobalWriteError("sellaTiaExportDXF:GetEntitiesSection", ex)
+            unEdExportMain.GlobalWriteError("sellaTiaExportDXF:GetEntitiesSection", ex)
         End Try
     End Sub
 
@@ -644,11 +644,11 @@ Module sellaTiaExportDXF
                     '--------------------------------------------------
                     If Not bDrawAsDefault Then
                         If ThemaMapIndex > -1 Then 'thema map
-                            obj_style = sellaTiaExportMain.sellaTiaService.GetFeatureThemaStyle(lstOfFeature(iFeature), ThemaMapIndex)
+                            obj_style = unEdExportMain.unEdService.GetFeatureThemaStyle(lstOfFeature(iFeature), ThemaMapIndex)
                         Else
                             obj_style = lstOfFeature(iFeature).Style
                             If obj_style Is Nothing Then
-                                obj_style = sellaTiaExportMain.sellaTiaService.GetFeatureSubTypeStyle(lstOfFeature(iFeature))
+                                obj_style = unEdExportMain.unEdService.GetFeatureSubTypeStyle(lstOfFeature(iFeature))
                             End If
                         End If
                         'get feature style point params:
@@ -686,7 +686,7 @@ Module sellaTiaExportDXF
                 Next iFeature 'next graphic object of layer
             End If
         Catch ex As Exception
-            sellaTiaExportMain.GlobalWriteError("sellaTiaExportDXF:GetEntitiesInLayer_POINT", ex)
+            unEdExportMain.GlobalWriteError("sellaTiaExportDXF:GetEntitiesInLayer_POINT", ex)
         End Try
     End Sub
 
@@ -715,11 +715,11 @@ Module sellaTiaExportDXF
                     '--------------------------------------------------
                     If Not bDrawAsDefault Then
                         If ThemaMapIndex > -1 Then 'thema map
-                            obj_style = sellaTiaExportMain.sellaTiaService.GetFeatureThemaStyle(lstOfFeature(iFeature), ThemaMapIndex)
+                            obj_style = unEdExportMain.unEdService.GetFeatureThemaStyle(lstOfFeature(iFeature), ThemaMapIndex)
                         Else
                             obj_style = lstOfFeature(iFeature).Style
                             If obj_style Is Nothing Then
-                                obj_style = sellaTiaExportMain.sellaTiaService.GetFeatureSubTypeStyle(lstOfFeature(iFeature))
+                                obj_style = unEdExportMain.unEdService.GetFeatureSubTypeStyle(lstOfFeature(iFeature))
                             End If
                         End If
                         'get feature style line params:
@@ -761,7 +761,7 @@ Module sellaTiaExportDXF
                 Next iFeature 'next graphic object of layer
             End If
         Catch ex As Exception
-            sellaTiaExportMain.GlobalWriteError("sellaTiaExportDXF:GetEntitiesInLayer_EDGE", ex)
+            unEdExportMain.GlobalWriteError("sellaTiaExportDXF:GetEntitiesInLayer_EDGE", ex)
         End Try
     End Sub
 
@@ -786,11 +786,11 @@ Module sellaTiaExportDXF
                     '--------------------------------------------------
                     If Not bDrawAsDefault Then
                         If ThemaMapIndex > -1 Then 'thema map
-                            obj_style = sellaTiaExportMain.sellaTiaService.GetFeatureThemaStyle(lstOfFeature(iFeature), ThemaMapIndex)
+                            obj_style = unEdExportMain.unEdService.GetFeatureThemaStyle(lstOfFeature(iFeature), ThemaMapIndex)
                         Else
                             obj_style = lstOfFeature(iFeature).Style
                             If obj_style Is Nothing Then
-                                obj_style = sellaTiaExportMain.sellaTiaService.GetFeatureSubTypeStyle(lstOfFeature(iFeature))
+                                obj_style = unEdExportMain.unEdService.GetFeatureSubTypeStyle(lstOfFeature(iFeature))
                             End If
                         End If
                         'get feature style line params:
@@ -826,7 +826,7 @@ Module sellaTiaExportDXF
                 Next iFeature 'next graphic object of layer
             End If
         Catch ex As Exception
-            sellaTiaExportMain.GlobalWriteError("sellaTiaExportDXF:GetEntitiesInLayer_REGION", ex)
+            unEdExportMain.GlobalWriteError("sellaTiaExportDXF:GetEntitiesInLayer_REGION", ex)
         End Try
     End Sub
 
@@ -858,7 +858,7 @@ Module sellaTiaExportDXF
                 Next iFeature
             End If
         Catch ex As Exception
-            sellaTiaExportMain.GlobalWriteError("sellaTiaExportDXF:GetEntitiesInLayer_ANNOTATION", ex)
+            unEdExportMain.GlobalWriteError("sellaTiaExportDXF:GetEntitiesInLayer_ANNOTATION", ex)
         End Try
     End Sub
 
@@ -873,9 +873,9 @@ Module sellaTiaExportDXF
         Dim fAngle As Double = 0
         ' add line symbols to map
         Dim fSymbolScale As Single = 0.1
-        Dim dicOfLineStyles As Dictionary(Of String, clsSellaTiaStyleLine) = sellaTiaExportMain.sellaTiaService.GetSellaTiaStyle_StyleLines()
+        Dim dicOfLineStyles As Dictionary(Of String, clsUnEdStyleLine) = unEdExportMain.unEdService.GetUnEdStyle_StyleLines()
         If dicOfLineStyles.ContainsKey(sellaTiaEdgeStyle) AndAlso Not dicOfLineStyles.Item(sellaTiaEdgeStyle).WithMark Is Nothing AndAlso dicOfLineStyles.Item(sellaTiaEdgeStyle).WithMark.Count > 0 Then
-            Dim fLineLength As Double = sellaTiaExportMain.LengthOfPolyline(vertexes)
+            Dim fLineLength As Double = unEdExportMain.LengthOfPolyline(vertexes)
             Dim iter As Double = fLineLength / 2
             For i As Integer = 0 To dicOfLineStyles.Item(sellaTiaEdgeStyle).WithMark.Count - 1 Step 1
                 ' not define interval - symbol in center of line
@@ -885,8 +885,8 @@ Module sellaTiaExportDXF
                     iter = fLineLength / 2 + dicOfLineStyles.Item(sellaTiaEdgeStyle).WithMark(i).Center * fSymbolScale
                     If iter < 0 Then iter = 0
                     If iter > fLineLength Then iter = fLineLength
-                    pPoint = sellaTiaExportMain.PointOnPolylineFromDistance(vertexes, iter, iLine, False)
-                    fAngle = sellaTiaExportMain.AngleOfLine_Smernice(vertexes(iLine).X, vertexes(iLine).Y, vertexes(iLine + 1).X, vertexes(iLine + 1).Y)
+                    pPoint = unEdExportMain.PointOnPolylineFromDistance(vertexes, iter, iLine, False)
+                    fAngle = unEdExportMain.AngleOfLine_Smernice(vertexes(iLine).X, vertexes(iLine).Y, vertexes(iLine + 1).X, vertexes(iLine + 1).Y)
                     GetEntity_INSERT(dxf_sb, pPoint, "ENTITY_LINE_SYMBOLS", dicOfLineStyles.Item(sellaTiaEdgeStyle).WithMark(i).Name, fSymbolScale, fAngle, bDrawAsDefault, line_type, thickness, color_index)
                     ' each defined interval on line
                 Else
@@ -894,8 +894,8 @@ Module sellaTiaExportDXF
                     ' ends only when Interval is positive.
                     iter = dicOfLineStyles.Item(sellaTiaEdgeStyle).WithMark(i).Interval * fSymbolScale
                     Do While iter < fLineLength
-                        pPoint = sellaTiaExportMain.PointOnPolylineFromDistance(vertexes, iter, iLine, False)
-                        fAngle = sellaTiaExportMain.AngleOfLine_Smernice(vertexes(iLine).X, vertexes(iLine).Y, vertexes(iLine + 1).X, vertexes(iLine + 1).Y)
+                        pPoint = unEdExportMain.PointOnPolylineFromDistance(vertexes, iter, iLine, False)
+                        fAngle = unEdExportMain.AngleOfLine_Smernice(vertexes(iLine).X, vertexes(iLine).Y, vertexes(iLine + 1).X, vertexes(iLine + 1).Y)
                         GetEntity_INSERT(dxf_sb, pPoint, "ENTITY_LINE_SYMBOLS", dicOfLineStyles.Item(sellaTiaEdgeStyle).WithMark(i).Name, fSymbolScale, fAngle, bDrawAsDefault, line_type, thickness, color_index)
                         iter += dicOfLineStyles.Item(sellaTiaEdgeStyle).WithMark(i).Interval * fSymbolScale
                     Loop
@@ -915,7 +915,7 @@ Module sellaTiaExportDXF
         GetSequenceOfCodes(dxf_sb, 0, KindName)
         If dxf_version >= 1014 Then GetSequenceOfCodes(dxf_sb, 5, GetEntityHandle.ToString) 'handle
         If dxf_version >= 1014 Then GetSequenceOfCodes(dxf_sb, 100, "AcDbEntity")
-        GetSequenceOfCodes(dxf_sb, 8, sellaTiaExportMain.RemoveDiacritismFromText(LayerName))
+        GetSequenceOfCodes(dxf_sb, 8, unEdExportMain.RemoveDiacritismFromText(LayerName))
         If Not bDrawAsDefault Then
             GetSequenceOfCodes(dxf_sb, 6, line_type)
             GetSequenceOfCodes(dxf_sb, 62, color_index.ToString)
@@ -936,7 +936,7 @@ Module sellaTiaExportDXF
         Get3DPoint(dxf_sb, origin)
         ' The height written is TextHeight scaled by DXF_TextWidthHeightRatio, the same ratio the
         ' special text layouts use to estimate widths.
-        GetSequenceOfCodes(dxf_sb, 40, (sellaTiaExportMain.DXF_TextWidthHeightRatio * TextHeight).ToString) 'vyska textu
+        GetSequenceOfCodes(dxf_sb, 40, (unEdExportMain.DXF_TextWidthHeightRatio * TextHeight).ToString) 'vyska textu
         '
         TextValue = EncodeNonAsciiCharacters(TextValue)
         '
@@ -1152,10 +1152,10 @@ Module sellaTiaExportDXF
         GetSequenceOfCodes(dxf_sb, 2, BlockName)
         Get3DPoint(dxf_sb, origin)
         'Scale X,Y
-        GetSequenceOfCodes(dxf_sb, 41, sellaTiaExportMain.GetSQLFormOfNumber(scale))
-        GetSequenceOfCodes(dxf_sb, 42, sellaTiaExportMain.GetSQLFormOfNumber(scale))
+        GetSequenceOfCodes(dxf_sb, 41, unEdExportMain.GetSQLFormOfNumber(scale))
+        GetSequenceOfCodes(dxf_sb, 42, unEdExportMain.GetSQLFormOfNumber(scale))
         'Rotation angle in degree
-        If rotation <> 0.0F Then GetSequenceOfCodes(dxf_sb, 50, sellaTiaExportMain.GetSQLFormOfNumber(rotation))
+        If rotation <> 0.0F Then GetSequenceOfCodes(dxf_sb, 50, unEdExportMain.GetSQLFormOfNumber(rotation))
     End Sub
 #End Region
 
@@ -1168,7 +1168,7 @@ Module sellaTiaExportDXF
             GetSequenceOfCodes(dxf_sb, 50, "0")
             GetSequenceOfCodes(dxf_sb, 51, "0")
         Catch ex As Exception
-            sellaTiaExportMain.GlobalWriteError("sellaTiaExportDXF:GetVPORT_AddGroup_40_50", ex)
+            unEdExportMain.GlobalWriteError("sellaTiaExportDXF:GetVPORT_AddGroup_40_50", ex)
         End Try
     End Sub
 
@@ -1183,7 +1183,7 @@ Module sellaTiaExportDXF
             GetSequenceOfCodes(dxf_sb, 77, "0")
             GetSequenceOfCodes(dxf_sb, 78, "0")
         Catch ex As Exception
-            sellaTiaExportMain.GlobalWriteError("sellaTiaExportDXF:GetVPORT_AddGroup_70", ex)
+            unEdExportMain.GlobalWriteError("sellaTiaExportDXF:GetVPORT_AddGroup_70", ex)
         End Try
     End Sub
 
@@ -1205,7 +1205,7 @@ Module sellaTiaExportDXF
             GetSequenceOfCodes(dxf_sb, 146, "0")
             '
         Catch ex As Exception
-            sellaTiaExportMain.GlobalWriteError("sellaTiaExportDXF:GetVPORT_AddGroup_TheRest", ex)
+            unEdExportMain.GlobalWriteError("sellaTiaExportDXF:GetVPORT_AddGroup_TheRest", ex)
         End Try
     End Sub
 #End Region
@@ -1245,7 +1245,7 @@ Module sellaTiaExportDXF
                 GetSequenceOfCodes(dxf_sb, 40, "0")
             End If
         Catch ex As Exception
-            sellaTiaExportMain.GlobalWriteError("sellaTiaExportDXF:GetLTYPE_Simple", ex)
+            unEdExportMain.GlobalWriteError("sellaTiaExportDXF:GetLTYPE_Simple", ex)
         End Try
     End Sub
 
@@ -1281,7 +1281,7 @@ Module sellaTiaExportDXF
             GetSequenceOfCodes(dxf_sb, 49, (-1.0 * text_size / 2.0).ToString)
             GetSequenceOfCodes(dxf_sb, 74, "0")
         Catch ex As Exception
-            sellaTiaExportMain.GlobalWriteError("sellaTiaExportDXF:GetLTYPE_Simple", ex)
+            unEdExportMain.GlobalWriteError("sellaTiaExportDXF:GetLTYPE_Simple", ex)
         End Try
     End Sub
 #End Region
@@ -1298,7 +1298,7 @@ Module sellaTiaExportDXF
             GetSequenceOfCodes(dxf_sb, 62, "7")
             GetSequenceOfCodes(dxf_sb, 6, "CONTINUOUS")
         Catch ex As Exception
-            sellaTiaExportMain.GlobalWriteError("sellaTiaExportDXF:GetLAYER_default", ex)
+            unEdExportMain.GlobalWriteError("sellaTiaExportDXF:GetLAYER_default", ex)
         End Try
     End Sub
 
@@ -1313,28 +1313,28 @@ Module sellaTiaExportDXF
             ' Layer names pass through RemoveDiacritismFromText here and again in
             ' GetEntity_CommonGroupCodes. Both must give the same name, or entities point at a
             ' layer the table does not define. The Tables lookup below still uses the raw name.
-            GetSequenceOfCodes(dxf_sb, 2, sellaTiaExportMain.RemoveDiacritismFromText(LayerName))
+            GetSequenceOfCodes(dxf_sb, 2, unEdExportMain.RemoveDiacritismFromText(LayerName))
             GetSequenceOfCodes(dxf_sb, 70, "0")
             'farba
             'pri text - farba fontu
             'pre ine - farba pera
-            If sellaTiaExportMain.sellaTiaService.Tables.ContainsKey(LayerName) Then
-                Select Case sellaTiaExportMain.sellaTiaService.Table(LayerName).FeatureType
+            If unEdExportMain.unEdService.Tables.ContainsKey(LayerName) Then
+                Select Case unEdExportMain.unEdService.Table(LayerName).FeatureType
                     Case enumFeatureType.enumText
-                        iColor = GetACIFromColor(CType(sellaTiaExportMain.sellaTiaService.Table(LayerName).DefaultStyle, IGraphicObjectTextStyle).Font.Color)
+                        iColor = GetACIFromColor(CType(unEdExportMain.unEdService.Table(LayerName).DefaultStyle, IGraphicObjectTextStyle).Font.Color)
                     Case Else
-                        iColor = GetACIFromColor(CType(sellaTiaExportMain.sellaTiaService.Table(LayerName).DefaultStyle, IGraphicObjectEdgeStyle).Pen.Color)
+                        iColor = GetACIFromColor(CType(unEdExportMain.unEdService.Table(LayerName).DefaultStyle, IGraphicObjectEdgeStyle).Pen.Color)
                 End Select
             End If
             '
             GetSequenceOfCodes(dxf_sb, 62, iColor.ToString)
             'linetype podla layeru
             Dim strLineType As String = "CONTINUOUS"
-            If sellaTiaExportMain.sellaTiaService.Tables.ContainsKey(LayerName) AndAlso sellaTiaExportMain.sellaTiaService.Table(LayerName).FeatureType <> enumFeatureType.enumText Then
+            If unEdExportMain.unEdService.Tables.ContainsKey(LayerName) AndAlso unEdExportMain.unEdService.Table(LayerName).FeatureType <> enumFeatureType.enumText Then
                 ' Same mapping as in GetFeatureStyleCharacteristics. A name missing from the LTYPE
                 ' table would leave the layer pointing at an undefined linetype. Styles with no
                 ' case here stay CONTINUOUS.
-                Select Case CType(sellaTiaExportMain.sellaTiaService.Table(LayerName).DefaultStyle, IGraphicObjectEdgeStyle).Pen.DashStyle
+                Select Case CType(unEdExportMain.unEdService.Table(LayerName).DefaultStyle, IGraphicObjectEdgeStyle).Pen.DashStyle
                     Case Drawing2D.DashStyle.Solid
                         strLineType = "CONTINUOUS"
                     Case Drawing2D.DashStyle.Dash
@@ -1351,7 +1351,7 @@ Module sellaTiaExportDXF
             End If
             GetSequenceOfCodes(dxf_sb, 6, strLineType)
         Catch ex As Exception
-            sellaTiaExportMain.GlobalWriteError("sellaTiaExportDXF:GetLAYER", ex)
+            unEdExportMain.GlobalWriteError("sellaTiaExportDXF:GetLAYER", ex)
         End Try
     End Sub
 #End Region
@@ -1371,10 +1371,10 @@ Module sellaTiaExportDXF
             GetSequenceOfCodes(dxf_sb, 50, "0")
             GetSequenceOfCodes(dxf_sb, 71, "0")
             GetSequenceOfCodes(dxf_sb, 42, "1") 'last height used
-            GetSequenceOfCodes(dxf_sb, 3, sellaTiaExportMain.DXF_StandardTrueTypeFontName)
+            GetSequenceOfCodes(dxf_sb, 3, unEdExportMain.DXF_StandardTrueTypeFontName)
             GetSequenceOfCodes(dxf_sb, 4, "")
         Catch ex As Exception
-            sellaTiaExportMain.GlobalWriteError("sellaTiaExportDXF:GetSTYLE_StandardText", ex)
+            unEdExportMain.GlobalWriteError("sellaTiaExportDXF:GetSTYLE_StandardText", ex)
         End Try
     End Sub
 
@@ -1395,7 +1395,7 @@ Module sellaTiaExportDXF
             GetSequenceOfCodes(dxf_sb, 3, "txt")
             GetSequenceOfCodes(dxf_sb, 4, "")
         Catch ex As Exception
-            sellaTiaExportMain.GlobalWriteError("sellaTiaExportDXF:GetSTYLE_LineText", ex)
+            unEdExportMain.GlobalWriteError("sellaTiaExportDXF:GetSTYLE_LineText", ex)
         End Try
     End Sub
 #End Region
@@ -1418,7 +1418,7 @@ Module sellaTiaExportDXF
                     ' String.Format uses the current culture, so a culture with a decimal comma
                     ' gives "2,129". The pattern has no group separator, so the only comma that
                     ' can appear is the decimal one, and the next call turns it into a dot.
-                    dxf_sb.AppendLine(CheckNumericDecimalSeparatorIsDot(String.Format("{0:#0.0##}", CDbl(sellaTiaExportMain.StringToNumber(strValue)))))
+                    dxf_sb.AppendLine(CheckNumericDecimalSeparatorIsDot(String.Format("{0:#0.0##}", CDbl(unEdExportMain.StringToNumber(strValue)))))
                 Case 60 To 79 'small int (short)
                     ' CShort accepts only whole numbers in -32768..32767; "40000" or "1.5x" throws
                     ' here.
@@ -1430,11 +1430,11 @@ Module sellaTiaExportDXF
                 Case 105 'handle value
                     dxf_sb.AppendLine(strValue)
                 Case 110 To 149 'real
-                    dxf_sb.AppendLine(CheckNumericDecimalSeparatorIsDot(String.Format("{0:#0.0##}", CDbl(sellaTiaExportMain.StringToNumber(strValue)))))
+                    dxf_sb.AppendLine(CheckNumericDecimalSeparatorIsDot(String.Format("{0:#0.0##}", CDbl(unEdExportMain.StringToNumber(strValue)))))
                 Case 170 To 179 'small int (short)
                     dxf_sb.AppendLine(String.Format("{0,6}", CShort(strValue)))
                 Case 210 To 239 'real
-                    dxf_sb.AppendLine(CheckNumericDecimalSeparatorIsDot(String.Format("{0:#0.0##}", CDbl(sellaTiaExportMain.StringToNumber(strValue)))))
+                    dxf_sb.AppendLine(CheckNumericDecimalSeparatorIsDot(String.Format("{0:#0.0##}", CDbl(unEdExportMain.StringToNumber(strValue)))))
                 Case 270 To 289 'small int (short)
                     dxf_sb.AppendLine(String.Format("{0,6}", CShort(strValue)))
                 Case 290 To 299 'boolean
@@ -1456,7 +1456,7 @@ Module sellaTiaExportDXF
                 Case 1000 To 1009 'string
                     dxf_sb.AppendLine(strValue)
                 Case 1010 To 1059 'real
-                    dxf_sb.AppendLine(CheckNumericDecimalSeparatorIsDot(String.Format("{0:#0.0##}", CDbl(sellaTiaExportMain.StringToNumber(strValue)))))
+                    dxf_sb.AppendLine(CheckNumericDecimalSeparatorIsDot(String.Format("{0:#0.0##}", CDbl(unEdExportMain.StringToNumber(strValue)))))
                 Case 1060 To 1070 'small int (short)
                     dxf_sb.AppendLine(String.Format("{0,6}", CShort(strValue)))
                 Case 1071 'int
@@ -1465,7 +1465,7 @@ Module sellaTiaExportDXF
                     dxf_sb.AppendLine(strValue)
             End Select
         Catch ex As Exception
-            sellaTiaExportMain.GlobalWriteError("sellaTiaExportDXF:GetSequenceOfCodes", ex)
+            unEdExportMain.GlobalWriteError("sellaTiaExportDXF:GetSequenceOfCodes", ex)
         End Try
     End Sub
 
@@ -1494,7 +1494,7 @@ Module sellaTiaExportDXF
                 GetSequenceOfCodes(dxf_sb, 20, p.Y.ToString)
             End If
         Catch ex As Exception
-            sellaTiaExportMain.GlobalWriteError("sellaTiaExportDXF:Get2DPoint", ex)
+            unEdExportMain.GlobalWriteError("sellaTiaExportDXF:Get2DPoint", ex)
         End Try
     End Sub
 
@@ -1513,7 +1513,7 @@ Module sellaTiaExportDXF
                 GetSequenceOfCodes(dxf_sb, 30, p.Z.ToString)
             End If
         Catch ex As Exception
-            sellaTiaExportMain.GlobalWriteError("sellaTiaExportDXF:Get3DPoint", ex)
+            unEdExportMain.GlobalWriteError("sellaTiaExportDXF:Get3DPoint", ex)
         End Try
     End Sub
 
@@ -1526,7 +1526,7 @@ Module sellaTiaExportDXF
         Try
             Return entity_handle
         Catch ex As Exception
-            sellaTiaExportMain.GlobalWriteError("sellaTiaExportDXF:GetEntityHandle", ex)
+            unEdExportMain.GlobalWriteError("sellaTiaExportDXF:GetEntityHandle", ex)
         Finally
             entity_handle += 1
         End Try
@@ -1545,7 +1545,7 @@ Module sellaTiaExportDXF
                 End If
             Next
         Catch ex As Exception
-            sellaTiaExportMain.GlobalWriteError("sellaTiaExportDXF:EncodeNonAsciiCharacters", ex)
+            unEdExportMain.GlobalWriteError("sellaTiaExportDXF:EncodeNonAsciiCharacters", ex)
         End Try
         Return sb.ToString()
     End Function
@@ -1579,7 +1579,7 @@ Module sellaTiaExportDXF
                 color_index = GetACIFromColor(CType(feature_style, IGraphicObjectTextStyle).Font.Color)
             End If
         Catch ex As Exception
-            sellaTiaExportMain.GlobalWriteError("sellaTiaExportDXF:GetFeatureStyleCharacteristics", ex)
+            unEdExportMain.GlobalWriteError("sellaTiaExportDXF:GetFeatureStyleCharacteristics", ex)
         End Try
     End Sub
     ''' <summary>
@@ -1608,7 +1608,7 @@ Module sellaTiaExportDXF
                 color_index = GetACIFromColor(feature_style_pen.Color)
             End If
         Catch ex As Exception
-            sellaTiaExportMain.GlobalWriteError("sellaTiaExportDXF:GetFeatureStyleCharacteristics", ex)
+            unEdExportMain.GlobalWriteError("sellaTiaExportDXF:GetFeatureStyleCharacteristics", ex)
         End Try
     End Sub
 
@@ -1652,11 +1652,11 @@ Module sellaTiaExportDXF
             '
             Dim vstTextValue() As String = TextValue.Split(New String() {strFunc & "(", ";", ")"}, StringSplitOptions.None)
             If vstTextValue.Length = 4 Then
-                Dim realTextWidth As Single = sellaTiaExportMain.DXF_TextWidthHeightRatio * TextValue.Length * TextHeight
-                Dim realTextOffset As Single = (sellaTiaExportMain.DXF_TextOffsetInHeightPercent * TextHeight / 100.0)
+                Dim realTextWidth As Single = unEdExportMain.DXF_TextWidthHeightRatio * TextValue.Length * TextHeight
+                Dim realTextOffset As Single = (unEdExportMain.DXF_TextOffsetInHeightPercent * TextHeight / 100.0)
                 ' This value is used only as the gap between parts: half of one estimated
                 ' character width.
-                Dim circleRadius As Single = sellaTiaExportMain.DXF_TextWidthHeightRatio * 1 * TextHeight / 2.0
+                Dim circleRadius As Single = unEdExportMain.DXF_TextWidthHeightRatio * 1 * TextHeight / 2.0
                 Dim currentWidth As Single = 0
                 Dim iter As Single = 0
                 Dim vertical As Single = 0
@@ -1665,7 +1665,7 @@ Module sellaTiaExportDXF
                 Dim angle As Single = TextAngle * Math.PI / 180.0
                 If vstTextValue(0).Length > 0 Then
                     GetEntity_TEXT(dxf_sb, origin, LayerName, vstTextValue(0), TextHeight, TextAngle, StringAlignment.Near, StringAlignment.Near, bDrawAsDefault, line_type, thickness, color_index)
-                    realTextWidth = sellaTiaExportMain.DXF_TextWidthHeightRatio * vstTextValue(0).Length * TextHeight
+                    realTextWidth = unEdExportMain.DXF_TextWidthHeightRatio * vstTextValue(0).Length * TextHeight
                 Else
                     realTextWidth = 0
                 End If
@@ -1678,8 +1678,8 @@ Module sellaTiaExportDXF
                 pp.Y = pp.Y + (iter * Math.Sin(angle) + vertical * Math.Cos(angle))
                 '
                 If vstTextValue(1).Length > 0 AndAlso vstTextValue(2).Length > 0 Then
-                    Dim hlTextWidth As Single = sellaTiaExportMain.DXF_TextWidthHeightRatio * vstTextValue(1).Length * TextHeight
-                    Dim hrTextWidth As Single = sellaTiaExportMain.DXF_TextWidthHeightRatio * vstTextValue(2).Length * TextHeight
+                    Dim hlTextWidth As Single = unEdExportMain.DXF_TextWidthHeightRatio * vstTextValue(1).Length * TextHeight
+                    Dim hrTextWidth As Single = unEdExportMain.DXF_TextWidthHeightRatio * vstTextValue(2).Length * TextHeight
                     ' The bar is as wide as the wider part. With top "12" and bottom "345", it
                     ' spans three estimated characters.
                     If hlTextWidth >= hrTextWidth Then
@@ -1706,7 +1706,7 @@ Module sellaTiaExportDXF
                     ppR.Y = ppR.Y + (iter * Math.Sin(angle) + vertical * Math.Cos(angle))
                     GetEntity_TEXT(dxf_sb, ppR, LayerName, vstTextValue(2), TextHeight, TextAngle, StringAlignment.Center, StringAlignment.Near, bDrawAsDefault, line_type, thickness, color_index)
                 ElseIf vstTextValue(1).Length > 0 Then
-                    realTextWidth = sellaTiaExportMain.DXF_TextWidthHeightRatio * vstTextValue(1).Length * TextHeight
+                    realTextWidth = unEdExportMain.DXF_TextWidthHeightRatio * vstTextValue(1).Length * TextHeight
                     currentWidth = realTextWidth
                     'top
                     Dim ppL As New unEdPoint(pp)
@@ -1716,7 +1716,7 @@ Module sellaTiaExportDXF
                     ppL.Y = ppL.Y + (iter * Math.Sin(angle) + vertical * Math.Cos(angle))
                     GetEntity_TEXT(dxf_sb, ppL, LayerName, vstTextValue(1), TextHeight, TextAngle, StringAlignment.Center, StringAlignment.Far, bDrawAsDefault, line_type, thickness, color_index)
                 ElseIf vstTextValue(2).Length > 0 Then
-                    realTextWidth = sellaTiaExportMain.DXF_TextWidthHeightRatio * vstTextValue(2).Length * TextHeight
+                    realTextWidth = unEdExportMain.DXF_TextWidthHeightRatio * vstTextValue(2).Length * TextHeight
                     If currentWidth < realTextWidth Then currentWidth = realTextWidth
                     'bottom
                     Dim pR As New unEdPoint(pp)
@@ -1735,7 +1735,7 @@ Module sellaTiaExportDXF
                 ' When both parts are empty, currentWidth stays 0, so no bar, circle or frame is
                 ' drawn and the suffix goes one gap after the bar start.
                 If currentWidth > 0 Then
-                    Dim circleDiameter As Single = sellaTiaExportMain.DXF_CircleRadiusFromTextWidth * currentWidth
+                    Dim circleDiameter As Single = unEdExportMain.DXF_CircleRadiusFromTextWidth * currentWidth
                     Dim rectangleHeight As Single = TextHeight + 2 * realTextOffset
                     Select Case strFunc
                         Case "#FRACT"
@@ -1777,7 +1777,7 @@ Module sellaTiaExportDXF
                 GetEntity_TEXT(dxf_sb, origin, LayerName, TextValue, TextHeight, TextAngle, TextAlignment, TextLineAlignment, bDrawAsDefault, line_type, thickness, color_index)
             End If
         Catch ex As Exception
-            sellaTiaExportMain.GlobalWriteError("sellaTiaExportDXF:GetEntity_SpecialText_Fracted", ex)
+            unEdExportMain.GlobalWriteError("sellaTiaExportDXF:GetEntity_SpecialText_Fracted", ex)
         End Try
     End Sub
 
@@ -1794,9 +1794,9 @@ Module sellaTiaExportDXF
             '
             Dim vstTextValue() As String = TextValue.Split(New String() {strFunc & "(", ")"}, StringSplitOptions.None)
             If vstTextValue.Length = 3 Then
-                Dim realTextWidth As Single = sellaTiaExportMain.DXF_TextWidthHeightRatio * TextValue.Length * TextHeight
-                Dim realTextOffset As Single = (sellaTiaExportMain.DXF_TextOffsetInHeightPercent * TextHeight / 100.0)
-                Dim circleRadius As Single = sellaTiaExportMain.DXF_TextWidthHeightRatio * 1 * TextHeight / 2.0
+                Dim realTextWidth As Single = unEdExportMain.DXF_TextWidthHeightRatio * TextValue.Length * TextHeight
+                Dim realTextOffset As Single = (unEdExportMain.DXF_TextOffsetInHeightPercent * TextHeight / 100.0)
+                Dim circleRadius As Single = unEdExportMain.DXF_TextWidthHeightRatio * 1 * TextHeight / 2.0
                 Dim drX As Single = 0
                 Dim drY As Single = 0
                 Dim drT As Single = 0
@@ -1805,14 +1805,14 @@ Module sellaTiaExportDXF
                 ' set position
                 If vstTextValue(0).Length > 0 Then
                     GetEntity_TEXT(dxf_sb, origin, LayerName, vstTextValue(0), TextHeight, TextAngle, StringAlignment.Near, StringAlignment.Near, bDrawAsDefault, line_type, thickness, color_index)
-                    realTextWidth = sellaTiaExportMain.DXF_TextWidthHeightRatio * vstTextValue(0).Length * TextHeight
+                    realTextWidth = unEdExportMain.DXF_TextWidthHeightRatio * vstTextValue(0).Length * TextHeight
                 Else
                     realTextWidth = 0
                 End If
                 drT += realTextWidth + circleRadius
                 ' txt shape
                 If vstTextValue(1).Length > 0 Then
-                    realTextWidth = sellaTiaExportMain.DXF_TextWidthHeightRatio * vstTextValue(1).Length * TextHeight
+                    realTextWidth = unEdExportMain.DXF_TextWidthHeightRatio * vstTextValue(1).Length * TextHeight
                     pp = New unEdPoint(origin)
                     drX = drT + realTextWidth / 2.0
                     ' The inner text's centre is half a height below the origin, and the text is
@@ -1822,7 +1822,7 @@ Module sellaTiaExportDXF
                     pp.X = pp.X + (drX * Math.Cos(angle) - drY * Math.Sin(angle))
                     pp.Y = pp.Y + (drX * Math.Sin(angle) + drY * Math.Cos(angle))
                     GetEntity_TEXT(dxf_sb, pp, LayerName, vstTextValue(1), TextHeight, TextAngle, StringAlignment.Center, StringAlignment.Center, bDrawAsDefault, line_type, thickness, color_index)
-                    Dim circleDiameter As Single = sellaTiaExportMain.DXF_CircleRadiusFromTextWidth * realTextWidth
+                    Dim circleDiameter As Single = unEdExportMain.DXF_CircleRadiusFromTextWidth * realTextWidth
                     Dim rectangleHeight As Single = TextHeight + 2 * realTextOffset
                     Select Case strFunc
                         Case "#CIRC"
@@ -1857,7 +1857,7 @@ Module sellaTiaExportDXF
                 GetEntity_TEXT(dxf_sb, origin, LayerName, TextValue, TextHeight, TextAngle, TextAlignment, TextLineAlignment, bDrawAsDefault, line_type, thickness, color_index)
             End If
         Catch ex As Exception
-            sellaTiaExportMain.GlobalWriteError("sellaTiaExportDXF:GetEntity_SpecialText_Bounded", ex)
+            unEdExportMain.GlobalWriteError("sellaTiaExportDXF:GetEntity_SpecialText_Bounded", ex)
         End Try
     End Sub
 
@@ -2016,7 +2016,7 @@ Module sellaTiaExportDXF
                 End Select
             End If
         Catch ex As Exception
-            sellaTiaExportMain.GlobalWriteError("sellaTiaExportDXF:GetACIFromColor", ex)
+            unEdExportMain.GlobalWriteError("sellaTiaExportDXF:GetACIFromColor", ex)
         End Try
         Return 7
     End Function
@@ -2527,7 +2527,7 @@ Module sellaTiaExportDXF
                     Return 7
             End Select
         Catch ex As Exception
-            sellaTiaExportMain.GlobalWriteError("sellaTiaExportDXF:GetACIFromColor_ByListOfRGB", ex)
+            unEdExportMain.GlobalWriteError("sellaTiaExportDXF:GetACIFromColor_ByListOfRGB", ex)
         End Try
         Return -1
     End Function
@@ -2574,7 +2574,7 @@ Module sellaTiaExportDXF
                     Return 16 'maroon
             End Select
         Catch ex As Exception
-            sellaTiaExportMain.GlobalWriteError("sellaTiaExportDXF:GetACIFromColor_KnownColors_Brown", ex)
+            unEdExportMain.GlobalWriteError("sellaTiaExportDXF:GetACIFromColor_KnownColors_Brown", ex)
         End Try
         Return -1
     End Function
@@ -2634,7 +2634,7 @@ Module sellaTiaExportDXF
                     Return 164
             End Select
         Catch ex As Exception
-            sellaTiaExportMain.GlobalWriteError("sellaTiaExportDXF:GetACIFromColor_KnownColors_Blue", ex)
+            unEdExportMain.GlobalWriteError("sellaTiaExportDXF:GetACIFromColor_KnownColors_Blue", ex)
         End Try
         Return -1
     End Function
@@ -2690,7 +2690,7 @@ Module sellaTiaExportDXF
                     Return 135
             End Select
         Catch ex As Exception
-            sellaTiaExportMain.GlobalWriteError("sellaTiaExportDXF:GetACIFromColor_KnownColors_Green", ex)
+            unEdExportMain.GlobalWriteError("sellaTiaExportDXF:GetACIFromColor_KnownColors_Green", ex)
         End Try
         Return -1
     End Function
@@ -2720,7 +2720,7 @@ Module sellaTiaExportDXF
                     Return 7
             End Select
         Catch ex As Exception
-            sellaTiaExportMain.GlobalWriteError("sellaTiaExportDXF:GetACIFromColor_KnownColors_Gray", ex)
+            unEdExportMain.GlobalWriteError("sellaTiaExportDXF:GetACIFromColor_KnownColors_Gray", ex)
         End Try
         Return -1
     End Function
@@ -2748,7 +2748,7 @@ Module sellaTiaExportDXF
                     Return 24
             End Select
         Catch ex As Exception
-            sellaTiaExportMain.GlobalWriteError("sellaTiaExportDXF:GetACIFromColor_KnownColors_Red", ex)
+            unEdExportMain.GlobalWriteError("sellaTiaExportDXF:GetACIFromColor_KnownColors_Red", ex)
         End Try
         Return -1
     End Function
@@ -2770,7 +2770,7 @@ Module sellaTiaExportDXF
                     Return 11
             End Select
         Catch ex As Exception
-            sellaTiaExportMain.GlobalWriteError("sellaTiaExportDXF:GetACIFromColor_KnownColors_Pink", ex)
+            unEdExportMain.GlobalWriteError("sellaTiaExportDXF:GetACIFromColor_KnownColors_Pink", ex)
         End Try
         Return -1
     End Function
@@ -2792,7 +2792,7 @@ Module sellaTiaExportDXF
                     Return 40
             End Select
         Catch ex As Exception
-            sellaTiaExportMain.GlobalWriteError("sellaTiaExportDXF:GetACIFromColor_KnownColors_Orange", ex)
+            unEdExportMain.GlobalWriteError("sellaTiaExportDXF:GetACIFromColor_KnownColors_Orange", ex)
         End Try
         Return -1
     End Function
@@ -2824,7 +2824,7 @@ Module sellaTiaExportDXF
                     Return 53
             End Select
         Catch ex As Exception
-            sellaTiaExportMain.GlobalWriteError("sellaTiaExportDXF:GetACIFromColor_KnownColors_Yellow", ex)
+            unEdExportMain.GlobalWriteError("sellaTiaExportDXF:GetACIFromColor_KnownColors_Yellow", ex)
         End Try
         Return -1
     End Function
@@ -2870,7 +2870,7 @@ Module sellaTiaExportDXF
                     Return 173
             End Select
         Catch ex As Exception
-            sellaTiaExportMain.GlobalWriteError("sellaTiaExportDXF:GetACIFromColor_KnownColors_Purple", ex)
+            unEdExportMain.GlobalWriteError("sellaTiaExportDXF:GetACIFromColor_KnownColors_Purple", ex)
         End Try
         Return -1
     End Function

@@ -124,7 +124,7 @@ Public Class unEdExport
 
 			Dim strApp As String = unEdExportMain.unEdService.GetApplicationName
 			If strApp.ToUpper.Contains("BRARAREX") Then
-				If Not unEdExportMain.unEdService.GetPlugIn("unEd.Brararex.Kanal.dll") Is Nothing Then
+				If Not unEdExportMain.unEdService.GetPlugIn("sellaTia.Brararex.Kanal.dll") Is Nothing Then
 					tm.DropDownItems.Add("Obecný formát Prefabrikovaných kanalizačních šachet", Nothing, AddressOf MenuItem_Click)
 					tm.DropDownItems(tm.DropDownItems.Count - 1).Name = strBaseName + "_ExportXMLPrecastSewerManholes"
 
@@ -141,7 +141,7 @@ Public Class unEdExport
 					tm.DropDownItems(tm.DropDownItems.Count - 1).Name = strBaseName + "_ExportMikeUrbanSimpleXML"
 				End If
 
-				If Not unEdExportMain.unEdService.GetPlugIn("unEd.Brararex.Voda.dll") Is Nothing Then
+				If Not unEdExportMain.unEdService.GetPlugIn("sellaTia.Brararex.Voda.dll") Is Nothing Then
 					tm.DropDownItems.Add("Data EPANET", Nothing, AddressOf MenuItem_Click)
 					tm.DropDownItems(tm.DropDownItems.Count - 1).Name = strBaseName + "_ExportEpanet"
 				End If
@@ -163,7 +163,7 @@ Public Class unEdExport
 			tsFile.DropDownItems.Insert(index + 1, tm)
 
 			If strApp.ToUpper.Contains("BRARAREX") Then
-				If Not unEdExportMain.unEdService.GetPlugIn("unEd.Brararex.Kanal") Is Nothing Then
+				If Not unEdExportMain.unEdService.GetPlugIn("sellaTia.Brararex.Kanal.dll") Is Nothing Then
 					'OBVEBEX4 <=> Mike Urban
 					Dim strTTM As String = "PlugIn_EXPORT_IMPORT_OBVEBEX_MU"
 					Dim tmTools As ToolStripMenuItem = ms.Items("mnuTools")
@@ -307,12 +307,12 @@ Public Class unEdExport
                                 ' by table. The theme and map modes always pass False.
                                 If ee.rbTableByThema.Checked Then
                                     'podle temat
-                                    unEdExportDXF.SaveDXFFile(strFullPath, srcList, strFile, False)
+                                    sellaTiaExportDXF.SaveDXFFile(strFullPath, srcList, strFile, False)
                                 ElseIf ee.rbTable.Checked Then
                                     'podle tabulky
-                                    unEdExportDXF.SaveDXFFile(strFullPath, srcList, String.Empty, bSelectedOnly)
+                                    sellaTiaExportDXF.SaveDXFFile(strFullPath, srcList, String.Empty, bSelectedOnly)
                                 ElseIf ee.rbMap.Checked Then
-                                    unEdExportDXF.SaveDXFFile(strFullPath, srcList, strFile, False)
+                                    sellaTiaExportDXF.SaveDXFFile(strFullPath, srcList, strFile, False)
                                 End If
                             End If
                     End Select

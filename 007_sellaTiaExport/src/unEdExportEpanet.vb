@@ -535,7 +535,7 @@ Module unEdExportEpanet
                         If (Not HQExportList.Contains(HQFunction)) Then
                             HQExportList.Add(HQFunction)
 
-                            If (CommonDataService.GetRelationData(HQFunction, enumDataType.HQcoef, CurveValues)) Then
+                            If (CommonDataService.GetRelationData(HQFunction, enumDataType.HQ, CurveValues)) Then
                                 inp_sb.AppendLine(";PUMP:")
                                 ' Points are written from the last index to the first. The X value
                                 ' is CurveValues(1) scaled by 1000 and the Y value is
@@ -999,8 +999,8 @@ Module unEdExportEpanet
         inp_sb.AppendLine("PAGESIZE  0")
 
         'file report 
-        Dim ichybareademinidx As Integer = strFileName.LastIndexOf("\")
-        ' Keeps only the name after the last backslash and replaces its last four characters with
+        Dim ichybareademinidx As Integer = strFileName.LastIndexOfAny({"\"c, "/"c})
+        ' Keeps only the name after the last backslash or slash and replaces its last four characters with
         ' ".rpt", expecting a three-letter extension: C:\data\net.inp becomes net.rpt. A name
         ' shorter than four characters throws and ends the export.
         strFileName = strFileName.Substring(ichybareademinidx + 1)

@@ -473,7 +473,7 @@ Partial Module unEdExportMikeUrbanSimpleXML
             ' The first argument is teren minus dno, so dno 245.0 and teren 248.5 give 3.5, with
             ' the default length 10 and step 1. The three returned lists are read in parallel and
             ' must have equal counts.
-            Dim data As List(Of List(Of Double)) = CommonData.CreateNewObjectGeometryData(CDbl(water_level_out - water_level_in), CDbl(water_level_in), CDbl(length), CDbl(PointZstep))
+            Dim data As List(Of List(Of Double)) = New CommonData().CreateNewObjectGeometryData(CDbl(water_level_out - water_level_in), CDbl(water_level_in), CDbl(length), CDbl(PointZstep))
 
 
             With xmlDoc

@@ -129,7 +129,7 @@ Partial Friend Module unEdExportMikeUrbanSimpleXML
             ReDim byte_array(20)
 
             SetByteToByteArray(enumByteOrder.littleEndian, position, byte_array)
-            SetIntegerToByteArray(enumWKBGeometryType.wkbPoint, position, byte_array)
+            SetIntegerToByteArray(enumWKBGeometry.WKBPoint, position, byte_array)
             SetPointToByteArray(p, position, byte_array)
         Catch ex As Exception
             GlobalWriteError("unEdExportMikeUrbanSimpleXML:GetWKBPointFromByteArray", ex, "")
@@ -144,7 +144,7 @@ Partial Friend Module unEdExportMikeUrbanSimpleXML
             ReDim byte_array(9 + 16 * pt_list.Count - 1)
 
             SetByteToByteArray(enumByteOrder.littleEndian, position, byte_array)
-            SetIntegerToByteArray(enumWKBGeometryType.wkbLineString, position, byte_array)
+            SetIntegerToByteArray(enumWKBGeometry.WKBLineString, position, byte_array)
             SetLinearRingToByteArray(pt_list, position, byte_array)
         Catch ex As Exception
             GlobalWriteError("unEdExportMikeUrbanSimpleXML:SetWKBLineStringToByteArray", ex, "")
@@ -165,7 +165,7 @@ Partial Friend Module unEdExportMikeUrbanSimpleXML
             ReDim byte_array(13 + 16 * pt_list.Count - 1)
 
             SetByteToByteArray(enumByteOrder.littleEndian, position, byte_array)
-            SetIntegerToByteArray(enumWKBGeometryType.wkbPolygon, position, byte_array)
+            SetIntegerToByteArray(enumWKBGeometry.WKBPolygon, position, byte_array)
             SetIntegerToByteArray(1, position, byte_array)
             SetLinearRingToByteArray(pt_list, position, byte_array)
         Catch ex As Exception
@@ -212,7 +212,7 @@ Partial Friend Module unEdExportMikeUrbanSimpleXML
         If Not cell.GetType Is GetType(System.DBNull) Then
             Dim wkb_geom() As Byte = CType(cell, Byte())
             Dim geom_type As Integer = GetWKBObjectFromByteArray(x, y, wkb_geom)
-            If geom_type = enumWKBGeometryType.wkbLineString Then Return True
+            If geom_type = enumWKBGeometry.WKBLineString Then Return True
         End If
         Return False
     End Function

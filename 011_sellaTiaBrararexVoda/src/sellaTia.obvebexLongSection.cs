@@ -21,8 +21,8 @@ namespace sellaTia.Brararex.Voda
             // when building the profile throws.
             try
             {
-                sellaTiaObvebexMain.sellaTiaService.StatusValue(sellaTiaObvebexMain.UpdateLanguageOfTextItem("status_creating_selection_long_prof"));
-                sellaTiaObvebexMain.sellaTiaService.StartProgress();
+                unEdObvebexMain.unEdService.StatusValue(unEdObvebexMain.UpdateLanguageOfTextItem("status_creating_selection_long_prof"));
+                unEdObvebexMain.unEdService.StartProgress();
                 // A null result means no line features of the "voda" line tables are selected, and
                 // the warning below is shown instead.
                 List<sellaTia.TypeLib.IFeature> selected_lines = sellaTiaObvebexFindSelect.GetLineFeaturesSelectionInTheRightOrder(sellaTiaObvebexFindSelect.GetListOfLineSystemFeatureTableNames("voda").ToArray());
@@ -31,40 +31,40 @@ namespace sellaTia.Brararex.Voda
                     Form sellatiaObvebexLP = null;
                     // LongProfVersion picks the form class. The same value is checked again below
                     // because OpenLongProf is called through the concrete type.
-                    if (sellaTiaObvebexMain.LongProfVersion == 5)
+                    if (unEdObvebexMain.LongProfVersion == 5)
                     {
-                        sellatiaObvebexLP = new sellaTiaObvebexLongProf();
+                        sellatiaObvebexLP = new unEdObvebexLongProf();
                     }
-                    else if (sellaTiaObvebexMain.LongProfVersion == 6)
+                    else if (unEdObvebexMain.LongProfVersion == 6)
                     {
-                        sellatiaObvebexLP = new sellaTiaObvebexLongProfDLL();
+                        sellatiaObvebexLP = new unEdObvebexLongProfDLL();
                     }
-                    sellatiaObvebexLP.Text = sellaTiaObvebexMain.UpdateLanguageOfTextItem("water_pipeline_selection");
-                    if (sellaTiaObvebexMain.LongProfVersion == 5)
+                    sellatiaObvebexLP.Text = unEdObvebexMain.UpdateLanguageOfTextItem("water_pipeline_selection");
+                    if (unEdObvebexMain.LongProfVersion == 5)
                     {
-                        ((sellaTiaObvebexLongProf)sellatiaObvebexLP).OpenLongProf(selected_lines);
+                        ((unEdObvebexLongProf)sellatiaObvebexLP).OpenLongProf(selected_lines);
                     }
-                    else if (sellaTiaObvebexMain.LongProfVersion == 6)
+                    else if (unEdObvebexMain.LongProfVersion == 6)
                     {
-                        ((sellaTiaObvebexLongProfDLL)sellatiaObvebexLP).OpenLongProf(selected_lines);
+                        ((unEdObvebexLongProfDLL)sellatiaObvebexLP).OpenLongProf(selected_lines);
                     }
                     // The main form is passed as the owner so the profile window stays tied to the
                     // editor window.
-                    sellatiaObvebexLP.Show(sellaTiaObvebexMain.sellaTiaService.GetMainForm());
+                    sellatiaObvebexLP.Show(unEdObvebexMain.unEdService.GetMainForm());
                 }
                 else
                 {
-                    MessageBox.Show(sellaTiaObvebexMain.UpdateLanguageOfTextItem("prompt_no_selection_in_line_feature_table"), sellaTiaObvebexMain.UpdateLanguageOfTextItem("prompt_error"), MessageBoxButtons.OK, MessageBoxIcon.Warning);
+                    MessageBox.Show(unEdObvebexMain.UpdateLanguageOfTextItem("prompt_no_selection_in_line_feature_table"), unEdObvebexMain.UpdateLanguageOfTextItem("prompt_error"), MessageBoxButtons.OK, MessageBoxIcon.Warning);
                 }
             }
             catch (Exception ex)
             {
-                sellaTiaObvebexMain.GlobalWriteError("sellaTiaObvebexMain:ShowLongProfileOfSelection", ex);
+                unEdObvebexMain.GlobalWriteError("sellaTiaObvebexMain:ShowLongProfileOfSelection", ex);
             }
             finally
             {
-                sellaTiaObvebexMain.sellaTiaService.EndProgress();
-                sellaTiaObvebexMain.sellaTiaService.ClearStatus();
+                unEdObvebexMain.unEdService.EndProgress();
+                unEdObvebexMain.unEdService.ClearStatus();
             }
         }
 
@@ -100,8 +100,8 @@ namespace sellaTia.Brararex.Voda
             List<sellaTia.TypeLib.IFeature> lst_of_to = null;
             List<sellaTia.TypeLib.IFeature> lst_of_from = null;
             List<sellaTia.TypeLib.IFeature> lst_of_pumps = null;
-            sellaTia.TypeLib.IFeatureTable potrubi = sellaTiaObvebexMain.sellaTiaService.get_Table("v_potrubi");
-            sellaTia.TypeLib.IFeatureTable cerpadlo = sellaTiaObvebexMain.sellaTiaService.get_Table("v_cerpadlo");
+            sellaTia.TypeLib.IFeatureTable potrubi = unEdObvebexMain.unEdService.get_Table("v_potrubi");
+            sellaTia.TypeLib.IFeatureTable cerpadlo = unEdObvebexMain.unEdService.get_Table("v_cerpadlo");
             List<int> list_of_cross_indexes = null;
             List<string> lst_tb_nm = null;
             List<string> lst_att_nm = null;
@@ -229,7 +229,7 @@ namespace sellaTia.Brararex.Voda
                 if (!is_it_update)
                 {
                     list_of_cross_indexes = null;
-                    list_of_cross_indexes = sellaTiaObvebexMain.GetIndexesOfCrossingPointsOnLine(ListOfLinks[indOfLk]);
+                    list_of_cross_indexes = unEdObvebexMain.GetIndexesOfCrossingPointsOnLine(ListOfLinks[indOfLk]);
                     if (list_of_cross_indexes != null && list_of_cross_indexes.Count > 0)
                     {
                         itemsCount = list_of_cross_indexes.Count;
@@ -238,7 +238,7 @@ namespace sellaTia.Brararex.Voda
                             // The crossing index is also passed as the unique id, so the same
                             // crossing feature can be added more than once without its ids
                             // clashing.
-                            AddCrossingToLongProfile(ref sellaTiaLP, sellaTiaObvebexMain.ListOfCrossingPoints[list_of_cross_indexes[ind]], list_of_cross_indexes[ind]);
+                            AddCrossingToLongProfile(ref sellaTiaLP, unEdObvebexMain.ListOfCrossingPoints[list_of_cross_indexes[ind]], list_of_cross_indexes[ind]);
                         }
                     }
 
@@ -458,13 +458,13 @@ namespace sellaTia.Brararex.Voda
                         // subtype of nodes
                         if (update_subtype)
                         {
-                            // Nodes of the v_nadrz table and subtypes below 100 map to WS_0.
+                            // Nodes of the v_nadrz table and subtypes below 100 map to value 0.
                             // Higher subtypes are shifted by 100, so subtype 105 becomes enum
                             // value 5.
                             if (node.Parent.Name.Equals("v_nadrz"))
-                                sellaTiaLP.NodeSubTypeUpdate(node.sellaTiaID, sellaTia.LongProfile.eNodeSubType.WS_0);
+                                sellaTiaLP.NodeSubTypeUpdate(node.sellaTiaID, sellaTia.LongProfile.eNodeSubType.SewerManhole);
                             else if (node.SubType < 100)
-                                sellaTiaLP.NodeSubTypeUpdate(node.sellaTiaID, sellaTia.LongProfile.eNodeSubType.WS_0);
+                                sellaTiaLP.NodeSubTypeUpdate(node.sellaTiaID, sellaTia.LongProfile.eNodeSubType.SewerManhole);
                             else
                                 sellaTiaLP.NodeSubTypeUpdate(node.sellaTiaID, (sellaTia.LongProfile.eNodeSubType)(node.SubType - 100));
                         }
@@ -652,9 +652,9 @@ namespace sellaTia.Brararex.Voda
             {
                 // Tables that are not loaded, are not polygon tables, or lack the chosen attribute
                 // are skipped silently.
-                if (sellaTiaObvebexMain.sellaTiaService.Tables.ContainsKey(list_of_area_style_table_names[ind_tb]))
+                if (unEdObvebexMain.unEdService.Tables.ContainsKey(list_of_area_style_table_names[ind_tb]))
                 {
-                    sellaTia_geom_table = sellaTiaObvebexMain.sellaTiaService.get_Table(list_of_area_style_table_names[ind_tb]);
+                    sellaTia_geom_table = unEdObvebexMain.unEdService.get_Table(list_of_area_style_table_names[ind_tb]);
                     if (sellaTia_geom_table.FeatureType == sellaTia.TypeLib.enumFeatureType.Region)
                     {
                         if (sellaTia_geom_table.DataTable != null && sellaTia_geom_table.DataTable.Columns.Contains(list_of_area_style_attribute_names[ind_tb]))
@@ -676,7 +676,7 @@ namespace sellaTia.Brararex.Voda
                                     // This is the distance along the pipe to the intersection
                                     // point, not a straight-line distance. It is used for sorting
                                     // and midpoints.
-                                    sellaTiaObvebexMain.PointToPolylineDistance(link.GraphicObject.Vertexes, list_of_intersection_points[ind_point], ref dist_pt, ref dist);
+                                    unEdObvebexMain.PointToPolylineDistance(link.GraphicObject.Vertexes, list_of_intersection_points[ind_point], ref dist_pt, ref dist);
                                     strDistanceOfPoint dpt; dpt = new strDistanceOfPoint();
                                     dpt.distance = dist; dpt.pt = list_of_intersection_points[ind_point];
                                     list_of_dist_and_arear_att.Add(dpt);
@@ -694,7 +694,7 @@ namespace sellaTia.Brararex.Voda
                                     // value is sampled at 20. The first stretch runs from 0, so
                                     // its sample lies between the pipe start and the first
                                     // crossing.
-                                    dist_pt = sellaTiaObvebexMain.PointOnPolylineFromDistance(link.GraphicObject.Vertexes, (dist + prev_dist) / 2, ref seg_ind);
+                                    dist_pt = unEdObvebexMain.PointOnPolylineFromDistance(link.GraphicObject.Vertexes, (dist + prev_dist) / 2, ref seg_ind);
                                     str_att = GetPointValueInAreaTable(ref list_of_areas, dist_pt, list_of_area_style_attribute_names[ind_tb]);
                                     pt3d.x = sort_list_of_dist_and_arear_att[ind_point].pt.X; pt3d.y = sort_list_of_dist_and_arear_att[ind_point].pt.Y; pt3d.z = (float)sort_list_of_dist_and_arear_att[ind_point].pt.Z;
                                     sellaTiaLP.LinkAreaTableDataAdd(link.sellaTiaID, list_of_area_style_table_names[ind_tb], pt3d, str_att);
@@ -743,10 +743,10 @@ namespace sellaTia.Brararex.Voda
                     po = list_of_areas[jj].GraphicObject.Vertexes;
                     // A ring whose ends are more than 0.1 apart is closed by appending its first
                     // point, so the closing edge is also tested for crossings.
-                    if (sellaTiaObvebexMain.PointToPointDistance(po[0], po[po.Count - 1]) > 0.1f)
+                    if (unEdObvebexMain.PointToPointDistance(po[0], po[po.Count - 1]) > 0.1f)
                         po.Add(new sellaTia.TypeLib.unEdPoint(po[0]));
                     // calculations
-                    sellaTiaObvebexMain.IntersectionOfTwoPolylines(trasa, po, ref tip, ref list_of_distances_on_uzel, true, true); //podel celé délky
+                    unEdObvebexMain.IntersectionOfTwoPolylines(trasa, po, ref tip, ref list_of_distances_on_uzel, true, true); //podel celé délky
                     if (tip != null && tip.Count > 0)  // tip = temporal intersection points
                     {
                         if (list_of_intersection_points == null)
@@ -767,7 +767,7 @@ namespace sellaTia.Brararex.Voda
                                 {
                                     // 0.01 is the tolerance for two points being the same
                                     // crossing.
-                                    if (sellaTiaObvebexMain.PointToPointDistance(tip[ind], list_of_intersection_points[cmp_ind]) < 0.01f)
+                                    if (unEdObvebexMain.PointToPointDistance(tip[ind], list_of_intersection_points[cmp_ind]) < 0.01f)
                                     {
                                         add_to_list_of_intersection = false;
                                         break;
@@ -808,7 +808,7 @@ namespace sellaTia.Brararex.Voda
                 {
                     if (list_of_areas[jj] != null && list_of_areas[jj].GraphicObject.Vertexes.Count > 2)
                     {
-                        if (sellaTiaObvebexMain.PointInPolygon(list_of_areas[jj].GraphicObject.Vertexes, pt, false) && list_of_areas[jj].DataRow[str_attribute].GetType() != typeof(DBNull))
+                        if (unEdObvebexMain.PointInPolygon(list_of_areas[jj].GraphicObject.Vertexes, pt, false) && list_of_areas[jj].DataRow[str_attribute].GetType() != typeof(DBNull))
                             return list_of_areas[jj].DataRow[str_attribute].ToString();
                     }
                 }
@@ -821,7 +821,7 @@ namespace sellaTia.Brararex.Voda
 
         #region CROSSING
 
-        static void AddCrossingToLongProfile(ref sellaTia.LongProfile.sellaTiaLongProfile sellaTiaLP, sellaTiaObvebexMain.structCrossingPoint cs, int unique_id)
+        static void AddCrossingToLongProfile(ref sellaTia.LongProfile.sellaTiaLongProfile sellaTiaLP, unEdObvebexMain.structCrossingPoint cs, int unique_id)
         {
             // Equal positive height and width gives type 0. Anything else, including a zero
             // height, gives type 2. Type 1 is never chosen here.
@@ -829,7 +829,7 @@ namespace sellaTia.Brararex.Voda
             if (cs.vyska > 0.0 && cs.vyska == cs.sirka)
                 crossType = 0;
 
-            sellaTiaLP.CrossingAdd($"{cs.sellatia_id}_{unique_id}", cs.point.X, cs.point.Y, (float)(cs.point.Z), cs.vyska, cs.sirka, crossType, cs.description);
+            sellaTiaLP.CrossingAdd($"{cs.uned_id}_{unique_id}", cs.point.X, cs.point.Y, (float)(cs.point.Z), cs.vyska, cs.sirka, crossType, cs.description);
         }
         #endregion //CROSSING
 
@@ -849,7 +849,7 @@ namespace sellaTia.Brararex.Voda
             bool status = false;
             if (ListOfUsek != null && ListOfUsek.Count > 0)
             {
-                sellaTia.TypeLib.IPlugin sellatiaDMT = sellaTiaObvebexMain.sellaTiaService.GetPlugIn("sellaTia.DMT.dll");
+                sellaTia.TypeLib.IPlugin sellatiaDMT = unEdObvebexMain.unEdService.GetPlugIn("sellaTia.DMT.dll");
                 if (sellatiaDMT != null && sellatiaDMT.RunFunction("is_dmt"))
                 {
                     List<sellaTia.TypeLib.unEdPoint> brakes_coords = new List<sellaTia.TypeLib.unEdPoint>();

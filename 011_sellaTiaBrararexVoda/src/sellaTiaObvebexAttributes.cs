@@ -21,7 +21,7 @@ namespace sellaTia.Brararex.Voda {
                     return Convert.ToInt32(uzel.DataRow["c_stav"]);
                 }
             } catch (Exception e) {
-                sellaTiaObvebexMain.GlobalWriteError("sellaTiaObvebexAttributes:GetNodeState", e);
+                unEdObvebexMain.GlobalWriteError("sellaTiaObvebexAttributes:GetNodeState", e);
             }
             return NULL_VALUE;
         }
@@ -44,7 +44,7 @@ namespace sellaTia.Brararex.Voda {
                     return Convert.ToDouble(uzel.DataRow["dno"]);
                 }
             } catch (Exception e) {
-                sellaTiaObvebexMain.GlobalWriteError("sellaTiaObvebexAttributes:GetNodeElevation", e);
+                unEdObvebexMain.GlobalWriteError("sellaTiaObvebexAttributes:GetNodeElevation", e);
             }
             return NULL_VALUE;
         }
@@ -61,7 +61,7 @@ namespace sellaTia.Brararex.Voda {
                     return Convert.ToDouble(uzel.DataRow["teren"]);
                 }
             } catch (Exception e) {
-                sellaTiaObvebexMain.GlobalWriteError("sellaTiaObvebexAttributes:GetNodeTerrain", e);
+                unEdObvebexMain.GlobalWriteError("sellaTiaObvebexAttributes:GetNodeTerrain", e);
             }
             return NULL_VALUE;
         }
@@ -78,7 +78,7 @@ namespace sellaTia.Brararex.Voda {
                     return Convert.ToDouble(uzel.DataRow["pretlak"]);
                 }
             } catch (Exception e) {
-                sellaTiaObvebexMain.GlobalWriteError("sellaTiaObvebexAttributes:GetNodeDesiredOverpressure", e);
+                unEdObvebexMain.GlobalWriteError("sellaTiaObvebexAttributes:GetNodeDesiredOverpressure", e);
             }
             return NULL_VALUE;
         }
@@ -95,7 +95,7 @@ namespace sellaTia.Brararex.Voda {
                     return Convert.ToDouble(uzel.DataRow["tlak_vyska"]);
                 }
             } catch (Exception e) {
-                sellaTiaObvebexMain.GlobalWriteError("sellaTiaObvebexAttributes:GetNodeDesiredPressureHeight", e);
+                unEdObvebexMain.GlobalWriteError("sellaTiaObvebexAttributes:GetNodeDesiredPressureHeight", e);
             }
             return NULL_VALUE;
         }
@@ -115,7 +115,7 @@ namespace sellaTia.Brararex.Voda {
                     return Convert.ToSingle(uzel.DataRow["staniceni"]);
                 }
             } catch (Exception e) {
-                sellaTiaObvebexMain.GlobalWriteError("sellaTiaObvebexAttributes:GetNodeStationing", e);
+                unEdObvebexMain.GlobalWriteError("sellaTiaObvebexAttributes:GetNodeStationing", e);
             }
             return NULL_VALUE;
         }
@@ -132,13 +132,13 @@ namespace sellaTia.Brararex.Voda {
                     // Only ENABLED rows count, and the name is returned only when exactly one row
                     // matches. A disabled code, an unknown code or a duplicate code all give
                     // String.Empty, the same as DBNull.
-                    System.Data.DataRow[] rows = sellaTiaObvebexMain.sellaTiaService.get_Table("c_tlakove_pasmo").DataTable.Select(string.Format("ENABLED=true AND hodnota={0}", hodnota.ToString()));
+                    System.Data.DataRow[] rows = unEdObvebexMain.unEdService.get_Table("c_tlakove_pasmo").DataTable.Select(string.Format("ENABLED=true AND hodnota={0}", hodnota.ToString()));
                     if (rows.Length == 1) {
                         return Convert.ToString(rows[0]["nazev"]);   // vyhledani spravneho retezce z ciselniku
                     }
                 }
             } catch (Exception e) {
-                sellaTiaObvebexMain.GlobalWriteError("sellaTiaObvebexAttributes:GetNodePressureZone", e);
+                unEdObvebexMain.GlobalWriteError("sellaTiaObvebexAttributes:GetNodePressureZone", e);
             }
             return String.Empty;
         }
@@ -151,7 +151,7 @@ namespace sellaTia.Brararex.Voda {
                 // Single quotes are doubled because the name is embedded in a DataTable.Select
                 // filter literal. If the name matches no enabled row, or more than one, the field
                 // is left unchanged, not cleared.
-                System.Data.DataRow[] rows = sellaTiaObvebexMain.sellaTiaService.get_Table("c_tlakove_pasmo").DataTable.Select(string.Format("ENABLED=true AND nazev='{0}'", value.Replace("'", "''")));
+                System.Data.DataRow[] rows = unEdObvebexMain.unEdService.get_Table("c_tlakove_pasmo").DataTable.Select(string.Format("ENABLED=true AND nazev='{0}'", value.Replace("'", "''")));
                 if (rows.Length == 1) {
                     uzel.DataRow["c_tlakove_pasmo"] = rows[0]["hodnota"];  // vyhledani cisla v ciselniku, obsahujici value
                 }
@@ -164,13 +164,13 @@ namespace sellaTia.Brararex.Voda {
                     int hodnota = Convert.ToInt32(uzel.DataRow["c_oblast"]);
                     // The district lookup follows the same rules as the pressure zone: enabled
                     // rows only, and exactly one match required.
-                    System.Data.DataRow[] rows = sellaTiaObvebexMain.sellaTiaService.get_Table("c_oblast").DataTable.Select(string.Format("ENABLED=true AND hodnota={0}", hodnota.ToString()));
+                    System.Data.DataRow[] rows = unEdObvebexMain.unEdService.get_Table("c_oblast").DataTable.Select(string.Format("ENABLED=true AND hodnota={0}", hodnota.ToString()));
                     if (rows.Length == 1) {
                         return Convert.ToString(rows[0]["nazev"]);   // vyhledani spravneho retezce z ciselniku
                     }
                 }
             } catch (Exception e) {
-                sellaTiaObvebexMain.GlobalWriteError("sellaTiaObvebexAttributes:GetNodeDistrict", e);
+                unEdObvebexMain.GlobalWriteError("sellaTiaObvebexAttributes:GetNodeDistrict", e);
             }
             return String.Empty;
         }
@@ -178,7 +178,7 @@ namespace sellaTia.Brararex.Voda {
             if (value != null && value.Length > 0) {
                 // An unknown or ambiguous district name leaves the current value in place; only an
                 // empty or null string clears it.
-                System.Data.DataRow[] rows = sellaTiaObvebexMain.sellaTiaService.get_Table("c_oblast").DataTable.Select(string.Format("ENABLED=true AND nazev='{0}'", value.Replace("'", "''")));
+                System.Data.DataRow[] rows = unEdObvebexMain.unEdService.get_Table("c_oblast").DataTable.Select(string.Format("ENABLED=true AND nazev='{0}'", value.Replace("'", "''")));
                 if (rows.Length == 1) {
                     uzel.DataRow["c_oblast"] = rows[0]["hodnota"];  // vyhledani cisla v ciselniku, obsahujici value
                 }
@@ -191,7 +191,7 @@ namespace sellaTia.Brararex.Voda {
                     return Convert.ToInt32(uzel.DataRow["rok"]);
                 }
             } catch (Exception e) {
-                sellaTiaObvebexMain.GlobalWriteError("sellaTiaObvebexAttributes:GetNodeBuildingYear", e);
+                unEdObvebexMain.GlobalWriteError("sellaTiaObvebexAttributes:GetNodeBuildingYear", e);
             }
             return NULL_VALUE;
         }
@@ -206,7 +206,7 @@ namespace sellaTia.Brararex.Voda {
                     return Convert.ToString(uzel.DataRow["poznamka"]);
                 }
             } catch (Exception e) {
-                sellaTiaObvebexMain.GlobalWriteError("sellaTiaObvebexAttributes:GetNodeNote", e);
+                unEdObvebexMain.GlobalWriteError("sellaTiaObvebexAttributes:GetNodeNote", e);
             }
             return String.Empty;
         }
@@ -224,7 +224,7 @@ namespace sellaTia.Brararex.Voda {
                     return Convert.ToDouble(uzel.DataRow["potreba"]);
                 }
             } catch (Exception e) {
-                sellaTiaObvebexMain.GlobalWriteError("sellaTiaObvebexAttributes:GetNodeDemand", e);
+                unEdObvebexMain.GlobalWriteError("sellaTiaObvebexAttributes:GetNodeDemand", e);
             }
             return NULL_VALUE;
         }
@@ -242,7 +242,7 @@ namespace sellaTia.Brararex.Voda {
                     return Convert.ToString(uzel.DataRow["c_potreba_vzor"]);
                 }
             } catch (Exception e) {
-                sellaTiaObvebexMain.GlobalWriteError("sellaTiaObvebexAttributes:GetNodeDemandPattern", e);
+                unEdObvebexMain.GlobalWriteError("sellaTiaObvebexAttributes:GetNodeDemandPattern", e);
             }
             return String.Empty;
         }
@@ -258,7 +258,7 @@ namespace sellaTia.Brararex.Voda {
                     return Convert.ToDouble(uzel.DataRow["koef_prutoku"]);
                 }
             } catch (Exception e) {
-                sellaTiaObvebexMain.GlobalWriteError("sellaTiaObvebexAttributes:GetNodeFlowCoeff", e);
+                unEdObvebexMain.GlobalWriteError("sellaTiaObvebexAttributes:GetNodeFlowCoeff", e);
             }
             return NULL_VALUE;
         }
@@ -275,7 +275,7 @@ namespace sellaTia.Brararex.Voda {
                     return Convert.ToDouble(uzel.DataRow["prumer"]);
                 }
             } catch (Exception e) {
-                sellaTiaObvebexMain.GlobalWriteError("sellaTiaObvebexAttributes:GetNodeValveDiameter", e);
+                unEdObvebexMain.GlobalWriteError("sellaTiaObvebexAttributes:GetNodeValveDiameter", e);
             }
             return NULL_VALUE;
         }
@@ -292,7 +292,7 @@ namespace sellaTia.Brararex.Voda {
                     return Convert.ToDouble(uzel.DataRow["vypocet_hodnota"]);
                 }
             } catch (Exception e) {
-                sellaTiaObvebexMain.GlobalWriteError("sellaTiaObvebexAttributes:GetNodeCompValue", e);
+                unEdObvebexMain.GlobalWriteError("sellaTiaObvebexAttributes:GetNodeCompValue", e);
             }
             return NULL_VALUE;
         }
@@ -308,7 +308,7 @@ namespace sellaTia.Brararex.Voda {
                     return Convert.ToInt32(uzel.DataRow["c_status"]);
                 }
             } catch (Exception e) {
-                sellaTiaObvebexMain.GlobalWriteError("sellaTiaObvebexAttributes:GetNodeValveStatus", e);
+                unEdObvebexMain.GlobalWriteError("sellaTiaObvebexAttributes:GetNodeValveStatus", e);
             }
             return NULL_VALUE;
         }
@@ -326,7 +326,7 @@ namespace sellaTia.Brararex.Voda {
                     return Convert.ToDouble(uzel.DataRow["rpt_vyska"]);
                 }
             } catch (Exception e) {
-                sellaTiaObvebexMain.GlobalWriteError("sellaTiaObvebexAttributes:GetNodePressureLevel_Report", e);
+                unEdObvebexMain.GlobalWriteError("sellaTiaObvebexAttributes:GetNodePressureLevel_Report", e);
             }
             return NULL_VALUE;
         }
@@ -337,7 +337,7 @@ namespace sellaTia.Brararex.Voda {
                     return Convert.ToDouble(uzel.DataRow["sim_vyska_max"]);
                 }
             } catch (Exception e) {
-                sellaTiaObvebexMain.GlobalWriteError("sellaTiaObvebexAttributes:GetNodePressureLevel_SimulationMax", e);
+                unEdObvebexMain.GlobalWriteError("sellaTiaObvebexAttributes:GetNodePressureLevel_SimulationMax", e);
             }
             return NULL_VALUE;
         }
@@ -348,7 +348,7 @@ namespace sellaTia.Brararex.Voda {
                     return Convert.ToDouble(uzel.DataRow["sim_vyska_min"]);
                 }
             } catch (Exception e) {
-                sellaTiaObvebexMain.GlobalWriteError("sellaTiaObvebexAttributes:GetNodePressureLevel_SimulationMin", e);
+                unEdObvebexMain.GlobalWriteError("sellaTiaObvebexAttributes:GetNodePressureLevel_SimulationMin", e);
             }
             return NULL_VALUE;
         }
@@ -363,13 +363,13 @@ namespace sellaTia.Brararex.Voda {
                 // The label uses the subtype name only when exactly one code-list row matches and
                 // its name is not DBNull; zero or several matches fall back to the format without
                 // a type name.
-                System.Data.DataRow[] rows = sellaTiaObvebexMain.sellaTiaService.get_Table("c_v_uzel_subtype").DataTable.Select(string.Format("hodnota={0}", uzel.SubType.ToString()));
+                System.Data.DataRow[] rows = unEdObvebexMain.unEdService.get_Table("c_v_uzel_subtype").DataTable.Select(string.Format("hodnota={0}", uzel.SubType.ToString()));
                 if (rows != null && rows.Length == 1 && rows[0]["nazev"].GetType() != typeof(DBNull)) {
                     string uzel_typ = Convert.ToString(rows[0]["nazev"]);
-                    return string.Format(sellaTiaObvebexMain.UpdateLanguageOfTextItem("long_prof_info_1"), uzel.sellaTiaID, uzel_typ, zemni_uroven, teren);
-                } else return string.Format(sellaTiaObvebexMain.UpdateLanguageOfTextItem("long_prof_info_2"), uzel.sellaTiaID, zemni_uroven, teren);
+                    return string.Format(unEdObvebexMain.UpdateLanguageOfTextItem("long_prof_info_1"), uzel.sellaTiaID, uzel_typ, zemni_uroven, teren);
+                } else return string.Format(unEdObvebexMain.UpdateLanguageOfTextItem("long_prof_info_2"), uzel.sellaTiaID, zemni_uroven, teren);
             } catch (Exception e) {
-                sellaTiaObvebexMain.GlobalWriteError("sellaTiaObvebexAttributes:GetNodeLongProfInfo", e);
+                unEdObvebexMain.GlobalWriteError("sellaTiaObvebexAttributes:GetNodeLongProfInfo", e);
             }
             return String.Empty;
         }
@@ -399,7 +399,7 @@ namespace sellaTia.Brararex.Voda {
             } catch (Exception e) {
                 // The log tag says GetTankPressureLevel although the method is GetTankTotalHead,
                 // so search logs by that tag.
-                sellaTiaObvebexMain.GlobalWriteError("sellaTiaObvebexAttributes:GetTankPressureLevel", e);
+                unEdObvebexMain.GlobalWriteError("sellaTiaObvebexAttributes:GetTankPressureLevel", e);
             }
             return NULL_VALUE;
         }
@@ -410,13 +410,13 @@ namespace sellaTia.Brararex.Voda {
                 if (zemni_uroven == int.MaxValue) zemni_uroven = 0;
                 double teren = GetNodeTerrain(uzel);
                 if (teren == int.MaxValue) teren = 0;
-                System.Data.DataRow[] rows = sellaTiaObvebexMain.sellaTiaService.get_Table("c_v_nadrz_subtype").DataTable.Select(string.Format("hodnota={0}", uzel.SubType.ToString()));
+                System.Data.DataRow[] rows = unEdObvebexMain.unEdService.get_Table("c_v_nadrz_subtype").DataTable.Select(string.Format("hodnota={0}", uzel.SubType.ToString()));
                 if (rows != null && rows.Length == 1 && rows[0]["nazev"].GetType() != typeof(DBNull)) {
                     string uzel_typ = Convert.ToString(rows[0]["nazev"]);
-                    return string.Format(sellaTiaObvebexMain.UpdateLanguageOfTextItem("long_prof_info_1"), uzel.sellaTiaID, uzel_typ, zemni_uroven, teren);
-                } else return string.Format(sellaTiaObvebexMain.UpdateLanguageOfTextItem("long_prof_info_2"), uzel.sellaTiaID, zemni_uroven, teren);
+                    return string.Format(unEdObvebexMain.UpdateLanguageOfTextItem("long_prof_info_1"), uzel.sellaTiaID, uzel_typ, zemni_uroven, teren);
+                } else return string.Format(unEdObvebexMain.UpdateLanguageOfTextItem("long_prof_info_2"), uzel.sellaTiaID, zemni_uroven, teren);
             } catch (Exception e) {
-                sellaTiaObvebexMain.GlobalWriteError("sellaTiaObvebexAttributes:GetTankLongProfInfo", e);
+                unEdObvebexMain.GlobalWriteError("sellaTiaObvebexAttributes:GetTankLongProfInfo", e);
             }
             return String.Empty;
         }
@@ -428,7 +428,7 @@ namespace sellaTia.Brararex.Voda {
                     return Convert.ToDouble(usek.DataRow["vtok"]);
                 }
             } catch (Exception e) {
-                sellaTiaObvebexMain.GlobalWriteError("sellaTiaObvebexAttributes:GetSewerPipeUpstreamInvert", e);
+                unEdObvebexMain.GlobalWriteError("sellaTiaObvebexAttributes:GetSewerPipeUpstreamInvert", e);
             }
             return NULL_VALUE;
         }
@@ -442,7 +442,7 @@ namespace sellaTia.Brararex.Voda {
             } catch (Exception e) {
                 // The log tag names the upstream method, so downstream failures are logged under
                 // that name.
-                sellaTiaObvebexMain.GlobalWriteError("sellaTiaObvebexAttributes:GetSewerPipeUpstreamInvert", e);
+                unEdObvebexMain.GlobalWriteError("sellaTiaObvebexAttributes:GetSewerPipeUpstreamInvert", e);
             }
             return NULL_VALUE;
         }
@@ -452,10 +452,10 @@ namespace sellaTia.Brararex.Voda {
                 // A null or invalid connection returns null without logging; callers must handle a
                 // null node.
                 if (usek.FromConnection != null && usek.FromConnection.IsValid) {
-                    return sellaTiaObvebexMain.sellaTiaService.get_Table(usek.FromConnection.FeatureTable).get_Feature(usek.FromConnection.FeatureID);
+                    return unEdObvebexMain.unEdService.get_Table(usek.FromConnection.FeatureTable).get_Feature(usek.FromConnection.FeatureID);
                 }
             } catch (Exception e) {
-                sellaTiaObvebexMain.GlobalWriteError("sellaTiaObvebexAttributes:GetPipeUpstreamNode", e);
+                unEdObvebexMain.GlobalWriteError("sellaTiaObvebexAttributes:GetPipeUpstreamNode", e);
             }
             return null;
         }
@@ -463,10 +463,10 @@ namespace sellaTia.Brararex.Voda {
         internal static IFeature GetPipeDownstreamNode(IFeature usek) {
             try {
                 if (usek.ToConnection != null && usek.ToConnection.IsValid) {
-                    return sellaTiaObvebexMain.sellaTiaService.get_Table(usek.ToConnection.FeatureTable).get_Feature(usek.ToConnection.FeatureID);
+                    return unEdObvebexMain.unEdService.get_Table(usek.ToConnection.FeatureTable).get_Feature(usek.ToConnection.FeatureID);
                 }
             } catch (Exception e) {
-                sellaTiaObvebexMain.GlobalWriteError("sellaTiaObvebexAttributes:GetPipeDownstreamNode", e);
+                unEdObvebexMain.GlobalWriteError("sellaTiaObvebexAttributes:GetPipeDownstreamNode", e);
             }
             return null;
         }
@@ -478,7 +478,7 @@ namespace sellaTia.Brararex.Voda {
                     return Convert.ToDouble(usek.DataRow["prumer"]);
                 }
             } catch (Exception e) {
-                sellaTiaObvebexMain.GlobalWriteError("sellaTiaObvebexAttributes:GetPipeDiameter", e);
+                unEdObvebexMain.GlobalWriteError("sellaTiaObvebexAttributes:GetPipeDiameter", e);
             }
             return NULL_VALUE;
         }
@@ -494,7 +494,7 @@ namespace sellaTia.Brararex.Voda {
                     return Convert.ToString(usek.DataRow["c_material"]);
                 }
             } catch (Exception e) {
-                sellaTiaObvebexMain.GlobalWriteError("sellaTiaObvebexAttributes:GetPipeMaterial", e);
+                unEdObvebexMain.GlobalWriteError("sellaTiaObvebexAttributes:GetPipeMaterial", e);
             }
             return String.Empty;
         }
@@ -514,9 +514,9 @@ namespace sellaTia.Brararex.Voda {
                 // A DBNull length is not written back here; it is measured from the polyline
                 // vertices on every call, so an empty "delka" still gives a real length. Only an
                 // exception in either step yields NULL_VALUE.
-                return sellaTiaObvebexMain.LengthOfPolyline(usek.GraphicObject.Vertexes);
+                return unEdObvebexMain.LengthOfPolyline(usek.GraphicObject.Vertexes);
             } catch (Exception e) {
-                sellaTiaObvebexMain.GlobalWriteError("sellaTiaObvebexAttributes:GetPipeLength", e);
+                unEdObvebexMain.GlobalWriteError("sellaTiaObvebexAttributes:GetPipeLength", e);
             }
             return NULL_VALUE;
         }
@@ -532,7 +532,7 @@ namespace sellaTia.Brararex.Voda {
                     return Convert.ToString(usek.DataRow["c_rad"]);
                 }
             } catch (Exception e) {
-                sellaTiaObvebexMain.GlobalWriteError("sellaTiaObvebexAttributes:GetPipeWaterMainName", e);
+                unEdObvebexMain.GlobalWriteError("sellaTiaObvebexAttributes:GetPipeWaterMainName", e);
             }
             return String.Empty;
         }
@@ -551,7 +551,7 @@ namespace sellaTia.Brararex.Voda {
                     return Convert.ToString(usek.DataRow["c_profil_nazev"]);
                 }
             } catch (Exception e) {
-                sellaTiaObvebexMain.GlobalWriteError("sellaTiaObvebexAttributes:GetPipeProfileName", e);
+                unEdObvebexMain.GlobalWriteError("sellaTiaObvebexAttributes:GetPipeProfileName", e);
             }
             return String.Empty;
         }
@@ -563,7 +563,7 @@ namespace sellaTia.Brararex.Voda {
                     return Convert.ToDouble(uzel.DataRow["rpt_prutok"]);
                 }
             } catch (Exception e) {
-                sellaTiaObvebexMain.GlobalWriteError("sellaTiaObvebexAttributes:GetPipeFlow_Report", e);
+                unEdObvebexMain.GlobalWriteError("sellaTiaObvebexAttributes:GetPipeFlow_Report", e);
             }
             return NULL_VALUE;
         }
@@ -574,7 +574,7 @@ namespace sellaTia.Brararex.Voda {
                     return Convert.ToDouble(uzel.DataRow["sim_prutok_max"]);
                 }
             } catch (Exception e) {
-                sellaTiaObvebexMain.GlobalWriteError("sellaTiaObvebexAttributes:GetPipeFlow_SimulationMax", e);
+                unEdObvebexMain.GlobalWriteError("sellaTiaObvebexAttributes:GetPipeFlow_SimulationMax", e);
             }
             return NULL_VALUE;
         }
@@ -585,7 +585,7 @@ namespace sellaTia.Brararex.Voda {
                     return Convert.ToDouble(uzel.DataRow["sim_prutok_min"]);
                 }
             } catch (Exception e) {
-                sellaTiaObvebexMain.GlobalWriteError("sellaTiaObvebexAttributes:GetPipeFlow_SimulationMin", e);
+                unEdObvebexMain.GlobalWriteError("sellaTiaObvebexAttributes:GetPipeFlow_SimulationMin", e);
             }
             return NULL_VALUE;
         }
@@ -597,7 +597,7 @@ namespace sellaTia.Brararex.Voda {
                     return Convert.ToDouble(uzel.DataRow["rpt_rychlost"]);
                 }
             } catch (Exception e) {
-                sellaTiaObvebexMain.GlobalWriteError("sellaTiaObvebexAttributes:GetPipeVelocity_Report", e);
+                unEdObvebexMain.GlobalWriteError("sellaTiaObvebexAttributes:GetPipeVelocity_Report", e);
             }
             return NULL_VALUE;
         }
@@ -608,7 +608,7 @@ namespace sellaTia.Brararex.Voda {
                     return Convert.ToDouble(uzel.DataRow["sim_rychlost_max"]);
                 }
             } catch (Exception e) {
-                sellaTiaObvebexMain.GlobalWriteError("sellaTiaObvebexAttributes:GetPipeVelocity_SimulationMax", e);
+                unEdObvebexMain.GlobalWriteError("sellaTiaObvebexAttributes:GetPipeVelocity_SimulationMax", e);
             }
             return NULL_VALUE;
         }
@@ -619,7 +619,7 @@ namespace sellaTia.Brararex.Voda {
                     return Convert.ToDouble(uzel.DataRow["sim_rychlost_min"]);
                 }
             } catch (Exception e) {
-                sellaTiaObvebexMain.GlobalWriteError("sellaTiaObvebexAttributes:GetPipeVelocity_SimulationMin", e);
+                unEdObvebexMain.GlobalWriteError("sellaTiaObvebexAttributes:GetPipeVelocity_SimulationMin", e);
             }
             return NULL_VALUE;
         }
@@ -631,7 +631,7 @@ namespace sellaTia.Brararex.Voda {
                     return Convert.ToDouble(uzel.DataRow["rpt_ztrata"]);
                 }
             } catch (Exception e) {
-                sellaTiaObvebexMain.GlobalWriteError("sellaTiaObvebexAttributes:GetPipeLoss_Report", e);
+                unEdObvebexMain.GlobalWriteError("sellaTiaObvebexAttributes:GetPipeLoss_Report", e);
             }
             return NULL_VALUE;
         }
@@ -642,7 +642,7 @@ namespace sellaTia.Brararex.Voda {
                     return Convert.ToDouble(uzel.DataRow["sim_ztrata_max"]);
                 }
             } catch (Exception e) {
-                sellaTiaObvebexMain.GlobalWriteError("sellaTiaObvebexAttributes:GetPipeLoss_SimulationMax", e);
+                unEdObvebexMain.GlobalWriteError("sellaTiaObvebexAttributes:GetPipeLoss_SimulationMax", e);
             }
             return NULL_VALUE;
         }
@@ -653,7 +653,7 @@ namespace sellaTia.Brararex.Voda {
                     return Convert.ToDouble(uzel.DataRow["sim_ztrata_min"]);
                 }
             } catch (Exception e) {
-                sellaTiaObvebexMain.GlobalWriteError("sellaTiaObvebexAttributes:GetPipeLoss_SimulationMin", e);
+                unEdObvebexMain.GlobalWriteError("sellaTiaObvebexAttributes:GetPipeLoss_SimulationMin", e);
             }
             return NULL_VALUE;
         }
@@ -666,17 +666,17 @@ namespace sellaTia.Brararex.Voda {
                 if (dn == int.MaxValue) dn = 0;
                 double delka = GetPipeLength(usek);
                 if (delka == int.MaxValue) delka = 0;
-                System.Data.DataRow[] rows = sellaTiaObvebexMain.sellaTiaService.get_Table("c_v_potrubi_subtype").DataTable.Select(string.Format("hodnota={0}", usek.SubType.ToString()));
+                System.Data.DataRow[] rows = unEdObvebexMain.unEdService.get_Table("c_v_potrubi_subtype").DataTable.Select(string.Format("hodnota={0}", usek.SubType.ToString()));
                 if (rows != null && rows.Length == 1 && rows[0]["nazev"].GetType() != typeof(DBNull)) {
                     string usek_typ = Convert.ToString(rows[0]["nazev"]);
                     // The subtype label multiplies the diameter by 1000 and truncates to int, e.g.
                     // 0.15 gives 150 and 0.1505 also gives 150. The fallback label below passes
                     // the raw double instead, so the two formats receive differently scaled
                     // numbers.
-                    return string.Format(sellaTiaObvebexMain.UpdateLanguageOfTextItem("long_prof_info_3"), usek.sellaTiaID, usek_typ, (int)(1000 * dn), delka);
-                } else return string.Format(sellaTiaObvebexMain.UpdateLanguageOfTextItem("long_prof_info_4"), usek.sellaTiaID, dn, delka);
+                    return string.Format(unEdObvebexMain.UpdateLanguageOfTextItem("long_prof_info_3"), usek.sellaTiaID, usek_typ, (int)(1000 * dn), delka);
+                } else return string.Format(unEdObvebexMain.UpdateLanguageOfTextItem("long_prof_info_4"), usek.sellaTiaID, dn, delka);
             } catch (Exception e) {
-                sellaTiaObvebexMain.GlobalWriteError("sellaTiaObvebexAttributes:GetPipeLongProfInfo", e);
+                unEdObvebexMain.GlobalWriteError("sellaTiaObvebexAttributes:GetPipeLongProfInfo", e);
             }
             return String.Empty;
         }
@@ -688,7 +688,7 @@ namespace sellaTia.Brararex.Voda {
                     return Convert.ToDouble(usek.DataRow["q_konst"]);
                 }
             } catch (Exception e) {
-                sellaTiaObvebexMain.GlobalWriteError("sellaTiaObvebexAttributes:GetPumpFlow", e);
+                unEdObvebexMain.GlobalWriteError("sellaTiaObvebexAttributes:GetPumpFlow", e);
             }
             return NULL_VALUE;
         }
@@ -706,13 +706,13 @@ namespace sellaTia.Brararex.Voda {
             try {
                 double qconst = GetPumpFlow(usek);
                 if (qconst == int.MaxValue) qconst = 0;
-                System.Data.DataRow[] rows = sellaTiaObvebexMain.sellaTiaService.get_Table("c_v_cerpadlo_subtype").DataTable.Select(string.Format("hodnota={0}", usek.SubType.ToString()));
+                System.Data.DataRow[] rows = unEdObvebexMain.unEdService.get_Table("c_v_cerpadlo_subtype").DataTable.Select(string.Format("hodnota={0}", usek.SubType.ToString()));
                 if (rows != null && rows.Length == 1 && rows[0]["nazev"].GetType() != typeof(DBNull)) {
                     string usek_typ = Convert.ToString(rows[0]["nazev"]);
-                    return string.Format(sellaTiaObvebexMain.UpdateLanguageOfTextItem("long_prof_info_5"), usek.sellaTiaID, usek_typ, qconst);
-                } else return string.Format(sellaTiaObvebexMain.UpdateLanguageOfTextItem("long_prof_info_6"), usek.sellaTiaID, qconst);
+                    return string.Format(unEdObvebexMain.UpdateLanguageOfTextItem("long_prof_info_5"), usek.sellaTiaID, usek_typ, qconst);
+                } else return string.Format(unEdObvebexMain.UpdateLanguageOfTextItem("long_prof_info_6"), usek.sellaTiaID, qconst);
             } catch (Exception e) {
-                sellaTiaObvebexMain.GlobalWriteError("sellaTiaObvebexAttributes:GetPumpLongProfInfo", e);
+                unEdObvebexMain.GlobalWriteError("sellaTiaObvebexAttributes:GetPumpLongProfInfo", e);
             }
             return String.Empty;
         }

@@ -48,7 +48,7 @@ namespace sellaTia.Brararex.Voda
         private void sellaTiaObvebexComputation_Load(object sender, EventArgs e)
         {
 
-            sellaTiaObvebexMain.UpdateLanguageOfForm(this);
+            unEdObvebexMain.UpdateLanguageOfForm(this);
             PrepareDialogueForDisplaying();
 
         }
@@ -72,29 +72,29 @@ namespace sellaTia.Brararex.Voda
                 if (string.Equals(tcTab.SelectedTab.Name, "tpBasic"))
                 {
                     if (rbSumDemand.Checked == true) ComputeSumOfDemandsConnectedToNodes();
-                    sellaTiaObvebexMain.sellaTiaService.UpdatePropertyGrid();
+                    unEdObvebexMain.unEdService.UpdatePropertyGrid();
                 }
                 else if (string.Equals(tcTab.SelectedTab.Name, "tpEpanet")) //EPANET
                 {
                     // The path must be stored before the run because RunEpanetSimulation reads
-                    // sellaTiaObvebexMain.EpanetPath, not the text box. It is saved even if the run
+                    // unEdObvebexMain.EpanetPath, not the text box. It is saved even if the run
                     // then fails.
-                    sellaTiaObvebexMain.EpanetPath = txtEpanetPath.Text;
+                    unEdObvebexMain.EpanetPath = txtEpanetPath.Text;
                     //uloží do konfigurace
-                    sellaTiaObvebexMain.SaveApplicationSettings();
+                    unEdObvebexMain.SaveApplicationSettings();
 
                     // This may export a new input file first. It returns an empty name when
                     // neither option is checked, and the run then shows the missing-file message.
                     string strInpName =  GetNameOfInpFile();
                     RunEpanetSimulation(strInpName);
 
-                    sellaTiaObvebexMain.sellaTiaService.UpdatePropertyGrid();
+                    unEdObvebexMain.unEdService.UpdatePropertyGrid();
                 }
 
             }
             catch (Exception exc)
             {
-                sellaTiaObvebexMain.GlobalWriteError("sellaTiaObvebexComputation:cmbApply_Click", exc, "");
+                unEdObvebexMain.GlobalWriteError("sellaTiaObvebexComputation:cmbApply_Click", exc, "");
             }
         }
 
@@ -127,7 +127,7 @@ namespace sellaTia.Brararex.Voda
         {
             // Several files may be picked, but the box is filled only when exactly one is chosen.
             // Otherwise it keeps its text.
-            List<string> arrFiles = sellaTiaObvebexMain.ShowOpenFileDialogue(2, true);
+            List<string> arrFiles = unEdObvebexMain.ShowOpenFileDialogue(2, true);
             // 2 ... EPANET sim (*.inp)
             // true = vice souboru je mozne vybrat
 
@@ -139,7 +139,7 @@ namespace sellaTia.Brararex.Voda
 
         private void btnEpanetPath_Click(object sender, EventArgs e)
         {
-            string strPath = sellaTiaObvebexMain.ShowFolderBrowserDialog(txtEpanetPath.Text, "Cesta k programu EPANET");
+            string strPath = unEdObvebexMain.ShowFolderBrowserDialog(txtEpanetPath.Text, "Cesta k programu EPANET");
 
             // A cancelled or empty selection leaves the current path unchanged.
             if (!string.IsNullOrEmpty(strPath))
@@ -159,7 +159,7 @@ namespace sellaTia.Brararex.Voda
         {
             try
             {
-                string projectFullName = sellaTiaObvebexMain.sellaTiaService.GetProjectName();
+                string projectFullName = unEdObvebexMain.unEdService.GetProjectName();
 
                 if (projectFullName.Length > 0)
                 {
@@ -168,7 +168,7 @@ namespace sellaTia.Brararex.Voda
                     txtInpFile.Text = projectFullName.Substring(0, index) + ".inp";
 
                     // nazev projektu (v podadreari)
-                    int index2 = projectFullName.LastIndexOf("\\");
+                    int index2 = projectFullName.LastIndexOf(Path.DirectorySeparatorChar);
                     // The project name is the text between the last backslash and the last dot.
                     // For "C:\proj\net.xml", index2 is 7 and index is 11, so Substring(8, 3) gives
                     // "net" and the input file becomes "C:\proj\net.inp".
@@ -176,7 +176,7 @@ namespace sellaTia.Brararex.Voda
                 }
 
                 // textbox EpanetPath v konziguraci Unedu
-                txtEpanetPath.Text = sellaTiaObvebexMain.EpanetPath;
+                txtEpanetPath.Text = unEdObvebexMain.EpanetPath;
 
                 // The designer leaves the file option checked. Checking this one fires both
                 // CheckedChanged handlers, so the name box is enabled and the file box and its
@@ -186,7 +186,7 @@ namespace sellaTia.Brararex.Voda
             }
             catch (Exception exc)
             {
-                sellaTiaObvebexMain.GlobalWriteError("sellaTiaObvebexComputation:PrepareDialogueForDisplaying", exc, "");
+                unEdObvebexMain.GlobalWriteError("sellaTiaObvebexComputation:PrepareDialogueForDisplaying", exc, "");
             }
         }
 
@@ -198,13 +198,13 @@ namespace sellaTia.Brararex.Voda
             try
             {
                 // Update StatusStrip
-                sellaTiaObvebexMain.sellaTiaService.StatusValue(sellaTiaObvebexMain.UpdateLanguageOfTextItem("status_summarizing_water_demand"));
+                unEdObvebexMain.unEdService.StatusValue(unEdObvebexMain.UpdateLanguageOfTextItem("status_summarizing_water_demand"));
                 // Start ProgressBar
-                sellaTiaObvebexMain.sellaTiaService.StartProgress();
+                unEdObvebexMain.unEdService.StartProgress();
 
                 // Only enabled nodes are summed. With none, the method just ends the progress bar
                 // and reports completion.
-                List<IFeature> arrNodes = sellaTiaObvebexMain.sellaTiaService.get_Table("v_uzel").SelectFeatures("ENABLED=True");
+                List<IFeature> arrNodes = unEdObvebexMain.unEdService.get_Table("v_uzel").SelectFeatures("ENABLED=True");
                 List<IFeature> arrPointInflows = null;
 
                 if (arrNodes != null && arrNodes.Count > 0)
@@ -218,7 +218,7 @@ namespace sellaTia.Brararex.Voda
                     {
                         // progrees bar
                         progress = 100 * i / (numNodes + 1);
-                        sellaTiaObvebexMain.sellaTiaService.ProgressValue(progress);
+                        unEdObvebexMain.unEdService.ProgressValue(progress);
                         // The sum is reset for each node so that one node's inflows never carry
                         // into the next.
                         sumDemand = 0.0;
@@ -256,13 +256,13 @@ namespace sellaTia.Brararex.Voda
                 } // IF
 
                 // Stop ProgressBar
-                sellaTiaObvebexMain.sellaTiaService.EndProgress();
+                unEdObvebexMain.unEdService.EndProgress();
                 // Update StatusStrip
-                sellaTiaObvebexMain.sellaTiaService.StatusValue(sellaTiaObvebexMain.UpdateLanguageOfTextItem("status_summarization_finished"));
+                unEdObvebexMain.unEdService.StatusValue(unEdObvebexMain.UpdateLanguageOfTextItem("status_summarization_finished"));
             }
             catch (Exception exc)
             {
-                sellaTiaObvebexMain.GlobalWriteError("sellaTiaObvebexComputation:ComputeSumOfDemandsConnectedToNodes", exc, "");
+                unEdObvebexMain.GlobalWriteError("sellaTiaObvebexComputation:ComputeSumOfDemandsConnectedToNodes", exc, "");
             }
         }
 
@@ -274,25 +274,25 @@ namespace sellaTia.Brararex.Voda
             try
             {
                 // Update StatusStrip
-                sellaTiaObvebexMain.sellaTiaService.StatusValue(sellaTiaObvebexMain.UpdateLanguageOfTextItem("status_running_computation"));
+                unEdObvebexMain.unEdService.StatusValue(unEdObvebexMain.UpdateLanguageOfTextItem("status_running_computation"));
                 // Start ProgressBar
-                sellaTiaObvebexMain.sellaTiaService.StartProgress();
-                sellaTiaObvebexMain.sellaTiaService.SetCursor(Cursors.WaitCursor);
+                unEdObvebexMain.unEdService.StartProgress();
+                unEdObvebexMain.unEdService.SetCursor(Cursors.WaitCursor);
 
                 // Check if file exists
                 if (File.Exists(strInpName))
                 {
                     // Paths of three characters or fewer, such as a bare drive root, are refused
                     // before the directory check.
-                    if (sellaTiaObvebexMain.EpanetPath.Length > 3 && Directory.Exists(sellaTiaObvebexMain.EpanetPath))
+                    if (unEdObvebexMain.EpanetPath.Length > 3 && Directory.Exists(unEdObvebexMain.EpanetPath))
                     {
-                        string epanetFullPath = Path.Combine(sellaTiaObvebexMain.EpanetPath, "epanet2d.exe");
+                        string epanetFullPath = Path.Combine(unEdObvebexMain.EpanetPath, "epanet2d.exe");
 
                         // The first executable name is preferred. The second is used only when the
                         // first is absent, and the result is checked again below.
                         if (!File.Exists(epanetFullPath))
                         {
-                            epanetFullPath = Path.Combine(sellaTiaObvebexMain.EpanetPath, "epanet2w.exe");
+                            epanetFullPath = Path.Combine(unEdObvebexMain.EpanetPath, "epanet2w.exe");
                         }
 
                         if (File.Exists(epanetFullPath))
@@ -307,7 +307,7 @@ namespace sellaTia.Brararex.Voda
                             // The duration comes from the first row of the settings table. A
                             // missing row or a value TimeSpan cannot parse throws into the catch
                             // below.
-                            TimeSpan calcDuration = TimeSpan.Parse(sellaTiaObvebexMain.sellaTiaService.get_Table("epanet_settings").DataTable.Rows[0]["calc_duration"].ToString());
+                            TimeSpan calcDuration = TimeSpan.Parse(unEdObvebexMain.unEdService.get_Table("epanet_settings").DataTable.Rows[0]["calc_duration"].ToString());
                             // A positive duration adds a third argument, the binary output file. A
                             // zero or negative duration passes only input and report.
                             if (calcDuration.TotalMinutes > 0) // times II: batch simulation
@@ -373,7 +373,7 @@ namespace sellaTia.Brararex.Voda
                             // the message text.
                             cmdOutput.Replace("\b", "");
 
-                            System.Windows.Forms.MessageBox.Show(cmdOutput.ToString(), sellaTiaObvebexMain.UpdateLanguageOfTextItem("prompt_computation"),
+                            System.Windows.Forms.MessageBox.Show(cmdOutput.ToString(), unEdObvebexMain.UpdateLanguageOfTextItem("prompt_computation"),
                                                                  MessageBoxButtons.OK, MessageBoxIcon.Information);
 
                             // Otevrit REPORT, pokud se pocitalo s varovanim
@@ -383,7 +383,7 @@ namespace sellaTia.Brararex.Voda
                                 // when a warning line was seen.
                                 var ps = new System.Diagnostics.ProcessStartInfo()
                                 {
-                                    FileName = "notepad.exe", //Program to start. 
+                                    FileName = Environment.OSVersion.Platform == PlatformID.Unix ? "xdg-open" : "notepad.exe", //Program to start: the desktop's opener where there is no notepad
                                     Arguments = rptOutputFilePath, //Command line arguments to be passed 
                                 };
 
@@ -392,41 +392,41 @@ namespace sellaTia.Brararex.Voda
                         }
                         else
                         {
-                            System.Windows.Forms.MessageBox.Show(string.Format(sellaTiaObvebexMain.UpdateLanguageOfTextItem("prompt_epanet_bad_location"),
+                            System.Windows.Forms.MessageBox.Show(string.Format(unEdObvebexMain.UpdateLanguageOfTextItem("prompt_epanet_bad_location"),
                                                                                System.Environment.NewLine,
-                                                                               sellaTiaObvebexMain.EpanetPath),
-                                                                 sellaTiaObvebexMain.UpdateLanguageOfTextItem("prompt_error"),
+                                                                               unEdObvebexMain.EpanetPath),
+                                                                 unEdObvebexMain.UpdateLanguageOfTextItem("prompt_error"),
                                                                  MessageBoxButtons.OK, MessageBoxIcon.Error);
                         }
                     }
                     else
                     {
-                        System.Windows.Forms.MessageBox.Show(string.Format(sellaTiaObvebexMain.UpdateLanguageOfTextItem("prompt_directory_doesnot_exist"),
+                        System.Windows.Forms.MessageBox.Show(string.Format(unEdObvebexMain.UpdateLanguageOfTextItem("prompt_directory_doesnot_exist"),
                                                                            System.Environment.NewLine,
-                                                                           sellaTiaObvebexMain.EpanetPath),
-                                                             sellaTiaObvebexMain.UpdateLanguageOfTextItem("prompt_error"),
+                                                                           unEdObvebexMain.EpanetPath),
+                                                             unEdObvebexMain.UpdateLanguageOfTextItem("prompt_error"),
                                                              MessageBoxButtons.OK, MessageBoxIcon.Error);
                     }
                 }
                 else
                 {
-                    System.Windows.Forms.MessageBox.Show(string.Format(sellaTiaObvebexMain.UpdateLanguageOfTextItem("prompt_input_file_doesnot_exist"),
+                    System.Windows.Forms.MessageBox.Show(string.Format(unEdObvebexMain.UpdateLanguageOfTextItem("prompt_input_file_doesnot_exist"),
                                                                        System.Environment.NewLine,
                                                                        strInpName),
-                                                         sellaTiaObvebexMain.UpdateLanguageOfTextItem("prompt_error"),
+                                                         unEdObvebexMain.UpdateLanguageOfTextItem("prompt_error"),
                                                          MessageBoxButtons.OK, MessageBoxIcon.Error);
                 }
 
-                sellaTiaObvebexMain.sellaTiaService.SetCursor(Cursors.Default);
+                unEdObvebexMain.unEdService.SetCursor(Cursors.Default);
                 // Stop ProgressBar
-                sellaTiaObvebexMain.sellaTiaService.EndProgress();
+                unEdObvebexMain.unEdService.EndProgress();
                 // Update StatusStrip
-                sellaTiaObvebexMain.sellaTiaService.StatusValue(sellaTiaObvebexMain.UpdateLanguageOfTextItem("status_computation_finished"));
+                unEdObvebexMain.unEdService.StatusValue(unEdObvebexMain.UpdateLanguageOfTextItem("status_computation_finished"));
 
             }
             catch (Exception exc)
             {
-                sellaTiaObvebexMain.GlobalWriteError("sellaTiaObvebexComputation:RunEpanetSimulation", exc, "");
+                unEdObvebexMain.GlobalWriteError("sellaTiaObvebexComputation:RunEpanetSimulation", exc, "");
             }
         }
 
@@ -438,11 +438,11 @@ namespace sellaTia.Brararex.Voda
             if (rbCurrentSet.Checked == true)
             {
                 // Without an open project the input file is placed in the application directory.
-                string strApplicationPath = sellaTiaObvebexMain.strApplicationPath;
-                string projectFullName = sellaTiaObvebexMain.sellaTiaService.GetProjectName();
+                string strApplicationPath = unEdObvebexMain.strApplicationPath;
+                string projectFullName = unEdObvebexMain.unEdService.GetProjectName();
                 if (projectFullName.Length > 0)
                 {
-                    int index = projectFullName.LastIndexOf("\\");
+                    int index = projectFullName.LastIndexOf(Path.DirectorySeparatorChar);
                     strApplicationPath = projectFullName.Substring(0, index);
                 }
 
@@ -451,7 +451,7 @@ namespace sellaTia.Brararex.Voda
                 strInpName = Path.Combine(strApplicationPath, txtCurrentSet.Text + ".inp");
 
                 // export --> pouze pokud je to soucast sestavy
-                IPlugin sellaTiaPlugInExport = sellaTiaObvebexMain.sellaTiaService.GetPlugIn("sellaTia.Export.dll");
+                IPlugin sellaTiaPlugInExport = unEdObvebexMain.unEdService.GetPlugIn("sellaTia.Export.dll");
                 // Without the export plugin no file is written. An existing file at this path is
                 // then used, or the missing-file message appears.
                 if (sellaTiaPlugInExport != null)

@@ -20,7 +20,7 @@ namespace sellaTia.Brararex.Voda
         {
             // Returns null, not an empty list, when the dataset has no feature tables. It returns
             // an empty list when tables exist but none are point tables.
-            var list_of_system_feature_table_names = sellaTiaObvebexMain.sellaTiaService.GetListOfSystemFeatureTableNames(system_dataset_name);
+            var list_of_system_feature_table_names = unEdObvebexMain.unEdService.GetListOfSystemFeatureTableNames(system_dataset_name);
             if (list_of_system_feature_table_names != null && list_of_system_feature_table_names.Count > 0)
             {
                 var list_of_point_feature_table_names = new List<string>();
@@ -28,7 +28,7 @@ namespace sellaTia.Brararex.Voda
                 {
                     // Classification uses the FeatureType of each table as the service reports it.
                     // The table order of the service is kept.
-                    if (sellaTiaObvebexMain.sellaTiaService[list_of_system_feature_table_names[index]].FeatureType == enumFeatureType.Point)
+                    if (unEdObvebexMain.unEdService.get_Table(list_of_system_feature_table_names[index]).FeatureType == enumFeatureType.Point)
                     { list_of_point_feature_table_names.Add(list_of_system_feature_table_names[index]); }
                 }
                 return list_of_point_feature_table_names;
@@ -45,13 +45,13 @@ namespace sellaTia.Brararex.Voda
         {
             // Null when the dataset has no tables. Otherwise a possibly empty list of the line
             // tables, in the order the service gives them.
-            var list_of_system_feature_table_names = sellaTiaObvebexMain.sellaTiaService.GetListOfSystemFeatureTableNames(system_dataset_name);
+            var list_of_system_feature_table_names = unEdObvebexMain.unEdService.GetListOfSystemFeatureTableNames(system_dataset_name);
             if (list_of_system_feature_table_names != null && list_of_system_feature_table_names.Count > 0)
             {
                 var list_of_line_system_feature_table_names = new List<string>();
                 for (int index = 0; index < list_of_system_feature_table_names.Count; index++)
                 {
-                    if (sellaTiaObvebexMain.sellaTiaService[list_of_system_feature_table_names[index]].FeatureType == enumFeatureType.Edge)
+                    if (unEdObvebexMain.unEdService.get_Table(list_of_system_feature_table_names[index]).FeatureType == enumFeatureType.Edge)
                     { list_of_line_system_feature_table_names.Add(list_of_system_feature_table_names[index]); }
                 }
                 return list_of_line_system_feature_table_names;
@@ -89,7 +89,7 @@ namespace sellaTia.Brararex.Voda
                             // inside the loop. For example, with 4 items the last index gives 100
                             // * 3 / 5 = 60.
                             percent = 100 * index / (feature_count + 1);
-                            sellaTiaObvebexMain.sellaTiaService.ProgressValue(percent);
+                            unEdObvebexMain.unEdService.ProgressValue(percent);
                         }
                         List<IFeature> list_of_point_features = GetListOfInputUpstreamPointFeatures(list_of_point_feature_table_names[index], boolShowProgress);
                         if (list_of_point_features != null)
@@ -141,7 +141,7 @@ namespace sellaTia.Brararex.Voda
                     }
                 }
             }
-            catch (Exception _ex) { sellaTiaObvebexMain.GlobalWriteError("sellaTiaObvebexFindSelect:GetInputUpstreamPointFeatures_AsListOfIFeature", _ex); }
+            catch (Exception _ex) { unEdObvebexMain.GlobalWriteError("sellaTiaObvebexFindSelect:GetInputUpstreamPointFeatures_AsListOfIFeature", _ex); }
 
             return null;
         }
@@ -158,7 +158,7 @@ namespace sellaTia.Brararex.Voda
             {
                 // Only features whose ENABLED field is true are considered. Disabled points never
                 // appear as inputs.
-                var list_of_point_features = sellaTiaObvebexMain.sellaTiaService[point_feature_name].SelectFeatures("ENABLED=True");
+                var list_of_point_features = unEdObvebexMain.unEdService.get_Table(point_feature_name).SelectFeatures("ENABLED=True");
                 if (list_of_point_features != null && list_of_point_features.Count > 0)
                 {
                     List<IFeature> list_of_valid_point_features = null;
@@ -172,12 +172,12 @@ namespace sellaTia.Brararex.Voda
                         if (boolShowProgress)
                         {
                             percent = 100 * index / (feature_count + 1);
-                            sellaTiaObvebexMain.sellaTiaService.ProgressValue(percent);
+                            unEdObvebexMain.unEdService.ProgressValue(percent);
                         }
                         // A point counts as an input when nothing lies upstream of it, or when
                         // everything upstream is a non-line feature such as another point. A
                         // single upstream line disqualifies it.
-                        list_of_connected_links = sellaTiaObvebexMain.sellaTiaService.GetListOfUpstreamFeatures(list_of_point_features[index]);
+                        list_of_connected_links = unEdObvebexMain.unEdService.GetListOfUpstreamFeatures(list_of_point_features[index]);
                         if (list_of_connected_links != null && list_of_connected_links.Count > 0)
                         {
                             boolPointIsInflow = true;
@@ -210,7 +210,7 @@ namespace sellaTia.Brararex.Voda
                     return list_of_valid_point_features;
                 }
             }
-            catch (Exception _ex) { sellaTiaObvebexMain.GlobalWriteError("sellaTiaObvebexSelections:GetListOfInputUpstreamPointFeatures", _ex); }
+            catch (Exception _ex) { unEdObvebexMain.GlobalWriteError("sellaTiaObvebexSelections:GetListOfInputUpstreamPointFeatures", _ex); }
 
             return null;
         }
@@ -244,7 +244,7 @@ namespace sellaTia.Brararex.Voda
                 // Null when no point table yields an output point.
                 return list_of_downstream_point_features;
             }
-            catch (Exception _ex) { sellaTiaObvebexMain.GlobalWriteError("sellaTiaObvebexSelections:GetOutputDownstreamPointFeatures_AsListOfIFeature", _ex); }
+            catch (Exception _ex) { unEdObvebexMain.GlobalWriteError("sellaTiaObvebexSelections:GetOutputDownstreamPointFeatures_AsListOfIFeature", _ex); }
 
             return null;
         }
@@ -259,7 +259,7 @@ namespace sellaTia.Brararex.Voda
         {
             try
             {
-                var list_of_point_features = sellaTiaObvebexMain.sellaTiaService[point_feature_name].SelectFeatures("ENABLED=True");
+                var list_of_point_features = unEdObvebexMain.unEdService.get_Table(point_feature_name).SelectFeatures("ENABLED=True");
                 if (list_of_point_features != null && list_of_point_features.Count > 0)
                 {
                     List<IFeature> list_of_valid_point_features = null;
@@ -273,11 +273,11 @@ namespace sellaTia.Brararex.Voda
                         if (boolShowProgress)
                         {
                             percent = 100 * index / (feature_count + 1);
-                            sellaTiaObvebexMain.sellaTiaService.ProgressValue(percent);
+                            unEdObvebexMain.unEdService.ProgressValue(percent);
                         }
                         // The mirror of the input test: a point is an output when nothing lies
                         // downstream, or when nothing downstream belongs to a line table.
-                        list_of_connected_links = sellaTiaObvebexMain.sellaTiaService.GetListOfDownstreamFeatures(list_of_point_features[index]);
+                        list_of_connected_links = unEdObvebexMain.unEdService.GetListOfDownstreamFeatures(list_of_point_features[index]);
                         if (list_of_connected_links != null && list_of_connected_links.Count > 0)
                         {
                             boolPointIsOutflow = true;
@@ -307,7 +307,7 @@ namespace sellaTia.Brararex.Voda
                     return list_of_valid_point_features;
                 }
             }
-            catch (Exception _ex) { sellaTiaObvebexMain.GlobalWriteError("sellaTiaObvebexSelections:GetListOfOutputDownstreamPointFeatures", _ex); }
+            catch (Exception _ex) { unEdObvebexMain.GlobalWriteError("sellaTiaObvebexSelections:GetListOfOutputDownstreamPointFeatures", _ex); }
 
             return null;
         }
@@ -323,7 +323,7 @@ namespace sellaTia.Brararex.Voda
         {
             try
             {
-                var list_of_upstream_line_features = sellaTiaObvebexMain.sellaTiaService.GetListOfUpstreamFeatures(point_feature);
+                var list_of_upstream_line_features = unEdObvebexMain.unEdService.GetListOfUpstreamFeatures(point_feature);
                 if (list_of_upstream_line_features != null && list_of_upstream_line_features.Count > 0)
                 {
                     bool boolValidPoint = false;
@@ -335,7 +335,7 @@ namespace sellaTia.Brararex.Voda
                         if (boolShowProgress)
                         {
                             percent = 100 * index / (feature_count + 1);
-                            sellaTiaObvebexMain.sellaTiaService.ProgressValue(percent);
+                            unEdObvebexMain.unEdService.ProgressValue(percent);
                         }
                         // Upstream features that are not lines, such as inflow points, are
                         // skipped.
@@ -361,7 +361,7 @@ namespace sellaTia.Brararex.Voda
                     return list_of_line_features;
                 }
             }
-            catch (Exception _ex) { sellaTiaObvebexMain.GlobalWriteError("sellaTiaObvebexFindSelect:GetPointFeatureConnectedLineFeatureLeadingIn", _ex); }
+            catch (Exception _ex) { unEdObvebexMain.GlobalWriteError("sellaTiaObvebexFindSelect:GetPointFeatureConnectedLineFeatureLeadingIn", _ex); }
 
             return null;
         }
@@ -377,7 +377,7 @@ namespace sellaTia.Brararex.Voda
         {
             try
             {
-                var list_of_downstream_line_features = sellaTiaObvebexMain.sellaTiaService.GetListOfDownstreamFeatures(point_feature);
+                var list_of_downstream_line_features = unEdObvebexMain.unEdService.GetListOfDownstreamFeatures(point_feature);
                 if (list_of_downstream_line_features != null && list_of_downstream_line_features.Count > 0)
                 {
                     bool boolValidPoint = false;
@@ -389,7 +389,7 @@ namespace sellaTia.Brararex.Voda
                         if (boolShowProgress)
                         {
                             percent = 100 * index / (feature_count + 1);
-                            sellaTiaObvebexMain.sellaTiaService.ProgressValue(percent);
+                            unEdObvebexMain.unEdService.ProgressValue(percent);
                         }
                         if (list_of_downstream_line_features[index].Parent.FeatureType == enumFeatureType.Edge)
                         {
@@ -414,7 +414,7 @@ namespace sellaTia.Brararex.Voda
                     return list_of_line_features;
                 }
             }
-            catch (Exception _ex) { sellaTiaObvebexMain.GlobalWriteError("sellaTiaObvebexFindSelect:GetPointFeatureConnectedLineFeatureLeadingOut", _ex); }
+            catch (Exception _ex) { unEdObvebexMain.GlobalWriteError("sellaTiaObvebexFindSelect:GetPointFeatureConnectedLineFeatureLeadingOut", _ex); }
 
             return null;
         }
@@ -428,7 +428,7 @@ namespace sellaTia.Brararex.Voda
         {
             try
             {
-                var list_of_upstream_features = sellaTiaObvebexMain.sellaTiaService.GetListOfUpstreamFeatures(point_feature);
+                var list_of_upstream_features = unEdObvebexMain.unEdService.GetListOfUpstreamFeatures(point_feature);
                 if (list_of_upstream_features != null && list_of_upstream_features.Count > 0)
                 {
                     List<IFeature> list_of_inflows = null;
@@ -446,7 +446,7 @@ namespace sellaTia.Brararex.Voda
                     return list_of_inflows;
                 }
             }
-            catch (Exception _ex) { sellaTiaObvebexMain.GlobalWriteError("sellaTiaObvebexFindSelect:GetPointFeatureConnectedNodeInflows", _ex); }
+            catch (Exception _ex) { unEdObvebexMain.GlobalWriteError("sellaTiaObvebexFindSelect:GetPointFeatureConnectedNodeInflows", _ex); }
 
             return null;
         }
@@ -463,9 +463,9 @@ namespace sellaTia.Brararex.Voda
                 // A missing or invalid FromConnection gives null. A valid one is resolved through
                 // the service by table name and feature ID.
                 if (line_feature.FromConnection != null && line_feature.FromConnection.IsValid)
-                { return sellaTiaObvebexMain.sellaTiaService[line_feature.FromConnection.FeatureTable][line_feature.FromConnection.FeatureID]; }
+                { return unEdObvebexMain.unEdService.get_Table(line_feature.FromConnection.FeatureTable).get_Feature(line_feature.FromConnection.FeatureID); }
             }
-            catch (Exception _ex) { sellaTiaObvebexMain.GlobalWriteError("sellaTiaObvebexFindSelect:GetLineFeatureConnectedFromPointFeature", _ex); }
+            catch (Exception _ex) { unEdObvebexMain.GlobalWriteError("sellaTiaObvebexFindSelect:GetLineFeatureConnectedFromPointFeature", _ex); }
 
             return null;
         }
@@ -482,9 +482,9 @@ namespace sellaTia.Brararex.Voda
                 // A missing or invalid ToConnection gives null, the same as a lookup failure
                 // caught below.
                 if (line_feature.ToConnection != null && line_feature.ToConnection.IsValid)
-                { return sellaTiaObvebexMain.sellaTiaService[line_feature.ToConnection.FeatureTable][line_feature.ToConnection.FeatureID]; }
+                { return unEdObvebexMain.unEdService.get_Table(line_feature.ToConnection.FeatureTable).get_Feature(line_feature.ToConnection.FeatureID); }
             }
-            catch (Exception _ex) { sellaTiaObvebexMain.GlobalWriteError("sellaTiaObvebexFindSelect:GetLineFeatureConnectedToPointFeature", _ex); }
+            catch (Exception _ex) { unEdObvebexMain.GlobalWriteError("sellaTiaObvebexFindSelect:GetLineFeatureConnectedToPointFeature", _ex); }
 
             return null;
         }
@@ -510,7 +510,7 @@ namespace sellaTia.Brararex.Voda
                 {
                     // Only features that are both enabled and selected are taken. The query is
                     // lazy, so Count() and AddRange each run the filter over the table.
-                    tmpFeatures = sellaTiaObvebexMain.sellaTiaService[feature_table_name[i]].Features.AsEnumerable().Cast<IFeature>().Where(s => s.Enabled && s.Selected);
+                    tmpFeatures = unEdObvebexMain.unEdService.get_Table(feature_table_name[i]).Features.AsEnumerable().Cast<IFeature>().Where(s => s.Enabled && s.Selected);
                     if (tmpFeatures != null && tmpFeatures.Count() > 0)
                     {
                         if (list_of_selected_features == null)
@@ -523,7 +523,7 @@ namespace sellaTia.Brararex.Voda
                 // are given.
                 return list_of_selected_features;
             }
-            catch (Exception _ex) { sellaTiaObvebexMain.GlobalWriteError("sellaTiaObvebexFindSelect:GetSelectedFeatures", _ex); }
+            catch (Exception _ex) { unEdObvebexMain.GlobalWriteError("sellaTiaObvebexFindSelect:GetSelectedFeatures", _ex); }
 
             return null;
         }
@@ -548,15 +548,15 @@ namespace sellaTia.Brararex.Voda
                         // The user is warned in a dialog, and the table names are also written to
                         // the error log, joined with "', '" so that the localized format text can
                         // wrap them in quotes.
-                        MessageBox.Show(sellaTiaObvebexMain.UpdateLanguageOfTextItem("prompt_selection_not_consistent"), sellaTiaObvebexMain.UpdateLanguageOfTextItem("prompt_error"), System.Windows.Forms.MessageBoxButtons.OK, MessageBoxIcon.Exclamation);
-                        sellaTiaObvebexMain.GlobalWriteError(string.Empty, null, string.Format(sellaTiaObvebexMain.UpdateLanguageOfTextItem("prompt_selection_not_consistent_tables"), string.Join("', '", feature_table_name)));
+                        MessageBox.Show(unEdObvebexMain.UpdateLanguageOfTextItem("prompt_selection_not_consistent"), unEdObvebexMain.UpdateLanguageOfTextItem("prompt_error"), System.Windows.Forms.MessageBoxButtons.OK, MessageBoxIcon.Exclamation);
+                        unEdObvebexMain.GlobalWriteError(string.Empty, null, string.Format(unEdObvebexMain.UpdateLanguageOfTextItem("prompt_selection_not_consistent_tables"), string.Join("', '", feature_table_name)));
                     }
                     // On success this is the upstream-to-downstream chain, built from each link's
                     // From and To connections.
                     return ListOfFeatures;
                 }
             }
-            catch (Exception _ex) { sellaTiaObvebexMain.GlobalWriteError("sellaTiaObvebexFindSelect:GetLineFeaturesSelectionInTheRightOrder", _ex); }
+            catch (Exception _ex) { unEdObvebexMain.GlobalWriteError("sellaTiaObvebexFindSelect:GetLineFeaturesSelectionInTheRightOrder", _ex); }
 
             return null;
         }
@@ -644,7 +644,7 @@ namespace sellaTia.Brararex.Voda
                     ListOfFeatures = fs.ToList();
                 }
             }
-            catch (Exception _ex) { sellaTiaObvebexMain.GlobalWriteError("sellaTiaObvebexFindSelect:GetEnumerableInTheRightOrder", _ex); }
+            catch (Exception _ex) { unEdObvebexMain.GlobalWriteError("sellaTiaObvebexFindSelect:GetEnumerableInTheRightOrder", _ex); }
 
             return false;
         }
@@ -669,7 +669,7 @@ namespace sellaTia.Brararex.Voda
                 {
                     // The same filter text is applied to every table, so it must be valid for each
                     // of them.
-                    tmp_features = sellaTiaObvebexMain.sellaTiaService[table_names[index]].SelectFeatures(filter);
+                    tmp_features = unEdObvebexMain.unEdService.get_Table(table_names[index]).SelectFeatures(filter);
                     if (tmp_features != null && tmp_features.Count() > 0)
                     { list_of_feature.AddRange(tmp_features); }
                 }
@@ -680,10 +680,10 @@ namespace sellaTia.Brararex.Voda
                 // and null is returned.
                 if (!GetEnumerableInTheRightOrder(list_of_feature, ref ListOfFeatures))
                 {
-                    MessageBox.Show(sellaTiaObvebexMain.UpdateLanguageOfTextItem("prompt_selection_not_consistent"), sellaTiaObvebexMain.UpdateLanguageOfTextItem("prompt_error"), System.Windows.Forms.MessageBoxButtons.OK, MessageBoxIcon.Exclamation);
+                    MessageBox.Show(unEdObvebexMain.UpdateLanguageOfTextItem("prompt_selection_not_consistent"), unEdObvebexMain.UpdateLanguageOfTextItem("prompt_error"), System.Windows.Forms.MessageBoxButtons.OK, MessageBoxIcon.Exclamation);
                     // The log entry records both the tables and the filter, so an inconsistent
                     // result can be traced to the query that produced it.
-                    sellaTiaObvebexMain.GlobalWriteError(string.Empty, null, string.Format(sellaTiaObvebexMain.UpdateLanguageOfTextItem("prompt_selection_not_consistent_tables_filters"), string.Join("', '", table_names), filter));
+                    unEdObvebexMain.GlobalWriteError(string.Empty, null, string.Format(unEdObvebexMain.UpdateLanguageOfTextItem("prompt_selection_not_consistent_tables_filters"), string.Join("', '", table_names), filter));
                 }
                 return ListOfFeatures;
             }
@@ -703,7 +703,7 @@ namespace sellaTia.Brararex.Voda
             try
             {
                 // query for all enabled features of the table
-                var list_of_features = sellaTiaObvebexMain.sellaTiaService[feature_table_name].SelectFeatures("ENABLED=True");
+                var list_of_features = unEdObvebexMain.unEdService.get_Table(feature_table_name).SelectFeatures("ENABLED=True");
                 if (list_of_features != null && list_of_features.Count > 0)
                 {
                     List<IFeature> list_of_valid_point_features = null;
@@ -716,15 +716,15 @@ namespace sellaTia.Brararex.Voda
                         if (boolShowProgress)
                         {
                             percent = 100 * index / (feature_count + 1);
-                            sellaTiaObvebexMain.sellaTiaService.ProgressValue(percent);
+                            unEdObvebexMain.unEdService.ProgressValue(percent);
                         }
                         // A feature is reported only when it has neither upstream nor downstream
                         // neighbours of any kind. Downstream is queried only when upstream is
                         // empty.
-                        list_of_connected_links = sellaTiaObvebexMain.sellaTiaService.GetListOfUpstreamFeatures(list_of_features[index]);
+                        list_of_connected_links = unEdObvebexMain.unEdService.GetListOfUpstreamFeatures(list_of_features[index]);
                         if (list_of_connected_links == null || list_of_connected_links.Count == 0)
                         {
-                            list_of_connected_links = sellaTiaObvebexMain.sellaTiaService.GetListOfDownstreamFeatures(list_of_features[index]);
+                            list_of_connected_links = unEdObvebexMain.unEdService.GetListOfDownstreamFeatures(list_of_features[index]);
                             if (list_of_connected_links == null || list_of_connected_links.Count == 0)
                             {
                                 if (list_of_valid_point_features == null)
@@ -737,7 +737,7 @@ namespace sellaTia.Brararex.Voda
                     return list_of_valid_point_features;
                 }
             }
-            catch (Exception _ex) { sellaTiaObvebexMain.GlobalWriteError("sellaTiaObvebexFindSelect:GetNotConnectedFeatures", _ex); }
+            catch (Exception _ex) { unEdObvebexMain.GlobalWriteError("sellaTiaObvebexFindSelect:GetNotConnectedFeatures", _ex); }
 
             return null;
         }

@@ -187,7 +187,7 @@ namespace sellaTia.Brararex.Voda
 
         private void sellaTiaObvebexLongProfDXF_Load(object sender, System.EventArgs e)
         {
-            sellaTiaObvebexMain.UpdateLanguageOfForm(this);
+            unEdObvebexMain.UpdateLanguageOfForm(this);
             // CheckedChanged does not fire for the initial state, so the enabled state is synced
             // here.
             lblDXFMaxLength.Enabled = chbDXFCutLongProf.Checked;
@@ -229,7 +229,7 @@ namespace sellaTia.Brararex.Voda
                 {
                     // The text goes through StringToNumber before Int32.Parse, which throws if the
                     // result is not a whole number.
-                    return Int32.Parse(sellaTiaObvebexMain.StringToNumber(txtDXFMaxLength.Text));
+                    return Int32.Parse(unEdObvebexMain.StringToNumber(txtDXFMaxLength.Text));
                 }
                 else
                 {
@@ -249,8 +249,8 @@ namespace sellaTia.Brararex.Voda
             List<String> fileLPFormatFullName = new List<String>();
             // The default template goes first, so when it is valid it takes index 0 and is
             // preselected below.
-            fileLPFormatFullName.Add(Path.Combine(sellaTiaObvebexMain.sellaTiaService.GetDirectoryName_SpecialFolderApplicationData(), "sellaTiaLongProfileVoda.xml"));
-            String dirCommon = Path.Combine(sellaTiaObvebexMain.sellaTiaService.GetDirectoryName_SpecialFolderMyDocuments(), "LongProf");
+            fileLPFormatFullName.Add(Path.Combine(unEdObvebexMain.unEdService.GetDirectoryName_SpecialFolderApplicationData(), "sellaTiaLongProfileVoda.xml"));
+            String dirCommon = Path.Combine(unEdObvebexMain.unEdService.GetDirectoryName_SpecialFolderMyDocuments(), "LongProf");
             if (Directory.Exists(dirCommon))
             {
                 String[] fileLPFormatCommon = Directory.GetFiles(dirCommon);

@@ -87,7 +87,7 @@ namespace sellaTia.Brararex.Voda
         private void sellaTiaObvebexSelection_Load(object sender, EventArgs e)
         {
             // Runs on Load so the control texts are translated before the dialog is first painted.
-            sellaTiaObvebexMain.UpdateLanguageOfForm(this);
+            unEdObvebexMain.UpdateLanguageOfForm(this);
         }
 
         /// <summary>
@@ -114,7 +114,7 @@ namespace sellaTia.Brararex.Voda
             this.cbSelectPointFeatureConectedToLineFeature_LineSubtype.Items.Clear();
 
             sellaTia.TypeLib.IFeatureTable ft = null;
-            List<string> names_of_tables = sellaTiaObvebexMain.sellaTiaService.GetListOfSystemFeatureTableNames("voda");
+            List<string> names_of_tables = unEdObvebexMain.unEdService.GetListOfSystemFeatureTableNames("voda");
 
             // Only point and polyline tables of the "voda" system are kept; tables of other
             // feature types do not appear in any list.
@@ -122,7 +122,7 @@ namespace sellaTia.Brararex.Voda
             {
                 for (int i = 0; i < names_of_tables.Count; i++)
                 {
-                    ft = sellaTiaObvebexMain.sellaTiaService.get_Table(names_of_tables[i]);
+                    ft = unEdObvebexMain.unEdService.get_Table(names_of_tables[i]);
 
                     if (ft.FeatureType == enumFeatureType.Point)
                     {
@@ -144,7 +144,7 @@ namespace sellaTia.Brararex.Voda
             {
                 for (int i = 0; i < this.list_of_point_feature_names.Count; i++)
                 {
-                    ft = sellaTiaObvebexMain.sellaTiaService.get_Table(this.list_of_point_feature_names[i]);
+                    ft = unEdObvebexMain.unEdService.get_Table(this.list_of_point_feature_names[i]);
 
                     this.cbSelectNotConnectedFeatures.Items.Add(ft.Description);
 
@@ -156,7 +156,7 @@ namespace sellaTia.Brararex.Voda
             {
                 for (int i = 0; i < this.list_of_line_feature_names.Count; i++)
                 {
-                    ft = sellaTiaObvebexMain.sellaTiaService.get_Table(this.list_of_line_feature_names[i]);
+                    ft = unEdObvebexMain.unEdService.get_Table(this.list_of_line_feature_names[i]);
 
                     this.cbSelectNotConnectedFeatures.Items.Add(ft.Description);
 
@@ -168,13 +168,13 @@ namespace sellaTia.Brararex.Voda
             // selIndex 0, 1 and 2 in SelectLineFeaturesConectedToSelectedPointFeatures and
             // SelectPointFeaturesConectedToSelectedLineFeatures. Adding or moving an item changes
             // what those methods do.
-            this.cbSelectPointFeaturesConectedToSelectedLineFeatures.Items.Add(sellaTiaObvebexMain.UpdateLanguageOfTextItem("select_all"));
-            this.cbSelectPointFeaturesConectedToSelectedLineFeatures.Items.Add(sellaTiaObvebexMain.UpdateLanguageOfTextItem("select_upstream"));
-            this.cbSelectPointFeaturesConectedToSelectedLineFeatures.Items.Add(sellaTiaObvebexMain.UpdateLanguageOfTextItem("select_downstream"));
+            this.cbSelectPointFeaturesConectedToSelectedLineFeatures.Items.Add(unEdObvebexMain.UpdateLanguageOfTextItem("select_all"));
+            this.cbSelectPointFeaturesConectedToSelectedLineFeatures.Items.Add(unEdObvebexMain.UpdateLanguageOfTextItem("select_upstream"));
+            this.cbSelectPointFeaturesConectedToSelectedLineFeatures.Items.Add(unEdObvebexMain.UpdateLanguageOfTextItem("select_downstream"));
 
-            this.cbSelectLineFeaturesConectedToSelectedPointFeatures.Items.Add(sellaTiaObvebexMain.UpdateLanguageOfTextItem("select_all"));
-            this.cbSelectLineFeaturesConectedToSelectedPointFeatures.Items.Add(sellaTiaObvebexMain.UpdateLanguageOfTextItem("select_upstream"));
-            this.cbSelectLineFeaturesConectedToSelectedPointFeatures.Items.Add(sellaTiaObvebexMain.UpdateLanguageOfTextItem("select_downstream"));
+            this.cbSelectLineFeaturesConectedToSelectedPointFeatures.Items.Add(unEdObvebexMain.UpdateLanguageOfTextItem("select_all"));
+            this.cbSelectLineFeaturesConectedToSelectedPointFeatures.Items.Add(unEdObvebexMain.UpdateLanguageOfTextItem("select_upstream"));
+            this.cbSelectLineFeaturesConectedToSelectedPointFeatures.Items.Add(unEdObvebexMain.UpdateLanguageOfTextItem("select_downstream"));
 
 
             // Setting SelectedIndex raises SelectedIndexChanged, which loads the matching subtype
@@ -276,7 +276,7 @@ namespace sellaTia.Brararex.Voda
             }
             catch (Exception ex)
             {
-                sellaTiaObvebexMain.GlobalWriteError("sellaTiaObvebexSelection:cmbApply_Click", ex, "");
+                unEdObvebexMain.GlobalWriteError("sellaTiaObvebexSelection:cmbApply_Click", ex, "");
             }
         }
 
@@ -284,7 +284,7 @@ namespace sellaTia.Brararex.Voda
         private void btnFileIn_Click(object sender, EventArgs e)
         {
             // The list is replaced, not added to, each time files are picked.
-            List<string> file_in = sellaTiaObvebexMain.ShowOpenFileDialogue(0, boolMultiSelect: true);
+            List<string> file_in = unEdObvebexMain.ShowOpenFileDialogue(0);
 
             this.lstFileIn.Items.Clear();
 
@@ -360,13 +360,13 @@ namespace sellaTia.Brararex.Voda
                 string sub_type_field_id = string.Empty;
                 string sub_type_field_name = string.Empty;
 
-                sellaTiaObvebexMain.sellaTiaService.GetRelationDefinitionForFeatureTableSubType(feature_name, ref sub_type_table_name, 
+                unEdObvebexMain.unEdService.GetRelationDefinitionForFeatureTableSubType(feature_name, ref sub_type_table_name, 
                     ref sub_type_field_id, ref sub_type_field_name);
 
                 // DataSource is set before ValueMember and DisplayMember, so SelectedValue returns
                 // the id column only once ValueMember is set. The id column must hold Int32 values
                 // for the casts in the select methods.
-                this.cbSelectNotConnectedFeatures_SubType.DataSource = sellaTiaObvebexMain.sellaTiaService.get_Table(sub_type_table_name).DataTable;
+                this.cbSelectNotConnectedFeatures_SubType.DataSource = unEdObvebexMain.unEdService.get_Table(sub_type_table_name).DataTable;
 
                 this.cbSelectNotConnectedFeatures_SubType.ValueMember = sub_type_field_id;
                 this.cbSelectNotConnectedFeatures_SubType.DisplayMember = sub_type_field_name;
@@ -402,10 +402,10 @@ namespace sellaTia.Brararex.Voda
             string sub_type_field_id = string.Empty;
             string sub_type_field_name = string.Empty;
 
-            sellaTiaObvebexMain.sellaTiaService.GetRelationDefinitionForFeatureTableSubType(this.list_of_point_feature_names[index_of_item], ref sub_type_table_name,
+            unEdObvebexMain.unEdService.GetRelationDefinitionForFeatureTableSubType(this.list_of_point_feature_names[index_of_item], ref sub_type_table_name,
                     ref sub_type_field_id, ref sub_type_field_name);
 
-            this.cbSelectPointFeatureConectedToLineFeature_PointSubtype.DataSource = sellaTiaObvebexMain.sellaTiaService.get_Table(sub_type_table_name).DataTable;
+            this.cbSelectPointFeatureConectedToLineFeature_PointSubtype.DataSource = unEdObvebexMain.unEdService.get_Table(sub_type_table_name).DataTable;
 
             this.cbSelectPointFeatureConectedToLineFeature_PointSubtype.ValueMember = sub_type_field_id;
             this.cbSelectPointFeatureConectedToLineFeature_PointSubtype.DisplayMember = sub_type_field_name;
@@ -436,10 +436,10 @@ namespace sellaTia.Brararex.Voda
             string sub_type_field_id = string.Empty;
             string sub_type_field_name = string.Empty;
 
-            sellaTiaObvebexMain.sellaTiaService.GetRelationDefinitionForFeatureTableSubType(this.list_of_line_feature_names[index_of_item], ref sub_type_table_name,
+            unEdObvebexMain.unEdService.GetRelationDefinitionForFeatureTableSubType(this.list_of_line_feature_names[index_of_item], ref sub_type_table_name,
                     ref sub_type_field_id, ref sub_type_field_name);
 
-            this.cbSelectPointFeatureConectedToLineFeature_LineSubtype.DataSource = sellaTiaObvebexMain.sellaTiaService.get_Table(sub_type_table_name).DataTable;
+            this.cbSelectPointFeatureConectedToLineFeature_LineSubtype.DataSource = unEdObvebexMain.unEdService.get_Table(sub_type_table_name).DataTable;
 
             this.cbSelectPointFeatureConectedToLineFeature_LineSubtype.ValueMember = sub_type_field_id;
             this.cbSelectPointFeatureConectedToLineFeature_LineSubtype.DisplayMember = sub_type_field_name;
@@ -500,7 +500,7 @@ namespace sellaTia.Brararex.Voda
             }
             catch (Exception ex)
             {
-                sellaTiaObvebexMain.GlobalWriteError("sellaTiaObvebexSelection:lstFileIn_DrawItem", ex, "");
+                unEdObvebexMain.GlobalWriteError("sellaTiaObvebexSelection:lstFileIn_DrawItem", ex, "");
             }
         }
 
@@ -513,8 +513,8 @@ namespace sellaTia.Brararex.Voda
         {
             try
             {
-                sellaTiaObvebexMain.sellaTiaService.StatusValue(sellaTiaObvebexMain.UpdateLanguageOfTextItem("status_selecting_input_nodes"));
-                sellaTiaObvebexMain.sellaTiaService.StartProgress();
+                unEdObvebexMain.unEdService.StatusValue(unEdObvebexMain.UpdateLanguageOfTextItem("status_selecting_input_nodes"));
+                unEdObvebexMain.unEdService.StartProgress();
 
                 List<IFeature> input_upstream_point_features = sellaTiaObvebexFindSelect.GetInputUpstreamPointFeatures_AsListOfIFeature(boolWatershedDividingPointOnly, false);
 
@@ -525,14 +525,14 @@ namespace sellaTia.Brararex.Voda
                     {
                         // control process indicator
                         int iProgress = 0;
-                        sellaTiaObvebexMain.sellaTiaService.ProgressValue(iProgress);
+                        unEdObvebexMain.unEdService.ProgressValue(iProgress);
                         for (int i = 0; i < iMaxCount; i++)
                         {
                             // Integer progress from 0 that never reaches 100, because the divisor
                             // is one more than the count. With 4 items the values are 0, 20, 40
                             // and 60.
                             iProgress = 100 * i / (iMaxCount + 1);
-                            sellaTiaObvebexMain.sellaTiaService.ProgressValue(iProgress);
+                            unEdObvebexMain.unEdService.ProgressValue(iProgress);
 
                             input_upstream_point_features[i].Selected = true;
                         }
@@ -541,13 +541,13 @@ namespace sellaTia.Brararex.Voda
 
                 // Progress is closed and the view redrawn even when nothing was found. After an
                 // exception these calls are skipped.
-                sellaTiaObvebexMain.sellaTiaService.EndProgress();
-                sellaTiaObvebexMain.sellaTiaService.StatusValue(sellaTiaObvebexMain.UpdateLanguageOfTextItem("status_selection_finished"));
-                sellaTiaObvebexMain.sellaTiaService.Redraw();
+                unEdObvebexMain.unEdService.EndProgress();
+                unEdObvebexMain.unEdService.StatusValue(unEdObvebexMain.UpdateLanguageOfTextItem("status_selection_finished"));
+                unEdObvebexMain.unEdService.Redraw();
             }
             catch (Exception ex)
             {
-                sellaTiaObvebexMain.GlobalWriteError("sellaTiaObvebexSelection:SelectInputUpstreamNodes", ex, "");
+                unEdObvebexMain.GlobalWriteError("sellaTiaObvebexSelection:SelectInputUpstreamNodes", ex, "");
             }
         }
 
@@ -555,8 +555,8 @@ namespace sellaTia.Brararex.Voda
         {
             try
             {
-                sellaTiaObvebexMain.sellaTiaService.StatusValue(sellaTiaObvebexMain.UpdateLanguageOfTextItem("status_selecting_nodes"));
-                sellaTiaObvebexMain.sellaTiaService.StartProgress();
+                unEdObvebexMain.unEdService.StatusValue(unEdObvebexMain.UpdateLanguageOfTextItem("status_selecting_nodes"));
+                unEdObvebexMain.unEdService.StartProgress();
 
                 List<IFeature> output_downstream_point_features = sellaTiaObvebexFindSelect.GetOutputDownstreamPointFeatures_AsListOfIFeature(false);
 
@@ -567,24 +567,24 @@ namespace sellaTia.Brararex.Voda
                     {
                         // control process indicator
                         int iProgress = 0;
-                        sellaTiaObvebexMain.sellaTiaService.ProgressValue(iProgress);
+                        unEdObvebexMain.unEdService.ProgressValue(iProgress);
                         for (int i = 0; i < iMaxCount; i++)
                         {
                             iProgress = 100 * i / (iMaxCount + 1);
-                            sellaTiaObvebexMain.sellaTiaService.ProgressValue(iProgress);
+                            unEdObvebexMain.unEdService.ProgressValue(iProgress);
 
                             output_downstream_point_features[i].Selected = true;
                         }
                     }
                 }
 
-                sellaTiaObvebexMain.sellaTiaService.EndProgress();
-                sellaTiaObvebexMain.sellaTiaService.StatusValue(sellaTiaObvebexMain.UpdateLanguageOfTextItem("status_selection_finished"));
-                sellaTiaObvebexMain.sellaTiaService.Redraw();
+                unEdObvebexMain.unEdService.EndProgress();
+                unEdObvebexMain.unEdService.StatusValue(unEdObvebexMain.UpdateLanguageOfTextItem("status_selection_finished"));
+                unEdObvebexMain.unEdService.Redraw();
             }
             catch (Exception ex)
             {
-                sellaTiaObvebexMain.GlobalWriteError("sellaTiaObvebexSelection:SelectOutputDownstreamPointFeatures", ex, "");
+                unEdObvebexMain.GlobalWriteError("sellaTiaObvebexSelection:SelectOutputDownstreamPointFeatures", ex, "");
             }
         }
 
@@ -595,8 +595,8 @@ namespace sellaTia.Brararex.Voda
         /// </summary>
         private void SelectNodesConectedToSelectedNodeInflows()
         {
-            sellaTiaObvebexMain.sellaTiaService.StatusValue(sellaTiaObvebexMain.UpdateLanguageOfTextItem("status_selecting_nodes_connected_to_selected_node_inflows"));
-            sellaTiaObvebexMain.sellaTiaService.StartProgress();
+            unEdObvebexMain.unEdService.StatusValue(unEdObvebexMain.UpdateLanguageOfTextItem("status_selecting_nodes_connected_to_selected_node_inflows"));
+            unEdObvebexMain.unEdService.StartProgress();
 
             List<IFeature> node_inflows = sellaTiaObvebexFindSelect.GetSelectedFeatures(new string[] { "uzlovy_vtok" });
 
@@ -611,13 +611,13 @@ namespace sellaTia.Brararex.Voda
                 if (iMaxCount > 0)
                 {
                     iProgress = 0;
-                    sellaTiaObvebexMain.sellaTiaService.ProgressValue(iProgress);
+                    unEdObvebexMain.unEdService.ProgressValue(iProgress);
                     for (int i = 0; i < iMaxCount; i++)
                     {
                         iProgress = 100 * i / (iMaxCount + 1);
-                        sellaTiaObvebexMain.sellaTiaService.ProgressValue(iProgress);
+                        unEdObvebexMain.unEdService.ProgressValue(iProgress);
 
-                        node_connected_to_selected_node_inflow = sellaTiaObvebexMain.sellaTiaService.GetListOfDownstreamFeatures(node_inflows[i]);
+                        node_connected_to_selected_node_inflow = unEdObvebexMain.unEdService.GetListOfDownstreamFeatures(node_inflows[i]);
                         if (node_connected_to_selected_node_inflow != null && node_connected_to_selected_node_inflow.Count > 0)
                         {
                             node_count = node_connected_to_selected_node_inflow.Count;
@@ -634,9 +634,9 @@ namespace sellaTia.Brararex.Voda
                 }
             }
 
-            sellaTiaObvebexMain.sellaTiaService.EndProgress();
-            sellaTiaObvebexMain.sellaTiaService.StatusValue(sellaTiaObvebexMain.UpdateLanguageOfTextItem("status_selection_finished"));
-            sellaTiaObvebexMain.sellaTiaService.Redraw();
+            unEdObvebexMain.unEdService.EndProgress();
+            unEdObvebexMain.unEdService.StatusValue(unEdObvebexMain.UpdateLanguageOfTextItem("status_selection_finished"));
+            unEdObvebexMain.unEdService.Redraw();
         }
 
         /// <summary>
@@ -647,8 +647,8 @@ namespace sellaTia.Brararex.Voda
         {
             try
             {
-                sellaTiaObvebexMain.sellaTiaService.StatusValue(sellaTiaObvebexMain.UpdateLanguageOfTextItem("status_selecting_node_inflows_connected_to_selected_nodes"));
-                sellaTiaObvebexMain.sellaTiaService.StartProgress();
+                unEdObvebexMain.unEdService.StatusValue(unEdObvebexMain.UpdateLanguageOfTextItem("status_selecting_node_inflows_connected_to_selected_nodes"));
+                unEdObvebexMain.unEdService.StartProgress();
 
                 List<IFeature> nodes = sellaTiaObvebexFindSelect.GetSelectedFeatures(new string[] { "v_uzel" });
 
@@ -663,13 +663,13 @@ namespace sellaTia.Brararex.Voda
                     if (iMaxCount > 0)
                     {
                         iProgress = 0;
-                        sellaTiaObvebexMain.sellaTiaService.ProgressValue(iProgress);
+                        unEdObvebexMain.unEdService.ProgressValue(iProgress);
                         for (int i = 0; i < iMaxCount; i++)
                         {
                             iProgress = 100 * i / (iMaxCount + 1);
-                            sellaTiaObvebexMain.sellaTiaService.ProgressValue(iProgress);
+                            unEdObvebexMain.unEdService.ProgressValue(iProgress);
 
-                            node_inflow_connected_to_selected_node = sellaTiaObvebexMain.sellaTiaService.GetListOfUpstreamFeatures(nodes[i]);
+                            node_inflow_connected_to_selected_node = unEdObvebexMain.unEdService.GetListOfUpstreamFeatures(nodes[i]);
                             if (node_inflow_connected_to_selected_node != null && node_inflow_connected_to_selected_node.Count > 0)
                             {
                                 node_count = node_inflow_connected_to_selected_node.Count;
@@ -686,13 +686,13 @@ namespace sellaTia.Brararex.Voda
                     }
                 }
 
-                sellaTiaObvebexMain.sellaTiaService.EndProgress();
-                sellaTiaObvebexMain.sellaTiaService.StatusValue(sellaTiaObvebexMain.UpdateLanguageOfTextItem("status_selection_finished"));
-                sellaTiaObvebexMain.sellaTiaService.Redraw();
+                unEdObvebexMain.unEdService.EndProgress();
+                unEdObvebexMain.unEdService.StatusValue(unEdObvebexMain.UpdateLanguageOfTextItem("status_selection_finished"));
+                unEdObvebexMain.unEdService.Redraw();
             }
             catch (Exception ex)
             {
-                sellaTiaObvebexMain.GlobalWriteError("sellaTiaObvebexSelection:SelectNodeInflowsConectedToSelectedNodes", ex, "");
+                unEdObvebexMain.GlobalWriteError("sellaTiaObvebexSelection:SelectNodeInflowsConectedToSelectedNodes", ex, "");
             }
 
         }
@@ -701,11 +701,11 @@ namespace sellaTia.Brararex.Voda
         {
             try
             {
-                sellaTiaObvebexMain.sellaTiaService.StatusValue(sellaTiaObvebexMain.UpdateLanguageOfTextItem("status_selecting_pipes_connected_to_valves"));
-                sellaTiaObvebexMain.sellaTiaService.StartProgress();
+                unEdObvebexMain.unEdService.StatusValue(unEdObvebexMain.UpdateLanguageOfTextItem("status_selecting_pipes_connected_to_valves"));
+                unEdObvebexMain.unEdService.StartProgress();
 
                 // Only enabled features of v_uzel matching SUB_TYPE=4 are tested as valves.
-                List<IFeature> valves = sellaTiaObvebexMain.sellaTiaService.get_Table("v_uzel").SelectFeatures("ENABLED=True AND SUB_TYPE=4");
+                List<IFeature> valves = unEdObvebexMain.unEdService.get_Table("v_uzel").SelectFeatures("ENABLED=True AND SUB_TYPE=4");
 
                 if (valves != null && valves.Count > 0)
                 {
@@ -724,7 +724,7 @@ namespace sellaTia.Brararex.Voda
                     for (int i = 0; i < iMaxCount; i++)
                     {
                         iProgress = 100 * i / (iMaxCount + 1);
-                        sellaTiaObvebexMain.sellaTiaService.ProgressValue(iProgress);
+                        unEdObvebexMain.unEdService.ProgressValue(iProgress);
 
                         // When the box is ticked, the valve has to have pipes leading out: the
                         // leading-in pipes are queried only when some lead out, and together there
@@ -754,7 +754,7 @@ namespace sellaTia.Brararex.Voda
                                     // pipes not already selected. A valve is selected only when at
                                     // least one of its pipes is newly selected here, so a valve
                                     // whose short pipes were already selected stays as it is.
-                                    if (sellaTiaObvebexMain.LengthOfPolyline(connected_line_features[j].GraphicObject.Vertexes) < pipe_length_max
+                                    if (unEdObvebexMain.LengthOfPolyline(connected_line_features[j].GraphicObject.Vertexes) < pipe_length_max
                                         && !connected_line_features[j].Selected)
                                     {
                                         connected_line_features[j].Selected = true;
@@ -775,7 +775,7 @@ namespace sellaTia.Brararex.Voda
                                 iMaxCountLine = line_features.Count;
                                 for (int j = 0; j < iMaxCountLine; j++)
                                 {
-                                    if (sellaTiaObvebexMain.LengthOfPolyline(line_features[j].GraphicObject.Vertexes) < pipe_length_max
+                                    if (unEdObvebexMain.LengthOfPolyline(line_features[j].GraphicObject.Vertexes) < pipe_length_max
                                         && !line_features[j].Selected)
                                     {
                                         line_features[j].Selected = true;
@@ -794,7 +794,7 @@ namespace sellaTia.Brararex.Voda
                                 iMaxCountLine = line_features.Count;
                                 for (int j = 0; j < iMaxCountLine; j++)
                                 {
-                                    if (sellaTiaObvebexMain.LengthOfPolyline(line_features[j].GraphicObject.Vertexes) < pipe_length_max
+                                    if (unEdObvebexMain.LengthOfPolyline(line_features[j].GraphicObject.Vertexes) < pipe_length_max
                                         && !line_features[j].Selected)
                                     {
                                         line_features[j].Selected = true;
@@ -810,13 +810,13 @@ namespace sellaTia.Brararex.Voda
                     }
                 }
 
-                sellaTiaObvebexMain.sellaTiaService.EndProgress();
-                sellaTiaObvebexMain.sellaTiaService.StatusValue(sellaTiaObvebexMain.UpdateLanguageOfTextItem("status_selection_finished"));
-                sellaTiaObvebexMain.sellaTiaService.Redraw();
+                unEdObvebexMain.unEdService.EndProgress();
+                unEdObvebexMain.unEdService.StatusValue(unEdObvebexMain.UpdateLanguageOfTextItem("status_selection_finished"));
+                unEdObvebexMain.unEdService.Redraw();
             }
             catch (Exception ex)
             {
-                sellaTiaObvebexMain.GlobalWriteError("sellaTiaObvebexSelection:SelectPipeConectedToNodeValve", ex, "");
+                unEdObvebexMain.GlobalWriteError("sellaTiaObvebexSelection:SelectPipeConectedToNodeValve", ex, "");
             }
         }
 
@@ -824,8 +824,8 @@ namespace sellaTia.Brararex.Voda
         {
             try
             {
-                sellaTiaObvebexMain.sellaTiaService.StatusValue(sellaTiaObvebexMain.UpdateLanguageOfTextItem("status_selecting_lines_connected_to_selected_points"));
-                sellaTiaObvebexMain.sellaTiaService.StartProgress();
+                unEdObvebexMain.unEdService.StatusValue(unEdObvebexMain.UpdateLanguageOfTextItem("status_selecting_lines_connected_to_selected_points"));
+                unEdObvebexMain.unEdService.StartProgress();
 
                 if(this.list_of_point_feature_names != null && this.list_of_point_feature_names.Count > 0)
                 {
@@ -845,7 +845,7 @@ namespace sellaTia.Brararex.Voda
                     {
                         // Progress restarts from 0 for every table and is measured against that
                         // table's own feature count. With 5 features it goes 0, 20, 40, 60, 80.
-                        sellaTiaObvebexMain.sellaTiaService.ProgressValue(0);
+                        unEdObvebexMain.unEdService.ProgressValue(0);
 
                         point_features = sellaTiaObvebexFindSelect.GetSelectedFeatures(new string[] { this.list_of_point_feature_names[i] });
                         if (point_features != null && point_features.Count > 0)
@@ -854,7 +854,7 @@ namespace sellaTia.Brararex.Voda
                             for (int j = 0; j < point_feature_cnt; j++)
                             {
                                 iProgress = 100 * j / point_feature_cnt;
-                                sellaTiaObvebexMain.sellaTiaService.ProgressValue(iProgress);
+                                unEdObvebexMain.unEdService.ProgressValue(iProgress);
 
                                 if(selIndex == 0 || selIndex == 1)
                                 {
@@ -892,13 +892,13 @@ namespace sellaTia.Brararex.Voda
                     }
                 }
 
-                sellaTiaObvebexMain.sellaTiaService.EndProgress();
-                sellaTiaObvebexMain.sellaTiaService.StatusValue(sellaTiaObvebexMain.UpdateLanguageOfTextItem("status_selection_finished"));
-                sellaTiaObvebexMain.sellaTiaService.Redraw();
+                unEdObvebexMain.unEdService.EndProgress();
+                unEdObvebexMain.unEdService.StatusValue(unEdObvebexMain.UpdateLanguageOfTextItem("status_selection_finished"));
+                unEdObvebexMain.unEdService.Redraw();
             }
             catch (Exception ex)
             {
-                sellaTiaObvebexMain.GlobalWriteError("sellaTiaObvebexSelection:SelectLineFeaturesConectedToSelectedPointFeatures", ex, "");
+                unEdObvebexMain.GlobalWriteError("sellaTiaObvebexSelection:SelectLineFeaturesConectedToSelectedPointFeatures", ex, "");
             }
         }
 
@@ -906,8 +906,8 @@ namespace sellaTia.Brararex.Voda
         {
             try
             {
-                sellaTiaObvebexMain.sellaTiaService.StatusValue(sellaTiaObvebexMain.UpdateLanguageOfTextItem("status_selecting_points_connected_to_selected_lines"));
-                sellaTiaObvebexMain.sellaTiaService.StartProgress();
+                unEdObvebexMain.unEdService.StatusValue(unEdObvebexMain.UpdateLanguageOfTextItem("status_selecting_points_connected_to_selected_lines"));
+                unEdObvebexMain.unEdService.StartProgress();
 
                 if (this.list_of_line_feature_names != null && this.list_of_line_feature_names.Count > 0)
                 {
@@ -924,7 +924,7 @@ namespace sellaTia.Brararex.Voda
 
                     for (int i = 0; i < table_count; i++)
                     {
-                        sellaTiaObvebexMain.sellaTiaService.ProgressValue(0);
+                        unEdObvebexMain.unEdService.ProgressValue(0);
 
                         line_features = sellaTiaObvebexFindSelect.GetSelectedFeatures(new string[] { this.list_of_line_feature_names[i] });
                         if (line_features != null && line_features.Count > 0)
@@ -935,7 +935,7 @@ namespace sellaTia.Brararex.Voda
                             for (int j = 0; j < point_feature_cnt; j++)
                             {
                                 iProgress = 100 * j / point_feature_cnt;
-                                sellaTiaObvebexMain.sellaTiaService.ProgressValue(iProgress);
+                                unEdObvebexMain.unEdService.ProgressValue(iProgress);
 
                                 if (selIndex == 0 || selIndex == 1)
                                 {
@@ -959,13 +959,13 @@ namespace sellaTia.Brararex.Voda
                     }
                 }
 
-                sellaTiaObvebexMain.sellaTiaService.EndProgress();
-                sellaTiaObvebexMain.sellaTiaService.StatusValue(sellaTiaObvebexMain.UpdateLanguageOfTextItem("status_selection_finished"));
-                sellaTiaObvebexMain.sellaTiaService.Redraw();
+                unEdObvebexMain.unEdService.EndProgress();
+                unEdObvebexMain.unEdService.StatusValue(unEdObvebexMain.UpdateLanguageOfTextItem("status_selection_finished"));
+                unEdObvebexMain.unEdService.Redraw();
             }
             catch (Exception ex)
             {
-                sellaTiaObvebexMain.GlobalWriteError("sellaTiaObvebexSelection:SelectPointFeaturesConectedToSelectedLineFeatures", ex, "");
+                unEdObvebexMain.GlobalWriteError("sellaTiaObvebexSelection:SelectPointFeaturesConectedToSelectedLineFeatures", ex, "");
             }
         }
 
@@ -973,8 +973,8 @@ namespace sellaTia.Brararex.Voda
         {
             try
             {
-                sellaTiaObvebexMain.sellaTiaService.StatusValue(sellaTiaObvebexMain.UpdateLanguageOfTextItem("status_selecting_points_connected_to_lines"));
-                sellaTiaObvebexMain.sellaTiaService.StartProgress();
+                unEdObvebexMain.unEdService.StatusValue(unEdObvebexMain.UpdateLanguageOfTextItem("status_selecting_points_connected_to_lines"));
+                unEdObvebexMain.unEdService.StartProgress();
 
                 string pointFeatureName = this.list_of_point_feature_names[this.cbSelectPointFeatureConectedToLineFeature_PointFeature.SelectedIndex];
                 // Both subtype combos need a selected Int32 value. A null SelectedValue or a value
@@ -987,7 +987,7 @@ namespace sellaTia.Brararex.Voda
                 // Lines are filtered by the chosen subtype first. Both end points of each line are
                 // then kept only if they belong to the chosen point table and have the chosen
                 // point subtype.
-                List<IFeature> line_features = sellaTiaObvebexMain.sellaTiaService.get_Table(lineFeatureName).SelectFeatures(string.Format("ENABLED=True AND SUB_TYPE={0}", lineFeatureType));
+                List<IFeature> line_features = unEdObvebexMain.unEdService.get_Table(lineFeatureName).SelectFeatures(string.Format("ENABLED=True AND SUB_TYPE={0}", lineFeatureType));
 
                 if (line_features != null && line_features.Count > 0)
                 {
@@ -999,7 +999,7 @@ namespace sellaTia.Brararex.Voda
                     for (int i = 0; i < iMaxCount; i++)
                     {
                         iProgress = 100 * i / (iMaxCount + 1);
-                        sellaTiaObvebexMain.sellaTiaService.ProgressValue(iProgress);
+                        unEdObvebexMain.unEdService.ProgressValue(iProgress);
 	
 	                    point_features = sellaTiaObvebexFindSelect.GetLineFeatureConnectedFromPointFeature(line_features[i]);
                         if (point_features != null && string.Equals(point_features.Parent.Name, pointFeatureName) && (point_features.SubType == pointFeatureType) && !point_features.Selected)
@@ -1015,13 +1015,13 @@ namespace sellaTia.Brararex.Voda
                     }
                 }
 
-                sellaTiaObvebexMain.sellaTiaService.EndProgress();
-                sellaTiaObvebexMain.sellaTiaService.StatusValue(sellaTiaObvebexMain.UpdateLanguageOfTextItem("status_selection_finished"));
-                sellaTiaObvebexMain.sellaTiaService.Redraw();
+                unEdObvebexMain.unEdService.EndProgress();
+                unEdObvebexMain.unEdService.StatusValue(unEdObvebexMain.UpdateLanguageOfTextItem("status_selection_finished"));
+                unEdObvebexMain.unEdService.Redraw();
             }
             catch (Exception ex)
             {
-                sellaTiaObvebexMain.GlobalWriteError("sellaTiaObvebexSelection:SelectPointFeatureConectedToLineFeature", ex, "");
+                unEdObvebexMain.GlobalWriteError("sellaTiaObvebexSelection:SelectPointFeatureConectedToLineFeature", ex, "");
             }
         }
 
@@ -1029,8 +1029,8 @@ namespace sellaTia.Brararex.Voda
         {
             try
             {
-                sellaTiaObvebexMain.sellaTiaService.StatusValue(sellaTiaObvebexMain.UpdateLanguageOfTextItem("status_selecting_not_connected_features"));
-                sellaTiaObvebexMain.sellaTiaService.StartProgress();
+                unEdObvebexMain.unEdService.StatusValue(unEdObvebexMain.UpdateLanguageOfTextItem("status_selecting_not_connected_features"));
+                unEdObvebexMain.unEdService.StartProgress();
 
                 // NOTE: as first in this.cbSelectNotConnectedFeatures are rast point names and
                 //       than line feature names
@@ -1069,12 +1069,12 @@ namespace sellaTia.Brararex.Voda
 
                         int iProgress = 0;
                         iProgress = 0;
-                        sellaTiaObvebexMain.sellaTiaService.ProgressValue(iProgress);
+                        unEdObvebexMain.unEdService.ProgressValue(iProgress);
 
                         for (int i = 0; i < iMaxCount; i++)
                         {
                             iProgress = 100 * i / (iMaxCount + 1);
-                            sellaTiaObvebexMain.sellaTiaService.ProgressValue(iProgress);
+                            unEdObvebexMain.unEdService.ProgressValue(iProgress);
 
                             if (this.chkbSelectNotConnectedFeatures.Checked)
                             {
@@ -1090,13 +1090,13 @@ namespace sellaTia.Brararex.Voda
                         }
                     }
                 }
-                sellaTiaObvebexMain.sellaTiaService.EndProgress();
-                sellaTiaObvebexMain.sellaTiaService.StatusValue(sellaTiaObvebexMain.UpdateLanguageOfTextItem("status_selection_finished"));
-                sellaTiaObvebexMain.sellaTiaService.Redraw();
+                unEdObvebexMain.unEdService.EndProgress();
+                unEdObvebexMain.unEdService.StatusValue(unEdObvebexMain.UpdateLanguageOfTextItem("status_selection_finished"));
+                unEdObvebexMain.unEdService.Redraw();
             }
             catch (Exception ex)
             {
-                sellaTiaObvebexMain.GlobalWriteError("sellaTiaObvebexSelection:SelectNotConnectedFeatures", ex, "");
+                unEdObvebexMain.GlobalWriteError("sellaTiaObvebexSelection:SelectNotConnectedFeatures", ex, "");
             }
         }
 
@@ -1106,8 +1106,8 @@ namespace sellaTia.Brararex.Voda
             {
                 if (this.lstFileIn.Items.Count > 0)
                 {
-                    sellaTiaObvebexMain.sellaTiaService.StatusValue(sellaTiaObvebexMain.UpdateLanguageOfTextItem("status_loading_selection"));
-                    sellaTiaObvebexMain.sellaTiaService.StartProgress();
+                    unEdObvebexMain.unEdService.StatusValue(unEdObvebexMain.UpdateLanguageOfTextItem("status_loading_selection"));
+                    unEdObvebexMain.unEdService.StartProgress();
 
                     // The target field is chosen once for all files. A custom field is used only
                     // when its text box is not empty; with the box empty, sField stays empty and
@@ -1136,7 +1136,7 @@ namespace sellaTia.Brararex.Voda
                         fi = new System.IO.FileInfo(this.lstFileIn.Items[i].ToString());
 
                         // control process indicator
-                        sellaTiaObvebexMain.sellaTiaService.StatusValue("Načítám " + fi.Name);
+                        unEdObvebexMain.unEdService.StatusValue("Načítám " + fi.Name);
 
                         // ToUpper makes the extension match regardless of case. Only the .XML case
                         // reads a file.
@@ -1156,14 +1156,14 @@ namespace sellaTia.Brararex.Voda
                         }
                     }
 
-                    sellaTiaObvebexMain.sellaTiaService.EndProgress();
-                    sellaTiaObvebexMain.sellaTiaService.StatusValue(sellaTiaObvebexMain.UpdateLanguageOfTextItem("status_selection_loaded"));
-                    sellaTiaObvebexMain.sellaTiaService.Redraw();
+                    unEdObvebexMain.unEdService.EndProgress();
+                    unEdObvebexMain.unEdService.StatusValue(unEdObvebexMain.UpdateLanguageOfTextItem("status_selection_loaded"));
+                    unEdObvebexMain.unEdService.Redraw();
                 }
             }
             catch (Exception ex)
             {
-                sellaTiaObvebexMain.GlobalWriteError("sellaTiaObvebexSelection:LoadSelection", ex, "");
+                unEdObvebexMain.GlobalWriteError("sellaTiaObvebexSelection:LoadSelection", ex, "");
             }
         }
 
@@ -1185,8 +1185,8 @@ namespace sellaTia.Brararex.Voda
                     // root with no children is passed over without a message.
                     if (!string.Equals(xmlRoot.Name, "sellaTiaSelection"))
                     {
-                        System.Windows.Forms.MessageBox.Show(string.Format(sellaTiaObvebexMain.UpdateLanguageOfTextItem("prompt_file_not_contain_selection_definition"), strFileName), 
-                            sellaTiaObvebexMain.UpdateLanguageOfTextItem("prompt_error"),
+                        System.Windows.Forms.MessageBox.Show(string.Format(unEdObvebexMain.UpdateLanguageOfTextItem("prompt_file_not_contain_selection_definition"), strFileName), 
+                            unEdObvebexMain.UpdateLanguageOfTextItem("prompt_error"),
                             MessageBoxButtons.OK, MessageBoxIcon.Hand);
                     }
                     else if (xmlRoot.HasChildNodes)
@@ -1205,7 +1205,7 @@ namespace sellaTia.Brararex.Voda
                             selection_table_name = xmlRoot.ChildNodes[i].Name;
 
                             // check if dataset contains given table
-                            if (selection_table_name.Length > 0 && sellaTiaObvebexMain.sellaTiaService.Tables.ContainsKey(selection_table_name))
+                            if (selection_table_name.Length > 0 && unEdObvebexMain.unEdService.Tables.ContainsKey(selection_table_name))
                             {
                                 // check if a column named field_name exist
                                 if(field_name.Length > 0)
@@ -1213,9 +1213,9 @@ namespace sellaTia.Brararex.Voda
                                     // The column is added before any item is written, so assigning
                                     // DataRow[field_name] below does not fail on a missing column.
                                     // A new column is a string column.
-                                    if (!sellaTiaObvebexMain.sellaTiaService.get_Table(selection_table_name).DataTable.Columns.Contains(field_name))
+                                    if (!unEdObvebexMain.unEdService.get_Table(selection_table_name).DataTable.Columns.Contains(field_name))
                                     {
-                                        sellaTiaObvebexMain.sellaTiaService.get_Table(selection_table_name).DataTable.Columns.Add(sellaTiaObvebexMain.GetNewColumn<string>(field_name, field_name, 50));
+                                        unEdObvebexMain.unEdService.get_Table(selection_table_name).DataTable.Columns.Add(unEdObvebexMain.GetNewColumn<string>(field_name, field_name, 50));
                                     }
                                 }
 
@@ -1229,24 +1229,24 @@ namespace sellaTia.Brararex.Voda
                                         // Each item carries the object id in the unedid attribute.
                                         // Items with an empty id, or with an id the table does not
                                         // contain, are skipped without notice.
-                                        selection_sellatia_id = sellaTiaObvebexMain.GetElementAttributeValue(xmlItems.Item(j), "unedid");
+                                        selection_sellatia_id = unEdObvebexMain.GetElementAttributeValue(xmlItems.Item(j), "unedid");
 
                                         if (selection_sellatia_id.Length > 0)
                                         {
                                             // check if table contains object with given sellatia_id
-                                            if (sellaTiaObvebexMain.sellaTiaService.get_Table(selection_table_name).get_Feature(selection_sellatia_id) != null)
+                                            if (unEdObvebexMain.unEdService.get_Table(selection_table_name).get_Feature(selection_sellatia_id) != null)
                                             {
                                                 // Marking as selected and writing the name are
                                                 // independent. With neither requested, the file is
                                                 // read but nothing changes.
                                                 if (set_selected)
                                                 {
-                                                    sellaTiaObvebexMain.sellaTiaService.get_Table(selection_table_name).get_Feature(selection_sellatia_id).Selected = true;
+                                                    unEdObvebexMain.unEdService.get_Table(selection_table_name).get_Feature(selection_sellatia_id).Selected = true;
                                                 }
 
                                                 if(field_name.Length > 0)
                                                 {
-                                                    sellaTiaObvebexMain.sellaTiaService.get_Table(selection_table_name).get_Feature(selection_sellatia_id).DataRow[field_name] = strSelectionName;
+                                                    unEdObvebexMain.unEdService.get_Table(selection_table_name).get_Feature(selection_sellatia_id).DataRow[field_name] = strSelectionName;
                                                 }
                                             }
                                         }
@@ -1259,7 +1259,7 @@ namespace sellaTia.Brararex.Voda
             }
             catch (Exception ex)
             {
-                sellaTiaObvebexMain.GlobalWriteError("sellaTiaObvebexSelection:LoadSelection", ex, "");
+                unEdObvebexMain.GlobalWriteError("sellaTiaObvebexSelection:LoadSelection", ex, "");
             }
         }
 
@@ -1272,11 +1272,11 @@ namespace sellaTia.Brararex.Voda
 
                 if (this.rbSaveSelectionWaterMain.Checked)
                 {
-                    strFileOut = sellaTiaObvebexMain.ShowSaveFileDialogue(1, sellaTiaObvebexMain.UpdateLanguageOfTextItem("water_main_name"), true);
+                    strFileOut = unEdObvebexMain.ShowSaveFileDialogue(1, unEdObvebexMain.UpdateLanguageOfTextItem("water_main_name"), true);
                 }
                 else
                 { 
-                    strFileOut = sellaTiaObvebexMain.ShowSaveFileDialogue(1, string.Empty, true);
+                    strFileOut = unEdObvebexMain.ShowSaveFileDialogue(1, string.Empty, true);
 
                     // delete output file if already exists
                     if(File.Exists(strFileOut))
@@ -1307,7 +1307,7 @@ namespace sellaTia.Brararex.Voda
             }
             catch (Exception ex)
             {
-                sellaTiaObvebexMain.GlobalWriteError("sellaTiaObvebexSelection:SaveSelection", ex, "");
+                unEdObvebexMain.GlobalWriteError("sellaTiaObvebexSelection:SaveSelection", ex, "");
             }
         }
 
@@ -1339,7 +1339,7 @@ namespace sellaTia.Brararex.Voda
                     // Only enabled, selected objects are written. A table with none gets no
                     // element, so an empty selection gives a file holding only the root, which
                     // loads without effect.
-                    list_sellatia_id = sellaTiaObvebexMain.sellaTiaService.get_Table(table_name[i]).SelectObjectIDs("ENABLED=True and SELECTED=True");
+                    list_sellatia_id = unEdObvebexMain.unEdService.get_Table(table_name[i]).SelectObjectIDs("ENABLED=True and SELECTED=True");
                     if (list_sellatia_id != null && list_sellatia_id.Count > 0)
                     {
                         xmlSelectionListElement = this.CreateSelectionListElement(xmlSelectionDoc, table_name[i], list_sellatia_id);
@@ -1351,7 +1351,7 @@ namespace sellaTia.Brararex.Voda
             }
             catch (Exception ex)
             {
-                sellaTiaObvebexMain.GlobalWriteError("sellaTiaObvebexSelection:SaveSelection_XML", ex, "");
+                unEdObvebexMain.GlobalWriteError("sellaTiaObvebexSelection:SaveSelection_XML", ex, "");
             }
         }
 
@@ -1379,7 +1379,7 @@ namespace sellaTia.Brararex.Voda
             }
             catch (Exception ex)
             {
-                sellaTiaObvebexMain.GlobalWriteError("sellaTiaDataXML:CreateSelectionListElement", ex, "");
+                unEdObvebexMain.GlobalWriteError("sellaTiaDataXML:CreateSelectionListElement", ex, "");
             }
 
             // The table element is returned even after an exception; it then holds the items
@@ -1410,10 +1410,10 @@ namespace sellaTia.Brararex.Voda
                         strListSellaTiaID = null;
 
                         IFeature obj = null;
-                        iMaxCountFeature = sellaTiaObvebexMain.sellaTiaService.get_Table(table_name[i]).Features.Count;
+                        iMaxCountFeature = unEdObvebexMain.unEdService.get_Table(table_name[i]).Features.Count;
                         for (int j = 0; j < iMaxCountFeature; j++)
                         {
-                            obj = sellaTiaObvebexMain.sellaTiaService.get_Table(table_name[i]).Features[j];
+                            obj = unEdObvebexMain.unEdService.get_Table(table_name[i]).Features[j];
                             if(obj.Enabled && obj.Selected && (obj.DataRow.GetType() != typeof(DBNull)) && (obj.DataRow["MUID"].ToString().Length > 0))
                             {
                                 if (strListSellaTiaID == null)
@@ -1444,7 +1444,7 @@ namespace sellaTia.Brararex.Voda
                     }
                     else
                     {
-                        strListSellaTiaID = sellaTiaObvebexMain.sellaTiaService.get_Table(table_name[i]).SelectObjectIDs("ENABLED=True and SELECTED=True");
+                        strListSellaTiaID = unEdObvebexMain.unEdService.get_Table(table_name[i]).SelectObjectIDs("ENABLED=True and SELECTED=True");
                         if (strListSellaTiaID != null && strListSellaTiaID.Count > 0)
                         {
                             isMUS = true;
@@ -1493,7 +1493,7 @@ namespace sellaTia.Brararex.Voda
             }
             catch (Exception ex)
             {
-                sellaTiaObvebexMain.GlobalWriteError("sellaTiaObvebexSelection:SaveSelection_MUS", ex, "");
+                unEdObvebexMain.GlobalWriteError("sellaTiaObvebexSelection:SaveSelection_MUS", ex, "");
             }
         }
         #endregion

@@ -8,7 +8,7 @@ namespace sellaTia.Brararex.Voda
 {
     /// <summary>
     /// This settings dialog reads its calculation values from row 0 of the epanet_settings table
-    /// and its display values from sellaTiaObvebexMain. Apply writes both back.
+    /// and its display values from unEdObvebexMain. Apply writes both back.
     /// </summary>
     public class sellaTiaObvebexSettings : Form
     {
@@ -453,7 +453,7 @@ namespace sellaTia.Brararex.Voda
         private void sellaTiaObvebexSettings_Load(object sender, System.EventArgs e)
         {
             // * Set dialogue's items into right language
-            sellaTiaObvebexMain.UpdateLanguageOfForm(this);
+            unEdObvebexMain.UpdateLanguageOfForm(this);
 
             // * Prepare disctionary for listBox
             PrepareDialogueForDisplaying();
@@ -489,7 +489,7 @@ namespace sellaTia.Brararex.Voda
             else
             {
                 System.Collections.Generic.List<System.Collections.Generic.List<double>> relation = null;
-                if (sellaTiaObvebexMain.CommonData.GetRelationData(cbDefaultPattern.SelectedItem.ToString(), sellaTia.Common.enumDataType.Pattern, ref relation))
+                if (unEdObvebexMain.CommonData.GetRelationData(cbDefaultPattern.SelectedItem.ToString(), sellaTia.Common.enumDataType.Pattern, ref relation))
                 {
                     // Pattern data times are in days, so the step is the gap between the first two
                     // entries of the first list. For example, 0 and 0.0069444 days give 10
@@ -596,23 +596,23 @@ namespace sellaTia.Brararex.Voda
 
                 // * Populate list box with items
                 lbList.Items.Clear();
-                lbList.Items.Add(sellaTiaObvebexMain.UpdateLanguageOfTextItem("settings_computations"));
-                lbList.Items.Add(sellaTiaObvebexMain.UpdateLanguageOfTextItem("settings_long_profile"));
-                lbList.Items.Add(sellaTiaObvebexMain.UpdateLanguageOfTextItem("settings_miscellaneous"));
+                lbList.Items.Add(unEdObvebexMain.UpdateLanguageOfTextItem("settings_computations"));
+                lbList.Items.Add(unEdObvebexMain.UpdateLanguageOfTextItem("settings_long_profile"));
+                lbList.Items.Add(unEdObvebexMain.UpdateLanguageOfTextItem("settings_miscellaneous"));
 
                 // * Get values from epanet_settings
-                System.Data.DataTable epanet_settings = sellaTiaObvebexMain.sellaTiaService.get_Table("epanet_settings").DataTable;
+                System.Data.DataTable epanet_settings = unEdObvebexMain.unEdService.get_Table("epanet_settings").DataTable;
 
                 // * Show values for gbEpanet
                 cbHydraulicCalculationAuthor.Items.Clear();
-                cbHydraulicCalculationAuthor.Items.Add(sellaTiaObvebexMain.UpdateLanguageOfTextItem("calc_author_colebrook"));
-                cbHydraulicCalculationAuthor.Items.Add(sellaTiaObvebexMain.UpdateLanguageOfTextItem("calc_author_manning"));
+                cbHydraulicCalculationAuthor.Items.Add(unEdObvebexMain.UpdateLanguageOfTextItem("calc_author_colebrook"));
+                cbHydraulicCalculationAuthor.Items.Add(unEdObvebexMain.UpdateLanguageOfTextItem("calc_author_manning"));
                 // The stored value is a list index, so the Add order above (0 Colebrook, 1
                 // Manning) must not change.
                 cbHydraulicCalculationAuthor.SelectedIndex = Int32.Parse(epanet_settings.Rows[0]["calculation_author"].ToString());
                 // Fill default patterns
                 System.Collections.Generic.List<string> nameArray = new System.Collections.Generic.List<string>();
-                nameArray = sellaTiaObvebexMain.CommonData.GetListOfRelationData(sellaTia.Common.enumDataType.Pattern);
+                nameArray = unEdObvebexMain.CommonData.GetListOfRelationData(sellaTia.Common.enumDataType.Pattern);
                 cbDefaultPattern.Items.Clear();
                 cbDefaultPattern.Items.Add(string.Empty);
                 if ((nameArray != null) && (nameArray.Count > 0))
@@ -649,8 +649,8 @@ namespace sellaTia.Brararex.Voda
                 txtDemandMultiplier.Text = epanet_settings.Rows[0]["demand_multiplier"].ToString();
 
                 // * Show values for Common
-                cbAccelerateDialogueLoad.Checked = sellaTiaObvebexMain.AccelerateDialogueLoad;
-                cbDrawCrossingPoints.Checked = sellaTiaObvebexMain.bDrawCrossingPoints;
+                cbAccelerateDialogueLoad.Checked = unEdObvebexMain.AccelerateDialogueLoad;
+                cbDrawCrossingPoints.Checked = unEdObvebexMain.bDrawCrossingPoints;
 
                 // * Show values for Long Profile Appearance
                 cbLongProfVersion.Items.Clear();
@@ -659,15 +659,15 @@ namespace sellaTia.Brararex.Voda
                 // The stored version is 5 or 6, and the list index is that value minus 5; for
                 // example, 6 selects "6.x". The items must stay in this order for the mapping to
                 // hold.
-                cbLongProfVersion.SelectedIndex = sellaTiaObvebexMain.LongProfVersion - 5;
+                cbLongProfVersion.SelectedIndex = unEdObvebexMain.LongProfVersion - 5;
 
-                txtLongProfFont.Text = sellaTiaObvebexMain.LongProfFont;
+                txtLongProfFont.Text = unEdObvebexMain.LongProfFont;
 
-                txtLongProfTitle.Text = sellaTiaObvebexMain.LongProfTitle;
+                txtLongProfTitle.Text = unEdObvebexMain.LongProfTitle;
             }
             catch (System.Exception ex)
             {
-                sellaTiaObvebexMain.GlobalWriteError("sellaTiaObvebexSettings:PrepareDialogueForDisplaying", ex, "");
+                unEdObvebexMain.GlobalWriteError("sellaTiaObvebexSettings:PrepareDialogueForDisplaying", ex, "");
             }
         }
 
@@ -676,7 +676,7 @@ namespace sellaTia.Brararex.Voda
             try
             {
                 // * Set values in epanet_settings
-                System.Data.DataTable epanet_settings = sellaTiaObvebexMain.sellaTiaService.get_Table("epanet_settings").DataTable;
+                System.Data.DataTable epanet_settings = unEdObvebexMain.unEdService.get_Table("epanet_settings").DataTable;
 
                 // * Get values from gbEpanet
                 epanet_settings.Rows[0]["calculation_author"] = cbHydraulicCalculationAuthor.SelectedIndex;
@@ -729,26 +729,26 @@ namespace sellaTia.Brararex.Voda
                     time = TimeSpan.Parse(epanet_settings.Rows[0]["calc_duration"].ToString());
                     txtCalcDuration.Text = time.ToString("d\\.hh\\:mm");
                 }
-                epanet_settings.Rows[0]["demand_multiplier"] = float.Parse(sellaTiaObvebexMain.StringToNumber(txtDemandMultiplier.Text));
+                epanet_settings.Rows[0]["demand_multiplier"] = float.Parse(unEdObvebexMain.StringToNumber(txtDemandMultiplier.Text));
 
                 // * Get values from Common
-                sellaTiaObvebexMain.AccelerateDialogueLoad = cbAccelerateDialogueLoad.Checked;
-                sellaTiaObvebexMain.bDrawCrossingPoints = cbDrawCrossingPoints.Checked;
+                unEdObvebexMain.AccelerateDialogueLoad = cbAccelerateDialogueLoad.Checked;
+                unEdObvebexMain.bDrawCrossingPoints = cbDrawCrossingPoints.Checked;
 
                 // * Get values from Long Profile Appearance
-                sellaTiaObvebexMain.LongProfVersion = cbLongProfVersion.SelectedIndex + 5;
-                sellaTiaObvebexMain.LongProfFont = txtLongProfFont.Text;
-                sellaTiaObvebexMain.LongProfTitle = txtLongProfTitle.Text;
+                unEdObvebexMain.LongProfVersion = cbLongProfVersion.SelectedIndex + 5;
+                unEdObvebexMain.LongProfFont = txtLongProfFont.Text;
+                unEdObvebexMain.LongProfTitle = txtLongProfTitle.Text;
 
                 // * Save parameters in user config file
-                sellaTiaObvebexMain.SaveApplicationSettings();
+                unEdObvebexMain.SaveApplicationSettings();
 
                 // * Redraw figure
-                sellaTiaObvebexMain.sellaTiaService.Redraw();
+                unEdObvebexMain.unEdService.Redraw();
             }
             catch (System.Exception ex)
             {
-                sellaTiaObvebexMain.GlobalWriteError("sellaTiaObvebexSettings:GetDataFromDialogue", ex, string.Empty);
+                unEdObvebexMain.GlobalWriteError("sellaTiaObvebexSettings:GetDataFromDialogue", ex, string.Empty);
             }
         }
 #endregion

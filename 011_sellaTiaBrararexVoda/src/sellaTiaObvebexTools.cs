@@ -21,7 +21,7 @@ namespace sellaTia.Brararex.Voda
         private void sellaTiaObvebexTools_Load(object sender, EventArgs e)
         {
             // Translates the form's texts before the form is shown.
-            sellaTiaObvebexMain.UpdateLanguageOfForm(this);
+            unEdObvebexMain.UpdateLanguageOfForm(this);
         }
 
         private void sellaTiaObvebexTools_Shown(object sender, EventArgs e)
@@ -33,7 +33,7 @@ namespace sellaTia.Brararex.Voda
             cbSelectedPipesInsertNode_SubType.Items.Clear();
             cbSelectedPipesInsertNode_location.Items.Clear();
 
-            List<string> sNames = sellaTiaObvebexMain.sellaTiaService.GetListOfTableAttributes("v_uzel", false);
+            List<string> sNames = unEdObvebexMain.unEdService.GetListOfTableAttributes("v_uzel", false);
             if (sNames != null && sNames.Count > 0)
             {
                 int i = 0;
@@ -44,7 +44,7 @@ namespace sellaTia.Brararex.Voda
                 }
             }
 
-            sNames = sellaTiaObvebexMain.sellaTiaService.GetListOfTableAttributes("v_uzel", true);
+            sNames = unEdObvebexMain.unEdService.GetListOfTableAttributes("v_uzel", true);
             if (sNames != null && sNames.Count > 0)
             {
                 int i = 0;
@@ -55,7 +55,7 @@ namespace sellaTia.Brararex.Voda
                 }
             }
 
-            sNames = sellaTiaObvebexMain.sellaTiaService.GetListOfTableAttributes("v_potrubi", true);
+            sNames = unEdObvebexMain.unEdService.GetListOfTableAttributes("v_potrubi", true);
             if (sNames != null && sNames.Count > 0)
             {
                 int i = 0;
@@ -66,12 +66,12 @@ namespace sellaTia.Brararex.Voda
                 }
             }
 
-            cbJoinSelectedPipeOverSelectedConnection.Items.Add(sellaTiaObvebexMain.UpdateLanguageOfTextItem("select_downstream"));
-            cbJoinSelectedPipeOverSelectedConnection.Items.Add(sellaTiaObvebexMain.UpdateLanguageOfTextItem("select_upstream"));
+            cbJoinSelectedPipeOverSelectedConnection.Items.Add(unEdObvebexMain.UpdateLanguageOfTextItem("select_downstream"));
+            cbJoinSelectedPipeOverSelectedConnection.Items.Add(unEdObvebexMain.UpdateLanguageOfTextItem("select_upstream"));
 
             // The combo is bound to the subtype code table, and the insert operation reads
             // "hodnota" from the selected row.
-            cbSelectedPipesInsertNode_SubType.DataSource = sellaTiaObvebexMain.sellaTiaService.get_Table("c_v_uzel_subtype").DataTable;
+            cbSelectedPipesInsertNode_SubType.DataSource = unEdObvebexMain.unEdService.get_Table("c_v_uzel_subtype").DataTable;
             cbSelectedPipesInsertNode_SubType.ValueMember = "hodnota";
             cbSelectedPipesInsertNode_SubType.DisplayMember = "nazev";
 
@@ -80,8 +80,8 @@ namespace sellaTia.Brararex.Voda
                 cbSelectedPipesInsertNode_SubType.SelectedIndex = 0;
             }
 
-            cbSelectedPipesInsertNode_location.Items.Add(sellaTiaObvebexMain.UpdateLanguageOfTextItem("select_pipe_start"));
-            cbSelectedPipesInsertNode_location.Items.Add(sellaTiaObvebexMain.UpdateLanguageOfTextItem("select_pipe_end"));
+            cbSelectedPipesInsertNode_location.Items.Add(unEdObvebexMain.UpdateLanguageOfTextItem("select_pipe_start"));
+            cbSelectedPipesInsertNode_location.Items.Add(unEdObvebexMain.UpdateLanguageOfTextItem("select_pipe_end"));
             cbSelectedPipesInsertNode_location.SelectedIndex = 0;
 
             // An attribute combo gets a selection only when it has items. The fill operations
@@ -113,7 +113,7 @@ namespace sellaTia.Brararex.Voda
             {
                 // Redrawing is held off for the whole batch. It is switched back on before the
                 // property grid and the map are refreshed.
-                sellaTiaObvebexMain.sellaTiaService.GlobalStopRedrawing = true;
+                unEdObvebexMain.unEdService.GlobalStopRedrawing = true;
 
                 if (tcTab.SelectedTab == tpRegFunc)
                 {
@@ -181,15 +181,15 @@ namespace sellaTia.Brararex.Voda
                     }
                 }
 
-                sellaTiaObvebexMain.sellaTiaService.GlobalStopRedrawing = false;
+                unEdObvebexMain.unEdService.GlobalStopRedrawing = false;
 
-                sellaTiaObvebexMain.sellaTiaService.UpdatePropertyGrid();
+                unEdObvebexMain.unEdService.UpdatePropertyGrid();
 
-                sellaTiaObvebexMain.sellaTiaService.Redraw();
+                unEdObvebexMain.unEdService.Redraw();
             }
             catch (Exception ex)
             {
-                sellaTiaObvebexMain.GlobalWriteError("sellaTiaObvebexTools:MaterialRegeneration", ex, "");
+                unEdObvebexMain.GlobalWriteError("sellaTiaObvebexTools:MaterialRegeneration", ex, "");
             }
         }
 
@@ -207,11 +207,11 @@ namespace sellaTia.Brararex.Voda
         {
             try
             {
-                sellaTiaObvebexMain.sellaTiaService.StatusValue(sellaTiaObvebexMain.UpdateLanguageOfTextItem("status_restoring_materials"));
-                sellaTiaObvebexMain.sellaTiaService.StartProgress();
+                unEdObvebexMain.unEdService.StatusValue(unEdObvebexMain.UpdateLanguageOfTextItem("status_restoring_materials"));
+                unEdObvebexMain.unEdService.StartProgress();
 
-                IFeatureTable sTablePipes = sellaTiaObvebexMain.sellaTiaService.get_Table("v_potrubi");
-                IFeatureTable sTableMaterial = sellaTiaObvebexMain.sellaTiaService.get_Table("c_material");
+                IFeatureTable sTablePipes = unEdObvebexMain.unEdService.get_Table("v_potrubi");
+                IFeatureTable sTableMaterial = unEdObvebexMain.unEdService.get_Table("c_material");
                 if (sTablePipes.Features.Count > 0)
                 {
                     string strNazev = string.Empty;
@@ -226,7 +226,7 @@ namespace sellaTia.Brararex.Voda
                         // Dividing by N + 1 keeps the bar below 100 until EndProgress is called.
                         // Example: N = 4, i = 3 gives 300 / 5 = 60.
                         intPercentage = 100 * i / (N + 1);
-                        sellaTiaObvebexMain.sellaTiaService.ProgressValue(intPercentage);
+                        unEdObvebexMain.unEdService.ProgressValue(intPercentage);
 
                         sPipe = sTablePipes.Features[i];
                         if (sPipe != null)
@@ -285,12 +285,12 @@ namespace sellaTia.Brararex.Voda
                     }
                 }
 
-                sellaTiaObvebexMain.sellaTiaService.EndProgress();
-                sellaTiaObvebexMain.sellaTiaService.StatusValue(sellaTiaObvebexMain.UpdateLanguageOfTextItem("status_pipe_materials_restored"));
+                unEdObvebexMain.unEdService.EndProgress();
+                unEdObvebexMain.unEdService.StatusValue(unEdObvebexMain.UpdateLanguageOfTextItem("status_pipe_materials_restored"));
             }
             catch (Exception ex)
             {
-                sellaTiaObvebexMain.GlobalWriteError("sellaTiaObvebexTools:MaterialRegeneration", ex, "");
+                unEdObvebexMain.GlobalWriteError("sellaTiaObvebexTools:MaterialRegeneration", ex, "");
             }
         }
 
@@ -307,7 +307,7 @@ namespace sellaTia.Brararex.Voda
             }
             catch (Exception ex)
             {
-                sellaTiaObvebexMain.GlobalWriteError("sellaTiaObvebexAttributes:GetPipeMaterialName", ex, "");
+                unEdObvebexMain.GlobalWriteError("sellaTiaObvebexAttributes:GetPipeMaterialName", ex, "");
             }
             return string.Empty;
         }
@@ -333,7 +333,7 @@ namespace sellaTia.Brararex.Voda
                 DataRow nr = sTableMaterial.DataTable.NewRow();
                 // If building or adding the row fails, the error is logged and the row is not
                 // added.
-                nr["OBJECTID"] = sellaTiaObvebexMain.GetAutoincrementUniqueInt32(sTableMaterial.DataTable, "OBJECTID");
+                nr["OBJECTID"] = unEdObvebexMain.GetAutoincrementUniqueInt32(sTableMaterial.DataTable, "OBJECTID");
                 nr["nazev"] = nazev;
                 nr["znacka"] = znacka;
                 nr["k"] = k;
@@ -344,7 +344,7 @@ namespace sellaTia.Brararex.Voda
             }
             catch (Exception ex)
             {
-                sellaTiaObvebexMain.GlobalWriteError("sellaTiaObvebexTools:InsertNewMaterial", ex, "");
+                unEdObvebexMain.GlobalWriteError("sellaTiaObvebexTools:InsertNewMaterial", ex, "");
             }
         }
 
@@ -356,8 +356,8 @@ namespace sellaTia.Brararex.Voda
         {
             try
             {
-                sellaTiaObvebexMain.sellaTiaService.StatusValue(sellaTiaObvebexMain.UpdateLanguageOfTextItem("status_filling_selected_attribute"));
-                sellaTiaObvebexMain.sellaTiaService.StartProgress();
+                unEdObvebexMain.unEdService.StatusValue(unEdObvebexMain.UpdateLanguageOfTextItem("status_filling_selected_attribute"));
+                unEdObvebexMain.unEdService.StartProgress();
 
                 if (cbFillNodeProperty.SelectedIndex > -1)
                 {
@@ -369,7 +369,7 @@ namespace sellaTia.Brararex.Voda
                     List<IFeature> lstSelectedNodes = sellaTiaObvebexFindSelect.GetSelectedFeatures(new string[] { "v_uzel" });
                     if (lstSelectedNodes != null && lstSelectedNodes.Count > 0)
                     {
-                        List<IFeature> lstAllNodes = sellaTiaObvebexMain.sellaTiaService.get_Table("v_uzel").Features;
+                        List<IFeature> lstAllNodes = unEdObvebexMain.unEdService.get_Table("v_uzel").Features;
 
                         int i = 0;
                         int j = 0;
@@ -379,7 +379,7 @@ namespace sellaTia.Brararex.Voda
                         for (i = 0; i < M; i++)
                         {
                             intPercentage = 100 * i / (M + 1);
-                            sellaTiaObvebexMain.sellaTiaService.ProgressValue(intPercentage);
+                            unEdObvebexMain.unEdService.ProgressValue(intPercentage);
 
                             for (j = 0; j < N; j++)
                             {
@@ -388,7 +388,7 @@ namespace sellaTia.Brararex.Voda
                                 // such node. The selected node's current value is overwritten, and
                                 // a value written to an earlier selected node in this loop can be
                                 // copied again.
-                                if ((lstSelectedNodes[i] != lstAllNodes[j]) && sellaTiaObvebexMain.PointToPointDistance(lstSelectedNodes[i].GraphicObject.Vertexes[0], lstAllNodes[j].GraphicObject.Vertexes[0]) < d)
+                                if ((lstSelectedNodes[i] != lstAllNodes[j]) && unEdObvebexMain.PointToPointDistance(lstSelectedNodes[i].GraphicObject.Vertexes[0], lstAllNodes[j].GraphicObject.Vertexes[0]) < d)
                                 {
                                     if (lstAllNodes[j].DataRow[strAttributeName] != DBNull.Value)
                                     {
@@ -401,12 +401,12 @@ namespace sellaTia.Brararex.Voda
                     }
                 }
 
-                sellaTiaObvebexMain.sellaTiaService.EndProgress();
-                sellaTiaObvebexMain.sellaTiaService.StatusValue(sellaTiaObvebexMain.UpdateLanguageOfTextItem("status_attribute_filled"));
+                unEdObvebexMain.unEdService.EndProgress();
+                unEdObvebexMain.unEdService.StatusValue(unEdObvebexMain.UpdateLanguageOfTextItem("status_attribute_filled"));
             }
             catch (Exception ex)
             {
-                sellaTiaObvebexMain.GlobalWriteError("sellaTiaObvebexTools:FillNodePropertyByNode", ex, "");
+                unEdObvebexMain.GlobalWriteError("sellaTiaObvebexTools:FillNodePropertyByNode", ex, "");
             }
         }
 
@@ -418,8 +418,8 @@ namespace sellaTia.Brararex.Voda
         {
             try
             {
-                sellaTiaObvebexMain.sellaTiaService.StatusValue(sellaTiaObvebexMain.UpdateLanguageOfTextItem("status_filling_selected_attribute"));
-                sellaTiaObvebexMain.sellaTiaService.StartProgress();
+                unEdObvebexMain.unEdService.StatusValue(unEdObvebexMain.UpdateLanguageOfTextItem("status_filling_selected_attribute"));
+                unEdObvebexMain.unEdService.StartProgress();
                 if (cbFillPipeProperty_pipe.SelectedIndex > -1 && cbFillPipeProperty_node.SelectedIndex > -1)
                 {
                     string strAttributeName_pipe = cbFillPipeProperty_pipe.SelectedItem.ToString();
@@ -467,12 +467,12 @@ namespace sellaTia.Brararex.Voda
                         }
                     }
                 }
-                sellaTiaObvebexMain.sellaTiaService.EndProgress();
-                sellaTiaObvebexMain.sellaTiaService.StatusValue(sellaTiaObvebexMain.UpdateLanguageOfTextItem("status_attribute_filled"));
+                unEdObvebexMain.unEdService.EndProgress();
+                unEdObvebexMain.unEdService.StatusValue(unEdObvebexMain.UpdateLanguageOfTextItem("status_attribute_filled"));
             }
             catch (Exception ex)
             {
-                sellaTiaObvebexMain.GlobalWriteError("sellaTiaObvebexTools:FillPipePropertyByNode", ex, "");
+                unEdObvebexMain.GlobalWriteError("sellaTiaObvebexTools:FillPipePropertyByNode", ex, "");
             }
         }
 
@@ -483,8 +483,8 @@ namespace sellaTia.Brararex.Voda
         {
             try
             {
-                sellaTiaObvebexMain.sellaTiaService.StatusValue(sellaTiaObvebexMain.UpdateLanguageOfTextItem("status_connecting_node_inflows"));
-                sellaTiaObvebexMain.sellaTiaService.StartProgress();
+                unEdObvebexMain.unEdService.StatusValue(unEdObvebexMain.UpdateLanguageOfTextItem("status_connecting_node_inflows"));
+                unEdObvebexMain.unEdService.StartProgress();
 
                 List<IFeature> lstNodeInflows = null;
                 if (cbNodeInflowAssignment_SelectedNodeInflows.Checked)
@@ -493,7 +493,7 @@ namespace sellaTia.Brararex.Voda
                 }
                 else
                 {
-                    lstNodeInflows = sellaTiaObvebexMain.sellaTiaService.get_Table("uzlovy_vtok").SelectFeatures("ENABLED=True");
+                    lstNodeInflows = unEdObvebexMain.unEdService.get_Table("uzlovy_vtok").SelectFeatures("ENABLED=True");
                 }
                 if (lstNodeInflows != null && lstNodeInflows.Count > 0)
                 {
@@ -505,7 +505,7 @@ namespace sellaTia.Brararex.Voda
                     }
                     else
                     {
-                        lstNodes = sellaTiaObvebexMain.sellaTiaService.get_Table("v_uzel").SelectFeatures("ENABLED=True");
+                        lstNodes = unEdObvebexMain.unEdService.get_Table("v_uzel").SelectFeatures("ENABLED=True");
                     }
                     // With an empty node list no inflow is linked at all, not even one lying next
                     // to a pipe.
@@ -526,7 +526,7 @@ namespace sellaTia.Brararex.Voda
                         for (i = 0; i < M; i++)
                         {
                             intPercentage = 100 * i / (M + 1);
-                            sellaTiaObvebexMain.sellaTiaService.ProgressValue(intPercentage);
+                            unEdObvebexMain.unEdService.ProgressValue(intPercentage);
 
                             // The old link is cleared before the search, so it is never kept
                             // alongside a new one.
@@ -536,22 +536,22 @@ namespace sellaTia.Brararex.Voda
                             // An inflow near a pipe is tied to that pipe's nearer end node, even
                             // when only selected nodes are wanted. The node list is used only when
                             // no pipe is found.
-                            closest_dist = sellaTiaObvebexMain.sellaTiaService.GetClosestDistance("v_potrubi", lstNodeInflows[i].GraphicObject.get_Vertex(0), 15, ref closest_point, ref closest_idx, false);
+                            closest_dist = unEdObvebexMain.unEdService.GetClosestDistance("v_potrubi", lstNodeInflows[i].GraphicObject.get_Vertex(0), 15, ref closest_point, ref closest_idx, false);
                             if (closest_idx > -1)
                             {
-                                sPipe = sellaTiaObvebexMain.sellaTiaService.get_Table("v_potrubi").Features[closest_idx];
+                                sPipe = unEdObvebexMain.unEdService.get_Table("v_potrubi").Features[closest_idx];
                                 aPipe = sellaTiaObvebexFindSelect.GetLineFeatureConnectedFromPointFeature(sPipe);
                                 bPipe = sellaTiaObvebexFindSelect.GetLineFeatureConnectedToPointFeature(sPipe);
-                                dist = sellaTiaObvebexMain.PointToPointDistance(lstNodeInflows[i].GraphicObject.Vertexes[0], aPipe.GraphicObject.Vertexes[0]);
-                                closest_dist = sellaTiaObvebexMain.PointToPointDistance(lstNodeInflows[i].GraphicObject.Vertexes[0], bPipe.GraphicObject.Vertexes[0]);
+                                dist = unEdObvebexMain.PointToPointDistance(lstNodeInflows[i].GraphicObject.Vertexes[0], aPipe.GraphicObject.Vertexes[0]);
+                                closest_dist = unEdObvebexMain.PointToPointDistance(lstNodeInflows[i].GraphicObject.Vertexes[0], bPipe.GraphicObject.Vertexes[0]);
                                 // On equal distance the node at the pipe's from end wins.
                                 if (closest_dist < dist)
                                 {
-                                    lstNodeInflows[i].ToConnection = sellaTiaObvebexMain.objFactory.GetNewFeatureConnection("v_uzel", bPipe.sellaTiaID);
+                                    lstNodeInflows[i].ToConnection = unEdObvebexMain.objFactory.GetNewFeatureConnection("v_uzel", bPipe.sellaTiaID);
                                 }
                                 else
                                 {
-                                    lstNodeInflows[i].ToConnection = sellaTiaObvebexMain.objFactory.GetNewFeatureConnection("v_uzel", aPipe.sellaTiaID);
+                                    lstNodeInflows[i].ToConnection = unEdObvebexMain.objFactory.GetNewFeatureConnection("v_uzel", aPipe.sellaTiaID);
                                 }
                             }
                             else //pokus o napojení do nejbližšího uzlu
@@ -559,7 +559,7 @@ namespace sellaTia.Brararex.Voda
                                 closest_idx = -1;
                                 for (j = 0; j < N; j++)
                                 {
-                                    closest_dist = sellaTiaObvebexMain.PointToPointDistance(lstNodeInflows[i].GraphicObject.Vertexes[0], lstNodes[j].GraphicObject.Vertexes[0]);
+                                    closest_dist = unEdObvebexMain.PointToPointDistance(lstNodeInflows[i].GraphicObject.Vertexes[0], lstNodes[j].GraphicObject.Vertexes[0]);
                                     // The first node seeds dist, so a distance left over from an
                                     // earlier inflow never blocks the search. On equal distance
                                     // the earlier node in the list wins.
@@ -571,19 +571,19 @@ namespace sellaTia.Brararex.Voda
                                 }
                                 if (closest_idx > -1)
                                 {
-                                    lstNodeInflows[i].ToConnection = sellaTiaObvebexMain.objFactory.GetNewFeatureConnection("v_uzel", lstNodes[closest_idx].sellaTiaID);
+                                    lstNodeInflows[i].ToConnection = unEdObvebexMain.objFactory.GetNewFeatureConnection("v_uzel", lstNodes[closest_idx].sellaTiaID);
                                 }
                             }
                         }
                     }
                 }
 
-                sellaTiaObvebexMain.sellaTiaService.EndProgress();
-                sellaTiaObvebexMain.sellaTiaService.StatusValue(sellaTiaObvebexMain.UpdateLanguageOfTextItem("status_connection_finished"));
+                unEdObvebexMain.unEdService.EndProgress();
+                unEdObvebexMain.unEdService.StatusValue(unEdObvebexMain.UpdateLanguageOfTextItem("status_connection_finished"));
             }
             catch (Exception ex)
             {
-                sellaTiaObvebexMain.GlobalWriteError("sellaTiaObvebexTools:NodeInflowAssignmentToClosestNode", ex, "");
+                unEdObvebexMain.GlobalWriteError("sellaTiaObvebexTools:NodeInflowAssignmentToClosestNode", ex, "");
             }
         }
 
@@ -594,8 +594,8 @@ namespace sellaTia.Brararex.Voda
         {
             try
             {
-                sellaTiaObvebexMain.sellaTiaService.StatusValue(sellaTiaObvebexMain.UpdateLanguageOfTextItem("status_combining_selected_pipes"));
-                sellaTiaObvebexMain.sellaTiaService.StartProgress();
+                unEdObvebexMain.unEdService.StatusValue(unEdObvebexMain.UpdateLanguageOfTextItem("status_combining_selected_pipes"));
+                unEdObvebexMain.unEdService.StartProgress();
 
                 List<IFeature> lstSelectedPipes = sellaTiaObvebexFindSelect.GetSelectedFeatures(new string[] { "v_potrubi" });
                 if (lstSelectedPipes != null && lstSelectedPipes.Count > 0)
@@ -613,7 +613,7 @@ namespace sellaTia.Brararex.Voda
                         for (i = 0; i < M; i++)
                         {
                             intPercentage = 100 * i / (M + 1);
-                            sellaTiaObvebexMain.sellaTiaService.ProgressValue(intPercentage);
+                            unEdObvebexMain.unEdService.ProgressValue(intPercentage);
 
                             //1. Potrubí "DOWNSTREAM" napojeno do vybraného uzlu
                             uPipe = sellaTiaObvebexFindSelect.GetLineFeatureConnectedToPointFeature(lstSelectedPipes[i]);
@@ -656,7 +656,7 @@ namespace sellaTia.Brararex.Voda
 
                                         // Runs after both connections have changed, so the node's
                                         // connected list is rebuilt from the final state.
-                                        sellaTiaObvebexMain.sellaTiaService.UpdateListOfConnectedFeatures(uPipe);
+                                        unEdObvebexMain.unEdService.UpdateListOfConnectedFeatures(uPipe);
                                     }
                                 }
                             }
@@ -664,12 +664,12 @@ namespace sellaTia.Brararex.Voda
                     }
                 }
 
-                sellaTiaObvebexMain.sellaTiaService.EndProgress();
-                sellaTiaObvebexMain.sellaTiaService.StatusValue(sellaTiaObvebexMain.UpdateLanguageOfTextItem("status_combination_finished"));
+                unEdObvebexMain.unEdService.EndProgress();
+                unEdObvebexMain.unEdService.StatusValue(unEdObvebexMain.UpdateLanguageOfTextItem("status_combination_finished"));
             }
             catch (Exception ex)
             {
-                sellaTiaObvebexMain.GlobalWriteError("sellaTiaObvebexTools:JoinSelectedPipeOverSelectedToConnection", ex, "");
+                unEdObvebexMain.GlobalWriteError("sellaTiaObvebexTools:JoinSelectedPipeOverSelectedToConnection", ex, "");
             }
         }
 
@@ -680,8 +680,8 @@ namespace sellaTia.Brararex.Voda
         {
             try
             {
-                sellaTiaObvebexMain.sellaTiaService.StatusValue(sellaTiaObvebexMain.UpdateLanguageOfTextItem("status_combining_selected_pipes"));
-                sellaTiaObvebexMain.sellaTiaService.StartProgress();
+                unEdObvebexMain.unEdService.StatusValue(unEdObvebexMain.UpdateLanguageOfTextItem("status_combining_selected_pipes"));
+                unEdObvebexMain.unEdService.StartProgress();
 
                 List<IFeature> lstSelectedPipes = sellaTiaObvebexFindSelect.GetSelectedFeatures(new string[] { "v_potrubi" });
                 if (lstSelectedPipes != null && lstSelectedPipes.Count > 0)
@@ -699,7 +699,7 @@ namespace sellaTia.Brararex.Voda
                         for (i = 0; i < M; i++)
                         {
                             intPercentage = 100 * i / (M + 1);
-                            sellaTiaObvebexMain.sellaTiaService.ProgressValue(intPercentage);
+                            unEdObvebexMain.unEdService.ProgressValue(intPercentage);
 
                             //1. Potrubí "UPSTREAM" napojeno ze selektovaného uzlu
                             uPipe = sellaTiaObvebexFindSelect.GetLineFeatureConnectedFromPointFeature(lstSelectedPipes[i]);
@@ -734,7 +734,7 @@ namespace sellaTia.Brararex.Voda
 
                                         lstSelectedPipes[i].Enabled = false; //vypni selektované potrubí ze simulačního modelu
 
-                                        sellaTiaObvebexMain.sellaTiaService.UpdateListOfConnectedFeatures(uPipe);
+                                        unEdObvebexMain.unEdService.UpdateListOfConnectedFeatures(uPipe);
                                     }
                                 }
                             }
@@ -742,12 +742,12 @@ namespace sellaTia.Brararex.Voda
                     }
                 }
 
-                sellaTiaObvebexMain.sellaTiaService.EndProgress();
-                sellaTiaObvebexMain.sellaTiaService.StatusValue(sellaTiaObvebexMain.UpdateLanguageOfTextItem("status_combination_finished"));
+                unEdObvebexMain.unEdService.EndProgress();
+                unEdObvebexMain.unEdService.StatusValue(unEdObvebexMain.UpdateLanguageOfTextItem("status_combination_finished"));
             }
             catch (Exception ex)
             {
-                sellaTiaObvebexMain.GlobalWriteError("sellaTiaObvebexTools:JoinSelectedPipeOverSelectedFromConnection", ex, "");
+                unEdObvebexMain.GlobalWriteError("sellaTiaObvebexTools:JoinSelectedPipeOverSelectedFromConnection", ex, "");
             }
         }
 
@@ -839,8 +839,8 @@ namespace sellaTia.Brararex.Voda
         {
             try
             {
-                sellaTiaObvebexMain.sellaTiaService.StatusValue(sellaTiaObvebexMain.UpdateLanguageOfTextItem("status_changing_flow_direction_selected_pipes"));
-                sellaTiaObvebexMain.sellaTiaService.StartProgress();
+                unEdObvebexMain.unEdService.StatusValue(unEdObvebexMain.UpdateLanguageOfTextItem("status_changing_flow_direction_selected_pipes"));
+                unEdObvebexMain.unEdService.StartProgress();
 
                 List<IFeature> lstSelectedPipes = sellaTiaObvebexFindSelect.GetSelectedFeatures(new string[] { "v_potrubi" });
                 if (lstSelectedPipes != null && lstSelectedPipes.Count > 0)
@@ -851,18 +851,18 @@ namespace sellaTia.Brararex.Voda
                     for (i = 0; i < N; i++)
                     {
                         intPercentage = 100 * i / (N + 1);
-                        sellaTiaObvebexMain.sellaTiaService.ProgressValue(intPercentage);
+                        unEdObvebexMain.unEdService.ProgressValue(intPercentage);
 
-                        sellaTiaObvebexMain.sellaTiaService.SwapFeatureConnections(lstSelectedPipes[i]);
+                        unEdObvebexMain.unEdService.SwapFeatureConnections(lstSelectedPipes[i]);
                     }
                 }
 
-                sellaTiaObvebexMain.sellaTiaService.EndProgress();
-                sellaTiaObvebexMain.sellaTiaService.StatusValue(sellaTiaObvebexMain.UpdateLanguageOfTextItem("status_flow_direction_changed"));
+                unEdObvebexMain.unEdService.EndProgress();
+                unEdObvebexMain.unEdService.StatusValue(unEdObvebexMain.UpdateLanguageOfTextItem("status_flow_direction_changed"));
             }
             catch (Exception ex)
             {
-                sellaTiaObvebexMain.GlobalWriteError("sellaTiaObvebexTools:ChangeSelectedPipesDirection", ex, "");
+                unEdObvebexMain.GlobalWriteError("sellaTiaObvebexTools:ChangeSelectedPipesDirection", ex, "");
             }
         }
 
@@ -870,15 +870,15 @@ namespace sellaTia.Brararex.Voda
         {
             try
             {
-                sellaTiaObvebexMain.sellaTiaService.StatusValue(sellaTiaObvebexMain.UpdateLanguageOfTextItem("status_dividing_selected_pipes"));
-                sellaTiaObvebexMain.sellaTiaService.StartProgress();
+                unEdObvebexMain.unEdService.StatusValue(unEdObvebexMain.UpdateLanguageOfTextItem("status_dividing_selected_pipes"));
+                unEdObvebexMain.unEdService.StartProgress();
 
                 List<IFeature> lstSelectedPipes = sellaTiaObvebexFindSelect.GetSelectedFeatures(new string[] { "v_potrubi" });
                 if (lstSelectedPipes != null && lstSelectedPipes.Count > 0)
                 {
-                    IFeatureTable tblAllPipes = sellaTiaObvebexMain.sellaTiaService.get_Table("v_potrubi");
+                    IFeatureTable tblAllPipes = unEdObvebexMain.unEdService.get_Table("v_potrubi");
 
-                    List<IFeature> lstAllExistinNodes = sellaTiaObvebexMain.sellaTiaService.get_Table("v_uzel").SelectFeatures("ENABLED=True");
+                    List<IFeature> lstAllExistinNodes = unEdObvebexMain.unEdService.get_Table("v_uzel").SelectFeatures("ENABLED=True");
                     // With no enabled nodes at all, no pipe is cut, even in the mode that creates
                     // nodes.
                     if (lstAllExistinNodes != null && lstAllExistinNodes.Count > 0)
@@ -890,20 +890,20 @@ namespace sellaTia.Brararex.Voda
                         for (i = 0; i < N; i++)
                         {
                             intPercentage = 100 * i / (N + 1);
-                            sellaTiaObvebexMain.sellaTiaService.ProgressValue(intPercentage);
+                            unEdObvebexMain.unEdService.ProgressValue(intPercentage);
 
                             sPipe = lstSelectedPipes[i];
-                            sellaTiaObvebexMain.CutSelectedPipeByExistingNodesInVertexes(ref sPipe, ref lstAllExistinNodes, ref tblAllPipes, boolCreateNewInVertex);
+                            unEdObvebexMain.CutSelectedPipeByExistingNodesInVertexes(ref sPipe, ref lstAllExistinNodes, ref tblAllPipes, boolCreateNewInVertex);
                         }
                     }
                 }
 
-                sellaTiaObvebexMain.sellaTiaService.EndProgress();
-                sellaTiaObvebexMain.sellaTiaService.StatusValue(sellaTiaObvebexMain.UpdateLanguageOfTextItem("status_selected_pipes_divided"));
+                unEdObvebexMain.unEdService.EndProgress();
+                unEdObvebexMain.unEdService.StatusValue(unEdObvebexMain.UpdateLanguageOfTextItem("status_selected_pipes_divided"));
             }
             catch (Exception ex)
             {
-                sellaTiaObvebexMain.GlobalWriteError("sellaTiaObvebexTools:SelectedPipesCutInVertexes", ex, "");
+                unEdObvebexMain.GlobalWriteError("sellaTiaObvebexTools:SelectedPipesCutInVertexes", ex, "");
             }
         }
 
@@ -911,8 +911,8 @@ namespace sellaTia.Brararex.Voda
         {
             try
             {
-                sellaTiaObvebexMain.sellaTiaService.StatusValue(sellaTiaObvebexMain.UpdateLanguageOfTextItem("status_inserting_nodes_in_selected_pipes"));
-                sellaTiaObvebexMain.sellaTiaService.StartProgress();
+                unEdObvebexMain.unEdService.StatusValue(unEdObvebexMain.UpdateLanguageOfTextItem("status_inserting_nodes_in_selected_pipes"));
+                unEdObvebexMain.unEdService.StartProgress();
 
                 List<IFeature> lstSelectedPipes = sellaTiaObvebexFindSelect.GetSelectedFeatures(new string[] { "v_potrubi" });
                 if (lstSelectedPipes != null && lstSelectedPipes.Count > 0)
@@ -931,7 +931,7 @@ namespace sellaTia.Brararex.Voda
                         boolFromStart = false;
                     }
 
-                    IFeatureTable tblAllPipes = sellaTiaObvebexMain.sellaTiaService.get_Table("v_potrubi");
+                    IFeatureTable tblAllPipes = unEdObvebexMain.unEdService.get_Table("v_potrubi");
 
                     IFeature sPipe = null;
                     int i = 0;
@@ -940,20 +940,20 @@ namespace sellaTia.Brararex.Voda
                     for (i = 0; i < N; i++)
                     {
                         intPercentage = 100 * i / (N + 1);
-                        sellaTiaObvebexMain.sellaTiaService.ProgressValue(intPercentage);
+                        unEdObvebexMain.unEdService.ProgressValue(intPercentage);
 
                         sPipe = lstSelectedPipes[i];
-                        sellaTiaObvebexMain.InsertNodeIntoSelectedPipeInDistance(ref sPipe, ref tblAllPipes, type_value, i_distance, boolFromStart);
+                        unEdObvebexMain.InsertNodeIntoSelectedPipeInDistance(ref sPipe, ref tblAllPipes, type_value, i_distance, boolFromStart);
                     }
                 }
 
-                sellaTiaObvebexMain.sellaTiaService.EndProgress();
-                sellaTiaObvebexMain.sellaTiaService.StatusValue(sellaTiaObvebexMain.UpdateLanguageOfTextItem("status_nodes_inserted_into_selected_pipes"));
+                unEdObvebexMain.unEdService.EndProgress();
+                unEdObvebexMain.unEdService.StatusValue(unEdObvebexMain.UpdateLanguageOfTextItem("status_nodes_inserted_into_selected_pipes"));
 
             }
             catch (Exception ex)
             {
-                sellaTiaObvebexMain.GlobalWriteError("sellaTiaObvebexTools:SelectedPipesInsertNode", ex, "");
+                unEdObvebexMain.GlobalWriteError("sellaTiaObvebexTools:SelectedPipesInsertNode", ex, "");
             }
         }
 
@@ -963,8 +963,8 @@ namespace sellaTia.Brararex.Voda
         /// </summary>
         private void UpdatePipeVertexes()
         {
-            sellaTiaObvebexMain.sellaTiaService.StatusValue(sellaTiaObvebexMain.UpdateLanguageOfTextItem("status_filling_selected_attribute"));
-            sellaTiaObvebexMain.sellaTiaService.StartProgress();
+            unEdObvebexMain.unEdService.StatusValue(unEdObvebexMain.UpdateLanguageOfTextItem("status_filling_selected_attribute"));
+            unEdObvebexMain.unEdService.StartProgress();
             List<IFeature> lstSelectedPipes = sellaTiaObvebexFindSelect.GetSelectedFeatures(new string[] { "v_potrubi" });
             if (lstSelectedPipes != null && lstSelectedPipes.Count > 0)
             {
@@ -987,7 +987,7 @@ namespace sellaTia.Brararex.Voda
                 for (i = 0; i < M; i++)
                 {
                     intPercentage = 100 * i / (M + 1);
-                    sellaTiaObvebexMain.sellaTiaService.ProgressValue(intPercentage);
+                    unEdObvebexMain.unEdService.ProgressValue(intPercentage);
                     fNode = sellaTiaObvebexAttributes.GetPipeUpstreamNode(lstSelectedPipes[i]);
                     tNode = sellaTiaObvebexAttributes.GetPipeDownstreamNode(lstSelectedPipes[i]);
                     // A pipe missing either end node keeps its vertex heights unchanged.
@@ -1004,14 +1004,14 @@ namespace sellaTia.Brararex.Voda
                         vtxes[0].Z = f;
                         vtxes[N - 1].Z = t;
                         accle = 0;
-                        le = sellaTiaObvebexMain.LengthOfPolyline(vtxes);
+                        le = unEdObvebexMain.LengthOfPolyline(vtxes);
                         // Each vertex gets the height on the line through (0, f) and (le, t),
                         // taken at its running distance along the pipe. Example: f = 100, t = 90,
                         // le = 50 and a vertex 20 along gives 100 - 10 * 20 / 50 = 96.
                         for (j = 1; j < N; j++)
                         {
-                            accle = accle + sellaTiaObvebexMain.PointToPointDistance(vtxes[j - 1], vtxes[j]);
-                            heig = sellaTiaObvebexMain.LinearInterpolation(0, f, le, t, accle);
+                            accle = accle + unEdObvebexMain.PointToPointDistance(vtxes[j - 1], vtxes[j]);
+                            heig = unEdObvebexMain.LinearInterpolation(0, f, le, t, accle);
                             vtxes[j].Z = heig;
                         }
 
@@ -1021,8 +1021,8 @@ namespace sellaTia.Brararex.Voda
                     }
                 }
             }
-            sellaTiaObvebexMain.sellaTiaService.EndProgress();
-            sellaTiaObvebexMain.sellaTiaService.StatusValue(sellaTiaObvebexMain.UpdateLanguageOfTextItem("status_attribute_filled"));
+            unEdObvebexMain.unEdService.EndProgress();
+            unEdObvebexMain.unEdService.StatusValue(unEdObvebexMain.UpdateLanguageOfTextItem("status_attribute_filled"));
         }
     }
 }

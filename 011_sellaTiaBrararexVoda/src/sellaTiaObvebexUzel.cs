@@ -50,7 +50,7 @@ namespace sellaTia.Brararex.Voda
                 // The tag is set before UpdateLanguageOfForm runs, so the marker is already on the
                 // grid during that pass.
                 DataGrid.Tag = "DONOTTRANSLATE";
-                sellaTiaObvebexMain.UpdateLanguageOfForm(this);
+                unEdObvebexMain.UpdateLanguageOfForm(this);
                 // Combo boxes are bound before the grid fill, because the fill loads row 0 and
                 // sets their values.
                 PrepareDialogueBeforeDisplay();
@@ -72,7 +72,7 @@ namespace sellaTia.Brararex.Voda
             }
             catch(Exception ex)
             {
-                sellaTiaObvebexMain.GlobalWriteError("sellaTiaObvebexUzel:sellaTiaObvebexUzel_Load", ex, "");
+                unEdObvebexMain.GlobalWriteError("sellaTiaObvebexUzel:sellaTiaObvebexUzel_Load", ex, "");
             }
         }
 
@@ -87,7 +87,7 @@ namespace sellaTia.Brararex.Voda
             }
             catch (Exception ex)
             {
-                sellaTiaObvebexMain.GlobalWriteError("sellaTiaObvebexUzel:sellaTiaObvebexUzel_Resize", ex, "");
+                unEdObvebexMain.GlobalWriteError("sellaTiaObvebexUzel:sellaTiaObvebexUzel_Resize", ex, "");
             }
         }
 
@@ -99,12 +99,12 @@ namespace sellaTia.Brararex.Voda
                 // loaded.
                 if (_mSellaTiaID.Length > 0)
                 {
-                    sellaTiaObvebexMain.sellaTiaService.HighlightFeature("v_uzel", sellaTiaObvebexMain.sellaTiaService.get_Table("v_uzel").get_Feature(_mSellaTiaID).Index, false);
+                    unEdObvebexMain.unEdService.HighlightFeature("v_uzel", unEdObvebexMain.unEdService.get_Table("v_uzel").get_Feature(_mSellaTiaID).Index, false);
                 }
             }
             catch (Exception ex)
             {
-                sellaTiaObvebexMain.GlobalWriteError("sellaTiaObvebexUzel:sellaTiaObvebexUzel_FormClosing", ex, "");
+                unEdObvebexMain.GlobalWriteError("sellaTiaObvebexUzel:sellaTiaObvebexUzel_FormClosing", ex, "");
             }
         }
 
@@ -116,7 +116,7 @@ namespace sellaTia.Brararex.Voda
             if (_mSellaTiaID != null && _mSellaTiaID.Length > 0)
             {
                 SetDataUzlu();
-                sellaTiaObvebexMain.sellaTiaService.UpdatePropertyGrid();
+                unEdObvebexMain.unEdService.UpdatePropertyGrid();
             }
         }
 
@@ -150,8 +150,8 @@ namespace sellaTia.Brararex.Voda
             try
             {
                 sellaTia.Common.sellaTiaList ListaPrvek = new sellaTia.Common.sellaTiaList();
-                ListaPrvek.Text = sellaTiaObvebexMain.UpdateLanguageOfTextItem("list_of_patterns");
-                ListaPrvek.ListAllFeatures("c_data", "nazev", string.Format("typ={0}", (int)sellaTia.Common.enumDataType.DemandPattern), null);
+                ListaPrvek.Text = unEdObvebexMain.UpdateLanguageOfTextItem("list_of_patterns");
+                ListaPrvek.ListAllFeatures("c_data", "nazev", string.Format("typ={0}", (int)sellaTia.Common.enumDataType.Pattern), null);
                 // The current value is preselected in the list.
                 if (txtDemandPattern.Text.Length > 0)
                 {
@@ -164,7 +164,7 @@ namespace sellaTia.Brararex.Voda
                 {
                     if (ListaPrvek.SelectedIndex > -1)
                     {
-                        txtDemandPattern.Text = sellaTiaObvebexMain.sellaTiaService.get_Table("c_data").DataTable.Rows[ListaPrvek.SelectedIndex]["nazev"].ToString();
+                        txtDemandPattern.Text = unEdObvebexMain.unEdService.get_Table("c_data").DataTable.Rows[ListaPrvek.SelectedIndex]["nazev"].ToString();
                     }
                     else
                     {
@@ -178,7 +178,7 @@ namespace sellaTia.Brararex.Voda
             }
             catch (Exception ex)
             {
-                sellaTiaObvebexMain.GlobalWriteError("sellaTiaObvebexUzel:btnDemandPattern_Click", ex, "");
+                unEdObvebexMain.GlobalWriteError("sellaTiaObvebexUzel:btnDemandPattern_Click", ex, "");
             }
         }
         private void btnPressureZone_Click(object sender, EventArgs e)
@@ -186,7 +186,7 @@ namespace sellaTia.Brararex.Voda
             try
             {
                 sellaTia.Common.sellaTiaList ListaPrvek = new sellaTia.Common.sellaTiaList();
-                ListaPrvek.Text = sellaTiaObvebexMain.UpdateLanguageOfTextItem("list_of_pressure_zones");
+                ListaPrvek.Text = unEdObvebexMain.UpdateLanguageOfTextItem("list_of_pressure_zones");
                 ListaPrvek.ListAllFeatures("c_tlakove_pasmo", "nazev", null, null);
                 if (txtPressureZone.Text.Length > 0)
                 {
@@ -199,7 +199,7 @@ namespace sellaTia.Brararex.Voda
                     // the list must show the rows in table order.
                     if (ListaPrvek.SelectedIndex > -1)
                     {
-                        txtPressureZone.Text = sellaTiaObvebexMain.sellaTiaService.get_Table("c_tlakove_pasmo").DataTable.Rows[ListaPrvek.SelectedIndex]["nazev"].ToString();
+                        txtPressureZone.Text = unEdObvebexMain.unEdService.get_Table("c_tlakove_pasmo").DataTable.Rows[ListaPrvek.SelectedIndex]["nazev"].ToString();
                     }
                     else
                     {
@@ -211,7 +211,7 @@ namespace sellaTia.Brararex.Voda
             }
             catch (Exception ex)
             {
-                sellaTiaObvebexMain.GlobalWriteError("sellaTiaObvebexUzel:btnPressureZone_Click", ex, "");
+                unEdObvebexMain.GlobalWriteError("sellaTiaObvebexUzel:btnPressureZone_Click", ex, "");
             }
         }
 
@@ -220,7 +220,7 @@ namespace sellaTia.Brararex.Voda
             try
             {
                 sellaTia.Common.sellaTiaList ListaPrvek = new sellaTia.Common.sellaTiaList();
-                ListaPrvek.Text = sellaTiaObvebexMain.UpdateLanguageOfTextItem("list_of_streets");
+                ListaPrvek.Text = unEdObvebexMain.UpdateLanguageOfTextItem("list_of_streets");
                 ListaPrvek.ListAllFeatures("c_oblast", "nazev", null, null);
                 if (txtDistrict.Text.Length > 0)
                 {
@@ -233,7 +233,7 @@ namespace sellaTia.Brararex.Voda
                     // list must show the rows in table order.
                     if (ListaPrvek.SelectedIndex > -1)
                     {
-                        txtDistrict.Text = sellaTiaObvebexMain.sellaTiaService.get_Table("c_oblast").DataTable.Rows[ListaPrvek.SelectedIndex]["nazev"].ToString();
+                        txtDistrict.Text = unEdObvebexMain.unEdService.get_Table("c_oblast").DataTable.Rows[ListaPrvek.SelectedIndex]["nazev"].ToString();
                     }
                     else
                     {
@@ -245,7 +245,7 @@ namespace sellaTia.Brararex.Voda
             }
             catch (Exception ex)
             {
-                sellaTiaObvebexMain.GlobalWriteError("sellaTiaObvebexUzel:btnDistrict_Click", ex, "");
+                unEdObvebexMain.GlobalWriteError("sellaTiaObvebexUzel:btnDistrict_Click", ex, "");
             }
         }
 
@@ -259,7 +259,7 @@ namespace sellaTia.Brararex.Voda
             // Ctrl+C copies the grid content without header text.
             if (e.KeyCode == Keys.C && e.Control)
             {
-                sellaTiaObvebexMain.DataGridViewCopyData(DataGrid);
+                unEdObvebexMain.DataGridViewCopyData(DataGrid);
             }
         }
 
@@ -270,7 +270,7 @@ namespace sellaTia.Brararex.Voda
                 // The highlight of the last shown node is removed before the grid content changes.
                 if (_mSellaTiaID.Length > 0)
                 {
-                    sellaTiaObvebexMain.sellaTiaService.HighlightFeature("v_uzel", sellaTiaObvebexMain.sellaTiaService.get_Table("v_uzel").get_Feature(_mSellaTiaID).Index, false);
+                    unEdObvebexMain.unEdService.HighlightFeature("v_uzel", unEdObvebexMain.unEdService.get_Table("v_uzel").get_Feature(_mSellaTiaID).Index, false);
                 }
                 // Leaving query mode refills the grid. Entering it empties the grid and the fields
                 // so they serve as the query form.
@@ -306,7 +306,7 @@ namespace sellaTia.Brararex.Voda
             }
             catch (Exception ex)
             {
-                sellaTiaObvebexMain.GlobalWriteError("sellaTiaObvebexUzel:toolQuery_Click", ex, "");
+                unEdObvebexMain.GlobalWriteError("sellaTiaObvebexUzel:toolQuery_Click", ex, "");
             }
         }
         private void toolSelect_Click(object sender, EventArgs e)
@@ -387,7 +387,7 @@ namespace sellaTia.Brararex.Voda
             }
             catch (Exception ex)
             {
-                sellaTiaObvebexMain.GlobalWriteError("sellaTiaObvebexUzel:toolSelect_Click", ex, "");
+                unEdObvebexMain.GlobalWriteError("sellaTiaObvebexUzel:toolSelect_Click", ex, "");
             }
         }
         private void toolDataIn_Click(object sender, EventArgs e)
@@ -401,7 +401,7 @@ namespace sellaTia.Brararex.Voda
             }
             catch (Exception ex)
             {
-                sellaTiaObvebexMain.GlobalWriteError("sellaTiaObvebexUzel:toolDataIn_Click", ex, "");
+                unEdObvebexMain.GlobalWriteError("sellaTiaObvebexUzel:toolDataIn_Click", ex, "");
             }
         }
         private void toolDataOut_Click(object sender, EventArgs e)
@@ -413,18 +413,18 @@ namespace sellaTia.Brararex.Voda
                 // nothing happens.
                 if (_mSqlDataGrid.Length > 0)
                 {
-                    List<IFeature> ListOfFeatures = sellaTiaObvebexMain.sellaTiaService.get_Table("v_uzel").SelectFeatures(_mSqlDataGrid);
+                    List<IFeature> ListOfFeatures = unEdObvebexMain.unEdService.get_Table("v_uzel").SelectFeatures(_mSqlDataGrid);
                     if (ListOfFeatures.Count > 0)
                     {
                         for (int i = 0, loopTo = ListOfFeatures.Count - 1; i <= loopTo; i++)
                             ListOfFeatures[i].Selected = true;
                     }
-                    sellaTiaObvebexMain.sellaTiaService.Redraw();
+                    unEdObvebexMain.unEdService.Redraw();
                 }
             }
             catch (Exception ex)
             {
-                sellaTiaObvebexMain.GlobalWriteError("sellaTiaObvebexUzel:toolDataOut_Click", ex, "");
+                unEdObvebexMain.GlobalWriteError("sellaTiaObvebexUzel:toolDataOut_Click", ex, "");
             }
         }
         private void toolDataRename_Click(object sender, EventArgs e)
@@ -432,14 +432,14 @@ namespace sellaTia.Brararex.Voda
             if (DataGrid.DataSource != null)
             {
                 string Filtr = ((BindingSource)DataGrid.DataSource).Filter;
-                List<IFeature> ListOfFeatures = sellaTiaObvebexMain.sellaTiaService.get_Table("v_uzel").SelectFeatures(Filtr);
+                List<IFeature> ListOfFeatures = unEdObvebexMain.unEdService.get_Table("v_uzel").SelectFeatures(Filtr);
                 if (ListOfFeatures != null && ListOfFeatures.Count > 0)
                 {
                     List<string> ListOfOldNames = null;
                     // The returned old names run parallel to ListOfFeatures: the name at index j
                     // belonged to the feature at j. A null list is taken to mean that no renaming
                     // happened.
-                    sellaTiaObvebexMain.RenameListOfFeatures(this, ref ListOfFeatures, ref ListOfOldNames);
+                    unEdObvebexMain.RenameListOfFeatures(this, ref ListOfFeatures, ref ListOfOldNames);
                     if (ListOfOldNames != null)
                     {
                         if (_mSellaTiaID.Length > 0)
@@ -527,19 +527,19 @@ namespace sellaTia.Brararex.Voda
                 cbSubType.Items.Clear();
                 // Items are cleared before binding, since a data-bound ComboBox does not allow its
                 // Items to be changed.
-                cbSubType.DataSource = sellaTiaObvebexMain.sellaTiaService.get_Table("c_v_uzel_subtype").DataTable;
+                cbSubType.DataSource = unEdObvebexMain.unEdService.get_Table("c_v_uzel_subtype").DataTable;
                 cbSubType.ValueMember = "hodnota";
                 cbSubType.DisplayMember = "nazev";
 
                 // inicializace comboBoxu pro stav
                 cbState.Items.Clear();
-                cbState.DataSource = sellaTiaObvebexMain.sellaTiaService.get_Table("c_stav").DataTable;
+                cbState.DataSource = unEdObvebexMain.unEdService.get_Table("c_stav").DataTable;
                 cbState.ValueMember = "hodnota";
                 cbState.DisplayMember = "nazev";
 
                 // inicializace comboBoxu pro stav uzávěru
                 cbStatus.Items.Clear();
-                cbStatus.DataSource = sellaTiaObvebexMain.sellaTiaService.get_Table("c_status").DataTable;
+                cbStatus.DataSource = unEdObvebexMain.unEdService.get_Table("c_status").DataTable;
                 cbStatus.ValueMember = "hodnota";
                 cbStatus.DisplayMember = "nazev";
 
@@ -550,7 +550,7 @@ namespace sellaTia.Brararex.Voda
             }
             catch (Exception ex)
             {
-                sellaTiaObvebexMain.GlobalWriteError("sellaTiaObvebexUzel:PrepareDialogueBeforeDisplay", ex, "");
+                unEdObvebexMain.GlobalWriteError("sellaTiaObvebexUzel:PrepareDialogueBeforeDisplay", ex, "");
             }
         }
         /// <summary>
@@ -565,7 +565,7 @@ namespace sellaTia.Brararex.Voda
                 // and no row is loaded, while the edit fields keep their previous values.
                 _mRowIndex = -1;
                 _mSqlDataGrid = string.Empty;
-                IFeatureTable FeatureTable = sellaTiaObvebexMain.sellaTiaService.get_Table("v_uzel");
+                IFeatureTable FeatureTable = unEdObvebexMain.unEdService.get_Table("v_uzel");
                 DataGrid.DataSource = null;
                 DataGrid.ColumnCount = 0;
                 DataGrid.RowCount = 0;
@@ -605,9 +605,9 @@ namespace sellaTia.Brararex.Voda
                         col.Name = "SUB_TYPE";
                         col.HeaderText = FeatureTable.DataTable.Columns["SUB_TYPE"].Caption;
                         col.SortMode = DataGridViewColumnSortMode.NotSortable;
-                        col.DataSource = sellaTiaObvebexMain.sellaTiaService.get_Table("c_v_uzel_subtype").DataTable;
+                        col.DataSource = unEdObvebexMain.unEdService.get_Table("c_v_uzel_subtype").DataTable;
                         col.ValueMember = "hodnota";
-                        col.ValueType = sellaTiaObvebexMain.sellaTiaService.get_Table("c_v_uzel_subtype").DataTable.Columns["hodnota"].DataType;
+                        col.ValueType = unEdObvebexMain.unEdService.get_Table("c_v_uzel_subtype").DataTable.Columns["hodnota"].DataType;
                         col.DisplayMember = "nazev";
                         col.DisplayStyle = DataGridViewComboBoxDisplayStyle.DropDownButton;
                         col.FlatStyle = FlatStyle.Flat;
@@ -621,7 +621,7 @@ namespace sellaTia.Brararex.Voda
                         // A combo box column matches a cell value against its lookup rows only
                         // when the value has the column's ValueType. SUB_TYPE is therefore
                         // converted to Int64 or Int32 to follow the type of hodnota.
-                        if (sellaTiaObvebexMain.sellaTiaService.get_Table("c_v_uzel_subtype").DataTable.Columns["hodnota"].DataType == typeof(long))
+                        if (unEdObvebexMain.unEdService.get_Table("c_v_uzel_subtype").DataTable.Columns["hodnota"].DataType == typeof(long))
                         {
                             boolTypeCode = true;
                         }
@@ -674,7 +674,7 @@ namespace sellaTia.Brararex.Voda
             }
             catch (Exception ex)
             {
-                sellaTiaObvebexMain.GlobalWriteError("sellaTiaObvebexUzel:FillGridByTableData", ex, "");
+                unEdObvebexMain.GlobalWriteError("sellaTiaObvebexUzel:FillGridByTableData", ex, "");
             }
         }
 
@@ -706,8 +706,8 @@ namespace sellaTia.Brararex.Voda
                     // The row's UNEDID becomes the key for later writes and for removing the
                     // highlight on close.
                     _mSellaTiaID = DataGrid.Rows[row_index].Cells["UNEDID"].Value.ToString();
-                    IFeature ZvolenyPrvek = sellaTiaObvebexMain.sellaTiaService.get_Table("v_uzel").get_Feature(_mSellaTiaID);
-                    sellaTiaObvebexMain.sellaTiaService.HighlightFeature("v_uzel", ZvolenyPrvek.Index, true);
+                    IFeature ZvolenyPrvek = unEdObvebexMain.unEdService.get_Table("v_uzel").get_Feature(_mSellaTiaID);
+                    unEdObvebexMain.unEdService.HighlightFeature("v_uzel", ZvolenyPrvek.Index, true);
                     txtSellaTiaID.Text = ZvolenyPrvek.sellaTiaID;
                     // typ uzlu
                     int intType = ZvolenyPrvek.SubType;
@@ -821,7 +821,7 @@ namespace sellaTia.Brararex.Voda
             }
             catch (Exception ex)
             {
-                sellaTiaObvebexMain.GlobalWriteError("sellaTiaObvebexUzel:GetDataUzlu", ex, "");
+                unEdObvebexMain.GlobalWriteError("sellaTiaObvebexUzel:GetDataUzlu", ex, "");
             }
         }
         /// <summary>
@@ -838,7 +838,7 @@ namespace sellaTia.Brararex.Voda
             {
                 int intType = -1;
                 double dblValue = 0d;
-                IFeature ZvolenyPrvek = sellaTiaObvebexMain.sellaTiaService.get_Table("v_uzel").get_Feature(_mSellaTiaID);
+                IFeature ZvolenyPrvek = unEdObvebexMain.unEdService.get_Table("v_uzel").get_Feature(_mSellaTiaID);
                 string strOldName = ZvolenyPrvek.sellaTiaID;
                 // název uzlu
                 ZvolenyPrvek.sellaTiaID = txtSellaTiaID.Text;
@@ -883,7 +883,7 @@ namespace sellaTia.Brararex.Voda
                 }
                 // Geometry is rewritten only when the point actually moved. Extents are refreshed
                 // before the object is assigned back.
-                if (sellaTiaObvebexMain.PointToPointDistance(lstOriginVertexes[0], newPosition) > 0d)
+                if (unEdObvebexMain.PointToPointDistance(lstOriginVertexes[0], newPosition) > 0d)
                 {
                     lstOriginVertexes[0] = newPosition;
                     IGraphicObject gO = ZvolenyPrvek.GraphicObject;
@@ -991,16 +991,16 @@ namespace sellaTia.Brararex.Voda
             }
             catch (Exception ex)
             {
-                sellaTiaObvebexMain.GlobalWriteError("sellaTiaObvebexUzel:GetDataUzlu", ex, "");
+                unEdObvebexMain.GlobalWriteError("sellaTiaObvebexUzel:GetDataUzlu", ex, "");
             }
         }
         private void DoRenamingInConnectedObjects(string old_name, string new_name)
         {
-            if (sellaTiaObvebexMain.CommonData.IsRelationDataDefined(old_name, sellaTia.Common.enumDataType.Demand))
+            if (unEdObvebexMain.CommonData.IsRelationDataDefined(old_name, sellaTia.Common.enumDataType.TimeSeries))
             {
                 // Only demand relation data follows a rename, and only when it exists for the old
                 // name.
-                sellaTiaObvebexMain.CommonData.RenameRelationData(old_name, new_name, sellaTia.Common.enumDataType.Demand);
+                unEdObvebexMain.CommonData.RenameRelationData(old_name, new_name, sellaTia.Common.enumDataType.TimeSeries);
             }
         }
         /// <summary>
@@ -1019,7 +1019,7 @@ namespace sellaTia.Brararex.Voda
                     for (int i = 0, loopTo = DataGrid.RowCount - 1; i <= loopTo; i++)
                     {
                         strID = DataGrid.Rows[i].Cells["UNEDID"].Value.ToString();
-                        ZvolenyPrvek = sellaTiaObvebexMain.sellaTiaService.get_Table("v_uzel").get_Feature(strID);
+                        ZvolenyPrvek = unEdObvebexMain.unEdService.get_Table("v_uzel").get_Feature(strID);
                         if (ZvolenyPrvek != null)
                         {
                             if (lstFeature == null)
@@ -1033,7 +1033,7 @@ namespace sellaTia.Brararex.Voda
             }
             catch (Exception ex)
             {
-                sellaTiaObvebexMain.GlobalWriteError("sellaTiaObvebexUzel:GetListOfDisplayedFeatures", ex, "");
+                unEdObvebexMain.GlobalWriteError("sellaTiaObvebexUzel:GetListOfDisplayedFeatures", ex, "");
             }
             return lstFeature;
         }

@@ -25,7 +25,7 @@ namespace sellaTia.Brararex.Voda
         {
             try
             {
-                strSelectedDirectory = sellaTiaObvebexMain.CheckDirectoryExists(strSelectedDirectory);
+                strSelectedDirectory = unEdObvebexMain.CheckDirectoryExists(strSelectedDirectory);
                 string strFilePath = Path.Combine(strSelectedDirectory, strName + ".vxml");
                 // Path.Combine never returns an empty string here, so in practice this test is
                 // always true.
@@ -82,7 +82,7 @@ namespace sellaTia.Brararex.Voda
             }
             catch (Exception ex)
             {
-                sellaTiaObvebexMain.GlobalWriteError("sellaTiaObvebexVXML:SaveAndOpenLongProfFile", ex, "");
+                unEdObvebexMain.GlobalWriteError("sellaTiaObvebexVXML:SaveAndOpenLongProfFile", ex, "");
             }
         }
 
@@ -124,7 +124,7 @@ namespace sellaTia.Brararex.Voda
 
                 elem = xmlDoc.CreateElement("cadaster");
                 elem.AppendChild(CreateElement(xmlDoc, "on", "1"));
-                elem.AppendChild(CreateElement(xmlDoc, "labelt", sellaTiaObvebexMain.UpdateLanguageOfTextItem("lp_settings_cadaster")));
+                elem.AppendChild(CreateElement(xmlDoc, "labelt", unEdObvebexMain.UpdateLanguageOfTextItem("lp_settings_cadaster")));
                 elem.AppendChild(CreateElement(xmlDoc, "label_height", "20"));
                 elem.AppendChild(CreateElement(xmlDoc, "description_height", "16"));
                 elem.AppendChild(CreateElement(xmlDoc, "start", "2480"));
@@ -133,7 +133,7 @@ namespace sellaTia.Brararex.Voda
 
                 elem = xmlDoc.CreateElement("agriculture");
                 elem.AppendChild(CreateElement(xmlDoc, "on", "1"));
-                elem.AppendChild(CreateElement(xmlDoc, "labelt", sellaTiaObvebexMain.UpdateLanguageOfTextItem("lp_settings_agriculture")));
+                elem.AppendChild(CreateElement(xmlDoc, "labelt", unEdObvebexMain.UpdateLanguageOfTextItem("lp_settings_agriculture")));
                 elem.AppendChild(CreateElement(xmlDoc, "label_height", "20"));
                 elem.AppendChild(CreateElement(xmlDoc, "description_height", "16"));
                 elem.AppendChild(CreateElement(xmlDoc, "start", "2440"));
@@ -142,7 +142,7 @@ namespace sellaTia.Brararex.Voda
 
                 elem = xmlDoc.CreateElement("parcel");
                 elem.AppendChild(CreateElement(xmlDoc, "on", "1"));
-                elem.AppendChild(CreateElement(xmlDoc, "labelt", sellaTiaObvebexMain.UpdateLanguageOfTextItem("lp_settings_parcel")));
+                elem.AppendChild(CreateElement(xmlDoc, "labelt", unEdObvebexMain.UpdateLanguageOfTextItem("lp_settings_parcel")));
                 elem.AppendChild(CreateElement(xmlDoc, "label_height", "20"));
                 elem.AppendChild(CreateElement(xmlDoc, "description_height", "16"));
                 elem.AppendChild(CreateElement(xmlDoc, "start", "2400"));
@@ -151,7 +151,7 @@ namespace sellaTia.Brararex.Voda
 
                 elem = xmlDoc.CreateElement("bore");
                 elem.AppendChild(CreateElement(xmlDoc, "on", "1"));
-                elem.AppendChild(CreateElement(xmlDoc, "labelt", sellaTiaObvebexMain.UpdateLanguageOfTextItem("lp_settings_bore")));
+                elem.AppendChild(CreateElement(xmlDoc, "labelt", unEdObvebexMain.UpdateLanguageOfTextItem("lp_settings_bore")));
                 elem.AppendChild(CreateElement(xmlDoc, "label_height", "20"));
                 elem.AppendChild(CreateElement(xmlDoc, "description_height", "16"));
                 elem.AppendChild(CreateElement(xmlDoc, "start", "2350"));
@@ -160,7 +160,7 @@ namespace sellaTia.Brararex.Voda
 
                 elem = xmlDoc.CreateElement("title");
                 elem.AppendChild(CreateElement(xmlDoc, "on", "1"));
-                elem.AppendChild(CreateElement(xmlDoc, "labelt", sellaTiaObvebexMain.UpdateLanguageOfTextItem("lp_settings_title")));
+                elem.AppendChild(CreateElement(xmlDoc, "labelt", unEdObvebexMain.UpdateLanguageOfTextItem("lp_settings_title")));
                 elem.AppendChild(CreateElement(xmlDoc, "label_height", "40"));
                 elem.AppendChild(CreateElement(xmlDoc, "description_height", "30"));
                 elem.AppendChild(CreateElement(xmlDoc, "start", "1760"));
@@ -174,7 +174,7 @@ namespace sellaTia.Brararex.Voda
 
                 elem = xmlDoc.CreateElement("measure");
                 elem.AppendChild(CreateElement(xmlDoc, "on", "1"));
-                elem.AppendChild(CreateElement(xmlDoc, "labelt", sellaTiaObvebexMain.UpdateLanguageOfTextItem("lp_settings_measure")));
+                elem.AppendChild(CreateElement(xmlDoc, "labelt", unEdObvebexMain.UpdateLanguageOfTextItem("lp_settings_measure")));
                 elem.AppendChild(CreateElement(xmlDoc, "measure_length", "1000"));
                 // With pressure levels the vertical measure is 500 instead of 100. The depth,
                 // pipe-level and slope labels also switch to their "_0" texts.
@@ -192,7 +192,7 @@ namespace sellaTia.Brararex.Voda
 
                 elem = xmlDoc.CreateElement("desg_elev_modif_terr");
                 elem.AppendChild(CreateElement(xmlDoc, "on", "0"));
-                elem.AppendChild(CreateElement(xmlDoc, "labelt", sellaTiaObvebexMain.UpdateLanguageOfTextItem("lp_settings_desg_elev_modif_terr")));
+                elem.AppendChild(CreateElement(xmlDoc, "labelt", unEdObvebexMain.UpdateLanguageOfTextItem("lp_settings_desg_elev_modif_terr")));
                 elem.AppendChild(CreateElement(xmlDoc, "label_height", "20"));
                 elem.AppendChild(CreateElement(xmlDoc, "description_height", "16"));
                 elem.AppendChild(CreateElement(xmlDoc, "start", "470"));
@@ -203,11 +203,11 @@ namespace sellaTia.Brararex.Voda
                 elem.AppendChild(CreateElement(xmlDoc, "on", "1"));
                 if (IsPressureHeight)
                 {
-                    elem.AppendChild(CreateElement(xmlDoc, "labelt", sellaTiaObvebexMain.UpdateLanguageOfTextItem("lp_settings_depth_excavation_0")));
+                    elem.AppendChild(CreateElement(xmlDoc, "labelt", unEdObvebexMain.UpdateLanguageOfTextItem("lp_settings_depth_excavation_0")));
                 }
                 else
                 {
-                    elem.AppendChild(CreateElement(xmlDoc, "labelt", sellaTiaObvebexMain.UpdateLanguageOfTextItem("lp_settings_depth_excavation")));
+                    elem.AppendChild(CreateElement(xmlDoc, "labelt", unEdObvebexMain.UpdateLanguageOfTextItem("lp_settings_depth_excavation")));
                 }
                 elem.AppendChild(CreateElement(xmlDoc, "label_height", "20"));
                 elem.AppendChild(CreateElement(xmlDoc, "description_height", "16"));
@@ -219,11 +219,11 @@ namespace sellaTia.Brararex.Voda
                 elem.AppendChild(CreateElement(xmlDoc, "on", "1"));
                 if (IsPressureHeight)
                 {
-                    elem.AppendChild(CreateElement(xmlDoc, "labelt", sellaTiaObvebexMain.UpdateLanguageOfTextItem("lp_settings_desg_pipe_top_level_0")));
+                    elem.AppendChild(CreateElement(xmlDoc, "labelt", unEdObvebexMain.UpdateLanguageOfTextItem("lp_settings_desg_pipe_top_level_0")));
                 }
                 else
                 {
-                    elem.AppendChild(CreateElement(xmlDoc, "labelt", sellaTiaObvebexMain.UpdateLanguageOfTextItem("lp_settings_desg_pipe_top_level")));
+                    elem.AppendChild(CreateElement(xmlDoc, "labelt", unEdObvebexMain.UpdateLanguageOfTextItem("lp_settings_desg_pipe_top_level")));
                 }
                 elem.AppendChild(CreateElement(xmlDoc, "label_height", "20"));
                 elem.AppendChild(CreateElement(xmlDoc, "description_height", "16"));
@@ -233,7 +233,7 @@ namespace sellaTia.Brararex.Voda
 
                 elem = xmlDoc.CreateElement("desg_elev_nature_terr");
                 elem.AppendChild(CreateElement(xmlDoc, "on", "1"));
-                elem.AppendChild(CreateElement(xmlDoc, "labelt", sellaTiaObvebexMain.UpdateLanguageOfTextItem("lp_settings_desg_elev_nature_terr")));
+                elem.AppendChild(CreateElement(xmlDoc, "labelt", unEdObvebexMain.UpdateLanguageOfTextItem("lp_settings_desg_elev_nature_terr")));
                 elem.AppendChild(CreateElement(xmlDoc, "label_height", "20"));
                 elem.AppendChild(CreateElement(xmlDoc, "description_height", "16"));
                 elem.AppendChild(CreateElement(xmlDoc, "start", "30"));
@@ -241,13 +241,13 @@ namespace sellaTia.Brararex.Voda
                 design_settings.AppendChild(elem);
 
                 elem = xmlDoc.CreateElement("reference_plane");
-                elem.AppendChild(CreateElement(xmlDoc, "labelt", sellaTiaObvebexMain.UpdateLanguageOfTextItem("lp_settings_reference_plane")));
+                elem.AppendChild(CreateElement(xmlDoc, "labelt", unEdObvebexMain.UpdateLanguageOfTextItem("lp_settings_reference_plane")));
                 elem.AppendChild(CreateElement(xmlDoc, "label_height", "20"));
                 elem.AppendChild(CreateElement(xmlDoc, "description_height", "16"));
                 design_settings.AppendChild(elem);
 
                 elem = xmlDoc.CreateElement("desg_stationing");
-                elem.AppendChild(CreateElement(xmlDoc, "labelt", sellaTiaObvebexMain.UpdateLanguageOfTextItem("lp_settings_desg_stationing")));
+                elem.AppendChild(CreateElement(xmlDoc, "labelt", unEdObvebexMain.UpdateLanguageOfTextItem("lp_settings_desg_stationing")));
                 elem.AppendChild(CreateElement(xmlDoc, "label_height", "20"));
                 elem.AppendChild(CreateElement(xmlDoc, "description_height", "16"));
                 design_settings.AppendChild(elem);
@@ -256,11 +256,11 @@ namespace sellaTia.Brararex.Voda
                 elem.AppendChild(CreateElement(xmlDoc, "on", "1"));
                 if (IsPressureHeight)
                 {
-                    elem.AppendChild(CreateElement(xmlDoc, "labelt", sellaTiaObvebexMain.UpdateLanguageOfTextItem("lp_settings_slope_lenght_0")));
+                    elem.AppendChild(CreateElement(xmlDoc, "labelt", unEdObvebexMain.UpdateLanguageOfTextItem("lp_settings_slope_lenght_0")));
                 }
                 else
                 {
-                    elem.AppendChild(CreateElement(xmlDoc, "labelt", sellaTiaObvebexMain.UpdateLanguageOfTextItem("lp_settings_slope_lenght")));
+                    elem.AppendChild(CreateElement(xmlDoc, "labelt", unEdObvebexMain.UpdateLanguageOfTextItem("lp_settings_slope_lenght")));
                 }
                 elem.AppendChild(CreateElement(xmlDoc, "label_height", "20"));
                 elem.AppendChild(CreateElement(xmlDoc, "description_height", "16"));
@@ -270,7 +270,7 @@ namespace sellaTia.Brararex.Voda
 
                 elem = xmlDoc.CreateElement("dn_mater_lenght");
                 elem.AppendChild(CreateElement(xmlDoc, "on", "1"));
-                elem.AppendChild(CreateElement(xmlDoc, "labelt", sellaTiaObvebexMain.UpdateLanguageOfTextItem("lp_settings_dn_mater_lenght")));
+                elem.AppendChild(CreateElement(xmlDoc, "labelt", unEdObvebexMain.UpdateLanguageOfTextItem("lp_settings_dn_mater_lenght")));
                 elem.AppendChild(CreateElement(xmlDoc, "label_height", "20"));
                 elem.AppendChild(CreateElement(xmlDoc, "description_height", "16"));
                 elem.AppendChild(CreateElement(xmlDoc, "start", "175"));
@@ -283,7 +283,7 @@ namespace sellaTia.Brararex.Voda
                 {
                     elem = xmlDoc.CreateElement("full_flow_velocity");
                     elem.AppendChild(CreateElement(xmlDoc, "on", "1"));
-                    elem.AppendChild(CreateElement(xmlDoc, "labelt", sellaTiaObvebexMain.UpdateLanguageOfTextItem("lp_settings_full_flow_velocity")));
+                    elem.AppendChild(CreateElement(xmlDoc, "labelt", unEdObvebexMain.UpdateLanguageOfTextItem("lp_settings_full_flow_velocity")));
                     elem.AppendChild(CreateElement(xmlDoc, "label_height", "30"));
                     elem.AppendChild(CreateElement(xmlDoc, "description_height", "20"));
                     elem.AppendChild(CreateElement(xmlDoc, "start", "215"));
@@ -360,7 +360,7 @@ namespace sellaTia.Brararex.Voda
             {
                 // The error is logged under the caller's name, and the partly filled element is
                 // still returned and appended.
-                sellaTiaObvebexMain.GlobalWriteError("sellaTiaObvebexVXML:SaveAndOpenLongProfFile", ex, "");
+                unEdObvebexMain.GlobalWriteError("sellaTiaObvebexVXML:SaveAndOpenLongProfFile", ex, "");
             }
             return design_settings;
         }
@@ -415,7 +415,7 @@ namespace sellaTia.Brararex.Voda
                         }
                         else
                         {
-                            pipe_Length = sellaTiaObvebexMain.LengthOfPolyline(ListOfUsek[i1].GraphicObject.Vertexes);
+                            pipe_Length = unEdObvebexMain.LengthOfPolyline(ListOfUsek[i1].GraphicObject.Vertexes);
                         }
                         // A length equal to NullValue is replaced by 10 m. This keeps stationing
                         // moving forward, so later rows do not pile up at the same station.
@@ -484,7 +484,7 @@ namespace sellaTia.Brararex.Voda
                     {
                         // Segments that are not pipes take their length from the drawn polyline.
                         // They are never merged, so each one always produces a material row.
-                        pipe_Length = sellaTiaObvebexMain.LengthOfPolyline(ListOfUsek[i1].GraphicObject.Vertexes);
+                        pipe_Length = unEdObvebexMain.LengthOfPolyline(ListOfUsek[i1].GraphicObject.Vertexes);
                         mergePipes = false;
                     }
                     //in the lengths of some pipes, the null value is stored - this is just an error, I simply save a value of 10 metres everywhere
@@ -506,7 +506,7 @@ namespace sellaTia.Brararex.Voda
 
                     // Crossing ids come from index_objekt, which starts at 1 and runs across all
                     // segments. They are counted separately from global_id.
-                    CrossingPoints = sellaTiaObvebexMain.GetIndexesOfCrossingPointsOnLine(ListOfUsek[i1]);
+                    CrossingPoints = unEdObvebexMain.GetIndexesOfCrossingPointsOnLine(ListOfUsek[i1]);
                     if (CrossingPoints != null && CrossingPoints.Count > 0)
                     {
                         nPocetKolizi = CrossingPoints.Count;
@@ -525,7 +525,7 @@ namespace sellaTia.Brararex.Voda
             }
             catch (Exception ex)
             {
-                sellaTiaObvebexMain.GlobalWriteError("sellaTiaObvebexVXML:CreateTopologyElement", ex, "");
+                unEdObvebexMain.GlobalWriteError("sellaTiaObvebexVXML:CreateTopologyElement", ex, "");
             }
             return topology;
         }
@@ -589,29 +589,29 @@ namespace sellaTia.Brararex.Voda
             XmlElement element = xmlDoc.CreateElement("terrain");
             element.SetAttribute("id", global_id.ToString());
 
-            element.AppendChild(CreateElement(xmlDoc, "stationing", sellaTiaObvebexMain.GetSQLFormOfNumber(stationing)));
-            element.AppendChild(CreateElement(xmlDoc, "elev_nature_terr", sellaTiaObvebexMain.GetSQLFormOfNumber(terrain)));
+            element.AppendChild(CreateElement(xmlDoc, "stationing", unEdObvebexMain.GetSQLFormOfNumber(stationing)));
+            element.AppendChild(CreateElement(xmlDoc, "elev_nature_terr", unEdObvebexMain.GetSQLFormOfNumber(terrain)));
             // The modified terrain starts out equal to the natural terrain.
-            element.AppendChild(CreateElement(xmlDoc, "elev_modif_terr", sellaTiaObvebexMain.GetSQLFormOfNumber(terrain)));
+            element.AppendChild(CreateElement(xmlDoc, "elev_modif_terr", unEdObvebexMain.GetSQLFormOfNumber(terrain)));
             if (pipe_level != NullValue)
             {
                 // Top and bottom are both set to the node elevation, and the subbase to 0.
-                element.AppendChild(CreateElement(xmlDoc, "pipe_top_level", sellaTiaObvebexMain.GetSQLFormOfNumber(pipe_level)));
-                element.AppendChild(CreateElement(xmlDoc, "pipe_bott_level", sellaTiaObvebexMain.GetSQLFormOfNumber(pipe_level)));
+                element.AppendChild(CreateElement(xmlDoc, "pipe_top_level", unEdObvebexMain.GetSQLFormOfNumber(pipe_level)));
+                element.AppendChild(CreateElement(xmlDoc, "pipe_bott_level", unEdObvebexMain.GetSQLFormOfNumber(pipe_level)));
                 element.AppendChild(CreateElement(xmlDoc, "subbase", "0.00"));
             }
             if (dFlow != NullValue)
             {
-                element.AppendChild(CreateElement(xmlDoc, "full_flow", sellaTiaObvebexMain.GetSQLFormOfNumber(dFlow)));
+                element.AppendChild(CreateElement(xmlDoc, "full_flow", unEdObvebexMain.GetSQLFormOfNumber(dFlow)));
             }
 
             if (dVelocity != NullValue)
             {
-                element.AppendChild(CreateElement(xmlDoc, "max_velocity", sellaTiaObvebexMain.GetSQLFormOfNumber(dVelocity)));
+                element.AppendChild(CreateElement(xmlDoc, "max_velocity", unEdObvebexMain.GetSQLFormOfNumber(dVelocity)));
             }
             if (dPressure != NullValue)
             {
-                element.AppendChild(CreateElement(xmlDoc, "level_pressure", sellaTiaObvebexMain.GetSQLFormOfNumber(dPressure)));
+                element.AppendChild(CreateElement(xmlDoc, "level_pressure", unEdObvebexMain.GetSQLFormOfNumber(dPressure)));
             }
             if (name.Length > 0)
             {
@@ -619,7 +619,7 @@ namespace sellaTia.Brararex.Voda
             }
             if (angle != NullValue)
             {
-                element.AppendChild(CreateElement(xmlDoc, "angle", sellaTiaObvebexMain.GetSQLFormOfNumber(angle)));
+                element.AppendChild(CreateElement(xmlDoc, "angle", unEdObvebexMain.GetSQLFormOfNumber(angle)));
             }
             return element;
         }
@@ -659,13 +659,13 @@ namespace sellaTia.Brararex.Voda
                 sMaterial = sellaTiaObvebexAttributes.GetNodeNote(usek);
                 if (sMaterial.Length < 1)
                 {
-                    sMaterial = sellaTiaObvebexMain.sellaTiaService.GetLanguageCorrectTextOfItem("names." + usek.Parent.Name);
+                    sMaterial = unEdObvebexMain.unEdService.GetLanguageCorrectTextOfItem("names." + usek.Parent.Name);
                 }
             }
             XmlElement element = xmlDoc.CreateElement("material");
             element.SetAttribute("id", global_id.ToString());
-            element.AppendChild(CreateElement(xmlDoc, "stationing", sellaTiaObvebexMain.GetSQLFormOfNumber(stationing)));
-            element.AppendChild(CreateElement(xmlDoc, "dn", sellaTiaObvebexMain.GetSQLFormOfNumber(System.Math.Round(diameter, 3))));
+            element.AppendChild(CreateElement(xmlDoc, "stationing", unEdObvebexMain.GetSQLFormOfNumber(stationing)));
+            element.AppendChild(CreateElement(xmlDoc, "dn", unEdObvebexMain.GetSQLFormOfNumber(System.Math.Round(diameter, 3))));
             element.AppendChild(CreateElement(xmlDoc, "name", sMaterial));
             return element;
         }
@@ -678,25 +678,25 @@ namespace sellaTia.Brararex.Voda
             XmlElement xml_Subelement = xmlDoc.CreateElement("stationing");
             // The station is the segment's end station minus system_feature_distance. For example,
             // an end at 120.00 with a distance of 15.50 gives a crossing at 104.50.
-            double dNumberValue = stationing - sellaTiaObvebexMain.ListOfCrossingPoints[cross_point_index].system_feature_distance;
-            xml_Subelement.InnerText = sellaTiaObvebexMain.GetSQLFormOfNumber(dNumberValue);
+            double dNumberValue = stationing - unEdObvebexMain.ListOfCrossingPoints[cross_point_index].system_feature_distance;
+            xml_Subelement.InnerText = unEdObvebexMain.GetSQLFormOfNumber(dNumberValue);
             element.AppendChild(xml_Subelement);
             //IntersectionLvl_Z
             xml_Subelement = xmlDoc.CreateElement("bottom_level");
-            dNumberValue = sellaTiaObvebexMain.ListOfCrossingPoints[cross_point_index].point.Z;
-            xml_Subelement.InnerText = sellaTiaObvebexMain.GetSQLFormOfNumber(System.Math.Round(dNumberValue, 2));
+            dNumberValue = unEdObvebexMain.ListOfCrossingPoints[cross_point_index].point.Z;
+            xml_Subelement.InnerText = unEdObvebexMain.GetSQLFormOfNumber(System.Math.Round(dNumberValue, 2));
             element.AppendChild(xml_Subelement);
             //Horizontal profile of the crossing in mm (converts from metres)
             xml_Subelement = xmlDoc.CreateElement("profile");
             // sirka is in metres and is converted to whole millimetres. For example, 0.3504 gives
             // 350. It is formatted with plain ToString, not GetSQLFormOfNumber, so the output
             // follows the current culture.
-            dNumberValue = 1000 * sellaTiaObvebexMain.ListOfCrossingPoints[cross_point_index].sirka;
+            dNumberValue = 1000 * unEdObvebexMain.ListOfCrossingPoints[cross_point_index].sirka;
             xml_Subelement.InnerText = System.Math.Round(dNumberValue, 0).ToString();
             element.AppendChild(xml_Subelement);
             //The pipe attribute Name in the crossing
             xml_Subelement = xmlDoc.CreateElement("name");
-            xml_Subelement.InnerText = sellaTiaObvebexMain.ListOfCrossingPoints[cross_point_index].description;
+            xml_Subelement.InnerText = unEdObvebexMain.ListOfCrossingPoints[cross_point_index].description;
             element.AppendChild(xml_Subelement);
 
             return element;

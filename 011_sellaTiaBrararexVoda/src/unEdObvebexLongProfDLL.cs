@@ -13,7 +13,7 @@ namespace sellaTia.Brararex.Voda
 {
     public partial class unEdObvebexLongProfDLL : System.Windows.Forms.Form
     {
-        private unEdLongProfile unEdLP = null;
+        private sellaTiaLongProfile unEdLP = null;
         /// <summary>
         /// Null until OpenLongProf receives a non-empty list. Several handlers test for null before
         /// use.
@@ -196,7 +196,7 @@ namespace sellaTia.Brararex.Voda
 
         private void toolTools_Click(object sender, EventArgs e)
         {
-            unEdLPTools dialogue = unEdLP.GetToolsDialogue(false);
+            sellaTiaLPTools dialogue = unEdLP.GetToolsDialogue(false);
             // The dialogue is shown modeless, owned by this form, and only when it is not already
             // visible, so repeated clicks do not show it again.
             if (!dialogue.Visible)
@@ -207,7 +207,7 @@ namespace sellaTia.Brararex.Voda
 
         private void toolSettings_Click(object sender, EventArgs e)
         {
-            unEdLPData dialogue = unEdLP.GetSettingsDialogue(false);
+            sellaTiaLPData dialogue = unEdLP.GetSettingsDialogue(false);
             // Same handling as the tools dialogue.
             if (!dialogue.Visible)
             {
@@ -253,7 +253,7 @@ namespace sellaTia.Brararex.Voda
             {
                 if (this.m_ListOfLPFormatFileNames != null && this.m_ListOfLPFormatFileNames.Count > 0 && this.toolFormat.SelectedIndex >= 0)
                 {
-                    this.unEdLP = new unEdLongProfile(this.m_ListOfLPFormatFileNames[this.toolFormat.SelectedIndex]);
+                    this.unEdLP = new sellaTiaLongProfile(this.m_ListOfLPFormatFileNames[this.toolFormat.SelectedIndex]);
                 }
             }
         }
@@ -362,7 +362,7 @@ namespace sellaTia.Brararex.Voda
                 // Grafické zvýraznění - uzlu
                 unEdObvebexMain.unEdService.HighlightFeature(object_table, node.Index, false);
                 // Napřed potrubí
-                List<IFeature> tmpListOFFeatures = unEdObvebexFindSelect.GetPointFeatureConnectedLineFeatureLeadingIn(node, "v_potrubi", false);
+                List<IFeature> tmpListOFFeatures = sellaTiaObvebexFindSelect.GetPointFeatureConnectedLineFeatureLeadingIn(node, "v_potrubi", false);
                 if (tmpListOFFeatures != null && tmpListOFFeatures.Count > 0)
                 {
                     if (try_shift_key_down)
@@ -377,7 +377,7 @@ namespace sellaTia.Brararex.Voda
                 else
                 {
                     // Nebo čerpadlo
-                    tmpListOFFeatures = unEdObvebexFindSelect.GetPointFeatureConnectedLineFeatureLeadingIn(node, "v_cerpadlo", false);
+                    tmpListOFFeatures = sellaTiaObvebexFindSelect.GetPointFeatureConnectedLineFeatureLeadingIn(node, "v_cerpadlo", false);
                     if (tmpListOFFeatures != null && tmpListOFFeatures.Count > 0)
                     {
                         if (try_shift_key_down)
@@ -460,7 +460,7 @@ namespace sellaTia.Brararex.Voda
             if (node != null)
             {
                 double new_value = double.NaN;
-                double act_terrain = unEdObvebexAttributes.GetNodeTerrain(node);
+                double act_terrain = sellaTiaObvebexAttributes.GetNodeTerrain(node);
                 switch (property_name)
                 {
                     case "z":
@@ -468,10 +468,10 @@ namespace sellaTia.Brararex.Voda
                         {
                             // The current elevation is read before the terrain is overwritten,
                             // because it is still needed afterwards.
-                            double act_elevation = unEdObvebexAttributes.GetNodeElevation(node);
-                            unEdObvebexAttributes.SetNodeTerrain(ref node, new_value);
+                            double act_elevation = sellaTiaObvebexAttributes.GetNodeElevation(node);
+                            sellaTiaObvebexAttributes.SetNodeTerrain(ref node, new_value);
                             new_value -= act_elevation;
-                            unEdObvebexAttributes.SetNodeElevation(ref node, new_value);
+                            sellaTiaObvebexAttributes.SetNodeElevation(ref node, new_value);
                         }
                         break;
                     case "depth":
@@ -479,7 +479,7 @@ namespace sellaTia.Brararex.Voda
                         {
                             // Z hloubky se spočítá dno - ke kt je potrubí napojeno 
                             new_value = act_terrain - new_value;
-                            unEdObvebexAttributes.SetNodeElevation(ref node, new_value);
+                            sellaTiaObvebexAttributes.SetNodeElevation(ref node, new_value);
                         }
                         break;
                     default:
@@ -519,12 +519,12 @@ namespace sellaTia.Brararex.Voda
                             // Start node
                             if (string.Equals(object_table, "v_potrubi") || string.Equals(object_table, "v_cerpadlo"))
                             {
-                                IFeature node1 = unEdObvebexAttributes.GetPipeUpstreamNode(link);
-                                double node1_terrain = unEdObvebexAttributes.GetNodeTerrain(node1);
+                                IFeature node1 = sellaTiaObvebexAttributes.GetPipeUpstreamNode(link);
+                                double node1_terrain = sellaTiaObvebexAttributes.GetNodeTerrain(node1);
                                 double new_value = 0.0;
                                 if (double.TryParse(property_value.ToString(), out new_value))
                                 {
-                                    unEdObvebexAttributes.SetNodeElevation(ref node1, node1_terrain - new_value);
+                                    sellaTiaObvebexAttributes.SetNodeElevation(ref node1, node1_terrain - new_value);
                                 }
                             }
                             break;
@@ -533,12 +533,12 @@ namespace sellaTia.Brararex.Voda
                             // Downstream node
                             if (string.Equals(object_table, "v_potrubi") || string.Equals(object_table, "v_cerpadlo"))
                             {
-                                IFeature node2 = unEdObvebexAttributes.GetPipeDownstreamNode(link);
-                                double node2_terrain = unEdObvebexAttributes.GetNodeTerrain(node2);
+                                IFeature node2 = sellaTiaObvebexAttributes.GetPipeDownstreamNode(link);
+                                double node2_terrain = sellaTiaObvebexAttributes.GetNodeTerrain(node2);
                                 double new_value = 0.0;
                                 if (double.TryParse(property_value.ToString(), out new_value))
                                 {
-                                    unEdObvebexAttributes.SetNodeElevation(ref node2, node2_terrain - new_value);
+                                    sellaTiaObvebexAttributes.SetNodeElevation(ref node2, node2_terrain - new_value);
                                 }
                             }
                             break;
@@ -576,7 +576,7 @@ namespace sellaTia.Brararex.Voda
             // Připravím seznam jmén XML s popisy formátů
             List<string> files_with_formats = new List<string>();
             // Default z user data
-            string format_xml_file_name = Path.Combine(unEdObvebexMain.unEdService.GetDirectoryName_SpecialFolderApplicationData(), "unEdLongProfileVoda.xml");
+            string format_xml_file_name = Path.Combine(unEdObvebexMain.unEdService.GetDirectoryName_SpecialFolderApplicationData(), "sellaTiaLongProfileVoda.xml");
             // The default file from application data is listed first, so when it is valid it
             // becomes index 0 and the initial format.
             files_with_formats.Add(format_xml_file_name);
@@ -606,10 +606,10 @@ namespace sellaTia.Brararex.Voda
                     xmldoc.XmlResolver = null;
                     xmldoc.Load(file_name);
                     XmlNode root = xmldoc.DocumentElement;
-                    // Only files whose root is unEdLongProfile with type "water" (compared
+                    // Only files whose root is sellaTiaLongProfile with type "water" (compared
                     // case-insensitively) and which contain a format element are offered. Other
                     // files in the folder are ignored.
-                    if (root != null && root.Name.Equals("unEdLongProfile") && unEdObvebexVXML.GetElementAttributeValue(root, "type").ToLower().Equals("water"))
+                    if (root != null && root.Name.Equals("sellaTiaLongProfile") && sellaTiaObvebexVXML.GetElementAttributeValue(root, "type").ToLower().Equals("water"))
                     {
                         XmlNode format_node = root.SelectSingleNode("format");
                         if (format_node != null)
@@ -619,7 +619,7 @@ namespace sellaTia.Brararex.Voda
                                 this.m_ListOfLPFormatFileNames = new List<string>();
                             }
                             this.m_ListOfLPFormatFileNames.Add(file_name);
-                            this.toolFormat.Items.Add(unEdObvebexVXML.GetElementAttributeValue(format_node, "name"));
+                            this.toolFormat.Items.Add(sellaTiaObvebexVXML.GetElementAttributeValue(format_node, "name"));
                         }
                     }
                 }
@@ -635,7 +635,7 @@ namespace sellaTia.Brararex.Voda
             {
                 // No usable format file exists, so the profile is built with its parameterless
                 // constructor.
-                this.unEdLP = new unEdLongProfile();
+                this.unEdLP = new sellaTiaLongProfile();
             }
         }
 
@@ -653,7 +653,7 @@ namespace sellaTia.Brararex.Voda
                 // Nodes and links are cleared only for a fresh open, not for a refresh.
                 this.unEdLP.ClearNodesAndLinksData();
             }
-            unEdObvebexLongitudinalSection.LongSectDataTransferProcedure(ref unEdLP, m_ListOfLinks, update, 0f);
+            sellaTiaObvebexLongitudinalSection.LongSectDataTransferProcedure(ref unEdLP, m_ListOfLinks, update, 0f);
             is_moving_data_into_long_profile = false;
             unEdLP.RedrawCanvas(this.picPic.ClientRectangle);
             // LongProfTitle is a format string that receives the form caption.
@@ -689,10 +689,10 @@ namespace sellaTia.Brararex.Voda
                             stationing_value = (float)computed_stationing_value;
                             // Nodes that cannot be found among the endpoints of the loaded links
                             // are skipped without notice.
-                            node = unEdObvebexFindSelect.GetNodeFromListOfLinksByName(this.m_ListOfLinks, list_of_node_names[i]);
+                            node = sellaTiaObvebexFindSelect.GetNodeFromListOfLinksByName(this.m_ListOfLinks, list_of_node_names[i]);
                             if (node != null)
                             {
-                                unEdObvebexAttributes.SetNodeStationing(ref node, stationing_value);
+                                sellaTiaObvebexAttributes.SetNodeStationing(ref node, stationing_value);
                             }
                         }
                     }
@@ -708,7 +708,7 @@ namespace sellaTia.Brararex.Voda
         private void AddTerrainBreakes()
         {
             // The canvas is redrawn only when the call reports that breaks were inserted.
-            if (unEdObvebexLongitudinalSection.FindAndInsertTerrainBreakes(ref unEdLP, m_ListOfLinks))
+            if (sellaTiaObvebexLongitudinalSection.FindAndInsertTerrainBreakes(ref unEdLP, m_ListOfLinks))
             {
                 this.unEdLP.RedrawCanvas(this.picPic.ClientRectangle);
                 this.picPic.Refresh();
@@ -727,12 +727,12 @@ namespace sellaTia.Brararex.Voda
                     // Each link and both its end nodes are selected. Nodes shared by neighbouring
                     // links are simply selected again. The map is redrawn once, after the loop.
                     this.m_ListOfLinks[i].Selected = true;
-                    tmpFeature = unEdObvebexAttributes.GetPipeUpstreamNode(this.m_ListOfLinks[i]);
+                    tmpFeature = sellaTiaObvebexAttributes.GetPipeUpstreamNode(this.m_ListOfLinks[i]);
                     if (tmpFeature != null)
                     {
                         tmpFeature.Selected = true;
                     }
-                    tmpFeature = unEdObvebexAttributes.GetPipeDownstreamNode(this.m_ListOfLinks[i]);
+                    tmpFeature = sellaTiaObvebexAttributes.GetPipeDownstreamNode(this.m_ListOfLinks[i]);
                     if (tmpFeature != null)
                     {
                         tmpFeature.Selected = true;

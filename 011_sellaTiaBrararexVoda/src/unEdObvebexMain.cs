@@ -103,7 +103,7 @@ namespace sellaTia.Brararex.Voda
         #region methods
 
         /// <summary>
-        /// Loads the host assembly "unEd" by name and creates the first type whose simple name is
+        /// Loads the host assembly "sellaTia" by name and creates the first type whose simple name is
         /// "unEdServis". Only the name is compared, so a type with the same name in another
         /// namespace would also match. The instance is created once; later calls do nothing.
         /// </summary>
@@ -116,7 +116,7 @@ namespace sellaTia.Brararex.Voda
                     // Assembly.Load throws rather than returning null when the assembly cannot be
                     // found, so the failure is usually reported through the catch and
                     // GlobalWriteError, not the message box.
-                    System.Reflection.Assembly asm = System.Reflection.Assembly.Load("unEd");
+                    System.Reflection.Assembly asm = System.Reflection.Assembly.Load("sellaTia");
                     if (asm != null)
                     {
                         Type[] types = asm.GetTypes();
@@ -641,7 +641,7 @@ namespace sellaTia.Brararex.Voda
         }
 
         /// <summary>
-        /// Opens or reuses the node dialog (unEdObvebexUzel) for either of the two node names. Other
+        /// Opens or reuses the node dialog (sellaTiaObvebexUzel) for either of the two node names. Other
         /// table names are accepted and do nothing. feature_index is a position in the v_uzel
         /// Features list; -1 only shows the form.
         /// </summary>
@@ -655,8 +655,8 @@ namespace sellaTia.Brararex.Voda
                     case "PlugIn_OBVEBEX_VODA_Nodes":
                     case "v_uzel":
                         {
-                            var openForms = Application.OpenForms.OfType<unEdObvebexUzel>();
-                            foreach (unEdObvebexUzel oForm in openForms)
+                            var openForms = Application.OpenForms.OfType<sellaTiaObvebexUzel>();
+                            foreach (sellaTiaObvebexUzel oForm in openForms)
                             {
                                 // Only the first open node form is reused, because of the break
                                 // below.
@@ -673,7 +673,7 @@ namespace sellaTia.Brararex.Voda
 
                             if (!bAlreadyIsOpened)
                             {
-                                unEdObvebexUzel unEd = new unEdObvebexUzel();
+                                sellaTiaObvebexUzel unEd = new sellaTiaObvebexUzel();
                                 if (feature_index > -1)
                                 {
                                     if (AccelerateDialogueLoad)
@@ -734,8 +734,8 @@ namespace sellaTia.Brararex.Voda
             {
                 case "v_uzel":
                     {
-                        var openForms = Application.OpenForms.OfType<unEdObvebexUzel>();
-                        foreach (unEdObvebexUzel oForm in openForms)
+                        var openForms = Application.OpenForms.OfType<sellaTiaObvebexUzel>();
+                        foreach (sellaTiaObvebexUzel oForm in openForms)
                         {
                             oForm.RefreshFeatureData(feature_name);
                         }
@@ -1453,7 +1453,7 @@ namespace sellaTia.Brararex.Voda
                 {                    
                     // Read before usek's start connection is moved below, so that it names the
                     // node at the start of the piece about to be cut.
-                    IFeature sNodeUpstream = unEdObvebexAttributes.GetPipeUpstreamNode(usek);
+                    IFeature sNodeUpstream = sellaTiaObvebexAttributes.GetPipeUpstreamNode(usek);
                     IFeature sNewNodeInVertex = null;
 
                     List<unEdPoint> ListOfPoints = GetHardCopyOfListOfVertexes(usek.GraphicObject.Vertexes);
@@ -1518,17 +1518,17 @@ namespace sellaTia.Brararex.Voda
 
                                     if (point_in_list.Z != 0)
                                     {
-                                        unEdObvebexAttributes.SetNodeElevation(ref oF, point_in_list.Z);
+                                        sellaTiaObvebexAttributes.SetNodeElevation(ref oF, point_in_list.Z);
                                         // The terrain is set 2 above the node's height as a first
                                         // guess; the interpolation below replaces it later.
-                                        unEdObvebexAttributes.SetNodeTerrain(ref oF, point_in_list.Z + 2);
+                                        sellaTiaObvebexAttributes.SetNodeTerrain(ref oF, point_in_list.Z + 2);
                                     }
                                     else
                                     {
                                         // int.MaxValue marks "no value" for heights throughout;
                                         // the code below checks for it.
-                                        unEdObvebexAttributes.SetNodeElevation(ref oF, int.MaxValue);
-                                        unEdObvebexAttributes.SetNodeTerrain(ref oF, int.MaxValue);
+                                        sellaTiaObvebexAttributes.SetNodeElevation(ref oF, int.MaxValue);
+                                        sellaTiaObvebexAttributes.SetNodeTerrain(ref oF, int.MaxValue);
                                     }
                                     
                                     // lstPts holds the same point object as the node list. The new
@@ -1592,10 +1592,10 @@ namespace sellaTia.Brararex.Voda
                             SetValueOfGraphicObjectVertexes(lst2, ref usek, true);
 
                             dDist2 = LengthOfPolyline(lst1);
-                            unEdObvebexAttributes.SetPipeLength(ref oF1, dDist2);
+                            sellaTiaObvebexAttributes.SetPipeLength(ref oF1, dDist2);
 
                             dDist = LengthOfPolyline(lst2);
-                            unEdObvebexAttributes.SetPipeLength(ref usek, dDist);
+                            sellaTiaObvebexAttributes.SetPipeLength(ref usek, dDist);
                             
                             // Only for a node created in this pass: its height and terrain are
                             // interpolated along the total length of the two pieces. Example: ends
@@ -1604,40 +1604,40 @@ namespace sellaTia.Brararex.Voda
                             // Infinity or NaN.
                             if (bCreatesNewInVertex)
                             {
-                                zVstup = unEdObvebexAttributes.GetNodeElevation(unEdObvebexAttributes.GetPipeUpstreamNode(oF1));
+                                zVstup = sellaTiaObvebexAttributes.GetNodeElevation(sellaTiaObvebexAttributes.GetPipeUpstreamNode(oF1));
                                 if (zVstup == int.MaxValue) { zVstup = 0; }
-                                zVystup = unEdObvebexAttributes.GetNodeElevation(unEdObvebexAttributes.GetPipeDownstreamNode(oF1));
+                                zVystup = sellaTiaObvebexAttributes.GetNodeElevation(sellaTiaObvebexAttributes.GetPipeDownstreamNode(oF1));
                                 if (zVystup == int.MaxValue) { zVystup = 0; }
 
-                                dDist2 = unEdObvebexAttributes.GetPipeLength(oF1);
-                                dDist2 += unEdObvebexAttributes.GetPipeLength(usek);
+                                dDist2 = sellaTiaObvebexAttributes.GetPipeLength(oF1);
+                                dDist2 += sellaTiaObvebexAttributes.GetPipeLength(usek);
 
                                 iT = (zVstup - zVystup) / dDist2;
                                 
-                                dDist2 = unEdObvebexAttributes.GetPipeLength(oF1);
+                                dDist2 = sellaTiaObvebexAttributes.GetPipeLength(oF1);
                                 dDist = zVstup - (dDist2 * iT);
 
-                                dDist1 = unEdObvebexAttributes.GetNodeElevation(sNewNodeInVertex);
+                                dDist1 = sellaTiaObvebexAttributes.GetNodeElevation(sNewNodeInVertex);
                                 // A height already set is kept; 0 is treated as unset here too.
                                 if (dDist1 == int.MaxValue || dDist1 == 0)
-                                    unEdObvebexAttributes.SetNodeElevation(ref sNewNodeInVertex, dDist);
+                                    sellaTiaObvebexAttributes.SetNodeElevation(ref sNewNodeInVertex, dDist);
 
-                                zVstup = unEdObvebexAttributes.GetNodeTerrain(unEdObvebexAttributes.GetPipeUpstreamNode(oF1));
+                                zVstup = sellaTiaObvebexAttributes.GetNodeTerrain(sellaTiaObvebexAttributes.GetPipeUpstreamNode(oF1));
                                 if (zVstup == int.MaxValue) { zVstup = 0; }
-                                zVystup = unEdObvebexAttributes.GetNodeTerrain(unEdObvebexAttributes.GetPipeDownstreamNode(oF1));
+                                zVystup = sellaTiaObvebexAttributes.GetNodeTerrain(sellaTiaObvebexAttributes.GetPipeDownstreamNode(oF1));
                                 if (zVystup == int.MaxValue) { zVystup = 0; }
 
-                                dDist2 = unEdObvebexAttributes.GetPipeLength(oF1);
-                                dDist2 += unEdObvebexAttributes.GetPipeLength(usek);
+                                dDist2 = sellaTiaObvebexAttributes.GetPipeLength(oF1);
+                                dDist2 += sellaTiaObvebexAttributes.GetPipeLength(usek);
 
                                 iT = (zVstup - zVystup) / dDist2;
 
-                                dDist2 = unEdObvebexAttributes.GetPipeLength(oF1);
+                                dDist2 = sellaTiaObvebexAttributes.GetPipeLength(oF1);
                                 dDist = zVstup - (dDist2 * iT);
 
                                 // Unlike the height, the terrain is always overwritten, replacing
                                 // the +2 guess set at creation.
-                                unEdObvebexAttributes.SetNodeTerrain(ref sNewNodeInVertex, dDist);
+                                sellaTiaObvebexAttributes.SetNodeTerrain(ref sNewNodeInVertex, dDist);
                             }                                
                         }
                     }
@@ -1682,25 +1682,25 @@ namespace sellaTia.Brararex.Voda
                             sNodeNew.SubType = node_sub_type;
                                                         
                             // proportional slope of existing pipe
-                            double dT = unEdObvebexAttributes.GetNodeTerrain(unEdObvebexAttributes.GetPipeUpstreamNode(usek));
+                            double dT = sellaTiaObvebexAttributes.GetNodeTerrain(sellaTiaObvebexAttributes.GetPipeUpstreamNode(usek));
                             if (dT == int.MaxValue) { dT = 0; };
 
-                            double dH = unEdObvebexAttributes.GetNodeTerrain(unEdObvebexAttributes.GetPipeDownstreamNode(usek));
+                            double dH = sellaTiaObvebexAttributes.GetNodeTerrain(sellaTiaObvebexAttributes.GetPipeDownstreamNode(usek));
                             if (dH == int.MaxValue) { dH = 0; };
 
                             // Terrain
                             double dSlope = (dT - dH) / dLenthUsek;
-                            unEdObvebexAttributes.SetNodeTerrain(ref sNodeNew, dT - (distance * dSlope));
+                            sellaTiaObvebexAttributes.SetNodeTerrain(ref sNodeNew, dT - (distance * dSlope));
 
                             // Elevation
-                            dT = unEdObvebexAttributes.GetNodeElevation(unEdObvebexAttributes.GetPipeUpstreamNode(usek));
+                            dT = sellaTiaObvebexAttributes.GetNodeElevation(sellaTiaObvebexAttributes.GetPipeUpstreamNode(usek));
                             if (dT == int.MaxValue) { dT = 0; };
 
-                            dH = unEdObvebexAttributes.GetNodeElevation(unEdObvebexAttributes.GetPipeDownstreamNode(usek));
+                            dH = sellaTiaObvebexAttributes.GetNodeElevation(sellaTiaObvebexAttributes.GetPipeDownstreamNode(usek));
                             if (dH == int.MaxValue) { dH = 0; };
 
                             dSlope = (dT - dH) / dLenthUsek;
-                            unEdObvebexAttributes.SetNodeElevation(ref sNodeNew, dT - (distance * dSlope));
+                            sellaTiaObvebexAttributes.SetNodeElevation(ref sNodeNew, dT - (distance * dSlope));
                                                         
 
                             List<unEdPoint> lstA = new List<unEdPoint>();
@@ -1733,7 +1733,7 @@ namespace sellaTia.Brararex.Voda
                                 oF1.Copy(usek);
 
                                 oF1.FromConnection = objFactory.GetNewFeatureConnection("v_uzel", sNodeNew.sellaTiaID);
-                                oF1.ToConnection = objFactory.GetNewFeatureConnection("v_uzel", unEdObvebexAttributes.GetPipeDownstreamNode(usek).sellaTiaID);
+                                oF1.ToConnection = objFactory.GetNewFeatureConnection("v_uzel", sellaTiaObvebexAttributes.GetPipeDownstreamNode(usek).sellaTiaID);
 
                                 SetValueOfGraphicObjectVertexes(lstB, ref oF1, true);
 
@@ -1745,10 +1745,10 @@ namespace sellaTia.Brararex.Voda
                                 SetValueOfGraphicObjectVertexes(lstA, ref usek, true);
 
                                 dLenthUsek = LengthOfPolyline(lstA);
-                                unEdObvebexAttributes.SetPipeLength(ref usek, dLenthUsek);
+                                sellaTiaObvebexAttributes.SetPipeLength(ref usek, dLenthUsek);
 
                                 dLenthUsek = LengthOfPolyline(lstB);
-                                unEdObvebexAttributes.SetPipeLength(ref oF1, dLenthUsek);
+                                sellaTiaObvebexAttributes.SetPipeLength(ref oF1, dLenthUsek);
 
                             }
                         }
@@ -1816,7 +1816,7 @@ namespace sellaTia.Brararex.Voda
                     List<structCrossingPoint> ListOfCrossingPointsOfTable = null;
 
                     // Water network
-                    List<string> ListOfTableNames = unEdObvebexFindSelect.GetListOfLineSystemFeatureTableNames("voda");
+                    List<string> ListOfTableNames = sellaTiaObvebexFindSelect.GetListOfLineSystemFeatureTableNames("voda");
                     int nt = ListOfTableNames.Count;
                     int nc = 0;
                     int pp = 0;
@@ -1883,7 +1883,7 @@ namespace sellaTia.Brararex.Voda
                 List<IFeature> ListOfWaterLines_SecondSet = null;
 
                 // Water network
-                List<string> ListOfTableNames = unEdObvebexFindSelect.GetListOfLineSystemFeatureTableNames("voda");
+                List<string> ListOfTableNames = sellaTiaObvebexFindSelect.GetListOfLineSystemFeatureTableNames("voda");
                 int nt1 = ListOfTableNames.Count;
                 int nt2 = ListOfTableNames.Count;  // initializes both
                 for (int i = 0; i < nt1; i++)
@@ -1928,9 +1928,9 @@ namespace sellaTia.Brararex.Voda
                 List<IFeature> ListOfWaterLines = null;
 
                 // Water network
-                List<string> aTableNamesOfWater = unEdObvebexFindSelect.GetListOfLineSystemFeatureTableNames("voda");
+                List<string> aTableNamesOfWater = sellaTiaObvebexFindSelect.GetListOfLineSystemFeatureTableNames("voda");
                 // Sewer network
-                List<string> aTableNamesOfSewer = unEdObvebexFindSelect.GetListOfLineSystemFeatureTableNames("kanal");
+                List<string> aTableNamesOfSewer = sellaTiaObvebexFindSelect.GetListOfLineSystemFeatureTableNames("kanal");
 
                 int nt1 = aTableNamesOfWater.Count;
                 int nt2 = aTableNamesOfSewer.Count;
@@ -2065,10 +2065,10 @@ namespace sellaTia.Brararex.Voda
                                         // lowered by the configured depth. Example: ends at 210
                                         // and 200, a 100 long pipe, a crossing at 40 and depth 1.2
                                         // give 206 - 1.2 = 204.8.
-                                        db1 = unEdObvebexAttributes.GetNodeTerrain(unEdObvebexAttributes.GetPipeUpstreamNode(ListOfSystemLineFeatures[i]));
+                                        db1 = sellaTiaObvebexAttributes.GetNodeTerrain(sellaTiaObvebexAttributes.GetPipeUpstreamNode(ListOfSystemLineFeatures[i]));
                                         if (db1 != int.MaxValue)
                                         {
-                                            db2 = unEdObvebexAttributes.GetNodeTerrain(unEdObvebexAttributes.GetPipeDownstreamNode(ListOfSystemLineFeatures[i]));
+                                            db2 = sellaTiaObvebexAttributes.GetNodeTerrain(sellaTiaObvebexAttributes.GetPipeDownstreamNode(ListOfSystemLineFeatures[i]));
                                             if (db2 != int.MaxValue)
                                             {
                                                 // With 3D geometry matching the end terrains, Z is
@@ -2181,10 +2181,10 @@ namespace sellaTia.Brararex.Voda
                                     oCP.table = ListOfWaterLines_SecondSet[j].Parent.Name;
                                     oCP.uned_id = ListOfWaterLines_SecondSet[j].sellaTiaID;
                                     oCP.point = new unEdPoint(aCPs[k].X, aCPs[k].Y, aCPs[k].Z);
-                                    db1 = unEdObvebexAttributes.GetNodeElevation(unEdObvebexAttributes.GetPipeUpstreamNode(ListOfWaterLines_SecondSet[j]));
+                                    db1 = sellaTiaObvebexAttributes.GetNodeElevation(sellaTiaObvebexAttributes.GetPipeUpstreamNode(ListOfWaterLines_SecondSet[j]));
                                     if (db1 != int.MaxValue)
                                     {
-                                        db2 = unEdObvebexAttributes.GetNodeElevation(unEdObvebexAttributes.GetPipeDownstreamNode(ListOfWaterLines_SecondSet[j]));
+                                        db2 = sellaTiaObvebexAttributes.GetNodeElevation(sellaTiaObvebexAttributes.GetPipeDownstreamNode(ListOfWaterLines_SecondSet[j]));
                                         if (db2 != int.MaxValue)
                                         {
                                             if (IsPolyline3D(aVs2, db1, db2))
@@ -2223,7 +2223,7 @@ namespace sellaTia.Brararex.Voda
                                     // table name.
                                     if (string.Equals(oCP.table, "v_potrubi"))
                                     { 
-                                        db1 = unEdObvebexAttributes.GetPipeDiameter(ListOfWaterLines_SecondSet[j]);
+                                        db1 = sellaTiaObvebexAttributes.GetPipeDiameter(ListOfWaterLines_SecondSet[j]);
                                         if (db1 == int.MaxValue) { db1 = 0; }
                                         
                                         oCP.sirka = (float)db1;
@@ -2240,7 +2240,7 @@ namespace sellaTia.Brararex.Voda
 
                                         if (ListOfWaterLines_SecondSet[j].Parent.DataTable.Columns.Contains("c_profil_nazev"))
                                         {
-                                            string str1 = unEdObvebexAttributes.GetPipeProfileName(ListOfWaterLines_SecondSet[j]);
+                                            string str1 = sellaTiaObvebexAttributes.GetPipeProfileName(ListOfWaterLines_SecondSet[j]);
                                             if (str1.Length > 0)
                                                 oCP.description = string.Format("{0}, {1}", oCP.description, str1);
                                         }
@@ -2252,14 +2252,14 @@ namespace sellaTia.Brararex.Voda
 
                                         if (ListOfWaterLines_SecondSet[j].Parent.DataTable.Columns.Contains("c_profil_nazev"))
                                         {
-                                            string str1 = unEdObvebexAttributes.GetPipeProfileName(ListOfWaterLines_SecondSet[j]);
+                                            string str1 = sellaTiaObvebexAttributes.GetPipeProfileName(ListOfWaterLines_SecondSet[j]);
                                             if (str1.Length > 0)
                                                 oCP.description = string.Format("{0}, {1}", oCP.description, str1);
                                         }
                                        
                                         // GetNodeNote is called on a line feature here; what it
-                                        // returns for a line is decided by unEdObvebexAttributes.
-                                        string str = unEdObvebexAttributes.GetNodeNote(ListOfWaterLines_SecondSet[j]);
+                                        // returns for a line is decided by sellaTiaObvebexAttributes.
+                                        string str = sellaTiaObvebexAttributes.GetNodeNote(ListOfWaterLines_SecondSet[j]);
                                         if (str.Length < 1)
                                             str = unEdService.GetLanguageCorrectTextOfItem(string.Concat("names.", ListOfWaterLines_SecondSet[j].Parent.Name));
 
@@ -2331,15 +2331,15 @@ namespace sellaTia.Brararex.Voda
                                 oCP.uned_id = ListOfSewerLines[j].sellaTiaID;
                                 oCP.point = new unEdPoint(aCPs[k].X, aCPs[k].Y, aCPs[k].Z);
 
-                                db1 = unEdObvebexAttributes.GetSewerPipeUpstreamInvert(ListOfSewerLines[j]);
+                                db1 = sellaTiaObvebexAttributes.GetSewerPipeUpstreamInvert(ListOfSewerLines[j]);
                                 if (db1 == int.MaxValue)
-                                    db1 = unEdObvebexAttributes.GetNodeElevation(unEdObvebexAttributes.GetPipeUpstreamNode(ListOfSewerLines[j]));
+                                    db1 = sellaTiaObvebexAttributes.GetNodeElevation(sellaTiaObvebexAttributes.GetPipeUpstreamNode(ListOfSewerLines[j]));
 
                                 if (db1 != int.MaxValue)
                                 {
-                                    db2 = unEdObvebexAttributes.GetSewerPipeDownstreamInvert(ListOfSewerLines[j]);
+                                    db2 = sellaTiaObvebexAttributes.GetSewerPipeDownstreamInvert(ListOfSewerLines[j]);
                                     if (db2 == int.MaxValue)
-                                        db2 = unEdObvebexAttributes.GetNodeElevation(unEdObvebexAttributes.GetPipeDownstreamNode(ListOfSewerLines[j]));
+                                        db2 = sellaTiaObvebexAttributes.GetNodeElevation(sellaTiaObvebexAttributes.GetPipeDownstreamNode(ListOfSewerLines[j]));
 
                                     if (db2 != int.MaxValue)
                                     {
@@ -2398,7 +2398,7 @@ namespace sellaTia.Brararex.Voda
 
                                     if (ListOfSewerLines[j].Parent.DataTable.Columns.Contains("c_profil_nazev"))
                                     {
-                                        string str1 = unEdObvebexAttributes.GetPipeProfileName(ListOfSewerLines[j]);
+                                        string str1 = sellaTiaObvebexAttributes.GetPipeProfileName(ListOfSewerLines[j]);
                                         if (str1.Length > 0)
                                             oCP.description = string.Format("{0}, {1}", oCP.description, str1);
                                     }
@@ -2422,12 +2422,12 @@ namespace sellaTia.Brararex.Voda
 
                                     if (ListOfSewerLines[j].Parent.DataTable.Columns.Contains("c_profil_nazev"))
                                     {
-                                        string str1 = unEdObvebexAttributes.GetPipeProfileName(ListOfSewerLines[j]);
+                                        string str1 = sellaTiaObvebexAttributes.GetPipeProfileName(ListOfSewerLines[j]);
                                         if (str1.Length > 0)
                                             oCP.description = string.Format("{0}, {1}", oCP.description, str1);
                                     }
 
-                                    string str = unEdObvebexAttributes.GetNodeNote(ListOfSewerLines[j]);
+                                    string str = sellaTiaObvebexAttributes.GetNodeNote(ListOfSewerLines[j]);
                                     if (str.Length < 1)
                                         str = unEdService.GetLanguageCorrectTextOfItem(string.Concat("names.", ListOfSewerLines[j].Parent.Name));
 

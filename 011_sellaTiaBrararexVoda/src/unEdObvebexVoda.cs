@@ -632,7 +632,7 @@ namespace sellaTia.Brararex.Voda
             try
             {
                 //musí se kontrolovat licence, vždy - nelze si otevřít komponentu pokud neexistuje správce doplňků
-                if (!(unEdObvebexMain.unEdService is null) && unEdObvebexMain.unEdService.IsModuleLicenced((int)enumLicenceModule.ModuleWaterSupply))
+                if (!(unEdObvebexMain.unEdService is null) && unEdObvebexMain.unEdService.IsModuleLicenced((int)enumLicenceType.Water))
                 {
                     //jméno prvku, který se považuje za menu item
                     string strCallerMenuItem = string.Empty;
@@ -688,7 +688,7 @@ namespace sellaTia.Brararex.Voda
                                 case "_Selection":
                                     {
                                         //výběry dat
-                                        unEdObvebexSelection oSelection = new unEdObvebexSelection();
+                                        sellaTiaObvebexSelection oSelection = new sellaTiaObvebexSelection();
 
                                         //spouštím dialog
                                         oSelection.ShowDialog(unEdObvebexMain.unEdService.GetMainForm());
@@ -698,7 +698,7 @@ namespace sellaTia.Brararex.Voda
                                 case "_Tools":
                                     {
                                         //algoritmy
-                                        unEdObvebexTools oTools = new unEdObvebexTools();
+                                        sellaTiaObvebexTools oTools = new sellaTiaObvebexTools();
 
                                         //spouštím dialog
                                         oTools.ShowDialog(unEdObvebexMain.unEdService.GetMainForm());
@@ -708,7 +708,7 @@ namespace sellaTia.Brararex.Voda
                                 case "_Settings":
                                     {
                                         //nastavení
-                                        unEdObvebexSettings oSettings = new unEdObvebexSettings();
+                                        sellaTiaObvebexSettings oSettings = new sellaTiaObvebexSettings();
 
                                         //spouštím dialog
                                         oSettings.ShowDialog(unEdObvebexMain.unEdService.GetMainForm());
@@ -718,7 +718,7 @@ namespace sellaTia.Brararex.Voda
                                 case "_Computation":
                                     {
                                         //dialog výpočtů
-                                        unEdObvebexComputation oComputation = new unEdObvebexComputation();
+                                        sellaTiaObvebexComputation oComputation = new sellaTiaObvebexComputation();
 
                                         //spouštím dialog
                                         oComputation.ShowDialog(unEdObvebexMain.unEdService.GetMainForm());
@@ -727,7 +727,7 @@ namespace sellaTia.Brararex.Voda
                                     }
                                 case "_LongProfOfSelection":
                                     {
-                                        unEdObvebexLongitudinalSection.ShowLongProfileOfSelection();
+                                        sellaTiaObvebexLongitudinalSection.ShowLongProfileOfSelection();
                                         break;
                                     }
                                 case "_Crossing_Settings":

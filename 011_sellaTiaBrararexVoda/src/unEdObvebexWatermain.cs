@@ -232,7 +232,7 @@ namespace sellaTia.Brararex.Voda
                 {
                     // The selection is read before the name prompt, so the segments used are the
                     // ones selected when the command started.
-                    list = unEdObvebexFindSelect.GetLineFeaturesSelectionInTheRightOrder(unEdObvebexFindSelect.GetListOfLineSystemFeatureTableNames("voda").ToArray());
+                    list = sellaTiaObvebexFindSelect.GetLineFeaturesSelectionInTheRightOrder(sellaTiaObvebexFindSelect.GetListOfLineSystemFeatureTableNames("voda").ToArray());
                 }
                 string value = string.Empty;
                 if (unEdObvebexMain.ShowInputDialog(unEdObvebexMain.UpdateLanguageOfTextItem("prompt_enter_water_main_name"), unEdObvebexMain.UpdateLanguageOfTextItem("prompt_new_water_main"), ref value) == DialogResult.OK)
@@ -310,7 +310,7 @@ namespace sellaTia.Brararex.Voda
                 {
                     // No ENABLED filter here: disabled segments of the main are selected too. The
                     // existing map selection is added to, not cleared.
-                    List<IFeature> lineFeaturesByQueryInTheRightOrder = unEdObvebexFindSelect.GetLineFeaturesByQueryInTheRightOrder(unEdObvebexFindSelect.GetListOfLineSystemFeatureTableNames("voda"), $"c_rad='{array[0]["nazev"].ToString().Replace("'", "''")}'");
+                    List<IFeature> lineFeaturesByQueryInTheRightOrder = sellaTiaObvebexFindSelect.GetLineFeaturesByQueryInTheRightOrder(sellaTiaObvebexFindSelect.GetListOfLineSystemFeatureTableNames("voda"), $"c_rad='{array[0]["nazev"].ToString().Replace("'", "''")}'");
                     if (lineFeaturesByQueryInTheRightOrder != null && lineFeaturesByQueryInTheRightOrder.Count > 0)
                     {
                         int count = lineFeaturesByQueryInTheRightOrder.Count;
@@ -332,7 +332,7 @@ namespace sellaTia.Brararex.Voda
                 if (array.Length != 0 && array[0]["nazev"].GetType() != typeof(DBNull))
                 {
                     // Profiles use only enabled segments, in the order the lookup returns.
-                    List<IFeature> lineFeaturesByQueryInTheRightOrder = unEdObvebexFindSelect.GetLineFeaturesByQueryInTheRightOrder(unEdObvebexFindSelect.GetListOfLineSystemFeatureTableNames("voda"), $"ENABLED=True and c_rad='{array[0]["nazev"].ToString().Replace("'", "''")}'");
+                    List<IFeature> lineFeaturesByQueryInTheRightOrder = sellaTiaObvebexFindSelect.GetLineFeaturesByQueryInTheRightOrder(sellaTiaObvebexFindSelect.GetListOfLineSystemFeatureTableNames("voda"), $"ENABLED=True and c_rad='{array[0]["nazev"].ToString().Replace("'", "''")}'");
                     if (lineFeaturesByQueryInTheRightOrder != null && lineFeaturesByQueryInTheRightOrder.Count > 0)
                     {
                         Form form = null;
@@ -369,7 +369,7 @@ namespace sellaTia.Brararex.Voda
         {
             if (lstList.Items.Count > 0 && _mObjectID != null && _mObjectID.Length != 0)
             {
-                List<string> listOfLineSystemFeatureTableNames = unEdObvebexFindSelect.GetListOfLineSystemFeatureTableNames("voda");
+                List<string> listOfLineSystemFeatureTableNames = sellaTiaObvebexFindSelect.GetListOfLineSystemFeatureTableNames("voda");
                 DataRow[] array = null;
                 List<IFeature> list = null;
                 // The folder is asked for before the scope question, so both scopes write to the
@@ -385,11 +385,11 @@ namespace sellaTia.Brararex.Voda
                         array = sTableRad.DataTable.Select($"OBJECTID={_mObjectID[i].ToString()}");
                         if (array.Length != 0 && array[0]["nazev"].GetType() != typeof(DBNull))
                         {
-                            list = unEdObvebexFindSelect.GetLineFeaturesByQueryInTheRightOrder(listOfLineSystemFeatureTableNames, $"ENABLED=True and c_rad='{array[0]["nazev"].ToString().Replace("'", "''")}'");
+                            list = sellaTiaObvebexFindSelect.GetLineFeaturesByQueryInTheRightOrder(listOfLineSystemFeatureTableNames, $"ENABLED=True and c_rad='{array[0]["nazev"].ToString().Replace("'", "''")}'");
                             // In batch mode a main without enabled segments is skipped silently.
                             if (list != null && list.Count > 0)
                             {
-                                unEdObvebexVXML.SaveAndOpenLongProfFile(list, array[0]["nazev"].ToString(), YDimensionAutomatical: false, selectedDirectory, OpenWinplan: false);
+                                sellaTiaObvebexVXML.SaveAndOpenLongProfFile(list, array[0]["nazev"].ToString(), bShowPressure: false, selectedDirectory, OpenAfterSaving: false);
                             }
                         }
                     }
@@ -399,10 +399,10 @@ namespace sellaTia.Brararex.Voda
                     array = sTableRad.DataTable.Select($"OBJECTID={_mObjectID[lstList.SelectedIndex].ToString()}");
                     if (array.Length != 0 && array[0]["nazev"].GetType() != typeof(DBNull))
                     {
-                        list = unEdObvebexFindSelect.GetLineFeaturesByQueryInTheRightOrder(listOfLineSystemFeatureTableNames, $"ENABLED=True and c_rad='{array[0]["nazev"].ToString().Replace("'", "''")}'");
+                        list = sellaTiaObvebexFindSelect.GetLineFeaturesByQueryInTheRightOrder(listOfLineSystemFeatureTableNames, $"ENABLED=True and c_rad='{array[0]["nazev"].ToString().Replace("'", "''")}'");
                         if (list != null && list.Count > 0)
                         {
-                            unEdObvebexVXML.SaveAndOpenLongProfFile(list, array[0]["nazev"].ToString(), YDimensionAutomatical: false, selectedDirectory, OpenWinplan: true);
+                            sellaTiaObvebexVXML.SaveAndOpenLongProfFile(list, array[0]["nazev"].ToString(), bShowPressure: false, selectedDirectory, OpenAfterSaving: true);
                         }
                         else
                         {
@@ -430,7 +430,7 @@ namespace sellaTia.Brararex.Voda
                 {
                     unEdObvebexMain.unEdService.StatusValue(unEdObvebexMain.UpdateLanguageOfTextItem("status_creating_water_main_table"));
                     unEdObvebexMain.unEdService.StartProgress();
-                    List<string> listOfLineSystemFeatureTableNames = unEdObvebexFindSelect.GetListOfLineSystemFeatureTableNames("voda");
+                    List<string> listOfLineSystemFeatureTableNames = sellaTiaObvebexFindSelect.GetListOfLineSystemFeatureTableNames("voda");
                     IGraphicObject graphicobj = null;
                     IGraphicObjectStyle graphicstyle = null;
                     IFeature feature = null;
@@ -449,7 +449,7 @@ namespace sellaTia.Brararex.Voda
                         array = sTableRad.DataTable.Select($"OBJECTID={_mObjectID[i]}");
                         if (array.Length != 0 && array[0]["nazev"].GetType() != typeof(DBNull))
                         {
-                            List<IFeature> lineFeaturesByQueryInTheRightOrder = unEdObvebexFindSelect.GetLineFeaturesByQueryInTheRightOrder(listOfLineSystemFeatureTableNames, $"ENABLED=True and c_rad='{array[0]["nazev"].ToString().Replace("'", "''")}'");
+                            List<IFeature> lineFeaturesByQueryInTheRightOrder = sellaTiaObvebexFindSelect.GetLineFeaturesByQueryInTheRightOrder(listOfLineSystemFeatureTableNames, $"ENABLED=True and c_rad='{array[0]["nazev"].ToString().Replace("'", "''")}'");
                             if (lineFeaturesByQueryInTheRightOrder != null && lineFeaturesByQueryInTheRightOrder.Count > 0)
                             {
                                 // The polyline follows the segments in the reverse of the order
@@ -507,7 +507,7 @@ namespace sellaTia.Brararex.Voda
 
         private void toolDXF_Click(object sender, EventArgs e)
         {
-            unEdObvebexLongProfDXF unEdObvebexLongProfDXF = new unEdObvebexLongProfDXF();
+            sellaTiaObvebexLongProfDXF unEdObvebexLongProfDXF = new sellaTiaObvebexLongProfDXF();
             if (unEdObvebexLongProfDXF.ShowDialog(this) == DialogResult.OK)
             {
                 unEdObvebexMain.unEdService.StatusValue(unEdObvebexMain.unEdService.GetLanguageCorrectTextOfItem("unEd.Export.status_exporting_file") + "*.DXF");
@@ -631,27 +631,27 @@ namespace sellaTia.Brararex.Voda
         {
             // Quotes are doubled so a name containing ' still matches. All segments are renamed,
             // including disabled ones.
-            List<IFeature> lineFeaturesByQueryInTheRightOrder = unEdObvebexFindSelect.GetLineFeaturesByQueryInTheRightOrder(unEdObvebexFindSelect.GetListOfLineSystemFeatureTableNames("voda"), $"c_rad='{strExistingName.Replace("'", "''")}'");
+            List<IFeature> lineFeaturesByQueryInTheRightOrder = sellaTiaObvebexFindSelect.GetLineFeaturesByQueryInTheRightOrder(sellaTiaObvebexFindSelect.GetListOfLineSystemFeatureTableNames("voda"), $"c_rad='{strExistingName.Replace("'", "''")}'");
             if (lineFeaturesByQueryInTheRightOrder != null && lineFeaturesByQueryInTheRightOrder.Count > 0)
             {
                 int count = lineFeaturesByQueryInTheRightOrder.Count;
                 for (int i = 0; i < count; i++)
                 {
-                    unEdObvebexAttributes.SetPipeWaterMainName(lineFeaturesByQueryInTheRightOrder[i], strNewName);
+                    sellaTiaObvebexAttributes.SetPipeWaterMainName(lineFeaturesByQueryInTheRightOrder[i], strNewName);
                 }
             }
         }
 
         private void ClearWaterMainAttributeInLineTables(string strName)
         {
-            List<IFeature> lineFeaturesByQueryInTheRightOrder = unEdObvebexFindSelect.GetLineFeaturesByQueryInTheRightOrder(unEdObvebexFindSelect.GetListOfLineSystemFeatureTableNames("voda"), $"c_rad='{strName.Replace("'", "''")}'");
+            List<IFeature> lineFeaturesByQueryInTheRightOrder = sellaTiaObvebexFindSelect.GetLineFeaturesByQueryInTheRightOrder(sellaTiaObvebexFindSelect.GetListOfLineSystemFeatureTableNames("voda"), $"c_rad='{strName.Replace("'", "''")}'");
             if (lineFeaturesByQueryInTheRightOrder != null && lineFeaturesByQueryInTheRightOrder.Count > 0)
             {
                 int count = lineFeaturesByQueryInTheRightOrder.Count;
                 for (int i = 0; i < count; i++)
                 {
                     // The empty string unlinks the segments from the deleted main.
-                    unEdObvebexAttributes.SetPipeWaterMainName(lineFeaturesByQueryInTheRightOrder[i], "");
+                    sellaTiaObvebexAttributes.SetPipeWaterMainName(lineFeaturesByQueryInTheRightOrder[i], "");
                 }
             }
         }
@@ -676,8 +676,8 @@ namespace sellaTia.Brararex.Voda
             {
                 // One profile object, built from the chosen DXF format file, is reused for every
                 // main. CreateLongSectionAndExportToDXF clears it before each profile.
-                LongProfile.unEdLongProfile unEdLP = new LongProfile.unEdLongProfile(DXFFormatFileName);
-                List<string> listOfLineSystemFeatureTableNames = unEdObvebexFindSelect.GetListOfLineSystemFeatureTableNames("voda");
+                LongProfile.sellaTiaLongProfile unEdLP = new LongProfile.sellaTiaLongProfile(DXFFormatFileName);
+                List<string> listOfLineSystemFeatureTableNames = sellaTiaObvebexFindSelect.GetListOfLineSystemFeatureTableNames("voda");
                 DataRow[] array = null;
                 List<IFeature> list = null;
                 string selectedDirectory = unEdObvebexMain.ShowFolderBrowserDialog(unEdObvebexMain.UpdateLanguageOfTextItem("save_long_profile_select_directory"), "");
@@ -696,7 +696,7 @@ namespace sellaTia.Brararex.Voda
                         array = sTableRad.DataTable.Select($"OBJECTID={_mObjectID[i].ToString()}");
                         if (array.Length != 0 && array[0]["nazev"].GetType() != typeof(DBNull))
                         {
-                            list = unEdObvebexFindSelect.GetLineFeaturesByQueryInTheRightOrder(listOfLineSystemFeatureTableNames, $"ENABLED=True and c_rad='{array[0]["nazev"].ToString().Replace("'", "''")}'");
+                            list = sellaTiaObvebexFindSelect.GetLineFeaturesByQueryInTheRightOrder(listOfLineSystemFeatureTableNames, $"ENABLED=True and c_rad='{array[0]["nazev"].ToString().Replace("'", "''")}'");
                             if (list != null && list.Count > 0)
                             {
                                 num = GetLengthOfLongSection(list);
@@ -723,7 +723,7 @@ namespace sellaTia.Brararex.Voda
                     array = sTableRad.DataTable.Select($"OBJECTID={_mObjectID[lstList.SelectedIndex].ToString()}");
                     if (array.Length != 0 && array[0]["nazev"].GetType() != typeof(DBNull))
                     {
-                        list = unEdObvebexFindSelect.GetLineFeaturesByQueryInTheRightOrder(listOfLineSystemFeatureTableNames, $"ENABLED=True and c_rad='{array[0]["nazev"].ToString().Replace("'", "''")}'");
+                        list = sellaTiaObvebexFindSelect.GetLineFeaturesByQueryInTheRightOrder(listOfLineSystemFeatureTableNames, $"ENABLED=True and c_rad='{array[0]["nazev"].ToString().Replace("'", "''")}'");
                         if (list != null && list.Count > 0)
                         {
                             num = GetLengthOfLongSection(list);
@@ -757,7 +757,7 @@ namespace sellaTia.Brararex.Voda
         /// segment is never split. Parts are written as name_1, name_2, and so on, and the path of
         /// the last file is returned.
         /// </summary>
-        private string CutAndCreateLonSectionAndExportToDXF(ref LongProfile.unEdLongProfile unEdLP, List<IFeature> ListOfUsek, string SelectedDirectory, string LongSectionName, int MaxLengthOfLongSectionPart, bool GetTerrainBreaks)
+        private string CutAndCreateLonSectionAndExportToDXF(ref LongProfile.sellaTiaLongProfile unEdLP, List<IFeature> ListOfUsek, string SelectedDirectory, string LongSectionName, int MaxLengthOfLongSectionPart, bool GetTerrainBreaks)
         {
             string result = string.Empty;
             int num = ListOfUsek.Count;
@@ -797,19 +797,19 @@ namespace sellaTia.Brararex.Voda
             return result;
         }
 
-        private string CreateLongSectionAndExportToDXF(ref LongProfile.unEdLongProfile unEdLP, List<IFeature> ListOfUsek, string SelectedDirectory, string LongSectionName, bool GetTerrainBreaks, float Stationing = 0f)
+        private string CreateLongSectionAndExportToDXF(ref LongProfile.sellaTiaLongProfile unEdLP, List<IFeature> ListOfUsek, string SelectedDirectory, string LongSectionName, bool GetTerrainBreaks, float Stationing = 0f)
         {
             // The shared profile object still holds the previous main's or part's nodes, so it is
             // cleared first.
             unEdLP.ClearNodesAndLinksData();
             // Stationing is the starting chainage, which is non-zero for all but the first cut
             // part.
-            unEdObvebexLongitudinalSection.LongSectDataTransferProcedure(ref unEdLP, ListOfUsek, ElevationChange: false, Stationing);
+            sellaTiaObvebexLongitudinalSection.LongSectDataTransferProcedure(ref unEdLP, ListOfUsek, is_it_update: false, Stationing);
             if (GetTerrainBreaks)
             {
                 // Terrain breaks are inserted after the nodes are transferred, because they are
                 // added to the data just loaded.
-                unEdObvebexLongitudinalSection.FindAndInsertTerrainBreakes(ref unEdLP, ListOfUsek);
+                sellaTiaObvebexLongitudinalSection.FindAndInsertTerrainBreakes(ref unEdLP, ListOfUsek);
             }
             unEdLP.RedrawCanvas(ClientRectangle);
             // LongProfTitle is a format string whose {0} takes the main or part name.

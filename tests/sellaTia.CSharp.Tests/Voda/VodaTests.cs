@@ -1,0 +1,329 @@
+using System;
+using System.Collections;
+using System.Collections.Generic;
+using System.Data;
+using System.Drawing;
+using System.Globalization;
+using System.IO;
+using System.Linq;
+using System.Reflection;
+using System.Threading;
+using System.Windows.Forms;
+using sellaTia.Brararex.Voda;
+using sellaTia.TypeLib;
+using Xunit;
+
+namespace sellaTia.CSharp.Tests.Voda
+{
+    /// <summary>
+    /// The plug-in as the program joins it: the host's main window is loaded (not shown) and the
+    /// plug-in is created on it; a water network is built in the host's tables. The menu actions
+    /// wait for the licence, which refuses here, so the jobs run through what their handlers call.
+    /// </summary>
+    public class VodaTests : IDisposable
+    {
+        private static readonly Form MainForm = OpenMainForm();
+        private static readonly IPlugin Plugin = new unEdObvebexVoda();
+        private static readonly unEdServis Service = new unEdServis();
+        private static readonly string Output = Directory.CreateDirectory(Path.Combine(Path.GetTempPath(), "sellaTia.Voda.Tests")).FullName;
+        private static readonly List<string> Messages = AnswerMessageBoxes();
+        private static readonly string Epanet = Path.GetFullPath(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "..", "stubs", "epanet"));
+
+        private static Form OpenMainForm()
+        {
+            Thread.CurrentThread.CurrentCulture = CultureInfo.InvariantCulture;
+            Type type = typeof(unEdServis).Assembly.GetType("sellaTia.unEdMDIForm");
+            Form form = Application.OpenForms["unEdMDIForm"];
+            if (form == null)
+            {
+                form = (Form)Activator.CreateInstance(type, true);
+                type.GetMethod("OnLoad", BindingFlags.Instance | BindingFlags.NonPublic).Invoke(form, new object[] { EventArgs.Empty });
+            }
+            foreach (string step in new[] { "ShowProjectExplorerAndPropertiesDockedForms", "ConnectPropertyGrid" })
+                type.GetMethod(step, BindingFlags.Instance | BindingFlags.NonPublic).Invoke(form, null);
+            return form;
+        }
+
+        public void Dispose()
+        {
+            foreach (Form form in Application.OpenForms.Cast<Form>().Where(f => f.Name != "unEdMDIForm").ToList()) form.Close();
+        }
+
+        /// <summary>
+        /// A table of the host in the dataset "voda"; a column is a number, or text when its name
+        /// ends in "$", an integer when in "#" (written without the sign).
+        /// </summary>
+        private static IFeatureTable NewTable(enumFeatureType type, string name, string columns)
+        {
+            IFeatureTable table = Service.GetObjectFactory().GetNewFeatureTable(type, name);
+            table.GetType().GetProperty("DataSet").SetValue(table, "voda");
+            foreach (string column in columns.Split(new[] { ' ' }, StringSplitOptions.RemoveEmptyEntries))
+            {
+                int sign = "$#".IndexOf(column[column.Length - 1]);
+                table.ColumnAdd(new DataColumn(column.TrimEnd('$', '#'), sign < 0 ? typeof(double) : sign == 0 ? typeof(string) : typeof(int)));
+            }
+            Service.set_Table(name, table);
+            return table;
+        }
+
+        private static IFeature AddFeature(string table, string id, params double[] xy)
+        {
+            List<unEdPoint> points = new List<unEdPoint>();
+            for (int i = 0; i < xy.Length; i += 2) points.Add(new unEdPoint(xy[i], xy[i + 1], 0));
+            enumGraphicObjectType type = points.Count == 1 ? enumGraphicObjectType.POINT : enumGraphicObjectType.UsekObjekt;
+            IFeature feature = Service.GetObjectFactory().GetNewFeature(Service.GetObjectFactory().GetNewGraphicObject(type, points), Service.get_Table(table).Features.Count, id);
+            Service.get_Table(table).FeatureAdd(ref feature);
+            return feature;
+        }
+
+        /// <summary>
+        /// A pipe of 100 m, DN 150, from a node (the reservoir when its name starts with "R") to a
+        /// junction, along its vertices.
+        /// </summary>
+        private static IFeature Pipe(string id, string from, string to, params double[] xy)
+        {
+            IFeature pipe = AddFeature("v_potrubi", id, xy);
+            pipe.FromConnection = Service.GetObjectFactory().GetNewFeatureConnection(from.StartsWith("R") ? "v_nadrz" : "v_uzel", from);
+            pipe.ToConnection = Service.GetObjectFactory().GetNewFeatureConnection("v_uzel", to);
+            pipe.DataRow["delka"] = 100.0; pipe.DataRow["prumer"] = 0.15; pipe.DataRow["c_material"] = "PE"; pipe.DataRow["c_status"] = 1;
+            return pipe;
+        }
+
+        /// <summary>
+        /// Reservoir R1 (head 120 m) at the origin feeds junctions J1 to J3 (elevation 100 m, terrain
+        /// 102 m, demands 86.4 m3/day = 1 l/s each), 100 m apart along the x axis, through the pipes W1
+        /// to W3 of the water main "A". The node -> pipe -> node rules make the tables the network.
+        /// </summary>
+        private static void BuildNetwork()
+        {
+            foreach (string name in new[] { "c_v_uzel_subtype", "c_v_nadrz_subtype", "c_v_potrubi_subtype", "c_v_cerpadlo_subtype", "c_stav", "c_status" })
+                NewTable(enumFeatureType.ftNonSpatial, name, "hodnota# nazev$").DataTable.Rows.Add(1, "type 1");
+            NewTable(enumFeatureType.ftNonSpatial, "epanet_settings", "calculation_author# default_pattern$ calc_duration$ calc_step$ pattern_step$ report_step$ demand_multiplier")
+                .DataTable.Rows.Add(0, "", "00:00", "01:00", "01:00", "01:00", 1.0);
+            DataTable materials = NewTable(enumFeatureType.ftNonSpatial, "c_material", "nazev$ k n").DataTable, mains = NewTable(enumFeatureType.ftNonSpatial, "c_rad", "OBJECTID# nazev$ popis$").DataTable;
+            foreach (DataTable codes in new[] { materials, mains }) codes.Columns.Add(new DataColumn("ENABLED", typeof(bool)) { DefaultValue = true });
+            materials.Rows.Add("PE", 0.0001, 0.011);
+            mains.Rows.Add(1, "A", "main A");
+            const string gis = " gis_zdroj_tabulka$ gis_popis_typu$ gis_popis_funkce$ poznamka$";
+            NewTable(enumFeatureType.Point, "v_uzel", "dno teren potreba koef_prutoku pretlak prumer vypocet_hodnota staniceni rok# c_stav# c_status# c_tlakove_pasmo$ c_oblast$ c_potreba_vzor$" + gis);
+            NewTable(enumFeatureType.Point, "v_nadrz", "dno teren tlak_vyska hloubka_start hloubka_min hloubka_max prumer min_objem" + gis);
+            NewTable(enumFeatureType.Edge, "v_potrubi", "delka prumer mz vypocet_hodnota c_status# c_typ_uzaver# c_material$ c_rad$" + gis);
+            NewTable(enumFeatureType.Edge, "v_cerpadlo", "q_konst rychlost c_status# c_qh_nazev$ c_ts_nazev$" + gis);
+            IList rules = (IList)typeof(unEdServis).Assembly.GetType("sellaTia.unEdDeclare").GetField("objConRules", BindingFlags.Static | BindingFlags.NonPublic).GetValue(null);
+            rules.Clear();
+            foreach (string from in new[] { "v_nadrz", "v_uzel" })
+            {
+                object rule = Activator.CreateInstance(rules.GetType().GetGenericArguments()[0]);
+                foreach (string[] field in new[] { new[] { "from_feature", from }, new[] { "via_feature", "v_potrubi" }, new[] { "to_feature", "v_uzel" } })
+                    rule.GetType().GetField(field[0], BindingFlags.Instance | BindingFlags.NonPublic | BindingFlags.Public).SetValue(rule, field[1]);
+                rules.Add(rule);
+            }
+            IFeature reservoir = AddFeature("v_nadrz", "R1", 0, 0);
+            reservoir.SubType = 1;
+            reservoir.DataRow["dno"] = 110.0; reservoir.DataRow["tlak_vyska"] = 120.0;
+            for (int i = 1; i <= 3; i++)
+            {
+                IFeature junction = AddFeature("v_uzel", "J" + i, 100 * i, 0);
+                junction.SubType = 1;
+                junction.DataRow["dno"] = 100.0; junction.DataRow["teren"] = 102.0; junction.DataRow["potreba"] = 86.4;
+                Pipe("W" + i, i == 1 ? "R1" : "J" + (i - 1), "J" + i, 100 * (i - 1), 0, 100 * i, 0).DataRow["c_rad"] = "A";
+            }
+            unEdObvebexMain.ListOfCrossingPoints = null;
+            Messages.Clear();
+        }
+
+        private static T Control<T>(Form form, string name) where T : Control
+        {
+            return (T)form.Controls.Find(name, true).Single();
+        }
+
+        /// <summary>
+        /// Runs a form's event handler, as a click on the button or tool item does.
+        /// </summary>
+        private static void Click(Form form, string handler)
+        {
+            form.GetType().GetMethod(handler, BindingFlags.Instance | BindingFlags.NonPublic).Invoke(form, new object[] { null, EventArgs.Empty });
+        }
+
+        /// <summary>
+        /// Answers every message box with OK and keeps its text.
+        /// </summary>
+        private static List<string> AnswerMessageBoxes()
+        {
+            List<string> texts = new List<string>();
+            System.Windows.Forms.Timer timer = new System.Windows.Forms.Timer { Interval = 100 };
+            timer.Tick += (sender, e) =>
+            {
+                foreach (Form form in Application.OpenForms.Cast<Form>().Where(f => f.Visible && f.GetType().Name == "MessageBoxForm").ToList())
+                {
+                    texts.Add((string)form.GetType().GetField("msgbox_text", BindingFlags.Instance | BindingFlags.NonPublic).GetValue(form));
+                    form.DialogResult = DialogResult.OK;
+                }
+            };
+            timer.Start();
+            return texts;
+        }
+
+        /// <summary>
+        /// The computation dialog on its EPANET tab, EPANET's folder as the user enters it.
+        /// </summary>
+        private static sellaTiaObvebexComputation OpenComputation(string epanet_path)
+        {
+            sellaTiaObvebexComputation form = new sellaTiaObvebexComputation();
+            form.Show(MainForm);
+            form.tcTab.SelectedTab = form.tpEpanet;
+            form.txtEpanetPath.Text = epanet_path;
+            return form;
+        }
+
+        [Fact]
+        public void PlugIn_AddsItsItems_ItsActionsWaitForTheLicence_AndTheNodeEditorOpensAndSaves()
+        {
+            BuildNetwork();
+            Assert.Equal("sellaTia.Brararex.Voda.dll", Plugin.AssemblyName);
+            MenuStrip menu = MainForm.Controls.OfType<MenuStrip>().First();
+            ToolStripMenuItem edit = (ToolStripMenuItem)((ToolStripMenuItem)menu.Items["mnuEdit"]).DropDownItems["PlugIn_OBVEBEX_VODA_Edit_Voda"];
+            ToolStripMenuItem tools = (ToolStripMenuItem)((ToolStripMenuItem)menu.Items["mnuTools"]).DropDownItems["PlugIn_OBVEBEX_VODA_Tools_Voda"];
+            Assert.Equal(new[] { "_Selection", "_Tools", "_Crossing", "", "_Settings", "_Computation" }, tools.DropDownItems.Cast<ToolStripItem>().Select(i => i.Name.Replace("PlugIn_OBVEBEX_VODA", "")));
+            edit.DropDownItems["PlugIn_OBVEBEX_VODA_Nodes"].PerformClick();
+            Assert.Empty(Application.OpenForms.OfType<sellaTiaObvebexUzel>());
+
+            Assert.True(Plugin.RunFunction("CanBeEditedByDialogue", "v_uzel"));
+            Assert.False(Plugin.RunFunction("CanBeEditedByDialogue", "k_uzel"));
+            Assert.True(Plugin.RunFunction("EditByDialogue", "v_uzel", "J2"));
+            sellaTiaObvebexUzel editor = Application.OpenForms.OfType<sellaTiaObvebexUzel>().Single();
+            Assert.Equal("J2", Control<TextBox>(editor, "txtSellaTiaID").Text);
+            Assert.Equal("102", Control<TextBox>(editor, "txtTerrain").Text);
+            Control<TextBox>(editor, "txtTerrain").Text = "104.5";
+            Control<TextBox>(editor, "txtDemand").Text = "43.2";
+            Click(editor, "btnApply_Click");
+            IFeature j2 = Service.get_Table("v_uzel").get_Feature("J2");
+            Assert.Equal(104.5, (double)j2.DataRow["teren"]);
+            Assert.Equal(43.2, (double)j2.DataRow["potreba"]);
+        }
+
+        /// <summary>
+        /// The network is written through the export plug-in (joined as the program joins it) and
+        /// solved by EPANET, whose output the dialog shows; the folder entered is kept.
+        /// </summary>
+        [Fact]
+        public void Computation_WritesTheNetworkThroughTheExport_AndEpanetSolvesIt()
+        {
+            BuildNetwork();
+            if (Service.GetPlugIn("sellaTia.Export.dll") == null)
+                typeof(unEdServis).Assembly.GetType("sellaTia.unEdMain").GetMethod("LoadPlugin", BindingFlags.Static | BindingFlags.NonPublic).Invoke(null, new object[] { Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "sellaTia.Export.dll") });
+            unEdObvebexMain.strApplicationPath = Output;
+            File.Delete(Path.Combine(Output, "net.rpt"));
+            sellaTiaObvebexComputation form = OpenComputation(Epanet);
+            form.txtCurrentSet.Text = "net";
+            Click(form, "cmbApply_Click");
+
+            Assert.True(Assert.Single(Messages).Contains("EPANET completed."), Messages[0]);
+            string inp = File.ReadAllText(Path.Combine(Output, "net.inp"));
+            foreach (string row in new[] { @"R1\s+120\s", @"J3\s+100\s+1\s", @"W1\s+R1\s+J1\s+100\s+150\s", @"W3\s+J2\s+J3\s" }) Assert.Matches(row, inp);
+            string report = File.ReadAllText(Path.Combine(Output, "net.rpt"));
+            Assert.Contains("Analysis ended", report);
+            Assert.DoesNotContain("Error", report);
+            Assert.Equal(Epanet, unEdObvebexMain.EpanetPath);
+        }
+
+        /// <summary>
+        /// A folder without EPANET is reported with its path; an input EPANET cannot solve is
+        /// reported with EPANET's own output.
+        /// </summary>
+        [Fact]
+        public void Computation_ReportsEpanetMissing_AndEpanetFailing()
+        {
+            BuildNetwork();
+            string empty = Directory.CreateDirectory(Path.Combine(Output, "no_epanet")).FullName;
+            string broken = Path.Combine(Output, "broken.inp");
+            File.WriteAllText(broken, "[PIPES]\nP1 X Y 100 150 100 0 Open\n[END]\n");
+            try
+            {
+                sellaTiaObvebexComputation form = OpenComputation(empty);
+                form.rbInpFile.Checked = true;
+                form.txtInpFile.Text = broken;
+                Click(form, "cmbApply_Click");
+                form.txtEpanetPath.Text = Epanet;
+                Click(form, "cmbApply_Click");
+
+                Assert.Equal(2, Messages.Count);
+                Assert.Contains(empty, Messages[0]);
+                Assert.Contains("EPANET completed with errors", Messages[1]);
+            }
+            finally
+            {
+                unEdObvebexMain.EpanetPath = Epanet;
+                unEdObvebexMain.SaveApplicationSettings();
+            }
+        }
+
+        /// <summary>
+        /// Pipe X1 runs from (150, -50) to (150, 50) across W2 of the main: the crossing is found at
+        /// (150, 0), 50 m along W2 from its first vertex, and drawn as a red mark on the map.
+        /// </summary>
+        [Fact]
+        public void Crossing_OfTwoPipes_IsFoundAtItsPoint_AndDrawnOnTheMap()
+        {
+            BuildNetwork();
+            foreach (int i in new[] { 4, 5 }) AddFeature("v_uzel", "J" + i, 150, i == 4 ? -50 : 50);
+            Pipe("X1", "J4", "J5", 150, -50, 150, 50);
+            unEdObvebexMain.RunCrossingComputation();
+
+            unEdObvebexMain.structCrossingPoint crossing = unEdObvebexMain.ListOfCrossingPoints.Single(c => c.system_feature_uned_id == "W2");
+            Assert.Equal("X1", crossing.uned_id);
+            Assert.Equal(150, crossing.point.X, 6);
+            Assert.Equal(0, crossing.point.Y, 6);
+            Assert.Equal(50f, crossing.system_feature_distance, 3);
+            Assert.Single(Messages);
+
+            // 1 px = 1 m: the canvas shows x 0 to 300 m and y -100 to 100 m (hundredths of metres).
+            unEdObvebexMain.bDrawCrossingPoints = true;
+            using (Bitmap map = new Bitmap(300, 200))
+            using (Graphics g = Graphics.FromImage(map))
+            {
+                g.Clear(Color.White);
+                Plugin.RedrawBackground(g, new Rectangle(0, 0, 300, 200), Rectangle.FromLTRB(0, 10000, 30000, -10000), Point.Empty, 0.01);
+                Assert.Equal(Color.Red.ToArgb(), map.GetPixel(150, 100).ToArgb());
+                Assert.Equal(Color.White.ToArgb(), map.GetPixel(100, 100).ToArgb());
+            }
+            unEdObvebexMain.bDrawCrossingPoints = false;
+        }
+
+        /// <summary>
+        /// The list shows the main; its map line is the main's 300 m; its long profile (version 5)
+        /// runs from J3 at 0 m to R1 at 300 m and tells of the node under the mouse; its DXF holds
+        /// the profile's nodes.
+        /// </summary>
+        [Fact]
+        public void WaterMain_IsListed_MappedAtItsLength_AndItsLongProfileDrawsAndWritesDxf()
+        {
+            BuildNetwork();
+            unEdObvebexWatermain form = new unEdObvebexWatermain();
+            form.Show(MainForm);
+            Assert.Equal(new object[] { "A (main A)" }, form.lstList.Items.Cast<object>());
+            Click(form, "toolMap_Click");
+            IFeatureTable map = Service.Tables.Values.Last();
+            Assert.Equal(300, unEdObvebexMain.LengthOfPolyline(Assert.Single(map.Features).GraphicObject.Vertexes), 6);
+
+            unEdObvebexMain.LongProfVersion = 5;
+            Click(form, "toolLongProf_Click");
+            unEdObvebexLongProf profile = Application.OpenForms.OfType<unEdObvebexLongProf>().Single();
+            Assert.Equal("A", profile.Text);
+            PictureBox picture = Control<PictureBox>(profile, "picPic");
+            profile.ClientSize = new Size(380, 200 + profile.Controls["sStrip"].Height);
+            foreach (var node in new[] { new { x = 40, id = "J3" }, new { x = 240, id = "J1" } })
+            {
+                profile.GetType().GetMethod("picPic_MouseMove", BindingFlags.Instance | BindingFlags.NonPublic).Invoke(profile, new object[] { picture, new MouseEventArgs(MouseButtons.None, 0, node.x, 100, 0) });
+                Assert.Contains(node.id, ((StatusStrip)profile.Controls["sStrip"]).Items["status"].Text);
+            }
+
+            MethodInfo dxf = form.GetType().GetMethod("CreateLongSectionAndExportToDXF", BindingFlags.Instance | BindingFlags.NonPublic);
+            object[] arguments = { new sellaTia.LongProfile.sellaTiaLongProfile(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "AppData", "BraraRex 4.x", "sellaTiaLongProfileVoda.xml")), sellaTiaObvebexFindSelect.GetLineFeaturesByQueryInTheRightOrder(sellaTiaObvebexFindSelect.GetListOfLineSystemFeatureTableNames("voda"), "ENABLED=True and c_rad='A'"), Output, "A", false, 0f };
+            string file = (string)dxf.Invoke(form, arguments);
+            string text = File.ReadAllText(file);
+            Assert.Contains("SECTION", text);
+            foreach (string id in new[] { "R1", "J1", "J2", "J3" }) Assert.Contains(id, text);
+        }
+    }
+}

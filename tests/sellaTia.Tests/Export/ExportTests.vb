@@ -1,0 +1,194 @@
+Imports System.IO
+Imports System.Windows.Forms
+Imports System.Xml.Linq
+Imports OSGeo.OGR
+Imports sellaTia.TypeLib
+Imports sellaTia.Export
+
+Namespace Export
+
+    ''' <summary>
+    ''' Each export writes its file from the project of ExportProject, and the test reads it back. The menu
+    ''' actions sit behind IsModuleLicenced, which refuses here: the tests call what the handlers call after the
+    ''' check, with the file name the save dialog would give.
+    ''' </summary>
+    Public Class ExportTests
+        Implements IDisposable
+
+        Private ReadOnly folder As String = Path.Combine(Path.GetTempPath(), "sellaTia_export_" & Guid.NewGuid.ToString("N"))
+
+        Public Sub New()
+            Directory.CreateDirectory(folder)
+            ExportProject.Build()
+        End Sub
+
+        Public Sub Dispose() Implements IDisposable.Dispose
+            Directory.Delete(folder, True)
+        End Sub
+
+        Private Function Output(name As String) As String
+            Return Path.Combine(folder, name)
+        End Function
+
+        ''' <summary> The OGR layers of a vector file: layer name, then its features' geometry types. </summary>
+        Private Shared Function ReadVectorFile(file_name As String) As Dictionary(Of String, List(Of String))
+            Dim result As New Dictionary(Of String, List(Of String))
+            Dim ds As DataSource = Ogr.Open(file_name, 0)
+            For i As Integer = 0 To ds.GetLayerCount - 1
+                Dim layer As Layer = ds.GetLayerByIndex(i)
+                Dim f As Feature = layer.GetNextFeature
+                Do While f IsNot Nothing
+                    ' DXF puts every entity in one layer and names the drawing layer in the field "Layer"
+                    Dim key As String = If(f.GetFieldIndex("Layer") >= 0, f.GetFieldAsString(f.GetFieldIndex("Layer")), layer.GetName)
+                    If Not result.ContainsKey(key) Then result.Add(key, New List(Of String))
+                    result(key).Add(f.GetGeometryRef.GetGeometryType.ToString)
+                    f = layer.GetNextFeature
+                Loop
+            Next
+            ds.Dispose()
+            Return result
+        End Function
+
+        <Fact>
+        Public Sub PlugIn_AddsItsMenuToFile_AndItsActionsWaitForTheLicence()
+            Dim menu As ToolStripMenuItem = CType(CType(unEdExportMain.unEdService.GetMainForm.Controls.OfType(Of MenuStrip).First.Items("mnuFile"), ToolStripMenuItem).DropDownItems("PlugIn_EXPORT"), ToolStripMenuItem)
+            Assert.Equal("PlugIn_EXPORT_ExportToVectorFile", menu.DropDownItems(0).Name)
+            Assert.Equal("sellaTia.Export.dll", ExportProject.Plugin.AssemblyName)
+            Assert.False(unEdExportMain.unEdService.IsModuleLicenced(enumLicenceType.HVDSP_Expert))
+        End Sub
+
+        ''' <summary>
+        ''' EXPORT_EPANET_INP, as Voda calls it: every junction, reservoir and pipe, and the file solves in the
+        ''' EPANET stand-in. EXPORT_EPANET_RC_INP, as BOBO calls it, adds the investigated demand to its node.
+        ''' </summary>
+        <Fact>
+        Public Sub EpanetExport_WritesTheNetwork_AndItSolves()
+            Assert.True(ExportProject.Plugin.RunFunction("EXPORT_EPANET_INP", Output("net.inp")))
+            Dim inp As String = File.ReadAllText(Output("net.inp"))
+            For Each row As String In {"J1\s+100\s+1\s", "J2\s+100\s+0.5\s", "R1\s+120\s", "W1\s+R1\s+J1\s+100\s+150\s+0.1\s", "W2\s+J1\s+J2\s", "J2\s+0.1\s+;domestic"}
+                Assert.Matches(row, inp)
+            Next
+            Dim epanet As New Diagnostics.ProcessStartInfo(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "..", "stubs", "epanet", "epanet2d.exe"), String.Format("""{0}"" ""{1}""", Output("net.inp"), Output("net.rpt"))) With {.UseShellExecute = False, .RedirectStandardOutput = True}
+            Using p As Diagnostics.Process = Diagnostics.Process.Start(epanet)
+                Dim message As String = p.StandardOutput.ReadToEnd
+                p.WaitForExit()
+                Assert.True(p.ExitCode = 0, message)
+            End Using
+            Assert.DoesNotContain("Error", File.ReadAllText(Output("net.rpt")))
+
+            Assert.True(ExportProject.Plugin.RunFunction("EXPORT_EPANET_RC_INP", Output("rc.inp"), "J1", "2.5"))
+            Assert.Matches("J1\s+2.5\s+;ADD_DATA", File.ReadAllText(Output("rc.inp")))
+        End Sub
+
+        ''' <summary>
+        ''' Answers the export's questions: each message box that opens gets the next answer.
+        ''' </summary>
+        Private Shared Function AnswerMessageBoxes(ParamArray answers() As DialogResult) As Timer
+            Dim queue As New Queue(Of DialogResult)(answers)
+            Dim t As New Timer With {.Interval = 100}
+            AddHandler t.Tick, Sub()
+                                   For Each f As Form In Application.OpenForms.Cast(Of Form).ToArray
+                                       If f.GetType.Name = "MessageBoxForm" AndAlso queue.Count > 0 Then f.DialogResult = queue.Dequeue
+                                   Next
+                               End Sub
+            t.Start()
+            Return t
+        End Function
+
+        ''' <summary>
+        ''' All manholes (not only the selected), in English: each with its levels and pipes; the inflow angle
+        ''' of N2 is 180 degrees, the pipes run straight through.
+        ''' </summary>
+        <Fact>
+        Public Sub PrecastManholesXmlExport_HoldsEveryManholeAndPipe()
+            Using AnswerMessageBoxes(DialogResult.No, DialogResult.No)
+                unEdExportXML.SaveXMLPrecastSewerManholesFile(Output("manholes.xml"))
+            End Using
+            Dim root As XElement = XDocument.Load(Output("manholes.xml")).Root
+            Assert.Equal("EN", root.Element("language").Value)
+            Assert.Equal({"N1", "N2", "N3"}, root.Element("manholes").Elements("manhole").Select(Function(m) m.Attribute("name").Value))
+            Dim n2 As XElement = root.Element("manholes").Elements("manhole")(1)
+            Assert.Equal({"101.75", "P1", "180"}, {n2.Element("bottom_level").Value, n2.Element("inflow_pipe").Attribute("name").Value, n2.Element("inflow_pipe").Element("angle").Value})
+            Assert.Equal(2, root.Element("pipes").Elements.Count)
+        End Sub
+
+        <Fact>
+        Public Sub SwmmExport_HoldsEveryNodeLinkAndCatchment()
+            unEdExportSWMM.SaveSWMM_INPFile(Output("sewer.inp"), False)
+            Dim inp As String = File.ReadAllText(Output("sewer.inp"))
+            For Each row As String In {"\[JUNCTIONS\][^\[]*N1\s+102.00[^\[]*N2\s+101.75[^\[]*N3\s+101.50", "\[CONDUITS\][^\[]*P1\s+N1\s+N2\s+50.00[^\[]*P2\s+N2\s+N3",
+                                       "\[XSECTIONS\][^\[]*P1\s+CIRCULAR\s+0.300", "\[SUBCATCHMENTS\][^\[]*C1\s+\S+\s+N1\s+0.5"}
+                Assert.Matches(row, inp)
+            Next
+        End Sub
+
+        <Fact>
+        Public Sub MouseExport_HoldsEveryNodeLinkAndCatchment()
+            unEdExportMOUSE.SaveUNDFile(Output("sewer.und"))
+            Dim und As String = File.ReadAllText(Output("sewer.und"))
+            Assert.Matches("NODE = 'N1', 1, 0.00, 0.00, 1.00, 102.00, 105.00", und)
+            Assert.Matches("NODE = 'N3', 1, 100.00", und)
+            Assert.Matches("LINK = 'P1', 'N1', 'N2', 1, '', 1, 0.300", und)
+            Assert.Matches("LINK = 'P2', 'N2', 'N3'", und)
+            unEdExportMOUSE.SaveHGFFile(Output("sewer.hgf"))
+            Assert.Matches("Line = 'N1', 'C1', 1, 120, 0.50000", File.ReadAllText(Output("sewer.hgf")))
+        End Sub
+
+        ''' <summary>
+        ''' The MIKE URBAN Simple XML groups the missing builders write: nodes, links with their ends, the
+        ''' catchment, its connection and hydrology, the load allocation; geometry as WKB.
+        ''' </summary>
+        <Fact>
+        Public Sub MikeUrbanSimpleXmlExport_HoldsEveryNodeLinkAndCatchment()
+            unEdExportMikeUrbanSimpleXML.SaveMikeUrbanSimpleXMLFile(Output("mu.xml"), False)
+            Dim groups As Dictionary(Of String, XElement()) = XDocument.Load(Output("mu.xml")).Root.Elements("Group").ToDictionary(
+                Function(g) g.Attribute("Name").Value, Function(g) g.Elements("Rows").Elements("R").ToArray)
+            Dim values = Function(group As String, attribute As String) groups(group).Select(Function(r) CStr(r.Attribute(attribute))).ToArray
+            Assert.Equal({"N1", "N2", "N3"}, values("msm_Node", "MUID"))
+            Assert.Equal({"102", "101.75", "101.5"}, values("msm_Node", "InvertLevel"))
+            Assert.Equal({"P1", "P2"}, values("msm_Link", "MUID"))
+            Assert.Equal({"N1", "N2"}, values("msm_Link", "FROMNODE"))
+            Assert.Equal({"0.3", "0.3"}, values("msm_Link", "Diameter"))
+            Assert.Equal({"C1"}, values("ms_Catchment", "MUID"))
+            Assert.Equal({"N1"}, values("msm_CatchCon", "NodeID"))
+            Assert.Equal({"40"}, values("msm_HModA", "ImpArea"))
+            Assert.Equal({"J2"}, values("ms_LALoadAlloc", "MOUSENodeID"))
+            ' a line string of two points: byte order, type 2, count 2, then the points
+            Dim shape() As Byte = Convert.FromBase64String(values("msm_Link", "SHAPE")(1))
+            Assert.Equal({1, 2, 2}, {shape(0), BitConverter.ToInt32(shape, 1), BitConverter.ToInt32(shape, 5)})
+            Assert.Equal(100.0, BitConverter.ToDouble(shape, 25))
+        End Sub
+
+        <Fact>
+        Public Sub DxfExport_ReadsBackWithItsEntities()
+            sellaTiaExportDXF.SaveDXFFile(Output("sewer.dxf"), New List(Of String) From {"k_uzel", "k_usek", "povodi"})
+            Dim layers As Dictionary(Of String, List(Of String)) = ReadVectorFile(Output("sewer.dxf"))
+            Assert.Equal(3, layers("k_uzel").Count)
+            Assert.Equal({"wkbLineString25D", "wkbLineString25D"}, layers("k_usek"))
+            Assert.Single(layers("povodi"))
+        End Sub
+
+        <Fact>
+        Public Sub ShpExport_ReadsBackWithItsFeatures()
+            unEdExportByGdal.GeneralVectorDriverFileSave(folder, New List(Of String) From {"k_uzel", "k_usek", "povodi"}, "SHP")
+            Assert.Equal({"wkbPoint", "wkbPoint", "wkbPoint"}, ReadVectorFile(Output("k_uzel.shp"))("k_uzel"))
+            Assert.Equal({"wkbLineString", "wkbLineString"}, ReadVectorFile(Output("k_usek.shp"))("k_usek"))
+            Assert.Equal({"wkbPolygon"}, ReadVectorFile(Output("povodi.shp"))("povodi"))
+        End Sub
+
+        ''' <summary>
+        ''' Selected objects only, with nothing selected: the files hold no feature; no table: no DXF file.
+        ''' </summary>
+        <Fact>
+        Public Sub EmptySelection_ExportsNoFeatures()
+            unEdExportByGdal.GeneralVectorDriverFileSave(folder, New List(Of String) From {"k_uzel"}, "SHP", "", True)
+            Assert.Empty(ReadVectorFile(Output("k_uzel.shp")))
+            sellaTiaExportDXF.SaveDXFFile(Output("selected.dxf"), New List(Of String) From {"k_usek"}, "", True)
+            Assert.Empty(ReadVectorFile(Output("selected.dxf")))
+            sellaTiaExportDXF.SaveDXFFile(Output("none.dxf"), New List(Of String))
+            Assert.False(File.Exists(Output("none.dxf")))
+        End Sub
+
+    End Class
+
+End Namespace
