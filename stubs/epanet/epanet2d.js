@@ -27,7 +27,13 @@ const { Project, Workspace } = require("epanet-js");
   fs.writeFileSync(rpt, report);
   // A [REPORT] FILE line sends the engine's report to that file, named relative to the working directory.
   const file = /^\s*\[REPORT\][^\[]*?^\s*FILE\s+(\S+)/im.exec(fs.readFileSync(inp, "latin1"));
-  if (file) { try { fs.writeFileSync(file[1], ws.readFile(file[1])); } catch (e) { /* not written */ } }
+  // Where it names the report file itself, the results follow the run's lines in that one file.
+  if (file) {
+    try {
+      const same = path.resolve(file[1]) === path.resolve(rpt);
+      (same ? fs.appendFileSync : fs.writeFileSync)(file[1], ws.readFile(file[1]));
+    } catch (e) { /* not written */ }
+  }
   if (out && !error) fs.writeFileSync(out, ws.readFile("output.bin", "binary"));
   if (error) {
     console.log("EPANET completed with errors: " + error.message);
