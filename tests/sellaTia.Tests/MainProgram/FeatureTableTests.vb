@@ -111,8 +111,8 @@ Namespace MainProgram
         Public Sub ConnectedFeatures_FollowConnectionsAndSwap()
             Dim nodes As IFeatureTable = NewTable("nodes", enumFeatureType.Point)
             Dim pipes As IFeatureTable = NewTable("pipes", enumFeatureType.Edge)
-            objTables.Add("nodes", nodes)
-            objTables.Add("pipes", pipes)
+            objTables("nodes") = CType(nodes, clsFeatureTable)
+            objTables("pipes") = CType(pipes, clsFeatureTable)
             Try
                 Dim n1 As IFeature = AddFeature(nodes, enumGraphicObjectType.POINT, "N1", 0, 0, 0)
                 Dim n2 As IFeature = AddFeature(nodes, enumGraphicObjectType.POINT, "N2", 0, 10, 0)
