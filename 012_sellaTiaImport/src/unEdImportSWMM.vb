@@ -177,6 +177,11 @@ Module unEdImportSWMM
 
                 Next
 
+                ' Links of a file without VERTICES still end at the nodes' first positions.
+                UpdateCoordinatesOfEdgeFeatures(sTable_Usek, sTable_Uzel)
+                UpdateCoordinatesOfEdgeFeatures(sTable_Preliv, sTable_Uzel)
+                UpdateCoordinatesOfEdgeFeatures(sTable_CerpadloStanice, sTable_Uzel)
+
                 ' Catchments still disabled are redrawn as squares around their outlet now
                 ' that node coordinates are known.
                 UpdateCoordinatesOfCatchemnts(sTable_Uzel, sTable_Povodi)

@@ -161,10 +161,11 @@ Namespace Import
 
 
         Private Shared Sub NewSewerTables()
-            NewTable("k_uzel", enumFeatureType.Point, "teren", "dno", "c_tvar", "sirka", "delka", "poznamka$", "c_district", "c_oblast")
-            NewTable("k_usek", enumFeatureType.Edge, "delka", "sklon", "vtok", "vytok", "c_profil_typ", "vyska", "sirka", "c_profil_nazev$", "c_stoka$", "poznamka$", "c_district", "c_oblast")
+            NewTable("k_uzel", enumFeatureType.Point, "teren", "dno", "c_tvar", "sirka", "delka", "poznamka$", "c_district", "c_oblast", "c_system_odvodneni")
+            NewTable("k_usek", enumFeatureType.Edge, "delka", "sklon", "vtok", "vytok", "c_profil_typ", "vyska", "sirka", "c_profil_nazev$", "c_stoka$", "poznamka$", "c_district", "c_oblast", "c_system_odvodneni", "c_material$")
             NewTable("c_stoka", enumFeatureType.ftNonSpatial, "nazev$", "popis$")
             NewTable("c_profil_nazev", enumFeatureType.ftNonSpatial, "nazev$", "popis$", "sirka", "vyska", "c_profil_typ")
+            objTables("c_profil_nazev").ColumnAdd(New DataColumn("SHAPE", GetType(Byte())))
         End Sub
 
         ''' <summary> The manhole line 12001C lacks its last column (the note): it is passed over. </summary>
@@ -255,6 +256,155 @@ Namespace Import
             Assert.Equal("Brook", reach.DataRow("c_tok"))
             Assert.Equal(3, reach.GraphicObject.Vertexes.Count)
             Assert.Equal({400.0, 260.0}, {reach.GraphicObject.Vertex(2).X, reach.GraphicObject.Vertex(2).Y})
+        End Sub
+
+        ''' <summary> A geometry blob: the byte 1, the integers, then the coordinates (WKB for {1} or {2, n}). </summary>
+        Private Shared Function Blob(ints() As Integer, ParamArray xy() As Double) As Byte()
+            Using m As New MemoryStream, w As New BinaryWriter(m)
+                w.Write(CByte(1))
+                For Each i As Integer In ints : w.Write(i) : Next
+                For Each v As Double In xy : w.Write(v) : Next
+                Return m.ToArray
+            End Using
+        End Function
+
+        Private Shared Function Ids(table As String) As String()
+            Return objTables(table).Features.Select(Function(f) f.sellaTiaID).ToArray
+        End Function
+
+        <Fact>
+        Public Sub Swmm_Inp_FillsTheSewerTables()
+            NewSewerTables()
+            Dim inp As String = WriteFile("town.inp", "[OPTIONS]", "FLOW_UNITS LPS", "", "[JUNCTIONS]", ";;Name Elev MaxDepth", "J1 100 3", "J2 99.5",
+                                          "[OUTFALLS]", "O1 98 FREE NO", "[CONDUITS]", "C1 J1 J2 50 0.013 0 0", "C2 J2 O1 40 0.013 0.2 0", "C3 J2 X9 10 0.013 0 0",
+                                          "[XSECTIONS]", "C1 CIRCULAR 0.3 0 0 0 1", "C2 TRAPEZOIDAL 1 2 1 1 1",
+                                          "[COORDINATES]", "J1 0 0", "J2 50 0", "O1 90 10", "[END]")
+            unEdImportSWMM.OpenINPFile(inp)
+            Assert.Equal({"J1", "J2", "O1"}, Ids("k_uzel"))
+            Assert.Equal({103.0, 101.5}, {CDbl(objTables("k_uzel").Feature("J1").DataRow("teren")), CDbl(objTables("k_uzel").Feature("J2").DataRow("teren"))})
+            Assert.Equal(300, objTables("k_uzel").Feature("O1").SubType)
+            ' C3 ends at a node the file does not hold: it is passed over
+            Assert.Equal({"C1", "C2"}, Ids("k_usek"))
+            Dim c2 As IFeature = objTables("k_usek").Feature("C2")
+            Assert.Equal({99.7, 98.0, 4.0}, {CDbl(c2.DataRow("vtok")), CDbl(c2.DataRow("vytok")), CDbl(c2.DataRow("sirka"))})
+            Assert.Equal({"DN300", "TRAP4000/1000"}, {objTables("k_usek").Feature("C1").DataRow("c_profil_nazev"), c2.DataRow("c_profil_nazev")})
+            Assert.Equal({90.0, 10.0}, {c2.GraphicObject.Vertex(1).X, c2.GraphicObject.Vertex(1).Y})
+            Assert.Equal(4.0, objTables("c_profil_nazev").DataTable.Select("nazev='TRAP4000/1000'").Single()("sirka"))
+        End Sub
+
+        <Fact>
+        Public Sub Mouse_UndAndHgf_FillManholesPipesAndCatchments()
+            NewSewerTables()
+            NewTable("povodi", enumFeatureType.Region, "plocha", "kf", "obyvatel")
+            NewTable("k_cerpadlo", enumFeatureType.Edge, "zap_hladina")
+            NewTable("k_preliv", enumFeatureType.Edge, "c_vypocet_typ")
+            ' the third manhole row lacks its last column: the rest of the section is passed over
+            Dim und As String = WriteFile("net.und", "[MOUSE_NODES]", "   NODEHeader = 'NodeID', 'TypeNo', 'X', 'Y', 'InvertLevel', 'GroundLevel', 'Diameter'",
+                                          "   NODE = 'N1', 1, 100, 200, 250.5, 253, 1.0", "   NODE = 'N2', 3, 150, 200, 249, 252, 1.2", "   NODE = 'N3', 1, 170, 200, 248",
+                                          "EndSect", "[MOUSE_LINKS]", "   LINKHeader = 'LinkID', 'FromNode', 'ToNode', 'TypeNo', 'Diameter', 'UpLevel', 'DwLevel', 'MaterialNo'",
+                                          "   LINK = 'L1', 'N1', 'N2', 1, 0.4, 250.5, 249, 4", "   LINK = 'L2', 'N2', 'N9', 1, 0.4, 249, 248, 4", "EndSect",
+                                          "[MOUSE_PUMPS]", "   PUMPHeader = 'PumpID', 'Location', 'FlowTo', 'StartLevel'", "   PUMP = 'P1', 'N1', 'N2', 251", "EndSect")
+            unEdImportMOUSE.OpenUNDFile(und)
+            unEdImportMain.AdjustSubTypeOfPumpsAndWeirs()
+            Assert.Equal({"N1", "N2"}, Ids("k_uzel"))
+            Dim n2 As IFeature = objTables("k_uzel").Feature("N2")
+            Assert.Equal({150.0, 249.0, 1.2}, {n2.GraphicObject.Vertex(0).X, CDbl(n2.DataRow("dno")), CDbl(n2.DataRow("sirka"))})
+            Assert.Equal({240, 300}, {objTables("k_uzel").Feature("N1").SubType, n2.SubType})
+            Dim l1 As IFeature = objTables("k_usek").Features.Single
+            Assert.Equal({"L1", "DN400", "plast"}, {l1.sellaTiaID, l1.DataRow("c_profil_nazev"), l1.DataRow("c_material")})
+            Assert.Equal({250.5, 0.4}, {CDbl(l1.DataRow("vtok")), CDbl(l1.DataRow("sirka"))})
+
+            Dim hgf As String = WriteFile("net.hgf", "[MOUSE_Catchments]", "   LineHeader = 'CatchmentID', 'Location', 'CArea', 'Inhab'",
+                                          "   Line = 'C1', 'N1', 0.25, 40", "EndSect")
+            unEdImportMOUSE.OpenHGFFile(hgf)
+            Dim catchment As IFeature = objTables("povodi").Features.Single
+            Assert.Equal({0.25, 40.0}, {CDbl(catchment.DataRow("plocha")), CDbl(catchment.DataRow("obyvatel"))})
+            Assert.Equal({75.0, 225.0}, {catchment.GraphicObject.Vertex(0).X, catchment.GraphicObject.Vertex(0).Y})
+            Assert.Equal("N1", catchment.ToConnection.FeatureID)
+        End Sub
+
+        <Fact>
+        Public Sub MikeUrbanSimpleXml_FillsManholesAndPipes()
+            NewSewerTables()
+            Dim node As Func(Of String, Double, Double, String) = Function(id, x, level) String.Format("<R MUID=""{0}"" TypeNo=""1"" InvertLevel=""{2}"" GroundLevel=""253"" Diameter=""1"" SHAPE=""{1}""/>", id, Convert.ToBase64String(Blob({1}, x, 200)), level)
+            Dim xml As String = WriteFile("mu.xml", "<MU>", "<Group Name=""msm_Node""><Rows>", node("N1", 100, 250.5), node("N2", 150, 249), "</Rows></Group>",
+                                          "<Group Name=""msm_Link""><Rows>",
+                                          String.Format("<R MUID=""L1"" TypeNo=""1"" Diameter=""0.3"" UpLevel=""250.5"" DwLevel=""249"" Length=""50"" MaterialID=""Concrete"" SHAPE=""{0}""/>", Convert.ToBase64String(Blob({2, 2}, 100, 200, 150, 200))),
+                                          "</Rows></Group>", "</MU>")
+            unEdImportMikeUrbanSimpleXML.OpenMikeUrbanSimpleXMLFile(xml)
+            Assert.Equal({"N1", "N2"}, Ids("k_uzel"))
+            Assert.Equal({249.0, 253.0}, {CDbl(objTables("k_uzel").Feature("N2").DataRow("dno")), CDbl(objTables("k_uzel").Feature("N2").DataRow("teren"))})
+            Dim pipe As IFeature = objTables("k_usek").Features.Single
+            Assert.Equal({"L1", "DN300", "Concrete"}, {pipe.sellaTiaID, pipe.DataRow("c_profil_nazev"), pipe.DataRow("c_material")})
+            Assert.Equal({50.0, 249.0}, {CDbl(pipe.DataRow("delka")), CDbl(pipe.DataRow("vytok"))})
+            Assert.Equal({"N1", "N2"}, {pipe.FromConnection.FeatureID, pipe.ToConnection.FeatureID})
+        End Sub
+
+        ''' <summary> A SQLite file made of the statements; @n1, @n2 (node points), @l3 (pipe line) and @s4 (selection set) are blobs. </summary>
+        Private Function WriteSQLite(name As String, ParamArray sql() As String) As String
+            Dim file_name As String = Path.Combine(folder, name)
+            Dim blobs As New Dictionary(Of String, Byte()) From {{"@n1", Blob({1}, 1000, 2000)}, {"@n2", Blob({1}, 1100, 2000)}, {"@l3", Blob({0, 2}, 1000, 2000, 1100, 2000)}, {"@s4", BitConverter.GetBytes(3)}}
+            Using con As New Mono.Data.Sqlite.SqliteConnection("Data Source=" & file_name)
+                con.Open()
+                For Each statement As String In sql
+                    Using cmd As New Mono.Data.Sqlite.SqliteCommand(statement, con)
+                        For Each blob As KeyValuePair(Of String, Byte()) In blobs.Where(Function(b) statement.Contains(b.Key))
+                            cmd.Parameters.AddWithValue(blob.Key, blob.Value)
+                        Next
+                        cmd.ExecuteNonQuery()
+                    End Using
+                Next
+            End Using
+            Return file_name
+        End Function
+
+        ''' <summary> Two manholes and a pipe, every alternative of the active scenario is 1; lengths in feet. </summary>
+        <Fact>
+        Public Sub SewerGems_SQLite_FillsManholesPipesAndSewers()
+            NewSewerTables()
+            For Each table As String In {"povodi", "r_junction", "r_cross_section", "r_reach"}
+                NewTable(table, enumFeatureType.Point)
+            Next
+            ' a SQLite file without the SewerGEMS tables: nothing is imported
+            unEdImportSewerGEMS.OpenSewerGemsSQLiteDatabase(WriteSQLite("other.sqlite", "create table HMIDomainElement(DomainElementID)"))
+            Assert.Empty(objTables("k_uzel").Features)
+
+            Dim db As String = WriteSQLite("town.sqlite",
+                "create table HMIDomainDataSet(DomainDataSetID, ActiveScenarioID); insert into HMIDomainDataSet values(1, 1)",
+                "create table HMIScenarioAlternative(ScenarioID, AlternativeTypeID, AlternativeID); insert into HMIScenarioAlternative values(1,1,1),(1,2,1),(1,3,1),(1,4,1),(1,7,1),(1,21,1),(1,22,1),(1,100,1)",
+                "create table HMIAlternative(AlternativeID, ParentID); insert into HMIAlternative values(1, null)",
+                "create table HMIDomainElement(DomainElementID, DomainElementTypeID, IsDeleted, IsPrototype, DomainDataSetID); insert into HMIDomainElement values(1,1,0,0,1),(2,1,0,0,1),(3,3,0,0,1)",
+                "create table HMIModelingElement(ElementID, Label, Notes, IsDeleted, DomainDataSetID); insert into HMIModelingElement values(1,'MH1',null,0,1),(2,'MH2','CSO',0,1),(3,'P1','sanitary',0,1),(4,'Line A',null,0,1)",
+                "create table HMISelectionSet(SelectionSetID, SelectionSetElementIDs, SelectionSetCount, SelectionSetType, IsDeleted, DomainDataSetID); insert into HMISelectionSet values(4, @s4, 1, 2, 0, 1)",
+                "create table BaseNode(DomainElementID); insert into BaseNode values(1),(2)",
+                "create table BaseNode_HMIActiveTopology_Data(DomainElementID, AlternativeID, HMIActiveTopologyIsActive); insert into BaseNode_HMIActiveTopology_Data values(1,1,1),(2,1,1)",
+                "create table BaseNode_HmiDataSetGeometry_Data(DomainElementID, AlternativeID, HMIGeometry); insert into BaseNode_HmiDataSetGeometry_Data values(1,1,@n1),(2,1,@n2)",
+                "create table BaseNode_Physical_Data(DomainElementID, AlternativeID, Physical_GroundElevation); insert into BaseNode_Physical_Data values(1,1,330),(2,1,329)",
+                "create table GravityNode(DomainElementID); insert into GravityNode values(1),(2)",
+                "create table GravityNode_Physical_Data(DomainElementID, AlternativeID, Physical_InvertElevation); insert into GravityNode_Physical_Data values(1,1,320),(2,1,319)",
+                "create table GravitySurfaceStructure(DomainElementID)",
+                "create table BaseLink(DomainElementID); insert into BaseLink values(3)",
+                "create table BaseLink_HMIActiveTopology_Data(DomainElementID, AlternativeID, HMIActiveTopologyIsActive); insert into BaseLink_HMIActiveTopology_Data values(3,1,1)",
+                "create table BaseLink_HmiDataSetGeometry_Data(DomainElementID, AlternativeID, HMIGeometry); insert into BaseLink_HmiDataSetGeometry_Data values(3,1,@l3)",
+                "create table BaseLink_HMIDataSetTopology_Data(DomainElementID, AlternativeID, HMITopologyStartNodeID, HMITopologyStopNodeID); insert into BaseLink_HMIDataSetTopology_Data values(3,1,1,2)",
+                "create table BaseLink_Physical_Data(DomainElementID, AlternativeID, Physical_IsUserDefinedLength, Physical_UserDefinedLength); insert into BaseLink_Physical_Data values(3,1,0,null)",
+                "create table GravityLinkBase(DomainElementID)",
+                "create table PhysicalLink(DomainElementID); insert into PhysicalLink values(3)",
+                "create table PhysicalLink_Physical_Data(DomainElementID, AlternativeID, Physical_SetInvertToUpstream, Physical_UpstreamInvert, Physical_SetInvertToDownstream, Physical_DownstreamInvert); insert into PhysicalLink_Physical_Data values(3,1,0,320,0,319)",
+                "create table Conduit(DomainElementID); insert into Conduit values(3)",
+                "create table Conduit_Physical_Data(DomainElementID, AlternativeID, Physical_IsDivertedLink, DiversionType, ConduitType, ConduitShape, ConduitSpan, ConduitRise, Physical_NumberOfBarrels, Physical_ConduitShapeLabel, ConduitDiameter); " &
+                "insert into Conduit_Physical_Data values(3,1,0,0,0,2,null,null,1,null,1)")
+            unEdImportSewerGEMS.OpenSewerGemsSQLiteDatabase(db)
+            Assert.Equal({"MH1", "MH2"}, Ids("k_uzel"))
+            Dim mh1 As IFeature = objTables("k_uzel").Feature("MH1")
+            Assert.Equal({304.8, 609.6, 97.536, 100.584}, {mh1.GraphicObject.Vertex(0).X, mh1.GraphicObject.Vertex(0).Y, CDbl(mh1.DataRow("dno")), CDbl(mh1.DataRow("teren"))})
+            Assert.Equal(230, objTables("k_uzel").Feature("MH2").SubType)
+            Dim pipe As IFeature = objTables("k_usek").Features.Single
+            Assert.Equal({"P1", "DN305", "Line A"}, {pipe.sellaTiaID, pipe.DataRow("c_profil_nazev"), pipe.DataRow("c_stoka")})
+            Assert.Equal(30.48, CDbl(pipe.DataRow("delka")), 6)
+            Assert.Equal({97.536, 1.0}, {CDbl(pipe.DataRow("vtok")), CDbl(pipe.DataRow("c_system_odvodneni"))})
+            Assert.Equal({"MH1", "MH2"}, {pipe.FromConnection.FeatureID, pipe.ToConnection.FeatureID})
+            Assert.Equal("Line A", objTables("c_stoka").DataTable.Rows.Cast(Of DataRow).Single()("nazev"))
         End Sub
 
     End Class
