@@ -62,6 +62,8 @@ Friend Class unEdFrmGridEdit
     Private Sub unEdFrmRecordEdit_Shown(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Shown
         ' Two columns are fitted to their own widths plus 40. Other layouts, including the three
         ' vertex columns, use the grid width plus 60.
+        ' Mono sizes auto-sized columns only at the grid's next layout.
+        Me.DataGrid.PerformLayout()
         If Me.DataGrid.ColumnCount = 2 Then
             Me.Width = Me.DataGrid.Left + Me.DataGrid.Columns(0).Width + Me.DataGrid.Columns(1).Width + 40
         Else

@@ -781,7 +781,8 @@ Friend Class unEdFrmLayout
             Call _mReportLayout.Redraw(myGraph, picPic.Width, picPic.Height, False)
 
 
-            Me.Refresh()
+            ' picPic is refreshed itself: under Mono Me.Refresh repaints only the form's direct children.
+            picPic.Refresh()
 
 
         Catch ex As Exception

@@ -346,6 +346,8 @@ Friend Class unEdReportLayout
 
                 Case unEdDeclare.enumLayoutObjectType.ThemaLegend
 
+                    ' A legend draws with the font of a text style.
+                    lObj.Style = New sellaTia.Style.clsGraphicObjectTextStyle
                     Dim lg As New unEdFrmList
                     lg.Text = unEdLanguage.UpdateLanguageOfItem("message.select_legend_to_show")
                     lg.ListAllThematicMaps()
@@ -364,6 +366,7 @@ Friend Class unEdReportLayout
 
                 Case unEdDeclare.enumLayoutObjectType.SubTypeLegend
 
+                    lObj.Style = New sellaTia.Style.clsGraphicObjectTextStyle
                     Dim lg As New unEdFrmList
                     lg.Text = unEdLanguage.UpdateLanguageOfItem("message.select_sub_typ_legend_to_show")
                     lg.ListAllSystemFeatureTables()
@@ -399,7 +402,7 @@ Friend Class unEdReportLayout
                             .Font.LineAlignment = StringAlignment.Near
                             ' Font size is 90% of the box height: a box 30 mm tall gives 27.
                             .Font.Size = (lObj.Size.Height * 9 / 10)
-                            lObj.Style.Copy(rText)
+                            lObj.Style = rText
                         Else
                             bPass = False
                         End If

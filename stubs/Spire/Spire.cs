@@ -14,11 +14,12 @@ namespace Spire
         {
             var bmp = new Bitmap(595, 842);
             using (var g = Graphics.FromImage(bmp))
-            using (var font = new Font(FontFamily.GenericSansSerif, 12f))
+            using (var font = new Font(FontFamily.GenericSansSerif, 36f))
+            using (var pen = new Pen(Color.Gray, 6f))
             {
                 g.Clear(Color.White);
-                g.DrawRectangle(Pens.Gray, 0, 0, bmp.Width - 1, bmp.Height - 1);
-                g.DrawString(Path.GetFileName(fileName ?? ""), font, Brushes.Black, 20f, 20f);
+                g.DrawRectangle(pen, 3, 3, bmp.Width - 6, bmp.Height - 6);
+                g.DrawString(Path.GetFileName(fileName ?? ""), font, Brushes.Black, new RectangleF(30f, 30f, bmp.Width - 60, bmp.Height - 60));
             }
             return bmp;
         }
