@@ -472,9 +472,16 @@ Partial Friend Module unEdDataADO
                     If TypeOf r("STYLE") Is Byte() Then .DefaultStyle = GetGraphicObjectStyleFromByteArray(r("STYLE"))
                     If .DataSourceType = TypeLib.enumDataSourceType.unEd Then
                         Dim dt As DataTable = .DataTable
+                        ' with the key, so that text columns keep their stored length
                         Using da As Common.DbDataAdapter = GetDataAdapter("SELECT * FROM [" & name & "]", dbCon)
+                            da.MissingSchemaAction = MissingSchemaAction.AddWithKey
                             da.Fill(dt)
                         End Using
+                        ' MEMO text has no length; the file keeps no decimals: 3, as a structure file's column without them
+                        For Each c As DataColumn In dt.Columns
+                            If c.DataType Is GetType(String) AndAlso c.MaxLength > 255 Then c.MaxLength = -1
+                            If (c.DataType Is GetType(Single) OrElse c.DataType Is GetType(Double)) AndAlso Not c.ExtendedProperties.ContainsKey("decimals") Then c.ExtendedProperties.Add("decimals", 3)
+                        Next
                         .SetDataTable(dt)
                         .RegenerateGraphicsFromDataTable()
                     ElseIf .DataSourceType = TypeLib.enumDataSourceType.FILE Then

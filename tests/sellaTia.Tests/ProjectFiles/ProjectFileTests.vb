@@ -56,6 +56,12 @@ Namespace ProjectFiles
             For i As Integer = 0 To 2
                 objTables(names(i)).ColumnAdd(New DataColumn("depth", GetType(Double)))
             Next
+            ' Single and Double columns show 3 decimals, as those of a loaded project
+            For Each t As clsFeatureTable In objTables.Values
+                For Each c As DataColumn In t.DataTable.Columns
+                    If c.DataType Is GetType(Single) OrElse c.DataType Is GetType(Double) Then c.ExtendedProperties("decimals") = 3
+                Next
+            Next
             AddFeature(objTables("points"), enumGraphicObjectType.POINT, "P1", 1.5, 10, 20)
             AddFeature(objTables("points"), enumGraphicObjectType.POINT, "P2", 3.25, 110, 70)
             AddFeature(objTables("lines"), enumGraphicObjectType.UsekObjekt, "L1", 2.5, 0, 0, 30, 40, 60, 0)
@@ -89,7 +95,7 @@ Namespace ProjectFiles
         End Sub
 
         ''' <summary>
-        ''' The project as text: tables with their style, columns and rows (bytes as Base64), then the
+        ''' The project as text: tables with their style, columns (type, length, decimals) and rows (bytes as Base64), then the
         ''' relations, label definitions and, when asked, the plans and thematic maps.
         ''' </summary>
         Private Shared Function DescribeProject(with_thematic_maps_and_plans As Boolean) As String
@@ -98,7 +104,7 @@ Namespace ProjectFiles
                 sb.AppendFormat("table {0} {1} {2} {3} {4} {5} {6}", t.Name, t.DataSet, t.FeatureType, t.DataSourceType, t.Description, t.Features.Count,
                                 Convert.ToBase64String(GetByteArrayFromGraphicObjectStyle(t.DefaultStyle))).AppendLine()
                 For Each c As DataColumn In t.DataTable.Columns
-                    sb.AppendFormat(" {0}:{1}", c.ColumnName, c.DataType.Name)
+                    sb.AppendFormat(" {0}:{1}:{2}:{3}", c.ColumnName, c.DataType.Name, c.MaxLength, c.ExtendedProperties("decimals"))
                 Next
                 sb.AppendLine()
                 For Each r As DataRow In t.DataTable.Rows
