@@ -135,17 +135,28 @@ Friend Class clsFeature
     End Property
 
     ''' <summary>
-    ''' A deleted feature stays in its table with Enabled False, so it can be undeleted.
+    ''' A deleted feature stays in its table with Enabled False, so it can be undeleted. Deleting or
+    ''' undeleting a feature of a table is recorded for Undo.
     ''' </summary>
     Public Property Enabled As Boolean Implements TypeLib.IFeature.Enabled
         Get
             Return CBool(GetRowValue("ENABLED", _mEnabled))
         End Get
         Set(ByVal value As Boolean)
+            Dim changed As Boolean = (value <> Me.Enabled)
             _mEnabled = value
             SetRowValue("ENABLED", value)
+            If changed AndAlso _mParent IsNot Nothing Then AddHistoryRecord(_mParent.Name, Me.sellaTiaID)
         End Set
     End Property
+
+    ''' <summary>
+    ''' A change made in the running program is recorded; a load, an undo or redo, or a plug-in that
+    ''' switched the records off (IsReSetingHistory) records nothing.
+    ''' </summary>
+    Friend Shared Sub AddHistoryRecord(ByVal table_name As String, ByVal id As String)
+        If Not unEdHistory.IsReSetingHistory AndAlso My.Application.OpenForms("unEdMDIForm") IsNot Nothing Then unEdHistory.AddHistoryRecord(table_name, id)
+    End Sub
 
     ''' <summary>
     ''' The values are copied into the feature's own connection, so a connection object given to

@@ -118,7 +118,8 @@ Friend Class clsFeatureTable
     ''' <summary>
     ''' Adds the feature with a new row: OBJECTID is the next one, an empty sellaTiaID gets it too,
     ''' and a feature without a style gets a copy of the default style. When the row cannot be added
-    ''' (e.g. a duplicate key) the error is logged and feature comes back as Nothing.
+    ''' (e.g. a duplicate key) the error is logged and feature comes back as Nothing. The insert is
+    ''' recorded for Undo.
     ''' </summary>
     Public Sub FeatureAdd(ByRef feature As TypeLib.IFeature) Implements TypeLib.IFeatureTable.FeatureAdd
         Try
@@ -138,6 +139,7 @@ Friend Class clsFeatureTable
             f.Index = _mFeatures.Count
             _mFeatures.Add(f)
             If f.GraphicObject IsNot Nothing Then _mExtends.Enlarge(f.GraphicObject.Extends)
+            clsFeature.AddHistoryRecord(Name, f.sellaTiaID)
         Catch ex As Exception
             feature = Nothing
             Call GlobalWriteError("clsFeatureTable:FeatureAdd", ex, Name, "unEd")

@@ -73,6 +73,7 @@ Partial Friend Class unEdCanvas
     Private _mFirstSecondPart As Integer = -1
     Private _mSecondSelectedTable As String = ""
     Private _mSecondSelectedIndex As Integer = -1
+    Private _mFirstSelectedPoint As New unEdPoint
 
     Private _mJustEditedTable As String = ""
     Private _mJustEditedIndex As Integer = -1
@@ -319,9 +320,9 @@ Partial Friend Class unEdCanvas
                         Case enumWorkingMode.EditVertex, enumWorkingMode.GeomSplitPart
                             MouseUp_Edit_Vertex(picPic, pozice)
 
-                        Case enumWorkingMode.SpecEditConnectBottom, _
-                             enumWorkingMode.SpecEditConnectLeft, enumWorkingMode.SpecEditConnectRight, _
-                             enumWorkingMode.SpecEditConnectTop
+                        Case enumWorkingMode.wmEditLineTrim, _
+                             enumWorkingMode.wmEditLineExtend, enumWorkingMode.wmEditJoin, _
+                             enumWorkingMode.wmEditCut
                             MouseUp_SpecEdit_FirstSecond(picPic, pozice)
 
                     End Select
@@ -1320,7 +1321,8 @@ Partial Friend Class unEdCanvas
     End Function
 
     ''' <summary>
-    ''' The first click takes the first feature, the second the second; a third starts again.
+    ''' The first click takes the first feature, the second the second, and the tool of the working
+    ''' mode then runs on the two.
     ''' </summary>
     Private Sub MouseUp_SpecEdit_FirstSecond(ByVal picPic As PictureBox, ByVal pozice As unEdPoint)
         Dim pt As New unEdPoint
@@ -1330,17 +1332,100 @@ Partial Friend Class unEdCanvas
         Dim tolerance As Double = 5 / (100 * _mdblScaleRate)
         Dim d As Double = GetClosestDistance(pozice, pt, index, table_name, tolerance, False, True)
         If index < 0 OrElse Math.Abs(d) > tolerance Then Exit Sub
-        If _mFirstSelectedIndex < 0 OrElse _mSecondSelectedIndex > -1 Then
+        If _mFirstSelectedIndex < 0 Then
             _mFirstSelectedTable = table_name
             _mFirstSelectedIndex = index
-            _mSecondSelectedTable = ""
-            _mSecondSelectedIndex = -1
+            _mFirstSelectedPoint.Copy(pt)
+            Redraw(picPic.Width, picPic.Height, 0, Nothing, False)
+            picPic.Refresh()
         Else
             _mSecondSelectedTable = table_name
             _mSecondSelectedIndex = index
+            SpecEditFirstSecond()
+            _mFirstSelectedIndex = -1
+            _mSecondSelectedIndex = -1
+            DirectCast(My.Application.OpenForms("unEdMDIForm"), unEdMDIForm).PublicRedrawAll(0, Nothing)
         End If
-        Redraw(picPic.Width, picPic.Height, 0, Nothing, False)
-        picPic.Refresh()
+    End Sub
+
+    ''' <summary>
+    ''' Works on the first selected line with the second feature. Trim cuts the line at the crossing
+    ''' nearest the first click and keeps the clicked part; cut splits it there into two features of
+    ''' its table, the new one taking the attributes and the To connection. Extend draws the end
+    ''' nearer the click on along its last segment to the nearest crossing with the second feature.
+    ''' Join appends a second line of the same table at the ends that are nearest, the first taking
+    ''' its far connection, and deletes it.
+    ''' </summary>
+    Friend Sub SpecEditFirstSecond()
+        Try
+            If _mFirstSelectedIndex < 0 OrElse _mSecondSelectedIndex < 0 Then Exit Sub
+            Dim tbl As clsFeatureTable = objTables(_mFirstSelectedTable)
+            Dim f As IFeature = tbl.Features(_mFirstSelectedIndex)
+            Dim s As IFeature = objTables(_mSecondSelectedTable).Features(_mSecondSelectedIndex)
+            If tbl.FeatureType <> enumFeatureType.Edge OrElse f Is s Then Exit Sub
+            Dim v As List(Of unEdPoint) = GetHardCopyOfListOfVertexes(f.GraphicObject.Vertexes)
+            Dim w As List(Of unEdPoint) = s.GraphicObject.Vertexes
+            If s.GraphicObject.Type = enumGraphicObjectType.enumPolygon Then w = w.Concat({w(0)}).ToList
+            Dim tmp As New unEdPoint
+            Select Case _mvarWorkingMode
+                Case enumWorkingMode.wmEditLineTrim, enumWorkingMode.wmEditCut
+                    Dim ips As List(Of unEdPoint) = IntersectionOfTwoPolylines(v, w)
+                    If ips.Count = 0 Then Exit Sub
+                    Dim ip As unEdPoint = ips.OrderBy(Function(q) PointToPointDistance(q, _mFirstSelectedPoint)).First
+                    Dim V0 As New List(Of unEdPoint), V1 As New List(Of unEdPoint)
+                    DivideListOfVertexesIntoTwo(v, ip, V0, V1)
+                    If V0.Count < 2 OrElse V1.Count < 2 Then Exit Sub
+                    If _mvarWorkingMode = enumWorkingMode.wmEditLineTrim Then
+                        Dim keep_start As Boolean = PointToPolylineDistance(V0, _mFirstSelectedPoint, tmp) <= PointToPolylineDistance(V1, _mFirstSelectedPoint, tmp)
+                        SetValueOfGraphicObjectVertexes(If(keep_start, V0, V1), f, True)
+                    Else
+                        Dim g As IFeature = New clsFeature(New clsGraphicObject(f.GraphicObject.Type, V1))
+                        g.Style = clsFeature.GetCopyOfStyle(f.Style)
+                        g.SubType = f.SubType
+                        g.ToConnection = f.ToConnection
+                        tbl.FeatureAdd(g)
+                        If g Is Nothing Then Exit Sub
+                        DirectCast(g, clsFeature).CopyAttributesData(f.DataRow)
+                        f.ToConnection = Nothing
+                        SetValueOfGraphicObjectVertexes(V0, f, True)
+                    End If
+                Case enumWorkingMode.wmEditLineExtend
+                    Dim at_start As Boolean = PointToPointDistance(v(0), _mFirstSelectedPoint) < PointToPointDistance(v(v.Count - 1), _mFirstSelectedPoint)
+                    If at_start Then v.Reverse()
+                    Dim a0 As unEdPoint = v(v.Count - 2), a1 As unEdPoint = v(v.Count - 1)
+                    Dim best As unEdPoint = Nothing
+                    For j As Integer = 0 To w.Count - 2
+                        Dim ip As New unEdPoint
+                        ' the crossing of the lines must lie on the segment and ahead of the end
+                        If IntersectionOfTwoLines(a0, a1, w(j), w(j + 1), ip, True, False) AndAlso Math.Abs(PointToLineDistance(w(j), w(j + 1), ip, tmp)) < 0.001 _
+                           AndAlso (ip.X - a1.X) * (a1.X - a0.X) + (ip.Y - a1.Y) * (a1.Y - a0.Y) > 0 Then
+                            If best Is Nothing OrElse PointToPointDistance(a1, ip) < PointToPointDistance(a1, best) Then best = ip
+                        End If
+                    Next
+                    If best Is Nothing Then Exit Sub
+                    v(v.Count - 1) = best
+                    If at_start Then v.Reverse()
+                    SetValueOfGraphicObjectVertexes(v, f, True)
+                Case enumWorkingMode.wmEditJoin
+                    If Not String.Equals(_mFirstSelectedTable, _mSecondSelectedTable) Then Exit Sub
+                    Dim ends() As unEdPoint = {w(0), w(w.Count - 1)}
+                    If ends.Min(Function(q) PointToPointDistance(v(0), q)) < ends.Min(Function(q) PointToPointDistance(v(v.Count - 1), q)) Then
+                        DirectCast(f, clsFeature).SwapConnections()
+                        v.Reverse()
+                    End If
+                    Dim reversed As Boolean = PointToPointDistance(v(v.Count - 1), ends(1)) < PointToPointDistance(v(v.Count - 1), ends(0))
+                    Dim w2 As List(Of unEdPoint) = GetHardCopyOfListOfVertexes(w)
+                    If reversed Then w2.Reverse()
+                    If PointToPointDistance(v(v.Count - 1), w2(0)) < 0.001 Then w2.RemoveAt(0)
+                    v.AddRange(w2)
+                    SetValueOfGraphicObjectVertexes(v, f, True)
+                    f.ToConnection = If(reversed, s.FromConnection, s.ToConnection)
+                    s.Enabled = False
+            End Select
+            tbl.ExtendsRefresh()
+        Catch ex As Exception
+            GlobalWriteError("unEdCanvas:SpecEditFirstSecond", ex, "", "unEd")
+        End Try
     End Sub
 
 End Class

@@ -287,6 +287,13 @@ Partial Friend Class unEdFrmPlan
 
             cmbList.Visible = False
 
+            ' Mono keeps the bounds of the tool strips' first layout, in which the buttons that did
+            ' not fit yet were stacked for the overflow: those buttons are drawn but take no click.
+            ' A new layout of the shown strips places them where they are drawn.
+            ToolStripView.PerformLayout()
+            ToolStripEdit.PerformLayout()
+            ToolStripTool.PerformLayout()
+
             mIsShown = True
             ' Called after mIsShown is set, because Resize does nothing while mIsShown is False.
             Call unEdFrmPlan_Resize(sender, e)
@@ -340,6 +347,10 @@ Partial Friend Class unEdFrmPlan
                 ' The info label takes whatever is left of the status strip. For example, 800 -
                 ' 100 - 80 - 150 - 20 gives 450 pixels.
                 info.Width = stsStatus.Width - scalefactor.Width - epsg.Width - coor.Width - 20
+                ' Mono neither lays the strip out again for the new width nor repaints it: the labels
+                ' after info would be drawn and take clicks at other places.
+                stsStatus.PerformLayout()
+                stsStatus.Invalidate()
                 PublicRedrawAll(0, Nothing)
                 If mPlanName.Length > 0 AndAlso objPlans.ContainsKey(mPlanName) Then
                     objPlans(mPlanName).WindowRect = Me.Bounds

@@ -242,16 +242,16 @@ Partial Class unEdFrmPlan
                     If cbCanvasTable.SelectedIndex = 0 Then
                         'vector
                         If objTables.ContainsKey(listTableNames(i).Name) OrElse objGrids.ContainsKey(listTableNames(i).Name) Then
-                            .Items.Add(listTableNames(i).Name)
                             ' Each listbox row gets one entry here, holding that row's position in
-                            ' listTableNames.
+                            ' listTableNames. It is added first: Mono draws the row as it is added.
                             listOfDisplayedTableNamesIndexes.Add(i)
+                            .Items.Add(listTableNames(i).Name)
                         End If
                     ElseIf cbCanvasTable.SelectedIndex = 1 Then
                         'raster
                         If objRasters.ContainsKey(listTableNames(i).Name) Then
-                            .Items.Add(listTableNames(i).Name)
                             listOfDisplayedTableNamesIndexes.Add(i)
+                            .Items.Add(listTableNames(i).Name)
                         End If
                     End If
                 Next i

@@ -465,7 +465,7 @@ Partial Class unEdFrmPlan
             Or System.Windows.Forms.ToolStripStatusLabelBorderSides.Right) _
             Or System.Windows.Forms.ToolStripStatusLabelBorderSides.Bottom), System.Windows.Forms.ToolStripStatusLabelBorderSides)
         Me.epsg.Name = "epsg"
-        Me.epsg.Size = New System.Drawing.Size(70, 17)
+        Me.epsg.Size = New System.Drawing.Size(90, 17)
         '
         'coor
         '

@@ -170,11 +170,13 @@ Module unEdHistory
     End Enum
 
     ''' <summary>
-    ''' This clears the stored records only.
+    ''' This clears the stored records and their order, so nothing is left to undo or redo.
     ''' </summary>
     Public Sub Clear()
         'Only clear AFTER editor layer been cleared.
         objListOfHistory.Clear()
+        lstHistoryOrder.Clear()
+        position = -1
     End Sub
 
 #Region " Add History Record "

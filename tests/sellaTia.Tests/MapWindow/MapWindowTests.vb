@@ -1,0 +1,190 @@
+Imports System.Data
+Imports System.Windows.Forms
+Imports sellaTia.TypeLib
+
+Namespace MapWindow
+
+    ''' <summary>
+    ''' A map window as the main window opens it (Windows > New map window), showing a project built
+    ''' in code: nodes N1-N3 joined by the pipes P1 and P2, a pipe P4 that crosses P2, and two areas
+    ''' with a kind. The tools are clicked and the map is clicked as the window hands its clicks on to
+    ''' its canvas.
+    ''' </summary>
+    Public Class MapWindowTests
+
+        Private Class LoadedMainForm
+            Inherits unEdMDIForm
+            Public Sub New()
+                OnLoad(EventArgs.Empty)
+                CreateHandle()
+            End Sub
+        End Class
+
+        Private Shared ReadOnly main As unEdMDIForm = New LoadedMainForm
+        Private ReadOnly plan As unEdFrmPlan
+        Private ReadOnly canvas As unEdCanvas
+
+        Private Shared Sub Add(table As String, type As enumGraphicObjectType, id As String, ParamArray xy() As Double)
+            Dim points As New List(Of unEdPoint)
+            For i As Integer = 0 To xy.Length - 1 Step 2
+                points.Add(New unEdPoint(xy(i), xy(i + 1), 0))
+            Next
+            Dim f As IFeature = New clsFeature(New clsGraphicObject(type, points), 0, id)
+            objTables(table).FeatureAdd(f)
+        End Sub
+
+        Public Sub New()
+            NullProjectObjects()
+            For Each t In {Tuple.Create("nodes", enumFeatureType.Point), Tuple.Create("pipes", enumFeatureType.Edge), Tuple.Create("areas", enumFeatureType.Region)}
+                CreateNewTable(t.Item1, "unassigned", t.Item2, t.Item1)
+            Next
+            objTables("areas").ColumnAdd(New DataColumn("kind", GetType(String)))
+            Add("nodes", enumGraphicObjectType.POINT, "N1", 0, 0)
+            Add("nodes", enumGraphicObjectType.POINT, "N2", 60, 30)
+            Add("nodes", enumGraphicObjectType.POINT, "N3", 100, 80)
+            Add("pipes", enumGraphicObjectType.UsekObjekt, "P1", 0, 0, 60, 30)
+            Add("pipes", enumGraphicObjectType.UsekObjekt, "P2", 60, 30, 100, 80)
+            Add("pipes", enumGraphicObjectType.UsekObjekt, "P4", 40, 70, 100, 20)
+            Add("areas", enumGraphicObjectType.enumPolygon, "A1", 10, 100, 60, 100, 60, 130, 10, 130)
+            Add("areas", enumGraphicObjectType.BOX, "A2", 80, 100, 140, 130)
+            objTables("areas").Feature("A1").DataRow("kind") = "meadow"
+            objTables("areas").Feature("A2").DataRow("kind") = "forest"
+            unEdHistory.IsReSetingHistory = False
+
+            main.CreateNewPlanWindow()
+            plan = main.dockPanel.Documents.OfType(Of unEdFrmPlan)().Last
+            canvas = objPlans(plan.PlanName).Canvas
+            For Each name As String In {"areas", "pipes", "nodes"}
+                plan.TableAdd(name)
+            Next
+            plan.PublicZoomAll()
+        End Sub
+
+        ''' <summary>
+        ''' A click of the given button at a map point, handed to the canvas as the map window does.
+        ''' </summary>
+        Private Sub ClickAt(x As Double, y As Double, Optional button As MouseButtons = MouseButtons.Left)
+            Dim p As Point
+            unEdGraphicObject.RecalculateUnitsToPixels(x, y, p.X, p.Y, canvas.ZoomRect, canvas.MarginXY, canvas.ScaleRate)
+            canvas.MouseUp(plan.picPic, New MouseEventArgs(button, 1, p.X, p.Y, 0), plan.info)
+        End Sub
+
+        ''' <summary>
+        ''' Shows or hides a layer and sets its thematic map, as a click in the layer list does.
+        ''' </summary>
+        Private Sub SetLayer(name As String, show As Boolean, Optional thematic_map As String = "")
+            Dim tables As List(Of structCanvasTable) = canvas.Tables
+            Dim i As Integer = tables.FindIndex(Function(t) t.Name = name)
+            Dim layer As structCanvasTable = tables(i)
+            layer.Show = show
+            layer.ThematicMapName = thematic_map
+            tables(i) = layer
+            canvas.Tables = tables
+        End Sub
+
+        Private Shared Function Vertexes(table As String, id As String) As Double()
+            Return objTables(table).Feature(id).GraphicObject.Vertexes.SelectMany(Function(v) {Math.Round(v.X, 2), Math.Round(v.Y, 2)}).ToArray
+        End Function
+
+        <Fact>
+        Public Sub ZoomAll_ShowsTheUnionOfTheShownTables_AndLeavesTheViewWhenNothingIsShown()
+            ' the union of the tables' extents (points have a small box), widened on one axis to the
+            ' window's shape, in hundredths
+            Dim ext As New clsExtends
+            For Each name As String In {"areas", "pipes", "nodes"}
+                ext.Enlarge(objTables(name).Extends)
+            Next
+            Dim r As Rectangle = canvas.ZoomRect
+            Assert.InRange((r.Left + r.Right) / 2 - 50 * (ext.Xmin + ext.Xmax), -1, 1)
+            Assert.InRange((r.Top + r.Bottom) / 2 - 50 * (ext.Ymin + ext.Ymax), -1, 1)
+            Assert.InRange(Math.Min(r.Right - r.Left - 100 * (ext.Xmax - ext.Xmin), r.Top - r.Bottom - 100 * (ext.Ymax - ext.Ymin)), -2, 2)
+            Assert.True(r.Right - r.Left >= 100 * (ext.Xmax - ext.Xmin) - 2 AndAlso r.Top - r.Bottom >= 100 * (ext.Ymax - ext.Ymin) - 2)
+
+            For Each name As String In {"areas", "pipes", "nodes"}
+                SetLayer(name, False)
+            Next
+            canvas.ZoomRect = Rectangle.FromLTRB(-500, 500, 500, -500)
+            plan.toolZoomAll.PerformClick()
+            Assert.Equal(0, (canvas.ZoomRect.Left + canvas.ZoomRect.Right) \ 2)
+            Assert.True(canvas.ZoomRect.Right < 1000)
+        End Sub
+
+        <Fact>
+        Public Sub SelectByPolygon_SelectsTheFeaturesWhollyInside()
+            plan.toolSelectionByPolygon.PerformClick()
+            For Each xy In {({5.0, 95.0}), ({70.0, 95.0}), ({70.0, 135.0}), ({5.0, 135.0})}
+                ClickAt(xy(0), xy(1))
+            Next
+            ClickAt(0, 0, MouseButtons.Right)
+            Assert.Equal({"A1"}, objTables("areas").GetSelectedFeatures.Select(Function(f) f.sellaTiaID))
+            Assert.Empty(objTables("pipes").GetSelectedFeatures)
+        End Sub
+
+        <Fact>
+        Public Sub EditTools_AddAndDeleteAVertex_TrimALineAtAnother_AndLeaveAHiddenTableAlone()
+            plan.toolEdit.PerformClick()
+            plan.toolTable.SelectedIndex = plan.toolTable.Items.IndexOf("pipes")
+            ClickAt(20, 10)
+            Dim p As Point
+            unEdGraphicObject.RecalculateUnitsToPixels(30, 15, p.X, p.Y, canvas.ZoomRect, canvas.MarginXY, canvas.ScaleRate)
+            canvas.EditInsertPoint(plan.picPic, p)
+            canvas.EditSave()
+            Assert.Equal(3, objTables("pipes").Feature("P1").GraphicObject.NumberOfVertexes)
+            canvas.EditDeletePoint(plan.picPic, p)
+            canvas.EditSave()
+            Assert.Equal({0.0, 0, 60, 30}, Vertexes("pipes", "P1"))
+
+            ' P4 from (40,70) to (100,20) is clicked near its start and trimmed where it crosses P2
+            plan.toolSpecEditLineTrim.PerformClick()
+            ClickAt(45, 65.83)
+            ClickAt(90, 67.5)
+            Assert.Equal({40.0, 70, 71.2, 44}, Vertexes("pipes", "P4"))
+
+            ' a hidden table is neither offered for editing nor picked by a click
+            SetLayer("pipes", False)
+            plan.toolEdit.PerformClick()
+            Assert.DoesNotContain("pipes", plan.toolTable.Items.Cast(Of String))
+            ClickAt(80, 55)
+            Assert.Equal(-1, canvas.GetEditedObjectIndex)
+        End Sub
+
+        <Fact>
+        Public Sub DeletedFeature_IsRestoredByUndo_AndDeletedAgainByRedo()
+            plan.toolDelete.PerformClick()
+            plan.toolTable.SelectedIndex = plan.toolTable.Items.IndexOf("pipes")
+            ClickAt(80, 55)
+            Assert.False(objTables("pipes").Feature("P2").Enabled)
+            ' the Edit menu of the main window that the program finds, which the records enable
+            Dim edit_menu As unEdMDIForm = CType(Application.OpenForms("unEdMDIForm"), unEdMDIForm)
+            edit_menu.mnuEditUndo.PerformClick()
+            Assert.True(objTables("pipes").Feature("P2").Enabled)
+            edit_menu.mnuEditRedo.PerformClick()
+            Assert.False(objTables("pipes").Feature("P2").Enabled)
+        End Sub
+
+        <Fact>
+        Public Sub ThematicMapByValue_DrawsEachFeatureWithTheStyleOfItsRange()
+            Dim thema As New structThematicMap With {.name = "kinds", .src_table = "areas", .src_column = "kind", .num_ranges = 2}
+            ReDim thema.RangeArray(1)
+            For i As Integer = 0 To 1
+                Dim c As Color = {Color.Red, Color.Lime}(i)
+                Dim style As IGraphicObjectRegionStyle = CreateNewGraphicObjectStyle(enumFeatureType.Region)
+                style.Brush = New Global.sellaTia.Style.clsBrush(enumBrushType.SolidColor, c, c, Drawing2D.HatchStyle.Cross)
+                thema.RangeArray(i) = New structThematicMapRange With {.single_value = {"meadow", "forest"}(i), .Style = style}
+            Next
+            objThematicMaps.Add(thema)
+            SetLayer("areas", True, "kinds")
+            plan.PublicRedrawAll()
+
+            Using image As Bitmap = CType(plan.GetImage, Bitmap)
+                For Each c In {Tuple.Create(35.0, 115.0, Color.Red), Tuple.Create(110.0, 115.0, Color.Lime)}
+                    Dim p As Point
+                    unEdGraphicObject.RecalculateUnitsToPixels(c.Item1, c.Item2, p.X, p.Y, canvas.ZoomRect, canvas.MarginXY, canvas.ScaleRate)
+                    Assert.Equal(c.Item3.ToArgb, image.GetPixel(p.X, p.Y).ToArgb)
+                Next
+            End Using
+        End Sub
+
+    End Class
+
+End Namespace
