@@ -66,6 +66,8 @@ Module unEdFeatures
             If objTables.ContainsKey(table_name) Then table_name &= "_" & Now.Hour.ToString & Now.Minute.ToString & Now.Second.ToString
             Dim t As clsFeatureTable = GetNewTable(table_name, FeatureType, True)
             t.DataSet = dataset
+            ' a table the program makes keeps its rows in the project; the loaders set the source they read
+            t.DataSourceType = enumDataSourceType.unEd
             t.Description = If(description.Length > 0, description, table_name)
             objTables.Add(table_name, t)
         Catch ex As Exception

@@ -353,9 +353,9 @@ Friend Class unEdFrmDataRelation
             ' in these items.
             Me.cmbRelTable.Items.Clear()
             For Each t In objTables
-                ' A table is never offered as a link to itself, and tables whose FeatureType is
-                ' Undefined are never offered.
-                If t.Value.FeatureType <> enumFeatureType.ftNonSpatial AndAlso Not String.Equals(t.Value.Name, Me.mTableName) Then
+                ' A table is never offered as a link to itself. Tables without features (code
+                ' lists) are the usual related tables; the type library has no undefined type.
+                If Not String.Equals(t.Value.Name, Me.mTableName) Then
                     Me.cmbRelTable.Items.Add(t.Key)
                 End If
             Next

@@ -116,12 +116,13 @@ Friend Class unEdFrmDataToFeature
         End If
 
         Dim sTransfer As String = cmbTargetColumn.SelectedItem.ToString & " = " & cmbSourceColumn.SelectedItem.ToString
-        lstDataFlowDef.Items.Add(sTransfer)
         lstTargetColumn.Add(cmbTargetColumn.SelectedItem.ToString)
         lstSourceColumn.Add(cmbSourceColumn.SelectedItem.ToString)
         lstCaseList.Add(New List(Of structCase))
         ' A new pair starts with neither CASE nor VALUE, so it is a plain column-to-column copy.
         lstValueList.Add(Nothing)
+        ' The item comes last: adding it may draw it at once, and drawing reads the lists above.
+        lstDataFlowDef.Items.Add(sTransfer)
 	End Sub
 
 	''' <summary>

@@ -164,10 +164,11 @@ Friend Class unEdFrmDataset
             If sender Is ctxMenuOpen OrElse sender Is ctxMenuStructure Then
                 Select Case node_type
                     Case enumNodeType.Table
-                        ' The table window shows the records, or with WhatToShow 1 the columns.
+                        ' The table window shows the records, or with WhatToShow 1 the columns; the mode
+                        ' comes first, since the structure grid cannot be filled over bound records.
                         Dim frmTE As unEdFrmTableEdit = CType(frmMain.ShowFreeDockedForm("unEdFrmTableEdit"), unEdFrmTableEdit)
-                        frmTE.TableName = name
                         If sender Is ctxMenuStructure Then frmTE.WhatToShow = 1
+                        frmTE.TableName = name
                     Case enumNodeType.Plan, enumNodeType.Layout
                         ' A map or layout already shown in a window is brought to the front.
                         For Each doc As DockContent In frmMain.dockPanel.Documents.OfType(Of DockContent)()

@@ -199,6 +199,10 @@ Friend Class unEdFrmMultiEdit
         End Try
     End Sub
 
+    Private Sub cbSystemTablesOnly_CheckedChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cbSystemTablesOnly.CheckedChanged
+        PrepareFormForDisplaying()
+    End Sub
+
     Private Sub PrepareFormForDisplaying()
         Try
             ' The value list takes the text box's place, so the two can swap in the same spot.
@@ -212,7 +216,7 @@ Friend Class unEdFrmMultiEdit
                     isValid = False
                     ' Only stand-alone tables are listed. With the checkbox on, the list is
                     ' further limited to system feature tables.
-                    If objTables.Item(i.Key).DataSourceType = enumDataSourceType.nonSpatial Then
+                    If objTables.Item(i.Key).DataSourceType = enumDataSourceType.unEd Then
                         isValid = True
                         If cbSystemTablesOnly.Checked Then
                             isValid = IsSystemFeatureTable(i.Key)

@@ -134,7 +134,8 @@ Friend Class unEdFrmTableEdit
                     Else
                         Me.ctxColumnMenuAggregation.Visible = False
                     End If
-                    ' FirstDisplayedCell is Nothing on an empty grid, so the menu is shown only
+                    ' The first displayed column is read from the scrolling index, which Mono keeps too
+                    ' (its FirstDisplayedCell stays Nothing). The menu is shown only
                     ' when rows exist.
                     If DataGrid.RowCount > 0 Then
                         ' e.X is relative to the clicked header. Adding the row header width and
@@ -142,7 +143,7 @@ Friend Class unEdFrmTableEdit
                         ' grid coordinates. For example, a row header of 20, visible columns of
                         ' 100 and 80, and e.X of 15 give 215.
                         Dim p As Point = New Point(DataGrid.RowHeadersWidth + e.X, e.Y)
-                        Dim firstDisplayedColumn As Integer = DataGrid.FirstDisplayedCell.ColumnIndex
+                        Dim firstDisplayedColumn As Integer = DataGrid.FirstDisplayedScrollingColumnIndex
                         For iCounter As Integer = firstDisplayedColumn To e.ColumnIndex - 1
                             If DataGrid.Columns(iCounter).Visible Then
                                 p.X = p.X + DataGrid.Columns(iCounter).Width

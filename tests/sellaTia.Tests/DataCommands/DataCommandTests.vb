@@ -1,0 +1,335 @@
+Imports System.Data
+Imports System.Windows.Forms
+Imports sellaTia.TypeLib
+
+Namespace DataCommands
+
+    ''' <summary>
+    ''' The data and GIS commands of the main window, each through its form as the menu handler opens
+    ''' it (New, shown, Apply clicked), on tables made by the test.
+    ''' </summary>
+    Public Class DataCommandTests
+        Implements IDisposable
+
+        ''' <summary>The main window, loaded, that the forms and the by-file jobs find.</summary>
+        Private Shared ReadOnly mainForm As unEdMDIForm = New LoadedMainForm
+
+        Private Class LoadedMainForm
+            Inherits unEdMDIForm
+            Public Sub New()
+                OnLoad(EventArgs.Empty)
+                CreateHandle()
+            End Sub
+        End Class
+
+        Public Sub New()
+            NullProjectObjects()
+        End Sub
+
+        Private ReadOnly opened As New List(Of Form)
+
+        Public Sub Dispose() Implements IDisposable.Dispose
+            opened.ForEach(Sub(f) f.Close())
+        End Sub
+
+        ''' <summary>A feature table of the project with extra columns given as name, type pairs.</summary>
+        Private Shared Sub Table(name As String, type As enumFeatureType, ParamArray columns() As Object)
+            CreateNewTable(name, "unassigned", type)
+            For i As Integer = 0 To columns.Length - 1 Step 2
+                objTables(name).ColumnAdd(New DataColumn(CStr(columns(i)), CType(columns(i + 1), Type)))
+            Next
+        End Sub
+
+        ''' <summary>A feature of the table's type on the given x, y pairs.</summary>
+        Private Shared Function Add(name As String, id As String, ParamArray xy() As Double) As IFeature
+            Dim points As New List(Of unEdPoint)
+            For i As Integer = 0 To xy.Length - 1 Step 2
+                points.Add(New unEdPoint(xy(i), xy(i + 1), 0))
+            Next
+            Dim types() As enumGraphicObjectType = {enumGraphicObjectType.None, enumGraphicObjectType.POINT, enumGraphicObjectType.UsekObjekt, enumGraphicObjectType.enumPolygon}
+            Dim f As IFeature = objFactory.GetNewFeature(objFactory.GetNewGraphicObject(types(objTables(name).FeatureType), points), objTables(name).Features.Count, id)
+            objTables(name).FeatureAdd(f)
+            Return f
+        End Function
+
+        Private Shared Function Square(name As String, id As String, x0 As Double, y0 As Double, size As Double) As IFeature
+            Return Add(name, id, x0, y0, x0, y0 + size, x0 + size, y0 + size, x0 + size, y0)
+        End Function
+
+        Private Function Shown(Of T As {Form, New})() As T
+            Dim frm As New T
+            opened.Add(frm)
+            frm.Show()
+            Return frm
+        End Function
+
+        ''' <summary>
+        ''' Clicks the button; a message box that the click shows is closed, and its text returned.
+        ''' </summary>
+        Private Shared Function Click(button As Button) As String
+            Dim message As String = Nothing
+            Using t As New Timer With {.Interval = 100}
+                AddHandler t.Tick, Sub()
+                                       For Each box As Form In Application.OpenForms.Cast(Of Form).Where(Function(f) f.GetType.Name = "MessageBoxForm").ToList
+                                           message = CStr(box.GetType.GetField("msgbox_text", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(box))
+                                           box.Close()
+                                       Next
+                                   End Sub
+                t.Start()
+                button.PerformClick()
+            End Using
+            Return message
+        End Function
+
+        Private Shared Function Selected(name As String) As String()
+            Return objTables(name).Features.Where(Function(f) f.Selected).Select(Function(f) f.sellaTiaID).ToArray
+        End Function
+
+        <Fact>
+        Public Sub QueryByAttributes_SelectsTheFeaturesOfTheFormula()
+            Table("wells", enumFeatureType.Point, "depth", GetType(Double), "kind", GetType(String))
+            For i As Integer = 1 To 4
+                Add("wells", "W" & i, i, i).DataRow("depth") = i * 10
+                objTables("wells").Feature("W" & i).DataRow("kind") = If(i Mod 2 = 0, "deep", "flat")
+            Next
+            Dim frm = Shown(Of unEdFrmQueryAttrib)()
+            frm.cbSystemTablesOnly.Checked = False
+            frm.cmbTable.SelectedItem = "wells"
+            frm.txtValue.Text = "depth > 15 AND kind LIKE 'de%'"
+            Click(frm.cmdApply)
+            Assert.Equal({"W2", "W4"}, Selected("wells"))
+        End Sub
+
+        <Fact>
+        Public Sub QueryByLocation_SelectsTheTargetFeaturesInsideTheSource()
+            Table("zones", enumFeatureType.Region)
+            Square("zones", "Z1", 0, 0, 10)
+            Table("wells", enumFeatureType.Point)
+            Add("wells", "W1", 5, 5)
+            Add("wells", "W2", 15, 5)
+            Dim frm = Shown(Of unEdFrmQuerySpace)()
+            frm.lstTargetTable.SetItemChecked(frm.lstTargetTable.Items.IndexOf("wells"), True)
+            frm.cmbSourceTable.SelectedItem = "zones"
+            frm.chkSelectedOnly.Checked = False
+            frm.cmbSpatialSelectionMethod.SelectedIndex = 3
+            Click(frm.cmdApply)
+            Assert.Equal({"W1"}, Selected("wells"))
+        End Sub
+
+        <Fact>
+        Public Sub JoinTables_CopiesTheValueOfTheFeatureAtTheSamePlace()
+            Table("nodes", enumFeatureType.Point, "level", GetType(Double))
+            Add("nodes", "N1", 0, 0)
+            Add("nodes", "N2", 50, 50)
+            Table("survey", enumFeatureType.Point, "level", GetType(Double))
+            Add("survey", "S1", 50.05, 50).DataRow("level") = 251.5
+            Dim frm = Shown(Of unEdFrmJoin)()
+            frm.cbTargetTable.SelectedItem = "nodes"
+            frm.cbConnectedTable.SelectedItem = "survey"
+            frm.rbJoinByLocation.Checked = True
+            frm.cbTargetFillColumn.SelectedItem = "level"
+            Click(frm.cmdApply)
+            Assert.Equal(251.5, objTables("nodes").Feature("N2").DataRow("level"))
+            Assert.Equal({"N2"}, Selected("nodes"))
+        End Sub
+
+        <Fact>
+        Public Sub Aggregation_SumsThePointValuesInsideEachRegion()
+            Table("zones", enumFeatureType.Region, "total", GetType(Double))
+            Square("zones", "Z1", 0, 0, 10)
+            Square("zones", "Z2", 10, 0, 10)
+            Table("wells", enumFeatureType.Point, "yield", GetType(Double))
+            Add("wells", "W1", 2, 2).DataRow("yield") = 1.5
+            Add("wells", "W2", 8, 3).DataRow("yield") = 2
+            Add("wells", "W3", 30, 3).DataRow("yield") = 7
+            Dim frm = Shown(Of unEdFrmDataAggregation)()
+            frm.rbAggregation.Checked = True
+            frm.cbTargetTable.SelectedItem = "zones"
+            frm.cbTargetColumn.SelectedItem = "total"
+            frm.cbSourceTable.SelectedItem = "wells"
+            frm.cbSourceColumn.SelectedItem = "yield"
+            frm.chkTargetSelectedOnly.Checked = False
+            frm.chkSourceSelectedOnly.Checked = False
+            Click(frm.cmdApply)
+            Assert.Equal({3.5, 0.0}, objTables("zones").Features.Select(Function(f) CDbl(f.DataRow("total"))))
+        End Sub
+
+        <Fact>
+        Public Sub TopologyOverlay_ClipsAPolygonTableByAnother()
+            Table("parcels", enumFeatureType.Region)
+            Square("parcels", "1", 0, 0, 10)
+            Table("roads", enumFeatureType.Region)
+            Square("roads", "2", 5, -5, 10)
+            Dim frm = Shown(Of unEdFrmTopologyOverlay)()
+            frm.cmbSourceTable.SelectedItem = "parcels"
+            frm.cmbHelpTable.SelectedItem = "roads"
+            Dim name As String = frm.txtNewTable.Text
+            Click(frm.cmdApply)
+            Dim clipped As IFeature = objTables(name).Features.Single
+            Assert.Equal(75.0, Math.Abs(unEdMath.AreaOfPolygon(clipped.GraphicObject)), 6)
+            Assert.Equal({1, 2}, {clipped.DataRow("SOURCEID"), clipped.DataRow("USEDID")})
+        End Sub
+
+        <Fact>
+        Public Sub ZonalStatistic_CountsTheRasterValuesInEachZone()
+            ' a 4 x 2 raster of 5 m cells as an ASCII grid, its cells as points at their centres
+            Dim grid As String = "ncols 4" & vbLf & "nrows 2" & vbLf & "xllcorner 0" & vbLf & "yllcorner 0" & vbLf & "cellsize 5" & vbLf & "1 1 2 3" & vbLf & "1 2 3 3"
+            Table("cells", enumFeatureType.Point, "value", GetType(Integer))
+            Dim lines() As String = grid.Split(CChar(vbLf))
+            For r As Integer = 0 To 1
+                Dim values() As String = lines(5 + r).Split(" "c)
+                For c As Integer = 0 To 3
+                    Add("cells", r & "_" & c, c * 5 + 2.5, (1 - r) * 5 + 2.5).DataRow("value") = CInt(values(c))
+                Next
+            Next
+            Table("zones", enumFeatureType.Region)
+            Square("zones", "west", 0, 0, 10)
+            Square("zones", "east", 10, 0, 10)
+            Dim frm = Shown(Of unEdFrmZonalStatistic)()
+            frm.cbSourceTable.SelectedItem = "cells"
+            frm.cbSourceColumn.SelectedItem = "value"
+            frm.cbTargetTable.SelectedItem = "zones"
+            frm.txtWX.Text = "5"
+            frm.txtHY.Text = "5"
+            frm.chkTargetSelectedOnly.Checked = False
+            Click(frm.cmdApply)
+            Dim west As DataRow = objTables("zs_zones_cells").DataTable.Rows.Find("west")
+            Dim east As DataRow = objTables("zs_zones_cells").DataTable.Rows.Find("east")
+            ' west holds the values 1, 1, 1, 2; east 2, 3, 3, 3
+            Assert.Equal({4, 2, 3}, {west("zs_values_count"), west("zs_variety_count"), west("zs_majority_1_count")})
+            Assert.Equal({1.0F, 2.0F, 3.0F}, {west("zs_majority_1_value"), west("zs_minority_value"), east("zs_majority_1_value")})
+        End Sub
+
+        <Fact>
+        Public Sub CoordinateTransformation_FromWgs84ToSJtsk()
+            Table("gps", enumFeatureType.Point)
+            Add("gps", "G1", 14.42, 50.087)
+            Dim frm = Shown(Of unEdFrmCoorTransform)()
+            frm.cmbSourceTable.SelectedItem = "gps"
+            frm.rgCoordsTransform.Checked = True
+            frm.cbSourceEPSG.SelectedIndex = osrEPSGCodes.IndexOf(4326)
+            frm.cbTargetEPSG.SelectedIndex = osrEPSGCodes.IndexOf(5514)
+            Click(frm.cmdApply)
+            Dim p As unEdPoint = objTables("gps").Feature("G1").GraphicObject.Vertex(0)
+            ' Prague in Krovak East North: negative, about 743 km west and 1044 km south of the origin
+            Assert.InRange(p.X, -744000, -742000)
+            Assert.InRange(p.Y, -1045000, -1043000)
+        End Sub
+
+        <Fact>
+        Public Sub Duplicities_SelectTheLineDrawnTwice()
+            Table("pipes", enumFeatureType.Edge)
+            Add("pipes", "P1", 0, 0, 10, 0)
+            Add("pipes", "P2", 10, 0, 0, 0)
+            Add("pipes", "P3", 0, 5, 10, 5)
+            Dim frm = Shown(Of unEdFrmDuplicity)()
+            frm.cbTable.SelectedItem = "pipes"
+            frm.rbDuplicityByLocation.Checked = True
+            Click(frm.cmdApply)
+            Assert.Equal({"P1", "P2"}, Selected("pipes"))
+        End Sub
+
+        <Fact>
+        Public Sub FieldCalculator_FillsAColumnFromAFormulaOverTheRow()
+            Table("pipes", enumFeatureType.Edge, "diameter", GetType(Double), "area", GetType(Double))
+            Add("pipes", "P1", 0, 0, 30, 40).DataRow("diameter") = 0.5
+            Dim frm As New unEdFrmFieldCalculator
+            Assert.True(frm.SetAndPrepareDialogForDisplaying(True))
+            opened.Add(frm)
+            frm.Show()
+            frm.cmbDestTable.SelectedItem = "pipes"
+            frm.cmbDestColumn.SelectedItem = "area"
+            frm.txtValue.Text = "Length() * [diameter]"
+            Click(frm.cmdApply)
+            Assert.Equal(25.0, objTables("pipes").Feature("P1").DataRow("area"))
+        End Sub
+
+        <Fact>
+        Public Sub MultipleDataEdit_FillsTheColumnOfTheSelectedRecords()
+            Table("pipes", enumFeatureType.Edge, "material", GetType(String))
+            Add("pipes", "P1", 0, 0, 1, 1).Selected = True
+            Add("pipes", "P2", 1, 1, 2, 2)
+            Dim frm = Shown(Of unEdFrmMultiEdit)()
+            frm.cbSystemTablesOnly.Checked = False
+            frm.cmbTable.SelectedItem = "pipes"
+            frm.cmbColumn.SelectedItem = "material"
+            frm.txtValue.Text = "PVC"
+            Click(frm.btnTransfer)
+            Click(frm.cmdApply)
+            Assert.Equal({"PVC", ""}, objTables("pipes").Features.Select(Function(f) f.DataRow("material").ToString))
+        End Sub
+
+        <Fact>
+        Public Sub AttributeSynchronizationByFile_CopiesColumnsBetweenProjectTables()
+            Table("survey", enumFeatureType.Point, "name", GetType(String), "level", GetType(Double))
+            Add("survey", "S1", 0, 0).DataRow("name") = "N2"
+            objTables("survey").Feature("S1").DataRow("level") = 249.5
+            Table("nodes", enumFeatureType.Point, "level", GetType(Double))
+            Add("nodes", "N1", 0, 0)
+            Add("nodes", "N2", 5, 5)
+            Dim file As String = IO.Path.Combine(IO.Path.GetTempPath(), "sellaTia_synchronization.xml")
+            IO.File.WriteAllText(file, "<data_synchronization><source_dataset type=""0""/><target_dataset type=""0""/><synchronization>" &
+                                 "<tables source=""survey"" target=""nodes""/><join_by_columns source=""name"" target=""UNEDID"" is_string=""True""/>" &
+                                 "<columns source=""level"" target=""level"" is_string=""False""/></synchronization></data_synchronization>")
+            unEdFeatures.AttributeSynchronizationByFile(file, mainForm)
+            Assert.Equal({"", "249.5"}, objTables("nodes").Features.Select(Function(f) f.DataRow("level").ToString))
+        End Sub
+
+        <Fact>
+        Public Sub DataTransferByFile_CreatesFeaturesWithTheirValuesAndCases()
+            Table("survey", enumFeatureType.Point, "kind", GetType(String))
+            Add("survey", "S1", 1, 2).DataRow("kind") = "MH"
+            Add("survey", "S2", 3, 4).DataRow("kind") = "GU"
+            Table("nodes", enumFeatureType.Point, "type", GetType(String), "owner", GetType(String))
+            Dim file As String = IO.Path.Combine(IO.Path.GetTempPath(), "sellaTia_transfer.xml")
+            IO.File.WriteAllText(file, "<data_transfer><table target=""nodes"" source=""survey"" selection=""kind='MH'"">" &
+                                 "<column target=""type"" source=""kind""><case source=""MH"" target=""manhole""/></column>" &
+                                 "<column target=""owner"" source=""kind"" value=""city""/></table></data_transfer>")
+            unEdFeatures.DataTransferByFile(file, mainForm)
+            Dim node As IFeature = objTables("nodes").Features.Single
+            Assert.Equal({"manhole", "city"}, {node.DataRow("type"), node.DataRow("owner")})
+            Assert.Equal(3.0, node.GraphicObject.Vertex(0).X + node.GraphicObject.Vertex(0).Y)
+        End Sub
+
+        <Fact>
+        Public Sub ProjectExplorer_OpensTheTableStructure_AndRelatesToACodeList()
+            Table("pipes", enumFeatureType.Edge, "material", GetType(String))
+            Table("materials", enumFeatureType.ftNonSpatial, "code", GetType(String))
+            Dim explorer As New unEdFrmDataset
+            explorer.RefreshListOfData()
+            explorer.tvData.SelectedNode = explorer.tvData.Nodes.Find("pipes", True).Single
+            explorer.GetType.GetMethod("ctxMenu_Click", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(explorer, {explorer.ctxMenuStructure, EventArgs.Empty})
+            Dim main As unEdMDIForm = CType(Application.OpenForms("unEdMDIForm"), unEdMDIForm)
+            Dim columns As unEdFrmTableEdit = main.dockPanel.Contents.OfType(Of unEdFrmTableEdit).Last
+            opened.Add(columns)
+            Assert.Equal({"material"}, columns.DataGrid.Rows.Cast(Of DataGridViewRow).Where(Function(r) r.Visible AndAlso Not r.IsNewRow).Select(Function(r) r.Cells(0).Value))
+            Dim relation As New unEdFrmDataRelation With {.TableName = "pipes"}
+            Assert.Contains("materials", relation.cmbRelTable.Items.Cast(Of String))
+        End Sub
+
+        <Fact>
+        Public Sub ErrorPaths_AnEmptyExpressionChangesNothing_AndTablesWithoutTheGeometryAreNotOffered()
+            Table("pipes", enumFeatureType.Edge, "area", GetType(Double))
+            Add("pipes", "P1", 0, 0, 30, 40).DataRow("area") = 7.0
+            Table("wells", enumFeatureType.Point)
+            Dim calculator As New unEdFrmFieldCalculator
+            calculator.SetAndPrepareDialogForDisplaying(True)
+            opened.Add(calculator)
+            calculator.Show()
+            calculator.cmbDestTable.SelectedItem = "pipes"
+            calculator.cmbDestColumn.SelectedItem = "area"
+            calculator.txtValue.Text = "  "
+            Assert.Null(Click(calculator.cmdApply))
+            Assert.Equal(7.0, objTables("pipes").Feature("P1").DataRow("area"))
+            ' clip, duplicities and zonal statistics need lines or polygons; no point table is offered
+            Assert.Equal({"pipes"}, Shown(Of unEdFrmTopologyOverlay)().cmbSourceTable.Items.Cast(Of String))
+            Assert.Equal({"pipes"}, Shown(Of unEdFrmDuplicity)().cbTable.Items.Cast(Of String))
+            Dim zonal = Shown(Of unEdFrmZonalStatistic)()
+            Assert.Empty(zonal.cbTargetTable.Items)
+            Click(zonal.cmdApply)
+            Assert.Equal(2, objTables.Count)
+        End Sub
+
+    End Class
+
+End Namespace
