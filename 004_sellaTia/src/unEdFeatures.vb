@@ -52,7 +52,8 @@ Module unEdFeatures
     Public Function GetNewTable(ByVal Name As String, ByVal FeatureType As enumFeatureType, ByVal WithDatabase As Boolean) As IFeatureTable
         If Name Is Nothing Then Name = "Now_" & Now.ToString("HH_mm_ss_ff")
         Dim t As New clsFeatureTable(Name, FeatureType)
-        If FeatureType <> enumFeatureType.ftNonSpatial Then AddSystemColumns(t.DataTable)
+        ' a table without features keeps the record columns that the table window and the queries filter on
+        AddSystemColumns(t.DataTable, If(FeatureType = enumFeatureType.ftNonSpatial, {"OBJECTID", "ENABLED", "SELECTED"}, New String() {}))
         t.DefaultStyle = CreateNewGraphicObjectStyle(FeatureType)
         Return t
     End Function
@@ -87,13 +88,13 @@ Module unEdFeatures
         End Try
     End Sub
 
-    Private Sub AddSystemColumns(ByVal dt As DataTable)
+    Private Sub AddSystemColumns(ByVal dt As DataTable, ByVal ParamArray only() As String)
         Dim columns() As Object = {"OBJECTID", GetType(Integer), "UNEDID", GetType(String), "ENABLED", GetType(Boolean), "SELECTED", GetType(Boolean), _
                                    "SUB_TYPE", GetType(Integer), "FROM_FEATURE", GetType(String), "FROM_FEATURE_ID", GetType(String), "FROM_FEATURE_ADDRESS", GetType(Single), _
                                    "TO_FEATURE", GetType(String), "TO_FEATURE_ID", GetType(String), "TO_FEATURE_ADDRESS", GetType(Single), _
                                    "SHAPE", GetType(Byte()), "STYLE", GetType(Byte()), "DATUM", GetType(DateTime)}
         For i As Integer = 0 To columns.Length - 1 Step 2
-            If Not dt.Columns.Contains(CStr(columns(i))) Then
+            If Not dt.Columns.Contains(CStr(columns(i))) AndAlso (only.Length = 0 OrElse only.Contains(CStr(columns(i)))) Then
                 Dim c As New DataColumn(CStr(columns(i)), CType(columns(i + 1), Type))
                 If c.DataType Is GetType(Boolean) Then c.DefaultValue = String.Equals(c.ColumnName, "ENABLED")
                 dt.Columns.Add(c)

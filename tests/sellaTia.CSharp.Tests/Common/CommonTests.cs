@@ -63,18 +63,17 @@ namespace sellaTia.CSharp.Tests.Common
             IFeatureTable nodes = NewTable(enumFeatureType.Point, "k_uzel", "teren", "dno", "delka");
             IFeatureTable pipes = NewTable(enumFeatureType.Edge, "k_usek", "sirka", "c_trench$");
             foreach (string name in new[] { "v_potrubi", "v_uzel", "v_nadrz" }) NewTable(enumFeatureType.Point, name);
-            DataTable trench_pipes = NewTable(enumFeatureType.ftNonSpatial, "trench_pipes", "OBJECTID", "FEATURE$", "FEATURE_ID$", "length_axis", "length_pipe",
+            DataTable trench_pipes = NewTable(enumFeatureType.ftNonSpatial, "trench_pipes", "FEATURE$", "FEATURE_ID$", "length_axis", "length_pipe",
                 "trench_length", "pipe_depth_from", "pipe_depth_to", "pipe_depth_avrg", "trench_depth", "trench_bottom_width", "trench_top_width", "trench_area", "trench_volume").DataTable;
-            DataTable trench_nodes = NewTable(enumFeatureType.ftNonSpatial, "trench_nodes", "OBJECTID", "FEATURE$", "FEATURE_ID$", "depth_node", "depth", "width", "length", "trench_volume").DataTable;
+            DataTable trench_nodes = NewTable(enumFeatureType.ftNonSpatial, "trench_nodes", "FEATURE$", "FEATURE_ID$", "depth_node", "depth", "width", "length", "trench_volume").DataTable;
             DataTable patterns = NewTable(enumFeatureType.ftNonSpatial, "trench_patterns", "name$", "dataset$", "bedding_coef", "haunch_coef", "cover_depth").DataTable;
             foreach (string name in new[] { "haunch_angle", "trench_angle_left", "trench_angle_right" }) patterns.Columns.Add(name, typeof(int));
             foreach (string name in new[] { "trench_support", "base_fret", "drainage" }) patterns.Columns.Add(name, typeof(bool));
             DataTable sizes = NewTable(enumFeatureType.ftNonSpatial, "trench_patterns_data", "dataset$", "sqn", "dn_max", "width_add", "bedding_depth").DataTable;
-            sizes.Columns.Add("ENABLED", typeof(bool));
             // Unsupported walls: the left one at 45 degrees, the right one vertical.
-            patterns.Rows.Add("T1", "D1", 0, 0, 0, 0, 45, 90, false, false, false);
-            sizes.Rows.Add("D1", 2, 0.5, 0.6, 0.1, true);
-            sizes.Rows.Add("D1", 1, 0.2, 0.4, 0.05, true);
+            patterns.Rows.Add(null, true, false, "T1", "D1", 0, 0, 0, 0, 45, 90, false, false, false);
+            sizes.Rows.Add(null, true, false, "D1", 2, 0.5, 0.6, 0.1);
+            sizes.Rows.Add(null, true, false, "D1", 1, 0.2, 0.4, 0.05);
 
             // U1: depth 2, U2: depth 3; both 1 m long; the pipe is 20 m long and 0.3 m wide.
             IFeature u1 = AddFeature(nodes, "U1", 0, 0);
@@ -113,9 +112,9 @@ namespace sellaTia.CSharp.Tests.Common
             Assert.Equal(y, y2);
 
             // The profile editor stores an open outline as a polygon; the plug-ins read it back closed.
-            DataTable profiles = NewTable(enumFeatureType.ftNonSpatial, "c_profil_nazev", "OBJECTID", "nazev$", "popis$", "sirka", "vyska").DataTable;
+            DataTable profiles = NewTable(enumFeatureType.ftNonSpatial, "c_profil_nazev", "nazev$", "popis$", "sirka", "vyska").DataTable;
             profiles.Columns.Add("SHAPE", typeof(byte[]));
-            profiles.Rows.Add(7, "P7");
+            profiles.Rows.Add(7, true, false, "P7");
             string name = "BOX", old_name = null;
             double width = unEdCommonMain.NULL_VALUE, height = unEdCommonMain.NULL_VALUE;
             unEdCommonMain.SetProfileParameters("7", ref name, "", enumWKBGeometry.WKBPolygon, new[] { -0.5, 0.5, 0.5, -0.5 }, new[] { 0.0, 0.0, 0.8, 0.8 }, ref old_name, ref width, ref height);
@@ -157,7 +156,7 @@ namespace sellaTia.CSharp.Tests.Common
         [Fact]
         public void RelationData_HqCurve_IsStoredListedAndReadBack()
         {
-            NewTable(enumFeatureType.ftNonSpatial, "c_data", "OBJECTID", "nazev$", "typ").DataTable.Columns.Add("ENABLED", typeof(bool));
+            NewTable(enumFeatureType.ftNonSpatial, "c_data", "nazev$", "typ");
             foreach (string h in new[] { "h1", "h2", "h3", "h4", "h5" }) Service.get_Table("c_data").DataTable.Columns.Add(h, typeof(byte[]));
             List<List<double>> curve = Data.CreateNewRelationData(enumDataType.HQ, 2.0, 250.0, 0.5);
 

@@ -260,7 +260,7 @@ namespace sellaTia.CSharp.Tests.Hydro
             BuildProject();
             // Gauge RG0 and four neighbours 1000 m away; each storm gives them half of RG0's rain, 10 minutes later.
             IFeatureTable gauges = NewTable(enumFeatureType.Point, "rain_gauge", "c_ts_nazev$", "poznamka$");
-            NewTable(enumFeatureType.ftNonSpatial, "c_data", "OBJECTID#", "ENABLED?", "nazev$", "typ#", "h1%", "h2%", "h3%", "h4%", "h5%");
+            NewTable(enumFeatureType.ftNonSpatial, "c_data", "nazev$", "typ#", "h1%", "h2%", "h3%", "h4%", "h5%");
             NewTable(enumFeatureType.Edge, "rg_direction_vectors", "length", "area", "angle", "arf_start", "arf_end");
             NewTable(enumFeatureType.ftNonSpatial, "rg_storm_events", "event_id$", "start_date@", "end_date@");
             DataTable events_data = NewTable(enumFeatureType.ftNonSpatial, "rg_storm_events_data", "event_id$", "rain_gauge$", "start_date@", "end_date@", "rainfall_depth").DataTable;

@@ -97,13 +97,12 @@ namespace sellaTia.CSharp.Tests.Voda
         private static void BuildNetwork()
         {
             foreach (string name in new[] { "c_v_uzel_subtype", "c_v_nadrz_subtype", "c_v_potrubi_subtype", "c_v_cerpadlo_subtype", "c_stav", "c_status" })
-                NewTable(enumFeatureType.ftNonSpatial, name, "hodnota# nazev$").DataTable.Rows.Add(1, "type 1");
+                NewTable(enumFeatureType.ftNonSpatial, name, "hodnota# nazev$").DataTable.Rows.Add(null, true, false, 1, "type 1");
             NewTable(enumFeatureType.ftNonSpatial, "epanet_settings", "calculation_author# default_pattern$ calc_duration$ calc_step$ pattern_step$ report_step$ demand_multiplier")
-                .DataTable.Rows.Add(0, "", "00:00", "01:00", "01:00", "01:00", 1.0);
-            DataTable materials = NewTable(enumFeatureType.ftNonSpatial, "c_material", "nazev$ k n").DataTable, mains = NewTable(enumFeatureType.ftNonSpatial, "c_rad", "OBJECTID# nazev$ popis$").DataTable;
-            foreach (DataTable codes in new[] { materials, mains }) codes.Columns.Add(new DataColumn("ENABLED", typeof(bool)) { DefaultValue = true });
-            materials.Rows.Add("PE", 0.0001, 0.011);
-            mains.Rows.Add(1, "A", "main A");
+                .DataTable.Rows.Add(null, true, false, 0, "", "00:00", "01:00", "01:00", "01:00", 1.0);
+            DataTable materials = NewTable(enumFeatureType.ftNonSpatial, "c_material", "nazev$ k n").DataTable, mains = NewTable(enumFeatureType.ftNonSpatial, "c_rad", "nazev$ popis$").DataTable;
+            materials.Rows.Add(null, true, false, "PE", 0.0001, 0.011);
+            mains.Rows.Add(1, true, false, "A", "main A");
             const string gis = " gis_zdroj_tabulka$ gis_popis_typu$ gis_popis_funkce$ poznamka$";
             NewTable(enumFeatureType.Point, "v_uzel", "dno teren potreba koef_prutoku pretlak prumer vypocet_hodnota staniceni rok# c_stav# c_status# c_tlakove_pasmo$ c_oblast$ c_potreba_vzor$" + gis);
             NewTable(enumFeatureType.Point, "v_nadrz", "dno teren tlak_vyska hloubka_start hloubka_min hloubka_max prumer min_objem" + gis);

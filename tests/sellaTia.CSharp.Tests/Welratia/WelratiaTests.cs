@@ -91,9 +91,9 @@ namespace sellaTia.CSharp.Tests.Welratia
             foreach (string name in new[] { "c_r_junction_subtype", "c_r_reach_subtype", "c_r_cross_section_subtype" })
             {
                 DataTable codes = NewTable(enumFeatureType.ftNonSpatial, name, "figure#", "name$").DataTable;
-                foreach (int figure in new[] { 1, 2, 3, 4, 101, 102 }) codes.Rows.Add(figure, "type " + figure);
+                foreach (int figure in new[] { 1, 2, 3, 4, 101, 102 }) codes.Rows.Add(null, true, false, figure, "type " + figure);
             }
-            NewTable(enumFeatureType.ftNonSpatial, "c_river", "name$").DataTable.Rows.Add("Vltava");
+            NewTable(enumFeatureType.ftNonSpatial, "c_river", "name$").DataTable.Rows.Add(null, true, false, "Vltava");
             NewTable(enumFeatureType.Edge, "k_usek");
             IFeatureTable junctions = NewTable(enumFeatureType.Point, "r_junction", "c_r_river$", "c_r_reach$", "c_r_cross_section$", "dno", "teren", "sirka", "chainage");
             NewTable(enumFeatureType.Edge, "r_reach", "c_r_river$", "length");

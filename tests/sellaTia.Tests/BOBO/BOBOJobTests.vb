@@ -141,7 +141,7 @@ Namespace BOBO
             For i As Integer = 1 To 3
                 AddFeature(pipes, "P" & i, 100 * (i - 1), 0, 100 * i, 0)
             Next
-            NewTable("epanet_settings", enumFeatureType.ftNonSpatial, "demand_multiplier", "s:calc_duration").DataTable.Rows.Add(1.0, calc_duration)
+            NewTable("epanet_settings", enumFeatureType.ftNonSpatial, "demand_multiplier", "s:calc_duration").DataTable.Rows.Add(Nothing, True, False, 1.0, calc_duration)
             ApplicationInfo.ProjectName = Path.Combine(folder, "net.h4db")
             File.WriteAllText(Path.Combine(folder, "net.inp"), String.Join(vbLf, "[JUNCTIONS]", "J1 10 1", "J2 12 2", "J3 8 1.5", "[RESERVOIRS]", "R1 60",
                 "[PIPES]", "P1 R1 J1 500 150 100", "P2 J1 J2 300 100 100", "P3 J2 J3 400 100 100", "[OPTIONS]", "UNITS LPS",

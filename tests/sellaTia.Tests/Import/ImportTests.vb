@@ -215,7 +215,6 @@ Namespace Import
             NewTable("uzlovy_vtok", enumFeatureType.Point, "q_konst", "c_ts_nazev$", "c_kategorie")
             NewTable("c_material", enumFeatureType.ftNonSpatial, "nazev$", "popis$", "k", "n")
             NewTable("c_kategorie", enumFeatureType.ftNonSpatial, "hodnota", "nazev$")
-            objTables("c_material").ColumnAdd(New DataColumn("ENABLED", GetType(Boolean)))
             Dim inp As String = WriteFile("net.inp", "[OPTIONS]", "UNITS LPS", "", "[JUNCTIONS]", "J1 100 2.5", "J2 95",
                                           "[RESERVOIRS]", "R1 120", "[PIPES]", "P1 R1 J1 500 150 100 0 Open", "P2 J1 J2 300 100 100 0 Open", "P3 J1 X9 300 100 100 0 Open",
                                           "[COORDINATES]", "R1 0 0", "J1 100 0", "J2 100 50", "[END]")

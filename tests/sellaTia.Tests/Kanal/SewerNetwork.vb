@@ -58,7 +58,7 @@ Namespace Kanal
             For Each lookup As String In {"c_k_uzel_subtype", "c_stav", "c_system_odvodneni"}
                 Dim codes As DataTable = NewTable(lookup, enumFeatureType.ftNonSpatial, "hodnota:i nazev:s").DataTable
                 For code As Integer = 1 To 3
-                    codes.Rows.Add().ItemArray = {code, "code " & code}
+                    codes.Rows.Add().ItemArray = {Nothing, True, False, code, "code " & code}
                 Next
             Next
             For Each via As String In {"k_usek", "povodi"}

@@ -74,8 +74,8 @@ Namespace ProjectFiles
             Dim sub_types As DataTable = objTables("sub_types").DataTable
             sub_types.Columns.Add("code", GetType(Integer))
             sub_types.Columns.Add("name", GetType(String)).MaxLength = 50
-            sub_types.Rows.Add(1, "sewer")
-            sub_types.Rows.Add(2, "drain")
+            sub_types.Rows.Add(Nothing, True, False, 1, "sewer")
+            sub_types.Rows.Add(Nothing, True, False, 2, "drain")
             objDataRelations.Add(New structDataRelations With {.src_table = "lines", .src_column = "SUB_TYPE", .rel_table = "sub_types",
                                                                .rel_column = "code", .show_column = "name", .order_column = "code"})
             Dim font As New Global.sellaTia.Style.clsFont With {.Name = "Arial", .Size = 3.5, .Bold = True}
