@@ -18,19 +18,13 @@ Namespace BOBO
         Private ReadOnly folder As String = Path.Combine(Path.GetTempPath(), "sellaTia_bobo_" & Guid.NewGuid.ToString("N"))
         Private ReadOnly times As New List(Of Double)
 
-        Private Class LoadedMainForm
-            Inherits unEdMDIForm
-            Public Sub New()
-                OnLoad(EventArgs.Empty)
-            End Sub
-        End Class
 
         ''' <summary>
         ''' The main window, loaded but not shown, loads the plug-ins; the plug-in's own service finds the
         ''' first main window opened in the process, where its menu and docked sheets are.
         ''' </summary>
         Private Shared Function OpenMainFormAndFindPlugin() As IPlugin
-            Dim mainForm As New LoadedMainForm
+            MainWindow.Form()
             Return ListOfPlugins.Find(Function(p) p.AssemblyName.Equals("sellaTia.BOBO.dll"))
         End Function
 

@@ -13,15 +13,9 @@ Namespace DMT
 
         Private Shared ReadOnly plugin As IPlugin = OpenMainFormAndPlugin()
 
-        Private Class LoadedMainForm
-            Inherits unEdMDIForm
-            Public Sub New()
-                OnLoad(EventArgs.Empty)
-            End Sub
-        End Class
 
         Private Shared Function OpenMainFormAndPlugin() As IPlugin
-            Dim mainForm As New LoadedMainForm
+            MainWindow.Form()
             Return New unEdDMT
         End Function
 

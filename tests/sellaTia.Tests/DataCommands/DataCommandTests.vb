@@ -12,15 +12,8 @@ Namespace DataCommands
         Implements IDisposable
 
         ''' <summary>The main window, loaded, that the forms and the by-file jobs find.</summary>
-        Private Shared ReadOnly mainForm As unEdMDIForm = New LoadedMainForm
+        Private Shared ReadOnly mainForm As unEdMDIForm = MainWindow.Form()
 
-        Private Class LoadedMainForm
-            Inherits unEdMDIForm
-            Public Sub New()
-                OnLoad(EventArgs.Empty)
-                CreateHandle()
-            End Sub
-        End Class
 
         Public Sub New()
             NullProjectObjects()

@@ -12,15 +12,8 @@ Namespace Export
     ''' </summary>
     Friend Module ExportProject
 
-        Private Class LoadedMainForm
-            Inherits unEdMDIForm
-            Public Sub New()
-                OnLoad(EventArgs.Empty)
-                CreateHandle()
-            End Sub
-        End Class
 
-        Friend ReadOnly MainForm As unEdMDIForm = New LoadedMainForm
+        Friend ReadOnly MainForm As unEdMDIForm = MainWindow.Form()
         Friend ReadOnly Plugin As New Global.sellaTia.Export.unEdExport
 
         ''' <summary> Columns as "name", "name:i" (integer), "name:s" (text) or "name:b" (bytes). </summary>

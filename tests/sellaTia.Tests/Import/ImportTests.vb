@@ -17,16 +17,9 @@ Namespace Import
         Private Shared ReadOnly plugin As IPlugin = OpenPlugin()
         Private ReadOnly folder As String = Path.Combine(Path.GetTempPath(), "sellaTia_import_" & Guid.NewGuid.ToString("N"))
 
-        Private Class LoadedMainForm
-            Inherits unEdMDIForm
-            Public Sub New()
-                OnLoad(EventArgs.Empty)
-                CreateHandle()
-            End Sub
-        End Class
 
         Private Shared Function OpenPlugin() As IPlugin
-            Dim main_form As New LoadedMainForm
+            MainWindow.Form()
             Return New unEdImport()
         End Function
 

@@ -11,17 +11,14 @@ Namespace Kanal
     ''' </summary>
     Friend Module SewerNetwork
 
-        Private Class LoadedMainForm
-            Inherits unEdMDIForm
-            Public Sub New()
-                OnLoad(EventArgs.Empty)
-                ' The properties window, wired as the main window wires it when it is shown.
-                Dim properties As New unEdFrmProperties
-                InitialisePropertyGrid(properties.propGrid, properties.lblList)
-            End Sub
-        End Class
+        Friend ReadOnly MainForm As unEdMDIForm = OpenWithPropertiesWindow()
 
-        Friend ReadOnly MainForm As unEdMDIForm = New LoadedMainForm
+        Private Function OpenWithPropertiesWindow() As unEdMDIForm
+            ' The properties window, wired as the main window wires it when it is shown.
+            Dim properties As New unEdFrmProperties
+            InitialisePropertyGrid(properties.propGrid, properties.lblList)
+            Return MainWindow.Form()
+        End Function
         Friend ReadOnly Plugin As New sellaTiaObvebexKanal
 
         Private Function NewTable(name As String, type As enumFeatureType, columns As String) As clsFeatureTable

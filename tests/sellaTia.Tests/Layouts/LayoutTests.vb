@@ -11,21 +11,11 @@ Namespace Layouts
     ''' </summary>
     Public Class LayoutTests
 
-        Private Class LoadedMainForm
-            Inherits unEdMDIForm
-            Public Sub New()
-                OnLoad(EventArgs.Empty)
-                CreateHandle()
-            End Sub
-        End Class
 
         Private ReadOnly main As unEdMDIForm
 
         Public Sub New()
-            If Application.OpenForms("unEdMDIForm") Is Nothing Then
-                Dim loaded As New LoadedMainForm
-            End If
-            main = CType(Application.OpenForms("unEdMDIForm"), unEdMDIForm)
+            main = MainWindow.Form()
             ApplicationInfo.ProjectName = Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "..", "tests", "data", "start_network.xml")
             main.OpenApplicationInfoProjectName()
         End Sub

@@ -12,15 +12,8 @@ Namespace MapWindow
     ''' </summary>
     Public Class MapWindowTests
 
-        Private Class LoadedMainForm
-            Inherits unEdMDIForm
-            Public Sub New()
-                OnLoad(EventArgs.Empty)
-                CreateHandle()
-            End Sub
-        End Class
 
-        Private Shared ReadOnly main As unEdMDIForm = New LoadedMainForm
+        Private Shared ReadOnly main As unEdMDIForm = MainWindow.Form()
         Private ReadOnly plan As unEdFrmPlan
         Private ReadOnly canvas As unEdCanvas
 

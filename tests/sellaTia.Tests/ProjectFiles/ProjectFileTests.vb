@@ -10,22 +10,9 @@ Namespace ProjectFiles
     Public Class ProjectFileTests
         Implements IDisposable
 
-        Private Shared ReadOnly mainForm As unEdMDIForm = OpenMainForm()
+        Private Shared ReadOnly mainForm As unEdMDIForm = MainWindow.Form()
         Private ReadOnly folder As String = Path.Combine(Path.GetTempPath(), "sellaTia_project_" & Guid.NewGuid.ToString("N"))
 
-        ''' <summary>
-        ''' The main window, loaded but not shown, so that the loaders find it among the open forms.
-        ''' </summary>
-        Private Class LoadedMainForm
-            Inherits unEdMDIForm
-            Public Sub New()
-                OnLoad(EventArgs.Empty)
-            End Sub
-        End Class
-
-        Private Shared Function OpenMainForm() As unEdMDIForm
-            Return New LoadedMainForm
-        End Function
 
         Public Sub Dispose() Implements IDisposable.Dispose
             If Directory.Exists(folder) Then Directory.Delete(folder, True)
