@@ -19,18 +19,10 @@ namespace sellaTia.CSharp.Tests.Common
     /// </summary>
     public class CommonTests
     {
-        private static readonly Form MainForm = OpenMainForm();
+        private static readonly Form MainForm = MainWindow.Form;
         private static readonly CommonData Data = new CommonData();
         private static readonly unEdServis Service = new unEdServis();
 
-        private static Form OpenMainForm()
-        {
-            Thread.CurrentThread.CurrentCulture = CultureInfo.InvariantCulture;
-            Type type = typeof(unEdServis).Assembly.GetType("sellaTia.unEdMDIForm");
-            Form form = (Form)Activator.CreateInstance(type, true);
-            type.GetMethod("OnLoad", BindingFlags.Instance | BindingFlags.NonPublic).Invoke(form, new object[] { EventArgs.Empty });
-            return form;
-        }
 
         /// <summary>
         /// A table of the host registered under name; the columns are numbers, a name ending in

@@ -21,29 +21,10 @@ namespace sellaTia.CSharp.Tests.Hydro
     /// </summary>
     public class HydroTests : IDisposable
     {
-        private static readonly Form MainForm = OpenMainForm();
+        private static readonly Form MainForm = MainWindow.Form;
         private static readonly IPlugin Plugin = new unEdObvebexHydro();
         private static readonly unEdServis Service = new unEdServis();
 
-        /// <summary>
-        /// The host finds its main window among the open forms by name (one loaded by another test
-        /// class is taken as it is); the docked properties window, which the editors refresh, is
-        /// joined as the window's Shown does.
-        /// </summary>
-        private static Form OpenMainForm()
-        {
-            Thread.CurrentThread.CurrentCulture = CultureInfo.InvariantCulture;
-            Type type = typeof(unEdServis).Assembly.GetType("sellaTia.unEdMDIForm");
-            Form form = Application.OpenForms["unEdMDIForm"];
-            if (form == null)
-            {
-                form = (Form)Activator.CreateInstance(type, true);
-                type.GetMethod("OnLoad", BindingFlags.Instance | BindingFlags.NonPublic).Invoke(form, new object[] { EventArgs.Empty });
-            }
-            foreach (string step in new[] { "ShowProjectExplorerAndPropertiesDockedForms", "ConnectPropertyGrid" })
-                type.GetMethod(step, BindingFlags.Instance | BindingFlags.NonPublic).Invoke(form, null);
-            return form;
-        }
 
         public void Dispose()
         {

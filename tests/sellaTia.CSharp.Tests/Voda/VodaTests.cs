@@ -22,27 +22,13 @@ namespace sellaTia.CSharp.Tests.Voda
     /// </summary>
     public class VodaTests : IDisposable
     {
-        private static readonly Form MainForm = OpenMainForm();
+        private static readonly Form MainForm = MainWindow.Form;
         private static readonly IPlugin Plugin = new unEdObvebexVoda();
         private static readonly unEdServis Service = new unEdServis();
         private static readonly string Output = Directory.CreateDirectory(Path.Combine(Path.GetTempPath(), "sellaTia.Voda.Tests")).FullName;
         private static readonly List<string> Messages = AnswerMessageBoxes();
         private static readonly string Epanet = Path.GetFullPath(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "..", "stubs", "epanet"));
 
-        private static Form OpenMainForm()
-        {
-            Thread.CurrentThread.CurrentCulture = CultureInfo.InvariantCulture;
-            Type type = typeof(unEdServis).Assembly.GetType("sellaTia.unEdMDIForm");
-            Form form = Application.OpenForms["unEdMDIForm"];
-            if (form == null)
-            {
-                form = (Form)Activator.CreateInstance(type, true);
-                type.GetMethod("OnLoad", BindingFlags.Instance | BindingFlags.NonPublic).Invoke(form, new object[] { EventArgs.Empty });
-            }
-            foreach (string step in new[] { "ShowProjectExplorerAndPropertiesDockedForms", "ConnectPropertyGrid" })
-                type.GetMethod(step, BindingFlags.Instance | BindingFlags.NonPublic).Invoke(form, null);
-            return form;
-        }
 
         public void Dispose()
         {

@@ -20,24 +20,10 @@ namespace sellaTia.CSharp.Tests.Welratia
     /// </summary>
     public class WelratiaTests : IDisposable
     {
-        private static readonly Form MainForm = OpenMainForm();
+        private static readonly Form MainForm = MainWindow.Form;
         private static readonly IPlugin Plugin = new sellaTiaObvebexWelratia();
         private static readonly unEdServis Service = new unEdServis();
 
-        private static Form OpenMainForm()
-        {
-            Thread.CurrentThread.CurrentCulture = CultureInfo.InvariantCulture;
-            Type type = typeof(unEdServis).Assembly.GetType("sellaTia.unEdMDIForm");
-            Form form = Application.OpenForms["unEdMDIForm"];
-            if (form == null)
-            {
-                form = (Form)Activator.CreateInstance(type, true);
-                type.GetMethod("OnLoad", BindingFlags.Instance | BindingFlags.NonPublic).Invoke(form, new object[] { EventArgs.Empty });
-            }
-            foreach (string step in new[] { "ShowProjectExplorerAndPropertiesDockedForms", "ConnectPropertyGrid" })
-                type.GetMethod(step, BindingFlags.Instance | BindingFlags.NonPublic).Invoke(form, null);
-            return form;
-        }
 
         public void Dispose()
         {

@@ -1,0 +1,30 @@
+using System;
+using System.Globalization;
+using System.Reflection;
+using System.Threading;
+using System.Windows.Forms;
+
+namespace sellaTia.CSharp.Tests
+{
+    /// <summary>
+    /// The main window of the test run: the host's unEdMDIForm made and loaded (settings, language,
+    /// plug-in list) as the start makes it, not shown, with the docked project explorer and properties
+    /// window that the editors refresh joined as its Shown joins them. The host finds its main window
+    /// among the open forms by name, so the tests share one.
+    /// </summary>
+    internal static class MainWindow
+    {
+        internal static readonly Form Form = Open();
+
+        private static Form Open()
+        {
+            Thread.CurrentThread.CurrentCulture = CultureInfo.InvariantCulture;
+            Type type = typeof(unEdServis).Assembly.GetType("sellaTia.unEdMDIForm");
+            Form form = (Form)Activator.CreateInstance(type, true);
+            type.GetMethod("OnLoad", BindingFlags.Instance | BindingFlags.NonPublic).Invoke(form, new object[] { EventArgs.Empty });
+            foreach (string step in new[] { "ShowProjectExplorerAndPropertiesDockedForms", "ConnectPropertyGrid" })
+                type.GetMethod(step, BindingFlags.Instance | BindingFlags.NonPublic).Invoke(form, null);
+            return form;
+        }
+    }
+}
