@@ -238,8 +238,12 @@ Friend Class unEdMDIForm
                 ' Finally, before this method's Finally runs.
                 Call mnuFileSaveAs_Click(sender, e)
             Else
-                'save project file
-                Call unEdDataSQLite.SaveSQLiteDataFile()
+                'save project file, in the format it was opened from
+                If My.Computer.FileSystem.GetFileInfo(ApplicationInfo.ProjectName).Extension.ToUpper = ".XML" Then
+                    Call unEdDataXML.SaveDataStructureFile()
+                Else
+                    Call unEdDataSQLite.SaveSQLiteDataFile()
+                End If
             End If
             progress.Visible = False
             progress.Value = 0

@@ -143,6 +143,21 @@ Namespace ProjectFiles
             Assert.Equal(built, DescribeProject(False))
         End Sub
 
+        <Fact>
+        Public Sub Save_KeepsAProjectOpenedFromXmlInItsFileAsXml()
+            Directory.CreateDirectory(folder)
+            BuildProject()
+            ApplicationInfo.ProjectName = Path.Combine(folder, "project.xml")
+            unEdDataXML.SaveDataStructureFile()
+            mainForm.OpenApplicationInfoProjectName()
+            objTables("points").Feature("P1").DataRow("depth") = 9
+            ' what File > Save runs once the licence check has enabled it
+            GetType(unEdMDIForm).GetMethod("mnuFileSave_Click", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(mainForm, {Nothing, EventArgs.Empty})
+            NullProjectObjects()
+            unEdDataXML.LoadFeatureStructureFile(ApplicationInfo.ProjectName, True, False)
+            Assert.Equal(9.0, objTables("points").Feature("P1").DataRow("depth"))
+        End Sub
+
         ''' <summary>
         ''' Clearing the database removes the deleted features from the file for good.
         ''' </summary>
