@@ -233,7 +233,8 @@ Friend Class clsFeature
     ''' <summary>
     ''' Takes geometry (WKB in SHAPE, of graphic_object_type unless its type byte says otherwise),
     ''' style and connections from the row (RegenerateGraphicsFromDataTable). An empty SHAPE keeps
-    ''' the current graphic object.
+    ''' the current graphic object; an empty STYLE gives a copy of the table's default style, as
+    ''' FeatureAdd does.
     ''' </summary>
     Friend Sub ReadFromDataRow(ByVal graphic_object_type As TypeLib.enumGraphicObjectType)
         Dim shape() As Byte = TryCast(GetRowValue("SHAPE", Nothing), Byte())
@@ -243,6 +244,7 @@ Friend Class clsFeature
             If go IsNot Nothing Then _mGraphicObject = go
         End If
         _mStyle = GetGraphicObjectStyleFromByteArray(TryCast(GetRowValue("STYLE", Nothing), Byte()))
+        If _mStyle Is Nothing Then Me.Style = GetCopyOfStyle(_mParent.DefaultStyle)
         _mFromConnection = New clsFeatureConnection(CStr(GetRowValue("FROM_FEATURE", "")), CStr(GetRowValue("FROM_FEATURE_ID", "")), CSng(GetRowValue("FROM_FEATURE_ADDRESS", -1)))
         _mToConnection = New clsFeatureConnection(CStr(GetRowValue("TO_FEATURE", "")), CStr(GetRowValue("TO_FEATURE_ID", "")), CSng(GetRowValue("TO_FEATURE_ADDRESS", -1)))
     End Sub

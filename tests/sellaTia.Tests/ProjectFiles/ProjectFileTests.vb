@@ -159,6 +159,18 @@ Namespace ProjectFiles
         End Sub
 
         ''' <summary>
+        ''' The pipes of tests/data/start_network.xml have no STYLE: the style dialog shows the table's default.
+        ''' </summary>
+        <Fact>
+        Public Sub FeatureReadWithoutStyle_HasTheStyleOfItsTable()
+            ApplicationInfo.ProjectName = Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "..", "tests", "data", "start_network.xml")
+            mainForm.OpenApplicationInfoProjectName()
+            Using dialog As New unEdFrmStyle With {.TableName = "pipes", .FeatureIndex = 1}
+                Assert.Equal(GetByteArrayFromGraphicObjectStyle(objTables("pipes").DefaultStyle), GetByteArrayFromGraphicObjectStyle(dialog.GraphicObjectStyle))
+            End Using
+        End Sub
+
+        ''' <summary>
         ''' Clearing the database removes the deleted features from the file for good.
         ''' </summary>
         <Fact>
