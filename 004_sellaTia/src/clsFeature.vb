@@ -92,7 +92,8 @@ Friend Class clsFeature
 
     ''' <summary>
     ''' Setting the graphic object writes its WKB into SHAPE; changes made inside the object reach
-    ''' the row when it is set again (as SetValueOfGraphicObjectVertexes does).
+    ''' the row when it is set again (as SetValueOfGraphicObjectVertexes does). A changed shape is
+    ''' recorded for Undo, the shape before it read from the row.
     ''' </summary>
     Public Property GraphicObject As TypeLib.IGraphicObject Implements TypeLib.IFeature.GraphicObject
         Get
@@ -100,7 +101,10 @@ Friend Class clsFeature
         End Get
         Set(ByVal value As TypeLib.IGraphicObject)
             _mGraphicObject = value
-            If value IsNot Nothing AndAlso _mDataRow IsNot Nothing Then SetRowValue("SHAPE", GetWKBByteArrayFromGraphicObject(value))
+            If value IsNot Nothing AndAlso _mDataRow IsNot Nothing Then
+                Dim before() As Byte = ReplaceRowBytes("SHAPE", GetWKBByteArrayFromGraphicObject(value))
+                If before IsNot Nothing Then AddHistoryRecord(Sub() unEdHistory.AddHistoryRecord(_mParent.Name, sellaTiaID, unEdWKBGeometry.GetGraphicObjectFromWKBByteArray(0, before, value.Type), value))
+            End If
         End Set
     End Property
 
@@ -110,7 +114,10 @@ Friend Class clsFeature
         End Get
         Set(ByVal value As TypeLib.IGraphicObjectStyle)
             _mStyle = value
-            If value IsNot Nothing AndAlso _mDataRow IsNot Nothing Then SetRowValue("STYLE", GetByteArrayFromGraphicObjectStyle(value))
+            If value IsNot Nothing AndAlso _mDataRow IsNot Nothing Then
+                Dim before() As Byte = ReplaceRowBytes("STYLE", GetByteArrayFromGraphicObjectStyle(value))
+                If before IsNot Nothing Then AddHistoryRecord(Sub() unEdHistory.AddHistoryRecord(_mParent.Name, sellaTiaID, GetGraphicObjectStyleFromByteArray(before), value))
+            End If
         End Set
     End Property
 
@@ -119,8 +126,10 @@ Friend Class clsFeature
             Return CInt(GetRowValue("SUB_TYPE", _mSubType))
         End Get
         Set(ByVal value As Integer)
+            Dim before As Integer = Me.SubType
             _mSubType = value
             SetRowValue("SUB_TYPE", value)
+            If value <> before AndAlso _mParent IsNot Nothing Then AddHistoryRecord(Sub() unEdHistory.AddHistoryRecord(_mParent.Name, sellaTiaID, "SUB_TYPE", before, value))
         End Set
     End Property
 
@@ -146,16 +155,17 @@ Friend Class clsFeature
             Dim changed As Boolean = (value <> Me.Enabled)
             _mEnabled = value
             SetRowValue("ENABLED", value)
-            If changed AndAlso _mParent IsNot Nothing Then AddHistoryRecord(_mParent.Name, Me.sellaTiaID)
+            If changed AndAlso _mParent IsNot Nothing Then AddHistoryRecord(Sub() unEdHistory.AddHistoryRecord(_mParent.Name, Me.sellaTiaID))
         End Set
     End Property
 
     ''' <summary>
-    ''' A change made in the running program is recorded; a load, an undo or redo, or a plug-in that
-    ''' switched the records off (IsReSetingHistory) records nothing.
+    ''' A change made in the running program is recorded (record calls an AddHistoryRecord of
+    ''' unEdHistory); a load, an undo or redo, or a plug-in that switched the records off
+    ''' (IsReSetingHistory) records nothing.
     ''' </summary>
-    Friend Shared Sub AddHistoryRecord(ByVal table_name As String, ByVal id As String)
-        If Not unEdHistory.IsReSetingHistory AndAlso My.Application.OpenForms("unEdMDIForm") IsNot Nothing Then unEdHistory.AddHistoryRecord(table_name, id)
+    Friend Shared Sub AddHistoryRecord(ByVal record As Action)
+        If Not unEdHistory.IsReSetingHistory AndAlso My.Application.OpenForms("unEdMDIForm") IsNot Nothing Then record()
     End Sub
 
     ''' <summary>
@@ -208,6 +218,17 @@ Friend Class clsFeature
             _mDataRow(column_name) = If(value, DBNull.Value)
         End If
     End Sub
+
+    ''' <summary>
+    ''' Writes bytes into the row's column; returns the bytes it held before when the feature is in
+    ''' a table and they differ, else Nothing.
+    ''' </summary>
+    Private Function ReplaceRowBytes(ByVal column_name As String, ByVal bytes() As Byte) As Byte()
+        Dim before() As Byte = TryCast(GetRowValue(column_name, Nothing), Byte())
+        SetRowValue(column_name, bytes)
+        If _mParent Is Nothing OrElse before Is Nothing OrElse before.SequenceEqual(bytes) Then Return Nothing
+        Return before
+    End Function
 
     Private Sub WriteConnection(ByVal column_name As String, ByVal connection As clsFeatureConnection)
         SetRowValue(column_name, connection.FeatureTable)

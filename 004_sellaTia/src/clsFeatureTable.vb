@@ -139,7 +139,7 @@ Friend Class clsFeatureTable
             f.Index = _mFeatures.Count
             _mFeatures.Add(f)
             If f.GraphicObject IsNot Nothing Then _mExtends.Enlarge(f.GraphicObject.Extends)
-            clsFeature.AddHistoryRecord(Name, f.sellaTiaID)
+            clsFeature.AddHistoryRecord(Sub() unEdHistory.AddHistoryRecord(Name, f.sellaTiaID))
         Catch ex As Exception
             feature = Nothing
             Call GlobalWriteError("clsFeatureTable:FeatureAdd", ex, Name, "unEd")

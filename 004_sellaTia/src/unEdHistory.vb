@@ -227,8 +227,9 @@ Module unEdHistory
         objListOfHistory.Add(objHR)
         ' Order entries are 1-based record numbers, taken as the count after the add. Example: the
         ' third record added is stored as 3 and read back as index 2.
+        ' A new record drops the undone entries after position, which can no longer be redone.
+        lstHistoryOrder.RemoveRange(position + 1, lstHistoryOrder.Count - position - 1)
         lstHistoryOrder.Add(objListOfHistory.Count)
-        ' Any new record makes the newest order entry current, whatever was undone before it.
         position = lstHistoryOrder.Count - 1
 
         ' This needs the form named unEdMDIForm to be open. Otherwise the cast gives Nothing and
@@ -241,10 +242,9 @@ Module unEdHistory
 #Region " Undo "
     Public Sub Undo()
         If unEdHistory.CanUndo Then
-            ' The negated entry is appended as a log only. The reset below still reads the entry
-            ' at position, and Math.Abs makes the sign irrelevant. Example: order [1,2] with
-            ' position 1 becomes [1,2,-2] and record 2 is reverted, then position drops to 0.
-            lstHistoryOrder.Add(-1 * (lstHistoryOrder.Item(position)))
+            ' The entry at position is negated in place. Example: order [1,2] with position 1
+            ' becomes [1,-2] and record 2 is reverted, then position drops to 0.
+            lstHistoryOrder.Item(position) = -1 * (lstHistoryOrder.Item(position))
             Call ReSetHistoryData(True)
             position -= 1
         End If
@@ -266,13 +266,13 @@ Module unEdHistory
             ' current position. In the example above it returns to 1, which holds record number 2.
             position += 1
             ReSetHistoryData(False)
-            lstHistoryOrder.Add(lstHistoryOrder.Item(position))
+            lstHistoryOrder.Item(position) = -1 * (lstHistoryOrder.Item(position))
         End If
     End Sub
 
     Public Function CanRedo() As Boolean
         CanRedo = False
-        If objListOfHistory.Count > 0 AndAlso position < objListOfHistory.Count - 1 Then
+        If objListOfHistory.Count > 0 AndAlso position < lstHistoryOrder.Count - 1 Then
             CanRedo = True
         End If
     End Function
@@ -325,6 +325,8 @@ Module unEdHistory
                         Else
                             objTables(.FeatureTable).Feature(.FeatureUnEdID).GraphicObject.Copy(.NewGraphicObject)
                         End If
+                        ' Set again, so that the feature's row takes the copied shape.
+                        objTables(.FeatureTable).Feature(.FeatureUnEdID).GraphicObject = objTables(.FeatureTable).Feature(.FeatureUnEdID).GraphicObject
 
                     Case enumHistoryOperation.GraphicStyleChange
                         If IsOriginal Then
@@ -332,6 +334,7 @@ Module unEdHistory
                         Else
                             objTables(.FeatureTable).Feature(.FeatureUnEdID).Style.Copy(.NewGraphicObjectStyle)
                         End If
+                        objTables(.FeatureTable).Feature(.FeatureUnEdID).Style = objTables(.FeatureTable).Feature(.FeatureUnEdID).Style
 
                     Case enumHistoryOperation.AttributeChange
                         If objTables(.FeatureTable).FeatureType = enumFeatureType.Symbol Then

@@ -337,6 +337,7 @@ Module unEdProperiesEditor
                 Dim row As Data.DataRow
                 tbl = objTables(_mTableName).DataTable
                 row = tbl.Rows(_mFeatureIndex)
+                Dim before As Object = row(pi.Name)
 
                 ' A lookup with nothing selected gives Nothing, which is stored as DBNull.
                 If value IsNot Nothing Then
@@ -344,6 +345,7 @@ Module unEdProperiesEditor
                 Else
                     row(pi.Name) = DBNull.Value
                 End If
+                If Not Equals(before, row(pi.Name)) Then unEdHistory.AddHistoryRecord(_mTableName, objTables(_mTableName).Features(_mFeatureIndex).sellaTiaID, pi.Name, before, row(pi.Name))
 
             End If
 

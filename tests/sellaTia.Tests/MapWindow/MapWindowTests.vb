@@ -155,6 +155,70 @@ Namespace MapWindow
             Assert.False(objTables("pipes").Feature("P2").Enabled)
         End Sub
 
+        ''' <summary>
+        ''' Adding a node, trimming P4 at P2, a kind typed in the property grid and deleting P2 are undone
+        ''' backwards and redone forwards from the Edit menu; Redo is offered while an undone edit is left.
+        ''' </summary>
+        <Fact>
+        Public Sub Edits_AreUndoneBackwardsAndRedoneForwards()
+            Dim properties As New unEdFrmProperties
+            InitialisePropertyGrid(properties.propGrid, properties.lblList)
+            Dim state = Function() String.Join(" ", objTables("nodes").Features.Where(Function(f) f.Enabled).Count, String.Join(",", Vertexes("pipes", "P4")),
+                                              objTables("areas").Feature("A1").DataRow("kind"), objTables("pipes").Feature("P1").Enabled, objTables("pipes").Feature("P2").Enabled)
+            Dim states As New List(Of String) From {state()}
+            Dim edits() As Action = {
+                Sub()
+                    plan.toolAdd.PerformClick()
+                    plan.toolTable.SelectedIndex = plan.toolTable.Items.IndexOf("nodes")
+                    ClickAt(20, 60)
+                End Sub,
+                Sub()
+                    plan.toolSpecEditLineTrim.PerformClick()
+                    ClickAt(45, 65.83)
+                    ClickAt(90, 67.5)
+                End Sub,
+                Sub()
+                    unEdProperiesEditor.TableName = "areas"
+                    unEdProperiesEditor.FeatureIndex = 0
+                    unEdProperiesEditor.FillPropertyGrid()
+                    Dim root As GridItem = properties.propGrid.SelectedGridItem
+                    Do While root.Parent IsNot Nothing
+                        root = root.Parent
+                    Loop
+                    Dim kind As GridItem = root.GridItems.Cast(Of GridItem).SelectMany(Function(c) c.GridItems.Cast(Of GridItem)).First(Function(i) i.PropertyDescriptor.Name = "kind")
+                    kind.GetType.GetMethod("SetValue").Invoke(kind, {"field", Nothing})
+                End Sub,
+                Sub()
+                    plan.toolDelete.PerformClick()
+                    plan.toolTable.SelectedIndex = plan.toolTable.Items.IndexOf("pipes")
+                    ClickAt(80, 55)
+                End Sub}
+            For Each edit As Action In edits
+                edit()
+                states.Add(state())
+            Next
+            Assert.Equal(5, states.Distinct.Count)
+            For i As Integer = 3 To 0 Step -1
+                main.mnuEditUndo.PerformClick()
+                Assert.Equal(states(i), state())
+                Assert.True(main.mnuEditRedo.Enabled)
+            Next
+            For i As Integer = 1 To 4
+                main.mnuEditRedo.PerformClick()
+                Assert.Equal(states(i), state())
+            Next
+            Assert.False(main.mnuEditRedo.Enabled)
+            ' a new edit after an undo: the undone delete can no longer be redone, and Undo steps back in order
+            main.mnuEditUndo.PerformClick()
+            ClickAt(20, 10)
+            Assert.False(main.mnuEditRedo.Enabled)
+            main.mnuEditUndo.PerformClick()
+            Assert.Equal(states(3), state())
+            Assert.True(main.mnuEditRedo.Enabled)
+            main.mnuEditUndo.PerformClick()
+            Assert.Equal(states(2), state())
+        End Sub
+
         <Fact>
         Public Sub ThematicMapByValue_DrawsEachFeatureWithTheStyleOfItsRange()
             Dim thema As New structThematicMap With {.name = "kinds", .src_table = "areas", .src_column = "kind", .num_ranges = 2}
