@@ -867,6 +867,7 @@ namespace sellaTia.Brararex.Hydro
                 }
 
                 this.txtTimePattern.Text = sellaTiaObvebexAttributes.GetNodeInflowTimePattern(feat);
+                this.txtDistrict.Text = sellaTiaObvebexAttributes.GetNodeInflowDistrict(feat);
                 this.txtNote.Text = sellaTiaObvebexAttributes.GetNodeInflowNote(feat);
 
                 // Only the first vertex is shown, rounded to three decimals. For example,
@@ -970,6 +971,7 @@ namespace sellaTia.Brararex.Hydro
             }
 
             sellaTiaObvebexAttributes.SetNodeInflowTimePattern(feat, this.txtTimePattern.Text);
+            sellaTiaObvebexAttributes.SetNodeInflowDistrict(ref feat, this.txtDistrict.Text);
             sellaTiaObvebexAttributes.SetNodeInflowNote(feat, this.txtNote.Text);
 
             System.Collections.Generic.List<unEdPoint> list_of_vertexes = sellaTiaObvebexMain.GetHardCopyOfListOfVertexes(feat.GraphicObject.Vertexes);

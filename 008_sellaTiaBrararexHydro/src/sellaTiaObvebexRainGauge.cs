@@ -169,8 +169,7 @@ namespace sellaTia.Brararex.Hydro
                     if (dlgList1.DialogResult == System.Windows.Forms.DialogResult.OK &&
                         dlgList1.SelectedIndex > -1)
                     {
-                        // The chosen list index is read as a row index into the c_data table.
-                        txtTS.Text = sellaTiaObvebexMain.sellaTiaService.get_Table("c_data").DataTable.Rows[dlgList1.SelectedIndex]["nazev"].ToString();
+                        txtTS.Text = dlgList1.SelectedSellatiaID;
                     }
                     dlgList1.Close();
                     dlgList1.Dispose();

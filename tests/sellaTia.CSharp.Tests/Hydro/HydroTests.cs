@@ -64,7 +64,7 @@ namespace sellaTia.CSharp.Tests.Hydro
         /// </summary>
         private static void BuildProject()
         {
-            foreach (string name in new[] { "c_povodi_subtype", "c_system_odvodneni", "c_stav", "c_zastavba_typ", "c_uzlovy_vtok_subtype", "c_kategorie", "c_rain_gauge_subtype" })
+            foreach (string name in new[] { "c_povodi_subtype", "c_system_odvodneni", "c_stav", "c_zastavba_typ", "c_uzlovy_vtok_subtype", "c_kategorie", "c_rain_gauge_subtype", "c_oblast" })
             {
                 DataTable codes = NewTable(enumFeatureType.ftNonSpatial, name, "hodnota#", "nazev$", "kf", "potreba", "vyska").DataTable;
                 DataRow row = codes.NewRow();
@@ -162,6 +162,39 @@ namespace sellaTia.CSharp.Tests.Hydro
             feature.DataRow["poznamka"] = "from the grid";
             Assert.True(Plugin.RunFunction("UpdateData_FromPropertyGrid", table, "X2"));
             Assert.Equal("from the grid", Control<TextBox>(form, note_box).Text);
+        }
+
+        [Fact]
+        public void RainGaugeEditor_PutsTheTimeSeriesChosenFromTheList_IntoItsBox()
+        {
+            BuildProject();
+            Service.get_Table("c_rain_gauge_subtype").DataTable.Rows[0]["hodnota"] = (int)sellaTiaObvebexMain.sellaTiaRainGaugeSubType.urgstCasovyRadKlimatDataOut;
+            DataTable data = NewTable(enumFeatureType.ftNonSpatial, "c_data", "nazev$", "typ#").DataTable;
+            foreach (object[] row in new[] { new object[] { "Pattern", 1 }, new object[] { "TS-North", 4 }, new object[] { "TS-South", 4 } }) data.Rows.Add(null, true, false, row[0], row[1]);
+            Assert.True(Plugin.RunFunction("EditByDialogue", "rain_gauge", "X2"));
+            sellaTiaObvebexRainGauge form = Application.OpenForms.OfType<sellaTiaObvebexRainGauge>().Single();
+            Control<ComboBox>(form, "cbSubType").SelectedIndex = 0;
+
+            // The list holds the time series only: TS-South is its second item.
+            AnswerModal(f => f is sellaTiaList, f => { ((sellaTiaList)f).SetSelectedByListedText("TS-South"); f.DialogResult = DialogResult.OK; });
+            Click(form, "btnTS_Click");
+            Assert.Equal("TS-South", Control<TextBox>(form, "txtTS").Text);
+        }
+
+        [Fact]
+        public void NodeInflowEditor_ShowsTheStoredDistrict_AndSavesTheChosenOne()
+        {
+            BuildProject();
+            Service.get_Table("uzlovy_vtok").get_Feature("X1").DataRow["c_oblast"] = 1;
+            Assert.True(Plugin.RunFunction("EditByDialogue", "uzlovy_vtok", "X1"));
+            sellaTiaObvebexNodeInflow form = Application.OpenForms.OfType<sellaTiaObvebexNodeInflow>().Single();
+            Assert.Equal("one", Control<TextBox>(form, "txtDistrict").Text);
+
+            Assert.True(Plugin.RunFunction("EditByDialogue", "uzlovy_vtok", "X2"));
+            Assert.Equal("", Control<TextBox>(form, "txtDistrict").Text);
+            Control<TextBox>(form, "txtDistrict").Text = "one";
+            Click(form, "bApply_Click");
+            Assert.Equal(1, Service.get_Table("uzlovy_vtok").get_Feature("X2").DataRow["c_oblast"]);
         }
 
         [Fact]
