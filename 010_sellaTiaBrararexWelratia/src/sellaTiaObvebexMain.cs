@@ -2146,13 +2146,15 @@ namespace sellaTia.Brararex.Welratia
         } // RenameListOfFeatures
 
         /// <summary>
-        /// Rewrites the c_r_river reference in reaches, cross sections and junctions from the old
-        /// river name to the new one. Rows are matched by exact name, and quotes are doubled for
-        /// the filter.
+        /// Rewrites the river's own row in c_river and the c_r_river reference in reaches, cross
+        /// sections and junctions from the old river name to the new one. Rows are matched by
+        /// exact name, and quotes are doubled for the filter.
         /// </summary>
         internal static void RenameFeature_River(string strOldName, string strNewName)
         {
             int datarows_count = 0;
+            foreach (DataRow river in sellaTiaService.get_Table("c_river").DataTable.Select(string.Format("name='{0}'", (strOldName ?? "").Replace("'", "''"))))
+                river["name"] = strNewName;
             List<IFeature> selected_features = sellaTiaService.get_Table("r_reach").SelectFeatures(string.Format("c_r_river='{0}'", (strOldName ?? "").Replace("'", "''")));
             if (selected_features is object && selected_features.Count > 0)
             {

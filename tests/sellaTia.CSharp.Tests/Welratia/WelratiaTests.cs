@@ -256,6 +256,14 @@ namespace sellaTia.CSharp.Tests.Welratia
             Click(form, "bSelect_Click");
             Assert.Equal(new[] { "R1", "R2" }, Selected("r_reach"));
             Assert.Equal(3, Selected("r_cross_section").Length);
+
+            // Renamed, the river is listed again under its new name, with its reaches.
+            sellaTiaObvebexMain.RenameFeature_River("Vltava", "Vltava Nova");
+            form.Close();
+            sellaTiaObvebexMain.ShowDialogueOfObject("c_r_river", -1);
+            form = Application.OpenForms.OfType<unEdObvebexRivers>().Single();
+            Assert.Equal(new[] { "Vltava Nova" }, Control<ListBox>(form, "lbRivers").Items.Cast<string>());
+            Assert.Equal(2, form.cbBasicTypeDescription.SelectedIndex);
         }
 
         [Fact]
