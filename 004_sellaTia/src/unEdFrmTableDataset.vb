@@ -648,15 +648,14 @@ Friend Class unEdFrmTableDataset
                         unEdFeatures.CreateNewTable(sTableNameNew, objTables(sTableName).DataSet, objTables(sTableName).FeatureType, "")
                         'nakopirit data
                         sTableNameNew = objTables.Keys.Last
+                        objTables(sTableNameNew).SetDataTable(objTables(sTableName).DataTable.Clone)
                         ' Inside the brackets the column name escapes backslash and closing
                         ' bracket, and quotes in the value are doubled, so a value of it's becomes
                         ' the literal 'it''s' in the filter expression.
                         drFiltered = objTables(sTableName).DataTable.Select(String.Format("[{0}]='{1}'", sRozfiknout.Replace("\", "\\").Replace("]", "\]"), aHodnoty.Item(atnK).Replace("'", "''")))
                         If Not drFiltered Is Nothing AndAlso drFiltered.Count > 0 Then
                             For atnJ As Integer = 0 To drFiltered.Count - 1
-                                ' ImportRow keeps the row's values and RowState and matches
-                                ' columns by name, so values only arrive in columns of the new
-                                ' table that share the source column names.
+                                ' ImportRow keeps the row's values and RowState.
                                 objTables(sTableNameNew).DataTable.ImportRow(drFiltered(atnJ))
                             Next
                         End If

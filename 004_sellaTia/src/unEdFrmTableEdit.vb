@@ -176,7 +176,7 @@ Friend Class unEdFrmTableEdit
                         ' Same placement as for column headers, but along Y, using the heights of
                         ' the visible rows from the first displayed row.
                         Dim p As Point = New Point(DataGrid.RowHeadersWidth + e.X, e.Y)
-                        Dim firstDisplayedRow As Integer = DataGrid.FirstDisplayedCell.RowIndex
+                        Dim firstDisplayedRow As Integer = DataGrid.FirstDisplayedScrollingRowIndex
                         Dim iCounter As Integer
                         For iCounter = firstDisplayedRow To e.RowIndex - 1
                             If DataGrid.Rows(iCounter).Visible Then
@@ -191,7 +191,7 @@ Friend Class unEdFrmTableEdit
                 ' structure command acts on a single column.
                 If e.Button = Windows.Forms.MouseButtons.Right AndAlso DataGrid.SelectedRows.Count = 1 Then
                     Dim p As Point = New Point(DataGrid.RowHeadersWidth + e.X, e.Y)
-                    Dim firstDisplayedRow As Integer = DataGrid.FirstDisplayedCell.RowIndex
+                    Dim firstDisplayedRow As Integer = DataGrid.FirstDisplayedScrollingRowIndex
                     Dim iCounter As Integer
                     For iCounter = firstDisplayedRow To e.RowIndex - 1
                         If DataGrid.Rows(iCounter).Visible Then
@@ -280,7 +280,7 @@ Friend Class unEdFrmTableEdit
                     Dim i As Integer
                     For i=0 To structDefinition.Count - 1
                         With structDefinition.Item(i)
-                            Me.DataGrid.Rows.Add(.ColumnName, .DataType.ToString, .MaxLength, .Caption)
+                            If Not objTables(Me.mTableName).DataTable.Columns.Contains(.ColumnName) Then Me.DataGrid.Rows.Add(.ColumnName, .DataType.ToString, .MaxLength, .ExtendedProperties("decimals"), .Caption)
                         End With
                     Next i
                 End If
@@ -489,12 +489,12 @@ Friend Class unEdFrmTableEdit
 
     ''' <summary>
     ''' Swaps every cell value with the row above, moves the selection with it, and lets
-    ''' SaveStructure reorder the DataTable. It moves only when the row is below the first row
-    ''' currently displayed.
+    ''' SaveStructure reorder the DataTable. It moves only when the row is below the first visible
+    ''' row, so it never changes places with a hidden system column.
     ''' </summary>
     Private Sub ctxStructureMoveUp_Click(ByVal sender As Object,ByVal e As EventArgs) Handles ctxStructureMoveUp.click
         Try
-            If Me.DataGrid.SelectedRows.Count = 1 AndAlso Me.DataGrid.SelectedRows(0).Index > DataGrid.FirstDisplayedCell.RowIndex Then
+            If Me.DataGrid.SelectedRows.Count = 1 AndAlso Me.DataGrid.SelectedRows(0).Index > DataGrid.Rows.GetFirstRow(DataGridViewElementStates.Visible) Then
                 Dim selectedRowIndex As Integer = Me.DataGrid.SelectedRows(0).Index
                 Dim selectedRowIndexCollumn As Integer
                 Dim tempData As Object

@@ -381,7 +381,7 @@ Friend Class unEdFrmTopologyOverlay
                 If dt.Columns.Contains("SOURCEID") = False Then
                     'Neexistuje tak se vytvori
                     Dim nc As New DataColumn
-                    nc.DataType = System.Type.GetType("System.Int32")
+                    nc.DataType = System.Type.GetType("System.String")
                     nc.ColumnName = "SOURCEID"
                     nc.Caption = "SOURCEID"
                     dt.Columns.Add(nc)
@@ -391,7 +391,7 @@ Friend Class unEdFrmTopologyOverlay
                 If dt.Columns.Contains("USEDID") = False Then
                     'Neexistuje tak se vytvori
                     Dim nc As New DataColumn
-                    nc.DataType = System.Type.GetType("System.Int32")
+                    nc.DataType = System.Type.GetType("System.String")
                     nc.ColumnName = "USEDID"
                     nc.Caption = "USEDID"
                     dt.Columns.Add(nc)
@@ -441,10 +441,8 @@ Friend Class unEdFrmTopologyOverlay
                         ' The new row is taken at Features.Count - 1, which relies on FeatureAdd
                         ' appending exactly one data row per feature, in the same order.
                         Dim r As DataRow = objTables(target_table).DataTable.Rows(oid)
-                        ' CInt throws on a non-numeric unEdID, and the handler below then skips
-                        ' the remaining parts of this call.
-                        r("SOURCEID") = CInt(source_id)
-                        r("USEDID") = CInt(used_id)
+                        r("SOURCEID") = source_id
+                        r("USEDID") = used_id
                         '
                     End If
                     '

@@ -74,6 +74,34 @@ Namespace DataCommands
             Return message
         End Function
 
+        ''' <summary>Clicks the menu item; the file dialog that the click opens is given the file and accepted.</summary>
+        Private Shared Sub ClickWithFile(item As ToolStripItem, file As String)
+            Using t As New Timer With {.Interval = 100}
+                AddHandler t.Tick, Sub()
+                                       For Each dialog As Form In Application.OpenForms.Cast(Of Form).Where(Function(f) f.GetType.Name = "DialogForm").ToList
+                                           dialog.Controls.OfType(Of ComboBox).First(Function(c) c.DropDownStyle = ComboBoxStyle.DropDown).Text = file
+                                           CType(dialog.AcceptButton, Button).PerformClick()
+                                       Next
+                                   End Sub
+                t.Start()
+                item.PerformClick()
+            End Using
+        End Sub
+
+        ''' <summary>The table window's structure view of the table, opened from the project explorer.</summary>
+        Private Function StructureOf(name As String) As unEdFrmTableEdit
+            Dim explorer As New unEdFrmDataset
+            explorer.RefreshListOfData()
+            explorer.tvData.SelectedNode = explorer.tvData.Nodes.Find(name, True).Single
+            explorer.GetType.GetMethod("ctxMenu_Click", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(explorer, {explorer.ctxMenuStructure, EventArgs.Empty})
+            opened.Add(mainForm.dockPanel.Contents.OfType(Of unEdFrmTableEdit).Last)
+            Return CType(opened.Last, unEdFrmTableEdit)
+        End Function
+
+        Private Shared Function Names(columns As DataColumnCollection) As String()
+            Return columns.Cast(Of DataColumn).Select(Function(c) c.ColumnName).Where(Function(n) Not unEdSystemColumns.Contains(n)).ToArray
+        End Function
+
         Private Shared Function Selected(name As String) As String()
             Return objTables(name).Features.Where(Function(f) f.Selected).Select(Function(f) f.sellaTiaID).ToArray
         End Function
@@ -150,9 +178,9 @@ Namespace DataCommands
         <Fact>
         Public Sub TopologyOverlay_ClipsAPolygonTableByAnother()
             Table("parcels", enumFeatureType.Region)
-            Square("parcels", "1", 0, 0, 10)
+            Square("parcels", "Z1", 0, 0, 10)
             Table("roads", enumFeatureType.Region)
-            Square("roads", "2", 5, -5, 10)
+            Square("roads", "R1", 5, -5, 10)
             Dim frm = Shown(Of unEdFrmTopologyOverlay)()
             frm.cmbSourceTable.SelectedItem = "parcels"
             frm.cmbHelpTable.SelectedItem = "roads"
@@ -160,7 +188,7 @@ Namespace DataCommands
             Click(frm.cmdApply)
             Dim clipped As IFeature = objTables(name).Features.Single
             Assert.Equal(75.0, Math.Abs(unEdMath.AreaOfPolygon(clipped.GraphicObject)), 6)
-            Assert.Equal({1, 2}, {clipped.DataRow("SOURCEID"), clipped.DataRow("USEDID")})
+            Assert.Equal({"Z1", "R1"}, {clipped.DataRow("SOURCEID"), clipped.DataRow("USEDID")})
         End Sub
 
         <Fact>
@@ -288,16 +316,51 @@ Namespace DataCommands
         Public Sub ProjectExplorer_OpensTheTableStructure_AndRelatesToACodeList()
             Table("pipes", enumFeatureType.Edge, "material", GetType(String))
             Table("materials", enumFeatureType.ftNonSpatial, "code", GetType(String))
-            Dim explorer As New unEdFrmDataset
-            explorer.RefreshListOfData()
-            explorer.tvData.SelectedNode = explorer.tvData.Nodes.Find("pipes", True).Single
-            explorer.GetType.GetMethod("ctxMenu_Click", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(explorer, {explorer.ctxMenuStructure, EventArgs.Empty})
-            Dim main As unEdMDIForm = CType(Application.OpenForms("unEdMDIForm"), unEdMDIForm)
-            Dim columns As unEdFrmTableEdit = main.dockPanel.Contents.OfType(Of unEdFrmTableEdit).Last
-            opened.Add(columns)
+            Dim columns As unEdFrmTableEdit = StructureOf("pipes")
             Assert.Equal({"material"}, columns.DataGrid.Rows.Cast(Of DataGridViewRow).Where(Function(r) r.Visible AndAlso Not r.IsNewRow).Select(Function(r) r.Cells(0).Value))
             Dim relation As New unEdFrmDataRelation With {.TableName = "pipes"}
             Assert.Contains("materials", relation.cmbRelTable.Items.Cast(Of String))
+        End Sub
+
+        <Fact>
+        Public Sub SplitTable_GivesEachValueATableWithAllColumns()
+            Table("wells", enumFeatureType.Point, "kind", GetType(String), "yield", GetType(Double))
+            Add("wells", "W1", 0, 0).DataRow("kind") = "deep"
+            Add("wells", "W2", 5, 5).DataRow("kind") = "flat"
+            objTables("wells").Feature("W1").DataRow("yield") = 2.5
+            Dim frm As New unEdFrmTableDataset With {.WhatToCreate = 5, .AdditionalName = "wells"}
+            opened.Add(frm)
+            frm.Show()
+            frm.cbTableDataset.SelectedItem = "kind"
+            Click(frm.cmdOK)
+            Assert.Equal(2.5, objTables("deep").Feature("W1").DataRow("yield"))
+            Assert.Equal({"flat"}, objTables("flat").Features.Select(Function(f) f.DataRow("kind")))
+        End Sub
+
+        <Fact>
+        Public Sub TableStructure_LoadsASavedStructure_MovesAColumnUp_AndOpensTheRowMenu()
+            Table("wells", enumFeatureType.Point, "yield", GetType(Double), "kind", GetType(String))
+            Table("pumps", enumFeatureType.Point, "power", GetType(Double))
+            Dim file As String = IO.Path.Combine(IO.Path.GetTempPath(), "sellaTia_structure.xml")
+            SaveStructureDefinitionFile(file, objTables("wells").DataTable.Columns)
+            Dim pumps As unEdFrmTableEdit = StructureOf("pumps")
+            ClickWithFile(pumps.miStructureNewColumnXML, file)
+            Assert.Equal({"power", "yield", "kind"}, Names(objTables("pumps").DataTable.Columns))
+            Dim row = Function(name As String) pumps.DataGrid.Rows.Cast(Of DataGridViewRow).Single(Function(r) r.Cells(0).Value.Equals(name))
+            pumps.DataGrid.ClearSelection()
+            row("kind").Selected = True
+            pumps.ctxStructureMoveUp.PerformClick()
+            Assert.Equal({"power", "kind", "yield"}, Names(objTables("pumps").DataTable.Columns))
+            ' the first visible column does not change places with the hidden system columns above it
+            pumps.DataGrid.ClearSelection()
+            row("power").Selected = True
+            pumps.ctxStructureMoveUp.PerformClick()
+            Assert.Equal("power", objTables("pumps").DataTable.Columns(unEdSystemColumns.Length).ColumnName)
+            ' a right click on the row header of the selected column opens the row menu
+            pumps.DataGrid.ClearSelection()
+            row("power").Selected = True
+            pumps.GetType.GetMethod("DataGrid_RowHeaderMouseClick", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(pumps, {pumps.DataGrid, New DataGridViewCellMouseEventArgs(-1, row("power").Index, 5, 5, New MouseEventArgs(MouseButtons.Right, 1, 5, 5, 0))})
+            Assert.True(pumps.ctxStructureColumnMenu.Visible)
         End Sub
 
         <Fact>
