@@ -611,9 +611,11 @@ Friend Class unEdGDALRaster
     ''' <summary>
     ''' This recolours every bitmap pixel from the value array matching mDataType. Nodata pixels
     ''' become white. With a palette, the value is the palette index; otherwise the min–max ramp
-    ''' colours it. The colour setters and the palette setter call this again.
+    ''' colours it. The colour setters and the palette setter call this again. An image
+    ''' (Bitmap) keeps no values and keeps its own colours.
     ''' </summary>
     Private Sub UpdateBitmapColorByData()
+        If mDataType = unEdDeclare.enumRasterType.Bitmap Then Exit Sub
         Dim act_color As Color = Nothing
         Dim entry As OSGeo.GDAL.ColorEntry = Nothing
         Dim data_value As Single = 0

@@ -948,6 +948,7 @@ Friend Class unEdMDIForm
                             objPlans.Add(plan.Name, plan)
                             frm_active.PlanName = plan.Name
                             renamed = True
+                            Call RefreshListOfData()
                         End If
                     End If
                 End If

@@ -25,4 +25,14 @@ Public Class unEdPoint
         Y = p.Y
         Z = p.Z
     End Sub
+
+    ''' <summary>Two points with the same coordinates are equal.</summary>
+    Public Overrides Function Equals(obj As Object) As Boolean
+        Dim p As unEdPoint = TryCast(obj, unEdPoint)
+        Return p IsNot Nothing AndAlso p.X = X AndAlso p.Y = Y AndAlso p.Z = Z
+    End Function
+
+    Public Overrides Function GetHashCode() As Integer
+        Return (X, Y, Z).GetHashCode
+    End Function
 End Class

@@ -89,8 +89,8 @@ Namespace DMT
             UseSquareTin()
             Dim breaks As New List(Of unEdPoint)
             plugin.RunFunction("get_terrain_breaks", New unEdPoint(-5, 5, 0), New unEdPoint(15, 5, 0), breaks)
-            ' The left edge, the diagonal (found from both triangles) and the right edge.
-            Assert.Equal({"0 5 11", "5 5 16", "10 5 21"}, breaks.OrderBy(Function(p) p.X).Select(Function(p) $"{p.X} {p.Y} {p.Z}").Distinct)
+            ' The left edge, the diagonal (an edge of both triangles, given once) and the right edge.
+            Assert.Equal({"0 5 11", "5 5 16", "10 5 21"}, breaks.OrderBy(Function(p) p.X).Select(Function(p) $"{p.X} {p.Y} {p.Z}"))
         End Sub
 
     End Class

@@ -242,6 +242,61 @@ Namespace MapWindow
             End Using
         End Sub
 
+        <Fact>
+        Public Sub RenamedMapWindow_IsListedAndOpenedUnderItsNewName()
+            ' the project explorer docked as the start docks it
+            Dim explorer As New unEdFrmDataset
+            explorer.Show(main.dockPanel)
+            plan.Activate()
+            Using t As New Timer With {.Interval = 100}
+                AddHandler t.Tick, Sub()
+                                       For Each box As Form In Application.OpenForms.Cast(Of Form).Where(Function(f) f.Controls.OfType(Of TextBox).Any AndAlso f.AcceptButton IsNot Nothing).ToList
+                                           box.Controls.OfType(Of TextBox).Single.Text = "Sewers"
+                                           CType(box.AcceptButton, Button).PerformClick()
+                                       Next
+                                   End Sub
+                t.Start()
+                main.mnuWinRenamePlan.PerformClick()
+            End Using
+            explorer.tvData.SelectedNode = explorer.tvData.Nodes.Find("Sewers", True).Single
+            Dim windows As Integer = main.dockPanel.Documents.OfType(Of unEdFrmPlan).Count
+            explorer.GetType.GetMethod("ctxMenu_Click", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(explorer, {explorer.ctxMenuOpen, EventArgs.Empty})
+            explorer.Close()
+            Assert.Equal(windows, main.dockPanel.Documents.OfType(Of unEdFrmPlan).Count)
+            Assert.Same(plan, main.dockPanel.ActiveDocument)
+        End Sub
+
+        <Fact>
+        Public Sub RasterProperties_Apply_DrawsAnImageAtItsNewCorners()
+            ' a red 4 x 2 image whose world file puts it at 0..40 x 80..100
+            Dim file As String = IO.Path.Combine(IO.Path.GetTempPath(), "sellaTia_raster.png")
+            Using image As New Bitmap(4, 2)
+                Using g As Graphics = Graphics.FromImage(image)
+                    g.Clear(Color.Red)
+                End Using
+                image.Save(file, Imaging.ImageFormat.Png)
+            End Using
+            IO.File.WriteAllLines(IO.Path.ChangeExtension(file, "pgw"), {"10", "0", "0", "-10", "5", "95"})
+            Dim raster As New unEdGDALRaster With {.DataSourceFileName = file}
+            raster.LoadRasterFile()
+            objRasters(raster.Name) = raster
+            plan.TableAdd(raster.Name)
+            Using properties As New unEdFrmRaster With {.TableName = raster.Name}
+                properties.Show()
+                properties.txtULCX.Text = "100"
+                properties.txtLRCX.Text = "140"
+                properties.cmdApply.PerformClick()
+            End Using
+            plan.PublicRedrawAll()
+            Using image As Bitmap = CType(plan.GetImage, Bitmap)
+                For Each c In {Tuple.Create(120.0, 90.0, Color.Red.ToArgb), Tuple.Create(20.0, 90.0, Color.White.ToArgb)}
+                    Dim p As Point
+                    unEdGraphicObject.RecalculateUnitsToPixels(c.Item1, c.Item2, p.X, p.Y, canvas.ZoomRect, canvas.MarginXY, canvas.ScaleRate)
+                    Assert.Equal(c.Item3, image.GetPixel(p.X, p.Y).ToArgb)
+                Next
+            End Using
+        End Sub
+
     End Class
 
 End Namespace
