@@ -91,13 +91,14 @@ Public Class unEdFrmRaster
     End Sub
 
     ''' <summary>
-    ''' Apply writes data type, corners and colours in that order and leaves the dialog open. Later
-    ''' Cancel does not undo what was applied.
+    ''' Apply writes data type, corners and colours in that order, redraws the maps and leaves the
+    ''' dialog open. Later Cancel does not undo what was applied.
     ''' </summary>
     Private Sub cmdApply_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles cmdApply.Click
         UpdateRasterInfo()
         UpdateRasterCoordinates()
         UpdateRasterColors()
+        CType(My.Application.OpenForms("unEdMDIForm"), unEdMDIForm).PublicRedrawAll(0, Nothing)
     End Sub
 
     Private Sub picMaxValueColor_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles picMaxValueColor.Click

@@ -287,7 +287,6 @@ Namespace MapWindow
                 properties.txtLRCX.Text = "140"
                 properties.cmdApply.PerformClick()
             End Using
-            plan.PublicRedrawAll()
             Using image As Bitmap = CType(plan.GetImage, Bitmap)
                 For Each c In {Tuple.Create(120.0, 90.0, Color.Red.ToArgb), Tuple.Create(20.0, 90.0, Color.White.ToArgb)}
                     Dim p As Point
