@@ -132,10 +132,11 @@ Module unEdImportDXF
         '
         'DATA
         DXF_LAYERS.Clear()
-        ' Layers, linetypes and blocks are cleared for each import. DXF_HEADER, arrFile and
+        ' The header, layers, linetypes and blocks are cleared for each import. arrFile and
         ' int_progress are not.
         DXF_LINETYPES.Clear()
         DXF_BLOCKS.Clear()
+        DXF_HEADER = New Typ_HEADER
         '
         Try
             If boolIsNewFeatureTable = False Then
@@ -205,10 +206,16 @@ Module unEdImportDXF
             '
             Array.Clear(arrFile, 0, arrFile.Length)
             '
+            ' A header without $EXTMIN and $EXTMAX gets the box of the imported entities.
+            If DXF_HEADER.EXTMIN Is Nothing OrElse DXF_HEADER.EXTMAX Is Nothing Then
+                Dim boxes() As TypeLib.IExtends = {objTablePoint.Extends, objTableText.Extends, objTablePolyline.Extends, objTablePolygon.Extends}
+                DXF_HEADER.EXTMIN = New TypeLib.unEdPoint(boxes.Min(Function(b) b.Xmin), boxes.Min(Function(b) b.Ymin), 0)
+                DXF_HEADER.EXTMAX = New TypeLib.unEdPoint(boxes.Max(Function(b) b.Xmax), boxes.Max(Function(b) b.Ymax), 0)
+            End If
             If objTablePoint.Features.Count > 0 Then
                 ' Extents come from the header's $EXTMIN and $EXTMAX, not from the imported
-                ' features, and all four tables get the same box. Both points must have been read,
-                ' and the four tables are used here without a Nothing check.
+                ' features, and all four tables get the same box. The four tables are used here
+                ' without a Nothing check.
                 With objTablePoint.Extends
                     .Xmin = DXF_HEADER.EXTMIN.X
                     .Ymin = DXF_HEADER.EXTMIN.Y

@@ -37,6 +37,11 @@ Partial Module unEdImportMIKE11
     ''' </summary>
     Friend Sub OpenSIM11File(ByVal strFile As String)
         Try
+            ' Each import starts from empty lists.
+            ListOfM11Points = Nothing
+            ListOfM11Branches = Nothing
+            ListOfM11CrossSections = Nothing
+            ListOfM11Boundaries = Nothing
             'get all data from text file into array
             Dim arrFileLines() As String = unEdImportMain.GetTextFileContentAsStringArray(strFile)
             'if file has more than one line
@@ -70,12 +75,11 @@ Partial Module unEdImportMIKE11
                     Dim fiSim As New IO.FileInfo(strFile)
                     strNWKFile = IO.Path.Combine(fiSim.DirectoryName, strNWKFile.Trim)
                     ' A missing network file is not treated as an error. Nothing is read, and the
-                    ' module lists keep whatever they held before.
+                    ' lists stay empty.
                     If IO.File.Exists(strNWKFile) = True Then OpenNWKFile(strNWKFile)
 
-                    ' Both lists are module level and are only cleared when a new POINTS or
-                    ' BRANCHES section is read. Cross-sections and boundaries are placed on branch
-                    ' and point geometry, so they are only read once one of the lists exists.
+                    ' Cross-sections and boundaries are placed on branch and point geometry, so
+                    ' they are only read once one of the lists exists.
                     If ListOfM11Points IsNot Nothing OrElse ListOfM11Branches IsNot Nothing Then
                         'read M11 cross-sections
                         If strXNSFile.Length > 0 Then

@@ -384,7 +384,8 @@ Public Class unEdImportTXT
                                 If (Not Double.TryParse(unEdImportMain.StringToNumber(arrData(intRow, 1)), dbY)) Then
                                     dbY = Double.NaN
                                 End If
-                                sngZ = 0
+                                ' The layout has no z: the point keeps NaN as z, and no "z" cell is written.
+                                sngZ = Single.NaN
                                 strNote = String.Empty
                             Case 1  'x;y;z
                                 strID = String.Empty

@@ -124,6 +124,18 @@ Namespace Import
             Assert.Equal(10.0, lines.Features(0).GraphicObject.Vertex(1).X)
         End Sub
 
+        ''' <summary> A header without $EXTMIN/$EXTMAX: the line comes in, its table's box is the line's. </summary>
+        <Fact>
+        Public Sub DxfFile_OwnReader_WithoutHeaderExtents_TakesTheBoxOfItsEntities()
+            Dim dxf As String = WriteFile("noext.dxf", "0", "SECTION", "2", "HEADER", "9", "$ACADVER", "1", "AC1009", "0", "ENDSEC",
+                                          "0", "SECTION", "2", "ENTITIES",
+                                          "0", "LINE", "8", "roads", "10", "2", "20", "1", "30", "0", "11", "12", "21", "6", "31", "0",
+                                          "0", "ENDSEC", "0", "EOF")
+            unEdImportDXF.OpenDXFFile(dxf, enumDataSourceType.FILE, True)
+            Dim box As IExtends = TableEndingWith("_POLYLINE").Extends
+            Assert.Equal({2.0, 1.0, 12.0, 6.0}, {box.Xmin, box.Ymin, box.Xmax, box.Ymax})
+        End Sub
+
         <Fact>
         Public Sub TextFile_SurveyPoints_CreatesAPointTable()
             Dim txt As String = WriteFile("survey.csv", "id;x;y;z", "P1;100.5;200.25;10", "P2;110;210;11.5")
@@ -138,6 +150,22 @@ Namespace Import
             Assert.Equal(2, points.Features.Count)
             Assert.Equal("P2", points.Features(1).sellaTiaID)
             Assert.Equal({110.0, 210.0, 11.5}, {points.Features(1).GraphicObject.Vertex(0).X, points.Features(1).GraphicObject.Vertex(0).Y, points.Features(1).GraphicObject.Vertex(0).Z})
+        End Sub
+
+        <Fact>
+        Public Sub TextFile_PointsWithoutZ_ComeInWithTheirXAndY()
+            Dim txt As String = WriteFile("plan.csv", "x;y", "100.5;200.25", "110;210")
+            Using form As New unEdImportTXT() With {.FileName = txt}
+                form.Show()
+                form.rbnDelimSemiColon.Checked = True
+                form.chkFirstLine.Checked = True
+                form.chbTopologySurveyData.Checked = True
+                form.cbTopologySurveyData.SelectedIndex = 0
+                form.OK_Button.PerformClick()
+            End Using
+            Dim points As clsFeatureTable = objTables("plan")
+            Assert.Equal(2, points.Features.Count)
+            Assert.Equal({110.0, 210.0}, {CDbl(points.Features(1).DataRow("x")), CDbl(points.Features(1).DataRow("y"))})
         End Sub
 
         <Fact>
@@ -230,6 +258,10 @@ Namespace Import
             Dim points As clsFeatureTable = objTables("m11_points")
             Assert.Equal(2, points.Features.Count)
             Assert.Equal({150.0, 260.25}, {points.Feature("2").GraphicObject.Vertex(0).X, points.Feature("2").GraphicObject.Vertex(0).Y})
+            ' a simulation whose network file is missing imports nothing, not the points of the import before
+            Dim tables As Integer = objTables.Count
+            unEdImportMIKE11.OpenSIM11File(WriteFile("other.sim11", "[Input]", "   nwk = |.\missing.nwk11|".Replace("|", "'"), "EndSect"))
+            Assert.Equal(tables, objTables.Count)
         End Sub
 
         <Fact>
