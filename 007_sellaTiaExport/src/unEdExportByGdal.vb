@@ -402,6 +402,7 @@ Module unEdExportByGdal
 
         'GET ALL COLUMNS OF CURRENT DATATABLE WITHOUT DOUBLED COLUMNS
         Dim dt As DataTable = uned_f.Parent.DataTable
+        Dim strLang As String = unEdExportMain.unEdService.GetLanguageMark
 
         'works for duplicated columns
         If dt.Columns.Count > 0 Then
@@ -423,16 +424,17 @@ Module unEdExportByGdal
                     'import only attributes with text
                     'System.DBNull is the type of empty value
 
-                    'uNEd column names is cz or en version but gdal cz version
-                    intColumnIndex = gdal_f.GetFieldIndex(sCol.ColumnName)
+                    'the field is named as FillLayerAttributeStructure named it: cz, or en unless the language is CS
+                    Dim strColumnName As String = If(strLang.Equals("CS"), sCol.ColumnName, ReplaceColumnNameByEnglishVersion(sCol.ColumnName))
+                    intColumnIndex = gdal_f.GetFieldIndex(strColumnName)
                     'in case of source en version (is a text column) gdal field length can be problem
                     '(gdal field length 30, uned 35))
-                    If intColumnIndex < 0 AndAlso sCol.ColumnName.Length > 10 Then
+                    If intColumnIndex < 0 AndAlso strColumnName.Length > 10 Then
                         ' When the name is not found and is longer than 10 characters, the field
                         ' is looked up again by its first 10 characters. This matches field names
                         ' that a format such as shapefile cut to 10 characters when the field was
                         ' created, for example "c_system_odvodneni" becomes "c_system_o".
-                        intColumnIndex = gdal_f.GetFieldIndex(sCol.ColumnName.Substring(0, 10))
+                        intColumnIndex = gdal_f.GetFieldIndex(strColumnName.Substring(0, 10))
                     End If
 
                     If intColumnIndex > -1 Then

@@ -823,7 +823,8 @@ Module unEdExportEpanet
     End Sub
 
     ''' <summary>
-    ''' Writes one demand row per enabled inflow, plus an optional extra one.
+    ''' Writes one demand row per enabled inflow, plus an optional extra one. A [DEMANDS] row replaces
+    ''' the junction's demand of [JUNCTIONS], so each junction named here gets its own demand first.
     ''' </summary>
     Private Sub GetINPSection_DEMANDS(ByRef inp_sb As StringBuilder, Optional ByVal junction_add_demand_id As String = "", Optional ByVal dAddDemand As Single = 0.0F)
         Try
@@ -832,6 +833,7 @@ Module unEdExportEpanet
             inp_sb.AppendLine(String.Format(line, ";Junction", "Demand", "Pattern", "Category"))
 
             Dim DemandList As List(Of TypeLib.IFeature) = unEdService.Table("uzlovy_vtok").SelectFeatures("ENABLED=True")
+            Dim junctions As New List(Of String)
             If (DemandList IsNot Nothing) AndAlso (DemandList.Count > 0) Then
                 Dim demand As Double = 0.0F
                 Dim pattern As String = String.Empty
@@ -841,6 +843,7 @@ Module unEdExportEpanet
                     ' Inflows without a valid target node are skipped. Each row is keyed by that
                     ' node's FeatureID.
                     If (DemandList(i).ToConnection IsNot Nothing) AndAlso (DemandList(i).ToConnection.IsValid) Then
+                        AppendJunctionDemand(inp_sb, line, DemandList(i).ToConnection.FeatureID, junctions)
                         demand = 0.0F
                         pattern = String.Empty
                         category = String.Empty
@@ -884,6 +887,7 @@ Module unEdExportEpanet
                 ' apart from the regular inflows.
                 If (dAddDemand <> 0.0F) Then
 
+                    AppendJunctionDemand(inp_sb, line, junction_add_demand_id, junctions)
                     inp_sb.AppendLine(String.Format(line,
                                                     junction_add_demand_id,
                                                     GetSQLFormOfNumber(Math.Round(dAddDemand, 5)),
@@ -898,6 +902,18 @@ Module unEdExportEpanet
         Catch ex As Exception
             GlobalWriteError("unEdExportEpanet:GetINPSection_DEMANDS", ex, String.Empty)
         End Try
+    End Sub
+
+    ''' <summary>
+    ''' The junction's own demand (potreba, as in [JUNCTIONS]) as a [DEMANDS] row, once per junction.
+    ''' </summary>
+    Private Sub AppendJunctionDemand(ByRef inp_sb As StringBuilder, ByVal line As String, ByVal junction_id As String, ByVal junctions As List(Of String))
+        If junctions.Contains(junction_id) Then Exit Sub
+        junctions.Add(junction_id)
+        Dim junction As TypeLib.IFeature = unEdService.Table("v_uzel").Feature(junction_id)
+        If (junction IsNot Nothing) AndAlso (Not junction.DataRow("potreba").GetType() Is GetType(DBNull)) Then
+            inp_sb.AppendLine(String.Format(line, junction_id, GetSQLFormOfNumber(Math.Round(CDbl(junction.DataRow("potreba")) / 86.4, 5)), String.Empty, String.Empty))
+        End If
     End Sub
 
     Private Sub GetINPSection_OPTIONS(ByRef inp_sb As StringBuilder, ByVal HydraulicCalculationAuthor As Integer, ByVal DefaultPattern As String, ByVal DemandMultiplier As Double)

@@ -1665,11 +1665,12 @@ Friend Module unEdExportSWMM
                                        ift.ToConnection.IsValid Then
                                         wei_ToNode = ift.ToConnection.FeatureID
                                     End If
-                                    ' SubType 1 is written as SIDEFLOW and SubType 2 as
-                                    ' TRANSVERSE.
+                                    ' SubType 1 is written as SIDEFLOW and every other as
+                                    ' TRANSVERSE, as the MIKE URBAN exports take every other
+                                    ' as a transverse weir.
                                     If ift.SubType = 1 Then
                                         wei_type = "SIDEFLOW"
-                                    ElseIf ift.SubType = 2 Then
+                                    Else
                                         wei_type = "TRANSVERSE"
                                     End If
 
@@ -1821,8 +1822,7 @@ Friend Module unEdExportSWMM
                                             prf_type = CInt(ift.DataRow.Item("c_profil_typ"))
                                         Else
                                             ' An empty c_profil_typ becomes -1. That falls to
-                                            ' CIRCULAR for conduits and orifices, and to
-                                            ' RECT_CLOSED for weirs.
+                                            ' CIRCULAR for conduits and orifices.
                                             prf_type = -1
                                         End If
 
@@ -1896,49 +1896,23 @@ Friend Module unEdExportSWMM
                                                 Continue For
                                             End If
                                         ElseIf prf_table.Equals("k_preliv") Then
-                                            ' Weir codes differ from conduit codes. Here 3 is
-                                            ' custom, 1 is circular, and anything else is
-                                            ' RECT_CLOSED with sirka as its width.
-                                            If prf_type = 3 Then
-                                                'UZIVATELSKY - CUSTOM
-                                                prf_shape = "CUSTOM"
-                                                If Not ift.DataRow.Item("c_profil_nazev") Is System.DBNull.Value Then
-                                                    prf_shape = ift.DataRow.Item("c_profil_nazev").ToString
-                                                Else
-                                                    prf_shape = "-"
-                                                End If
-
-                                                inp_sb.AppendLine(String.Format("{0,-40}{1,-20}{2,-10:#0.000}{3}",
-                                                                ift.sellaTiaID,
-                                                                "CUSTOM",
-                                                                prf_geom1,
-                                                                prf_shape
-                                               ))
-
-                                                Continue For
-                                            Else
-                                                If prf_type = 1 Then
-                                                    prf_shape = "CIRCULAR"
-                                                Else    '2 Lichobezniky
-                                                    prf_shape = "RECT_CLOSED"
-                                                    If Not ift.DataRow.Item("sirka") Is System.DBNull.Value Then
-                                                        'Jestli mame vyplnené pole
-                                                        prf_geom2 = CSng(ift.DataRow.Item("sirka"))
-                                                    Else
-                                                        prf_geom2 = 0
-                                                    End If
-                                                End If
-
-                                                inp_sb.AppendLine(String.Format("{0,-40}{1,-20}{2,-10:#0.000}{3,-10:#0.000}{4,-10:#0.000}{5,-10:#0.000}",
-                                                                ift.sellaTiaID,
-                                                                prf_shape,
-                                                                prf_geom1,
-                                                                prf_geom2,
-                                                                prf_geom3,
-                                                                prf_geom4
-                                               ))
-
+                                            ' [WEIRS] writes each weir as SIDEFLOW or TRANSVERSE, which SWMM
+                                            ' takes only as RECT_OPEN: vyska is the height of the opening,
+                                            ' sirka the length of the crest.
+                                            prf_shape = "RECT_OPEN"
+                                            If Not ift.DataRow.Item("sirka") Is System.DBNull.Value Then
+                                                'Jestli mame vyplnené pole
+                                                prf_geom2 = CSng(ift.DataRow.Item("sirka"))
                                             End If
+
+                                            inp_sb.AppendLine(String.Format("{0,-40}{1,-20}{2,-10:#0.000}{3,-10:#0.000}{4,-10:#0.000}{5,-10:#0.000}",
+                                                            ift.sellaTiaID,
+                                                            prf_shape,
+                                                            prf_geom1,
+                                                            prf_geom2,
+                                                            prf_geom3,
+                                                            prf_geom4
+                                           ))
                                         End If
                                     End If
 
@@ -2176,7 +2150,7 @@ Friend Module unEdExportSWMM
 
                             'Kontrola zda existuje a zda je prvek povolen
                             If Not ift Is Nothing Then
-                                If ift.Enabled Then 'povolen
+                                If ift.Enabled AndAlso IsInflowOfSewerNode(ift) Then 'povolen
 
                                     ' The inflow is assigned to the node it is connected to.
                                     ' An unconnected inflow is written under its own id.
@@ -2266,7 +2240,7 @@ Friend Module unEdExportSWMM
 
                             'Kontrola zda existuje a zda je prvek povolen
                             If Not ift Is Nothing Then
-                                If ift.Enabled Then 'povolen
+                                If ift.Enabled AndAlso IsInflowOfSewerNode(ift) Then 'povolen
 
                                     If Not ift.ToConnection Is Nothing AndAlso
                                         ift.ToConnection.IsValid Then
@@ -2482,6 +2456,9 @@ Friend Module unEdExportSWMM
                                 cur_type = "RATING"
                             End If
                         End If
+                        ' A curve that a water pump names (and no sewer pump) is the water network's.
+                        If cur_type = "RATING" AndAlso unEdService.Table("v_cerpadlo") IsNot Nothing AndAlso unEdService.Table("v_cerpadlo").SelectFeatures(
+                            String.Format("c_qh_nazev='{0}'", cur_name.Replace("'", "''"))).Count > 0 Then Continue For
 
                         ' x keeps five decimals and y keeps three.
                         inp_sb.AppendLine(String.Format("{0,-40}{1,-10}{2,-10:#0.00000}{3,-10:#0.000}",
@@ -2921,6 +2898,15 @@ Friend Module unEdExportSWMM
 #End Region
 
 #Region "Link and Section"
+
+    ''' <summary>
+    ''' False for an inflow connected to a node outside k_uzel and r_junction (e.g. a water junction),
+    ''' which this model does not hold. An unconnected inflow is written under its own id.
+    ''' </summary>
+    Private Function IsInflowOfSewerNode(ByVal inflow As IFeature) As Boolean
+        Return inflow.ToConnection Is Nothing OrElse Not inflow.ToConnection.IsValid OrElse
+            inflow.ToConnection.FeatureTable.Equals("k_uzel") OrElse inflow.ToConnection.FeatureTable.Equals("r_junction")
+    End Function
 
     ''' <summary>
     ''' Returns the dno of the node at the far end of a connection. It returns NaN when the

@@ -31,7 +31,7 @@ Namespace Export
             Return t
         End Function
 
-        Private Function AddFeature(table As String, type As enumGraphicObjectType, id As String, values As String, ParamArray xy() As Double) As IFeature
+        Friend Function AddFeature(table As String, type As enumGraphicObjectType, id As String, values As String, ParamArray xy() As Double) As IFeature
             Dim points As New List(Of unEdPoint)
             For i As Integer = 0 To xy.Length - 1 Step 2
                 points.Add(New unEdPoint(xy(i), xy(i + 1), 0))
@@ -43,14 +43,14 @@ Namespace Export
         End Function
 
         ''' <summary> Values as "column=value ..."; the column's type converts the text. </summary>
-        Private Sub SetValues(row As DataRow, values As String)
+        Friend Sub SetValues(row As DataRow, values As String)
             For Each v As String In values.Split({" "c}, StringSplitOptions.RemoveEmptyEntries)
                 Dim kv() As String = v.Split("="c)
                 row(kv(0)) = Convert.ChangeType(kv(1), row.Table.Columns(kv(0)).DataType, Globalization.CultureInfo.InvariantCulture)
             Next
         End Sub
 
-        Private Sub Connect(f As IFeature, from_table As String, from_id As String, to_table As String, to_id As String)
+        Friend Sub Connect(f As IFeature, from_table As String, from_id As String, to_table As String, to_id As String)
             If from_id.Length > 0 Then f.FromConnection = objFactory.GetNewFeatureConnection(from_table, from_id)
             f.ToConnection = objFactory.GetNewFeatureConnection(to_table, to_id)
         End Sub

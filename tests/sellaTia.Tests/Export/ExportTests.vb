@@ -1,3 +1,4 @@
+Imports System.Data
 Imports System.IO
 Imports System.Windows.Forms
 Imports System.Xml.Linq
@@ -68,13 +69,15 @@ Namespace Export
             For Each row As String In {"J1\s+100\s+1\s", "J2\s+100\s+0.5\s", "R1\s+120\s", "W1\s+R1\s+J1\s+100\s+150\s+0.1\s", "W2\s+J1\s+J2\s", "J2\s+0.1\s+;domestic"}
                 Assert.Matches(row, inp)
             Next
-            Dim epanet As New Diagnostics.ProcessStartInfo(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "..", "stubs", "epanet", "epanet2d.exe"), String.Format("""{0}"" ""{1}""", Output("net.inp"), Output("net.rpt"))) With {.UseShellExecute = False, .RedirectStandardOutput = True}
+            Dim epanet As New Diagnostics.ProcessStartInfo(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "..", "stubs", "epanet", "epanet2d.exe"), String.Format("""{0}"" ""{1}""", Output("net.inp"), Output("net.rpt"))) With {.UseShellExecute = False, .RedirectStandardOutput = True, .WorkingDirectory = folder}
             Using p As Diagnostics.Process = Diagnostics.Process.Start(epanet)
                 Dim message As String = p.StandardOutput.ReadToEnd
                 p.WaitForExit()
                 Assert.True(p.ExitCode = 0, message)
             End Using
             Assert.DoesNotContain("Error", File.ReadAllText(Output("net.rpt")))
+            ' J2's own demand (0.5 L/s) stays beside its inflow (0.1 L/s): R1 feeds 1 + 0.5 + 0.1
+            Assert.Matches("R1\s+-1.600\s", File.ReadAllText(Output("net.rpt")))
 
             Assert.True(ExportProject.Plugin.RunFunction("EXPORT_EPANET_RC_INP", Output("rc.inp"), "J1", "2.5"))
             Assert.Matches("J1\s+2.5\s+;ADD_DATA", File.ReadAllText(Output("rc.inp")))
@@ -120,6 +123,34 @@ Namespace Export
                                        "\[XSECTIONS\][^\[]*P1\s+CIRCULAR\s+0.300", "\[SUBCATCHMENTS\][^\[]*C1\s+\S+\s+N1\s+0.5"}
                 Assert.Matches(row, inp)
             Next
+        End Sub
+
+        ''' <summary> Side-flow weir W1, then W2 without a type: each its own type, both open rectangles. </summary>
+        <Fact>
+        Public Sub SwmmExport_WritesEachWeirWithItsTypeAndAnOpenRectangle()
+            For Each w As String() In {({"W1", "N1", "N2", "1"}), ({"W2", "N2", "N3", "0"})}
+                Dim weir As IFeature = ExportProject.AddFeature("k_preliv", enumGraphicObjectType.UsekObjekt, w(0), "uroven_hrany=102.5 vyska=0.5 sirka=2", 0, 0, 50, 0)
+                weir.SubType = CInt(w(3))
+                ExportProject.Connect(weir, "k_uzel", w(1), "k_uzel", w(2))
+            Next
+            unEdExportSWMM.SaveSWMM_INPFile(Output("weirs.inp"), False)
+            Dim inp As String = File.ReadAllText(Output("weirs.inp"))
+            Assert.Matches("\[WEIRS\][^\[]*W1\s+N1\s+N2\s+SIDEFLOW\s[^\[]*W2\s+N2\s+N3\s+TRANSVERSE\s", inp)
+            Assert.Matches("\[XSECTIONS\][^\[]*W1\s+RECT_OPEN\s+0.500\s+2.000\s[^\[]*W2\s+RECT_OPEN\s+0.500\s+2.000\s", inp)
+        End Sub
+
+        ''' <summary> The water network's inflow Q1 (on J2) and pump curve PC1 stay out of the sewer model. </summary>
+        <Fact>
+        Public Sub SwmmExport_LeavesOutTheWaterNetwork()
+            Dim curve As DataRow = objTables("c_data").DataTable.Rows.Add()
+            ExportProject.SetValues(curve, "nazev=PC1 typ=3")
+            curve("h1") = {1, 2, 0, 0, 0, 2, 0, 0, 0}.Select(Function(b) CByte(b)).Concat({0.02, 15, 0.0, 30}.SelectMany(Function(v) BitConverter.GetBytes(v))).ToArray
+            ExportProject.AddFeature("v_cerpadlo", enumGraphicObjectType.UsekObjekt, "PU1", "c_qh_nazev=PC1", 0, 200, 0, 210)
+            unEdExportSWMM.SaveSWMM_INPFile(Output("sewer.inp"), False)
+            Assert.DoesNotMatch("J2|PC1", File.ReadAllText(Output("sewer.inp")))
+            objTables("uzlovy_vtok").Feature("Q1").SubType = 2
+            unEdExportSWMM.SaveSWMM_INPFile(Output("sewer.inp"), False)
+            Assert.DoesNotMatch("J2", File.ReadAllText(Output("sewer.inp")))
         End Sub
 
         <Fact>
@@ -174,7 +205,23 @@ Namespace Export
             Assert.Equal({"wkbPoint", "wkbPoint", "wkbPoint"}, ReadVectorFile(Output("k_uzel.shp"))("k_uzel"))
             Assert.Equal({"wkbLineString", "wkbLineString"}, ReadVectorFile(Output("k_usek.shp"))("k_usek"))
             Assert.Equal({"wkbPolygon"}, ReadVectorFile(Output("povodi.shp"))("povodi"))
+            ' the values stand under the field names used (English unless the language is CS)
+            Assert.Equal({102.0, 101.75, 101.5}, ReadValues(Output("k_uzel.shp"), "invert").Select(Function(v) Double.Parse(v, Globalization.CultureInfo.InvariantCulture)))
+            Assert.Equal({"DN300", "DN300"}, ReadValues(Output("k_usek.shp"), "prof_name"))
         End Sub
+
+        Private Shared Function ReadValues(file_name As String, field As String) As String()
+            Dim values As New List(Of String)
+            Dim ds As DataSource = Ogr.Open(file_name, 0)
+            Dim layer As Layer = ds.GetLayerByIndex(0)
+            Dim f As Feature = layer.GetNextFeature
+            Do While f IsNot Nothing
+                values.Add(f.GetFieldAsString(f.GetFieldIndex(field)))
+                f = layer.GetNextFeature
+            Loop
+            ds.Dispose()
+            Return values.ToArray
+        End Function
 
         ''' <summary>
         ''' Selected objects only, with nothing selected: the files hold no feature; no table: no DXF file.
