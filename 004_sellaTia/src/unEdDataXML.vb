@@ -933,10 +933,9 @@ Module unEdDataXML
     ''' <returns>True/False</returns>
     ''' <remarks></remarks>
     Private Function IsConRulesInList(sCR As structConnectivityRules) As Boolean
-        ' Rules match on from and to feature names (case-insensitive) and on their types.
-        ' via_feature and the other fields do not count, so two rules that differ only in
-        ' via_feature keep just the first.
-        Dim query = From cr As structConnectivityRules In objConRules.AsEnumerable Where String.Equals(cr.from_feature.ToLower, sCR.from_feature.ToLower) AndAlso cr.from_feature_type = sCR.from_feature_type AndAlso String.Equals(cr.to_feature.ToLower, sCR.to_feature.ToLower) AndAlso cr.to_feature_type = sCR.to_feature_type Select cr
+        ' Rules match on from, via and to feature names (case-insensitive) and on the from and to
+        ' types. The other fields do not count.
+        Dim query = From cr As structConnectivityRules In objConRules.AsEnumerable Where String.Equals(cr.from_feature.ToLower, sCR.from_feature.ToLower) AndAlso cr.from_feature_type = sCR.from_feature_type AndAlso String.Equals(cr.via_feature.ToLower, sCR.via_feature.ToLower) AndAlso String.Equals(cr.to_feature.ToLower, sCR.to_feature.ToLower) AndAlso cr.to_feature_type = sCR.to_feature_type Select cr
         If query.Count > 0 Then Return True
         Return False
     End Function

@@ -40,6 +40,29 @@ Namespace Start
             Assert.Equal({"pipes", "nodes"}, objPlans(plan.PlanName).Canvas.Tables.Select(Function(t) t.Name))
         End Sub
 
+        ''' <summary>
+        ''' New project of the BRARAREX product loads its template: the plug-ins' tables, code lists, settings row,
+        ''' relations and rules, and a map window showing the network.
+        ''' </summary>
+        <Fact>
+        Public Sub NewProject_HoldsThePlugInsTablesRelationsAndRules()
+            Dim main As unEdMDIForm = MainWindow.Form()
+            main.LoadNewEmptyProject()
+
+            Assert.Equal({"kanal", "voda", "river"}, {objTables("k_uzel").DataSet, objTables("v_potrubi").DataSet, objTables("r_reach").DataSet})
+            Assert.Equal(GetType(Integer), objTables("povodi").DataTable.Columns("obyvatel").DataType)
+            Assert.Equal(1, objTables("epanet_settings").DataTable.Rows.Count)
+            Dim service As New unEdServis
+            Dim rel_table As String = ""
+            service.GetRelationDefinitionForFeatureTableSubType("v_uzel", rel_table, "", "")
+            Assert.Equal("c_v_uzel_subtype", rel_table)
+            ' every edge table between manholes has its rule, so the plug-ins find it among the sewer's line tables
+            Dim sewer_lines = service.GetListOfSystemFeatureTableNames("kanal").Where(Function(t) objTables(t).FeatureType = enumFeatureType.Edge)
+            Assert.Equal({"k_usek", "k_cerpadlo", "k_preliv", "k_otvor"}, sewer_lines)
+            Dim plan As unEdFrmPlan = main.dockPanel.Documents.OfType(Of unEdFrmPlan)().Single()
+            Assert.Contains("k_usek", objPlans(plan.PlanName).Canvas.Tables.Select(Function(t) t.Name))
+        End Sub
+
     End Class
 
 End Namespace
