@@ -2005,7 +2005,6 @@ namespace sellaTia.Common
         private static WeifenLuo.WinFormsUI.Docking.DockContent ShowFreeDockedForm(string form_type)
         {
             WeifenLuo.WinFormsUI.Docking.DockContent frmActive = null;
-            Form frmMain = unEdCommonMain.unEdService.GetMainForm();
             WeifenLuo.WinFormsUI.Docking.DockPanel MainDockPanel = unEdCommonMain.unEdService.GetMainDockPanel();
             try
             {
@@ -2016,9 +2015,10 @@ namespace sellaTia.Common
                     frmActive = new unEdSheet();
                 }
 
+                // No MdiParent: DockPanelSuite 3 takes it off again as it shows the window, which
+                // throws under Mono.
                 if (frmActive != null)
                 {
-                    frmActive.MdiParent = frmMain;
                     frmActive.ShowIcon = true;
                     frmActive.Show(MainDockPanel);
 

@@ -162,6 +162,19 @@ namespace sellaTia.CSharp.Tests.Common
             Assert.False(Data.IsRelationDataDefined("REG_1", enumDataType.dHQ));
         }
 
+        /// <summary>
+        /// A plug-in's sheet (long profile table, data check) in the main window once its handle exists.
+        /// </summary>
+        [Fact]
+        public void Sheet_OpensDockedInTheMainWindow_AndTakesItsCaption()
+        {
+            Assert.NotEqual(IntPtr.Zero, MainForm.Handle);
+            unEdSheet sheet = Data.ShowFreeDockedSheetForm();
+            sheet.Text = "Long profile";
+            Assert.Equal("Long profile", sheet.Text);
+            Assert.Same(Service.GetMainDockPanel(), sheet.DockPanel);
+        }
+
         [Fact]
         public void SheetReport_IsFilledFromAFeatureTable_InADockedSheet()
         {
