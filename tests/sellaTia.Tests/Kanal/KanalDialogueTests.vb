@@ -5,7 +5,7 @@ Imports sellaTia.Brararex.Kanal
 Namespace Kanal
 
     ''' <summary>
-    ''' The data check and the node editor on the network of SewerNetwork.
+    ''' The data check, the node editor and the long profile to DXF on the network of SewerNetwork.
     ''' </summary>
     Public Class KanalDialogueTests
 
@@ -32,6 +32,16 @@ Namespace Kanal
                 editor.btnApply.PerformClick()
             End Using
             Assert.Equal(104.9, CDbl(sellaTiaService.Table("k_uzel").Feature("N2").DataRow("teren")))
+        End Sub
+
+        <Fact>
+        Public Sub LongProfileToDxfOffersTheSewerFormat()
+            SewerNetwork.Build()
+            Using dxf As New sellaTiaObvebexLongProfDXF
+                dxf.Show()
+                Assert.Equal("sellaTiaLongProfileKanal.xml", IO.Path.GetFileName(dxf.DXFFormatFileName))
+                Assert.NotNull(New LongProfile.sellaTiaLongProfile(dxf.DXFFormatFileName))
+            End Using
         End Sub
     End Class
 End Namespace
