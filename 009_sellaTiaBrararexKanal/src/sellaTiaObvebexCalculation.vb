@@ -501,6 +501,11 @@ Module sellaTiaObvebexCalculation
         GlobalSumToLink_ConnectedArea = 0
         Try
             CheckPipeColumnsExist(4)
+            ' The area lies on the pipes here: the manholes add none of their own to the sums.
+            CheckNodeColumnsExist(1)
+            For Each node As IFeature In sellaTiaService.Table("k_uzel").SelectFeatures("ENABLED=True")
+                node.DataRow("delta_plocha_povodi") = 0D
+            Next
             Dim i_num As Integer = 0
             Dim curr_val As Integer = 0
             Dim cat_area As Double = 0D

@@ -36,6 +36,15 @@ Namespace Kanal
         End Sub
 
         <Fact>
+        Public Sub AreaSummedToPipesAfterASumToNodesCountsEachCatchmentOnce()
+            SewerNetwork.Build()
+            GlobalRecomputePipeValuesOfSlopeAndLength()
+            GlobalSumToNode_ConnectedArea()
+            GlobalSumToLink_ConnectedArea()
+            Assert.Equal({0.1, 0.3, 0.6}, {"P1", "P2", "P3"}.Select(Function(p) Math.Round(Value("k_usek", p, "sum_plocha_povodi"), 6)))
+        End Sub
+
+        <Fact>
         Public Sub RationalMethodSumsFlowsDownstream()
             SewerNetwork.Build()
             GlobalRecomputePipeValuesOfSlopeAndLength()
