@@ -1687,7 +1687,7 @@ Module sellaTiaObvebexMain
                                         End If
                                     End If
                                     net_type_index = sellaTiaObvebexAttributes.GetPipeNetType(ListOfSewerLines_SecondSet.Item(j))
-                                    If net_type_index > -1 Then
+                                    If net_type_index > -1 AndAlso net_type_index <> Integer.MaxValue Then
                                         filtered_row = sellaTiaService.Table("c_system_odvodneni").DataTable.Select(String.Format("hodnota={0}", net_type_index))
                                         xp.description = String.Format("{0} ({1})", xp.description, filtered_row(0)("nazev").ToString)
                                     End If

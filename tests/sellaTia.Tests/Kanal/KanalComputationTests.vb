@@ -1,11 +1,12 @@
+Imports System.Windows.Forms
 Imports sellaTia.TypeLib
 Imports sellaTia.Brararex.Kanal
 
 Namespace Kanal
 
     ''' <summary>
-    ''' The computations of the Computation dialogue, called as its Apply handler calls them, on the
-    ''' network of SewerNetwork.
+    ''' The computations of the Computation dialogue, called as its Apply handler calls them, and the
+    ''' crossing computation, on the network of SewerNetwork.
     ''' </summary>
     Public Class KanalComputationTests
 
@@ -42,6 +43,21 @@ Namespace Kanal
             GlobalSumToNode_ConnectedArea()
             GlobalSumToLink_ConnectedArea()
             Assert.Equal({0.1, 0.3, 0.6}, {"P1", "P2", "P3"}.Select(Function(p) Math.Round(Value("k_usek", p, "sum_plocha_povodi"), 6)))
+        End Sub
+
+        <Fact>
+        Public Sub CrossingOfSewersIsFoundWhenOnePipeHasNoNetworkType()
+            SewerNetwork.Build()
+            SewerNetwork.AddFeature("k_usek", enumGraphicObjectType.UsekObjekt, "P4", 75, -20, 0, 75, 20, 0)
+            ' No utilities are defined: the message that says so is closed.
+            Using t As New Timer With {.Interval = 100}
+                AddHandler t.Tick, Sub() Application.OpenForms.Cast(Of Form).Where(Function(f) f.GetType.Name = "MessageBoxForm").ToList.ForEach(Sub(f) f.Close())
+                t.Start()
+                RunCrossingComputation()
+            End Using
+            Dim crossings = ListOfCrossingPoints.Where(Function(c) c.point.X = 75).ToList
+            Assert.Equal({"P2 on P4", "P4 on P2"}, crossings.Select(Function(c) c.sellatia_id & " on " & c.system_feature_sellatia_id).OrderBy(Function(s) s))
+            Assert.EndsWith("(code 2)", crossings.Single(Function(c) c.sellatia_id = "P2").description)
         End Sub
 
         <Fact>

@@ -32,7 +32,7 @@ Namespace Kanal
             Return t
         End Function
 
-        Private Function AddFeature(table As String, type As enumGraphicObjectType, id As String, ParamArray xyz() As Double) As IFeature
+        Friend Function AddFeature(table As String, type As enumGraphicObjectType, id As String, ParamArray xyz() As Double) As IFeature
             Dim points As New List(Of unEdPoint)
             For i As Integer = 0 To xyz.Length - 1 Step 3
                 points.Add(New unEdPoint(xyz(i), xyz(i + 1), xyz(i + 2)))
