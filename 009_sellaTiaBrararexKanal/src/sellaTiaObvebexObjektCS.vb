@@ -245,7 +245,7 @@ Friend Class sellaTiaObvebexObjektCS
 
                     If frmListOfQH.DialogResult = DialogResult.OK Then
                         If frmListOfQH.SelectedIndex > -1 Then
-                            Me.txt_dHQ.Text = sellaTiaObvebexMain.sellaTiaService.Table("c_data").DataTable.Rows(frmListOfQH.SelectedIndex)("nazev").ToString
+                            Me.txt_dHQ.Text = frmListOfQH.SelectedSellatiaID
                         End If
                     End If
 

@@ -224,7 +224,7 @@ Friend Class sellaTiaObvebexObjektOK
 
             myForm.ShowDialog(Me)
             If (myForm.DialogResult = DialogResult.OK) AndAlso (myForm.SelectedIndex > -1) Then
-                txt_QH.Text = sellaTiaService.Table("c_data").DataTable.Rows(myForm.SelectedIndex)("nazev").ToString()
+                txt_QH.Text = myForm.SelectedSellatiaID
             End If
 
             myForm.Close()

@@ -1,3 +1,4 @@
+Imports System.Data
 Imports System.Windows.Forms
 Imports sellaTia.TypeLib
 Imports sellaTia.Brararex.Kanal
@@ -5,7 +6,7 @@ Imports sellaTia.Brararex.Kanal
 Namespace Kanal
 
     ''' <summary>
-    ''' The data check, the node editor and the long profile to DXF on the network of SewerNetwork.
+    ''' The data check, the node and weir editors and the long profile to DXF on the network of SewerNetwork.
     ''' </summary>
     Public Class KanalDialogueTests
 
@@ -32,6 +33,27 @@ Namespace Kanal
                 editor.btnApply.PerformClick()
             End Using
             Assert.Equal(104.9, CDbl(sellaTiaService.Table("k_uzel").Feature("N2").DataRow("teren")))
+        End Sub
+
+        <Fact>
+        Public Sub WeirEditorCurvePickerGivesTheChosenCurve()
+            SewerNetwork.Build()
+            Dim curves As DataTable = SewerNetwork.NewTable("c_data", enumFeatureType.ftNonSpatial, "nazev:s typ:i").DataTable
+            For Each c As Object() In {({"TS_rain", 1}), ({"HQ_pump1", 3}), ({"HQ_weir1", 3})}
+                curves.Rows.Add().ItemArray = {Nothing, True, False, c(0), c(1)}
+            Next
+            Using editor As New sellaTiaObvebexObjektOK, t As New Timer With {.Interval = 100}
+                editor.Show()
+                AddHandler t.Tick, Sub()
+                                       For Each list As Common.sellaTiaList In Application.OpenForms.OfType(Of Common.sellaTiaList).ToList
+                                           list.SetSelectedBySellaTiaId("HQ_weir1")
+                                           list.DialogResult = DialogResult.OK
+                                       Next
+                                   End Sub
+                t.Start()
+                editor.btn_QH.PerformClick()
+                Assert.Equal("HQ_weir1", editor.txt_QH.Text)
+            End Using
         End Sub
 
         <Fact>

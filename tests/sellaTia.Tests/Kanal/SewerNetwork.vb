@@ -21,7 +21,7 @@ Namespace Kanal
         End Function
         Friend ReadOnly Plugin As New sellaTiaObvebexKanal
 
-        Private Function NewTable(name As String, type As enumFeatureType, columns As String) As clsFeatureTable
+        Friend Function NewTable(name As String, type As enumFeatureType, columns As String) As clsFeatureTable
             CreateNewTable(name, "kanal", type)
             Dim t As clsFeatureTable = objTables(name)
             t.DataSourceType = enumDataSourceType.unEd
