@@ -80,13 +80,26 @@ Friend Class clsFeature
         End Set
     End Property
 
+    ''' <summary>
+    ''' A new ID is carried to the connections of the features that name this feature by its old one,
+    ''' unless another feature of the table still holds the old ID (a copy's temporary ID).
+    ''' </summary>
     Public Property sellaTiaID As String Implements TypeLib.IFeature.sellaTiaID
         Get
             Return CStr(GetRowValue("UNEDID", _mID))
         End Get
         Set(ByVal value As String)
+            Dim old_id As String = Me.sellaTiaID
             _mID = value
             SetRowValue("UNEDID", value)
+            If _mParent Is Nothing OrElse String.IsNullOrEmpty(old_id) OrElse String.Equals(old_id, value) OrElse _mParent.Feature(old_id) IsNot Nothing Then Exit Property
+            For Each t As clsFeatureTable In objTables.Values
+                For Each f As TypeLib.IFeature In t.Features
+                    For Each c As TypeLib.IFeatureConnection In {f.FromConnection, f.ToConnection}
+                        If String.Equals(c.FeatureTable, _mParent.Name) AndAlso String.Equals(c.FeatureID, old_id) Then c.FeatureID = value
+                    Next
+                Next
+            Next
         End Set
     End Property
 

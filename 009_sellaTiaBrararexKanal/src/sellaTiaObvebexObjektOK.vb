@@ -949,9 +949,10 @@ Friend Class sellaTiaObvebexObjektOK
             objectBF.ToConnection = objC
 
             Dim _TmpSellaTiaID As String = objectBF.sellaTiaID
-            ' Renaming goes through the feature. If the grid is empty, it is reloaded with just
-            ' the renamed feature, so ShowFeature in Finally can find a row.
-            objectBF.sellaTiaID = txtSellaTiaID.Text            'Je treba zmenit v ramci tabulek polozek
+            ' Renaming goes through the feature, which carries the new ID to the connections that
+            ' name it. If the grid is empty, it is reloaded with just the renamed feature, so
+            ' ShowFeature in Finally can find a row.
+            objectBF.sellaTiaID = txtSellaTiaID.Text
             _mSellaTiaID = objectBF.sellaTiaID
             If String.Equals(_TmpSellaTiaID, _mSellaTiaID) = False Then
                 txtSellaTiaID.Text = _mSellaTiaID
@@ -1070,7 +1071,7 @@ Friend Class sellaTiaObvebexObjektOK
 
     Private Sub DoRenamingInConnectedObjects(ByVal old_name As String, ByVal new_name As String)
         'Prejmenovat retezcem old_name ve vasbe spojenych objektech na hodnotu new_name 
-        '18.2.2013 se zatim nepracuje s pojmem spojene objekty w prejmenovanim, proto pro prejmenovani neni zadny postup
+        ' The connections that name old_name follow the rename in the feature's sellaTiaID; nothing else is renamed here.
     End Sub
 
     ''' <summary>

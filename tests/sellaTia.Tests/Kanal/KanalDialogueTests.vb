@@ -36,6 +36,18 @@ Namespace Kanal
         End Sub
 
         <Fact>
+        Public Sub NodeRenamedInTheEditorKeepsItsPipesAndCatchment()
+            SewerNetwork.Build()
+            Assert.True(SewerNetwork.Plugin.RunFunction("EditByDialogue", "k_uzel", "N2"))
+            Using editor As sellaTiaObvebexUzel = Application.OpenForms.OfType(Of sellaTiaObvebexUzel).Single
+                editor.txtSellaTiaID.Text = "S-2"
+                editor.btnApply.PerformClick()
+            End Using
+            Dim feature = Function(table As String, id As String) sellaTiaService.Table(table).Feature(id)
+            Assert.Equal({"S-2", "S-2", "S-2"}, {feature("k_usek", "P1").ToConnection.FeatureID, feature("k_usek", "P2").FromConnection.FeatureID, feature("povodi", "C2").ToConnection.FeatureID})
+        End Sub
+
+        <Fact>
         Public Sub WeirEditorCurvePickerGivesTheChosenCurve()
             SewerNetwork.Build()
             Dim curves As DataTable = SewerNetwork.NewTable("c_data", enumFeatureType.ftNonSpatial, "nazev:s typ:i").DataTable
