@@ -8,7 +8,7 @@ namespace sellaTia.Common
     /// <summary>
     /// Edits the profiles of table c_profil_nazev: name, description and the outline (x, y) of the
     /// selected profile, read by GetProfileParameters and stored as a polygon by
-    /// SetProfileParameters, which also writes its width and height.
+    /// SetProfileParameters, which also writes its width and height; a renamed profile's pipes follow it.
     /// </summary>
     public class sellaTiaProfileData : System.Windows.Forms.Form
     {
@@ -101,6 +101,11 @@ namespace sellaTia.Common
                 }
                 string name = this.tbName.Text.Trim(), old_name = string.Empty;
                 unEdCommonMain.SetProfileParameters(this.rows[index]["OBJECTID"].ToString(), ref name, this.tbDescription.Text.Trim(), enumWKBGeometry.WKBPolygon, x.ToArray(), y.ToArray(), ref old_name, ref this.width, ref this.height);
+                // The pipes that name the old profile name the new one, as the trench editor does for its pattern.
+                sellaTia.TypeLib.IFeatureTable pipes = unEdCommonMain.unEdService.get_Table("k_usek");
+                if (pipes != null && pipes.DataTable.Columns.Contains("c_profil_nazev") && old_name.Length > 0 && !string.Equals(old_name, name))
+                    foreach (DataRow pipe in pipes.DataTable.Rows)
+                        if (string.Equals(pipe["c_profil_nazev"].ToString(), old_name)) pipe["c_profil_nazev"] = name;
                 // The list is sorted by name, so the renamed profile is found again by its name.
                 this.PrepareDialogForDisplaying();
                 this.lstList.SelectedIndex = this.lstList.Items.IndexOf(name);

@@ -122,6 +122,26 @@ namespace sellaTia.CSharp.Tests.Common
         }
 
         [Fact]
+        public void ProfileRenamedToATakenName_IsStoredUnique_AndItsPipesFollowIt()
+        {
+            DataTable profiles = NewTable(enumFeatureType.ftNonSpatial, "c_profil_nazev", "nazev$", "popis$", "sirka", "vyska").DataTable;
+            profiles.Columns.Add("SHAPE", typeof(byte[]));
+            profiles.Rows.Add(1, true, false, "DN300");
+            profiles.Rows.Add(2, true, false, "DN400");
+            IFeatureTable pipes = NewTable(enumFeatureType.Edge, "k_usek", "c_profil_nazev$");
+            foreach (string id in new[] { "P1", "P2" }) AddFeature(pipes, id, 0, 0, 10, 0).DataRow["c_profil_nazev"] = "DN300";
+            using (sellaTiaProfileData dialog = new sellaTiaProfileData())
+            {
+                dialog.Show();
+                dialog.tbName.Text = "DN400";
+                dialog.cmdApply.PerformClick();
+            }
+            string renamed = profiles.Rows[0]["nazev"].ToString();
+            Assert.StartsWith("DN400", renamed);
+            Assert.Equal(new[] { renamed, renamed }, pipes.DataTable.Rows.Cast<DataRow>().Select(r => r["c_profil_nazev"]));
+        }
+
+        [Fact]
         public void TimeSeries_MouseFile_SkipsAndReportsTheMalformedLine()
         {
             string file = Path.GetTempFileName();
