@@ -235,8 +235,7 @@ namespace sellaTia.Common
           dr["bedding_coef"] = bedding_coef;
 
           // haunch_angle
-          if (dr["haunch_angle"].GetType() == typeof(System.Int64)) dr["haunch_angle"] = Convert.ToInt64(haunch_angle);
-          else if (dr["haunch_angle"].GetType() == typeof(System.Int32)) dr["haunch_angle"] = haunch_angle;
+          dr["haunch_angle"] = haunch_angle;
 
           // haunch_coef
           dr["haunch_coef"] = haunch_coef;
@@ -248,12 +247,10 @@ namespace sellaTia.Common
           dr["trench_support"] = trench_support;
 
           // trench_angle_left
-          if (dr["trench_angle_left"].GetType() == typeof(System.Int64)) dr["trench_angle_left"] = Convert.ToInt64(trench_angle_left);
-          else if (dr["trench_angle_left"].GetType() == typeof(System.Int32)) dr["trench_angle_left"] = trench_angle_left;
+          dr["trench_angle_left"] = trench_angle_left;
 
           // trench_angle_right
-          if (dr["trench_angle_right"].GetType() == typeof(System.Int64)) dr["trench_angle_right"] = Convert.ToInt64(trench_angle_right);
-          else if (dr["trench_angle_right"].GetType() == typeof(System.Int32)) dr["trench_angle_right"] = trench_angle_right;
+          dr["trench_angle_right"] = trench_angle_right;
 
           // base_fret
           dr["base_fret"] = base_fret;

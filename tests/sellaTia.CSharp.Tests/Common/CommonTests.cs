@@ -91,6 +91,23 @@ namespace sellaTia.CSharp.Tests.Common
         }
 
         [Fact]
+        public void TrenchEditor_StoresTheAnglesTypedForANewPattern()
+        {
+            DataTable patterns = NewTable(enumFeatureType.ftNonSpatial, "trench_patterns", "name$", "dataset$", "bedding_coef", "haunch_coef", "cover_depth").DataTable;
+            foreach (string name in new[] { "haunch_angle", "trench_angle_left", "trench_angle_right" }) patterns.Columns.Add(name, typeof(int));
+            foreach (string name in new[] { "trench_support", "base_fret", "drainage" }) patterns.Columns.Add(name, typeof(bool));
+            patterns.Rows.Add(1, true, false, "T2");   // as the editor's New adds it
+            using (unEdTrench editor = new unEdTrench())
+            {
+                editor.Show();
+                ((RadioButton)editor.Controls.Find("rbHaunchAngle", true).Single()).Checked = true;
+                editor.txtHaunchAngle.Text = editor.txtTrenchAngleLeft.Text = editor.txtTrenchAngleRight.Text = "70";
+                editor.cmdApply.PerformClick();
+            }
+            Assert.Equal(new object[] { 70, 70, 70 }, new[] { "haunch_angle", "trench_angle_left", "trench_angle_right" }.Select(c => patterns.Rows[0][c]));
+        }
+
+        [Fact]
         public void Wkb_PolylineRoundTrips_AndAProfilePolygonComesBackClosed()
         {
             double[] x = { 0.0, 1.5, 3.0 }, y = { 10.0, 11.0, 9.5 };
