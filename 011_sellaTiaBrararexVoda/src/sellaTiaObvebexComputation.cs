@@ -35,6 +35,10 @@ namespace sellaTia.Brararex.Voda
         internal TextBox txtCurrentSet;
         internal RadioButton rbInpFile;
         internal RadioButton rbCurrentSet;
+        /// <summary>
+        /// Each summed node's own demand and the sum written over it, for the next run to start from.
+        /// </summary>
+        private static readonly Dictionary<IFeature, object[]> OwnDemands = new Dictionary<IFeature, object[]>();
 
         public sellaTiaObvebexComputation()
         {
@@ -241,6 +245,12 @@ namespace sellaTia.Brararex.Voda
                             }
                         }
 
+                        // While the node still holds the sum of an earlier run, the run starts again from its own demand.
+                        object[] own;
+                        if (OwnDemands.TryGetValue(arrNodes[i], out own) && object.Equals(own[1], arrNodes[i].DataRow["potreba"]))
+                            arrNodes[i].DataRow["potreba"] = own[0];
+                        own = new[] { arrNodes[i].DataRow["potreba"], null };
+
                         if (arrNodes[i].DataRow["potreba"] != System.DBNull.Value)
                         {
                             tempDemand = Convert.ToDouble(arrNodes[i].DataRow["potreba"]);
@@ -249,9 +259,11 @@ namespace sellaTia.Brararex.Voda
 
                         // The node's demand becomes its own stored demand plus the flow of every
                         // connected inflow. Example: potreba 2.5 with inflows 1.0 and 0.5 gives
-                        // 4.0. Each run adds the inflows again onto the stored value. A node with
-                        // a null demand and no valued inflows is written as 0.
+                        // 4.0, on every run. A node with a null demand and no valued inflows is
+                        // written as 0.
                         arrNodes[i].DataRow["potreba"] = sumDemand;
+                        own[1] = arrNodes[i].DataRow["potreba"];
+                        OwnDemands[arrNodes[i]] = own;
                     } // FOR
                 } // IF
 

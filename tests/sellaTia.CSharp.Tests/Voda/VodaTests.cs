@@ -187,6 +187,28 @@ namespace sellaTia.CSharp.Tests.Voda
             Assert.Equal(43.2, (double)j2.DataRow["potreba"]);
         }
 
+        [Fact]
+        public void SumOfDemands_AddsTheNodeInflowsToTheOwnDemand_TheSameOnEachRun()
+        {
+            BuildNetwork();
+            NewTable(enumFeatureType.Point, "uzlovy_vtok", "q_konst");
+            foreach (double q in new[] { 0.2, 0.3 })
+            {
+                IFeature inflow = AddFeature("uzlovy_vtok", "I" + q, 100, 10);
+                inflow.ToConnection = Service.GetObjectFactory().GetNewFeatureConnection("v_uzel", "J1");
+                inflow.DataRow["q_konst"] = q;
+            }
+            IFeature j1 = Service.get_Table("v_uzel").get_Feature("J1");
+            j1.DataRow["potreba"] = 0.5;
+            sellaTiaObvebexComputation form = new sellaTiaObvebexComputation();
+            form.Show(MainForm);
+            form.rbSumDemand.Checked = true;
+            form.cmbApply.PerformClick();
+            form.cmbApply.PerformClick();
+            Assert.Equal(1.0, (double)j1.DataRow["potreba"], 9);
+            Assert.Equal(86.4, (double)Service.get_Table("v_uzel").get_Feature("J2").DataRow["potreba"]);
+        }
+
         /// <summary>
         /// The network is written through the export plug-in (joined as the program joins it) and
         /// solved by EPANET, whose output the dialog shows; the folder entered is kept.
