@@ -6,7 +6,8 @@ Imports sellaTia.Brararex.Kanal
 Namespace Kanal
 
     ''' <summary>
-    ''' The data check, the node and weir editors and the long profile to DXF on the network of SewerNetwork.
+    ''' The data check, the node and weir editors and the long profile to a table and to DXF on the network
+    ''' of SewerNetwork.
     ''' </summary>
     Public Class KanalDialogueTests
 
@@ -66,6 +67,15 @@ Namespace Kanal
                 editor.btn_QH.PerformClick()
                 Assert.Equal("HQ_weir1", editor.txt_QH.Text)
             End Using
+        End Sub
+
+        <Fact>
+        Public Sub LongProfileToTableFillsTheSheet()
+            SewerNetwork.Build()
+            ' As the long profile's "to table" button fills its sheet window's grid, for the pipes from the outlet up.
+            Dim grid As New SpreadsheetGear.Windows.Forms.WorkbookView
+            FillGridBySelectionList_StationingAndWaterLevel(grid, {"P3", "P2", "P1"}.Select(Function(p) sellaTiaService.Table("k_usek").Feature(p)).ToList)
+            Assert.Equal({"N4", "N3", "N2", "N1"}, {"B2", "B3", "B4", "B5"}.Select(Function(c) grid.ActiveWorksheet.EvaluateValue(c)))
         End Sub
 
         <Fact>
