@@ -244,13 +244,13 @@ Namespace MapWindow
 
         <Fact>
         Public Sub RenamedMapWindow_IsListedAndOpenedUnderItsNewName()
-            ' the project explorer docked as the start docks it
-            Dim explorer As New unEdFrmDataset
-            explorer.Show(main.dockPanel)
+            ' the project explorer docked as the start docks it (the main window refreshes the first one)
+            Dim explorer As unEdFrmDataset = main.dockPanel.Contents.OfType(Of unEdFrmDataset).FirstOrDefault
+            If explorer Is Nothing Then explorer = New unEdFrmDataset : explorer.Show(main.dockPanel)
             plan.Activate()
             Using t As New Timer With {.Interval = 100}
                 AddHandler t.Tick, Sub()
-                                       For Each box As Form In Application.OpenForms.Cast(Of Form).Where(Function(f) f.Controls.OfType(Of TextBox).Any AndAlso f.AcceptButton IsNot Nothing).ToList
+                                       For Each box As Form In Application.OpenForms.Cast(Of Form).Where(Function(f) f.Text = "Změna názvu").ToList
                                            box.Controls.OfType(Of TextBox).Single.Text = "Sewers"
                                            CType(box.AcceptButton, Button).PerformClick()
                                        Next
