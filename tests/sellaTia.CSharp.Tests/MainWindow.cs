@@ -26,5 +26,13 @@ namespace sellaTia.CSharp.Tests
                 type.GetMethod(step, BindingFlags.Instance | BindingFlags.NonPublic).Invoke(form, null);
             return form;
         }
+
+        /// <summary>
+        /// Project > New: the template's tables, code lists, relations, rules and map window.
+        /// </summary>
+        internal static void NewProject()
+        {
+            Form.GetType().GetMethod("LoadNewEmptyProject").Invoke(Form, new object[] { true });
+        }
     }
 }

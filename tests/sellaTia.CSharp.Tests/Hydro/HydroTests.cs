@@ -31,23 +31,6 @@ namespace sellaTia.CSharp.Tests.Hydro
             foreach (Form form in Application.OpenForms.Cast<Form>().Where(f => f.Name != "unEdMDIForm").ToList()) form.Close();
         }
 
-        /// <summary>
-        /// A table of the host registered under name; a column is a number, or by the end of its
-        /// name ("$" text, "#" integer, "@" date, "%" bytes, "?" yes/no, written without the sign).
-        /// </summary>
-        private static IFeatureTable NewTable(enumFeatureType type, string name, params string[] columns)
-        {
-            IFeatureTable table = Service.GetObjectFactory().GetNewFeatureTable(type, name);
-            foreach (string column in columns)
-            {
-                int sign = "$#@%?".IndexOf(column[column.Length - 1]);
-                Type column_type = sign < 0 ? typeof(double) : new[] { typeof(string), typeof(int), typeof(DateTime), typeof(byte[]), typeof(bool) }[sign];
-                table.ColumnAdd(new DataColumn(sign < 0 ? column : column.Substring(0, column.Length - 1), column_type));
-            }
-            Service.set_Table(name, table);
-            return table;
-        }
-
         private static IFeature AddFeature(IFeatureTable table, string id, params double[] xy)
         {
             List<unEdPoint> points = new List<unEdPoint>();
@@ -59,24 +42,16 @@ namespace sellaTia.CSharp.Tests.Hydro
         }
 
         /// <summary>
-        /// The three edited layers with their code lists: catchments (squares of 100 m), point
-        /// inflows and rain gauges, each with a feature X1 and X2.
+        /// A new project's three edited layers, catchments (squares of 100 m), point inflows and
+        /// rain gauges, each with a feature X1 and X2; district 1 is "one".
         /// </summary>
         private static void BuildProject()
         {
-            foreach (string name in new[] { "c_povodi_subtype", "c_system_odvodneni", "c_stav", "c_zastavba_typ", "c_uzlovy_vtok_subtype", "c_kategorie", "c_rain_gauge_subtype", "c_oblast" })
-            {
-                DataTable codes = NewTable(enumFeatureType.ftNonSpatial, name, "hodnota#", "nazev$", "kf", "potreba", "vyska").DataTable;
-                DataRow row = codes.NewRow();
-                row["hodnota"] = 1; row["nazev"] = "one"; row["kf"] = 0.5; row["potreba"] = 100; row["vyska"] = 10;
-                codes.Rows.Add(row);
-            }
-            NewTable(enumFeatureType.Point, "k_uzel", "teren");
-            NewTable(enumFeatureType.Edge, "k_usek", "c_povodi$");
-            IFeatureTable catchments = NewTable(enumFeatureType.Region, "povodi", "c_system_odvodneni#", "c_stav#", "c_zastavba_typ#", "plocha", "kf", "delka", "sklon",
-                "doba_koncentrace", "obyvatel#", "potreba", "vyska", "poznamka$", "sc_raingage$");
-            IFeatureTable inflows = NewTable(enumFeatureType.Point, "uzlovy_vtok", "q_konst", "c_ts_nazev$", "c_kategorie#", "c_stav#", "c_oblast#", "poznamka$");
-            IFeatureTable gauges = NewTable(enumFeatureType.Point, "rain_gauge", "c_ts_nazev$", "poznamka$");
+            MainWindow.NewProject();
+            DataRow district = Service.get_Table("c_oblast").DataTable.NewRow();
+            district["hodnota"] = 1; district["nazev"] = "one";
+            district.Table.Rows.Add(district);
+            IFeatureTable catchments = Service.get_Table("povodi"), inflows = Service.get_Table("uzlovy_vtok"), gauges = Service.get_Table("rain_gauge");
             for (int i = 1; i <= 2; i++)
             {
                 IFeature catchment = AddFeature(catchments, "X" + i, 200 * i, 0, 200 * i + 100, 0, 200 * i + 100, 100, 200 * i, 100);
@@ -149,7 +124,7 @@ namespace sellaTia.CSharp.Tests.Hydro
             Assert.True(Plugin.RunFunction("CanBeEditedByDialogue", table));
             Assert.False(Plugin.RunFunction("CanBeEditedByDialogue", "k_uzel"));
             Assert.True(Plugin.RunFunction("EditByDialogue", table, "X2"));
-            Form form = Application.OpenForms.Cast<Form>().Single(f => f.Name != "unEdMDIForm");
+            Form form = Application.OpenForms.Cast<Form>().Single(f => f.GetType().Assembly == typeof(unEdObvebexHydro).Assembly);
             Assert.Equal("", Control<TextBox>(form, note_box).Text);
 
             Control<TextBox>(form, note_box).Text = "new note";
@@ -168,12 +143,16 @@ namespace sellaTia.CSharp.Tests.Hydro
         public void RainGaugeEditor_PutsTheTimeSeriesChosenFromTheList_IntoItsBox()
         {
             BuildProject();
-            Service.get_Table("c_rain_gauge_subtype").DataTable.Rows[0]["hodnota"] = (int)sellaTiaObvebexMain.sellaTiaRainGaugeSubType.urgstCasovyRadKlimatDataOut;
-            DataTable data = NewTable(enumFeatureType.ftNonSpatial, "c_data", "nazev$", "typ#").DataTable;
-            foreach (object[] row in new[] { new object[] { "Pattern", 1 }, new object[] { "TS-North", 4 }, new object[] { "TS-South", 4 } }) data.Rows.Add(null, true, false, row[0], row[1]);
+            DataTable data = Service.get_Table("c_data").DataTable;
+            foreach (object[] values in new[] { new object[] { "Pattern", 1 }, new object[] { "TS-North", 4 }, new object[] { "TS-South", 4 } })
+            {
+                DataRow row = data.NewRow();
+                row["nazev"] = values[0]; row["typ"] = values[1];
+                data.Rows.Add(row);
+            }
             Assert.True(Plugin.RunFunction("EditByDialogue", "rain_gauge", "X2"));
             sellaTiaObvebexRainGauge form = Application.OpenForms.OfType<sellaTiaObvebexRainGauge>().Single();
-            Control<ComboBox>(form, "cbSubType").SelectedIndex = 0;
+            Control<ComboBox>(form, "cbSubType").SelectedValue = (int)sellaTiaObvebexMain.sellaTiaRainGaugeSubType.urgstCasovyRadKlimatDataOut;
 
             // The list holds the time series only: TS-South is its second item.
             AnswerModal(f => f is sellaTiaList, f => { ((sellaTiaList)f).SetSelectedByListedText("TS-South"); f.DialogResult = DialogResult.OK; });
@@ -234,7 +213,7 @@ namespace sellaTia.CSharp.Tests.Hydro
                 + "</periodicity></block_rain_set></database>");
             try
             {
-                NewTable(enumFeatureType.ftNonSpatial, "rm_settings", "nazev_deste$", "SHAPE%");
+                MainWindow.NewProject();
                 sellaTiaObvebexBlockRainMethod.BlockRainDatabase = null;
                 sellaTiaObvebexBlockRainDatabase form = new sellaTiaObvebexBlockRainDatabase();
                 form.Show();
@@ -271,15 +250,10 @@ namespace sellaTia.CSharp.Tests.Hydro
         [Fact]
         public void ArfWorkflow_FindsStormEvents_AndWritesItsTablesIsolinesAndCatchmentFactors()
         {
-            BuildProject();
+            MainWindow.NewProject();
             // Gauge RG0 and four neighbours 1000 m away; each storm gives them half of RG0's rain, 10 minutes later.
-            IFeatureTable gauges = NewTable(enumFeatureType.Point, "rain_gauge", "c_ts_nazev$", "poznamka$");
-            NewTable(enumFeatureType.ftNonSpatial, "c_data", "nazev$", "typ#", "h1%", "h2%", "h3%", "h4%", "h5%");
-            NewTable(enumFeatureType.Edge, "rg_direction_vectors", "length", "area", "angle", "arf_start", "arf_end");
-            NewTable(enumFeatureType.ftNonSpatial, "rg_storm_events", "event_id$", "start_date@", "end_date@");
-            DataTable events_data = NewTable(enumFeatureType.ftNonSpatial, "rg_storm_events_data", "event_id$", "rain_gauge$", "start_date@", "end_date@", "rainfall_depth").DataTable;
-            IFeatureTable arf_points = NewTable(enumFeatureType.Point, "rg_arf_points", "vector_id$", "event_id$", "arf_value", "vector_angle", "angle", "area");
-            IFeatureTable catchments = Service.get_Table("povodi");
+            IFeatureTable gauges = Service.get_Table("rain_gauge"), arf_points = Service.get_Table("rg_arf_points"), catchments = Service.get_Table("povodi");
+            DataTable events_data = Service.get_Table("rg_storm_events_data").DataTable;
             AddFeature(catchments, "NEAR", -50, -50, 50, -50, 50, 50, -50, 50);
             AddFeature(catchments, "FAR", 650, -50, 750, -50, 750, 50, 650, 50);
             double[][] xy = { new double[] { 0, 0 }, new double[] { 1000, 0 }, new double[] { 0, 1000 }, new double[] { -1000, 0 }, new double[] { 0, -1000 } };

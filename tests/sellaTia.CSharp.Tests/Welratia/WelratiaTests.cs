@@ -30,23 +30,6 @@ namespace sellaTia.CSharp.Tests.Welratia
             foreach (Form form in Application.OpenForms.Cast<Form>().Where(f => f.Name != "unEdMDIForm").ToList()) form.Close();
         }
 
-        /// <summary>
-        /// A table of the host in the dataset "river"; a column is a number, or text when its name
-        /// ends in "$", an integer when in "#" (written without the sign).
-        /// </summary>
-        private static IFeatureTable NewTable(enumFeatureType type, string name, params string[] columns)
-        {
-            IFeatureTable table = Service.GetObjectFactory().GetNewFeatureTable(type, name);
-            table.GetType().GetProperty("DataSet").SetValue(table, "river");
-            foreach (string column in columns)
-            {
-                int sign = "$#".IndexOf(column[column.Length - 1]);
-                table.ColumnAdd(new DataColumn(column.TrimEnd('$', '#'), sign < 0 ? typeof(double) : sign == 0 ? typeof(string) : typeof(int)));
-            }
-            Service.set_Table(name, table);
-            return table;
-        }
-
         private static IFeature AddFeature(IFeatureTable table, string id, params double[] xyz)
         {
             List<unEdPoint> points = new List<unEdPoint>();
@@ -69,27 +52,14 @@ namespace sellaTia.CSharp.Tests.Welratia
         /// <summary>
         /// River Vltava flows from J3 down to J1: reaches R1 (J2 to J1, 100 m along a bend through
         /// (30, 40)) and R2 (J3 to J2, 60 m). Cross section CSi lies across the river with its bed
-        /// vertex on junction Ji (invert 100 + i, banks 105 + i, 20 m either side). The junction ->
-        /// reach -> junction rule makes the tables the river system.
+        /// vertex on junction Ji (invert 100 + i, banks 105 + i, 20 m either side). In a new project
+        /// the junction -> reach -> junction rule makes the tables the river system.
         /// </summary>
         private static void BuildRiver()
         {
-            foreach (string name in new[] { "c_r_junction_subtype", "c_r_reach_subtype", "c_r_cross_section_subtype" })
-            {
-                DataTable codes = NewTable(enumFeatureType.ftNonSpatial, name, "figure#", "name$").DataTable;
-                foreach (int figure in new[] { 1, 2, 3, 4, 101, 102 }) codes.Rows.Add(null, true, false, figure, "type " + figure);
-            }
-            NewTable(enumFeatureType.ftNonSpatial, "c_river", "name$").DataTable.Rows.Add(null, true, false, "Vltava");
-            NewTable(enumFeatureType.Edge, "k_usek");
-            IFeatureTable junctions = NewTable(enumFeatureType.Point, "r_junction", "c_r_river$", "c_r_reach$", "c_r_cross_section$", "dno", "teren", "sirka", "chainage");
-            NewTable(enumFeatureType.Edge, "r_reach", "c_r_river$", "length");
-            IFeatureTable sections = NewTable(enumFeatureType.Edge, "r_cross_section", "c_r_river$", "chainage", "description$");
-            IList rules = (IList)typeof(unEdServis).Assembly.GetType("sellaTia.unEdDeclare").GetField("objConRules", BindingFlags.Static | BindingFlags.NonPublic).GetValue(null);
-            rules.Clear();
-            object rule = Activator.CreateInstance(rules.GetType().GetGenericArguments()[0]);
-            foreach (string[] field in new[] { new[] { "from_feature", "r_junction" }, new[] { "via_feature", "r_reach" }, new[] { "to_feature", "r_junction" } })
-                rule.GetType().GetField(field[0], BindingFlags.Instance | BindingFlags.NonPublic | BindingFlags.Public).SetValue(rule, field[1]);
-            rules.Add(rule);
+            MainWindow.NewProject();
+            Service.get_Table("c_river").DataTable.Rows.Add(null, true, false, "Vltava");
+            IFeatureTable junctions = Service.get_Table("r_junction"), sections = Service.get_Table("r_cross_section");
             for (int i = 1; i <= 3; i++)
             {
                 double x = 60 * (i - 1);
