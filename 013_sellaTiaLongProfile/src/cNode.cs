@@ -693,9 +693,9 @@ namespace sellaTia.LongProfile
             // -- fix crossection if necessary
             if (river_bed < 1)
             {
-                // Bed repair starts from point 0's elevation and only moves to a strictly lower
-                // point, so if point 0 is the lowest, river_bed stays below 1 and is later used as
-                // an index as it is.
+                // Bed repair starts from point 0 and moves to each strictly lower point, so a
+                // section whose point 0 is its lowest (a flat one too) keeps its bed there.
+                river_bed = 0;
                 float z_level = m_cross_section[0].xyz.z;
                 for (int i = 0; i < ptc; i++)
                 {

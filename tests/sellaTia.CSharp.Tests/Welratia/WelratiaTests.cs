@@ -254,5 +254,21 @@ namespace sellaTia.CSharp.Tests.Welratia
             form.picPic.DrawToBitmap(picture, new System.Drawing.Rectangle(0, 0, picture.Width, picture.Height));
             Assert.Contains(Enumerable.Range(0, picture.Width).Select(x => picture.GetPixel(x, picture.Height / 2).ToArgb()), c => c != picture.GetPixel(0, 0).ToArgb());
         }
+
+        [Fact]
+        public void LongProfile_OfARiverWhoseCrossSectionsAreFlatAsDrawn_StillListsItsJunctions()
+        {
+            // Drawn on a map without terrain: every cross-section vertex at 0, so no junction lies in a bed.
+            BuildRiver();
+            foreach (IFeature section in Service.get_Table("r_cross_section").Features)
+                foreach (unEdPoint vertex in section.GraphicObject.Vertexes) vertex.Z = 0;
+            foreach (IFeature reach in Service.get_Table("r_reach").Features) reach.Selected = true;
+            sellaTiaObvebexLongitudinalSection.ShowLongProfileOfSelection();
+            sellaTiaObvebexLongProfDLL form = Application.OpenForms.OfType<sellaTiaObvebexLongProfDLL>().Single();
+            sellaTia.LongProfile.sellaTiaLongProfile profile = (sellaTia.LongProfile.sellaTiaLongProfile)typeof(sellaTiaObvebexLongProfDLL).GetField("sellaTiaLP", BindingFlags.Instance | BindingFlags.NonPublic).GetValue(form);
+            List<string> nodes = new List<string>();
+            profile.FillListOfNodeNamesInLongitudinalSection(ref nodes);
+            Assert.Equal(new[] { "J1", "J2", "J3" }, nodes);
+        }
     }
 }
