@@ -337,7 +337,8 @@ Module unEdImportEPANET
                             dValue = StringToNumber(arrLine(2))
                             ' Prepocitaj prutok
                             dValue = FlowUnitsTranslation(dValue)
-                            sDataRow.Item("potreba") = dValue
+                            ' L/s times 86.4 gives cubic metres per day, the unit of potreba.
+                            sDataRow.Item("potreba") = dValue * 86.4
                             ' Jestlize ma prirazenou potrebu, pak se pise jako typ uzlu uzel_s_potrebou
                             If dValue <> 0 Then
                                 objFeature.SubType = enumFeatureSubTypeBod.uzel_s_potrebou
@@ -1048,15 +1049,12 @@ Module unEdImportEPANET
                         End If
                         dValue = StringToNumber(arrLine(1))
                         If strType.Equals("PUMP") Then
-                            ' Pump curve points are divided by 1000 on both axes, e.g. 50
-                            ' becomes 0.05.
+                            ' Pump curve flows are divided by 1000, e.g. 50 becomes 0.05; heads
+                            ' stay in metres.
                             dValue = dValue / 1000
                         End If
                         lstOfX.Add(dValue)
                         dValue = StringToNumber(arrLine(2))
-                        If strType.Equals("PUMP") Then
-                            dValue = dValue / 1000
-                        End If
                         lstOfY.Add(dValue)
                     End If
                 End If
@@ -1329,9 +1327,7 @@ Module unEdImportEPANET
                     If Not objFeature Is Nothing Then
                         lstPoint = objFeature.GraphicObject.Vertexes
                         ' Inserting before the last point keeps file order between the two
-                        ' ends: [A, B] becomes [A, v1, B], then [A, v1, v2, B]. A link with
-                        ' more than two vertices is later skipped by
-                        ' UpdateCoordinatesOfEdgeFeatures.
+                        ' ends: [A, B] becomes [A, v1, B], then [A, v1, v2, B].
                         lstPoint.Insert(lstPoint.Count - 1, New unEdPoint(dX, dY, 0))
                         objFeature.GraphicObject.Vertexes = lstPoint
                         objFeature.GraphicObject.ExtendsRefresh()
@@ -1353,6 +1349,8 @@ Module unEdImportEPANET
                 Case "PUMP", "EFFICIENCY"
                     lstData = cCommonData.CreateNewRelationData(enumDataType.HQ, 1, 1, 0)
                     lstData = New List(Of List(Of Double))
+                    ' Stored last point first: the EPANET export writes a curve from its last point.
+                    lstOfY.Reverse() : lstOfX.Reverse()
                     lstData.Add(lstOfY)
                     lstData.Add(lstOfX)
                     cCommonData.SetRelationData(strUnEdID, enumDataType.HQ, lstData)
@@ -1622,9 +1620,8 @@ Module unEdImportEPANET
     End Sub
 
     ''' <summary>
-    ''' Only edges with exactly two vertices are updated; start and end get X, Y and Z of the
-    ''' connected nodes. Nodes are resolved through unEdService.Table by the table name stored
-    ''' in each connection.
+    ''' The first and last vertices of each edge get X, Y and Z of the connected nodes. Nodes are
+    ''' resolved through unEdService.Table by the table name stored in each connection.
     ''' </summary>
     Private Sub UpdateCoordinatesOfEdgeFeatures(ByRef sTableEdge As IFeatureTable)
         Try
@@ -1651,7 +1648,7 @@ Module unEdImportEPANET
                                             objFeatureTo = sTableNode.Feature(objFeatureEdge.ToConnection.FeatureID)
                                             If Not objFeatureTo Is Nothing Then
                                                 lstPoint = objFeatureEdge.GraphicObject.Vertexes
-                                                If lstPoint.Count = 2 Then
+                                                If lstPoint.Count >= 2 Then
                                                     ' Start point
                                                     geoPoint = lstPoint(0)
                                                     geoPoint.X = objFeatureFrom.GraphicObject.Vertexes(0).X
@@ -1659,11 +1656,11 @@ Module unEdImportEPANET
                                                     geoPoint.Z = objFeatureFrom.GraphicObject.Vertexes(0).Z
                                                     lstPoint(0) = geoPoint
                                                     ' End point
-                                                    geoPoint = lstPoint(1)
+                                                    geoPoint = lstPoint(lstPoint.Count - 1)
                                                     geoPoint.X = objFeatureTo.GraphicObject.Vertexes(0).X
                                                     geoPoint.Y = objFeatureTo.GraphicObject.Vertexes(0).Y
                                                     geoPoint.Z = objFeatureTo.GraphicObject.Vertexes(0).Z
-                                                    lstPoint(1) = geoPoint
+                                                    lstPoint(lstPoint.Count - 1) = geoPoint
                                                     objFeatureEdge.GraphicObject.Vertexes = lstPoint
                                                     objFeatureEdge.GraphicObject.ExtendsRefresh()
                                                 End If
