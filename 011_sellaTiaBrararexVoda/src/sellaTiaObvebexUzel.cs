@@ -133,8 +133,7 @@ namespace sellaTia.Brararex.Voda
             gb2.Visible = false;
             gb3.Visible = false;
             gb4.Visible = false;
-            // The unboxing cast requires the hodnota column to hold Int64 values.
-            long obvebex_id = (long)((DataRowView)cbSubType.SelectedItem).Row["hodnota"];
+            long obvebex_id = Convert.ToInt64(((DataRowView)cbSubType.SelectedItem).Row["hodnota"]);
             switch (obvebex_id)
             {
                 case 2: { gb2.Visible = true; break; }

@@ -396,14 +396,13 @@ namespace sellaTia.Brararex.Voda
         }
         
         /// <summary>
-        /// Next free id = largest value in the column + 1. An empty table makes Compute return
-        /// DBNull, not null, and Convert.ToInt32(DBNull) throws. Two calls made before a row is
-        /// added return the same id.
+        /// Next free id = largest value in the column + 1; 1 in an empty table. Two calls made
+        /// before a row is added return the same id.
         /// </summary>
         internal static int GetAutoincrementUniqueInt32(DataTable dt, string column_name = "OBJECTID")
         {           
             object o = dt.Compute(String.Format("MAX({0})", column_name), "");
-            if (o == null)
+            if (o == null || o == DBNull.Value)
                 o = 0;
 
             return (1 + Convert.ToInt32(o));
@@ -411,7 +410,7 @@ namespace sellaTia.Brararex.Voda
         internal static long GetAutoincrementUniqueInt64(DataTable dt, string column_name = "OBJECTID")
         {
             object o = dt.Compute(String.Format("MAX({0})", column_name), "");
-            if (o == null)
+            if (o == null || o == DBNull.Value)
                 o = 0;
 
             return (1 + Convert.ToInt64(o));

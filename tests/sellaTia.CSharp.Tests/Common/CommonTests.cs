@@ -15,7 +15,8 @@ namespace sellaTia.CSharp.Tests.Common
 {
     /// <summary>
     /// The library as a plug-in uses it: the host's main window is loaded (not shown), then
-    /// CommonData finds the host's unEdServis; tables come from the host's object factory.
+    /// CommonData finds the host's unEdServis; the project's tables are those New project makes, a
+    /// table of its own comes from the host's object factory.
     /// </summary>
     public class CommonTests
     {
@@ -49,23 +50,27 @@ namespace sellaTia.CSharp.Tests.Common
             return feature;
         }
 
+        /// <summary>
+        /// A row of a project table, its values given by column name.
+        /// </summary>
+        private static void AddRow(string table, params object[] names_and_values)
+        {
+            DataRow row = Service.get_Table(table).DataTable.NewRow();
+            for (int i = 0; i < names_and_values.Length; i += 2) row[(string)names_and_values[i]] = names_and_values[i + 1];
+            row.Table.Rows.Add(row);
+        }
+
         [Fact]
         public void Trench_OfAPipeBetweenTwoManholes_MatchesHandValues()
         {
-            IFeatureTable nodes = NewTable(enumFeatureType.Point, "k_uzel", "teren", "dno", "delka");
-            IFeatureTable pipes = NewTable(enumFeatureType.Edge, "k_usek", "sirka", "c_trench$");
-            foreach (string name in new[] { "v_potrubi", "v_uzel", "v_nadrz" }) NewTable(enumFeatureType.Point, name);
-            DataTable trench_pipes = NewTable(enumFeatureType.ftNonSpatial, "trench_pipes", "FEATURE$", "FEATURE_ID$", "length_axis", "length_pipe",
-                "trench_length", "pipe_depth_from", "pipe_depth_to", "pipe_depth_avrg", "trench_depth", "trench_bottom_width", "trench_top_width", "trench_area", "trench_volume").DataTable;
-            DataTable trench_nodes = NewTable(enumFeatureType.ftNonSpatial, "trench_nodes", "FEATURE$", "FEATURE_ID$", "depth_node", "depth", "width", "length", "trench_volume").DataTable;
-            DataTable patterns = NewTable(enumFeatureType.ftNonSpatial, "trench_patterns", "name$", "dataset$", "bedding_coef", "haunch_coef", "cover_depth").DataTable;
-            foreach (string name in new[] { "haunch_angle", "trench_angle_left", "trench_angle_right" }) patterns.Columns.Add(name, typeof(int));
-            foreach (string name in new[] { "trench_support", "base_fret", "drainage" }) patterns.Columns.Add(name, typeof(bool));
-            DataTable sizes = NewTable(enumFeatureType.ftNonSpatial, "trench_patterns_data", "dataset$", "sqn", "dn_max", "width_add", "bedding_depth").DataTable;
+            MainWindow.NewProject();
+            IFeatureTable nodes = Service.get_Table("k_uzel"), pipes = Service.get_Table("k_usek");
+            DataTable trench_pipes = Service.get_Table("trench_pipes").DataTable, trench_nodes = Service.get_Table("trench_nodes").DataTable;
             // Unsupported walls: the left one at 45 degrees, the right one vertical.
-            patterns.Rows.Add(null, true, false, "T1", "D1", 0, 0, 0, 0, 45, 90, false, false, false);
-            sizes.Rows.Add(null, true, false, "D1", 2, 0.5, 0.6, 0.1);
-            sizes.Rows.Add(null, true, false, "D1", 1, 0.2, 0.4, 0.05);
+            AddRow("trench_patterns", "name", "T1", "dataset", "D1", "bedding_coef", 0, "haunch_angle", 0, "haunch_coef", 0, "cover_depth", 0,
+                "trench_support", false, "trench_angle_left", 45, "trench_angle_right", 90, "base_fret", false, "drainage", false);
+            AddRow("trench_patterns_data", "dataset", "D1", "sqn", 2, "dn_max", 0.5, "width_add", 0.6, "bedding_depth", 0.1);
+            AddRow("trench_patterns_data", "dataset", "D1", "sqn", 1, "dn_max", 0.2, "width_add", 0.4, "bedding_depth", 0.05);
 
             // U1: depth 2, U2: depth 3; both 1 m long; the pipe is 20 m long and 0.3 m wide.
             IFeature u1 = AddFeature(nodes, "U1", 0, 0);
@@ -121,9 +126,8 @@ namespace sellaTia.CSharp.Tests.Common
             Assert.Equal(y, y2);
 
             // The profile editor stores an open outline as a polygon; the plug-ins read it back closed.
-            DataTable profiles = NewTable(enumFeatureType.ftNonSpatial, "c_profil_nazev", "nazev$", "popis$", "sirka", "vyska").DataTable;
-            profiles.Columns.Add("SHAPE", typeof(byte[]));
-            profiles.Rows.Add(7, true, false, "P7");
+            MainWindow.NewProject();
+            AddRow("c_profil_nazev", "OBJECTID", 7, "nazev", "P7");
             string name = "BOX", old_name = null;
             double width = unEdCommonMain.NULL_VALUE, height = unEdCommonMain.NULL_VALUE;
             unEdCommonMain.SetProfileParameters("7", ref name, "", enumWKBGeometry.WKBPolygon, new[] { -0.5, 0.5, 0.5, -0.5 }, new[] { 0.0, 0.0, 0.8, 0.8 }, ref old_name, ref width, ref height);
@@ -185,8 +189,7 @@ namespace sellaTia.CSharp.Tests.Common
         [Fact]
         public void RelationData_HqCurve_IsStoredListedAndReadBack()
         {
-            NewTable(enumFeatureType.ftNonSpatial, "c_data", "nazev$", "typ");
-            foreach (string h in new[] { "h1", "h2", "h3", "h4", "h5" }) Service.get_Table("c_data").DataTable.Columns.Add(h, typeof(byte[]));
+            MainWindow.NewProject();
             List<List<double>> curve = Data.CreateNewRelationData(enumDataType.HQ, 2.0, 250.0, 0.5);
 
             Data.SetRelationData("REG_1", enumDataType.HQ, curve);

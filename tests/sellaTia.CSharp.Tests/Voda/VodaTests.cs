@@ -17,8 +17,8 @@ namespace sellaTia.CSharp.Tests.Voda
 {
     /// <summary>
     /// The plug-in as the program joins it: the host's main window is loaded (not shown) and the
-    /// plug-in is created on it; a water network is built in the host's tables. The menu actions
-    /// wait for the licence, which refuses here, so the jobs run through what their handlers call.
+    /// plug-in is created on it; a water network is drawn in the project New project makes. The menu
+    /// actions wait for the licence, which refuses here, so the jobs run through what their handlers call.
     /// </summary>
     public class VodaTests : IDisposable
     {
@@ -63,12 +63,13 @@ namespace sellaTia.CSharp.Tests.Voda
         }
 
         /// <summary>
-        /// A pipe of 100 m, DN 150, from a node (the reservoir when its name starts with "R") to a
+        /// A pipe of the system (subtype 1), 100 m, DN 150, from a node (the reservoir when its name starts with "R") to a
         /// junction, along its vertices.
         /// </summary>
         private static IFeature Pipe(string id, string from, string to, params double[] xy)
         {
             IFeature pipe = AddFeature("v_potrubi", id, xy);
+            pipe.SubType = 1;
             pipe.FromConnection = Service.GetObjectFactory().GetNewFeatureConnection(from.StartsWith("R") ? "v_nadrz" : "v_uzel", from);
             pipe.ToConnection = Service.GetObjectFactory().GetNewFeatureConnection("v_uzel", to);
             pipe.DataRow["delka"] = 100.0; pipe.DataRow["prumer"] = 0.15; pipe.DataRow["c_material"] = "PE"; pipe.DataRow["c_status"] = 1;
@@ -76,33 +77,15 @@ namespace sellaTia.CSharp.Tests.Voda
         }
 
         /// <summary>
-        /// Reservoir R1 (head 120 m) at the origin feeds junctions J1 to J3 (elevation 100 m, terrain
-        /// 102 m, demands 86.4 m3/day = 1 l/s each), 100 m apart along the x axis, through the pipes W1
-        /// to W3 of the water main "A". The node -> pipe -> node rules make the tables the network.
+        /// In a new project: reservoir R1 (head 120 m) at the origin feeds junctions J1 to J3 (elevation
+        /// 100 m, terrain 102 m, demands 86.4 m3/day = 1 l/s each), 100 m apart along the x axis, through
+        /// the pipes W1 to W3 of PE and of the water main "A".
         /// </summary>
         private static void BuildNetwork()
         {
-            foreach (string name in new[] { "c_v_uzel_subtype", "c_v_nadrz_subtype", "c_v_potrubi_subtype", "c_v_cerpadlo_subtype", "c_stav", "c_status" })
-                NewTable(enumFeatureType.ftNonSpatial, name, "hodnota# nazev$").DataTable.Rows.Add(null, true, false, 1, "type 1");
-            NewTable(enumFeatureType.ftNonSpatial, "epanet_settings", "calculation_author# default_pattern$ calc_duration$ calc_step$ pattern_step$ report_step$ demand_multiplier")
-                .DataTable.Rows.Add(null, true, false, 0, "", "00:00", "01:00", "01:00", "01:00", 1.0);
-            DataTable materials = NewTable(enumFeatureType.ftNonSpatial, "c_material", "nazev$ k n").DataTable, mains = NewTable(enumFeatureType.ftNonSpatial, "c_rad", "nazev$ popis$").DataTable;
-            materials.Rows.Add(null, true, false, "PE", 0.0001, 0.011);
-            mains.Rows.Add(1, true, false, "A", "main A");
-            const string gis = " gis_zdroj_tabulka$ gis_popis_typu$ gis_popis_funkce$ poznamka$";
-            NewTable(enumFeatureType.Point, "v_uzel", "dno teren potreba koef_prutoku pretlak prumer vypocet_hodnota staniceni rok# c_stav# c_status# c_tlakove_pasmo$ c_oblast$ c_potreba_vzor$" + gis);
-            NewTable(enumFeatureType.Point, "v_nadrz", "dno teren tlak_vyska hloubka_start hloubka_min hloubka_max prumer min_objem" + gis);
-            NewTable(enumFeatureType.Edge, "v_potrubi", "delka prumer mz vypocet_hodnota c_status# c_typ_uzaver# c_material$ c_rad$" + gis);
-            NewTable(enumFeatureType.Edge, "v_cerpadlo", "q_konst rychlost c_status# c_qh_nazev$ c_ts_nazev$" + gis);
-            IList rules = (IList)typeof(unEdServis).Assembly.GetType("sellaTia.unEdDeclare").GetField("objConRules", BindingFlags.Static | BindingFlags.NonPublic).GetValue(null);
-            rules.Clear();
-            foreach (string from in new[] { "v_nadrz", "v_uzel" })
-            {
-                object rule = Activator.CreateInstance(rules.GetType().GetGenericArguments()[0]);
-                foreach (string[] field in new[] { new[] { "from_feature", from }, new[] { "via_feature", "v_potrubi" }, new[] { "to_feature", "v_uzel" } })
-                    rule.GetType().GetField(field[0], BindingFlags.Instance | BindingFlags.NonPublic | BindingFlags.Public).SetValue(rule, field[1]);
-                rules.Add(rule);
-            }
+            MainWindow.NewProject();
+            Service.get_Table("c_material").DataTable.Rows.Add(null, true, false, "PE", "PE", 0.0001, 0.011);
+            Service.get_Table("c_rad").DataTable.Rows.Add(1, true, false, "A", "main A");
             IFeature reservoir = AddFeature("v_nadrz", "R1", 0, 0);
             reservoir.SubType = 1;
             reservoir.DataRow["dno"] = 110.0; reservoir.DataRow["tlak_vyska"] = 120.0;
@@ -175,10 +158,13 @@ namespace sellaTia.CSharp.Tests.Voda
 
             Assert.True(Plugin.RunFunction("CanBeEditedByDialogue", "v_uzel"));
             Assert.False(Plugin.RunFunction("CanBeEditedByDialogue", "k_uzel"));
+            Service.get_Table("v_uzel").get_Feature("J2").SubType = 2;
             Assert.True(Plugin.RunFunction("EditByDialogue", "v_uzel", "J2"));
             sellaTiaObvebexUzel editor = Application.OpenForms.OfType<sellaTiaObvebexUzel>().Single();
             Assert.Equal("J2", Control<TextBox>(editor, "txtSellaTiaID").Text);
             Assert.Equal("102", Control<TextBox>(editor, "txtTerrain").Text);
+            // the template's subtype "uzel s potřebou" shows the demand group
+            Assert.True(Control<GroupBox>(editor, "gb2").Visible);
             Control<TextBox>(editor, "txtTerrain").Text = "104.5";
             Control<TextBox>(editor, "txtDemand").Text = "43.2";
             Click(editor, "btnApply_Click");
@@ -207,6 +193,42 @@ namespace sellaTia.CSharp.Tests.Voda
             form.cmbApply.PerformClick();
             Assert.Equal(1.0, (double)j1.DataRow["potreba"], 9);
             Assert.Equal(86.4, (double)Service.get_Table("v_uzel").get_Feature("J2").DataRow["potreba"]);
+        }
+
+        /// <summary>
+        /// The selection dialog lists the subtypes of the template's code lists: nodes of type "uzel" on
+        /// pipes of the system are selected, J2 of type "uzel s potřebou" is not.
+        /// </summary>
+        [Fact]
+        public void Selection_NodesOfASubtypeOnPipesOfASubtype_AreSelected()
+        {
+            BuildNetwork();
+            Service.get_Table("v_uzel").get_Feature("J2").SubType = 2;
+            sellaTiaObvebexSelection form = new sellaTiaObvebexSelection();
+            form.Show(MainForm);
+            Assert.Equal("uzel", Control<ComboBox>(form, "cbSelectNotConnectedFeatures_SubType").Text);
+            Control<RadioButton>(form, "rbSelectPointFeatureConectedToLineFeature").Checked = true;
+            Click(form, "cmbApply_Click");
+
+            Assert.Equal(new[] { "J1", "J3" }, Service.get_Table("v_uzel").Features.Where(f => f.Selected).Select(f => f.sellaTiaID));
+        }
+
+        /// <summary>
+        /// Material regeneration adds the material of W2, missing from the project's materials, as
+        /// their first numbered row.
+        /// </summary>
+        [Fact]
+        public void Tools_MaterialRegeneration_AddsAPipesMissingMaterial()
+        {
+            BuildNetwork();
+            Service.get_Table("v_potrubi").get_Feature("W2").DataRow["c_material"] = "litina";
+            sellaTiaObvebexTools form = new sellaTiaObvebexTools();
+            form.Show(MainForm);
+            Control<RadioButton>(form, "rbMaterialRegeneration").Checked = true;
+            Click(form, "cmdApply_Click");
+
+            DataRow row = Assert.Single(Service.get_Table("c_material").DataTable.Select("nazev='litina'"));
+            Assert.Equal(new object[] { 1, "li" }, new[] { row["OBJECTID"], row["znacka"] });
         }
 
         /// <summary>
