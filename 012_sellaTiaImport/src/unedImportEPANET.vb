@@ -1516,7 +1516,8 @@ Module unEdImportEPANET
     End Sub
 
     ''' <summary>
-    ''' Rewrites the whole file with all nine settings each time.
+    ''' Rewrites the whole file with all nine settings each time, and puts the computation settings
+    ''' into the project's epanet_settings.
     ''' </summary>
     Private Sub SaveObvebexVodaSettings(ByRef HydraulicCalculationAuthor As Integer, ByRef EpanetPath As String, ByRef DefaultPattern As String, ByRef CalcDuration As TimeSpan, ByRef CalcStep As TimeSpan, ByRef PatternStep As TimeSpan, ByRef ReportStep As TimeSpan, ByRef DemandMultiplier As Double, ByRef AccelerateDialogueLoad As Boolean)
         Try
@@ -1572,6 +1573,16 @@ Module unEdImportEPANET
             xmlNode.SetAttribute("value", AccelerateDialogueLoad.ToString)
             xmlRoot.AppendChild(xmlNode)
             xmlDoc.Save(strFile)
+            ' The water plug-in and the EPANET export read the computation settings from the
+            ' project's epanet_settings, in the forms its settings dialog writes.
+            Dim settings As DataRow = unEdService.Table("epanet_settings").DataTable.Rows(0)
+            settings("calculation_author") = HydraulicCalculationAuthor
+            settings("default_pattern") = DefaultPattern
+            settings("calc_duration") = CalcDuration.ToString("d\.hh\:mm")
+            settings("calc_step") = CalcStep.ToString("hh\:mm")
+            settings("pattern_step") = PatternStep.ToString("hh\:mm")
+            settings("report_step") = ReportStep.ToString("hh\:mm")
+            settings("demand_multiplier") = DemandMultiplier
         Catch ex As Exception
             GlobalWriteError("unEdImportEPANET:SaveObvebexVodaSettings", ex, "")
         End Try

@@ -433,20 +433,23 @@ Namespace Import
 
         ''' <summary>
         ''' An EPANET file in a new project: the demand in m3/day as the water plug-ins read it, a pipe with
-        ''' a vertex ending on its nodes, the pump curve stored as the EPANET export writes it back.
+        ''' a vertex ending on its nodes, the pump curve stored as the EPANET export writes it back, the
+        ''' duration in the project's EPANET settings.
         ''' </summary>
         <Fact>
         Public Sub Epanet_Inp_InANewProject_KeepsDemandsPipeEndsAndPumpCurves()
             MainWindow.Form().LoadNewEmptyProject()
             unEdImportEPANET.OpenINPFile(WriteFile("town.inp", "[JUNCTIONS]", "J1 100 1", "J2 95", "[RESERVOIRS]", "R1 90", "[PIPES]", "P1 J1 J2 300 150 100 0 Open",
                                                    "[PUMPS]", "U1 R1 J1 HEAD C1", "[CURVES]", ";PUMP: C1", "C1 0 80", "C1 8 60", "C1 14 30",
-                                                   "[COORDINATES]", "R1 0 0", "J1 100 0", "J2 100 50", "[VERTICES]", "P1 120 20", "[END]"))
+                                                   "[COORDINATES]", "R1 0 0", "J1 100 0", "J2 100 50", "[VERTICES]", "P1 120 20", "[TIMES]", "DURATION 4:00", "[END]"))
             Assert.Equal(86.4, CDbl(objTables("v_uzel").Feature("J1").DataRow("potreba")), 6)
             Assert.Equal({100.0, 0, 120, 20, 100, 50}, objTables("v_potrubi").Feature("P1").GraphicObject.Vertexes.SelectMany(Function(p) {p.X, p.Y}))
             Dim curve As List(Of List(Of Double)) = Nothing
             Assert.True(New sellaTia.Common.CommonData().GetRelationData("C1", sellaTia.Common.enumDataType.HQ, curve))
             Assert.Equal({30.0, 60, 80}, curve(0))
             Assert.Equal({0.014, 0.008, 0}, curve(1))
+            ' the file's times are the computation settings the water plug-in reads
+            Assert.Equal("0.04:00", objTables("epanet_settings").DataTable.Rows(0)("calc_duration"))
         End Sub
 
     End Class
