@@ -35,7 +35,7 @@ Namespace BOBO
         Public Sub New()
             Assert.NotNull(plugin)
             Directory.CreateDirectory(folder)
-            NullProjectObjects()
+            MainWindow.Form().LoadNewEmptyProject()
             For i As Integer = 0 To 12
                 times.Add(New DateTime(2024, 6, 1, 12, 0, 0).AddMinutes(5 * i).ToOADate)
             Next
@@ -44,17 +44,6 @@ Namespace BOBO
         Public Sub Dispose() Implements IDisposable.Dispose
             If Directory.Exists(folder) Then Directory.Delete(folder, True)
         End Sub
-
-        ''' <summary>
-        ''' A project table with Double columns (a name starting "s:" is a String column).
-        ''' </summary>
-        Private Shared Function NewTable(name As String, type As enumFeatureType, ParamArray columns() As String) As IFeatureTable
-            CreateNewTable(name, "test", type)
-            For Each c As String In columns
-                objTables(name).ColumnAdd(New DataColumn(c.Replace("s:", ""), If(c.StartsWith("s:"), GetType(String), GetType(Double))))
-            Next
-            Return objTables(name)
-        End Function
 
         Private Shared Function AddFeature(table As IFeatureTable, id As String, ParamArray xy() As Double) As IFeature
             Dim points As New List(Of unEdPoint)
@@ -75,19 +64,21 @@ Namespace BOBO
         End Function
 
         ''' <summary>
-        ''' The sewer project (nodes N1, N2, pipe P1 from N1 to N2 with capacity 1 m3/s, orifice O1) and its
+        ''' The sewer project (nodes N1, N2, pipe P1 from N1 to N2 with capacity 1 m3/s, orifice O1; the capacity
+        ''' column as Kanal's computation makes it) in the new project, and its
         ''' MIKE 1D result as the converter leaves it beside the result file (run.M1Dres); returns run.res1d.
         ''' N2 has an empty series and N9 is not in the project.
         ''' </summary>
         Private Function MakeSewerProjectAndResult() As String
-            Dim nodes As IFeatureTable = NewTable("k_uzel", enumFeatureType.Point, "dno")
+            Dim nodes As IFeatureTable = objTables("k_uzel")
             AddFeature(nodes, "N1", 0, 0).DataRow("dno") = 99.5
             AddFeature(nodes, "N2", 50, 0).DataRow("dno") = 99.0
-            Dim pipe As IFeature = AddFeature(NewTable("k_usek", enumFeatureType.Edge, "delka", "vyska", "vtok", "vytok", "qkap", "vkap"), "P1", 0, 0, 50, 0)
+            objTables("k_usek").ColumnAdd(New DataColumn("qkap", GetType(Double)))
+            Dim pipe As IFeature = AddFeature(objTables("k_usek"), "P1", 0, 0, 50, 0)
             pipe.DataRow("delka") = 50
             pipe.DataRow("vyska") = 0.8
             pipe.DataRow("qkap") = 1.0
-            AddFeature(NewTable("k_otvor", enumFeatureType.Edge), "O1", 50, 0, 60, 0)
+            AddFeature(objTables("k_otvor"), "O1", 50, 0, 60, 0)
             Dim result As String = Path.Combine(folder, "run.res1d")
             File.WriteAllText(result, "")
             Using w As New BinaryWriter(File.Create(Path.Combine(folder, "run.M1Dres")))
@@ -116,30 +107,35 @@ Namespace BOBO
         End Sub
 
         ''' <summary>
-        ''' The water project: a reservoir R1 at 60 m feeding junctions J1..J3 through pipes P1..P3, the
-        ''' building height of J2 given; and the .inp that the Export plug-in writes for it
-        ''' (RunFunction "EXPORT_EPANET_RC_INP"), for a steady state or a simulation of one hour.
+        ''' The water project: a reservoir R1 at 60 m feeding junctions J1..J3 (demands 1, 2 and 1.5 L/s) through
+        ''' the cast-iron pipes P1..P3, the building height of J2 given, for a steady state or a simulation of one
+        ''' hour. The analysis has the Export plug-in write its .inp (RunFunction "EXPORT_EPANET_RC_INP").
         ''' </summary>
         Private Function MakeWaterProject(calc_duration As String, height_of_J2 As Double) As IFeatureTable
-            Dim nodes As IFeatureTable = NewTable("v_uzel", enumFeatureType.Point, "dno", "teren", "tlak_vyska")
-            Dim elevations() As Double = {10, 12, 8}
+            Dim nodes As IFeatureTable = objTables("v_uzel")
+            Dim elevations() As Double = {10, 12, 8}, demands() As Double = {1, 2, 1.5}, lengths() As Double = {500, 300, 400}
             For i As Integer = 0 To 2
                 Dim f As IFeature = AddFeature(nodes, "J" & (i + 1), 100 * (i + 1), 0)
                 f.DataRow("dno") = elevations(i)
                 f.DataRow("teren") = elevations(i) + 1
                 f.DataRow("tlak_vyska") = If(i = 1, height_of_J2, 3)
+                f.DataRow("potreba") = 86.4 * demands(i)
             Next
-            AddFeature(NewTable("v_nadrz", enumFeatureType.Point), "R1", 0, 0)
-            NewTable("v_cerpadlo", enumFeatureType.Edge)
-            Dim pipes As IFeatureTable = NewTable("v_potrubi", enumFeatureType.Edge)
+            Dim reservoir As IFeature = AddFeature(objTables("v_nadrz"), "R1", 0, 0)
+            reservoir.SubType = 1
+            reservoir.DataRow("tlak_vyska") = 60
+            objTables("c_material").DataTable.Rows.Add()("nazev") = "litina"
+            objTables("c_material").DataTable.Rows(0)("k") = 0.001
             For i As Integer = 1 To 3
-                AddFeature(pipes, "P" & i, 100 * (i - 1), 0, 100 * i, 0)
+                Dim pipe As IFeature = AddFeature(objTables("v_potrubi"), "P" & i, 100 * (i - 1), 0, 100 * i, 0)
+                pipe.FromConnection = objFactory.GetNewFeatureConnection(If(i = 1, "v_nadrz", "v_uzel"), If(i = 1, "R1", "J" & (i - 1)))
+                pipe.ToConnection = objFactory.GetNewFeatureConnection("v_uzel", "J" & i)
+                pipe.DataRow("delka") = lengths(i - 1)
+                pipe.DataRow("prumer") = If(i = 1, 0.15, 0.1)
+                pipe.DataRow("c_material") = "litina"
             Next
-            NewTable("epanet_settings", enumFeatureType.ftNonSpatial, "demand_multiplier", "s:calc_duration").DataTable.Rows.Add(Nothing, True, False, 1.0, calc_duration)
+            objTables("epanet_settings").DataTable.Rows(0)("calc_duration") = calc_duration
             ApplicationInfo.ProjectName = Path.Combine(folder, "net.h4db")
-            File.WriteAllText(Path.Combine(folder, "net.inp"), String.Join(vbLf, "[JUNCTIONS]", "J1 10 1", "J2 12 2", "J3 8 1.5", "[RESERVOIRS]", "R1 60",
-                "[PIPES]", "P1 R1 J1 500 150 100", "P2 J1 J2 300 100 100", "P3 J2 J3 400 100 100", "[OPTIONS]", "UNITS LPS",
-                "[TIMES]", "DURATION " & calc_duration, "[REPORT]", "NODES ALL", "[END]"))
             Return nodes
         End Function
 
@@ -174,9 +170,9 @@ Namespace BOBO
             Dim nodes As IFeatureTable = MakeWaterProject("0:00", 3)
             Dim grid As DataGridView = InvestigateRemainingCapacityOfJ3()
 
-            ' Hazen-Williams losses from the reservoir at 60 m: the pressures the engine computed.
-            Assert.Equal({49.51, 46.18, 49.81}, nodes.Features.Select(Function(f) Math.Round(CDbl(f.DataRow("rpt_tlak")), 2)))
-            Assert.Equal({"J2", "19", (46.18).ToString, "-"}, Row(grid, 8))
+            ' Darcy-Weisbach losses (k = 1 mm) from the reservoir at 60 m: the pressures the engine computed.
+            Assert.Equal({49.6, 46.4, 50.1}, nodes.Features.Select(Function(f) Math.Round(CDbl(f.DataRow("rpt_tlak")), 2)))
+            Assert.Equal({"J2", "19", (46.4).ToString, "-"}, Row(grid, 8))
         End Sub
 
         ''' <summary>
@@ -190,10 +186,10 @@ Namespace BOBO
 
             Assert.Equal(2, TSTimeResult.Count)
             Dim j2 As clsResultTSData = TSDataResult(New structTSLocation(enumStructType.Node, "J2"))
-            Assert.Equal({46.18, 46.18}, j2.TSData(j2.TSType.IndexOf(enumTSType.EPANET_NodePressure)).Select(Function(p) Math.Round(CDbl(p), 2)))
+            Assert.Equal({46.4, 46.4}, j2.TSData(j2.TSType.IndexOf(enumTSType.EPANET_NodePressure)).Select(Function(p) Math.Round(CDbl(p), 2)))
             Assert.Equal(1.5, CDbl(grid.Rows(3).Cells(1).Value))
             Assert.Equal({"J1", "19", "-", "-"}, Row(grid, 7))
-            Assert.Equal({"J2", "56", (46.18).ToString, (1.5).ToString}, Row(grid, 8))
+            Assert.Equal({"J2", "56", (46.4).ToString, (1.5).ToString}, Row(grid, 8))
         End Sub
 
         ''' <summary>

@@ -25,7 +25,7 @@ Namespace Import
 
         Public Sub New()
             Directory.CreateDirectory(folder)
-            NullProjectObjects()
+            MainWindow.Form().LoadNewEmptyProject()
         End Sub
 
         Public Sub Dispose() Implements IDisposable.Dispose
@@ -181,18 +181,9 @@ Namespace Import
         End Sub
 
 
-        Private Shared Sub NewSewerTables()
-            NewTable("k_uzel", enumFeatureType.Point, "teren", "dno", "c_tvar", "sirka", "delka", "poznamka$", "c_district", "c_oblast", "c_system_odvodneni")
-            NewTable("k_usek", enumFeatureType.Edge, "delka", "sklon", "vtok", "vytok", "c_profil_typ", "vyska", "sirka", "c_profil_nazev$", "c_stoka$", "poznamka$", "c_district", "c_oblast", "c_system_odvodneni", "c_material$")
-            NewTable("c_stoka", enumFeatureType.ftNonSpatial, "nazev$", "popis$")
-            NewTable("c_profil_nazev", enumFeatureType.ftNonSpatial, "nazev$", "popis$", "sirka", "vyska", "c_profil_typ")
-            objTables("c_profil_nazev").ColumnAdd(New DataColumn("SHAPE", GetType(Byte())))
-        End Sub
-
         ''' <summary> The manhole line 12001C lacks its last column (the note): it is passed over. </summary>
         <Fact>
         Public Sub ZalbetorSurvey_TextFilesAndWorkbook_FillManholesAndPipes()
-            NewSewerTables()
             Dim manholes() As String = {"ID;X;Y;TERRAIN;DEPTH;SHAPE;WIDTH;LENGTH;NOTE", "12001A;100;200;250.5;2.5;circle;1;1;", "12001B;140;200;250;3;circle;1;1;flap", "12001C;150;210;249;2"}
             Dim pipes() As String = {"ID;FROM;TO;DEPTH_FROM;DEPTH_TO;SHAPE;WIDTH;HEIGHT;NOTE", "12001P;12001A;12001B;2.5;3;circle;0.3;0.3;"}
             WriteFile("manholes.csv", manholes)
@@ -205,8 +196,7 @@ Namespace Import
             Assert.Equal({248.0, 247.0, 0.3}, {CDbl(pipe.DataRow("vtok")), CDbl(pipe.DataRow("vytok")), CDbl(pipe.DataRow("vyska"))})
             Assert.Equal("pipes", pipe.DataRow("c_stoka"))
 
-            NullProjectObjects()
-            NewSewerTables()
+            MainWindow.Form().LoadNewEmptyProject()
             Dim xlsx As String = Path.Combine(folder, "line7.xlsx")
             Using workbook As New ClosedXML.Excel.XLWorkbook()
                 For Each sheet As KeyValuePair(Of String, String()) In {New KeyValuePair(Of String, String())("manhole", manholes.Take(3).ToArray), New KeyValuePair(Of String, String())("pipe", pipes)}
@@ -229,13 +219,6 @@ Namespace Import
 
         <Fact>
         Public Sub Epanet_Inp_FillsTheWaterNetworkTables()
-            NewTable("v_uzel", enumFeatureType.Point, "dno", "teren", "potreba", "c_potreba_vzor$", "poznamka$", "vydatnost")
-            NewTable("v_nadrz", enumFeatureType.Point, "dno", "tlak_vyska", "c_tlak_vyska_vzor$", "poznamka$", "hloubka_start", "hloubka_min", "hloubka_max", "prumer", "objem_min", "c_objem_krivka$")
-            NewTable("v_potrubi", enumFeatureType.Edge, "delka", "prumer", "mz", "c_material$", "c_status", "poznamka$")
-            NewTable("v_cerpadlo", enumFeatureType.Edge, "q_konst", "c_qh_nazev$", "rychlost", "c_vzor$", "poznamka$")
-            NewTable("uzlovy_vtok", enumFeatureType.Point, "q_konst", "c_ts_nazev$", "c_kategorie")
-            NewTable("c_material", enumFeatureType.ftNonSpatial, "nazev$", "popis$", "k", "n")
-            NewTable("c_kategorie", enumFeatureType.ftNonSpatial, "hodnota", "nazev$")
             Dim inp As String = WriteFile("net.inp", "[OPTIONS]", "UNITS LPS", "", "[JUNCTIONS]", "J1 100 2.5", "J2 95",
                                           "[RESERVOIRS]", "R1 120", "[PIPES]", "P1 R1 J1 500 150 100 0 Open", "P2 J1 J2 300 100 100 0 Open", "P3 J1 X9 300 100 100 0 Open",
                                           "[COORDINATES]", "R1 0 0", "J1 100 0", "J2 100 50", "[END]")
@@ -298,7 +281,6 @@ Namespace Import
 
         <Fact>
         Public Sub Swmm_Inp_FillsTheSewerTables()
-            NewSewerTables()
             Dim inp As String = WriteFile("town.inp", "[OPTIONS]", "FLOW_UNITS LPS", "", "[JUNCTIONS]", ";;Name Elev MaxDepth", "J1 100 3", "J2 99.5",
                                           "[OUTFALLS]", "O1 98 FREE NO", "[CONDUITS]", "C1 J1 J2 50 0.013 0 0", "C2 J2 O1 40 0.013 0.2 0", "C3 J2 X9 10 0.013 0 0",
                                           "[XSECTIONS]", "C1 CIRCULAR 0.3 0 0 0 1", "C2 TRAPEZOIDAL 1 2 1 1 1",
@@ -318,10 +300,6 @@ Namespace Import
 
         <Fact>
         Public Sub Mouse_UndAndHgf_FillManholesPipesAndCatchments()
-            NewSewerTables()
-            NewTable("povodi", enumFeatureType.Region, "plocha", "kf", "obyvatel")
-            NewTable("k_cerpadlo", enumFeatureType.Edge, "zap_hladina")
-            NewTable("k_preliv", enumFeatureType.Edge, "c_vypocet_typ")
             ' the third manhole row lacks its last column: the rest of the section is passed over
             Dim und As String = WriteFile("net.und", "[MOUSE_NODES]", "   NODEHeader = 'NodeID', 'TypeNo', 'X', 'Y', 'InvertLevel', 'GroundLevel', 'Diameter'",
                                           "   NODE = 'N1', 1, 100, 200, 250.5, 253, 1.0", "   NODE = 'N2', 3, 150, 200, 249, 252, 1.2", "   NODE = 'N3', 1, 170, 200, 248",
@@ -349,7 +327,6 @@ Namespace Import
 
         <Fact>
         Public Sub MikeUrbanSimpleXml_FillsManholesAndPipes()
-            NewSewerTables()
             Dim node As Func(Of String, Double, Double, String) = Function(id, x, level) String.Format("<R MUID=""{0}"" TypeNo=""1"" InvertLevel=""{2}"" GroundLevel=""253"" Diameter=""1"" SHAPE=""{1}""/>", id, Convert.ToBase64String(Blob({1}, x, 200)), level)
             Dim xml As String = WriteFile("mu.xml", "<MU>", "<Group Name=""msm_Node""><Rows>", node("N1", 100, 250.5), node("N2", 150, 249), "</Rows></Group>",
                                           "<Group Name=""msm_Link""><Rows>",
@@ -385,10 +362,6 @@ Namespace Import
         ''' <summary> Two manholes and a pipe, every alternative of the active scenario is 1; lengths in feet. </summary>
         <Fact>
         Public Sub SewerGems_SQLite_FillsManholesPipesAndSewers()
-            NewSewerTables()
-            For Each table As String In {"povodi", "r_junction", "r_cross_section", "r_reach"}
-                NewTable(table, enumFeatureType.Point)
-            Next
             ' a SQLite file without the SewerGEMS tables: nothing is imported
             unEdImportSewerGEMS.OpenSewerGemsSQLiteDatabase(WriteSQLite("other.sqlite", "create table HMIDomainElement(DomainElementID)"))
             Assert.Empty(objTables("k_uzel").Features)

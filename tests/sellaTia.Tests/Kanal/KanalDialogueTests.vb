@@ -51,9 +51,10 @@ Namespace Kanal
         <Fact>
         Public Sub WeirEditorCurvePickerGivesTheChosenCurve()
             SewerNetwork.Build()
-            Dim curves As DataTable = SewerNetwork.NewTable("c_data", enumFeatureType.ftNonSpatial, "nazev:s typ:i").DataTable
             For Each c As Object() In {({"TS_rain", 1}), ({"HQ_pump1", 3}), ({"HQ_weir1", 3})}
-                curves.Rows.Add().ItemArray = {Nothing, True, False, c(0), c(1)}
+                Dim curve As DataRow = objTables("c_data").DataTable.Rows.Add()
+                curve("nazev") = c(0)
+                curve("typ") = c(1)
             Next
             Using editor As New sellaTiaObvebexObjektOK, t As New Timer With {.Interval = 100}
                 editor.Show()

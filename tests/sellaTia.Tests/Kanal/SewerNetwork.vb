@@ -5,9 +5,9 @@ Imports sellaTia.Brararex.Kanal
 Namespace Kanal
 
     ''' <summary>
-    ''' A sewer network made in code, with the plug-in created in the loaded main window as the program
-    ''' creates it: manholes N1 to N4 in a row, the circular pipes P1 to P3 between them (DN300, 50 m,
-    ''' inverts falling 0.25 m a pipe, so 5 per mille) and a catchment on each pipe.
+    ''' A sewer network drawn in code into the project that New project makes, with the plug-in created in the
+    ''' loaded main window as the program creates it: manholes N1 to N4 in a row, the circular pipes P1 to P3
+    ''' between them (DN300, 50 m, inverts falling 0.25 m a pipe, so 5 per mille) and a catchment on each pipe.
     ''' </summary>
     Friend Module SewerNetwork
 
@@ -21,17 +21,6 @@ Namespace Kanal
         End Function
         Friend ReadOnly Plugin As New sellaTiaObvebexKanal
 
-        Friend Function NewTable(name As String, type As enumFeatureType, columns As String) As clsFeatureTable
-            CreateNewTable(name, "kanal", type)
-            Dim t As clsFeatureTable = objTables(name)
-            t.DataSourceType = enumDataSourceType.unEd
-            For Each c As String In columns.Split(" "c)
-                Dim nt() As String = c.Split(":"c)
-                t.ColumnAdd(New DataColumn(nt(0), If(nt.Length = 1, GetType(Double), If(nt(1) = "i", GetType(Integer), GetType(String)))))
-            Next
-            Return t
-        End Function
-
         Friend Function AddFeature(table As String, type As enumGraphicObjectType, id As String, ParamArray xyz() As Double) As IFeature
             Dim points As New List(Of unEdPoint)
             For i As Integer = 0 To xyz.Length - 1 Step 3
@@ -43,24 +32,12 @@ Namespace Kanal
         End Function
 
         Friend Sub Build()
-            NullProjectObjects()
+            MainForm.LoadNewEmptyProject()
             ApplicationInfo.ProjectName = IO.Path.Combine(IO.Path.GetTempPath(), "kanal.h4db")
-            NewTable("k_uzel", enumFeatureType.Point, "dno teren sirka delka hmax c_tvar:i c_stav:i c_system_odvodneni:i poznamka:s")
-            NewTable("k_usek", enumFeatureType.Edge, "c_profil_typ:i c_profil_nazev:s sirka vyska c_material:s sklon delka vtok vytok c_stav:i c_system_odvodneni:i c_povodi:s c_stoka:s poznamka:s")
-            NewTable("povodi", enumFeatureType.Region, "plocha kf obyvatel potreba c_system_odvodneni:i c_stav:i")
-            Dim material As DataRow = NewTable("c_material", enumFeatureType.ftNonSpatial, "nazev:s k n").DataTable.Rows.Add()
+            Dim material As DataRow = objTables("c_material").DataTable.Rows.Add()
             material("nazev") = "beton"
             material("k") = 0.0015
             material("n") = 0.013
-            For Each lookup As String In {"c_k_uzel_subtype", "c_stav", "c_system_odvodneni"}
-                Dim codes As DataTable = NewTable(lookup, enumFeatureType.ftNonSpatial, "hodnota:i nazev:s").DataTable
-                For code As Integer = 1 To 3
-                    codes.Rows.Add().ItemArray = {Nothing, True, False, code, "code " & code}
-                Next
-            Next
-            For Each via As String In {"k_usek", "povodi"}
-                objConRules.Add(New structConnectivityRules With {.from_feature = "k_uzel", .via_feature = via, .to_feature = "k_uzel"})
-            Next
             For i As Integer = 0 To 3
                 Dim n As IFeature = AddFeature("k_uzel", enumGraphicObjectType.POINT, "N" & (i + 1), 50 * i, 0, 0)
                 n.DataRow("dno") = 102 - 0.25 * i
