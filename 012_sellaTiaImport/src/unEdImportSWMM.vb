@@ -181,6 +181,7 @@ Module unEdImportSWMM
                 UpdateCoordinatesOfEdgeFeatures(sTable_Usek, sTable_Uzel)
                 UpdateCoordinatesOfEdgeFeatures(sTable_Preliv, sTable_Uzel)
                 UpdateCoordinatesOfEdgeFeatures(sTable_CerpadloStanice, sTable_Uzel)
+                UpdateCoordinatesOfEdgeFeatures(sTable_Otvor, sTable_Uzel)
 
                 ' Catchments still disabled are redrawn as squares around their outlet now
                 ' that node coordinates are known.

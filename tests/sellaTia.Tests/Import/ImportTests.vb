@@ -282,7 +282,7 @@ Namespace Import
         <Fact>
         Public Sub Swmm_Inp_FillsTheSewerTables()
             Dim inp As String = WriteFile("town.inp", "[OPTIONS]", "FLOW_UNITS LPS", "", "[JUNCTIONS]", ";;Name Elev MaxDepth", "J1 100 3", "J2 99.5",
-                                          "[OUTFALLS]", "O1 98 FREE NO", "[CONDUITS]", "C1 J1 J2 50 0.013 0 0", "C2 J2 O1 40 0.013 0.2 0", "C3 J2 X9 10 0.013 0 0",
+                                          "[OUTFALLS]", "O1 98 FREE NO", "[CONDUITS]", "C1 J1 J2 50 0.013 0 0", "C2 J2 O1 40 0.013 0.2 0", "C3 J2 X9 10 0.013 0 0", "[ORIFICES]", "OR1 J2 O1 SIDE 0 0.65",
                                           "[XSECTIONS]", "C1 CIRCULAR 0.3 0 0 0 1", "C2 TRAPEZOIDAL 1 2 1 1 1",
                                           "[COORDINATES]", "J1 0 0", "J2 50 0", "O1 90 10", "[END]")
             unEdImportSWMM.OpenINPFile(inp)
@@ -296,6 +296,8 @@ Namespace Import
             Assert.Equal({"DN300", "TRAP4000/1000"}, {objTables("k_usek").Feature("C1").DataRow("c_profil_nazev"), c2.DataRow("c_profil_nazev")})
             Assert.Equal({90.0, 10.0}, {c2.GraphicObject.Vertex(1).X, c2.GraphicObject.Vertex(1).Y})
             Assert.Equal(4.0, objTables("c_profil_nazev").DataTable.Select("nazev='TRAP4000/1000'").Single()("sirka"))
+            ' the orifice, read before the coordinates, runs between its nodes as the conduits do
+            Assert.Equal({50.0, 90.0}, objTables("k_otvor").Feature("OR1").GraphicObject.Vertexes.Select(Function(v) v.X))
         End Sub
 
         <Fact>
