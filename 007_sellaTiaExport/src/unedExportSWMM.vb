@@ -2537,7 +2537,7 @@ Friend Module unEdExportSWMM
                     ts_nazev = dataRowProfiles(i).Item("nazev").ToString
 
                     For TS As Integer = 0 To ts_y.Length - 1
-                        ts_dtime = Convert.ToDateTime(ts_x(TS))
+                        ts_dtime = DateTime.FromOADate(ts_x(TS))
                         ' The date and time share one field: "MM/dd/yyyy" is 10 characters
                         ' plus a space, followed by "HH:mm". The two tokens therefore fall
                         ' under the Date and Hour headers, which are 11 and 9 wide, 20 in

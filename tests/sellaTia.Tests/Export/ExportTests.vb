@@ -153,6 +153,17 @@ Namespace Export
             Assert.DoesNotMatch("J2", File.ReadAllText(Output("sewer.inp")))
         End Sub
 
+        ''' <summary> A time series of the relation data (x as a date, y as the value) is written with its dates. </summary>
+        <Fact>
+        Public Sub SwmmExport_WritesTheTimeSeriesWithTheirDates()
+            Dim series As DataRow = objTables("c_data").DataTable.Rows.Add()
+            ExportProject.SetValues(series, "nazev=TS1 typ=4")
+            Dim start As Double = New DateTime(2024, 6, 1).ToOADate
+            series("h1") = {1, 2, 0, 0, 0, 2, 0, 0, 0}.Select(Function(b) CByte(b)).Concat({start, 0, start + 1 / 48, 40}.SelectMany(Function(v) BitConverter.GetBytes(v))).ToArray
+            unEdExportSWMM.SaveSWMM_INPFile(Output("rain.inp"), False)
+            Assert.Matches("\[TIMESERIES\][^\[]*TS1\s+06/01/2024 00:00\s+0.0000\s+TS1\s+06/01/2024 00:30\s+40.0000", File.ReadAllText(Output("rain.inp")))
+        End Sub
+
         <Fact>
         Public Sub MouseExport_HoldsEveryNodeLinkAndCatchment()
             unEdExportMOUSE.SaveUNDFile(Output("sewer.und"))
