@@ -289,6 +289,8 @@ Namespace Import
             Assert.Equal({"J1", "J2", "O1"}, Ids("k_uzel"))
             Assert.Equal({103.0, 101.5}, {CDbl(objTables("k_uzel").Feature("J1").DataRow("teren")), CDbl(objTables("k_uzel").Feature("J2").DataRow("teren"))})
             Assert.Equal(300, objTables("k_uzel").Feature("O1").SubType)
+            ' the outlet is drawn in the style of its type: the template's circle of 2 m, not a dot
+            Assert.Equal(2.0, CDbl(CType(objTables("k_uzel").GetSubTypeStyles()("300"), IGraphicObjectPointStyle).Diameter))
             ' C3 ends at a node the file does not hold: it is passed over
             Assert.Equal({"C1", "C2"}, Ids("k_usek"))
             Dim c2 As IFeature = objTables("k_usek").Feature("C2")

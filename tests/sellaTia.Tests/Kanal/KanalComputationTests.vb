@@ -75,5 +75,30 @@ Namespace Kanal
                 Assert.Equal(reduced_area * 130 / 1000, Value("k_usek", "P" & i, "rm_q_celk"), 4)
             Next
         End Sub
+
+        Private Shared Function Draw(table As String, id As String, x0 As Double, y0 As Double, x1 As Double, y1 As Double) As IFeature
+            Dim f As IFeature = objFactory.GetNewFeature(objFactory.GetNewGraphicObject(If(x1 = x0 AndAlso y1 = y0, enumGraphicObjectType.POINT, enumGraphicObjectType.UsekObjekt),
+                New List(Of unEdPoint) From {New unEdPoint(x0, y0, 0), New unEdPoint(x1, y1, 0)}.Distinct.ToList), 0, id)
+            sellaTiaService.Table(table).FeatureAdd(f)
+            Return f
+        End Function
+
+        ''' <summary>
+        ''' A pipe X1 drawn across P2 without a net type, and the water pipe W1 (the template's water tables)
+        ''' across P1: the crossings of the sewers are found both ways, and the one of the water pipe.
+        ''' </summary>
+        <Fact>
+        Public Sub CrossingFindsTheSewerAndWaterPipesAcrossThePipes()
+            SewerNetwork.Build()
+            Draw("k_usek", "X1", 75, -20, 75, 20)
+            Draw("v_uzel", "J1", 25, -20, 25, -20).DataRow("dno") = 103.0
+            Draw("v_uzel", "J2", 25, 20, 25, 20).DataRow("dno") = 103.0
+            Dim water As IFeature = Draw("v_potrubi", "W1", 25, -20, 25, 20)
+            water.FromConnection = objFactory.GetNewFeatureConnection("v_uzel", "J1")
+            water.ToConnection = objFactory.GetNewFeatureConnection("v_uzel", "J2")
+            sellaTiaService.Table("krizeni_soubeh").DataTable.Rows.Add()("vrstva") = "r_reach"
+            RunCrossingComputation()
+            Assert.Equal({"X1 x P2", "P2 x X1", "W1 x P1"}, ListOfCrossingPoints.Select(Function(c) c.sellatia_id & " x " & c.system_feature_sellatia_id))
+        End Sub
     End Class
 End Namespace

@@ -27,6 +27,8 @@ Namespace Kanal
         <Fact>
         Public Sub NodeEditorOpenedByDialogueSavesTerrain()
             SewerNetwork.Build()
+            ' an outlet: the template's code list holds the type, so the editor keeps it
+            sellaTiaService.Table("k_uzel").Feature("N2").SubType = 300
             Assert.True(SewerNetwork.Plugin.RunFunction("EditByDialogue", "k_uzel", "N2"))
             Using editor As sellaTiaObvebexUzel = Application.OpenForms.OfType(Of sellaTiaObvebexUzel).Single
                 Assert.Equal("N2", editor.txtSellaTiaID.Text)
@@ -34,6 +36,33 @@ Namespace Kanal
                 editor.btnApply.PerformClick()
             End Using
             Assert.Equal(104.9, CDbl(sellaTiaService.Table("k_uzel").Feature("N2").DataRow("teren")))
+            Assert.Equal(300, sellaTiaService.Table("k_uzel").Feature("N2").SubType)
+        End Sub
+
+        ''' <summary>
+        ''' The weir editor saves the crest of a weir drawn without a net type, and the weir and pipe editors keep
+        ''' the calculation and profile types that the template's code lists hold.
+        ''' </summary>
+        <Fact>
+        Public Sub WeirAndPipeEditorsSaveAndKeepTheirTypes()
+            SewerNetwork.Build()
+            Dim weir As IFeature = objFactory.GetNewFeature(objFactory.GetNewGraphicObject(enumGraphicObjectType.UsekObjekt, New List(Of unEdPoint) From {New unEdPoint(100, 0, 0), New unEdPoint(100, 20, 0)}), 0, "W1")
+            sellaTiaService.Table("k_preliv").FeatureAdd(weir)
+            weir.FromConnection = objFactory.GetNewFeatureConnection("k_uzel", "N3")
+            weir.ToConnection = objFactory.GetNewFeatureConnection("k_uzel", "N4")
+            weir.DataRow("c_vypocet_typ") = 5
+            weir.DataRow("c_profil_typ") = 2
+            Assert.True(SewerNetwork.Plugin.RunFunction("EditByDialogue", "k_preliv", "W1"))
+            Using editor As sellaTiaObvebexObjektOK = Application.OpenForms.OfType(Of sellaTiaObvebexObjektOK).Single
+                editor.txtCrestLevel.Text = "102.5"
+                editor.btnApply.PerformClick()
+            End Using
+            Assert.True(SewerNetwork.Plugin.RunFunction("EditByDialogue", "k_usek", "P2"))
+            Using editor As sellaTiaObvebexUsek = Application.OpenForms.OfType(Of sellaTiaObvebexUsek).Single
+                editor.btnApply.PerformClick()
+            End Using
+            Assert.Equal({102.5, 5, 2}, {CDbl(weir.DataRow("uroven_hrany")), CDbl(weir.DataRow("c_vypocet_typ")), CDbl(weir.DataRow("c_profil_typ"))})
+            Assert.Equal(1, CInt(sellaTiaService.Table("k_usek").Feature("P2").DataRow("c_profil_typ")))
         End Sub
 
         <Fact>
