@@ -48,7 +48,7 @@ Namespace Kanal
         <Fact>
         Public Sub CrossingOfSewersIsFoundWhenOnePipeHasNoNetworkType()
             SewerNetwork.Build()
-            SewerNetwork.AddFeature("k_usek", enumGraphicObjectType.UsekObjekt, "P4", 75, -20, 0, 75, 20, 0)
+            SewerNetwork.AddFeature("k_usek", enumGraphicObjectType.UsekObjekt, "P4", 75, -20, 0, 75, 20, 0).DataRow("c_system_odvodneni") = DBNull.Value
             ' No utilities are defined: the message that says so is closed.
             Using t As New Timer With {.Interval = 100}
                 AddHandler t.Tick, Sub() Application.OpenForms.Cast(Of Form).Where(Function(f) f.GetType.Name = "MessageBoxForm").ToList.ForEach(Sub(f) f.Close())
@@ -57,7 +57,7 @@ Namespace Kanal
             End Using
             Dim crossings = ListOfCrossingPoints.Where(Function(c) c.point.X = 75).ToList
             Assert.Equal({"P2 on P4", "P4 on P2"}, crossings.Select(Function(c) c.sellatia_id & " on " & c.system_feature_sellatia_id).OrderBy(Function(s) s))
-            Assert.EndsWith("(code 2)", crossings.Single(Function(c) c.sellatia_id = "P2").description)
+            Assert.EndsWith("(dešťová)", crossings.Single(Function(c) c.sellatia_id = "P2").description)
         End Sub
 
         <Fact>
