@@ -163,7 +163,7 @@ namespace sellaTia.Brararex.Voda
                 {
                     if (ListaPrvek.SelectedIndex > -1)
                     {
-                        txtDemandPattern.Text = unEdObvebexMain.unEdService.get_Table("c_data").DataTable.Rows[ListaPrvek.SelectedIndex]["nazev"].ToString();
+                        txtDemandPattern.Text = ListaPrvek.SelectedSellatiaID;
                     }
                     else
                     {

@@ -98,10 +98,9 @@ namespace sellaTia.CSharp.Tests.Common
         [Fact]
         public void TrenchEditor_StoresTheAnglesTypedForANewPattern()
         {
-            DataTable patterns = NewTable(enumFeatureType.ftNonSpatial, "trench_patterns", "name$", "dataset$", "bedding_coef", "haunch_coef", "cover_depth").DataTable;
-            foreach (string name in new[] { "haunch_angle", "trench_angle_left", "trench_angle_right" }) patterns.Columns.Add(name, typeof(int));
-            foreach (string name in new[] { "trench_support", "base_fret", "drainage" }) patterns.Columns.Add(name, typeof(bool));
-            patterns.Rows.Add(1, true, false, "T2");   // as the editor's New adds it
+            MainWindow.NewProject();
+            AddRow("trench_patterns", "OBJECTID", 1, "ENABLED", true, "SELECTED", false, "name", "T2");   // as the editor's New adds it
+            DataTable patterns = Service.get_Table("trench_patterns").DataTable;
             using (unEdTrench editor = new unEdTrench())
             {
                 editor.Show();
@@ -145,11 +144,11 @@ namespace sellaTia.CSharp.Tests.Common
         [Fact]
         public void ProfileRenamedToATakenName_IsStoredUnique_AndItsPipesFollowIt()
         {
-            DataTable profiles = NewTable(enumFeatureType.ftNonSpatial, "c_profil_nazev", "nazev$", "popis$", "sirka", "vyska").DataTable;
-            profiles.Columns.Add("SHAPE", typeof(byte[]));
-            profiles.Rows.Add(1, true, false, "DN300");
-            profiles.Rows.Add(2, true, false, "DN400");
-            IFeatureTable pipes = NewTable(enumFeatureType.Edge, "k_usek", "c_profil_nazev$");
+            MainWindow.NewProject();
+            AddRow("c_profil_nazev", "OBJECTID", 1, "ENABLED", true, "SELECTED", false, "nazev", "DN300");
+            AddRow("c_profil_nazev", "OBJECTID", 2, "ENABLED", true, "SELECTED", false, "nazev", "DN400");
+            DataTable profiles = Service.get_Table("c_profil_nazev").DataTable;
+            IFeatureTable pipes = Service.get_Table("k_usek");
             foreach (string id in new[] { "P1", "P2" }) AddFeature(pipes, id, 0, 0, 10, 0).DataRow["c_profil_nazev"] = "DN300";
             using (sellaTiaProfileData dialog = new sellaTiaProfileData())
             {

@@ -35,23 +35,6 @@ namespace sellaTia.CSharp.Tests.Voda
             foreach (Form form in Application.OpenForms.Cast<Form>().Where(f => f.Name != "unEdMDIForm").ToList()) form.Close();
         }
 
-        /// <summary>
-        /// A table of the host in the dataset "voda"; a column is a number, or text when its name
-        /// ends in "$", an integer when in "#" (written without the sign).
-        /// </summary>
-        private static IFeatureTable NewTable(enumFeatureType type, string name, string columns)
-        {
-            IFeatureTable table = Service.GetObjectFactory().GetNewFeatureTable(type, name);
-            table.GetType().GetProperty("DataSet").SetValue(table, "voda");
-            foreach (string column in columns.Split(new[] { ' ' }, StringSplitOptions.RemoveEmptyEntries))
-            {
-                int sign = "$#".IndexOf(column[column.Length - 1]);
-                table.ColumnAdd(new DataColumn(column.TrimEnd('$', '#'), sign < 0 ? typeof(double) : sign == 0 ? typeof(string) : typeof(int)));
-            }
-            Service.set_Table(name, table);
-            return table;
-        }
-
         private static IFeature AddFeature(string table, string id, params double[] xy)
         {
             List<unEdPoint> points = new List<unEdPoint>();
@@ -174,10 +157,35 @@ namespace sellaTia.CSharp.Tests.Voda
         }
 
         [Fact]
+        public void NodeEditor_PutsTheDemandPatternChosenFromTheList_IntoItsBox()
+        {
+            BuildNetwork();
+            foreach (object[] values in new[] { new object[] { "TS1", 4 }, new object[] { "PAT1", 5 }, new object[] { "PAT2", 5 } })
+            {
+                DataRow row = Service.get_Table("c_data").DataTable.Rows.Add();
+                row["nazev"] = values[0]; row["typ"] = values[1];
+            }
+            Assert.True(Plugin.RunFunction("EditByDialogue", "v_uzel", "J1"));
+            sellaTiaObvebexUzel editor = Application.OpenForms.OfType<sellaTiaObvebexUzel>().Single();
+            // The list holds the patterns only: PAT2 is its second item.
+            System.Windows.Forms.Timer timer = new System.Windows.Forms.Timer { Interval = 100 };
+            timer.Tick += (sender, e) =>
+            {
+                sellaTia.Common.sellaTiaList list = Application.OpenForms.OfType<sellaTia.Common.sellaTiaList>().FirstOrDefault(f => f.Visible);
+                if (list == null) return;
+                timer.Stop();
+                list.SetSelectedByListedText("PAT2");
+                list.DialogResult = DialogResult.OK;
+            };
+            timer.Start();
+            Click(editor, "btnDemandPattern_Click");
+            Assert.Equal("PAT2", Control<TextBox>(editor, "txtDemandPattern").Text);
+        }
+
+        [Fact]
         public void SumOfDemands_AddsTheNodeInflowsToTheOwnDemand_TheSameOnEachRun()
         {
             BuildNetwork();
-            NewTable(enumFeatureType.Point, "uzlovy_vtok", "q_konst");
             foreach (double q in new[] { 0.2, 0.3 })
             {
                 IFeature inflow = AddFeature("uzlovy_vtok", "I" + q, 100, 10);
