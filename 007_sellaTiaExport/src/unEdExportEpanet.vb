@@ -840,9 +840,9 @@ Module unEdExportEpanet
                 Dim category As String = String.Empty
                 For i As Integer = 0 To DemandList.Count - 1
 
-                    ' Inflows without a valid target node are skipped. Each row is keyed by that
-                    ' node's FeatureID.
-                    If (DemandList(i).ToConnection IsNot Nothing) AndAlso (DemandList(i).ToConnection.IsValid) Then
+                    ' Inflows without a valid target node, or into another network's node (a sewer
+                    ' manhole), are skipped. Each row is keyed by that node's FeatureID.
+                    If (DemandList(i).ToConnection IsNot Nothing) AndAlso (DemandList(i).ToConnection.IsValid) AndAlso DemandList(i).ToConnection.FeatureTable.Equals("v_uzel") Then
                         AppendJunctionDemand(inp_sb, line, DemandList(i).ToConnection.FeatureID, junctions)
                         demand = 0.0F
                         pattern = String.Empty

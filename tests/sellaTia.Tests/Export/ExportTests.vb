@@ -64,6 +64,8 @@ Namespace Export
         ''' </summary>
         <Fact>
         Public Sub EpanetExport_WritesTheNetwork_AndItSolves()
+            ' an inflow into a sewer manhole is the sewer model's, not a demand of the water network
+            ExportProject.Connect(ExportProject.AddFeature("uzlovy_vtok", enumGraphicObjectType.POINT, "Q2", "q_konst=8.64", 0, 5), "", "", "k_uzel", "N1")
             Assert.True(ExportProject.Plugin.RunFunction("EXPORT_EPANET_INP", Output("net.inp")))
             Dim inp As String = File.ReadAllText(Output("net.inp"))
             For Each row As String In {"J1\s+100\s+1\s", "J2\s+100\s+0.5\s", "R1\s+120\s", "W1\s+R1\s+J1\s+100\s+150\s+0.1\s", "W2\s+J1\s+J2\s", "J2\s+0.1\s+;domestic"}
