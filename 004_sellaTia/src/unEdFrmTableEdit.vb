@@ -297,7 +297,7 @@ Friend Class unEdFrmTableEdit
         ' An existing target file goes to the recycle bin before writing. The file is written from
         ' the live DataTable columns, not from the grid rows.
         If My.Computer.FileSystem.FileExists(tempFilePath) Then
-            My.Computer.FileSystem.DeleteFile(tempFilePath, FileIO.UIOption.OnlyErrorDialogs,FileIO.RecycleOption.SendToRecycleBin)
+            FileIO.FileSystem.DeleteFile(tempFilePath, FileIO.UIOption.OnlyErrorDialogs,FileIO.RecycleOption.SendToRecycleBin)
         End If
         SaveStructureDefinitionFile(tempFilePath, objTables(Me.mTableName).DataTable.Columns)
     End Sub 'miStructureSave_Click

@@ -340,7 +340,7 @@ Public Class unEdExport
                 ' Any existing file is deleted permanently, bypassing the recycle bin, before the
                 ' new one is written.
                 If My.Computer.FileSystem.FileExists(strFileName) Then
-                    My.Computer.FileSystem.DeleteFile(strFileName, FileIO.UIOption.OnlyErrorDialogs, FileIO.RecycleOption.DeletePermanently)
+                    FileIO.FileSystem.DeleteFile(strFileName, FileIO.UIOption.OnlyErrorDialogs, FileIO.RecycleOption.DeletePermanently)
                 End If
 
                 ' The last four characters choose the writer. A name shorter than four characters
@@ -371,7 +371,7 @@ Public Class unEdExport
                 unEdExportMain.unEdService.StartProgress()
                 unEdExportMain.unEdService.GlobalStopRedrawing = True
                 If My.Computer.FileSystem.FileExists(strFileName) Then
-                    My.Computer.FileSystem.DeleteFile(strFileName, FileIO.UIOption.OnlyErrorDialogs, FileIO.RecycleOption.DeletePermanently)
+                    FileIO.FileSystem.DeleteFile(strFileName, FileIO.UIOption.OnlyErrorDialogs, FileIO.RecycleOption.DeletePermanently)
                 End If
 
                 Dim strZnac As String = strFileName.Substring(strFileName.Length - 4).ToUpper
@@ -401,7 +401,7 @@ Public Class unEdExport
                 unEdExportMain.unEdService.StartProgress()
                 unEdExportMain.unEdService.GlobalStopRedrawing = True
                 If My.Computer.FileSystem.FileExists(strFileName) Then
-                    My.Computer.FileSystem.DeleteFile(strFileName, FileIO.UIOption.OnlyErrorDialogs, FileIO.RecycleOption.DeletePermanently)
+                    FileIO.FileSystem.DeleteFile(strFileName, FileIO.UIOption.OnlyErrorDialogs, FileIO.RecycleOption.DeletePermanently)
                 End If
 
                 Dim strZnac As String = strFileName.Substring(strFileName.Length - 4).ToUpper

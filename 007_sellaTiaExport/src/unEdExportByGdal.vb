@@ -187,7 +187,7 @@ Module unEdExportByGdal
         If My.Computer.FileSystem.FileExists(strFileName) Then
             ' Only the file with this exact name is removed, into the recycle bin. Companion files
             ' with other extensions stay.
-            My.Computer.FileSystem.DeleteFile(strFileName, FileIO.UIOption.OnlyErrorDialogs, FileIO.RecycleOption.SendToRecycleBin)
+            FileIO.FileSystem.DeleteFile(strFileName, FileIO.UIOption.OnlyErrorDialogs, FileIO.RecycleOption.SendToRecycleBin)
         End If
 
         Dim sds As Ogr.DataSource = Nothing

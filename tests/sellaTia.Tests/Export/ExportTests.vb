@@ -223,6 +223,15 @@ Namespace Export
             Assert.Equal({"DN300", "DN300"}, ReadValues(Output("k_usek.shp"), "prof_name"))
         End Sub
 
+        ''' <summary> A second export into the same folder replaces the file it wrote first. </summary>
+        <Fact>
+        Public Sub ShpExport_IntoTheSameFolderAgain_WritesTheFileAnew()
+            unEdExportByGdal.GeneralVectorDriverFileSave(folder, New List(Of String) From {"k_uzel"}, "SHP")
+            ExportProject.AddFeature("k_uzel", enumGraphicObjectType.POINT, "N4", "dno=101 teren=104 sirka=1", 150, 0)
+            unEdExportByGdal.GeneralVectorDriverFileSave(folder, New List(Of String) From {"k_uzel"}, "SHP")
+            Assert.Equal(4, ReadVectorFile(Output("k_uzel.shp"))("k_uzel").Count)
+        End Sub
+
         Private Shared Function ReadValues(file_name As String, field As String) As String()
             Dim values As New List(Of String)
             Dim ds As DataSource = Ogr.Open(file_name, 0)
