@@ -162,7 +162,17 @@ Friend Class unEdFrmTableEdit
     ''' Set only by a right-click on a column header in data mode. Until then it is 0.
     ''' </summary>
     Private IndexOfSelectedColumn As Integer
-    Private Sub DataGrid_RowHeaderMouseClick(ByVal sender As Object,ByVal e As DataGridViewCellMouseEventArgs) Handles DataGrid.RowHeaderMouseClick
+
+    ''' <summary>
+    ''' Opens the row menus: Mono raises only MouseClick for a click on a row header, Windows raises it
+    ''' as well as RowHeaderMouseClick, so the menus open from here alone.
+    ''' </summary>
+    Private Sub DataGrid_MouseClick(ByVal sender As Object,ByVal e As MouseEventArgs) Handles DataGrid.MouseClick
+        Dim hit As DataGridView.HitTestInfo = DataGrid.HitTest(e.X, e.Y)
+        If hit.Type = DataGridViewHitTestType.RowHeader Then DataGrid_RowHeaderMouseClick(sender, New DataGridViewCellMouseEventArgs(-1, hit.RowIndex, e.X - hit.ColumnX, e.Y - hit.RowY, e))
+    End Sub 'DataGrid_MouseClick
+
+    Private Sub DataGrid_RowHeaderMouseClick(ByVal sender As Object,ByVal e As DataGridViewCellMouseEventArgs)
         Try
             If sWhatToShow=0 Then
                 If e.Button = Windows.Forms.MouseButtons.Right Then
