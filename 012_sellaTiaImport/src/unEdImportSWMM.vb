@@ -4116,8 +4116,8 @@ Module unEdImportSWMM
     End Sub
 
     ''' <summary>
-    ''' Stores a SHAPE curve as a profile and copies its width and height onto the one conduit
-    ''' using it.
+    ''' Stores a SHAPE curve as a profile and copies its width and height, scaled by the conduit's
+    ''' full height, onto the one conduit using it.
     ''' </summary>
     Private Sub InsertNewShapeToProfileTable(ByVal strProfileID As String, ByVal strDescr As String, ByVal lstOfX As List(Of Double), ByVal lstOfY As List(Of Double),
                                              ByRef sTableUsek As IFeatureTable, ByRef sTableProfil As IFeatureTable)
@@ -4141,6 +4141,7 @@ Module unEdImportSWMM
                     Dim lenArr As Integer
                     lenArr = 9 + (lstOfX.Count * 16)
                     ReDim arrBytes(lenArr - 1)
+                    lenArr = 0
                     ' Y and X are passed swapped. The stored line string therefore has the
                     ' curve's second column, the width, as its first coordinate and depth as
                     ' its second.
@@ -4152,11 +4153,12 @@ Module unEdImportSWMM
                 End If
 
                 ' If ProfileAlreadyExists returned True, sirka and vyska receive whatever it
-                ' left in w and h. Both start at 0.
+                ' left in w and h, times the full height. Both start at 0.
                 Dim lastPos As Integer = lstFeatures.Count - 1
                 For index As Integer = 0 To lastPos
-                    lstFeatures(index).DataRow.Item("sirka") = w
-                    lstFeatures(index).DataRow.Item("vyska") = h
+                    Dim fullHeight As Double = CDbl(lstFeatures(index).DataRow.Item("vyska"))
+                    lstFeatures(index).DataRow.Item("sirka") = w * fullHeight
+                    lstFeatures(index).DataRow.Item("vyska") = h * fullHeight
                 Next
             End If
         Catch ex As Exception

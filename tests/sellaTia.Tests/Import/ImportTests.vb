@@ -302,6 +302,19 @@ Namespace Import
             Assert.Equal({50.0, 90.0}, objTables("k_otvor").Feature("OR1").GraphicObject.Vertexes.Select(Function(v) v.X))
         End Sub
 
+        ''' <summary> CUSTOM conduits: the SHAPE curve's fractions scaled by each conduit's full height, the curve kept as its profile. </summary>
+        <Fact>
+        Public Sub Swmm_Inp_CustomShapes_ScaleTheCurveByTheFullHeight()
+            unEdImportSWMM.OpenINPFile(WriteFile("egg.inp", "[OPTIONS]", "FLOW_UNITS LPS", "[JUNCTIONS]", "J1 100 3", "J2 99.5", "J3 99",
+                                                 "[CONDUITS]", "E1 J1 J2 50 0.013 0 0", "E2 J2 J3 40 0.013 0 0", "[XSECTIONS]", "E1 CUSTOM 0.9 EGG1 0 0 1", "E2 CUSTOM 0.75 EGG2 0 0 1",
+                                                 "[CURVES]", "EGG1 SHAPE 0.0 0.0", "EGG1 0.3 0.6", "EGG1 0.7 0.6", "EGG1 1.0 0.0", "EGG2 SHAPE 0.0 0.0 0.5 0.8 1.0 0.0",
+                                                 "[COORDINATES]", "J1 0 0", "J2 50 0", "J3 90 0", "[END]"))
+            Dim size As Func(Of String, Double()) = Function(id) {"sirka", "vyska"}.Select(Function(c) Math.Round(CDbl(objTables("k_usek").Feature(id).DataRow(c)), 9)).ToArray
+            Assert.Equal({0.54, 0.9}, size("E1"))
+            Assert.Equal({0.6, 0.75}, size("E2"))
+            Assert.Equal(Blob({2, 4}, 0, 0, 0.6, 0.3, 0.6, 0.7, 0, 1.0), objTables("c_profil_nazev").DataTable.Select("nazev='EGG1'").Single()("SHAPE"))
+        End Sub
+
         <Fact>
         Public Sub Mouse_UndAndHgf_FillManholesPipesAndCatchments()
             ' the third manhole row lacks its last column: the rest of the section is passed over
