@@ -27,9 +27,13 @@ Friend Class clsFeature
     Private WithEvents _mToConnection As New clsFeatureConnection
     ''' <summary>
     ''' Inner lists of the connected features, built by UpdateListOfConnectedFeatures_ByConnectivityRules.
+    ''' A connection changed or written with a new feature, or a changed Enabled, of any feature counts
+    ''' in _mConnectionChanges, so every list built before it is rebuilt on its next use.
     ''' </summary>
     Private _mListOfUpstreamFeatures As List(Of TypeLib.IFeature) = Nothing
     Private _mListOfDownstreamFeatures As List(Of TypeLib.IFeature) = Nothing
+    Private Shared _mConnectionChanges As Long = 0
+    Private _mListsBuiltAtChange As Long = -1
 
     Public Sub New(ByVal graphic_object_type As TypeLib.enumGraphicObjectType)
         Call Me.New(New clsGraphicObject(graphic_object_type))
@@ -168,6 +172,7 @@ Friend Class clsFeature
             Dim changed As Boolean = (value <> Me.Enabled)
             _mEnabled = value
             SetRowValue("ENABLED", value)
+            If changed Then _mConnectionChanges += 1
             If changed AndAlso _mParent IsNot Nothing Then AddHistoryRecord(Sub() unEdHistory.AddHistoryRecord(_mParent.Name, Me.sellaTiaID))
         End Set
     End Property
@@ -244,6 +249,7 @@ Friend Class clsFeature
     End Function
 
     Private Sub WriteConnection(ByVal column_name As String, ByVal connection As clsFeatureConnection)
+        _mConnectionChanges += 1
         SetRowValue(column_name, connection.FeatureTable)
         SetRowValue(column_name & "_ID", connection.FeatureID)
         SetRowValue(column_name & "_ADDRESS", connection.FeatureAddress)
@@ -401,6 +407,7 @@ Friend Class clsFeature
             End If
             _mListOfUpstreamFeatures = GetNextUpstreamFeatures()
             _mListOfDownstreamFeatures = GetNextDownstreamFeatures()
+            _mListsBuiltAtChange = _mConnectionChanges
         Catch ex As Exception
             Call GlobalWriteError("clsFeature:UpdateListOfConnectedFeatures_ByConnectivityRules", ex, "", "unEd")
         End Try
@@ -417,16 +424,16 @@ Friend Class clsFeature
     End Sub
 
     ''' <summary>
-    ''' Inner list of the features upstream: built on first use, then as of the last
-    ''' UpdateListOfConnectedFeatures_ByConnectivityRules.
+    ''' Inner list of the features upstream: built on first use and again after any connection
+    ''' changed.
     ''' </summary>
     Friend Function GetListOfUpstreamFeatures() As List(Of TypeLib.IFeature)
-        If _mListOfUpstreamFeatures Is Nothing Then Call UpdateListOfConnectedFeatures_ByConnectivityRules(False, False)
+        If _mListsBuiltAtChange <> _mConnectionChanges Then Call UpdateListOfConnectedFeatures_ByConnectivityRules(False, False)
         Return _mListOfUpstreamFeatures
     End Function
 
     Friend Function GetListOfDownstreamFeatures() As List(Of TypeLib.IFeature)
-        If _mListOfDownstreamFeatures Is Nothing Then Call UpdateListOfConnectedFeatures_ByConnectivityRules(False, False)
+        If _mListsBuiltAtChange <> _mConnectionChanges Then Call UpdateListOfConnectedFeatures_ByConnectivityRules(False, False)
         Return _mListOfDownstreamFeatures
     End Function
 

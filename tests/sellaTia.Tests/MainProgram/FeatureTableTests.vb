@@ -134,6 +134,32 @@ Namespace MainProgram
             End Try
         End Sub
 
+        ''' <summary>
+        ''' A connection made after a node's lists were built (as the inflow editor connects an inflow
+        ''' to a junction whose demands were summed) shows in them at once, and a deleted one goes.
+        ''' </summary>
+        <Fact>
+        Public Sub ConnectedFeatures_SeeConnectionsMadeAfterTheListsWereBuilt()
+            Dim nodes As IFeatureTable = NewTable("nodes", enumFeatureType.Point)
+            Dim inflows As IFeatureTable = NewTable("inflows", enumFeatureType.Point)
+            objTables("nodes") = CType(nodes, clsFeatureTable)
+            objTables("inflows") = CType(inflows, clsFeatureTable)
+            Try
+                Dim service As New unEdServis
+                Dim n1 As IFeature = AddFeature(nodes, enumGraphicObjectType.POINT, "J1", 0, 0, 0)
+                Dim i1 As IFeature = AddFeature(inflows, enumGraphicObjectType.POINT, "I1", 0, 5, 5)
+                Assert.Empty(service.GetListOfUpstreamFeatures(n1))
+
+                i1.ToConnection = factory.GetNewFeatureConnection("nodes", "J1")
+                Assert.Equal({i1}, service.GetListOfUpstreamFeatures(n1))
+                i1.Enabled = False
+                Assert.Empty(service.GetListOfUpstreamFeatures(n1))
+            Finally
+                objTables.Remove("nodes")
+                objTables.Remove("inflows")
+            End Try
+        End Sub
+
     End Class
 
 End Namespace
