@@ -2460,29 +2460,30 @@ Friend Module unEdExportSWMM
                         If cur_type = "RATING" AndAlso unEdService.Table("v_cerpadlo") IsNot Nothing AndAlso unEdService.Table("v_cerpadlo").SelectFeatures(
                             String.Format("c_qh_nazev='{0}'", cur_name.Replace("'", "''"))).Count > 0 Then Continue For
 
-                        ' x keeps five decimals and y keeps three.
-                        inp_sb.AppendLine(String.Format("{0,-40}{1,-10}{2,-10:#0.00000}{3,-10:#0.000}",
+                        ' SWMM reads the head (depth) as x and the flow (area) as y: the stored y
+                        ' comes first and keeps three decimals, the stored x five.
+                        inp_sb.AppendLine(String.Format("{0,-40}{1,-10}{2,-10:#0.000}{3,-10:#0.00000}",
                                                      cur_name,
                                                      cur_type,
-                                                     cur_x(0),
-                                                     cur_y(0)
+                                                     cur_y(0),
+                                                     cur_x(0)
                                                     ))
                         'cyklus po poctu bodu jednoho profilu
                         grLine = 0
                         inp_sb.Append(String.Format("{0,-50}", cur_name))    'Zacatek noveho radku
                         For j As Integer = 1 To cur_y.Length - 1
                             If grLine < 5 Then
-                                inp_sb.Append(String.Format("{0,-10:#0.00000}{1,-10:#0.000}",
-                                                                 cur_x(j),
-                                                                 cur_y(j)
+                                inp_sb.Append(String.Format("{0,-10:#0.000}{1,-10:#0.00000}",
+                                                                 cur_y(j),
+                                                                 cur_x(j)
                                                     ))
                             Else
                                 grLine = 0
                                 inp_sb.AppendLine(String.Empty)
-                                inp_sb.Append(String.Format("{0,-50}{1,-10:#0.00000}{2,-10:#0.000}",
+                                inp_sb.Append(String.Format("{0,-50}{1,-10:#0.000}{2,-10:#0.00000}",
                                                                  cur_name,
-                                                                 cur_x(j),
-                                                                 cur_y(j)
+                                                                 cur_y(j),
+                                                                 cur_x(j)
                                                     ))
                             End If
                             grLine += 1

@@ -166,6 +166,17 @@ Namespace Export
             Assert.Matches("\[TIMESERIES\][^\[]*TS1\s+06/01/2024 00:00\s+0.0000\s+TS1\s+06/01/2024 00:30\s+40.0000", File.ReadAllText(Output("rain.inp")))
         End Sub
 
+        ''' <summary> Pump curve PC1, stored as the SWMM import stores it (flow as x, head as y), goes out head first, as SWMM reads it. </summary>
+        <Fact>
+        Public Sub SwmmExport_WritesTheCurvesWithTheHeadFirst()
+            Dim curve As DataRow = objTables("c_data").DataTable.Rows.Add()
+            ExportProject.SetValues(curve, "nazev=PC1 typ=2")
+            curve("h1") = {1, 2, 0, 0, 0, 3, 0, 0, 0}.Select(Function(b) CByte(b)).Concat({0.01, 1, 0.008, 2, 0.004, 3}.SelectMany(Function(v) BitConverter.GetBytes(v))).ToArray
+            ExportProject.AddFeature("k_cerpadlo", enumGraphicObjectType.UsekObjekt, "PU1", "c_qh_nazev=PC1", 0, 0, 50, 0)
+            unEdExportSWMM.SaveSWMM_INPFile(Output("pump.inp"), False)
+            Assert.Matches("\[CURVES\][^\[]*PC1\s+PUMP3\s+1.000\s+0.01000\s+PC1\s+2.000\s+0.00800\s+3.000\s+0.00400\s", File.ReadAllText(Output("pump.inp")))
+        End Sub
+
         <Fact>
         Public Sub MouseExport_HoldsEveryNodeLinkAndCatchment()
             unEdExportMOUSE.SaveUNDFile(Output("sewer.und"))
