@@ -1044,9 +1044,9 @@ Friend Module unEdExportSWMM
                                         jnc_InvertElev = 0
                                     End If
 
-                                    ' Every outfall is written as FREE, using its invert as
-                                    ' the elevation. An empty dno gives 0.
-                                    inp_sb.AppendLine(String.Format("{0,-40}{1,-10:#0.00}FREE",
+                                    ' Every outfall is written as FREE and not gated, using its
+                                    ' invert as the elevation. An empty dno gives 0.
+                                    inp_sb.AppendLine(String.Format("{0,-40}{1,-10:#0.00}FREE      NO",
                                                             ift.sellaTiaID,
                                                             jnc_InvertElev
                                            ))

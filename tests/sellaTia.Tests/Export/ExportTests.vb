@@ -177,6 +177,20 @@ Namespace Export
             Assert.Matches("\[CURVES\][^\[]*PC1\s+PUMP3\s+1.000\s+0.01000\s+PC1\s+2.000\s+0.00800\s+3.000\s+0.00400\s", File.ReadAllText(Output("pump.inp")))
         End Sub
 
+        ''' <summary> The exported file comes back whole in a new project: both outfalls, N2 and N3, and the weir between them. </summary>
+        <Fact>
+        Public Sub SwmmExport_ImportsAgainWithItsOutfallsAndWeirs()
+            objTables("k_uzel").Feature("N2").SubType = 300
+            objTables("k_uzel").Feature("N3").SubType = 300
+            ExportProject.Connect(ExportProject.AddFeature("k_preliv", enumGraphicObjectType.UsekObjekt, "W1", "uroven_hrany=102.5 vyska=0.5 sirka=2", 50, 0, 100, 0), "k_uzel", "N2", "k_uzel", "N3")
+            unEdExportSWMM.SaveSWMM_INPFile(Output("sewer.inp"), False)
+            ExportProject.MainForm.LoadNewEmptyProject()
+            Dim import As New Global.sellaTia.Import.unEdImport
+            Global.sellaTia.Import.unEdImportSWMM.OpenINPFile(Output("sewer.inp"))
+            Assert.Equal({"N2", "N3"}, objTables("k_uzel").Features.Where(Function(f) f.SubType = 300).Select(Function(f) f.sellaTiaID))
+            Assert.NotNull(objTables("k_preliv").Feature("W1"))
+        End Sub
+
         <Fact>
         Public Sub MouseExport_HoldsEveryNodeLinkAndCatchment()
             unEdExportMOUSE.SaveUNDFile(Output("sewer.und"))
