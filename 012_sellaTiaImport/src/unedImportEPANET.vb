@@ -1148,7 +1148,8 @@ Module unEdImportEPANET
 
     ''' <summary>
     ''' Each line adds a new inflow feature with an empty ID, linked to its junction through
-    ''' ToConnection. Lines for IDs not in v_uzel are ignored, including tanks and reservoirs.
+    ''' ToConnection, and clears the junction's own demand, which its [DEMANDS] rows replace in
+    ''' EPANET. Lines for IDs not in v_uzel are ignored, including tanks and reservoirs.
     ''' </summary>
     Private Function ReadSection_DEMANDS(ByVal arrFileLines() As String, ByVal position As Integer, ByRef sTableUzlovyVtok As IFeatureTable, ByRef sTableUzel As IFeatureTable) As Integer
         Try
@@ -1178,6 +1179,7 @@ Module unEdImportEPANET
                     arrLine = strLine.Split(arrSplitChars, StringSplitOptions.RemoveEmptyEntries)
                     ' Jestlize existuje definovany subjekt Uzel
                     If Not sTableUzel.Feature(arrLine(0)) Is Nothing Then
+                        sTableUzel.Feature(arrLine(0)).DataRow.Item("potreba") = DBNull.Value
                         objFeatureInflow = CreateNewPointFeature(sTableUzlovyVtok.Features.Count, String.Empty, New unEdPoint(0, 0, 0))
                         sTableUzlovyVtok.FeatureAdd(objFeatureInflow)
                         If Not objFeatureInflow Is Nothing Then

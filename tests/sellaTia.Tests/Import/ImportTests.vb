@@ -233,6 +233,25 @@ Namespace Import
         End Sub
 
 
+        ''' <summary>
+        ''' The [DEMANDS] rows of JC replace its [JUNCTIONS] demand, as in EPANET: its demand and inflows add up
+        ''' to 2.1 L/s, read from the file and again from the file the EPANET export writes of the project.
+        ''' </summary>
+        <Fact>
+        Public Sub Epanet_Inp_DemandsReplaceTheJunctionDemand()
+            Dim total = Function()
+                            Dim own As Object = objTables("v_uzel").Feature("JC").DataRow("potreba")
+                            Return (If(IsDBNull(own), 0, CDbl(own)) + objTables("uzlovy_vtok").Features.Sum(Function(f) CDbl(f.DataRow("q_konst")))) / 86.4
+                        End Function
+            unEdImportEPANET.OpenINPFile(WriteFile("net.inp", "[OPTIONS]", "UNITS LPS", "[JUNCTIONS]", "JC 100 2", "[RESERVOIRS]", "R1 120", "[PIPES]", "P1 R1 JC 500 150 100 0 Open",
+                                                   "[DEMANDS]", "JC 2", "JC 0.1 ;domestic", "[COORDINATES]", "R1 0 0", "JC 100 0", "[END]"))
+            Assert.Equal(2.1, total(), 6)
+            Assert.True(Export.ExportProject.Plugin.RunFunction("EXPORT_EPANET_INP", Path.Combine(folder, "export.inp")))
+            MainWindow.Form().LoadNewEmptyProject()
+            unEdImportEPANET.OpenINPFile(Path.Combine(folder, "export.inp"))
+            Assert.Equal(2.1, total(), 6)
+        End Sub
+
         <Fact>
         Public Sub Mike11_Simulation_CreatesTheNetworkPointTable()
             Dim sim As String = WriteFile("river.sim11", "[Input]", "   nwk = |.\river.nwk11|".Replace("|", "'"), "EndSect")
