@@ -68,7 +68,15 @@ namespace sellaTia.Common
         private void PrepareDialogForDisplaying()
         {
             this.lstList.Items.Clear();
-            this.rows = unEdCommonMain.unEdService.get_Table("c_profil_nazev").DataTable.Select("", "nazev");
+            DataTable table = unEdCommonMain.unEdService.get_Table("c_profil_nazev").DataTable;
+            // A profile that an import added has no OBJECTID, by which the dialogue reads and stores
+            // a profile: it gets the next one, as a row the host adds does.
+            foreach (DataRow row in table.Select("OBJECTID IS NULL"))
+            {
+                object max_id = table.Compute("MAX(OBJECTID)", "");
+                row["OBJECTID"] = (max_id is DBNull ? 0 : Convert.ToInt32(max_id)) + 1;
+            }
+            this.rows = table.Select("", "nazev");
             foreach (DataRow row in this.rows) this.lstList.Items.Add(row["nazev"].ToString());
         }
 

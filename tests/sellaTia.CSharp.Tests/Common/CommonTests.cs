@@ -162,6 +162,23 @@ namespace sellaTia.CSharp.Tests.Common
         }
 
         [Fact]
+        public void ProfileAddedByAnImport_OpensInTheProfilesDialogue_AndIsRenamed()
+        {
+            MainWindow.NewProject();
+            AddRow("c_profil_nazev", "OBJECTID", 1, "ENABLED", true, "SELECTED", false, "nazev", "DN300");
+            AddRow("c_profil_nazev", "nazev", "DN250", "sirka", 0.25, "vyska", 0.25);   // as the imports add it, without an OBJECTID
+            DataTable profiles = Service.get_Table("c_profil_nazev").DataTable;
+            using (sellaTiaProfileData dialog = new sellaTiaProfileData())
+            {
+                dialog.Show();
+                Assert.Equal("DN250", dialog.tbName.Text);
+                dialog.tbName.Text = "DN200";
+                dialog.cmdApply.PerformClick();
+            }
+            Assert.Equal(new[] { "DN300", "DN200" }, profiles.Rows.Cast<DataRow>().Select(r => r["nazev"]));
+        }
+
+        [Fact]
         public void TimeSeries_MouseFile_SkipsAndReportsTheMalformedLine()
         {
             string file = Path.GetTempFileName();
