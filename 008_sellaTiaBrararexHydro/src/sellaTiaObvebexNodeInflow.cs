@@ -432,10 +432,10 @@ namespace sellaTia.Brararex.Hydro
                 this.DataGrid.RowCount = 0;
 
                 this.txtSellaTiaID.Text = string.Empty;
-                this.cbSubType.SelectedIndex = -1;
+                sellaTiaObvebexMain.ClearComboBox(this.cbSubType);
                 this.txtToNode.Text = string.Empty;
-                this.cbCategory.SelectedIndex = -1;
-                this.cbState.SelectedIndex = -1;
+                sellaTiaObvebexMain.ClearComboBox(this.cbCategory);
+                sellaTiaObvebexMain.ClearComboBox(this.cbState);
                 this.txtConstantFlow.Text = string.Empty;
                 this.txtDistrict.Text = string.Empty;
                 this.txtTimePattern.Text = string.Empty;
@@ -476,7 +476,7 @@ namespace sellaTia.Brararex.Hydro
 
                 _mQuery += string.Format("SUB_TYPE={0}", this.cbSubType.SelectedValue);
             }
-            this.cbSubType.SelectedIndex = -1;
+            sellaTiaObvebexMain.ClearComboBox(this.cbSubType);
 
             // A node filter needs both the node id and the table it belongs to. An id typed
             // without a table from btnToNode is ignored.
@@ -500,7 +500,7 @@ namespace sellaTia.Brararex.Hydro
 
                 _mQuery += string.Format("c_kategorie={0}", this.cbCategory.SelectedValue);
             }
-            this.cbCategory.SelectedIndex = -1;
+            sellaTiaObvebexMain.ClearComboBox(this.cbCategory);
 
             if (this.cbState.SelectedIndex > -1)
             {
@@ -511,7 +511,7 @@ namespace sellaTia.Brararex.Hydro
 
                 _mQuery += string.Format("c_stav={0}", this.cbState.SelectedValue);
             }
-            this.cbState.SelectedIndex = -1;
+            sellaTiaObvebexMain.ClearComboBox(this.cbState);
 
             if ((this.txtConstantFlow.Text.Length > 0) && mark.Contains(this.txtConstantFlow.Text.Substring(0, 1)))
             {
@@ -840,8 +840,8 @@ namespace sellaTia.Brararex.Hydro
                 }
                 else
                 {
-                    // -1 is passed when no category is stored.
-                    this.cbCategory.SelectedValue = -1;
+                    // No category stored: the box is emptied.
+                    sellaTiaObvebexMain.ClearComboBox(this.cbCategory);
                 }
 
                 val = sellaTiaObvebexAttributes.GetNodeInflowState(feat);
@@ -851,7 +851,7 @@ namespace sellaTia.Brararex.Hydro
                 }
                 else
                 {
-                    this.cbState.SelectedValue = -1;
+                    sellaTiaObvebexMain.ClearComboBox(this.cbState);
                 }
 
                 float val2 = sellaTiaObvebexAttributes.GetNodeInflowConstantFlow(feat);

@@ -292,7 +292,7 @@ namespace sellaTia.Brararex.Hydro
                 DataGrid.RowCount = 0;
 
                 tbSellaTiaId.Text = String.Empty;
-                cbSubType.SelectedIndex = -1;
+                sellaTiaObvebexMain.ClearComboBox(cbSubType);
                 txtTS.Text = String.Empty;
                 txtDescription.Text = String.Empty;
                 txtXCoor.Text = String.Empty;
@@ -326,7 +326,7 @@ namespace sellaTia.Brararex.Hydro
                 }
                 _mQuery += String.Format("SUB_TYPE={0}", cbSubType.SelectedValue);
             }
-            cbSubType.SelectedIndex = -1;
+            sellaTiaObvebexMain.ClearComboBox(cbSubType);
 
             // This field filters only when it is longer than one character and starts with =, > or
             // <. "=abc" qualifies; "abc" and "=" do not.

@@ -417,14 +417,14 @@ namespace sellaTia.Brararex.Hydro
                 txtUnEdID.Text = string.Empty;
                 txtPlocha.Text = string.Empty;
                 txtKf.Text = string.Empty;
-                cbSubType.SelectedIndex = -1;
+                sellaTiaObvebexMain.ClearComboBox(cbSubType);
 
                 txtObyvatel.Text    = string.Empty;
-                cbSystem.SelectedIndex = -1;
+                sellaTiaObvebexMain.ClearComboBox(cbSystem);
                 txtPotreba.Text     = string.Empty;
                 txtVyska.Text       = string.Empty;
-                cbState.SelectedIndex  = -1;
-                cbDevelopmentType.SelectedIndex = -1;
+                sellaTiaObvebexMain.ClearComboBox(cbState);
+                sellaTiaObvebexMain.ClearComboBox(cbDevelopmentType);
                 txtNote.Text = string.Empty;
             }
 
@@ -515,7 +515,7 @@ namespace sellaTia.Brararex.Hydro
                 if (_mQuery.Length > 0) { _mQuery += " and "; }
                 _mQuery += string.Format("SUB_TYPE={0}", cbSubType.SelectedValue);
             }
-            cbSubType.SelectedIndex = -1;
+            sellaTiaObvebexMain.ClearComboBox(cbSubType);
 
             if (cbSystem.SelectedIndex > -1)
             {
@@ -523,7 +523,7 @@ namespace sellaTia.Brararex.Hydro
                 _mQuery += string.Format("c_system_odvodneni={0}", 
                     cbSystem.SelectedValue);
             }
-            cbSystem.SelectedIndex = -1;
+            sellaTiaObvebexMain.ClearComboBox(cbSystem);
 
             if (cbState.SelectedIndex > -1)
             {
@@ -531,7 +531,7 @@ namespace sellaTia.Brararex.Hydro
                 _mQuery += string.Format("c_stav={0}",
                     cbState.SelectedValue);
             }
-            cbState.SelectedIndex = -1;
+            sellaTiaObvebexMain.ClearComboBox(cbState);
 
             if (cbDevelopmentType.SelectedIndex > -1)
             {
@@ -539,7 +539,7 @@ namespace sellaTia.Brararex.Hydro
                 _mQuery += string.Format("c_zastavba_typ={0}",
                     cbDevelopmentType.SelectedValue);
             }
-            cbDevelopmentType.SelectedIndex = -1;
+            sellaTiaObvebexMain.ClearComboBox(cbDevelopmentType);
 
             FillGridByTableData();
             // SetQueryState empties _mQuery, so it has to run after FillGridByTableData has used
@@ -853,14 +853,14 @@ namespace sellaTia.Brararex.Hydro
                 if (iValue != int.MaxValue)
                 { cbSystem.SelectedValue = iValue; }
                 else
-                { cbSystem.SelectedValue = -1; }
+                { sellaTiaObvebexMain.ClearComboBox(cbSystem); }
 
                 // Catchment State
                 iValue = sellaTiaObvebexAttributes.GetCatchmentState(objPovodi);
                 if (iValue != int.MaxValue)
                 { cbState.SelectedValue = iValue; }
                 else
-                { cbState.SelectedValue = -1; }
+                { sellaTiaObvebexMain.ClearComboBox(cbState); }
 
                 // Type of development
                 iValue = sellaTiaObvebexAttributes.GetCatchmentTypeOfDevelopment(objPovodi);
@@ -870,7 +870,7 @@ namespace sellaTia.Brararex.Hydro
                 if (iValue != int.MaxValue)
                 { cbDevelopmentType.SelectedValue = iValue; }
                 else
-                { cbDevelopmentType.SelectedValue = -1; }
+                { sellaTiaObvebexMain.ClearComboBox(cbDevelopmentType); }
 
                 // Area
                 float fValue = sellaTiaObvebexAttributes.GetCatchmentArea(objPovodi);

@@ -198,6 +198,27 @@ namespace sellaTia.CSharp.Tests.Hydro
         }
 
         [Fact]
+        public void CatchmentEditor_KeepsAMissingSystemEmpty_AndItsSelectionAddsNoSystem()
+        {
+            BuildProject();
+            IFeatureTable catchments = Service.get_Table("povodi");
+            catchments.get_Feature("X1").DataRow["c_system_odvodneni"] = 3;
+            catchments.get_Feature("X2").DataRow["c_system_odvodneni"] = DBNull.Value;
+            Assert.True(Plugin.RunFunction("EditByDialogue", "povodi", "X1"));
+            unEdObvebexCatchment form = Application.OpenForms.OfType<unEdObvebexCatchment>().Single();
+            Assert.True(Plugin.RunFunction("EditByDialogue", "povodi", "X2"));
+            Click(form, "bApply_Click");
+            Assert.Equal(-1, catchments.get_Feature("X2").DataRow["c_system_odvodneni"]);
+
+            // From X1, whose system is listed third: the selection "area > 0.5" finds both catchments.
+            Assert.True(Plugin.RunFunction("EditByDialogue", "povodi", "X1"));
+            Click(form, "toolQuery_Click");
+            Control<TextBox>(form, "txtPlocha").Text = ">0.5";
+            Click(form, "toolSelect_Click");
+            Assert.Equal(2, Control<DataGridView>(form, "DataGrid").RowCount);
+        }
+
+        [Fact]
         public void BlockRainDatabase_GivesTheIntensityOfADurationAndReturnPeriod()
         {
             // Two return periods; the 5-year table lies on i = 2000 / (t + 5)^0.8 (t in minutes), at
