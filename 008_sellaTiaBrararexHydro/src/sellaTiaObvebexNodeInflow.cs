@@ -834,24 +834,26 @@ namespace sellaTia.Brararex.Hydro
                 this.cbSubType.SelectedValue = val;
 
                 val = sellaTiaObvebexAttributes.GetNodeInflowCategory(feat);
+                sellaTiaObvebexMain.ClearComboBox(this.cbCategory);
                 if (val != int.MaxValue)
                 {
                     this.cbCategory.SelectedValue = val;
                 }
                 else
                 {
-                    // No category stored: the box is emptied.
-                    sellaTiaObvebexMain.ClearComboBox(this.cbCategory);
+                    // -1 is passed when no category is stored.
+                    this.cbCategory.SelectedValue = -1;
                 }
 
                 val = sellaTiaObvebexAttributes.GetNodeInflowState(feat);
+                sellaTiaObvebexMain.ClearComboBox(this.cbState);
                 if (val != int.MaxValue)
                 {
                     this.cbState.SelectedValue = val;
                 }
                 else
                 {
-                    sellaTiaObvebexMain.ClearComboBox(this.cbState);
+                    this.cbState.SelectedValue = -1;
                 }
 
                 float val2 = sellaTiaObvebexAttributes.GetNodeInflowConstantFlow(feat);

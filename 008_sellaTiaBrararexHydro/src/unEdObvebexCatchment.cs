@@ -769,7 +769,10 @@ namespace sellaTia.Brararex.Hydro
                     // find features through this UNEDID cell.
                     DataGrid["UNEDID", i].Value = lstIFeature[i].DataRow["UNEDID"];
 
-                    if (b_isLong == true)
+                    // A catchment without a system keeps its cell empty.
+                    if (lstIFeature[i].DataRow["c_system_odvodneni"] is DBNull)
+                    { DataGrid["c_system_odvodneni", i].Value = null; }
+                    else if (b_isLong == true)
                     { DataGrid["c_system_odvodneni", i].Value = Convert.ToInt64(lstIFeature[i].DataRow["c_system_odvodneni"]); }
                     else
                     { DataGrid["c_system_odvodneni", i].Value = Convert.ToInt32(lstIFeature[i].DataRow["c_system_odvodneni"]); }
@@ -850,27 +853,30 @@ namespace sellaTia.Brararex.Hydro
 
                 // Connected network system
                 iValue = sellaTiaObvebexAttributes.GetCatchmentNetType(objPovodi);
+                sellaTiaObvebexMain.ClearComboBox(cbSystem);
                 if (iValue != int.MaxValue)
                 { cbSystem.SelectedValue = iValue; }
                 else
-                { sellaTiaObvebexMain.ClearComboBox(cbSystem); }
+                { cbSystem.SelectedValue = -1; }
 
                 // Catchment State
                 iValue = sellaTiaObvebexAttributes.GetCatchmentState(objPovodi);
+                sellaTiaObvebexMain.ClearComboBox(cbState);
                 if (iValue != int.MaxValue)
                 { cbState.SelectedValue = iValue; }
                 else
-                { sellaTiaObvebexMain.ClearComboBox(cbState); }
+                { cbState.SelectedValue = -1; }
 
                 // Type of development
                 iValue = sellaTiaObvebexAttributes.GetCatchmentTypeOfDevelopment(objPovodi);
+                sellaTiaObvebexMain.ClearComboBox(cbDevelopmentType);
                 // This must be set before txtPotreba and txtVyska for the same reason: the
                 // SelectedIndexChanged handler fills both boxes from the lookup row, and the
                 // stored values below then replace those defaults.
                 if (iValue != int.MaxValue)
                 { cbDevelopmentType.SelectedValue = iValue; }
                 else
-                { sellaTiaObvebexMain.ClearComboBox(cbDevelopmentType); }
+                { cbDevelopmentType.SelectedValue = -1; }
 
                 // Area
                 float fValue = sellaTiaObvebexAttributes.GetCatchmentArea(objPovodi);

@@ -207,8 +207,13 @@ namespace sellaTia.CSharp.Tests.Hydro
             Assert.True(Plugin.RunFunction("EditByDialogue", "povodi", "X1"));
             unEdObvebexCatchment form = Application.OpenForms.OfType<unEdObvebexCatchment>().Single();
             Assert.True(Plugin.RunFunction("EditByDialogue", "povodi", "X2"));
+            Assert.Equal("1.00000", Control<DataGridView>(form, "DataGrid")["plocha", 1].Value);
             Click(form, "bApply_Click");
             Assert.Equal(-1, catchments.get_Feature("X2").DataRow["c_system_odvodneni"]);
+            // The -1 it stored is listed neither: from X1 the box is empty again.
+            Assert.True(Plugin.RunFunction("EditByDialogue", "povodi", "X1"));
+            Assert.True(Plugin.RunFunction("EditByDialogue", "povodi", "X2"));
+            Assert.Equal(-1, Control<ComboBox>(form, "cbSystem").SelectedIndex);
 
             // From X1, whose system is listed third: the selection "area > 0.5" finds both catchments.
             Assert.True(Plugin.RunFunction("EditByDialogue", "povodi", "X1"));
