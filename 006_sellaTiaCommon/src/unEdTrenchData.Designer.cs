@@ -120,7 +120,7 @@ namespace sellaTia.Common
 			this.DataGrid.Size = new System.Drawing.Size(243, 262);
 			this.DataGrid.TabIndex = 11;
 			this.DataGrid.CellValueChanged += new System.Windows.Forms.DataGridViewCellEventHandler(this.DataGrid_CellValueChanged);
-			this.DataGrid.RowHeaderMouseClick += new System.Windows.Forms.DataGridViewCellMouseEventHandler(this.DataGrid_RowHeaderMouseClick);
+			this.DataGrid.MouseClick += new System.Windows.Forms.MouseEventHandler(this.DataGrid_MouseClick);
 			this.DataGrid.KeyUp += new System.Windows.Forms.KeyEventHandler(this.DataGrid_KeyUp);
 			//
 			//ContextMenuStrip1

@@ -154,6 +154,19 @@ public partial class unEdTrenchData
 		}
 	}
 
+	/// <summary>
+	/// Opens the row menu: Mono raises only MouseClick for a click on a row header, Windows raises it
+	/// as well as RowHeaderMouseClick, so the menu opens from here alone.
+	/// </summary>
+	private void DataGrid_MouseClick(Object sender, MouseEventArgs e)
+	{
+		DataGridView.HitTestInfo hit = this.DataGrid.HitTest(e.X, e.Y);
+		if (hit.Type == DataGridViewHitTestType.RowHeader)
+		{
+			DataGrid_RowHeaderMouseClick(sender, new DataGridViewCellMouseEventArgs(-1, hit.RowIndex, e.X - hit.ColumnX, e.Y - hit.RowY, e));
+		}
+	}
+
 	private void DataGrid_RowHeaderMouseClick(Object sender, DataGridViewCellMouseEventArgs e)
 	{
 		if (e.Button == System.Windows.Forms.MouseButtons.Right)
@@ -164,7 +177,7 @@ public partial class unEdTrenchData
 				// The header click gives coordinates relative to the clicked row, so heights of
 				// visible rows from the first displayed row down to it are added to place the menu
 				// in grid coordinates.
-				for (int i = this.DataGrid.FirstDisplayedCell.RowIndex; i < e.RowIndex; i++)
+				for (int i = this.DataGrid.FirstDisplayedScrollingRowIndex; i < e.RowIndex; i++)
 				{
 					if (this.DataGrid.Rows[i].Visible == true)
 					{

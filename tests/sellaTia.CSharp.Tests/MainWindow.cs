@@ -34,5 +34,16 @@ namespace sellaTia.CSharp.Tests
         {
             Form.GetType().GetMethod("LoadNewEmptyProject").Invoke(Form, new object[] { true });
         }
+
+        /// <summary>
+        /// A right click on the header of a selected row of a shown grid, as Mono raises it: MouseClick alone.
+        /// </summary>
+        internal static void RightClickRowHeader(DataGridView grid, int row)
+        {
+            grid.ClearSelection();
+            grid.Rows[row].Selected = true;
+            MouseEventArgs click = new MouseEventArgs(MouseButtons.Right, 1, 3, grid.GetRowDisplayRectangle(row, false).Top + 3, 0);
+            typeof(Control).GetMethod("OnMouseClick", BindingFlags.Instance | BindingFlags.NonPublic).Invoke(grid, new object[] { click });
+        }
     }
 }

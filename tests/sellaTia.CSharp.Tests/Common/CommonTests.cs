@@ -112,6 +112,30 @@ namespace sellaTia.CSharp.Tests.Common
         }
 
         [Fact]
+        public void TrenchDatasetEditor_RowMenuInsertsTheMidpointsBetweenRows_AndDeletesARowFromTheDataset()
+        {
+            MainWindow.NewProject();
+            AddRow("trench_patterns_data", "dataset", "D1", "sqn", 1, "dn_max", 5, "width_add", 0.7, "bedding_depth", 0.1);
+            AddRow("trench_patterns_data", "dataset", "D1", "sqn", 2, "dn_max", 10, "width_add", 0.9, "bedding_depth", 0.3);
+            using (unEdTrenchData editor = new unEdTrenchData())
+            {
+                editor.Show();
+                MainWindow.RightClickRowHeader(editor.DataGrid, 1);
+                Assert.True(editor.ContextMenuStrip1.Visible);
+                editor.ctxNew.PerformClick();
+                Assert.Equal(new[] { 5, 7.5, 0.8, 0.2 }, new[] { "dn_min", "dn_max", "width_add", "bedding_depth" }.Select(c => Math.Round(Convert.ToDouble(editor.DataGrid[c, 1].Value), 5)));
+
+                MainWindow.RightClickRowHeader(editor.DataGrid, 0);
+                editor.ctxDelete.PerformClick();
+                editor.cmdApply.PerformClick();
+            }
+            List<float> dn_max = null, width_add = null, bedding_depth = null;
+            unEdCalcTrench.GetTrenchPatternDataParameters("D1", ref dn_max, ref width_add, ref bedding_depth);
+            Assert.Equal(new[] { 7.5f, 10f }, dn_max);
+            Assert.Equal(new[] { 0.8, 0.9 }, width_add.Select(w => Math.Round(w, 5)));
+        }
+
+        [Fact]
         public void Wkb_PolylineRoundTrips_AndAProfilePolygonComesBackClosed()
         {
             double[] x = { 0.0, 1.5, 3.0 }, y = { 10.0, 11.0, 9.5 };
