@@ -394,7 +394,7 @@ namespace sellaTia.Brararex.Welratia
             this.XYZGrid.TabIndex = 1;
             this.XYZGrid.CellMouseClick += new System.Windows.Forms.DataGridViewCellMouseEventHandler(this.XYZGrid_CellMouseClick);
             this.XYZGrid.CellValueChanged += new System.Windows.Forms.DataGridViewCellEventHandler(this.XYZGrid_CellValueChanged);
-            this.XYZGrid.RowHeaderMouseClick += new System.Windows.Forms.DataGridViewCellMouseEventHandler(this.XYZGrid_RowHeaderMouseClick);
+            this.XYZGrid.MouseClick += new System.Windows.Forms.MouseEventHandler(this.XYZGrid_MouseClick);
             this.XYZGrid.RowStateChanged += new System.Windows.Forms.DataGridViewRowStateChangedEventHandler(this.XYZGrid_RowStateChanged);
             this.XYZGrid.Leave += new System.EventHandler(this.XYZGrid_Leave);
             // 

@@ -176,6 +176,19 @@ namespace sellaTia.Brararex.Welratia
             }
         }
 
+        /// <summary>
+        /// Opens the row menu: Mono raises only MouseClick for a click on a row header, Windows raises it
+        /// as well as CellMouseClick and RowHeaderMouseClick, so a row header is handled from here alone.
+        /// </summary>
+        private void XYZGrid_MouseClick(Object sender, MouseEventArgs e)
+        {
+            DataGridView.HitTestInfo hit = XYZGrid.HitTest(e.X, e.Y);
+            if (hit.Type == DataGridViewHitTestType.RowHeader)
+            {
+                XYZGrid_RowHeaderMouseClick(sender, new DataGridViewCellMouseEventArgs(-1, hit.RowIndex, e.X - hit.ColumnX, e.Y - hit.RowY, e));
+            }
+        }
+
         private void XYZGrid_RowHeaderMouseClick(Object sender, DataGridViewCellMouseEventArgs e)
         {
             if (XYZGraph.GraphPane.CurveList.Count > 0 && e.RowIndex > -1 && !_mIsFillingGrid)
@@ -201,7 +214,7 @@ namespace sellaTia.Brararex.Welratia
                     // e.X and e.Y are relative to the clicked cell; the heights of visible rows
                     // from the first displayed row down to the clicked one are added, e.g. three
                     // rows of 18 pixels above it give e.Y + 54.
-                    for (Int32 p = XYZGrid.FirstDisplayedCell.RowIndex; p < e.RowIndex; p++)
+                    for (Int32 p = XYZGrid.FirstDisplayedScrollingRowIndex; p < e.RowIndex; p++)
                     {
                         if (XYZGrid.Rows[p].Visible)
                         {
@@ -219,7 +232,10 @@ namespace sellaTia.Brararex.Welratia
 
         private void XYZGrid_CellMouseClick(Object sender, DataGridViewCellMouseEventArgs e)
         {
-            this.XYZGrid_RowHeaderMouseClick(sender, e);
+            if (e.ColumnIndex > -1)
+            {
+                this.XYZGrid_RowHeaderMouseClick(sender, e);
+            }
         }
 
         private void XYZGrid_Leave(Object sender, System.EventArgs e)

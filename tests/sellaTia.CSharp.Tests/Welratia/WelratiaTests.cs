@@ -268,5 +268,24 @@ namespace sellaTia.CSharp.Tests.Welratia
             profile.FillListOfNodeNamesInLongitudinalSection(ref nodes);
             Assert.Equal(new[] { "J1", "J2", "J3" }, nodes);
         }
+
+        [Fact]
+        public void CrossSectionEditor_RowMenuMakesTheChosenPointTheLeftBankAndTheReachJunction()
+        {
+            BuildRiver();
+            Assert.True(Plugin.RunFunction("EditByDialogue", "r_cross_section", "CS2"));
+            sellaTiaObvebexCrossSection editor = Application.OpenForms.OfType<sellaTiaObvebexCrossSection>().Single();
+            MainWindow.RightClickRowHeader(editor.XYZGrid, 0);
+            Assert.True(editor.ctxRowMenu.Visible);
+            editor.ctxRowMenuLeftBankJunction.PerformClick();
+            IFeature left = Service.get_Table("r_junction").get_Feature("CS2_left");
+            Assert.Equal(new object[] { 3, 60.0, -20.0, "CS2" }, new object[] { left.SubType, left.GraphicObject.Vertexes[0].X, left.GraphicObject.Vertexes[0].Y, left.DataRow["c_r_cross_section"] });
+
+            // The reach junction moves from the bed to the chosen point.
+            MainWindow.RightClickRowHeader(editor.XYZGrid, 1);
+            editor.ctxRowMenuReachJunction.PerformClick();
+            Assert.Equal(new object[] { "CS2_left", "J2", "" }, Enumerable.Range(0, 3).Select(i => editor.XYZGrid["junction", i].Value));
+            Assert.Equal(-5.0, Service.get_Table("r_junction").get_Feature("J2").GraphicObject.Vertexes[0].Y);
+        }
     }
 }
