@@ -325,6 +325,16 @@ Module sellaTiaObvebexMain
         End If
     End Sub
 
+    ''' <summary>
+    ''' Empties a drop-down list bound to a table. Under Mono one SelectedIndex = -1, as a SelectedValue that
+    ''' is not listed, moves the list to its first row; a second one empties it. An empty list stays empty when
+    ''' it is given a value that is not listed.
+    ''' </summary>
+    Friend Sub ClearComboBox(ByVal box As ComboBox)
+        box.SelectedIndex = -1
+        box.SelectedIndex = -1
+    End Sub
+
     Friend Sub DataGridViewCopyData(ByVal DataGrid As DataGridView)
         ' At least one cell must be selected, and the copy follows the grid's
         ' ClipboardCopyMode.

@@ -463,10 +463,10 @@ Friend Class sellaTiaObvebexObjektCS
                 Me.txt_dHQ.Text = ""
                 Me.txtSewer.Text = ""
                 Me.txtNote.Text = ""
-                Me.cbSubType.SelectedIndex = -1
-                Me.cbSystem.SelectedIndex = -1
-                Me.cbState.SelectedIndex = -1
-                Me.cbCalcType.SelectedIndex = -1
+                sellaTiaObvebexMain.ClearComboBox(Me.cbSubType)
+                sellaTiaObvebexMain.ClearComboBox(Me.cbSystem)
+                sellaTiaObvebexMain.ClearComboBox(Me.cbState)
+                sellaTiaObvebexMain.ClearComboBox(Me.cbCalcType)
             End If
 
             Me.SetQueryState(Me._mIsQuery)
@@ -549,25 +549,25 @@ Friend Class sellaTiaObvebexObjektCS
                 If Me._mQuery.Length > 0 Then Me._mQuery += " and "
                 Me._mQuery += String.Format("SUB_TYPE={0}", Me.cbSubType.SelectedValue)
             End If
-            Me.cbSubType.SelectedIndex = -1
+            sellaTiaObvebexMain.ClearComboBox(Me.cbSubType)
 
             If Me.cbSystem.SelectedIndex > -1 Then
                 If Me._mQuery.Length > 0 Then Me._mQuery += " and "
                 Me._mQuery += String.Format("c_system_odvodneni={0}", Me.cbSystem.SelectedValue)
             End If
-            Me.cbSystem.SelectedIndex = -1
+            sellaTiaObvebexMain.ClearComboBox(Me.cbSystem)
 
             If Me.cbState.SelectedIndex > -1 Then
                 If Me._mQuery.Length > 0 Then Me._mQuery += " and "
                 Me._mQuery += String.Format("c_stav={0}", Me.cbState.SelectedValue)
             End If
-            Me.cbState.SelectedIndex = -1
+            sellaTiaObvebexMain.ClearComboBox(Me.cbState)
 
             If Me.cbCalcType.SelectedIndex > -1 Then
                 If Me._mQuery.Length > 0 Then Me._mQuery += " and "
                 Me._mQuery += String.Format("c_vypocet_typ={0}", Me.cbCalcType.SelectedValue)
             End If
-            Me.cbCalcType.SelectedIndex = -1
+            sellaTiaObvebexMain.ClearComboBox(Me.cbCalcType)
 
             ' Must run before SetQueryState(False), which clears _mQuery.
             Me.FillGridByTableData()
@@ -851,9 +851,11 @@ Friend Class sellaTiaObvebexObjektCS
                     Dim ival As Integer = pump.SubType
                     ' Setting SelectedValue raises SelectedIndexChanged. For cbCalcType, that
                     ' handler enables or disables the constant flow box and the curve button.
+                    sellaTiaObvebexMain.ClearComboBox(Me.cbSubType)
                     Me.cbSubType.SelectedValue = ival
 
                     ival = sellaTiaObvebexAttributes.GetPumpNetType(pump)
+                    sellaTiaObvebexMain.ClearComboBox(Me.cbSystem)
                     ' Integer.MaxValue from the attribute reader means "not set", and the combo is
                     ' cleared with -1.
                     If ival <> Integer.MaxValue Then
@@ -863,6 +865,7 @@ Friend Class sellaTiaObvebexObjektCS
                     End If
 
                     ival = sellaTiaObvebexAttributes.GetPumpState(pump)
+                    sellaTiaObvebexMain.ClearComboBox(Me.cbState)
                     If ival <> Integer.MaxValue Then
                         Me.cbState.SelectedValue = ival
                     Else
@@ -871,6 +874,7 @@ Friend Class sellaTiaObvebexObjektCS
 
                     'calculation type
                     ival = sellaTiaObvebexAttributes.GetPumpComputationType(pump)
+                    sellaTiaObvebexMain.ClearComboBox(Me.cbCalcType)
                     If ival <> Integer.MaxValue Then
                         Me.cbCalcType.SelectedValue = ival
 

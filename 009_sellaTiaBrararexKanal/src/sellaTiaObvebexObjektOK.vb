@@ -430,11 +430,11 @@ Friend Class sellaTiaObvebexObjektOK
                 txtCrestLevel.Text = ""
                 txtSewer.Text = ""
                 txtNote.Text = ""
-                cbSubType.SelectedIndex = -1
-                cbSystem.SelectedIndex = -1
-                cbState.SelectedIndex = -1
-                cbCalcType.SelectedIndex = -1
-                cbOverflowShape.SelectedIndex = -1
+                sellaTiaObvebexMain.ClearComboBox(cbSubType)
+                sellaTiaObvebexMain.ClearComboBox(cbSystem)
+                sellaTiaObvebexMain.ClearComboBox(cbState)
+                sellaTiaObvebexMain.ClearComboBox(cbCalcType)
+                sellaTiaObvebexMain.ClearComboBox(cbOverflowShape)
             End If
             SetQueryState(_mIsQuery)
         Catch ex As Exception
@@ -525,31 +525,31 @@ Friend Class sellaTiaObvebexObjektOK
                 If _mQuery.Length > 0 Then _mQuery &= " and "
                 _mQuery &= String.Format("SUB_TYPE={0}", cbSubType.SelectedValue)
             End If
-            cbSubType.SelectedIndex = -1
+            sellaTiaObvebexMain.ClearComboBox(cbSubType)
 
             If cbSystem.SelectedIndex > -1 Then
                 If _mQuery.Length > 0 Then _mQuery &= " and "
                 _mQuery &= String.Format("c_system_odvodneni={0}", cbSystem.SelectedValue)
             End If
-            cbSystem.SelectedIndex = -1
+            sellaTiaObvebexMain.ClearComboBox(cbSystem)
 
             If cbState.SelectedIndex > -1 Then
                 If _mQuery.Length > 0 Then _mQuery &= " and "
                 _mQuery &= String.Format("c_stav={0}", cbState.SelectedValue)
             End If
-            cbState.SelectedIndex = -1
+            sellaTiaObvebexMain.ClearComboBox(cbState)
 
             If cbCalcType.SelectedIndex > -1 Then
                 If _mQuery.Length > 0 Then _mQuery &= " and "
                 _mQuery &= String.Format("c_vypocet_typ={0}", cbCalcType.SelectedValue)
             End If
-            cbCalcType.SelectedIndex = -1
+            sellaTiaObvebexMain.ClearComboBox(cbCalcType)
 
             If cbOverflowShape.SelectedIndex > -1 Then
                 If _mQuery.Length > 0 Then _mQuery &= " and "
                 _mQuery &= String.Format("c_profil_typ={0}", cbOverflowShape.SelectedValue)
             End If
-            cbOverflowShape.SelectedIndex = -1
+            sellaTiaObvebexMain.ClearComboBox(cbOverflowShape)
 
             'Naplneni gridu
             FillGridByTableData()
@@ -839,8 +839,10 @@ Friend Class sellaTiaObvebexObjektOK
                     End If
                     txtSellaTiaID.Text = objB.sellaTiaID
                     Dim intValue As Integer = objB.SubType
+                    sellaTiaObvebexMain.ClearComboBox(cbSubType)
                     cbSubType.SelectedValue = intValue
                     intValue = GetWeirNetType(objB)
+                    sellaTiaObvebexMain.ClearComboBox(cbSystem)
                     ' The getters return Integer.MaxValue when nothing is stored, and the combo is
                     ' then set to -1.
                     If intValue <> Integer.MaxValue Then
@@ -849,12 +851,14 @@ Friend Class sellaTiaObvebexObjektOK
                         cbSystem.SelectedValue = -1
                     End If
                     intValue = GetWeirState(objB)
+                    sellaTiaObvebexMain.ClearComboBox(cbState)
                     If intValue <> Integer.MaxValue Then
                         cbState.SelectedValue = intValue
                     Else
                         cbState.SelectedValue = -1
                     End If
                     intValue = GetWeirComputationType(objB)
+                    sellaTiaObvebexMain.ClearComboBox(cbCalcType)
                     If intValue <> Integer.MaxValue Then
                         cbCalcType.SelectedValue = intValue
                         ' The Q-H toolbar button is visible only for calculation type 4.
@@ -876,6 +880,7 @@ Friend Class sellaTiaObvebexObjektOK
                     End If
                     txt_QH.Text = GetWeirCurveName(objB)
                     intValue = GetWeirOverflowShape(objB)
+                    sellaTiaObvebexMain.ClearComboBox(cbOverflowShape)
                     If intValue <> Integer.MaxValue Then
                         cbOverflowShape.SelectedValue = intValue
                     Else

@@ -161,10 +161,10 @@ Partial Friend Class sellaTiaObvebexUsek
                 txtMaterial.Text = ""
                 txtSewer.Text = ""
                 txtNote.Text = ""
-                cbSystem.SelectedIndex = -1
-                cbSubType.SelectedIndex = -1
-                cbProfileType.SelectedIndex = -1
-                cbState.SelectedIndex = -1
+                sellaTiaObvebexMain.ClearComboBox(cbSystem)
+                sellaTiaObvebexMain.ClearComboBox(cbSubType)
+                sellaTiaObvebexMain.ClearComboBox(cbProfileType)
+                sellaTiaObvebexMain.ClearComboBox(cbState)
             End If
             SetQueryState(_mIsQuery)
         Catch ex As System.Exception
@@ -256,22 +256,22 @@ Partial Friend Class sellaTiaObvebexUsek
                 ' PrepareDialogueBeforeDisplay.
                 _mQuery &= String.Format("SUB_TYPE={0}", cbSubType.SelectedValue)
             End If
-            cbSubType.SelectedIndex = -1
+            sellaTiaObvebexMain.ClearComboBox(cbSubType)
             If cbSystem.SelectedIndex > -1 Then
                 If _mQuery.Length > 0 Then _mQuery &= " and "
                 _mQuery &= String.Format("c_system_odvodneni={0}", cbSystem.SelectedValue)
             End If
-            cbSystem.SelectedIndex = -1
+            sellaTiaObvebexMain.ClearComboBox(cbSystem)
             If cbProfileType.SelectedIndex > -1 Then
                 If _mQuery.Length > 0 Then _mQuery &= " and "
                 _mQuery &= String.Format("c_profil_typ={0}", cbProfileType.SelectedValue)
             End If
-            cbProfileType.SelectedIndex = -1
+            sellaTiaObvebexMain.ClearComboBox(cbProfileType)
             If cbState.SelectedIndex > -1 Then
                 If _mQuery.Length > 0 Then _mQuery &= " and "
                 _mQuery &= String.Format("c_stav={0}", cbState.SelectedValue)
             End If
-            cbState.SelectedIndex = -1
+            sellaTiaObvebexMain.ClearComboBox(cbState)
             ' The grid must be filled before SetQueryState runs, because SetQueryState empties
             ' _mQuery.
             FillGridByTableData()
@@ -444,7 +444,7 @@ Partial Friend Class sellaTiaObvebexUsek
         toolSelect.Visible = _mIsQuery
         txtFromNode.Enabled = _mIsQuery
         txtToNode.Enabled = _mIsQuery
-        cbProfileType.SelectedIndex = -1
+        sellaTiaObvebexMain.ClearComboBox(cbProfileType)
         txtProfileName.Enabled = _mIsQuery
         txtProfileWidth.Enabled = _mIsQuery
         txtProfileHeight.Enabled = _mIsQuery

@@ -92,9 +92,11 @@ Partial Friend Class sellaTiaObvebexUsek
             Me.txtSellaTiaID.Text = fPipe.sellaTiaID
 
             Dim iVal As Integer = fPipe.SubType
+            sellaTiaObvebexMain.ClearComboBox(Me.cbSubType)
             Me.cbSubType.SelectedValue = iVal
 
             iVal = sellaTiaObvebexAttributes.GetPipeNetType(fPipe)
+            sellaTiaObvebexMain.ClearComboBox(Me.cbSystem)
             If (iVal <> Integer.MaxValue) Then
                 Me.cbSystem.SelectedValue = iVal
             Else
@@ -103,6 +105,7 @@ Partial Friend Class sellaTiaObvebexUsek
             End If
 
             iVal = sellaTiaObvebexAttributes.GetPipeState(fPipe)
+            sellaTiaObvebexMain.ClearComboBox(Me.cbState)
             If (iVal <> Integer.MaxValue) Then
                 Me.cbState.SelectedValue = iVal
             Else
@@ -137,6 +140,7 @@ Partial Friend Class sellaTiaObvebexUsek
                 Me.txtSlope.Text = String.Empty
             End If
 
+            sellaTiaObvebexMain.ClearComboBox(Me.cbProfileType)
             Me.cbProfileType.SelectedValue = sellaTiaObvebexAttributes.GetPipeProfileType(fPipe)
             Me.txtProfileName.Text = sellaTiaObvebexAttributes.GetPipeProfileName(fPipe)
             dTo = sellaTiaObvebexAttributes.GetPipeProfileWidth(fPipe)

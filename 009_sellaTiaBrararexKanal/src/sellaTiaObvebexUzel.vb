@@ -403,9 +403,9 @@ Friend Class sellaTiaObvebexUzel
                 Me.txtNote.Text = ""
                 Me.txtInvert.Text = ""
                 Me.txtTerrain.Text = ""
-                Me.cbSubType.SelectedIndex = -1
-                Me.cbSystem.SelectedIndex = -1
-                Me.cbState.SelectedIndex = -1
+                sellaTiaObvebexMain.ClearComboBox(Me.cbSubType)
+                sellaTiaObvebexMain.ClearComboBox(Me.cbSystem)
+                sellaTiaObvebexMain.ClearComboBox(Me.cbState)
             End If
 
             Me.SetQueryState(_mIsQuery)
@@ -459,19 +459,19 @@ Friend Class sellaTiaObvebexUzel
                 ' Lookup codes are inserted without quotes as numeric literals.
                 _mQuery &= String.Format("SUB_TYPE={0}", Me.cbSubType.SelectedValue)
             End If
-            Me.cbSubType.SelectedIndex = -1
+            sellaTiaObvebexMain.ClearComboBox(Me.cbSubType)
 
             If Me.cbSystem.SelectedIndex > -1 Then
                 If _mQuery.Length > 0 Then _mQuery &= " and "
                 _mQuery &= String.Format("c_system_odvodneni={0}", Me.cbSystem.SelectedValue)
             End If
-            Me.cbSystem.SelectedIndex = -1
+            sellaTiaObvebexMain.ClearComboBox(Me.cbSystem)
 
             If Me.cbState.SelectedIndex > -1 Then
                 If _mQuery.Length > 0 Then _mQuery &= " and "
                 _mQuery &= String.Format("c_stav={0}", Me.cbState.SelectedValue)
             End If
-            Me.cbState.SelectedIndex = -1
+            sellaTiaObvebexMain.ClearComboBox(Me.cbState)
 
             'stiskněte žádaná tlačítka a nastavte požadované dotazovací podmínky,
             'poté toto vybrání použijte pro zobrazení dat,
@@ -771,6 +771,7 @@ Friend Class sellaTiaObvebexUzel
                     int_value = uzel.SubType
                     ' Geometry editing is offered only for subtypes 200 to 299. The same range is
                     ' checked in toolGeometry_Click and SetDataUzlu.
+                    sellaTiaObvebexMain.ClearComboBox(Me.cbSubType)
                     Me.cbSubType.SelectedValue = int_value
                     ' zpristupnit možnost editace geometrie
                     If 199 < int_value AndAlso int_value < 300 Then
@@ -780,6 +781,7 @@ Friend Class sellaTiaObvebexUzel
                     End If
 
                     int_value = sellaTiaObvebexAttributes.GetNodeNetType(uzel)
+                    sellaTiaObvebexMain.ClearComboBox(Me.cbSystem)
                     If int_value <> Integer.MaxValue Then
                         Me.cbSystem.SelectedValue = int_value
                     Else
@@ -789,6 +791,7 @@ Friend Class sellaTiaObvebexUzel
                     End If
 
                     int_value = sellaTiaObvebexAttributes.GetNodeState(uzel)
+                    sellaTiaObvebexMain.ClearComboBox(Me.cbState)
                     If int_value <> Integer.MaxValue Then
                         Me.cbState.SelectedValue = int_value
                     Else

@@ -65,6 +65,37 @@ Namespace Kanal
             Assert.Equal(1, CInt(sellaTiaService.Table("k_usek").Feature("P2").DataRow("c_profil_typ")))
         End Sub
 
+        ''' <summary>
+        ''' The node, pipe, pump and weir editors: a feature without a system (-1), shown after one with the
+        ''' second system, keeps an empty box and OK leaves it without; a selection by name alone then picks every feature.
+        ''' </summary>
+        <Fact>
+        Public Sub EditorsLeaveEmptyListsEmptyAndSelectByNameAlone()
+            SewerNetwork.Build()
+            For Each id As String In {"CS1", "CS2", "OK1", "OK2"}
+                Dim f As IFeature = SewerNetwork.AddFeature(If(id.StartsWith("CS"), "k_cerpadlo", "k_preliv"), enumGraphicObjectType.UsekObjekt, id, 50, 0, 0, 50, 20, 0)
+                f.FromConnection = objFactory.GetNewFeatureConnection("k_uzel", "N2")
+                f.ToConnection = objFactory.GetNewFeatureConnection("k_uzel", "N3")
+            Next
+            For Each t As String In {"k_uzel", "k_usek", "k_cerpadlo", "k_preliv"}
+                Dim features As List(Of IFeature) = sellaTiaService.Table(t).Features
+                features(0).DataRow("c_system_odvodneni") = 2
+                features(1).DataRow("c_system_odvodneni") = -1
+                Assert.True(SewerNetwork.Plugin.RunFunction("EditByDialogue", t, features(0).sellaTiaID))
+                Assert.True(SewerNetwork.Plugin.RunFunction("EditByDialogue", t, features(1).sellaTiaID))
+                Using editor As Form = Application.OpenForms.Cast(Of Form).Last
+                    Dim click = Sub(handler As String) editor.GetType.GetMethod(handler, Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(editor, {editor, EventArgs.Empty})
+                    CType(editor.Controls.Find("btnApply", True).Single, Button).PerformClick()
+                    Assert.Equal(-1, CInt(features(1).DataRow("c_system_odvodneni")))
+                    Assert.True(SewerNetwork.Plugin.RunFunction("EditByDialogue", t, features(0).sellaTiaID))
+                    click("toolQuery_Click")
+                    editor.Controls.Find("txtSellaTiaID", True).Single.Text = "%"
+                    click("toolSelect_Click")
+                    Assert.Equal(features.Count, CType(editor.Controls.Find("DataGrid", True).Single, DataGridView).RowCount)
+                End Using
+            Next
+        End Sub
+
         <Fact>
         Public Sub NodeRenamedInTheEditorKeepsItsPipesAndCatchment()
             SewerNetwork.Build()
