@@ -557,6 +557,7 @@ namespace sellaTia.Brararex.Hydro
                 tbSellaTiaId.Text = lf.sellaTiaID;
 
                 int sub_type = lf.SubType;
+                sellaTiaObvebexMain.ClearComboBox(cbSubType);
                 cbSubType.SelectedValue = sub_type;
 
                 txtTS.Text = sellaTiaObvebexAttributes.GetRainGaugeTSName(lf);

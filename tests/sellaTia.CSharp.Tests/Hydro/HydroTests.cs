@@ -161,6 +161,20 @@ namespace sellaTia.CSharp.Tests.Hydro
         }
 
         [Fact]
+        public void RainGaugeEditor_KeepsAMissingTypeEmpty()
+        {
+            BuildProject();
+            IFeature untyped = Service.get_Table("rain_gauge").get_Feature("X2");
+            Service.get_Table("rain_gauge").get_Feature("X1").SubType = 3;
+            Assert.True(Plugin.RunFunction("EditByDialogue", "rain_gauge", "X1"));
+            sellaTiaObvebexRainGauge form = Application.OpenForms.OfType<sellaTiaObvebexRainGauge>().Single();
+            Assert.True(Plugin.RunFunction("EditByDialogue", "rain_gauge", "X2"));
+            Assert.Equal(-1, Control<ComboBox>(form, "cbSubType").SelectedIndex);
+            Click(form, "bApply_Click");
+            Assert.Equal(-1, untyped.SubType);
+        }
+
+        [Fact]
         public void NodeInflowEditor_ShowsTheStoredDistrict_AndSavesTheChosenOne()
         {
             BuildProject();
