@@ -711,6 +711,16 @@ namespace sellaTia.Brararex.Welratia
         }
 
         /// <summary>
+        /// Empties a drop-down list bound to a table. Under Mono one SelectedIndex = -1, as a
+        /// SelectedValue that is not listed, moves the list to its first row; a second one empties it.
+        /// </summary>
+        internal static void ClearComboBox(ComboBox box)
+        {
+            box.SelectedIndex = -1;
+            box.SelectedIndex = -1;
+        }
+
+        /// <summary>
         /// Pastes tab- and newline-separated clipboard text starting at the top-left selected cell.
         /// Splitting on both '\r' and '\n' with RemoveEmptyEntries drops blank lines. Rows are
         /// added when boolAddRowsIfNeeded is set. Otherwise lines past the last row are ignored, as

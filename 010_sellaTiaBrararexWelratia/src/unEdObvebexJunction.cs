@@ -512,7 +512,7 @@ namespace sellaTia.Brararex.Welratia
 				tbRiver.Text = string.Empty;
 				tbReach.Text = string.Empty;
 				tbCrossSection.Text = string.Empty;
-				cbSubType.SelectedIndex = -1;
+				sellaTiaObvebexMain.ClearComboBox(cbSubType);
 				txtXCoor.Text = string.Empty;
 				txtYCoor.Text = string.Empty;
 				txtTerrain.Text = string.Empty;
@@ -608,7 +608,7 @@ namespace sellaTia.Brararex.Welratia
 				// PrepareDialogueBeforeDisplay.
 				_mQuery += "SUB_TYPE=" + cbSubType.SelectedValue;
 			}
-			cbSubType.SelectedIndex = -1;
+			sellaTiaObvebexMain.ClearComboBox(cbSubType);
 
 
 
@@ -887,6 +887,7 @@ namespace sellaTia.Brararex.Welratia
 				tbUnEdId.Text = i_feature.sellaTiaID;
 
 				int i_subtype = i_feature.SubType;
+				sellaTiaObvebexMain.ClearComboBox(cbSubType);
 				cbSubType.SelectedValue = i_subtype;
 
 				tbRiver.Text = unEdObvebexAttributes.GetJunctionRiverName(i_feature);

@@ -287,5 +287,26 @@ namespace sellaTia.CSharp.Tests.Welratia
             Assert.Equal(new object[] { "CS2_left", "J2", "" }, Enumerable.Range(0, 3).Select(i => editor.XYZGrid["junction", i].Value));
             Assert.Equal(-5.0, Service.get_Table("r_junction").get_Feature("J2").GraphicObject.Vertexes[0].Y);
         }
+
+        [Fact]
+        public void JunctionEditor_KeepsAMissingSubtypeEmpty_AndItsSelectionAddsNoSubtype()
+        {
+            BuildRiver();
+            IFeature lone = Service.get_Table("r_junction").get_Feature("J1");
+            lone.SubType = -1;
+            Assert.True(Plugin.RunFunction("EditByDialogue", "r_junction", "J2"));
+            unEdObvebexJunction form = Application.OpenForms.OfType<unEdObvebexJunction>().Single();
+            Assert.True(Plugin.RunFunction("EditByDialogue", "r_junction", "J1"));
+            Assert.Equal(-1, Control<ComboBox>(form, "cbSubType").SelectedIndex);
+            Click(form, "bApply_Click");
+            Assert.Equal(-1, lone.SubType);
+
+            // From J2, whose subtype is listed second: the selection "J%" finds all three junctions.
+            Assert.True(Plugin.RunFunction("EditByDialogue", "r_junction", "J2"));
+            Click(form, "toolQuery_Click");
+            Control<TextBox>(form, "tbUnEdId").Text = "J%";
+            Click(form, "toolSelect_Click");
+            Assert.Equal(3, Control<DataGridView>(form, "DataGrid").RowCount);
+        }
     }
 }
