@@ -129,11 +129,11 @@ namespace sellaTia.Brararex.Voda
         private void cbSubType_SelectedIndexChanged(object sender, EventArgs e)
         {
             // The three groups sit at the same place in the panel. All of them are hidden first,
-            // and at most the one for subtype 2, 3 or 4 is shown.
+            // and at most the one for subtype 2, 3 or 4 is shown; none while no subtype is chosen.
             gb2.Visible = false;
             gb3.Visible = false;
             gb4.Visible = false;
-            long obvebex_id = Convert.ToInt64(((DataRowView)cbSubType.SelectedItem).Row["hodnota"]);
+            long obvebex_id = Convert.ToInt64(((DataRowView)cbSubType.SelectedItem)?.Row["hodnota"]);
             switch (obvebex_id)
             {
                 case 2: { gb2.Visible = true; break; }
@@ -293,13 +293,13 @@ namespace sellaTia.Brararex.Voda
                     txtDistrict.Text = string.Empty;
                     txtYear.Text = string.Empty;
                     txtNote.Text = string.Empty;
-                    cbSubType.SelectedIndex = -1;
-                    cbState.SelectedIndex = -1;
+                    unEdObvebexMain.ClearComboBox(cbSubType);
+                    unEdObvebexMain.ClearComboBox(cbState);
                     txtDemand.Text = string.Empty;
                     txtFlowCoef.Text = string.Empty;
                     txtDiameter.Text = string.Empty;
                     txtCompValue.Text = string.Empty;
-                    cbStatus.SelectedIndex = -1;
+                    unEdObvebexMain.ClearComboBox(cbStatus);
                 }
                 SetQueryState(_mIsQuery);
             }
@@ -369,14 +369,14 @@ namespace sellaTia.Brararex.Voda
                     // SelectedValue is inserted unquoted as a numeric key.
                     _mQuery = _mQuery + string.Format("SUB_TYPE={0}", cbSubType.SelectedValue);
                 }
-                cbSubType.SelectedIndex = -1;
+                unEdObvebexMain.ClearComboBox(cbSubType);
 
                 if (cbState.SelectedIndex > -1)
                 {
                     if (_mQuery.Length > 0) { _mQuery = _mQuery + " and "; }
                     _mQuery = _mQuery + string.Format("c_stav={0}", cbState.SelectedValue);
                 }
-                cbState.SelectedIndex = -1;
+                unEdObvebexMain.ClearComboBox(cbState);
 
                 FillGridByTableData();
                 // FillGridByTableData must run before SetQueryState(false), because SetQueryState
@@ -710,6 +710,7 @@ namespace sellaTia.Brararex.Voda
                     txtSellaTiaID.Text = ZvolenyPrvek.sellaTiaID;
                     // typ uzlu
                     int intType = ZvolenyPrvek.SubType;
+                    unEdObvebexMain.ClearComboBox(cbSubType);
                     cbSubType.SelectedValue = intType;
                     // A node's position is its first vertex, shown to 3 decimals.
                     txtXCoor.Text = Math.Round(ZvolenyPrvek.GraphicObject.Vertexes[0].X, 3).ToString();
@@ -754,6 +755,7 @@ namespace sellaTia.Brararex.Voda
                         txtYear.Text = string.Empty;
                     }
                     intType = sellaTiaObvebexAttributes.GetNodeState(ZvolenyPrvek);
+                    unEdObvebexMain.ClearComboBox(cbState);
                     if (intType != int.MaxValue)
                     {
                         cbState.SelectedValue = intType;
@@ -808,6 +810,7 @@ namespace sellaTia.Brararex.Voda
                     }
                     // Stav uzávěru
                     intType = sellaTiaObvebexAttributes.GetNodeValveStatus(ZvolenyPrvek);
+                    unEdObvebexMain.ClearComboBox(cbStatus);
                     if (intType != int.MaxValue)
                     {
                         cbStatus.SelectedValue = intType;

@@ -1406,6 +1406,16 @@ namespace sellaTia.Brararex.Voda
             Clipboard.SetText(DataGrid.GetClipboardContent().GetText());
         }
         /// <summary>
+        /// Empties a drop-down list bound to a table. Under Mono one SelectedIndex = -1, as a
+        /// SelectedValue that is not listed, moves the list to its first row; a second one empties it.
+        /// An empty list stays empty when it is given a value that is not listed.
+        /// </summary>
+        internal static void ClearComboBox(ComboBox box)
+        {
+            box.SelectedIndex = -1;
+            box.SelectedIndex = -1;
+        }
+        /// <summary>
         /// Value of a named attribute of the node, or an empty string when the node, the attribute
         /// or the lookup is missing. A missing attribute is indistinguishable from an empty one.
         /// </summary>

@@ -156,6 +156,36 @@ namespace sellaTia.CSharp.Tests.Voda
             Assert.Equal(43.2, (double)j2.DataRow["potreba"]);
         }
 
+        /// <summary>
+        /// After J2 (subtype, state and valve status past their lists' first rows) was shown, a query
+        /// on the name alone lists every node, and J4, without a subtype, state or status, shows empty
+        /// lists and keeps them empty on OK.
+        /// </summary>
+        [Fact]
+        public void NodeEditor_SelectsByOneTypedCriterion_AndKeepsAnEmptySubtypeEmpty()
+        {
+            BuildNetwork();
+            foreach (string list in new[] { "c_stav", "c_status" })
+                for (int i = 1; i <= 2; i++) { DataRow row = Service.get_Table(list).DataTable.Rows.Add(); row["hodnota"] = i; row["nazev"] = list + i; }
+            IFeature j2 = Service.get_Table("v_uzel").get_Feature("J2");
+            j2.SubType = 2; j2.DataRow["c_stav"] = 2; j2.DataRow["c_status"] = 2;
+            AddFeature("v_uzel", "J4", 400, 0).SubType = -999999;
+            Assert.True(Plugin.RunFunction("EditByDialogue", "v_uzel", "J2"));
+            sellaTiaObvebexUzel editor = Application.OpenForms.OfType<sellaTiaObvebexUzel>().Single();
+            Click(editor, "toolQuery_Click");
+            Assert.True(editor.toolSelect.Visible);
+            Control<TextBox>(editor, "txtSellaTiaID").Text = "J%";
+            Click(editor, "toolSelect_Click");
+            Assert.Equal(new[] { "J1", "J2", "J3", "J4" }, editor.DataGrid.Rows.Cast<DataGridViewRow>().Select(r => r.Cells["UNEDID"].Value.ToString()));
+
+            editor.ShowFeature("J2");
+            editor.ShowFeature("J4");
+            Assert.Equal(new[] { -1, -1, -1 }, new[] { editor.cbSubType, editor.cbState, editor.cbStatus }.Select(box => box.SelectedIndex));
+            Click(editor, "btnApply_Click");
+            IFeature j4 = Service.get_Table("v_uzel").get_Feature("J4");
+            Assert.Equal(new object[] { -1, -1, -1 }, new object[] { j4.SubType, j4.DataRow["c_stav"], j4.DataRow["c_status"] });
+        }
+
         [Fact]
         public void NodeEditor_PutsTheDemandPatternChosenFromTheList_IntoItsBox()
         {
