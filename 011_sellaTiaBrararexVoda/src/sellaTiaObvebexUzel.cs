@@ -331,28 +331,28 @@ namespace sellaTia.Brararex.Voda
                 if (txtElevation.Text.Length > 0 && sArr.Contains(txtElevation.Text.Substring(0, 1)))
                 {
                     if (_mQuery.Length > 0) { _mQuery = _mQuery + " and "; }
-                    _mQuery = _mQuery + string.Format("dno'{0}'", txtElevation.Text);
+                    _mQuery = _mQuery + string.Format("dno{0}", txtElevation.Text);
                 }
                 txtElevation.Text = string.Empty;
 
                 if (txtTerrain.Text.Length > 0 && sArr.Contains(txtTerrain.Text.Substring(0, 1)))
                 {
                     if (_mQuery.Length > 0) { _mQuery = _mQuery + " and "; }
-                    _mQuery = _mQuery + string.Format("teren'{0}'", txtTerrain.Text);
+                    _mQuery = _mQuery + string.Format("teren{0}", txtTerrain.Text);
                 }
                 txtTerrain.Text = string.Empty;
 
                 if (txtOverpressure.Text.Length > 0 && sArr.Contains(txtOverpressure.Text.Substring(0, 1)))
                 {
                     if (_mQuery.Length > 0) { _mQuery = _mQuery + " and "; }
-                    _mQuery = _mQuery + string.Format("pretlak'{0}'", txtOverpressure.Text);
+                    _mQuery = _mQuery + string.Format("pretlak{0}", txtOverpressure.Text);
                 }
                 txtOverpressure.Text = string.Empty;
 
                 if (txtYear.Text.Length > 0 && sArr.Contains(txtYear.Text.Substring(0, 1)))
                 {
                     if (_mQuery.Length > 0) { _mQuery = _mQuery + " and "; }
-                    _mQuery = _mQuery + string.Format("pretlak'{0}'", txtYear.Text);
+                    _mQuery = _mQuery + string.Format("rok{0}", txtYear.Text);
                 }
                 txtYear.Text = string.Empty;
 

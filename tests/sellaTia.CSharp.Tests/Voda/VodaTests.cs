@@ -186,6 +186,30 @@ namespace sellaTia.CSharp.Tests.Voda
             Assert.Equal(new object[] { -1, -1, -1 }, new object[] { j4.SubType, j4.DataRow["c_stav"], j4.DataRow["c_status"] });
         }
 
+        /// <summary>
+        /// The elevation, terrain, overpressure and building-year boxes each compare their column with the
+        /// typed operator and value: only J2 meets all four.
+        /// </summary>
+        [Fact]
+        public void NodeEditor_SelectsByTypedNumbers_OnTheirColumns()
+        {
+            BuildNetwork();
+            for (int i = 1; i <= 3; i++)
+            {
+                DataRow row = Service.get_Table("v_uzel").get_Feature("J" + i).DataRow;
+                row["dno"] = 95.0 + 5 * i; row["teren"] = 97.0 + 5 * i; row["pretlak"] = 20.0 + 10 * i; row["rok"] = i == 1 ? 1985 : 2008;
+            }
+            Assert.True(Plugin.RunFunction("EditByDialogue", "v_uzel", "J1"));
+            sellaTiaObvebexUzel editor = Application.OpenForms.OfType<sellaTiaObvebexUzel>().Single();
+            Click(editor, "toolQuery_Click");
+            Control<TextBox>(editor, "txtElevation").Text = ">101";
+            Control<TextBox>(editor, "txtTerrain").Text = "<110";
+            Control<TextBox>(editor, "txtOverpressure").Text = ">30";
+            Control<TextBox>(editor, "txtYear").Text = ">2000";
+            Click(editor, "toolSelect_Click");
+            Assert.Equal(new[] { "J2" }, editor.DataGrid.Rows.Cast<DataGridViewRow>().Select(r => r.Cells["UNEDID"].Value.ToString()));
+        }
+
         [Fact]
         public void NodeEditor_PutsTheDemandPatternChosenFromTheList_IntoItsBox()
         {
