@@ -520,7 +520,7 @@ namespace sellaTia.Brararex.Hydro
                     _mQuery += " and ";
                 }
 
-                _mQuery += string.Format("q_konst'{0}'", EscapeQuotes(this.txtConstantFlow.Text));
+                _mQuery += string.Format("q_konst{0}", EscapeQuotes(this.txtConstantFlow.Text));
             }
             this.txtConstantFlow.Text = string.Empty;
 

@@ -191,6 +191,22 @@ namespace sellaTia.CSharp.Tests.Hydro
         }
 
         [Fact]
+        public void NodeInflowEditor_SelectsByTheTypedConstantFlowCriterion()
+        {
+            BuildProject();
+            Service.get_Table("uzlovy_vtok").get_Feature("X1").DataRow["q_konst"] = 216.0;
+            Service.get_Table("uzlovy_vtok").get_Feature("X2").DataRow["q_konst"] = 50.0;
+            Assert.True(Plugin.RunFunction("EditByDialogue", "uzlovy_vtok", "X1"));
+            sellaTiaObvebexNodeInflow form = Application.OpenForms.OfType<sellaTiaObvebexNodeInflow>().Single();
+            Click(form, "toolQuery_Click");
+            Control<TextBox>(form, "txtConstantFlow").Text = ">100";
+            Click(form, "toolSelect_Click");
+            DataGridView grid = Control<DataGridView>(form, "DataGrid");
+            Assert.Equal(1, grid.RowCount);
+            Assert.Equal("X1", grid["UNEDID", 0].Value);
+        }
+
+        [Fact]
         public void Catchment_WithNoArea_ShowsNone_UntilTheAreaIsRecalculatedFromItsPolygon()
         {
             BuildProject();
