@@ -405,8 +405,7 @@ namespace sellaTia.Common
 	          drs[i]["ENABLED"] = true;
 
             // sqn is renumbered 1..N in list order, and this order drives the dn_max lookup.
-            if (drs[i]["sqn"].GetType() == typeof(System.Int64)) drs[i]["sqn"] = Convert.ToInt64(i + 1);
-            else if (drs[i]["sqn"].GetType() == typeof(System.Int32)) drs[i]["sqn"] = i + 1;
+            drs[i]["sqn"] = i + 1;
 
             drs[i]["dn_max"] = list_dn_max[i];
 	          drs[i]["width_add"] = list_width_add[i];

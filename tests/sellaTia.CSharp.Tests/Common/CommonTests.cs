@@ -136,6 +136,25 @@ namespace sellaTia.CSharp.Tests.Common
         }
 
         [Fact]
+        public void TrenchDatasetEditor_RowsAddedByTheRowMenuKeepTheirOrderAfterApply()
+        {
+            MainWindow.NewProject();
+            AddRow("trench_patterns_data", "dataset", "D1", "sqn", 1, "dn_max", 5, "width_add", 0.7, "bedding_depth", 0.1);   // as the list menu's New adds it
+            using (unEdTrenchData editor = new unEdTrenchData())
+            {
+                editor.Show();
+                MainWindow.RightClickRowHeader(editor.DataGrid, 0);
+                editor.ctxNew.PerformClick();   // appends dn_max 6
+                MainWindow.RightClickRowHeader(editor.DataGrid, 1);
+                editor.ctxNew.PerformClick();   // inserts dn_max 5.5 before it
+                editor.cmdApply.PerformClick();
+            }
+            List<float> dn_max = null, width_add = null, bedding_depth = null;
+            unEdCalcTrench.GetTrenchPatternDataParameters("D1", ref dn_max, ref width_add, ref bedding_depth);
+            Assert.Equal(new[] { 5f, 5.5f, 6f }, dn_max);
+        }
+
+        [Fact]
         public void Wkb_PolylineRoundTrips_AndAProfilePolygonComesBackClosed()
         {
             double[] x = { 0.0, 1.5, 3.0 }, y = { 10.0, 11.0, 9.5 };
