@@ -1096,9 +1096,9 @@ namespace sellaTia.Brararex.Welratia
                     unEdObvebexAttributes.SetJunctionWidth(l_junction, (float)unEdObvebexAttributes.GetCrossSectionLength(l_cs));
                 }
 
-                // The first vertex that held this subtype is freed, so the moved junction is not
-                // listed twice in the profile.
-                Int32 ind = _mType.ToList().IndexOf(junction_sub_type);
+                // The vertex that held the moved junction is freed, so it is not listed twice in
+                // the profile.
+                Int32 ind = _mJunction.ToList().IndexOf(l_junction.sellaTiaID);
                 if (ind > -1)
                 {
                     _mJunction[ind] = String.Empty;

@@ -289,6 +289,21 @@ namespace sellaTia.CSharp.Tests.Welratia
         }
 
         [Fact]
+        public void CrossSectionEditor_MovesASubtypeOneJunctionAsTheReachJunction_FromItsOldPoint()
+        {
+            BuildRiver();
+            IFeature junction = Service.get_Table("r_junction").get_Feature("J2");
+            junction.SubType = 1;
+            Assert.True(Plugin.RunFunction("EditByDialogue", "r_cross_section", "CS2"));
+            sellaTiaObvebexCrossSection editor = Application.OpenForms.OfType<sellaTiaObvebexCrossSection>().Single();
+            MainWindow.RightClickRowHeader(editor.XYZGrid, 1);
+            editor.ctxRowMenuReachJunction.PerformClick();
+            Click(editor, "bApply_Click");
+            Assert.Equal(new object[] { "", "J2", "", "", "" }, Enumerable.Range(0, 5).Select(i => editor.XYZGrid["junction", i].Value));
+            Assert.Equal(103.0, Convert.ToDouble(junction.DataRow["dno"]));
+        }
+
+        [Fact]
         public void JunctionEditor_KeepsAMissingSubtypeEmpty_AndItsSelectionAddsNoSubtype()
         {
             BuildRiver();
