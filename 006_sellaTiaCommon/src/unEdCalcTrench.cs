@@ -672,16 +672,30 @@ namespace sellaTia.Common
                 tmp_double = unEdCommonMain.GetPipeWidth(features[i]);
                 width_DN = Convert.ToSingle(tmp_double);
 
+                // -9999 marks a trench that no size row of the pattern could compute.
+                trench_depth = -9999;
                 GetTrenchCalculatedData(trench, width_DN, depth_avrg, ref trench_depth, ref trench_bottom_width, ref trench_top_width, ref trench_area);
 
-                dr["trench_depth"] = trench_depth;
-                dr["trench_bottom_width"] = trench_bottom_width;
-                dr["trench_top_width"] = trench_top_width;
-                dr["trench_area"] = trench_area;
+                if (trench_depth != -9999)
+                {
+                  dr["trench_depth"] = trench_depth;
+                  dr["trench_bottom_width"] = trench_bottom_width;
+                  dr["trench_top_width"] = trench_top_width;
+                  dr["trench_area"] = trench_area;
 
-                // Volume is the constant cross-section times trench length. Example: 2.205 × 16.76
-                // ≈ 36.96.
-                dr["trench_volume"] = trench_area * trench_length;
+                  // Volume is the constant cross-section times trench length. Example: 2.205 × 16.76
+                  // ≈ 36.96.
+                  dr["trench_volume"] = trench_area * trench_length;
+                }
+                else
+                {
+                  dr["trench_depth"] = System.DBNull.Value;
+                  dr["trench_bottom_width"] = System.DBNull.Value;
+                  dr["trench_top_width"] = System.DBNull.Value;
+                  dr["trench_area"] = System.DBNull.Value;
+
+                  dr["trench_volume"] = System.DBNull.Value;
+                }
               }
               else
               {

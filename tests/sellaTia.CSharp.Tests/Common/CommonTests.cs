@@ -96,6 +96,36 @@ namespace sellaTia.CSharp.Tests.Common
         }
 
         [Fact]
+        public void Trench_OfAPipeWiderThanEverySizeRow_StaysEmpty_AfterAnotherPipeWasComputed()
+        {
+            MainWindow.NewProject();
+            IFeatureTable nodes = Service.get_Table("k_uzel"), pipes = Service.get_Table("k_usek");
+            DataTable trench_pipes = Service.get_Table("trench_pipes").DataTable;
+            AddRow("trench_patterns", "name", "T1", "dataset", "D1", "bedding_coef", 0, "haunch_angle", 0, "haunch_coef", 0, "cover_depth", 0,
+                "trench_support", true, "trench_angle_left", 90, "trench_angle_right", 90, "base_fret", false, "drainage", false);
+            AddRow("trench_patterns_data", "dataset", "D1", "sqn", 1, "dn_max", 0.5, "width_add", 0.6, "bedding_depth", 0.1);
+            foreach (string id in new[] { "U1", "U2" })
+            {
+                IFeature node = AddFeature(nodes, id, id == "U1" ? 0 : 20, 0);
+                node.DataRow["teren"] = 102.0; node.DataRow["dno"] = 100.0; node.DataRow["delka"] = 1.0;
+            }
+            // S1 fits the 0.5 row, S2 is wider than every row.
+            foreach (string id in new[] { "S1", "S2" })
+            {
+                IFeature pipe = AddFeature(pipes, id, 0, 0, 20, 0);
+                pipe.DataRow["sirka"] = id == "S1" ? 0.3 : 0.8; pipe.DataRow["c_trench"] = "T1";
+                pipe.FromConnection = Service.GetObjectFactory().GetNewFeatureConnection("k_uzel", "U1");
+                pipe.ToConnection = Service.GetObjectFactory().GetNewFeatureConnection("k_uzel", "U2");
+            }
+
+            Data.TrenchesComputation();
+
+            Assert.Equal(2.1, (double)Assert.Single(trench_pipes.Select("FEATURE_ID='S1'"))["trench_depth"], 3);
+            DataRow wide = Assert.Single(trench_pipes.Select("FEATURE_ID='S2'"));
+            Assert.Equal(new object[] { DBNull.Value, DBNull.Value }, new[] { wide["trench_depth"], wide["trench_volume"] });
+        }
+
+        [Fact]
         public void TrenchEditor_StoresTheAnglesTypedForANewPattern()
         {
             MainWindow.NewProject();
