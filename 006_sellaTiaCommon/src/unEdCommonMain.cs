@@ -292,7 +292,9 @@ namespace sellaTia.Common
 
         internal static void DataGridViewCopyData(DataGridView DataGrid)
         {
-            Clipboard.SetText(DataGrid.GetClipboardContent().GetText());
+            DataObject content = DataGrid.GetClipboardContent();
+            if (content == null) { return; }
+            Clipboard.SetText(content.GetText());
         }
 
         /// <summary>
@@ -2201,7 +2203,7 @@ namespace sellaTia.Common
                         //vloz na konec
                         next_fs = fs.Where((IFeature ft) =>
                         {
-                            return ((lstOfFeatures[lstOfFeatures.Count - 1].FromConnection != null) && (lstOfFeatures[lstOfFeatures.Count - 1].FromConnection.IsValid) &&
+                            return ((!lstOfFeatures.Contains(ft)) && (lstOfFeatures[lstOfFeatures.Count - 1].FromConnection != null) && (lstOfFeatures[lstOfFeatures.Count - 1].FromConnection.IsValid) &&
                             (ft.ToConnection != null) && (ft.ToConnection.IsValid) &&
                             (string.Equals(ft.ToConnection.FeatureTable, lstOfFeatures[lstOfFeatures.Count - 1].FromConnection.FeatureTable)) &&
                             (string.Equals(ft.ToConnection.FeatureID, lstOfFeatures[lstOfFeatures.Count - 1].FromConnection.FeatureID)));
@@ -2214,7 +2216,7 @@ namespace sellaTia.Common
                         //vloz na zacatek
                         next_fs = fs.Where((IFeature ft) =>
                         {
-                            return ((lstOfFeatures[0].ToConnection != null) && (lstOfFeatures[0].ToConnection.IsValid) &&
+                            return ((!lstOfFeatures.Contains(ft)) && (lstOfFeatures[0].ToConnection != null) && (lstOfFeatures[0].ToConnection.IsValid) &&
                             (ft.FromConnection != null) && (ft.FromConnection.IsValid) &&
                             (string.Equals(ft.FromConnection.FeatureTable, lstOfFeatures[0].ToConnection.FeatureTable)) &&
                             (string.Equals(ft.FromConnection.FeatureID, lstOfFeatures[0].ToConnection.FeatureID)));
@@ -2225,8 +2227,8 @@ namespace sellaTia.Common
                             boolNewValueInPseudoCollection = true;
                         }
                     }
-                    // A count match is the only test of consistency; the chain itself is not
-                    // checked for cycles.
+                    // A count match is the only test of consistency; a feature enters the chain
+                    // once, so a closed loop ends when all of its features are in.
                     if (lstOfFeatures.Count == fs.Count())
                     {                        
                         ListOfFeatures = lstOfFeatures;

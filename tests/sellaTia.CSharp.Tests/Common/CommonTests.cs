@@ -6,6 +6,7 @@ using System.IO;
 using System.Linq;
 using System.Reflection;
 using System.Threading;
+using System.Threading.Tasks;
 using System.Windows.Forms;
 using sellaTia.Common;
 using sellaTia.TypeLib;
@@ -273,6 +274,26 @@ namespace sellaTia.CSharp.Tests.Common
             {
                 return reader.ReadToEnd().Contains("unEdTimeSeries:ProcessTextLineOfTimeSeries_MOUSE");
             }
+        }
+
+        [Fact]
+        public void LinesClosingALoop_AreChainedEachOnce()
+        {
+            MainWindow.NewProject();
+            IFeatureTable lines = NewTable(enumFeatureType.Edge, "loop_lines");
+            string[] nodes = { "U1", "U2", "U3" };
+            for (int i = 0; i < 3; i++)
+            {
+                AddFeature(Service.get_Table("k_uzel"), nodes[i], i, 0);
+                IFeature line = AddFeature(lines, "L" + i, i, 0, i + 1, 0);
+                line.FromConnection = Service.GetObjectFactory().GetNewFeatureConnection("k_uzel", nodes[i]);
+                line.ToConnection = Service.GetObjectFactory().GetNewFeatureConnection("k_uzel", nodes[(i + 1) % 3]);
+            }
+            List<IFeature> chain = null;
+
+            // A chain that never ends would hold the test, so the wait is bounded.
+            Assert.True(Task.Run(() => chain = unEdCommonMain.GetTableFeaturesByQueryInTheRightOrder("loop_lines", "ENABLED=true")).Wait(10000));
+            Assert.Equal(new[] { "L0", "L1", "L2" }, chain.Select(f => f.sellaTiaID).OrderBy(id => id));
         }
 
         [Fact]
