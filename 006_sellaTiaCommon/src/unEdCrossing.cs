@@ -332,9 +332,11 @@ namespace sellaTia.Common
 					tbDescription.Text = "S" + System.DateTime.Now.ToString("yyyyMMddHHmmss");
 				}
 				_mDT.Rows[lstList.SelectedIndex]["druh_siti"] = tbDescription.Text;
-				// An empty table name leaves the stored layer unchanged.
+				// An empty table name clears the stored layer.
 				if (tbTableName.Text.Length > 0) {
 					_mDT.Rows[lstList.SelectedIndex]["vrstva"] = tbTableName.Text;
+				} else {
+					_mDT.Rows[lstList.SelectedIndex]["vrstva"] = System.DBNull.Value;
 				}
 				// Numbers are parsed with the current culture. A field that is empty or fails to
 				// parse keeps the row's previous value.
