@@ -119,9 +119,15 @@ namespace sellaTia.Common
                     if (System.IO.File.Exists(file_name)) System.IO.File.Delete(file_name);
                     // Code must hold the view's workbook lock while it touches the workbook.
                     this.dataGrid.GetLock();
-                    // Excel8 is the binary .xls format, matching the default file name.
-                    this.dataGrid.ActiveWorkbook.SaveAs(file_name, SpreadsheetGear.FileFormat.Excel8);
-                    this.dataGrid.ReleaseLock();
+                    try
+                    {
+                        // Excel8 is the binary .xls format, matching the default file name.
+                        this.dataGrid.ActiveWorkbook.SaveAs(file_name, SpreadsheetGear.FileFormat.Excel8);
+                    }
+                    finally
+                    {
+                        this.dataGrid.ReleaseLock();
+                    }
                 }
             }
             catch (Exception ev)
