@@ -246,11 +246,14 @@ namespace sellaTia.Common
                             dataColumn = new DataColumn();
                             // Calculated columns with no table alias hold formula results. A
                             // denominator of 0 makes the column text. Otherwise a format
-                            // containing "0." or ".0" makes it float, and any other format makes
-                            // it int.
+                            // containing "0." or ".0" makes it float, as does "0," or ",0" where
+                            // loading turned the point into the culture's decimal comma, and any
+                            // other format makes it int.
                             if (listOfSpreadsheetSet[i].denominator == 0)
                                 dataColumn.DataType = typeof(string);
-                            else if (listOfSpreadsheetSet[i].format.Contains("0.") || listOfSpreadsheetSet[i].format.Contains(".0"))
+                            else if (listOfSpreadsheetSet[i].format.Contains("0.") || listOfSpreadsheetSet[i].format.Contains(".0") ||
+                                     (System.Globalization.CultureInfo.CurrentUICulture.NumberFormat.NumberDecimalSeparator.Equals(",") &&
+                                      (listOfSpreadsheetSet[i].format.Contains("0,") || listOfSpreadsheetSet[i].format.Contains(",0"))))
                                 dataColumn.DataType = typeof(float);
                             else
                                 dataColumn.DataType = typeof(int);
@@ -297,9 +300,8 @@ namespace sellaTia.Common
                                     int nCountRows = dictOfRows[oTable.Value.join_target_table_alias].Count - 1;
                                     for (int j = 0; j <= nCountRows; j++)
                                     {
-                                        // A DBNull join value cannot be matched, so this table
-                                        // gets no rows for this feature and the columns taken from
-                                        // it stay empty.
+                                        // A DBNull join value cannot be matched, so that target
+                                        // row adds no rows to this table for this feature.
                                         if (dictOfRows[oTable.Value.join_target_table_alias][j][oTable.Value.join_target_column].GetType() != typeof(DBNull))
                                         {
                                             if (dictOfTables[oTable.Key].table.DataTable.Columns[oTable.Value.join_column].DataType == typeof(string))
@@ -326,10 +328,10 @@ namespace sellaTia.Common
                                                     nCountOfOccurenceGroup = dictOfRows[oTable.Key].Count;
                                             }
                                             else
-                                                dictOfRows[oTable.Key].Clear();
+                                                continue;
                                         }
                                         else
-                                            dictOfRows[oTable.Key].Clear();
+                                            continue;
                                     }
                                 }
                             }

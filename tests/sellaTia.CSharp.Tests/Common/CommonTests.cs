@@ -351,5 +351,33 @@ namespace sellaTia.CSharp.Tests.Common
             Assert.Equal(250.0, cells.EvaluateValue("B2"));
             Assert.Equal(201.0, cells.EvaluateValue("C3"));
         }
+
+        [Fact]
+        public void SheetReport_KeepsTheFractionOfADecimalFormula_UnderACommaDecimalCulture()
+        {
+            IFeatureTable nodes = NewTable(enumFeatureType.Point, "report_quarters", "dno");
+            AddFeature(nodes, "P1", 0, 0).DataRow["dno"] = 250.0;
+            string file = Path.GetTempFileName();
+            File.WriteAllText(file, @"<obvebex4_spreadsheet_report>
+  <primary_feature_table name=""report_quarters"" table_alias=""n"" select=""ENABLED=true""/>
+  <spreadsheet_set name=""Quarters"">
+    <item table_alias=""n"" column=""dno"" caption=""Invert""/>
+    <item column_alias=""quarter"" caption=""invert / 4"" formula=""[dno]/4"" denominator=""1"" format=""0.00""/>
+  </spreadsheet_set>
+</obvebex4_spreadsheet_report>");
+            CultureInfo culture = Thread.CurrentThread.CurrentUICulture;
+            Thread.CurrentThread.CurrentUICulture = new CultureInfo("cs-CZ");
+            try
+            {
+                Data.OpenSpreadsheetReportTable(file);
+            }
+            finally
+            {
+                Thread.CurrentThread.CurrentUICulture = culture;
+            }
+
+            unEdSheet sheet = Service.GetMainDockPanel().Contents.OfType<unEdSheet>().Last();
+            Assert.Equal(62.5, ((SpreadsheetGear.Windows.Forms.WorkbookView)sheet.Controls["dataGrid"]).ActiveWorksheet.EvaluateValue("B2"));
+        }
     }
 }
