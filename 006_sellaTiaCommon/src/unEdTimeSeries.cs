@@ -450,9 +450,9 @@ namespace sellaTia.Common
 
                 string[] delimiters = { " ", "\t" };
 
-                // Row 0 is skipped even though the caller chose this parser because row 0 parses
+                // Row 0 is read as data, since the caller chose this parser because row 0 parses
                 // as a date.
-                for (int i = 1; i <= NumTemp; i++)
+                for (int i = 0; i <= NumTemp; i++)
                 {
                     x = (int)Math.Round((double)(100 * i) / (NumTemp + 1));
                     unEdCommonMain.unEdService.ProgressValue(x);
@@ -485,7 +485,7 @@ namespace sellaTia.Common
                 string[] delimiters = { " ", "\t" };
                 string[] sRowArray;
                 DateTime g;
-                for (int i = 1; i <= NumTemp; i++)
+                for (int i = 0; i <= NumTemp; i++)
                 {
                     x = (int)Math.Round((double)(100 * i) / (NumTemp + 1));
                     unEdCommonMain.unEdService.ProgressValue(x);
@@ -513,7 +513,7 @@ namespace sellaTia.Common
         }
 
         /// <summary>
-        /// The first field is skipped; the date comes from fields 1 and 2 and the value from field
+        /// The date comes from fields 0 and 1 and the value from field
         /// 3.
         /// </summary>
         private static void GetTimeSeries_DSF0(string[] sArray, ref List<double> listOfX, ref List<double> listOfY)
@@ -546,7 +546,7 @@ namespace sellaTia.Common
                     if (sTemp.Length == 4)
                     {
                         DateTime t;
-                        if (DateTime.TryParse(string.Format("{0} {1}", sTemp[1], sTemp[2]), out t))
+                        if (DateTime.TryParse(string.Format("{0} {1}", sTemp[0], sTemp[1]), out t))
                         {
                             X = t.ToOADate();
                             if (double.TryParse(unEdCommonMain.StringToNumber(sTemp[3]), out Y))

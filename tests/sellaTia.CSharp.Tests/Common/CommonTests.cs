@@ -268,6 +268,25 @@ namespace sellaTia.CSharp.Tests.Common
             Assert.Contains(Directory.GetFiles(Service.GetDirectoryName_SpecialFolderMyDocuments(), "_error_*.log").Where(f => File.GetLastWriteTime(f) >= start), ReportsTheLine);
         }
 
+        [Fact]
+        public void TimeSeries_HeaderlessAndDsf0Files_KeepEveryRow()
+        {
+            string headerless = Path.GetTempFileName(), dsf0 = Path.GetTempFileName();
+            string[] rows = { "2012-08-08 11:30:00", "2012-08-08 11:35:00", "2012-08-08 11:40:00", "2012-08-08 11:45:00" };
+            // Row 0 already parses as a date, so it is data.
+            File.WriteAllText(headerless, string.Join(Environment.NewLine, rows.Select((r, i) => r + " " + (10 + i))));
+            File.WriteAllText(dsf0, string.Join(Environment.NewLine, new[] { "Time Level [m]" }.Concat(rows.Select((r, i) => r + " 464.5 " + (20 + i)))));
+            List<double> x = null, y = null;
+
+            Assert.True(Data.OpenFileOfTimeSeries(headerless, ref x, ref y));
+            Assert.Equal(new[] { 10.0, 11.0, 12.0, 13.0 }, y);
+            Assert.Equal(new DateTime(2012, 8, 8, 11, 30, 0).ToOADate(), x[0], 9);
+            x = y = null;
+            Assert.True(Data.OpenFileOfTimeSeries(dsf0, ref x, ref y));
+            Assert.Equal(new[] { 20.0, 21.0, 22.0, 23.0 }, y);
+            Assert.Equal(new DateTime(2012, 8, 8, 11, 30, 0).ToOADate(), x[0], 9);
+        }
+
         private static bool ReportsTheLine(string log)
         {
             using (StreamReader reader = new StreamReader(new FileStream(log, FileMode.Open, FileAccess.Read, FileShare.ReadWrite)))
