@@ -294,8 +294,9 @@ public partial class unEdTrenchData
 						}
 					}
 
-					// This runs on the list as it stood before the delete, since the list is not
-					// rebuilt here.
+					// The list is rebuilt first, so this runs on the list as it stands after the
+					// delete.
+					PrepareDialogForDisplaying();
 					if (this.lstList.Items.Count > 0)
 					{
 						this.lstList.SelectedIndex = 0;
