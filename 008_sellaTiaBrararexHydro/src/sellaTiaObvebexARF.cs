@@ -479,7 +479,7 @@ namespace sellaTia.Brararex.Hydro
                             }
                         }
                     }
-                    else if (basic_event_start_time_oa < event_compared_start_time_oa && event_compared_start_time_oa < basic_event_end_time_oa)
+                    else if (basic_event_start_time_oa <= event_compared_start_time_oa && event_compared_start_time_oa < basic_event_end_time_oa)
                     {//zacatek udalosti v druhem casovem kroku nastal driv nez konec udalosti v hlavnim casovem kroku
                         if (basic_event_start_time_oa < event_compared_end_time_oa && event_compared_end_time_oa < basic_event_end_time_oa)
                         {//zacatek udalosti v druhem casovem kroku nastal drive nez konec udalosti v hlavnim casovem kroku
@@ -686,20 +686,24 @@ namespace sellaTia.Brararex.Hydro
         {
             float[] fStart = null;
             float[] fEnd = null;
-            // Events that lack a depth row keep 0 in both arrays, so the ratio below becomes NaN
-            // (0/0) or infinity and spoils the average.
+            // Events that lack a depth row keep 0 in the arrays. They, and events with a zero
+            // depth, are left out of the average below, as zero ratios are left out of the minimum.
             FillStartEndRainfallDepth_AllEvents(dv_feature, list_of_events, ref fStart, ref fEnd);//udalost i prumer
             if (fEnd != null && fEnd.Length == list_of_events.Count)
             {
                 float f_average_ratio = 0f;
+                int valid_count = 0;
                 int event_count = list_of_events.Count;
                 for (int i = 0; i < event_count; i++)
                 {
                     // The mean of the per-event ratios end/start, not the ratio of the summed
                     // depths. Example: ratios 0.8 and 0.6 give 0.7.
+                    if (fStart[i] == 0 || fEnd[i] == 0) continue;
                     f_average_ratio += fEnd[i] / fStart[i];
+                    valid_count++;
                 }
-                f_average_ratio /= event_count;
+                if (valid_count == 0) return;
+                f_average_ratio /= valid_count;
 
                 float angle_dv_feature = Convert.ToSingle(dv_feature.DataRow["angle"]);//uhel ve stupnich, pocitan v jednotlivych rengage
                 // The average is passed on as start depth 1 and end depth f_average_ratio, so the
@@ -946,7 +950,7 @@ namespace sellaTia.Brararex.Hydro
 
                 // Example: range 1 to 0.6 with step 0.1 gives count 5, so i runs 1 to 4 and gives
                 // levels 0.9, 0.8, 0.7, 0.6. The start level 1 itself is not included.
-                int count = (int)(Math.Abs(range_start - range_end) / range_step) + 1;
+                int count = (int)Math.Round(Math.Abs(range_start - range_end) / range_step, 4) + 1;
                 for (int i = 1; i < count; i++)
                 {
                     // Rounding to one decimal keeps levels such as 0.7 from drifting to
@@ -1147,9 +1151,9 @@ namespace sellaTia.Brararex.Hydro
 
         internal static void AssignARFIsolineToCatchment()
         {
-            // Assumes a "povodi" table exists; a missing table would throw here rather than reach
-            // the warning below.
-            List<IFeature> list_of_catchments = sellaTiaObvebexMain.sellaTiaService.get_Table("povodi").SelectFeatures("ENABLED=True");
+            // A missing "povodi" table leads to the warning below.
+            IFeatureTable tbl_of_catchments = sellaTiaObvebexMain.sellaTiaService.get_Table("povodi");
+            List<IFeature> list_of_catchments = tbl_of_catchments != null ? tbl_of_catchments.SelectFeatures("ENABLED=True") : null;
             if (list_of_catchments != null && list_of_catchments.Count > 0)
             {
                 string isoline_table_name = string.Empty;
@@ -1193,7 +1197,8 @@ namespace sellaTia.Brararex.Hydro
                     // centroid, which for nested polygons is the outermost one.
                     list_of_isolines.Sort(new Comparison<IFeature>(Compare_IsolinesByARF));
 
-                    List<IFeature> list_of_catchments = sellaTiaObvebexMain.sellaTiaService.get_Table("povodi").SelectFeatures("ENABLED=True");
+                    IFeatureTable tbl_of_catchments = sellaTiaObvebexMain.sellaTiaService.get_Table("povodi");
+                    List<IFeature> list_of_catchments = tbl_of_catchments != null ? tbl_of_catchments.SelectFeatures("ENABLED=True") : null;
                     if (list_of_catchments != null && list_of_catchments.Count > 0)
                     {
                         List<unEdPoint> list_of_centroids = new List<unEdPoint>();
@@ -1239,9 +1244,9 @@ namespace sellaTia.Brararex.Hydro
             for (int i = 0; i < count; i++)
             {
                 list_of_points.Add(new unEdPoint(list_of_arf_features[i].GraphicObject.Vertexes[0]));
-                // Z is borrowed to hold the vector angle for sorting, and it replaces the factor
-                // value in the points that are returned.
-                list_of_points[i].Z = Convert.ToSingle(list_of_arf_features[i].DataRow["vector_angle"]);
+                // Z is borrowed to hold the point angle, turned when the depth rises, for sorting,
+                // and it replaces the factor value in the points that are returned.
+                list_of_points[i].Z = Convert.ToSingle(list_of_arf_features[i].DataRow["angle"]);
             }
 
             list_of_points.Sort(new Comparison<unEdPoint>(Compare_sellaTiaPointsByZ));

@@ -304,6 +304,35 @@ namespace sellaTia.CSharp.Tests.Hydro
         }
 
         [Fact]
+        public void EventPairing_MatchesTheNeighboursEventThatStartsInTheSameStep()
+        {
+            // One 10-minute grid at both gauges: rain from the third step, four steps at the gauge and three at its neighbour.
+            List<ZedGraph.PointPairList> series = new List<ZedGraph.PointPairList>();
+            List<List<System.Drawing.Point>> events = new List<List<System.Drawing.Point>>();
+            foreach (double[] rain in new[] { new double[] { 0, 0, 2, 2, 2, 2, 0, 0, 0 }, new double[] { 0, 0, 1, 1, 1, 0, 0, 0, 0 } })
+            {
+                ZedGraph.PointPairList ts = new ZedGraph.PointPairList();
+                for (int i = 0; i < rain.Length; i++) ts.Add(new DateTime(2020, 6, 1).AddMinutes(10 * i).ToOADate(), rain[i]);
+                series.Add(ts);
+                events.Add(sellaTiaObvebexARF.IdentifyEventsInTS_ByNonZeroValueAndGap(ts, 15 * 60));
+            }
+            Assert.Equal(events[0][0].X, events[1][0].X);
+            Assert.Equal(events[1], sellaTiaObvebexARF.FindPairsOfEventsInTS(series[0], events[0], series[1], events[1], sellaTiaObvebexARF.enumValueTimeSeriesType.MeanStep));
+        }
+
+        [Fact]
+        public void ArfPoints_AlongAVector_ReachTheLowestFactorLevel()
+        {
+            MainWindow.NewProject();
+            // A 1000 m vector whose end gauge gets half the rain: the factor falls by 0.1 every 200 m, to 0.6 at 800 m.
+            IFeature vector = sellaTiaObvebexMain.CreateNewEdgeFeature("V", new List<unEdPoint> { new unEdPoint(0, 0, 0), new unEdPoint(1000, 0, 0) }, "rg_direction_vectors");
+            vector.DataRow["length"] = 1000.0;
+            List<unEdPoint> points = sellaTiaObvebexARF.GetARFPointsOfDirectionVector(vector, 1, 0.5f, false, 0.6f);
+            Assert.Equal(new[] { 0.9, 0.8, 0.7, 0.6 }, points.Select(p => p.Z));
+            Assert.Equal(800, points.Last().X, 3);
+        }
+
+        [Fact]
         public void ArfWorkflow_FindsStormEvents_AndWritesItsTablesIsolinesAndCatchmentFactors()
         {
             MainWindow.NewProject();
