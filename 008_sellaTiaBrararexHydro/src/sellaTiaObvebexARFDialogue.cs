@@ -258,7 +258,7 @@ namespace sellaTia.Brararex.Hydro
             lbSelectedEvents.Items.Clear();
 
             int min_time_gap = 0;
-            // Only the gap value stops the step when it cannot be parsed.
+            // A value that cannot be parsed stops the step.
             if (!int.TryParse(tbGapValue.Text, out min_time_gap)) {
                 MessageBox.Show(sellaTiaObvebexMain.UpdateLanguageOfTextItem("prompt_min_time_gap_issue"), sellaTiaObvebexMain.UpdateLanguageOfTextItem("title_attention"), MessageBoxButtons.OK, MessageBoxIcon.Hand);
                 return;
@@ -268,11 +268,13 @@ namespace sellaTia.Brararex.Hydro
             if (cbLengthValue.Checked && !int.TryParse(tbLengthValue.Text, out min_event_length))
             {
                 MessageBox.Show(sellaTiaObvebexMain.UpdateLanguageOfTextItem("prompt_min_event_length_issue"), sellaTiaObvebexMain.UpdateLanguageOfTextItem("title_attention"), MessageBoxButtons.OK, MessageBoxIcon.Hand);
+                return;
             }
             float min_event_volume = -1;
             if (cbVolumeValue.Checked && !float.TryParse(tbVolumeValue.Text, out min_event_volume))
             {
                 MessageBox.Show(sellaTiaObvebexMain.UpdateLanguageOfTextItem("prompt_min_event_volume_issue"), sellaTiaObvebexMain.UpdateLanguageOfTextItem("title_attention"), MessageBoxButtons.OK, MessageBoxIcon.Hand);
+                return;
             }
 
             // The gap box is in minutes and is multiplied by 60 before the call, so the default 15
@@ -544,6 +546,7 @@ namespace sellaTia.Brararex.Hydro
             if (this.rbCreateARFPointsAllEvents.Checked)
             {
                 sellaTiaObvebexARF.CreateARFPoints(examinated_rain_gauge, min_max, false);
+                this.rbCreateARFIsolinesAllPoints.Enabled = true;
                 event_id_list = sellaTiaObvebexARF.GetListOfStormEvents();
                 // "AVERAGE" is listed after the per-event ids, because this mode also produces an
                 // averaged point set.

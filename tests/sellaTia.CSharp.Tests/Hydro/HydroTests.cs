@@ -333,6 +333,19 @@ namespace sellaTia.CSharp.Tests.Hydro
         }
 
         [Fact]
+        public void ArfDialogue_PointsFromAllEvents_OfferIsolinesFromAllPoints()
+        {
+            MainWindow.NewProject();
+            sellaTiaObvebexARF.OpenAndRunARFDialogue();
+            sellaTiaObvebexARFDialogue form = Application.OpenForms.OfType<sellaTiaObvebexARFDialogue>().Single();
+            Func<string, RadioButton> option = name => (RadioButton)form.GetType().GetField(name, BindingFlags.Instance | BindingFlags.NonPublic).GetValue(form);
+            option("rbCreateARFPointsAllEvents").Checked = true;
+            AnswerModal(f => f.GetType().Name == "MessageBoxForm", f => f.DialogResult = DialogResult.No);
+            Click(form, "btnCreateARFPoints_Click");
+            Assert.True(option("rbCreateARFIsolinesAllPoints").Enabled);
+        }
+
+        [Fact]
         public void ArfWorkflow_FindsStormEvents_AndWritesItsTablesIsolinesAndCatchmentFactors()
         {
             MainWindow.NewProject();
