@@ -157,7 +157,7 @@ namespace sellaTia.Brararex.Hydro
                 sellaTiaObvebexMain.DataGridViewPasteData(ref gridIDFCurve, true);
                 UpdateBlockRainData();
             }
-            else if (e.KeyCode == Keys.Insert) {
+            else if (e.KeyCode == Keys.Insert && gridIDFCurve.Rows.Count > 0) {
                 //vlozit do tabulky novy radek - x o 10 vetsi, y o 10 mensi
                 object[] cell_values = {10.0f + Convert.ToSingle(gridIDFCurve.Rows[gridIDFCurve.Rows.Count - 1].Cells[0].Value), Convert.ToSingle(gridIDFCurve.Rows[gridIDFCurve.Rows.Count - 1].Cells[1].Value) - 10.0f};
                 gridIDFCurve.Rows.Add(cell_values);
