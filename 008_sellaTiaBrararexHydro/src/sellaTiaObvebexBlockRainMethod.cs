@@ -54,8 +54,8 @@ namespace sellaTia.Brararex.Hydro
                             {
                                 BlockRainDatabase = new Dictionary<string, Dictionary<float, List<PointF>>>();
                             }
-                            // If a set has no parsable periodicity, its value is null, and saving
-                            // that entry would throw in FillBlockRainSetElementByPeriodicityList.
+                            // If a set has no parsable periodicity, its value is null, and that
+                            // entry is saved with no periodicity elements.
                             BlockRainDatabase.Add(GetElementAttributeValue(blockRaindefinitions[i], "name"), blockRainDefinition);
                         }
                     }
@@ -189,6 +189,10 @@ namespace sellaTia.Brararex.Hydro
         }
         private static void FillBlockRainSetElementByPeriodicityList(XmlDocument xmlDoc, Dictionary<float, List<PointF>> block_rain_set, ref XmlElement root)
         {
+            if (block_rain_set == null)
+            {
+                return;
+            }
             foreach (KeyValuePair<float, List<PointF>> item in block_rain_set)
             {
                 XmlElement periodicityElement = xmlDoc.CreateElement("periodicity");

@@ -288,6 +288,36 @@ namespace sellaTia.CSharp.Tests.Hydro
         }
 
         [Fact]
+        public void BlockRainDatabase_IsSavedWithALocationThatHasNoReturnPeriod()
+        {
+            // A location whose last return period was deleted is stored with none.
+            string file = Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.Personal), "BraraRex 4.x", "RationalMethod", "BlockRainDatabase.xml");
+            byte[] kept = File.Exists(file) ? File.ReadAllBytes(file) : null;
+            Directory.CreateDirectory(Path.GetDirectoryName(file));
+            File.WriteAllText(file, "<database><block_rain_set name=\"Empty\" /><block_rain_set name=\"Praha\"><periodicity value=\"2\">"
+                + "<duration value=\"10\">150</duration><duration value=\"20\">100</duration><duration value=\"30\">75</duration></periodicity></block_rain_set></database>");
+            try
+            {
+                MainWindow.NewProject();
+                sellaTiaObvebexBlockRainMethod.BlockRainDatabase = null;
+                sellaTiaObvebexBlockRainDatabase form = new sellaTiaObvebexBlockRainDatabase();
+                form.Show();
+                Click(form, "toolLoad_Click");
+                Click(form, "btnSave_Click");
+
+                // Saving writes every set again, with its type.
+                System.Xml.XmlDocument saved = new System.Xml.XmlDocument();
+                saved.Load(file);
+                Assert.Equal(new[] { "Empty 0 0", "Praha 0 1" }, saved.SelectNodes("/database/block_rain_set").Cast<System.Xml.XmlElement>()
+                    .Select(set => string.Join(" ", set.GetAttribute("name"), set.GetAttribute("type"), set.SelectNodes("periodicity").Count)));
+            }
+            finally
+            {
+                if (kept != null) File.WriteAllBytes(file, kept); else File.Delete(file);
+            }
+        }
+
+        [Fact]
         public void StormEvents_RunUntilADrySpellOfAtLeastTheGap()
         {
             // 10-minute steps: rain, a 10-minute break (within the 15-minute gap), rain, 30 dry minutes, rain to the end.
