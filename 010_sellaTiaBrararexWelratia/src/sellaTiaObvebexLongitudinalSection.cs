@@ -195,10 +195,10 @@ namespace sellaTia.Brararex.Welratia
 
 					if (bResult) //add data to js-node
 					{
-						// The next link in the chain is used as the outgoing link only while two
-						// or more links follow; for the last two links the first remaining inbound
-						// link found at the node is used instead, or nothing.
-						if (i < ListCount - 2)
+						// The next link in the chain is used as the outgoing link while another
+						// link follows; for the last link the first remaining inbound link found
+						// at the node is used instead, or nothing.
+						if (i < ListCount - 1)
 							UpdateNodeData(ref sellaTiaLP, node, ListOfLinks[i], ListOfLinks[i + 1]);
 						else if (lst_to_connected != null && lst_to_connected.Count > 0)
 							UpdateNodeData(ref sellaTiaLP, node, ListOfLinks[i], lst_to_connected[0]);

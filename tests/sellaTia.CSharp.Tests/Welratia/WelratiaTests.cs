@@ -270,6 +270,33 @@ namespace sellaTia.CSharp.Tests.Welratia
         }
 
         [Fact]
+        public void LongProfile_InAFormatWithNodeData_TakesAJunctionsInflowFromTheReachAboveIt()
+        {
+            BuildRiver();
+            Service.get_Table("r_reach").get_Feature("R1").DataRow["length"] = 100.0;
+            Service.get_Table("r_reach").get_Feature("R2").DataRow["length"] = 60.0;
+            foreach (IFeature reach in Service.get_Table("r_reach").Features) reach.Selected = true;
+            string folder = System.IO.Path.Combine(Service.GetDirectoryName_SpecialFolderMyDocuments(), "LongProf"), file = System.IO.Path.Combine(folder, "inflow.xml");
+            System.IO.Directory.CreateDirectory(folder);
+            System.IO.File.WriteAllText(file, "<sellaTiaLongProfile type=\"river\"><format name=\"Inflow\"><node_data><data name=\"dno\" name_in=\"length\" name_out=\"length\" /></node_data></format></sellaTiaLongProfile>");
+            try
+            {
+                sellaTiaObvebexLongitudinalSection.ShowLongProfileOfSelection();
+                sellaTiaObvebexLongProfDLL form = Application.OpenForms.OfType<sellaTiaObvebexLongProfDLL>().Single();
+                form.toolFormat.SelectedIndex = 1;
+                object profile = typeof(sellaTiaObvebexLongProfDLL).GetField("sellaTiaLP", BindingFlags.Instance | BindingFlags.NonPublic).GetValue(form);
+                object node = ((System.Collections.IEnumerable)profile.GetType().GetField("ListOfNodes", BindingFlags.Instance | BindingFlags.NonPublic).GetValue(profile)).Cast<object>().Single(n => (string)n.GetType().GetProperty("Name").GetValue(n) == "J2");
+                object pair = node.GetType().GetMethod("DataValue", new[] { typeof(string) }).Invoke(node, new object[] { "dno" });
+                // J2 takes its inflow from R2, which ends in it, and its outflow from R1.
+                Assert.Equal(new[] { 60f, 100f }, new[] { "In", "Out" }.Select(p => (float)pair.GetType().GetProperty(p).GetValue(pair)));
+            }
+            finally
+            {
+                System.IO.File.Delete(file);
+            }
+        }
+
+        [Fact]
         public void CrossSectionEditor_RowMenuMakesTheChosenPointTheLeftBankAndTheReachJunction()
         {
             BuildRiver();
