@@ -1704,18 +1704,22 @@ namespace sellaTia.Brararex.Welratia
             {
                 uhel2 = 360d + uhel2;
             }
-            // The mean of the two directions bisects the angle, but both inputs are already in
-            // [0,360), so the adjustments below never apply. The mean of 350 and 10 is 180, not 0.
+            // The mean of the two directions bisects the angle. When they lie more than 180 apart
+            // across zero, the mean is turned by 180, so 350 and 10 give 0 rather than 180.
             uhel3 = (uhel + uhel2) / 2d;
-            if (uhel3 < 0d)
+            if (System.Math.Abs(uhel - uhel2) > 180d)
             {
-                uhel3 += 360d;
+                uhel3 += 180d;
             }
             if (uhel3 < 0d)
             {
                 uhel3 += 360d;
             }
-            if (uhel3 > 360d)
+            if (uhel3 < 0d)
+            {
+                uhel3 += 360d;
+            }
+            if (uhel3 >= 360d)
             {
                 uhel3 -= 360d;
             }
