@@ -325,7 +325,7 @@ namespace sellaTia.Brararex.Welratia
             // Single quotes are doubled so the id can sit inside the DataTable.Select filter
             // literal. Only the first matching row is used.
             System.Data.DataRow[] rows = sellaTiaObvebexMain.sellaTiaService.get_Table("r_reach").DataTable.Select(string.Format("unedid='{0}'", r_reach?.Replace("'", "''")));
-            if ((rows != null) && rows.Length >= 1)            
+            if ((rows != null) && rows.Length >= 1 && !(rows[0]["c_r_river"] is DBNull))            
                 return (string)rows[0]["c_r_river"];            
             return string.Empty;
         }
