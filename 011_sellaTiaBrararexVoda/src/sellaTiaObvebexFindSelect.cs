@@ -598,11 +598,13 @@ namespace sellaTia.Brararex.Voda
                             // fits when its ToConnection names the same table and feature ID as
                             // that element's FromConnection. Only the first fit is taken, so where
                             // the selection branches, the other branches stay out of the chain.
+                            // Neither walk takes a link already in the chain, so a closed loop ends them.
                             return (lstOfFeatures[lstOfFeatures.Count - 1].FromConnection != null)
                                  && (lstOfFeatures[lstOfFeatures.Count - 1].FromConnection.IsValid)
                                  && (ft.ToConnection != null) && (ft.ToConnection.IsValid)
                                  && (string.Equals(ft.ToConnection.FeatureTable, lstOfFeatures[lstOfFeatures.Count - 1].FromConnection.FeatureTable))
-                                 && (string.Equals(ft.ToConnection.FeatureID, lstOfFeatures[lstOfFeatures.Count - 1].FromConnection.FeatureID));
+                                 && (string.Equals(ft.ToConnection.FeatureID, lstOfFeatures[lstOfFeatures.Count - 1].FromConnection.FeatureID))
+                                 && !lstOfFeatures.Contains(ft);
                         });
 
                         if (tmpFeatures.Count() > 0)
@@ -621,7 +623,8 @@ namespace sellaTia.Brararex.Voda
                             return (lstOfFeatures[0].ToConnection != null) && (lstOfFeatures[0].ToConnection.IsValid)
                                  && (ft.FromConnection != null) && (ft.FromConnection.IsValid)
                                  && (string.Equals(ft.FromConnection.FeatureTable, lstOfFeatures[0].ToConnection.FeatureTable))
-                                 && (string.Equals(ft.FromConnection.FeatureID, lstOfFeatures[0].ToConnection.FeatureID));
+                                 && (string.Equals(ft.FromConnection.FeatureID, lstOfFeatures[0].ToConnection.FeatureID))
+                                 && !lstOfFeatures.Contains(ft);
                         });
 
                         if (tmpFeatures.Count() > 0)
@@ -758,14 +761,14 @@ namespace sellaTia.Brararex.Voda
                     // The ToConnection is checked before the FromConnection. If a link matches at
                     // both ends, or several links match, the first check on the first matching
                     // link decides which node is returned.
-                    if (list_of_links[index].ToConnection.FeatureID.Equals(node_name))
+                    if (list_of_links[index].ToConnection != null && list_of_links[index].ToConnection.FeatureID.Equals(node_name))
                     {
                         // The match compares only the feature ID, not the table, so equal IDs in
                         // different point tables are not told apart.
                         node = sellaTiaObvebexAttributes.GetPipeDownstreamNode(list_of_links[index]);
                         break;
                     }
-                    if (list_of_links[index].FromConnection.FeatureID.Equals(node_name))
+                    if (list_of_links[index].FromConnection != null && list_of_links[index].FromConnection.FeatureID.Equals(node_name))
                     {
                         node = sellaTiaObvebexAttributes.GetPipeUpstreamNode(list_of_links[index]);
                         break;

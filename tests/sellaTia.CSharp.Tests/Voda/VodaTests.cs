@@ -416,5 +416,19 @@ namespace sellaTia.CSharp.Tests.Voda
             Assert.Contains("SECTION", text);
             foreach (string id in new[] { "R1", "J1", "J2", "J3" }) Assert.Contains(id, text);
         }
+
+        /// <summary>
+        /// W4 closes the main A into a loop from J3 back to J1: its pipes are put in order once each,
+        /// downstream first, as for the profile and the map of the main.
+        /// </summary>
+        [Fact]
+        public void WaterMain_WhosePipesCloseALoop_IsOrderedOnceEach()
+        {
+            BuildNetwork();
+            Pipe("W4", "J3", "J1", 300, 0, 100, 0).DataRow["c_rad"] = "A";
+            System.Threading.Tasks.Task<List<IFeature>> order = System.Threading.Tasks.Task.Run(() => sellaTiaObvebexFindSelect.GetLineFeaturesByQueryInTheRightOrder(sellaTiaObvebexFindSelect.GetListOfLineSystemFeatureTableNames("voda"), "ENABLED=True and c_rad='A'"));
+            Assert.True(order.Wait(TimeSpan.FromSeconds(20)));
+            Assert.Equal(new[] { "W4", "W3", "W2", "W1" }, order.Result.Select(f => f.sellaTiaID));
+        }
     }
 }
