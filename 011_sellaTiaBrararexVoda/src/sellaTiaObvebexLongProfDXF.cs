@@ -272,7 +272,14 @@ namespace sellaTia.Brararex.Voda
                 if (File.Exists(fullName))
                 {
                     xmlDocSchema = new XmlDocument();
-                    xmlDocSchema.Load(fullName);
+                    try
+                    {
+                        xmlDocSchema.Load(fullName);
+                    }
+                    catch (XmlException)
+                    {
+                        continue;
+                    }
                     xelemSchema = xmlDocSchema.DocumentElement;
                     // Only a sellaTiaLongProfile root whose type is "water", in any letter case,
                     // is listed. Other files in the folder are skipped.
