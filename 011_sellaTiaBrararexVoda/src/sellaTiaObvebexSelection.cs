@@ -1279,7 +1279,7 @@ namespace sellaTia.Brararex.Voda
                     strFileOut = unEdObvebexMain.ShowSaveFileDialogue(1, string.Empty, true);
 
                     // delete output file if already exists
-                    if(File.Exists(strFileOut))
+                    if(File.Exists(strFileOut) && string.Equals(new System.IO.FileInfo(strFileOut).Extension.ToUpper(), ".XML"))
                     {
                         File.Delete(strFileOut);
                     }
