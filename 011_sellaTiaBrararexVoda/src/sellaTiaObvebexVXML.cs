@@ -403,10 +403,9 @@ namespace sellaTia.Brararex.Voda
                     }
                     // Each pipe adds one terrain row at its upstream node, after the stationing is
                     // advanced by that pipe's length. With n pipes there are up to n+1 terrain
-                    // rows, and a pipe whose upstream node is null adds no row and does not
-                    // advance the stationing in this loop.
+                    // rows, and a pipe whose upstream node is null adds no row but still
+                    // advances the stationing in this loop.
                     Node = sellaTiaObvebexAttributes.GetPipeUpstreamNode(ListOfUsek[i1]);
-                    if (Node != null)
                     {
                         //calculation of pipe length
                         if (string.Equals(ListOfUsek[i1].Parent.Name, "v_potrubi"))
@@ -430,9 +429,12 @@ namespace sellaTia.Brararex.Voda
                         pipe_Length = System.Math.Round(pipe_Length, 2);
                         stationing = stationing + pipe_Length;
                         //the other nodes were processed after each iteration
-                        XmlElement terrain2 = CreateTopologyTerrainElement(xmlDoc, stationing, global_id, Node, ListOfUsek[i1], IsPressureHeight);
-                        global_id++;
-                        topology.AppendChild(terrain2);
+                        if (Node != null)
+                        {
+                            XmlElement terrain2 = CreateTopologyTerrainElement(xmlDoc, stationing, global_id, Node, ListOfUsek[i1], IsPressureHeight);
+                            global_id++;
+                            topology.AppendChild(terrain2);
+                        }
                     }
                 }
                 #region USEKY
