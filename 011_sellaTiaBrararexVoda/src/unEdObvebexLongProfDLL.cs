@@ -30,12 +30,16 @@ namespace sellaTia.Brararex.Voda
         private bool is_moving_data_into_long_profile = false;
 
         /// <summary>
-        /// Detaches the wheel handler and all profile event handlers. A finalizer runs on the
-        /// finalizer thread, not the UI thread.
+        /// Detaches the wheel handler and, when the profile was created, all profile event
+        /// handlers. A finalizer runs on the finalizer thread, not the UI thread.
         /// </summary>
         ~unEdObvebexLongProfDLL()
         {
             this.picPic.MouseWheel -= new System.Windows.Forms.MouseEventHandler(this.picPic_MouseWheel);
+            if (this.unEdLP == null)
+            {
+                return;
+            }
             unEdLP.OnEvent_ShowStatusInfo -= UnEdLP_OnEvent_ShowStatusInfo;
             unEdLP.OnEvent_ShowPaperPositionInfo -= UnEdLP_OnEvent_ShowPaperPositionInfo;
             unEdLP.OnEvent_ShowStationingInfo -= UnEdLP_OnEvent_ShowStationingInfo;
@@ -467,10 +471,10 @@ namespace sellaTia.Brararex.Voda
                         if (double.TryParse(property_value.ToString(), out new_value))
                         {
                             // The current elevation is read before the terrain is overwritten,
-                            // because it is still needed afterwards.
+                            // so the node keeps its depth: terrain 102 to 104.5 moves 100 to 102.5.
                             double act_elevation = sellaTiaObvebexAttributes.GetNodeElevation(node);
                             sellaTiaObvebexAttributes.SetNodeTerrain(ref node, new_value);
-                            new_value -= act_elevation;
+                            new_value -= act_terrain - act_elevation;
                             sellaTiaObvebexAttributes.SetNodeElevation(ref node, new_value);
                         }
                         break;
@@ -604,7 +608,14 @@ namespace sellaTia.Brararex.Voda
                     XmlDocument xmldoc = new XmlDocument();
                     // No external resources are resolved while loading format files.
                     xmldoc.XmlResolver = null;
-                    xmldoc.Load(file_name);
+                    try
+                    {
+                        xmldoc.Load(file_name);
+                    }
+                    catch (XmlException)
+                    {
+                        continue;
+                    }
                     XmlNode root = xmldoc.DocumentElement;
                     // Only files whose root is sellaTiaLongProfile with type "water" (compared
                     // case-insensitively) and which contain a format element are offered. Other

@@ -418,6 +418,24 @@ namespace sellaTia.CSharp.Tests.Voda
         }
 
         /// <summary>
+        /// In the long profile (version 6) of the main, J2's terrain is raised from 102 m to 104.5 m:
+        /// the node keeps its depth of 2 m, so its bottom moves to 102.5 m.
+        /// </summary>
+        [Fact]
+        public void WaterMain_TerrainEditedInItsLongProfile_KeepsTheNodeDepth()
+        {
+            BuildNetwork();
+            unEdObvebexWatermain form = new unEdObvebexWatermain();
+            form.Show(MainForm);
+            unEdObvebexMain.LongProfVersion = 6;
+            Click(form, "toolLongProf_Click");
+            unEdObvebexLongProfDLL profile = Application.OpenForms.OfType<unEdObvebexLongProfDLL>().Single();
+            profile.GetType().GetMethod("UnEdLP_OnEvent_NodePropertyChanged", BindingFlags.Instance | BindingFlags.NonPublic).Invoke(profile, new object[] { "J2", "z", 104.5f, "v_uzel" });
+            DataRow j2 = Service.get_Table("v_uzel").get_Feature("J2").DataRow;
+            Assert.Equal(new[] { 104.5, 102.5 }, new[] { (double)j2["teren"], (double)j2["dno"] });
+        }
+
+        /// <summary>
         /// W4 closes the main A into a loop from J3 back to J1: its pipes are put in order once each,
         /// downstream first, as for the profile and the map of the main.
         /// </summary>
