@@ -259,7 +259,18 @@ namespace sellaTia.Brararex.Voda
                     };
                     sTableRad.RowAdd(row);
                     ListAllFeatures();
-                    lstList.SelectedIndex = lstList.Items.Count - 1;
+                    // The list is sorted by name, so the new main is found by its OBJECTID.
+                    DataRow[] added = sTableRad.DataTable.Select($"nazev='{value.Replace("'", "''")}'");
+                    int newIndex = lstList.Items.Count - 1;
+                    if (added.Length != 0 && _mObjectID != null)
+                    {
+                        int found = Array.IndexOf(_mObjectID, added[0]["OBJECTID"].ToString());
+                        if (found > -1)
+                        {
+                            newIndex = found;
+                        }
+                    }
+                    lstList.SelectedIndex = newIndex;
                     if (list != null)
                     {
                         int count = list.Count;
