@@ -351,7 +351,7 @@ namespace sellaTia.LongProfile
         public int LatLongScaleRate
         {// cela v metrov
             // This is integer division, so the fraction is dropped: 1000/100 gives 10, while
-            // 1000/300 gives 3. A vertical scale of 0 throws DivideByZeroException.
+            // 1000/300 gives 3. The property grid refuses a vertical scale of 0.
             get { return (m_ScaleHorizontal / m_ScaleVertical); }
         }
 
@@ -1099,8 +1099,8 @@ namespace sellaTia.LongProfile
             {
                 case "m_ScaleHorizontal":
                     // A value that does not parse leaves the scale unchanged. Zero or negative
-                    // numbers are accepted here, and LatLongScaleRate divides by the vertical
-                    // scale.
+                    // numbers are accepted here; LatLongScaleRate divides by the vertical scale,
+                    // so a vertical scale of zero is refused below.
                     if (!Int32.TryParse(e.ChangedItem.Value.ToString(), out val_int)) { return; }
                     m_ScaleHorizontal = val_int;
                     break;
@@ -1108,7 +1108,7 @@ namespace sellaTia.LongProfile
 
 
                 case "m_ScaleVertical":
-                    if (!Int32.TryParse(e.ChangedItem.Value.ToString(), out val_int)) { return; }
+                    if (!Int32.TryParse(e.ChangedItem.Value.ToString(), out val_int) || val_int == 0) { return; }
                     m_ScaleVertical = val_int;
                     break;
 
