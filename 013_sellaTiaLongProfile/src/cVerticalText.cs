@@ -80,15 +80,15 @@ namespace sellaTia.LongProfile
                 // edge.
                 if (sf.LineAlignment == StringAlignment.Near)
                 {
-                    return m_px_original;
+                    return m_px;
                 }
                 else if (sf.LineAlignment == StringAlignment.Center)
                 {
-                    return m_px_original - (m_width / 2);
+                    return m_px - (m_width / 2);
                 }
                 else
                 {
-                    return m_px_original - m_width;
+                    return m_px - m_width;
                 }
             }
             // Setting left moves the anchor m_px so that the label's left edge lands on the given
