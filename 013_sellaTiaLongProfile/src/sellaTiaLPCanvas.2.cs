@@ -63,9 +63,9 @@ namespace sellaTia.LongProfile
 							// distance.
 							float shift = y2 - y - (x2 - x) * (m_ValueOfFunctionEffect / 1000f);
 							// The elevation gap left over after the target slope is spread evenly
-							// over Count - 1 steps; each segment's start is raised by this share.
+							// over the steps between the range's segments; each segment's start is raised by this share.
 							// Example: gap 0.6 m over 4 links gives 0.2 m per step.
-							shift /= m_LongitudinalSectionDefinition.Count - 1;
+							shift /= m_EndIndex - m_StartIndex - 1;
 							link = m_LongitudinalSectionDefinition[m_StartIndex];
 							// Walks upstream through LinkIn from the first link until the start
 							// node of the last link in the range is reached, or the chain ends.
