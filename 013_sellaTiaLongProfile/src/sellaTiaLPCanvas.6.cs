@@ -661,10 +661,9 @@ namespace sellaTia.LongProfile
                 pen_type_string = "DASH";
 
                 // When a width is known, the line runs from the wall of each node (plus or minus
-                // half its width) rather than from its centre. The test reads the width of this
-                // node and of the incoming start node, but the offsets use link.EndNode and
-                // link.StartNode.
-                if (float.IsNaN(node.Width))
+                // half its width) rather than from its centre. The test reads the width of the
+                // same nodes the offsets use, link.EndNode and link.StartNode.
+                if (float.IsNaN(link.EndNode.Width))
                 {
                     RecalculateMetersTo10MM(link.EndNode.Stationing, link.EndNode.Z - link.EndDepth, ref x, ref y); // rghtside
                 }
@@ -674,7 +673,7 @@ namespace sellaTia.LongProfile
                 }
                 p1.X = x;
                 p1.Y = y;
-                if (float.IsNaN(node.LinkIn.StartNode.Width))
+                if (float.IsNaN(link.StartNode.Width))
                 {
                     RecalculateMetersTo10MM(link.StartNode.Stationing, link.StartNode.Z - link.StartDepth, ref x, ref y); // rghtside
                 }
@@ -686,7 +685,7 @@ namespace sellaTia.LongProfile
                 p2.Y = y;
                 sellaTiaLPDXF.GetEntity_LINE(ref dxf_sb, p1, p2, "Node", false, pen_type_string, pen_type_float, pen_type_m10siz);
 
-                if (float.IsNaN(node.Width))
+                if (float.IsNaN(link.EndNode.Width))
                 {
                     RecalculateMetersTo10MM(link.EndNode.Stationing, link.EndNode.Z - link.EndDepth + link.DuctHeight, ref x, ref y); // rghtside
                 }
@@ -696,7 +695,7 @@ namespace sellaTia.LongProfile
                 }
                 p1.X = x;
                 p1.Y = y;
-                if (float.IsNaN(node.LinkIn.StartNode.Width))
+                if (float.IsNaN(link.StartNode.Width))
                 {
                     RecalculateMetersTo10MM(link.StartNode.Stationing, link.StartNode.Z - link.StartDepth + link.DuctHeight, ref x, ref y); // rghtside
                 }
