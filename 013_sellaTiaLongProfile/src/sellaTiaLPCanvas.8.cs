@@ -382,7 +382,7 @@ namespace sellaTia.LongProfile
                 pt2.X = px;
                 pt2.Y = (float)(m_Settings.PageEdgeToZero.Y + table.DisplayPosition - table.DisplayHeight);
                 string cmp_txt = sellaTiaLPMain.GetLinkTableText(table, current);
-                for (cLink next = current.StartNode.LinkIn; next != null; next = next.StartNode.LinkIn)
+                for (cLink next = current.StartNode.LinkIn; next != null && !object.ReferenceEquals(current, m_LongitudinalSectionDefinition[m_LongitudinalSectionDefinition.Count - 1]); next = next.StartNode.LinkIn)
                 {
                     string desiredText = sellaTiaLPMain.GetLinkTableText(table, next);
                     // Merging also ends once the next link's start stationing lies beyond the
@@ -781,9 +781,13 @@ namespace sellaTia.LongProfile
                     else
                     {
                         sellaTiaLPDXF.GetEntity_TEXT(ref dxf_sb, new PointF(px, py), LayerName, lines[j], font.Size, angle, sf.Alignment, sf.LineAlignment, false, line_type, thickness, colour_index);
+                        if (angle == 90F)
+                        {
+                            px += font.Size;
+                        }
                     }
-                    // Only horizontal text steps downward between lines; lines at other angles
-                    // stay at the shifted position.
+                    // Horizontal text steps downward between lines; directly written text at
+                    // 90 degrees steps in X, and lines at other angles stay at the shifted position.
                     if (angle == 0F)
                     {
                         py -= font.Size;
