@@ -136,10 +136,9 @@ namespace sellaTia.LongProfile
 					}
 					else
 					{
-						// The test compares the table's position, but the value stored is position
-						// minus height. A later table can therefore still replace it when its
-						// position is below the current maximum.
-						if (maxPositionOfTables > current.Value.DisplayPosition && current.Value.DisplayPosition > 0)
+						// The test compares the table's lower edge, position minus height, which is
+						// also the value stored. The result therefore does not depend on table order.
+						if (maxPositionOfTables > current.Value.DisplayPosition - current.Value.DisplayHeight && current.Value.DisplayPosition > 0)
 						{
 							maxPositionOfTables = current.Value.DisplayPosition - current.Value.DisplayHeight;
 						}
@@ -159,7 +158,7 @@ namespace sellaTia.LongProfile
 					}
 					else
 					{
-						if (maxPositionOfTables > current2.Value.DisplayPosition && current2.Value.DisplayPosition > 0)
+						if (maxPositionOfTables > current2.Value.DisplayPosition - current2.Value.DisplayHeight && current2.Value.DisplayPosition > 0)
 						{
 							maxPositionOfTables = current2.Value.DisplayPosition - current2.Value.DisplayHeight;
 						}
