@@ -231,7 +231,7 @@ namespace sellaTia.LongProfile
 				foreach (char c in unicode_text) {
 					decValue = Convert.ToInt32(c);
 					if ( decValue > 127 ) {
-						retval.Append(string.Format(@"\u+{0:x4}", decValue));
+						retval.Append(string.Format(@"\U+{0:x4}", decValue));
 					} else {
 						retval.Append( c );
 					}
