@@ -798,6 +798,8 @@ namespace sellaTia.LongProfile
         internal void SetListOfLinks(ref List<cLink> ListOfLinks)
         {
             this.m_ListOfLinks = ListOfLinks;
+            this.m_StartIndex = -1;
+            this.m_EndIndex = -1;
             // The station lists are rebuilt at once from the new links.
             this.FillCombos();
         }
@@ -936,15 +938,17 @@ namespace sellaTia.LongProfile
                             }
                         }
 
+                        start_invert = starter.EndNode.Z - starter.EndDepth;
+
                         cLink finisher = this.m_ListOfLinks[this.m_EndIndex - 1];
                         float end_z = finisher.StartNode.Stationing;
                         float end_invert = finisher.StartNode.Z - finisher.StartDepth;
 
                         // This is the gap between the real end invert and the one the slope alone
                         // would reach. Example: start 100.00, end 101.50, 200 m at 5 ‰ gives 1.50
-                        // − 1.00 = 0.50 m. With three links in the list that is 0.25 m per step.
+                        // − 1.00 = 0.50 m. With three links in the range that is 0.25 m per step.
                         float delta_invert = (end_invert - start_invert) - ((end_z - start_z) * slope_per_mile);
-                        delta_invert /= (this.m_ListOfLinks.Count - 1);
+                        delta_invert /= (this.m_EndIndex - this.m_StartIndex - 1);
 
                         cLink link = null;
                         do

@@ -3,7 +3,9 @@ using System.Drawing;
 using System.Globalization;
 using System.IO;
 using System.Linq;
+using System.Reflection;
 using System.Threading;
+using System.Windows.Forms;
 using sellaTia.LongProfile;
 using Xunit;
 
@@ -79,6 +81,29 @@ namespace sellaTia.CSharp.Tests.LongProfile
             int lines_of_links = Enumerable.Range(0, dxf.Length - 2).Count(i => dxf[i] == "LINE" && dxf[i + 2] == "Link");
             Assert.Equal(6, lines_of_links);
             Assert.Equal("EOF", dxf[dxf.Length - 1]);
+        }
+
+        [Fact]
+        public void UniformSlope_DeepensTheStartToTheMinimumCover_AndMeetsTheInvertAtTheRangeEnd()
+        {
+            // L2 reaches S3 only 1.50 m deep (duct 0.30 m + cover 1.80 m needs 2.10 m); L0 (S0 -> S1)
+            // lies beyond the range S3 .. S1, whose end invert is 248.00.
+            sellaTiaLongProfile lp = NewProfile(1.5f);
+            lp.NodeAdd("S0", 0, -60, 251.0f, 2.0f, 1.0f, 0);
+            lp.LinkAdd("L0", "S0", "S1", 2.0f, 2.0f, 0.3f, 0.3f, 0);
+            lp.AddSectionLink("L0");
+            lp.RedrawCanvas(new Rectangle(0, 0, 1000, 700));
+            lp.GetViewDialogue(false);
+            sellaTiaLPTools tools = lp.GetToolsDialogue(false);
+            BindingFlags hidden = BindingFlags.Instance | BindingFlags.NonPublic;
+
+            tools.GetType().GetMethod("btnUniformSlope_Click", hidden).Invoke(tools, new object[] { null, System.EventArgs.Empty });
+            ((ComboBox)tools.GetType().GetField("cbEnd", hidden).GetValue(tools)).SelectedIndex = 2;
+            tools.GetType().GetMethod("btnApply_Click", hidden).Invoke(tools, new object[] { null, System.EventArgs.Empty });
+
+            // 5 per mille from 246.90 at S3: 247.25 at S2, and the 0.50 m left over is one step at S2.
+            Assert.Equal(2.25f, (float)lp.GetNodeAttribute("S2", "DepthOrHeight"), 3);
+            Assert.Equal(2.0f, (float)lp.GetNodeAttribute("S1", "DepthOrHeight"), 3);
         }
     }
 }
