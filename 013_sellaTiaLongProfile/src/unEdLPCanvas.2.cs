@@ -396,7 +396,7 @@ namespace sellaTia.LongProfile
 
                 string t0 = sellaTiaLPMain.GetLinkTableText(table, l);
                 cLink l_next = null;
-                for (l_next = l.StartNode.LinkIn; l_next != null; l_next = l_next.StartNode.LinkIn)
+                for (l_next = l.StartNode.LinkIn; l_next != null && l != this.m_LongitudinalSectionDefinition[this.m_LongitudinalSectionDefinition.Count - 1]; l_next = l_next.StartNode.LinkIn)
                 {
                     string t1 = sellaTiaLPMain.GetLinkTableText(table, l_next);
                     // Following links are merged into the current cell while their text is the
