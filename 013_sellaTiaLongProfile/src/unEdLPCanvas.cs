@@ -575,8 +575,8 @@ namespace sellaTia.LongProfile
             }
             if (m_EndIndex > -1)
             {
-                // m_EndIndex points one past the link whose StartNode it marks, matching the final
-                // node drawn after the loop in Redraw, where the index equals Count.
+                // m_EndIndex points one past the link whose StartNode it marks, as in the tools'
+                // station lists and the function preview; Redraw marks the same node.
                 DrawNode(e.Graphics, m_LongitudinalSectionDefinition[m_EndIndex - 1].StartNode, true);
             }
         }
@@ -849,7 +849,7 @@ namespace sellaTia.LongProfile
                     }
                     else if (mPos == m_EndIndex)
                     {
-                        DrawNode(g, m_LongitudinalSectionDefinition[i].StartNode, true);
+                        DrawNode(g, m_LongitudinalSectionDefinition[i].EndNode, true);
                     }
                     else
                     {
