@@ -221,7 +221,7 @@ namespace sellaTia.Brararex.Hydro
                             new_data_curve.Add(new PointF(10.0f, 205.0f));
                             new_data_curve.Add(new PointF(20.0f, 140.0f));
                             new_data_curve.Add(new PointF(30.0f, 103.0f));
-                            if (sellaTiaObvebexBlockRainMethod.BlockRainDatabase.ContainsKey(defName)) {
+                            if (sellaTiaObvebexBlockRainMethod.BlockRainDatabase.ContainsKey(defName) && sellaTiaObvebexBlockRainMethod.BlockRainDatabase[defName] != null) {
                                 if (sellaTiaObvebexBlockRainMethod.BlockRainDatabase[defName].ContainsKey(period_value)) {
                                     // On a duplicate location and period the stored curve is kept,
                                     // but the code below still selects its node.
@@ -234,7 +234,7 @@ namespace sellaTia.Brararex.Hydro
                             else {
                                 Dictionary<float, List<PointF>> new_period = new Dictionary<float, List<PointF>>();
                                 new_period.Add(period_value, new_data_curve);
-                                sellaTiaObvebexBlockRainMethod.BlockRainDatabase.Add(defName, new_period);
+                                sellaTiaObvebexBlockRainMethod.BlockRainDatabase[defName] = new_period;
                             }
                             TreeNode defname_node = null;
                             // Must be built exactly as in FillTreeViewByData so that key lookups
@@ -386,6 +386,8 @@ namespace sellaTia.Brararex.Hydro
                 TreeNode defname_node = null;
                 foreach (KeyValuePair<string, Dictionary<float, List<PointF>>> kvp in sellaTiaObvebexBlockRainMethod.BlockRainDatabase) {
                     defname_node = this.tvBlockRainDatabase.Nodes["nDatabase"].Nodes.Add(kvp.Key, kvp.Key);
+                    // A location read with no return period holds null and is listed without any.
+                    if (kvp.Value == null) continue;
                     foreach (KeyValuePair<float, List<PointF>> kvpin in kvp.Value) {
                         node_name = string.Format("p={0}, {1}", kvpin.Key, kvp.Key);
                         defname_node.Nodes.Add(node_name, node_name);

@@ -303,6 +303,7 @@ namespace sellaTia.CSharp.Tests.Hydro
                 sellaTiaObvebexBlockRainDatabase form = new sellaTiaObvebexBlockRainDatabase();
                 form.Show();
                 Click(form, "toolLoad_Click");
+                Assert.Equal(new[] { "Empty", "Praha" }, form.tvBlockRainDatabase.Nodes["nDatabase"].Nodes.Cast<TreeNode>().Select(node => node.Name));
                 Click(form, "btnSave_Click");
 
                 // Saving writes every set again, with its type.
