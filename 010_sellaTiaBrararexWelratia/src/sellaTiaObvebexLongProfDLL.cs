@@ -697,7 +697,14 @@ namespace sellaTia.Brararex.Welratia
                     XmlDocument doc = new XmlDocument();
                     // External resources referenced by a file are not fetched while loading.
                     doc.XmlResolver = null;
-                    doc.Load(filename);
+                    try
+                    {
+                        doc.Load(filename);
+                    }
+                    catch (XmlException)
+                    {
+                        continue;
+                    }
 
                     opts = doc.DocumentElement;
                     // A file is accepted only with root element sellaTiaLongProfile, a type
