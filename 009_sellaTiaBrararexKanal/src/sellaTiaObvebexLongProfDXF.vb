@@ -90,7 +90,11 @@ Class sellaTiaObvebexLongProfDXF
             If IO.File.Exists(lLPFileName) = True Then
                 'OK, the file exists
                 lXMLFile = New XmlDocument
-                lXMLFile.Load(lLPFileName)
+                Try
+                    lXMLFile.Load(lLPFileName)
+                Catch ex As XmlException
+                    Continue For
+                End Try
                 'load the file
                 lElemRoot = lXMLFile.DocumentElement()
                 'select and load the root element
