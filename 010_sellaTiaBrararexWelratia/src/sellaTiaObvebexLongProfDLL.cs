@@ -52,11 +52,15 @@ namespace sellaTia.Brararex.Welratia
 
         /// <summary>
         /// A finalizer runs only when the garbage collector collects the form, not on Close or
-        /// Dispose.
+        /// Dispose. The profile's handlers are detached only when the profile was created.
         /// </summary>
         ~sellaTiaObvebexLongProfDLL()
         {
             this.picPic.MouseWheel -= new MouseEventHandler(this.picPic_MouseWheel);
+            if (this.sellaTiaLP == null)
+            {
+                return;
+            }
 
             this.sellaTiaLP.OnEvent_ShowStatusInfo -= new EventType_Info(this.SellaTiaLP_OnEvent_ShowStatusInfo);
             this.sellaTiaLP.OnEvent_ShowPaperPositionInfo -= new EventType_Info(this.SellaTiaLP_OnEvent_ShowPaperPositionInfo);
