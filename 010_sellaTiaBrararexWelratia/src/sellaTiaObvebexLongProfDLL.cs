@@ -562,12 +562,14 @@ namespace sellaTia.Brararex.Welratia
                 float ground_level = unEdObvebexAttributes.GetJunctionTerrainLevel(junction);
                 switch (property_name)
                 {
+                    // A new terrain level keeps the junction's depth: terrain 250.0 with invert
+                    // 248.2 and z = 251.0 move the invert to 249.2.
                     case "z":
                         if (float.TryParse(property_value.ToString(), out new_invert_level))
                         {
                             float old_invert_level = unEdObvebexAttributes.GetJunctionInvertLevel(junction);
                             unEdObvebexAttributes.SetJunctionTerrainLevel(junction, new_invert_level);
-                            unEdObvebexAttributes.SetJunctionInvertLevel(junction, new_invert_level - old_invert_level);
+                            unEdObvebexAttributes.SetJunctionInvertLevel(junction, new_invert_level - (ground_level - old_invert_level));
                         }
                         break;
                     // The depth is measured down from the terrain level. Example: terrain 250.0
