@@ -188,7 +188,7 @@ Partial Class sellaTiaObvebexSelection
     ''' In sewer mode one file is written per enabled sewer, and the path picked in the dialogue
     ''' only supplies the folder and the extension. Otherwise the chosen file is deleted first and
     ''' written as XML or MUS depending on the extension, compared without case. Any other extension
-    ''' leaves no file.
+    ''' writes nothing and leaves an existing file as it is.
     ''' </summary>
     Private Sub SaveSelection()
         Try
@@ -202,7 +202,8 @@ Partial Class sellaTiaObvebexSelection
                 SaveSelectionByUniqueValue(strFileName)
             Else
                 strFileName = sellaTiaObvebexMain.ShowSaveFileDialogue(1, "", True)
-                If My.Computer.FileSystem.FileExists(strFileName) Then
+                Dim strExtension As String = IO.Path.GetExtension(strFileName).ToUpper
+                If My.Computer.FileSystem.FileExists(strFileName) AndAlso (strExtension = ".XML" OrElse strExtension = ".MUS") Then
                     My.Computer.FileSystem.DeleteFile(strFileName)
                 End If
                 fi = My.Computer.FileSystem.GetFileInfo(strFileName)
