@@ -706,9 +706,8 @@ internal partial class sellaTiaLPCanvas
                 DashStyle linkDashStyle = m_Settings.LinkTypePen[link.Type].DashStyle;
                 m_Settings.LinkTypePen[link.Type].DashStyle = DashStyle.Dash;
                 // A NaN width means the node has no size, so the line starts at the station;
-                // otherwise it starts at the wall. This tests node.Width but uses link.EndNode's
-                // width.
-                if (float.IsNaN(node.Width))
+                // otherwise it starts at the wall. The width tested is that of the node it offsets.
+                if (float.IsNaN(link.EndNode.Width))
                 {
                     RecalculateMetersTo10MM(link.EndNode.Stationing, link.EndNode.Z - link.EndDepth, ref ix, ref iy);
                 }
@@ -718,7 +717,7 @@ internal partial class sellaTiaLPCanvas
                 }
 
                 RecalculateUnitsToPixels(ix, iy, ref x, ref y);
-                if (float.IsNaN(node.LinkIn.StartNode.Width))
+                if (float.IsNaN(link.StartNode.Width))
                 {
                     RecalculateMetersTo10MM(link.StartNode.Stationing, link.StartNode.Z - link.StartDepth, ref ix, ref iy);
                 }
@@ -729,7 +728,7 @@ internal partial class sellaTiaLPCanvas
 
                 RecalculateUnitsToPixels(ix, iy, ref xEnd, ref yEnd);
                 g.DrawLine(m_Settings.LinkTypePen[link.Type], x, y, xEnd, yEnd);
-                if (float.IsNaN(node.Width))
+                if (float.IsNaN(link.EndNode.Width))
                 {
                     RecalculateMetersTo10MM(link.EndNode.Stationing, link.EndNode.Z - link.EndDepth + link.DuctHeight, ref ix, ref iy);
                 }
@@ -739,7 +738,7 @@ internal partial class sellaTiaLPCanvas
                 }
 
                 RecalculateUnitsToPixels(ix, iy, ref x, ref y);
-                if (float.IsNaN(node.LinkIn.StartNode.Width))
+                if (float.IsNaN(link.StartNode.Width))
                 {
                     RecalculateMetersTo10MM(link.StartNode.Stationing, link.StartNode.Z - link.StartDepth + link.DuctHeight, ref ix, ref iy);
                 }
