@@ -1539,7 +1539,7 @@ Module sellaTiaExportDXF
             For Each c As Char In unicode_text
                 i = Convert.ToInt32(c)
                 If i > 127 Then
-                    sb.Append(String.Format("\u+{0:x4}", i))
+                    sb.Append(String.Format("\U+{0:x4}", i))
                 Else
                     sb.Append(c)
                 End If
