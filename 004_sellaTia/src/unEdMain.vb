@@ -977,7 +977,9 @@ Module unEdMain
     End Function
     Public Sub DataGridViewCopyData(DataGrid As DataGridView)
         'Copy selected cels in DataGrid to Clipboard as TAB separated text 
-        Clipboard.SetText(DataGrid.GetClipboardContent.GetText)
+        Dim content As DataObject = DataGrid.GetClipboardContent
+        If content Is Nothing Then Exit Sub
+        Clipboard.SetText(content.GetText)
     End Sub
     Public Sub DataGridViewPasteData(ByRef DataGrid As DataGridView, Optional boolAddRowsIfNeeded As Boolean = False)
         'Past text data from Clipboard text to datagrid

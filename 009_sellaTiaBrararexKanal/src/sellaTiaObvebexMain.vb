@@ -336,9 +336,11 @@ Module sellaTiaObvebexMain
     End Sub
 
     Friend Sub DataGridViewCopyData(ByVal DataGrid As DataGridView)
-        ' At least one cell must be selected, and the copy follows the grid's
+        ' With no cell selected nothing is copied; the copy follows the grid's
         ' ClipboardCopyMode.
-        Clipboard.SetText(DataGrid.GetClipboardContent.GetText())
+        Dim content As DataObject = DataGrid.GetClipboardContent()
+        If content Is Nothing Then Exit Sub
+        Clipboard.SetText(content.GetText())
     End Sub
 
     Friend Sub DataGridViewPasteData(ByRef DataGrid As DataGridView, Optional ByVal boolAddRowsIfNeeded As Boolean = False)

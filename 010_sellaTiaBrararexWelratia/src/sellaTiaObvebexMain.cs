@@ -703,11 +703,13 @@ namespace sellaTia.Brararex.Welratia
 
         #region ************ HELP FUNCTIONS RELATED TO DATAGRIDVIEW **********
         /// <summary>
-        /// GetClipboardContent returns null when no cells are selected, and that case throws here.
+        /// GetClipboardContent returns null when no cells are selected, and then nothing is copied.
         /// </summary>
         internal static void DataGridViewCopyData(DataGridView DataGrid)
         {
-            Clipboard.SetText(DataGrid.GetClipboardContent().GetText());
+            DataObject content = DataGrid.GetClipboardContent();
+            if (content == null) { return; }
+            Clipboard.SetText(content.GetText());
         }
 
         /// <summary>

@@ -1402,8 +1402,10 @@ namespace sellaTia.Brararex.Voda
         internal static void DataGridViewCopyData(DataGridView DataGrid)
         {
             // Copies the grid's selected cells as text. GetClipboardContent returns null when
-            // nothing is selected, and then this throws.
-            Clipboard.SetText(DataGrid.GetClipboardContent().GetText());
+            // nothing is selected, and then nothing is copied.
+            DataObject content = DataGrid.GetClipboardContent();
+            if (content == null) { return; }
+            Clipboard.SetText(content.GetText());
         }
         /// <summary>
         /// Empties a drop-down list bound to a table. Under Mono one SelectedIndex = -1, as a
