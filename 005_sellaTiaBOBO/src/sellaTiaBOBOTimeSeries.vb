@@ -712,7 +712,7 @@ Module sellaTiaBOBOTimeSeries
             Dim X As Double = 0.0
             Dim Y As Double = 0.0
 
-            For iRow As Integer = 1 To i
+            For iRow As Integer = 0 To i
                 G = CInt(100 * iRow / (i + 1))
                 unEdService.ProgressValue(G)
 
@@ -747,9 +747,8 @@ Module sellaTiaBOBOTimeSeries
 
                 sRowArray = sArray(iRow).Split(sSeperator, StringSplitOptions.RemoveEmptyEntries)
 
-                ' Field 0 is ignored. Fields 1 and 2 form the date and time, and field 3 is the
-                ' value.
-                If sRowArray.Length = 4 AndAlso Date.TryParse(String.Format("{0} {1}", sRowArray(1), sRowArray(2)), dtTemp) Then
+                ' Fields 0 and 1 form the date and time, and field 3 is the value.
+                If sRowArray.Length = 4 AndAlso Date.TryParse(String.Format("{0} {1}", sRowArray(0), sRowArray(1)), dtTemp) Then
                     X = dtTemp.ToOADate
                     If Double.TryParse(StringToNumber(sRowArray(3)), Y) Then
                         AddValuesTothePointPairList(listOfX, listOfY, X, Y)
