@@ -404,8 +404,8 @@ Friend Class unEdFrmDataToFeature
             lstValueList.Clear()
 
 			For Each objPair As KeyValuePair(Of String, clsFeatureTable) In objTables
-				' Tables of FeatureType 0 and 4 are never offered as source or target.
-				If objPair.Value.FeatureType <> 0 AndAlso objPair.Value.FeatureType <> 4 Then
+				' Non-spatial and text tables are never offered as source or target.
+				If objPair.Value.FeatureType <> enumFeatureType.ftNonSpatial AndAlso objPair.Value.FeatureType <> enumFeatureType.enumText Then
                     cmbSourceTable.Items.Add(objPair.Key)
                     cmbTargetTable.Items.Add(objPair.Key)
                 End If

@@ -117,7 +117,7 @@ Friend Class unEdFrmQuerySpace
                 For Each myEntry As KeyValuePair(Of String, clsFeatureTable) In unEdDeclare.objTables
                     ' This is the same FeatureType filter as FillSourceTableList, so both lists
                     ' draw from one set of tables.
-                    If myEntry.Value.FeatureType <> 0 Then
+                    If myEntry.Value.FeatureType <> enumFeatureType.ftNonSpatial Then
                         .Items.Add(myEntry.Key)
                     End If
                 Next
@@ -164,7 +164,7 @@ Friend Class unEdFrmQuerySpace
             .Enabled = True
             For Each myEntry As KeyValuePair(Of String, clsFeatureTable) In unEdDeclare.objTables
                 ' A table checked as a target is never offered as the source.
-                If myEntry.Value.FeatureType <> 0 AndAlso Not lstTargetTable.CheckedItems.Contains(myEntry.Key) Then
+                If myEntry.Value.FeatureType <> enumFeatureType.ftNonSpatial AndAlso Not lstTargetTable.CheckedItems.Contains(myEntry.Key) Then
                     .Items.Add(myEntry.Key)
                 End If
             Next
