@@ -70,7 +70,7 @@ Friend Class unEdFrmReferenceFiles
                             lstList.Refresh()
                         ElseIf e.Location.X > open_file_button_x And e.Location.X < open_file_button_x + 16 Then
                             Dim paths As System.Collections.Generic.List(Of String) = Nothing
-                            paths = ShowOpenFileDialogue(1, UpdateLanguageOfItem("unEdFrmReferenceFiles.find_file"), False, True, dict_of_tables.Item(lstList.Items.Item(lstList.SelectedIndex).ToString).file_name)
+                            paths = ShowOpenFileDialogue(OpenFileDialogType.OpenVectorDataset, UpdateLanguageOfItem("unEdFrmReferenceFiles.find_file"), False, True, dict_of_tables.Item(lstList.Items.Item(lstList.SelectedIndex).ToString).file_name)
                             If paths IsNot Nothing Then
                                 If paths.Count = 1 Then
                                     Dim reference_file As structReferenceFile = dict_of_tables.Item(lstList.Items.Item(lstList.SelectedIndex).ToString)

@@ -197,7 +197,7 @@ Friend Class unEdMDIForm
             Dim ListOfFiles As List(Of String) = Nothing
             ' Only a single selected file opens a project. Cancelling keeps the current project,
             ' but the dataset list still refreshes and plan windows are still set to shown.
-            ListOfFiles = unEdSystemDialogues.ShowOpenFileDialogue(0, unEdLanguage.UpdateLanguageOfItem("dialogue.open_project"), False, True, "")
+            ListOfFiles = unEdSystemDialogues.ShowOpenFileDialogue(FileTypeCategory.Project, unEdLanguage.UpdateLanguageOfItem("dialogue.open_project"), False, True, "")
             'load file
             If ListOfFiles IsNot Nothing AndAlso ListOfFiles.Count = 1 Then
                 ' Set before the call because OpenApplicationInfoProjectName takes the path from
@@ -259,7 +259,7 @@ Friend Class unEdMDIForm
         unEdHistory.IsReSetingHistory = True
         Try
             'getting open file name
-            ApplicationInfo.ProjectName = unEdSystemDialogues.ShowSaveFileDialogue(0, unEdLanguage.UpdateLanguageOfItem("dialogue.save_project"))
+            ApplicationInfo.ProjectName = unEdSystemDialogues.ShowSaveFileDialogue(FileTypeCategory.Project, unEdLanguage.UpdateLanguageOfItem("dialogue.save_project"))
             ' The dialog result replaces ProjectName before this check, so an empty result leaves
             ' the project without a name.
             If ApplicationInfo.ProjectName.Length > 0 Then
