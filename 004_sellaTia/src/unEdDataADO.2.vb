@@ -614,7 +614,7 @@ Partial Module unEdDataADO
             If f.dockPanel.DocumentsCount > 0 Then
                 For i As Integer = 0 To f.dockPanel.DocumentsCount - 1
                     Dim dr As DataRow = tblADO.NewRow()
-                    dr.Item("prim_key") = CInt(c)
+                    dr.Item("prim_key") = c
                     ' The exact runtime type is compared, so a subclass of a form type matches
                     ' none of the branches. Such a document, or a plan window whose name is not in
                     ' objPlans, still gets a row with only prim_key set.
@@ -655,7 +655,7 @@ Partial Module unEdDataADO
                     End If
                     If dbAdd = True Then
                         Dim dr As DataRow = tblADO.NewRow()
-                        dr.Item("prim_key") = CInt(c)
+                        dr.Item("prim_key") = c
                         Call SavePlanFormObject(dr, c, kvp.Value, dbCon, dbCmd)
                         tblADO.Rows.Add(dr)
                         c += 1

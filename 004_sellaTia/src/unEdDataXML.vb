@@ -345,7 +345,7 @@ Module unEdDataXML
                             ' and any other unlisted type the attribute is ignored.
                             Select Case .DataType
                                 Case GetType(String)
-                                    .DefaultValue = CStr(strValue)
+                                    .DefaultValue = strValue
                                 Case GetType(Short)
                                     .DefaultValue = CShort(strValue)
                                 Case GetType(Integer)
@@ -1824,7 +1824,7 @@ Module unEdDataXML
             subRoot.InnerText = sTM.src_column
             xmlRoot.AppendChild(subRoot)
             subRoot = xmlDoc.CreateElement("thema_type")
-            subRoot.InnerText = CInt(sTM.thema_type).ToString
+            subRoot.InnerText = sTM.thema_type.ToString
             xmlRoot.AppendChild(subRoot)
             ' Ranges are written only when num_ranges is positive and RangeArray is non-empty. The
             ' loop runs num_ranges times, so RangeArray must hold at least that many entries.

@@ -236,8 +236,8 @@ Friend Class unEdFrmColumnStructure
                 Me.txtAdjDecimals.Text = objColumn.ExtendedProperties.Item("decimals")
                 ' A DataColumn with no default value holds DBNull, whose ToString is empty.
                 If objColumn.DefaultValue IsNot Nothing Then
-                    Me.txtOrigDefaultValue.Text = CStr(objColumn.DefaultValue.ToString)
-                    Me.txtAdjDefaultValue.Text = CStr(objColumn.DefaultValue.ToString)
+                    Me.txtOrigDefaultValue.Text = objColumn.DefaultValue.ToString
+                    Me.txtAdjDefaultValue.Text = objColumn.DefaultValue.ToString
                 Else
                     Me.txtOrigDefaultValue.Text = String.Empty
                     Me.txtAdjDefaultValue.Text = String.Empty

@@ -494,7 +494,7 @@ Module unEdWKBGeometry
         ' The value passes through 4 bytes of unmanaged memory in the process's native byte order.
         ' Finally frees that memory even on the Exit Sub path. If the array is too short, the
         ' error is logged and position does not move.
-        Dim p As IntPtr = System.Runtime.InteropServices.Marshal.AllocHGlobal(CInt(4))
+        Dim p As IntPtr = System.Runtime.InteropServices.Marshal.AllocHGlobal(4)
         Try
             System.Runtime.InteropServices.Marshal.StructureToPtr(value, p, False)
             System.Runtime.InteropServices.Marshal.Copy(p, byte_array, position, 4)
@@ -508,7 +508,7 @@ Module unEdWKBGeometry
     End Sub
 
     Private Sub SetDoubleToByteArray(ByVal value As Double, ByRef position As Integer, ByRef byte_array() As Byte)
-        Dim p As IntPtr = System.Runtime.InteropServices.Marshal.AllocHGlobal(CInt(8))
+        Dim p As IntPtr = System.Runtime.InteropServices.Marshal.AllocHGlobal(8)
         Try
             System.Runtime.InteropServices.Marshal.StructureToPtr(value, p, False)
             System.Runtime.InteropServices.Marshal.Copy(p, byte_array, position, 8)
@@ -532,7 +532,7 @@ Module unEdWKBGeometry
     End Function
 
     Private Function GetIntegerFromByteArray(ByRef position As Integer, ByVal byte_array() As Byte) As Integer
-        Dim p As IntPtr = System.Runtime.InteropServices.Marshal.AllocHGlobal(CInt(4))
+        Dim p As IntPtr = System.Runtime.InteropServices.Marshal.AllocHGlobal(4)
         GetIntegerFromByteArray = 0
         Try
             ' position moves only after the copy succeeds. On a short array the result is 0 and
@@ -548,7 +548,7 @@ Module unEdWKBGeometry
     End Function
 
     Private Function GetDoubleFromByteArray(ByRef position As Integer, ByVal byte_array() As Byte) As Double
-        Dim p As IntPtr = System.Runtime.InteropServices.Marshal.AllocHGlobal(CInt(8))
+        Dim p As IntPtr = System.Runtime.InteropServices.Marshal.AllocHGlobal(8)
         GetDoubleFromByteArray = 0
         Try
             System.Runtime.InteropServices.Marshal.Copy(byte_array, position, p, 8)
