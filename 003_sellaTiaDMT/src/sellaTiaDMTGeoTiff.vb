@@ -370,8 +370,7 @@ Friend Module sellaTiaDMTGeoTiff
 
         '-------------------------------------------------------------------------
         'GeoTIFF should always be read from the image file directory (IFD) that can be retrieved at a particular address indicated after the header information in the byte order determined above:
-        Dim index As Integer = CInt(Get4ByteIntFromByteArray(byte_array, position))
-        position = index
+        position = Get4ByteIntFromByteArray(byte_array, position)
     End Sub
     Private Sub Read_ImageFileDirectory(ByVal byte_array() As Byte, ByRef position As Integer)
         'Reading the IFD Directory Entries - the 2 byte number of Directory Entries is placed at the start of the IFD
@@ -389,8 +388,7 @@ Friend Module sellaTiaDMTGeoTiff
 
         '-------------------------------------------------------------------------
         'Reading the ImageFileDirectory 4-bytes that indicates the address of the next IFD
-        Dim IFDaddress As Integer = CInt(Get4ByteIntFromByteArray(byte_array, position))
-        position = IFDaddress
+        position = Get4ByteIntFromByteArray(byte_array, position)
     End Sub
 
     Private Function Read_DirectoryEntry(ByVal byte_array() As Byte, ByRef position As Integer) As cDirectoryEntry

@@ -474,8 +474,7 @@ Friend Class unEdLayoutObject
     ''' </summary>
     Private Sub ChangeScaleBySizeKeepCoords()
         If mGraphicObject IsNot Nothing Then
-            Dim s As Double = 1000 * (mGraphicObject.Vertexes(1).X - mGraphicObject.Vertexes(0).X) / mSize.Width
-            mPlanScale = s
+            mPlanScale = 1000 * (mGraphicObject.Vertexes(1).X - mGraphicObject.Vertexes(0).X) / mSize.Width
 
             ChangeSizeByScaleKeepCoords()
         End If
