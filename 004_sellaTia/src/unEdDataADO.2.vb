@@ -82,7 +82,7 @@ Partial Module unEdDataADO
     ''' </summary>
     Private Sub UpdateDatabaseTables(dbCon As OleDb.OleDbConnection, f As unEdMDIForm, _
                                      Optional ByVal boolJustSystemTables As Boolean = False, _
-                                     Optional ByVal boolIsAftreGlobalDataUpdate As Boolean = False)
+                                     Optional ByVal boolIsAfterGlobalDataUpdate As Boolean = False)
         Dim sStatusTemp As String = f.status.Text
         Dim dbCmd As OleDb.OleDbCommand = Nothing
         Try
@@ -113,7 +113,7 @@ Partial Module unEdDataADO
             Call SaveRasterMapsTable(dbCon)
 
             '8...OpenForms and PlanDataTables
-            If boolIsAftreGlobalDataUpdate = False Then
+            If boolIsAfterGlobalDataUpdate = False Then
                 ' After a global data update this is skipped. unEd_OpenForms and unEd_PlanTables
                 ' then keep their earlier rows, because the DELETEs for them happen inside
                 ' SaveOpenFormsTable.
@@ -124,12 +124,12 @@ Partial Module unEdDataADO
             Call SaveConnectivityRulesTable(dbCon)
 
             '11...Layout grid settings
-            If boolIsAftreGlobalDataUpdate = False Then
+            If boolIsAfterGlobalDataUpdate = False Then
                 Call SaveLayoutGridsTable(dbCon)
             End If
 
             '12...Report layouts
-            If boolIsAftreGlobalDataUpdate = False Then
+            If boolIsAfterGlobalDataUpdate = False Then
                 Call SaveReportLayoutsTable(dbCon)
             End If
 
