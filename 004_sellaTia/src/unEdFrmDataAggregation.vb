@@ -767,7 +767,7 @@ Friend Class unEdFrmDataAggregation
                     ' assign data to selected (or all) features
                     If bIsTargetFeatureOk = True Then
                         ' get all objects from source table which intersect or are inside target feature
-                        obj_aggregation_features = GetListOfFeaturesToAggergate(obj_target_feature, src_table_name, bIsSourceSelectedOnly)
+                        obj_aggregation_features = GetListOfFeaturesToAggregate(obj_target_feature, src_table_name, bIsSourceSelectedOnly)
 
                         ' When no source item falls in the region, the target gets 0 under every
                         ' function instead of keeping its old value.
@@ -877,7 +877,7 @@ Friend Class unEdFrmDataAggregation
     ''' Chooses the collection routine by source feature type. Other types return Nothing, which
     ''' RunAggregation treats like no match and writes 0.
     ''' </summary>
-    Private Function GetListOfFeaturesToAggergate(ByVal target_feature As IFeature, ByVal src_table_name As String, ByVal selected_src_only As Boolean) As List(Of IFeature)
+    Private Function GetListOfFeaturesToAggregate(ByVal target_feature As IFeature, ByVal src_table_name As String, ByVal selected_src_only As Boolean) As List(Of IFeature)
         Dim result As List(Of IFeature) = Nothing
 
         Try
@@ -894,7 +894,7 @@ Friend Class unEdFrmDataAggregation
             End Select
 
         Catch ex As Exception
-            GlobalWriteError("unEdFrmDataAggregation:GetListOfFeaturesToAggergate", ex, "", "unEd")
+            GlobalWriteError("unEdFrmDataAggregation:GetListOfFeaturesToAggregate", ex, "", "unEd")
         End Try
 
         Return result
