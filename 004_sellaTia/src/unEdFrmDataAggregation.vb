@@ -1087,23 +1087,23 @@ Friend Class unEdFrmDataAggregation
             ' frist, copy geometry and text vertexes from source features to target features
             ' if we have multiple source features, we can use selected_source only to copy geometry
             ' also, if we have same value hold in target and source table, we must perform join
-            Dim sql_where_claisule As String = "ENABLED=True"
+            Dim sql_where_clause As String = "ENABLED=True"
             If bIsTargetSelectedOnly Then
-                sql_where_claisule &= " AND SELECTED=True"
+                sql_where_clause &= " AND SELECTED=True"
             End If
 
-            Dim objTarget_features As List(Of IFeature) = objTables.Item(target_table_name).SelectFeatures(sql_where_claisule)
+            Dim objTarget_features As List(Of IFeature) = objTables.Item(target_table_name).SelectFeatures(sql_where_clause)
 
             If objTarget_features IsNot Nothing AndAlso objTarget_features.Count > 0 Then
                 ' we have some features to assign
-                sql_where_claisule = "ENABLED=True"
+                sql_where_clause = "ENABLED=True"
                 If bIsSourceSelectedOnly Then
-                    sql_where_claisule &= " AND SELECTED=True"
+                    sql_where_clause &= " AND SELECTED=True"
                 End If
 
                 ' This query only decides whether any source exists at all. The list is replaced
                 ' for each target below.
-                Dim objSource_feature As List(Of IFeature) = objTables.Item(src_table_name).SelectFeatures(sql_where_claisule)
+                Dim objSource_feature As List(Of IFeature) = objTables.Item(src_table_name).SelectFeatures(sql_where_clause)
 
                 If objSource_feature IsNot Nothing AndAlso objSource_feature.Count > 0 Then
                     Dim n_Target As Integer = objTarget_features.Count - 1
@@ -1132,11 +1132,11 @@ Friend Class unEdFrmDataAggregation
                                     ' keys single quotes are doubled, so a'b becomes 'a''b'. Other
                                     ' types go in through ToString without quotes, and the column
                                     ' name is inserted as it stands. At this point
-                                    ' sql_where_claisule holds the source filter, so the lookup
+                                    ' sql_where_clause holds the source filter, so the lookup
                                     ' respects the source selection option.
-                                    objSource_feature = objTables.Item(src_table_name).SelectFeatures(sql_where_claisule & " AND " & src_column_name & "='" & taget_feature.DataRow.Item(target_column_name).ToString.Replace("'", "''") & "'")
+                                    objSource_feature = objTables.Item(src_table_name).SelectFeatures(sql_where_clause & " AND " & src_column_name & "='" & taget_feature.DataRow.Item(target_column_name).ToString.Replace("'", "''") & "'")
                                 Else
-                                    objSource_feature = objTables.Item(src_table_name).SelectFeatures(sql_where_claisule & " AND " & src_column_name & "=" & taget_feature.DataRow.Item(target_column_name).ToString)
+                                    objSource_feature = objTables.Item(src_table_name).SelectFeatures(sql_where_clause & " AND " & src_column_name & "=" & taget_feature.DataRow.Item(target_column_name).ToString)
                                 End If
 
                                 ' When several source features share the key, only the first one
