@@ -28,7 +28,7 @@ Public Class unEdDMTTools
                     If cbTable.SelectedIndex > -1 AndAlso (chbColumn.Checked OrElse chbGraphicObject.Checked) Then
                         unEdService.StatusValue(unEdService.GetLanguageCorrectTextOfItem("unEd.DMT.status_fill_terrain_data"))
                         unEdService.StartProgress()
-                        FillZValueOfSeletedTable(chbColumn.Checked, chbGraphicObject.Checked)
+                        FillZValueOfSelectedTable(chbColumn.Checked, chbGraphicObject.Checked)
                         unEdService.EndProgress()
                         unEdService.ClearStatus()
                     End If
@@ -110,7 +110,7 @@ Public Class unEdDMTTools
     ''' Writes the terrain height at each vertex of the enabled features (optionally selected only)
     ''' into the chosen column, into the vertex Z values, or both.
     ''' </summary>
-    Private Sub FillZValueOfSeletedTable(boolFillDataRowValue As Boolean, boolFillVertexValue As Boolean)
+    Private Sub FillZValueOfSelectedTable(boolFillDataRowValue As Boolean, boolFillVertexValue As Boolean)
         Try
             ' Without a chosen column, only the column fill is dropped. Vertex filling still runs
             ' if it was ticked.
@@ -178,7 +178,7 @@ Public Class unEdDMTTools
                 End If
             End If
         Catch Ex As Exception
-            GlobalWriteError("unEdDMTTools:FillZValueOfSeletedTable", Ex, "")
+            GlobalWriteError("unEdDMTTools:FillZValueOfSelectedTable", Ex, "")
         End Try
         ' This sits outside the Try, so redrawing is switched back on even when an exception was
         ' logged part way through.
