@@ -12,7 +12,7 @@ Friend Class unEdFrmDuplicity
 
     Private Sub cmdApply_Click(sender As Object, e As System.EventArgs) Handles cmdApply.Click
         'volani metody podle volby radio buttonu
-        FindDuplicties()
+        FindDuplicities()
     End Sub
 
     Private Sub cmdCancel_Click(sender As Object, e As System.EventArgs) Handles cmdCancel.Click
@@ -62,7 +62,7 @@ Friend Class unEdFrmDuplicity
         End With
     End Sub
 
-    Private Sub FindDuplicties()
+    Private Sub FindDuplicities()
         If cbTable.SelectedIndex > -1 Then
             Dim __tableName As String = cbTable.SelectedItem.ToString()
             If objTables.ContainsKey(__tableName) AndAlso Not objTables(__tableName).FeatureType = enumFeatureType.Point Then
@@ -74,11 +74,11 @@ Friend Class unEdFrmDuplicity
                     s.StartProgress()
                     If rbDuplicityByAttribute.Checked Then
                         Dim strColumn As String = cbColumn.SelectedItem.ToString()
-                        FindDuplicties_ByAttribute(list_of_features, strColumn, Not chbDuplicityOnly.Checked, s)
+                        FindDuplicities_ByAttribute(list_of_features, strColumn, Not chbDuplicityOnly.Checked, s)
                     Else
                         ' Points at this distance or closer count as the same position.
                         Dim min_distance As Single = 0.1
-                        FindDuplicties_ByLocation(list_of_features, min_distance, Not chbDuplicityOnly.Checked, s)
+                        FindDuplicities_ByLocation(list_of_features, min_distance, Not chbDuplicityOnly.Checked, s)
                     End If
                     s.EndProgress()
                     s.ClearStatus()
@@ -88,7 +88,7 @@ Friend Class unEdFrmDuplicity
         End If
     End Sub
 
-    Private Sub FindDuplicties_ByAttribute(list_of_features As List(Of IFeature), strColumn As String, boolSelectPrimary As Boolean, s As unEdServis)
+    Private Sub FindDuplicities_ByAttribute(list_of_features As List(Of IFeature), strColumn As String, boolSelectPrimary As Boolean, s As unEdServis)
         Dim count As Integer = list_of_features.Count - 1
         Dim percent As Integer = 0
         Dim tmp_feat As IFeature = Nothing
@@ -118,7 +118,7 @@ Friend Class unEdFrmDuplicity
     End Sub
 
 
-    Private Sub FindDuplicties_ByLocation(ByVal list_of_features As List(Of IFeature), ByVal min_distance As Single, boolSelectPrimary As Boolean, s As unEdServis)
+    Private Sub FindDuplicities_ByLocation(ByVal list_of_features As List(Of IFeature), ByVal min_distance As Single, boolSelectPrimary As Boolean, s As unEdServis)
         Dim count As Integer = list_of_features.Count - 1
         Dim percent As Integer = 0
         Dim tmp_feat As IFeature = Nothing

@@ -19,7 +19,7 @@ Public Class unEdFrmJoin
 
     Private Sub cmdApply_Click(sender As Object, e As EventArgs) Handles cmdApply.Click
         ' Apply leaves the dialog open, so the join can be run again with other settings.
-        FindDuplicties()
+        FindDuplicities()
 
     End Sub
 
@@ -215,7 +215,7 @@ Public Class unEdFrmJoin
         Return ListOfFillableColumns
     End Function
 
-    Private Sub FindDuplicties()
+    Private Sub FindDuplicities()
         ' SelectedItem is read below, so both tables must have a selection.
         If (cbTargetTable.SelectedIndex > -1 AndAlso cbConnectedTable.SelectedIndex > -1) Then
             Dim strTargetTable_Name As String = cbTargetTable.SelectedItem.ToString
@@ -247,12 +247,12 @@ Public Class unEdFrmJoin
                                 End If
                                 'Nalezení duplicit
                                 If rbJoinByAttribute.Checked Then
-                                    FindDuplicties_ByAttribute(ListOfTargetFeatures, ListOfConnectedFeatures, boolTargetJoinUnEdID, s)
+                                    FindDuplicities_ByAttribute(ListOfTargetFeatures, ListOfConnectedFeatures, boolTargetJoinUnEdID, s)
                                 Else
                                     ' Fixed tolerance, in the same units as the vertex
                                     ' coordinates.
                                     Dim min_distance As Single = 0.1
-                                    FindDuplicties_ByLocation(ListOfTargetFeatures, ListOfConnectedFeatures, min_distance, boolTargetJoinUnEdID, s)
+                                    FindDuplicities_ByLocation(ListOfTargetFeatures, ListOfConnectedFeatures, min_distance, boolTargetJoinUnEdID, s)
                                 End If
                                 s.EndProgress()
                                 s.ClearStatus()
@@ -268,7 +268,7 @@ Public Class unEdFrmJoin
         End If
     End Sub
 
-    Private Sub FindDuplicties_ByAttribute(ByVal list_of_target_features As List(Of sellaTia.TypeLib.IFeature),
+    Private Sub FindDuplicities_ByAttribute(ByVal list_of_target_features As List(Of sellaTia.TypeLib.IFeature),
                                            ByVal list_of_connected_features As List(Of sellaTia.TypeLib.IFeature),
                                            ByVal boolTargetJoinUnEdID As Boolean,
                                            ByVal s As unEdServis)
@@ -315,7 +315,7 @@ Public Class unEdFrmJoin
 
     End Sub
 
-    Private Sub FindDuplicties_ByLocation(ByVal list_of_target_features As List(Of sellaTia.TypeLib.IFeature),
+    Private Sub FindDuplicities_ByLocation(ByVal list_of_target_features As List(Of sellaTia.TypeLib.IFeature),
                                            ByVal list_of_connected_features As List(Of sellaTia.TypeLib.IFeature),
                                            ByVal min_distance As Single,
                                            ByVal boolTargetJoinUnEdID As Boolean,
