@@ -106,7 +106,7 @@ Friend Class unEdFrmFieldCalculator
                     strValue = parser.ParseExpression(txtValue.Text.Trim, sColumns, row, table_name, i)
                     If parser.IsError Then
                         Me.Cursor = Cursors.Default
-                        MessageBox.Show(parser.ErrorDesctiption, UpdateLanguageOfItem("message.error"), MessageBoxButtons.OK, MessageBoxIcon.Error)
+                        MessageBox.Show(parser.ErrorDescription, UpdateLanguageOfItem("message.error"), MessageBoxButtons.OK, MessageBoxIcon.Error)
                         Exit For
                     End If
                     If strValue.Length > 0 Then

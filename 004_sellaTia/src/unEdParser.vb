@@ -28,7 +28,7 @@ Friend Class unEdParser
         End Get
     End Property
 
-    Public ReadOnly Property ErrorDesctiption() As String
+    Public ReadOnly Property ErrorDescription() As String
         Get
             Return mErrorDesc
         End Get
