@@ -48,7 +48,7 @@ Public Class unEdFrmCoorTransform
                     cbTargetEPSG.SelectedIndex > -1 AndAlso
                     cbSourceEPSG.SelectedIndex <> cbTargetEPSG.SelectedIndex AndAlso
                     osrEPSGCodes.Count > -1 Then
-                    SpatialReferenceTransfortmationOfFeatureTable(cmbSourceTable.SelectedItem.ToString,
+                    SpatialReferenceTransformationOfFeatureTable(cmbSourceTable.SelectedItem.ToString,
                                                                   osrEPSGCodes(cbSourceEPSG.SelectedIndex),
                                                                   osrEPSGCodes(cbTargetEPSG.SelectedIndex),
                                                                   chbSelectedOnly.Checked)
@@ -213,7 +213,7 @@ Public Class unEdFrmCoorTransform
             bGlobalStopRedrawing = False
         End Try
     End Sub
-    Private Sub SpatialReferenceTransfortmationOfFeatureTable(FeatureTableName As String,
+    Private Sub SpatialReferenceTransformationOfFeatureTable(FeatureTableName As String,
                                                               SourceEPSG As Integer,
                                                               TargetEPSG As Integer,
                                                               boolSelectedOnly As Boolean)
@@ -264,7 +264,7 @@ Public Class unEdFrmCoorTransform
                 End If
             End If
         Catch ex As Exception
-            GlobalWriteError("unEdFrmCoorTransform:SpatialReferenceTransfortmationOfFeatureTable", ex, "", "unEd")
+            GlobalWriteError("unEdFrmCoorTransform:SpatialReferenceTransformationOfFeatureTable", ex, "", "unEd")
         Finally
             If objServis IsNot Nothing Then
                 objServis.EndProgress()
