@@ -137,7 +137,7 @@ Module unEdGDALGeom
         If bGDALUsable = True Then
             l_withConvexHull = GDAL_MakeConvexHull(points)
             l_polyTriangles = RemoveTrianglesWithTooSmallInnerAngle(GDAL_DelaunayTriangulation(points), const_min_angle)
-            l_retVal = UpdateCovexHullBordersToBetterComplyWithTrianglesEdges(l_polyTriangles, l_withConvexHull)
+            l_retVal = UpdateConvexHullBordersToBetterComplyWithTrianglesEdges(l_polyTriangles, l_withConvexHull)
         End If
         Return l_retVal
     End Function
@@ -187,7 +187,7 @@ Module unEdGDALGeom
             Dim geom_ConvexHull As OSGeo.OGR.Geometry = GetGDALMultipointGeometryFromPoints(points).ConvexHull()
             Dim l_ConvexHull As List(Of unEdPoint) = GetListOfVertexesFromGDALGeometry(geom_ConvexHull)
             '     that rebuilds the border approximately as the Delaunays' one
-            Dim l_ConvHullPolyonComplyingWithTrian As List(Of unEdPoint) = UpdateCovexHullBordersToBetterComplyWithTrianglesEdges(l_polyTriangles, l_ConvexHull)
+            Dim l_ConvHullPolyonComplyingWithTrian As List(Of unEdPoint) = UpdateConvexHullBordersToBetterComplyWithTrianglesEdges(l_polyTriangles, l_ConvexHull)
             '4) GET RADIUS OF POINT BUFFERS
             Dim bufferRadius As Double = GetAverageEdgeLengthOfTriangleList(l_polyTriangles)
             ' Worked example: an average edge of 10 gives a buffer distance of 5. The 5 is the
@@ -358,7 +358,7 @@ Module unEdGDALGeom
         Dim l_retVal As New List(Of List(Of unEdPoint))
         Dim curr_min_angle As Double = 0.0
         For i As Integer = 0 To list_of_triangles.Count - 1
-            curr_min_angle = GetMinInnedrAngleOfTriangle(list_of_triangles(i))
+            curr_min_angle = GetMinInnerAngleOfTriangle(list_of_triangles(i))
             If const_min_angle < curr_min_angle Then l_retVal.Add(list_of_triangles(i))
         Next
         Return l_retVal
@@ -369,7 +369,7 @@ Module unEdGDALGeom
     ''' the triangulation, it steps inward through triangle vertices until it reaches the next hull
     ''' vertex within 0.05, so the border follows the triangle edges.
     ''' </summary>
-    Private Function UpdateCovexHullBordersToBetterComplyWithTrianglesEdges(ByVal list_of_triangles As List(Of List(Of unEdPoint)), ByVal convex_hull As List(Of unEdPoint)) As List(Of unEdPoint)
+    Private Function UpdateConvexHullBordersToBetterComplyWithTrianglesEdges(ByVal list_of_triangles As List(Of List(Of unEdPoint)), ByVal convex_hull As List(Of unEdPoint)) As List(Of unEdPoint)
         Dim list_retVal As New List(Of unEdPoint)
         Dim delaunayTrianglesAmbientingPoint As List(Of Integer)
         Dim pointsToConsider As New List(Of unEdPoint)
@@ -507,7 +507,7 @@ Module unEdGDALGeom
         If min_d > tmp_dist Then min_d = tmp_dist
         average_d = (average_d + tmp_dist) / 2
     End Sub
-    Friend Function GetMinInnedrAngleOfTriangle(ByVal triangle As List(Of unEdPoint)) As Double
+    Friend Function GetMinInnerAngleOfTriangle(ByVal triangle As List(Of unEdPoint)) As Double
         Dim angle_at_vertex As Double = GetAngleBetweenThreePoints(triangle(2), triangle(0), triangle(1))
         Dim min_angle As Double = angle_at_vertex
         angle_at_vertex = GetAngleBetweenThreePoints(triangle(0), triangle(1), triangle(2))
