@@ -37,7 +37,7 @@ Friend Class unEdFrmPrint
 
                 'naplneni Combo tiskaren
                 If cbPrinters.Items.Count < 1 Then
-                    FillComboByPrinerNames()
+                    FillComboByPrinterNames()
                 End If
 
                 'tisk percelniho listu
@@ -91,7 +91,7 @@ Friend Class unEdFrmPrint
 
             'naplneni Combo tiskaren
             If cbPrinters.Items.Count < 1 Then
-                FillComboByPrinerNames()
+                FillComboByPrinterNames()
             End If
         Catch ex As Exception
             GlobalWriteError("unEdFrmPrint:unEdFrmPrint_Load", ex, "", "unEd")
@@ -308,7 +308,7 @@ Friend Class unEdFrmPrint
     ''' naplni combo seznamem tiskaren
     ''' </summary>
     ''' <remarks></remarks>
-    Private Sub FillComboByPrinerNames()
+    Private Sub FillComboByPrinterNames()
         cbPrinters.Items.Clear()
         ' A local PrinterSettings is used so that probing each installed printer does not change
         ' the printer of the document.
