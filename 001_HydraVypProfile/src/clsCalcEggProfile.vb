@@ -173,7 +173,7 @@ Public Class clsCalcEggProfile
         GetHWSPR(hwspr_array)
 
         ' The measured depth is looked up in the 10 mm table rather than computed exactly.
-        Dim hwspr_corr As modMain.structHWSPR = modUniformFlow.GetHWSPRStuct_FromHWSPRArray_ByWaterDepth(hwspr_array, Hreal)
+        Dim hwspr_corr As modMain.structHWSPR = modUniformFlow.GetHWSPRStruct_FromHWSPRArray_ByWaterDepth(hwspr_array, Hreal)
         RoughCoeff = modUniformFlow.GetRoughnessCoeff(slope, hwspr_corr.R, hwspr_corr.S, Qreal)
 
         Return True
@@ -194,7 +194,7 @@ Public Class clsCalcEggProfile
             GetHWSPR(hwspr_array)
 
             For i As Integer = 0 To iPointsCount
-                hwspr_corr = modUniformFlow.GetHWSPRStuct_FromHWSPRArray_ByWaterDepth(hwspr_array, Hreal(i))
+                hwspr_corr = modUniformFlow.GetHWSPRStruct_FromHWSPRArray_ByWaterDepth(hwspr_array, Hreal(i))
                 RoughCoeff(i) = modUniformFlow.GetRoughnessCoeff(slope, hwspr_corr.R, hwspr_corr.S, Qreal(i))
             Next
 

@@ -233,7 +233,7 @@ Public Class clsCalcMouthProfile
         ' The measured depth is looked up in that 10 mm table, so calibration follows the table's
         ' resolution.
         Call Me.GetHWSPR(ary)
-        hwspr = GetHWSPRStuct_FromHWSPRArray_ByWaterDepth(ary, Hreal)
+        hwspr = GetHWSPRStruct_FromHWSPRArray_ByWaterDepth(ary, Hreal)
 
         RoughCoeff = GetRoughnessCoeff(slope, hwspr.R, hwspr.S, Qreal)
         Return True
@@ -260,7 +260,7 @@ Public Class clsCalcMouthProfile
             ReDim RoughCoeff(DataCount)
             Call Me.GetHWSPR(ary)
             For i As Integer = 0 To DataCount
-                hwspr = GetHWSPRStuct_FromHWSPRArray_ByWaterDepth(ary, Hreal(i))
+                hwspr = GetHWSPRStruct_FromHWSPRArray_ByWaterDepth(ary, Hreal(i))
                 RoughCoeff(i) = GetRoughnessCoeff(slope, hwspr.R, hwspr.S, Qreal(i))
             Next
 

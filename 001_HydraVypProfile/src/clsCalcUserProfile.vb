@@ -402,7 +402,7 @@ Public Class clsCalcUserProfile
 
 			Dim hwspr() As structHWSPR = Nothing
 			GetHWSPR(hwspr)
-			Dim hwspr_item As structHWSPR = GetHWSPRStuct_FromHWSPRArray_ByWaterDepth(hwspr, Hreal)
+			Dim hwspr_item As structHWSPR = GetHWSPRStruct_FromHWSPRArray_ByWaterDepth(hwspr, Hreal)
 
 			RoughCoeff = GetRoughnessCoeff(slope, hwspr_item.R, hwspr_item.S, Qreal)
 			Return True
@@ -441,7 +441,7 @@ Public Class clsCalcUserProfile
 				GetHWSPR(hwspr)
 
 				For i As Integer = 0 To i_max
-					hwspr_item = GetHWSPRStuct_FromHWSPRArray_ByWaterDepth(hwspr, Hreal(i))
+					hwspr_item = GetHWSPRStruct_FromHWSPRArray_ByWaterDepth(hwspr, Hreal(i))
 					RoughCoeff(i) = GetRoughnessCoeff(slope, hwspr_item.R, hwspr_item.S, Qreal(i))
 				Next
 				Return True

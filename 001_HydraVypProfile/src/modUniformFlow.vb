@@ -191,7 +191,7 @@ Module modUniformFlow
                                                                                  ByRef Qreal As Double, ByRef Vreal As Double, ByRef Wreal As Double,
                                                                                  ByRef Sreal As Double, ByRef Rreal As Double) As Boolean
         Dim hwspr As structHWSPR
-        hwspr = GetHWSPRStuct_FromHWSPRArray_ByWaterDepth(hwspr_array, Hreal)
+        hwspr = GetHWSPRStruct_FromHWSPRArray_ByWaterDepth(hwspr_array, Hreal)
 
         Wreal = hwspr.W
         Sreal = hwspr.S
@@ -212,7 +212,7 @@ Module modUniformFlow
                                                                                 ByRef Vreal As Double, ByRef Wreal As Double, ByRef Sreal As Double,
                                                                                 ByRef Rreal As Double) As Boolean
         Dim hwspr As structHWSPR
-        hwspr = GetHWSPRStuct_FromHWSPRArray_ByWaterDepth(hwspr_array, Hreal)
+        hwspr = GetHWSPRStruct_FromHWSPRArray_ByWaterDepth(hwspr_array, Hreal)
 
         Wreal = hwspr.W
         Sreal = hwspr.S
@@ -584,7 +584,7 @@ Module modUniformFlow
     ''' Table row at depth H. Below the first row, returns H with all other fields 0. Above the last
     ''' row, returns the last row, including its own H.
     ''' </summary>
-    Friend Function GetHWSPRStuct_FromHWSPRArray_ByWaterDepth(ByVal hwspr_array() As structHWSPR, ByVal H As Double) As structHWSPR
+    Friend Function GetHWSPRStruct_FromHWSPRArray_ByWaterDepth(ByVal hwspr_array() As structHWSPR, ByVal H As Double) As structHWSPR
         ' mensi nez prvni radek
         If H < hwspr_array(0).H Then
             Dim hwspr As structHWSPR
@@ -595,7 +595,7 @@ Module modUniformFlow
             hwspr.P = 0
             hwspr.R = 0
 
-            GetHWSPRStuct_FromHWSPRArray_ByWaterDepth = hwspr
+            GetHWSPRStruct_FromHWSPRArray_ByWaterDepth = hwspr
 
             Exit Function
         End If
@@ -603,11 +603,11 @@ Module modUniformFlow
         Dim iLast As Integer = hwspr_array.Length - 1
 
         If H > hwspr_array(iLast).H Then
-            GetHWSPRStuct_FromHWSPRArray_ByWaterDepth = hwspr_array(iLast)
+            GetHWSPRStruct_FromHWSPRArray_ByWaterDepth = hwspr_array(iLast)
         Else
             For i As Integer = 0 To iLast
                 If hwspr_array(i).H = H Then
-                    GetHWSPRStuct_FromHWSPRArray_ByWaterDepth = hwspr_array(i)
+                    GetHWSPRStruct_FromHWSPRArray_ByWaterDepth = hwspr_array(i)
                     Exit For
                 ElseIf hwspr_array(i).H > H Then
                     Dim hwspr As structHWSPR
@@ -619,7 +619,7 @@ Module modUniformFlow
                     hwspr.P = GetInterpolatedValue(hwspr_array(i - 1).P, hwspr_array(i - 1).H, hwspr_array(i).P, hwspr_array(i).H, H)
                     hwspr.R = GetInterpolatedValue(hwspr_array(i - 1).R, hwspr_array(i - 1).H, hwspr_array(i).R, hwspr_array(i).H, H)
 
-                    GetHWSPRStuct_FromHWSPRArray_ByWaterDepth = hwspr
+                    GetHWSPRStruct_FromHWSPRArray_ByWaterDepth = hwspr
 
                     Exit For
                 End If
