@@ -1669,7 +1669,7 @@ Module unEdDataXML
                 strTargetTable = GetElementAttributeValue(subRoot, "target")
                 If strSourceTable.Length > 0 AndAlso strTargetTable.Length > 0 Then
                     subRoot = root.SelectSingleNode("join_by_columns")
-                    If subRoot IsNot Nothing AndAlso LoadColumnOfOfDataSynchronization(subRoot, strSourceColumnJoin, strTargetColumnJoin, IsJoinString) = True Then
+                    If subRoot IsNot Nothing AndAlso LoadColumnOfDataSynchronization(subRoot, strSourceColumnJoin, strTargetColumnJoin, IsJoinString) = True Then
                         Dim nodeListOfColumns As XmlNodeList = root.SelectNodes("columns")
                         If nodeListOfColumns IsNot Nothing AndAlso nodeListOfColumns.Count > 0 Then
                             lstSourceColumn = New List(Of String)
@@ -1682,7 +1682,7 @@ Module unEdDataXML
                                 sSourceColumn = String.Empty
                                 sTargetColumn = String.Empty
                                 sIsJoinString = False
-                                If LoadColumnOfOfDataSynchronization(nodeListOfColumns.Item(iNode), sSourceColumn, sTargetColumn, sIsJoinString) = True Then
+                                If LoadColumnOfDataSynchronization(nodeListOfColumns.Item(iNode), sSourceColumn, sTargetColumn, sIsJoinString) = True Then
                                     lstSourceColumn.Add(sSourceColumn)
                                     lstTargetColumn.Add(sTargetColumn)
                                     lstIsColumnString.Add(sIsJoinString)
@@ -1701,7 +1701,7 @@ Module unEdDataXML
     ''' <summary>
     ''' Needs non-empty source, target and is_string attributes.
     ''' </summary>
-    Private Function LoadColumnOfOfDataSynchronization(root As XmlNode, ByRef source_column As String, ByRef target_column As String, ByRef is_string As Boolean) As Boolean
+    Private Function LoadColumnOfDataSynchronization(root As XmlNode, ByRef source_column As String, ByRef target_column As String, ByRef is_string As Boolean) As Boolean
         Try
             source_column = GetElementAttributeValue(root, "source")
             If source_column.Length > 0 Then
@@ -1716,7 +1716,7 @@ Module unEdDataXML
                 End If
             End If
         Catch ex As Exception
-            GlobalWriteError("unEdDataXML:LoadColumnOfOfDataSynchronization", ex, "", "unEd")
+            GlobalWriteError("unEdDataXML:LoadColumnOfDataSynchronization", ex, "", "unEd")
         End Try
         Return False
     End Function
