@@ -763,9 +763,9 @@ Friend Class unEdFrmTableEdit
                             ' Only these type names can be picked. A DataTable column of any other
                             ' type shows a value outside the list, and the silent DataError
                             ' handler absorbs the resulting error.
-                            Dim donors() As String = {"System.String", "System.Int64", "System.Int32", "System.Int16", "System.Single", _
+                            Dim typeNames() As String = {"System.String", "System.Int64", "System.Int32", "System.Int16", "System.Single", _
                                       "System.Double", "System.Byte", "System.Byte[]", "System.DateTime", "System.Boolean"}
-                            dgComboColumn.DataSource =donors
+                            dgComboColumn.DataSource =typeNames
                             dgComboColumn.DataPropertyName = "type"
                             dgComboColumn.Name = "type"
                             dgComboColumn.HeaderText = unEdLanguage.UpdateLanguageOfItem("unEdFrmTableEdit.header_type")
