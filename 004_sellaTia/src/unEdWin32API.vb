@@ -180,7 +180,7 @@ Module unEdWin32API
     ''' taken through the null window handle. Returns 96 when the query throws.
     ''' </summary>
     Public Function Get_DPI_X(Optional g As System.Drawing.Graphics = Nothing) As Integer
-        Dim retInt As Integer = 96
+        Dim retInt As Integer = DEFAULT_DPI
         Try
             If g Is Nothing Then g = System.Drawing.Graphics.FromHwnd(IntPtr.Zero)
             retInt = GetDeviceCaps(g.GetHdc(), enumDeviceCaps.LOGPIXELSX)
@@ -197,7 +197,7 @@ Module unEdWin32API
     ''' Vertical counterpart of Get_DPI_X, with the same default of 96.
     ''' </summary>
     Public Function Get_DPI_Y(Optional g As System.Drawing.Graphics = Nothing) As Integer
-        Dim retInt As Integer = 96
+        Dim retInt As Integer = DEFAULT_DPI
         Try
             If g Is Nothing Then g = System.Drawing.Graphics.FromHwnd(IntPtr.Zero)
             retInt = GetDeviceCaps(g.GetHdc(), enumDeviceCaps.LOGPIXELSY)
