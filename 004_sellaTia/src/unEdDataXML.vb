@@ -183,7 +183,7 @@ Module unEdDataXML
                 Dim strName As String
                 Dim strDataSet As String
                 Dim strASourceType As String
-                Dim strFeatureType As enumFeatureType
+                Dim featureType As enumFeatureType
                 Dim strFeatureTypeAttribute As String
                 Dim objItem As clsFeatureTable
                 Dim defaultStyleByteArray() As Byte
@@ -199,12 +199,12 @@ Module unEdDataXML
                         strDataSet = GetElementAttributeValue(nodeList.Item(i), "dataset")
                         ' An item without a dataset goes to "unassigned".
                         If strDataSet.Length < 1 Then strDataSet = "unassigned"
-                        strFeatureType = enumFeatureType.ftNonSpatial
+                        featureType = enumFeatureType.ftNonSpatial
                         strFeatureTypeAttribute = GetElementAttributeValue(nodeList.Item(i), "feature_type")
                         ' CInt throws on a non-numeric feature_type. The Try around the loop then
                         ' ends it, so neither this table nor any later one in the list is created.
-                        If strFeatureTypeAttribute.Length > 0 Then strFeatureType = CInt(strFeatureTypeAttribute)
-                        CreateNewTable(strName, strDataSet, strFeatureType, "")
+                        If strFeatureTypeAttribute.Length > 0 Then featureType = CInt(strFeatureTypeAttribute)
+                        CreateNewTable(strName, strDataSet, featureType, "")
                         objItem = objTables(strName)
                         strASourceType = GetElementAttributeValue(nodeList.Item(i), "source_type")
                         If strASourceType.Length > 0 Then objItem.DataSourceType = CInt(strASourceType)
@@ -957,13 +957,13 @@ Module unEdDataXML
                             ' Only form type "1", a plan window, is handled; all other types are
                             ' ignored.
                             Case "1"
-                                Dim strPlan As unEdPlan = LoadUnEdPlan(nodeList.Item(i))
+                                Dim objPlan As unEdPlan = LoadUnEdPlan(nodeList.Item(i))
                                 ' The plan is registered even when GetNewPlanWindow returns
                                 ' Nothing; no window then shows it.
-                                objPlans.Add(strPlan.Name, strPlan)
+                                objPlans.Add(objPlan.Name, objPlan)
                                 Dim frmPlan As unEdFrmPlan = frmMDI.GetNewPlanWindow()
                                 If frmPlan IsNot Nothing Then
-                                    frmPlan.PlanName = strPlan.Name
+                                    frmPlan.PlanName = objPlan.Name
                                     frmPlan.IsShown = True
                                 End If
                         End Select
@@ -1885,18 +1885,18 @@ Module unEdDataXML
                 End If
                 Dim nodeList As XmlNodeList = root.SelectNodes("item")
                 If nodeList IsNot Nothing AndAlso nodeList.Count > 0 Then
-                    Dim strEPSG As Integer = 0
-                    Dim strIndex As Integer = 0
+                    Dim intEPSG As Integer = 0
+                    Dim intIndex As Integer = 0
                     For i = 0 To nodeList.Count - 1
                         ' osrEPSGCodes and osrEPSGNames are parallel lists and are not cleared. A
                         ' code already present gets its name replaced, so the last item for a code
                         ' wins. Items whose epsg is not an integer are skipped.
-                        If Integer.TryParse(GetElementAttributeValue(nodeList(i), "epsg"), strEPSG) Then
-                            If osrEPSGCodes.Contains(strEPSG) Then
-                                strIndex = osrEPSGCodes.IndexOf(strEPSG)
-                                osrEPSGNames(strIndex) = GetElementAttributeValue(nodeList(i), "name")
+                        If Integer.TryParse(GetElementAttributeValue(nodeList(i), "epsg"), intEPSG) Then
+                            If osrEPSGCodes.Contains(intEPSG) Then
+                                intIndex = osrEPSGCodes.IndexOf(intEPSG)
+                                osrEPSGNames(intIndex) = GetElementAttributeValue(nodeList(i), "name")
                             Else
-                                osrEPSGCodes.Add(strEPSG)
+                                osrEPSGCodes.Add(intEPSG)
                                 osrEPSGNames.Add(GetElementAttributeValue(nodeList(i), "name"))
                             End If
                         End If

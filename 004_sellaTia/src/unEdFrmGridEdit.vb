@@ -211,11 +211,11 @@ Friend Class unEdFrmGridEdit
                 ' coordinates by adding the row header width and the widths of all earlier
                 ' columns. For example, a 15-pixel row header, a 120-pixel column 0 and a click at
                 ' e.X = 10 in column 1 gives X = 145.
-                Dim dblPosition As Point = New Point(Me.DataGrid.RowHeadersWidth + e.X, e.Y)
+                Dim ptPosition As Point = New Point(Me.DataGrid.RowHeadersWidth + e.X, e.Y)
                 For iCol As Integer = 0 To e.ColumnIndex - 1
-                    dblPosition.X += DataGrid.Columns(iCol).Width
+                    ptPosition.X += DataGrid.Columns(iCol).Width
                 Next iCol
-                Me.ctxMenu3.Show(Me.DataGrid, dblPosition)
+                Me.ctxMenu3.Show(Me.DataGrid, ptPosition)
             End If
         Catch ex As Exception
             GlobalWriteError("unEdFrmGridEdit:DataGrid_ColumnHeaderMouseClick", ex, "", "unEd")
