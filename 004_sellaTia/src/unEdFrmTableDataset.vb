@@ -414,17 +414,17 @@ Friend Class unEdFrmTableDataset
                 ' Spaces become underscores before the duplicate check, so "my set" is stored and
                 ' compared as my_set.
                 If sDatasetName.Contains(" ") Then sDatasetName = sDatasetName.Replace(" ", "_")
-                Dim sBoolean As Boolean = False
+                Dim bDatasetExists As Boolean = False
                 For Each dsdd As structDatasets In objDataSets
                     ' The loop does not stop at the first match, and String.Equals here is
                     ' case-sensitive, so names differing only in case pass this check.
                     If String.Equals(dsdd.name, sDatasetName) Then
                         sDatasetName = String.Format(UpdateLanguageOfItem("unEdFrmTableDataset.dataset_exists"), sDatasetName)
                         MessageBox.Show(sDatasetName, UpdateLanguageOfItem("message.error"), MessageBoxButtons.OK, MessageBoxIcon.Error)
-                        sBoolean = True
+                        bDatasetExists = True
                     End If
                 Next
-                If Not sBoolean Then
+                If Not bDatasetExists Then
                     If cbTableDataset.SelectedIndex > -1 Then
                         Dim sTableDataset As String = objDataSets(cbTableDataset.SelectedIndex).name
 
