@@ -1376,7 +1376,7 @@ Module unEdMath
     ''' intersections.
     ''' </summary>
     Public Function IntersectionOfTwoPolylines(first_list As List(Of unEdPoint), second_list As List(Of unEdPoint)) As List(Of unEdPoint)
-        Dim asd As New List(Of unEdPoint)
+        Dim intersections As New List(Of unEdPoint)
         Try
             Dim temp_point As New unEdPoint
             Dim numStartA As Integer = first_list.Count - 2
@@ -1385,14 +1385,14 @@ Module unEdMath
                 For j As Integer = 0 To numStartB
                     If IntersectionOfTwoLines(first_list(i), first_list(i + 1), second_list(j), second_list(j + 1), temp_point) Then
                         Dim s As New unEdPoint(temp_point.X, temp_point.Y, temp_point.Z)
-                        If Not asd.Contains(s) Then asd.Add(s)
+                        If Not intersections.Contains(s) Then intersections.Add(s)
                     End If
                 Next
             Next
         Catch ex As Exception
             GlobalWriteError("unEdMath:IntersectionOfTwoPolylines:List(Of unEdPoint)", ex, "", "unEd")
         End Try
-        Return asd
+        Return intersections
     End Function
     ''' <summary>
     ''' intersect_list is cleared, but first_list_indexes is only appended to. Callers must pass an
