@@ -20,13 +20,13 @@ Friend Module unEdBoboEpanet
         Dim data_report_pipe As Dictionary(Of String, List(Of Double)) = Nothing
 
         Try
-            unEdService.StatusValue(unEdService.GetLanguageCorrectTextOfItem(CStr("unEd.BOBO.status_creating_table_attributes")))
+            unEdService.StatusValue(unEdService.GetLanguageCorrectTextOfItem("unEd.BOBO.status_creating_table_attributes"))
             unEdService.StartProgress()
             unEdService.GlobalStopRedrawing = True
             ' The fields are reset to 0 before the report is read. Features missing from the
             ' report therefore show 0 rather than older values.
             If MakeSureReportFieldsExists() Then
-                unEdService.StatusValue(unEdService.GetLanguageCorrectTextOfItem(CStr("unEd.BOBO.status_loading_report_file")))
+                unEdService.StatusValue(unEdService.GetLanguageCorrectTextOfItem("unEd.BOBO.status_loading_report_file"))
 
                 data_report_node = New Dictionary(Of String, List(Of Double))
                 data_report_pipe = New Dictionary(Of String, List(Of Double))
@@ -64,7 +64,7 @@ Friend Module unEdBoboEpanet
             ClearDataReportMemory(data_report_node, data_report_pipe)
             unEdService.GlobalStopRedrawing = False
             unEdService.EndProgress()
-            unEdService.StatusValue(unEdService.GetLanguageCorrectTextOfItem(CStr("unEd.BOBO.status_report_file_loaded")))
+            unEdService.StatusValue(unEdService.GetLanguageCorrectTextOfItem("unEd.BOBO.status_report_file_loaded"))
         End Try
     End Sub
 
@@ -278,13 +278,13 @@ Friend Module unEdBoboEpanet
             ' if fields does not exists - create them
 
             ' field "rpt_potreba" = demand of node
-            If Not dt.Columns.Contains("rpt_potreba") Then dt.Columns.Add(GetNewColumn(Of Double)("rpt_potreba", unEdService.GetLanguageCorrectTextOfItem(CStr("unEd.BOBO.name_report_demand")), 0))
+            If Not dt.Columns.Contains("rpt_potreba") Then dt.Columns.Add(GetNewColumn(Of Double)("rpt_potreba", unEdService.GetLanguageCorrectTextOfItem("unEd.BOBO.name_report_demand"), 0))
             ' field "rpt_vyska" = grade line 
-            If Not dt.Columns.Contains("rpt_vyska") Then dt.Columns.Add(GetNewColumn(Of Double)("rpt_vyska", unEdService.GetLanguageCorrectTextOfItem(CStr("unEd.BOBO.name_report_grade_line")), 0))
+            If Not dt.Columns.Contains("rpt_vyska") Then dt.Columns.Add(GetNewColumn(Of Double)("rpt_vyska", unEdService.GetLanguageCorrectTextOfItem("unEd.BOBO.name_report_grade_line"), 0))
             ' field "rpt_tlak" = pressure head
-            If Not dt.Columns.Contains("rpt_tlak") Then dt.Columns.Add(GetNewColumn(Of Double)("rpt_tlak", unEdService.GetLanguageCorrectTextOfItem(CStr("unEd.BOBO.name_report_pressure_head")), 0))
+            If Not dt.Columns.Contains("rpt_tlak") Then dt.Columns.Add(GetNewColumn(Of Double)("rpt_tlak", unEdService.GetLanguageCorrectTextOfItem("unEd.BOBO.name_report_pressure_head"), 0))
             ' field "rpt_wq" = water quality
-            If Not dt.Columns.Contains("rpt_wq") Then dt.Columns.Add(GetNewColumn(Of Double)("rpt_wq", unEdService.GetLanguageCorrectTextOfItem(CStr("unEd.BOBO.name_report_water_quality")), 0))
+            If Not dt.Columns.Contains("rpt_wq") Then dt.Columns.Add(GetNewColumn(Of Double)("rpt_wq", unEdService.GetLanguageCorrectTextOfItem("unEd.BOBO.name_report_water_quality"), 0))
 
             ' set all values of fields for all features to 0
             Dim ub As Integer = dt.Rows.Count - 1
@@ -328,11 +328,11 @@ Friend Module unEdBoboEpanet
             ' if fields does not exists - create them
 
             ' field "rpt_prutok" = flow of link
-            If Not dt.Columns.Contains("rpt_prutok") Then dt.Columns.Add(GetNewColumn(Of Double)("rpt_prutok", unEdService.GetLanguageCorrectTextOfItem(CStr("unEd.BOBO.name_report_flow")), 0))
+            If Not dt.Columns.Contains("rpt_prutok") Then dt.Columns.Add(GetNewColumn(Of Double)("rpt_prutok", unEdService.GetLanguageCorrectTextOfItem("unEd.BOBO.name_report_flow"), 0))
             ' field "rpt_rychlost" = velosity of link
-            If Not dt.Columns.Contains("rpt_rychlost") Then dt.Columns.Add(GetNewColumn(Of Double)("rpt_rychlost", unEdService.GetLanguageCorrectTextOfItem(CStr("unEd.BOBO.name_report_velocity")), 0))
+            If Not dt.Columns.Contains("rpt_rychlost") Then dt.Columns.Add(GetNewColumn(Of Double)("rpt_rychlost", unEdService.GetLanguageCorrectTextOfItem("unEd.BOBO.name_report_velocity"), 0))
             ' field "rpt_ztrata" = pressure loss
-            If Not dt.Columns.Contains("rpt_ztrata") Then dt.Columns.Add(GetNewColumn(Of Double)("rpt_ztrata", unEdService.GetLanguageCorrectTextOfItem(CStr("unEd.BOBO.name_report_pressure_loss")), 0))
+            If Not dt.Columns.Contains("rpt_ztrata") Then dt.Columns.Add(GetNewColumn(Of Double)("rpt_ztrata", unEdService.GetLanguageCorrectTextOfItem("unEd.BOBO.name_report_pressure_loss"), 0))
 
             ' set all values of fields for all features to 0
             Dim ub As Integer = dt.Rows.Count - 1
@@ -397,7 +397,7 @@ Friend Module unEdBoboEpanet
     ''' <remarks></remarks>
     Private Sub SetValuesOfReportToFeatures(ByRef data_report_node As Dictionary(Of String, List(Of Double)), ByRef data_report_pipe As Dictionary(Of String, List(Of Double)))
         Try
-            unEdService.StatusValue(unEdService.GetLanguageCorrectTextOfItem(CStr("unEd.BOBO.status_writing_report_data_into_attributes")))
+            unEdService.StatusValue(unEdService.GetLanguageCorrectTextOfItem("unEd.BOBO.status_writing_report_data_into_attributes"))
 
             '' WORK WITH FEATURES
             ' = take features from table v_uzel, set values
@@ -475,7 +475,7 @@ Friend Module unEdBoboEpanet
     ''' <remarks></remarks>
     Friend Sub OpenEpanetBinaryOutputFile(strFileName As String, Optional boolEvaluation As Boolean = True)
         Try
-            unEdService.StatusValue(unEdService.GetLanguageCorrectTextOfItem(CStr("unEd.BOBO.status_loading_binary_result_file")))
+            unEdService.StatusValue(unEdService.GetLanguageCorrectTextOfItem("unEd.BOBO.status_loading_binary_result_file"))
             unEdService.ProgressValue(0)
 
 
@@ -1307,14 +1307,14 @@ Friend Module unEdBoboEpanet
     ''' <remarks></remarks>
     Private Function MakeSureSimulationFieldsExists_node(ByRef dt As DataTable) As Boolean
         ' check if required fields exists in table. If not - add them
-        If Not dt.Columns.Contains("sim_potreba_max") Then dt.Columns.Add(GetNewColumn(Of Double)("sim_potreba_max", unEdService.GetLanguageCorrectTextOfItem(CStr("unEd.BOBO.name_sim_demand_max")), 0)) ' field 1 = water demand of node (Q) - maximum of its values in time simulation
-        If Not dt.Columns.Contains("sim_potreba_min") Then dt.Columns.Add(GetNewColumn(Of Double)("sim_potreba_min", unEdService.GetLanguageCorrectTextOfItem(CStr("unEd.BOBO.name_sim_demand_min")), 0)) ' field 2 = water demand of node (Q) - minimum of its values in time simulation
-        If Not dt.Columns.Contains("sim_vyska_max") Then dt.Columns.Add(GetNewColumn(Of Double)("sim_vyska_max", unEdService.GetLanguageCorrectTextOfItem(CStr("unEd.BOBO.name_sim_grade_line_max")), 0)) ' field 3 = water level in node (H) - maximum of its values in time simulation
-        If Not dt.Columns.Contains("sim_vyska_min") Then dt.Columns.Add(GetNewColumn(Of Double)("sim_vyska_min", unEdService.GetLanguageCorrectTextOfItem(CStr("unEd.BOBO.name_sim_grade_line_min")), 0)) ' field 4 = water level in node (H) - minimum of its values in time simulation
-        If Not dt.Columns.Contains("sim_tlak_max") Then dt.Columns.Add(GetNewColumn(Of Double)("sim_tlak_max", unEdService.GetLanguageCorrectTextOfItem(CStr("unEd.BOBO.name_sim_pressure_head_max")), 0)) ' field 5 = pressure in node (p) - maximum of its values in time simulation
-        If Not dt.Columns.Contains("sim_tlak_min") Then dt.Columns.Add(GetNewColumn(Of Double)("sim_tlak_min", unEdService.GetLanguageCorrectTextOfItem(CStr("unEd.BOBO.name_sim_pressure_head_min")), 0)) ' field 6 = pressure in node (p) - minimum of its values in time simulation
-        If Not dt.Columns.Contains("sim_wq_max") Then dt.Columns.Add(GetNewColumn(Of Double)("sim_wq_max", unEdService.GetLanguageCorrectTextOfItem(CStr("unEd.BOBO.name_sim_water_quality_max")), 0)) ' field 7 = water quality - maximum of its values in time simulation
-        If Not dt.Columns.Contains("sim_wq_min") Then dt.Columns.Add(GetNewColumn(Of Double)("sim_wq_min", unEdService.GetLanguageCorrectTextOfItem(CStr("unEd.BOBO.name_sim_water_quality_min")), 0)) ' field 8 = water quality - minimum of its values in time simulation
+        If Not dt.Columns.Contains("sim_potreba_max") Then dt.Columns.Add(GetNewColumn(Of Double)("sim_potreba_max", unEdService.GetLanguageCorrectTextOfItem("unEd.BOBO.name_sim_demand_max"), 0)) ' field 1 = water demand of node (Q) - maximum of its values in time simulation
+        If Not dt.Columns.Contains("sim_potreba_min") Then dt.Columns.Add(GetNewColumn(Of Double)("sim_potreba_min", unEdService.GetLanguageCorrectTextOfItem("unEd.BOBO.name_sim_demand_min"), 0)) ' field 2 = water demand of node (Q) - minimum of its values in time simulation
+        If Not dt.Columns.Contains("sim_vyska_max") Then dt.Columns.Add(GetNewColumn(Of Double)("sim_vyska_max", unEdService.GetLanguageCorrectTextOfItem("unEd.BOBO.name_sim_grade_line_max"), 0)) ' field 3 = water level in node (H) - maximum of its values in time simulation
+        If Not dt.Columns.Contains("sim_vyska_min") Then dt.Columns.Add(GetNewColumn(Of Double)("sim_vyska_min", unEdService.GetLanguageCorrectTextOfItem("unEd.BOBO.name_sim_grade_line_min"), 0)) ' field 4 = water level in node (H) - minimum of its values in time simulation
+        If Not dt.Columns.Contains("sim_tlak_max") Then dt.Columns.Add(GetNewColumn(Of Double)("sim_tlak_max", unEdService.GetLanguageCorrectTextOfItem("unEd.BOBO.name_sim_pressure_head_max"), 0)) ' field 5 = pressure in node (p) - maximum of its values in time simulation
+        If Not dt.Columns.Contains("sim_tlak_min") Then dt.Columns.Add(GetNewColumn(Of Double)("sim_tlak_min", unEdService.GetLanguageCorrectTextOfItem("unEd.BOBO.name_sim_pressure_head_min"), 0)) ' field 6 = pressure in node (p) - minimum of its values in time simulation
+        If Not dt.Columns.Contains("sim_wq_max") Then dt.Columns.Add(GetNewColumn(Of Double)("sim_wq_max", unEdService.GetLanguageCorrectTextOfItem("unEd.BOBO.name_sim_water_quality_max"), 0)) ' field 7 = water quality - maximum of its values in time simulation
+        If Not dt.Columns.Contains("sim_wq_min") Then dt.Columns.Add(GetNewColumn(Of Double)("sim_wq_min", unEdService.GetLanguageCorrectTextOfItem("unEd.BOBO.name_sim_water_quality_min"), 0)) ' field 8 = water quality - minimum of its values in time simulation
 
         ' set all values of fields for all features to 0
         Dim ub As Integer = dt.Rows.Count - 1
@@ -1350,14 +1350,14 @@ Friend Module unEdBoboEpanet
     ''' <remarks></remarks>
     Private Function MakeSureSimulationFieldsExists_link(ByRef dt As DataTable) As Boolean
         ' check if required fields exists in table. If not - add them
-        If Not dt.Columns.Contains("sim_prutok_max") Then dt.Columns.Add(GetNewColumn(Of Double)("sim_prutok_max", unEdService.GetLanguageCorrectTextOfItem(CStr("unEd.BOBO.name_sim_q_max")), 0)) ' field 1 = flow in link (Q) - maximum of its values in time simulation
-        If Not dt.Columns.Contains("sim_prutok_min") Then dt.Columns.Add(GetNewColumn(Of Double)("sim_prutok_min", unEdService.GetLanguageCorrectTextOfItem(CStr("unEd.BOBO.name_sim_q_min")), 0)) ' field 2 = flow in link (Q) - minimum of its values in time simulation
-        If Not dt.Columns.Contains("sim_rychlost_max") Then dt.Columns.Add(GetNewColumn(Of Double)("sim_rychlost_max", unEdService.GetLanguageCorrectTextOfItem(CStr("unEd.BOBO.name_sim_v_max")), 0)) ' field 3 = water velocity in link (v) - maximum of its values in time simulation
-        If Not dt.Columns.Contains("sim_rychlost_min") Then dt.Columns.Add(GetNewColumn(Of Double)("sim_rychlost_min", unEdService.GetLanguageCorrectTextOfItem(CStr("unEd.BOBO.name_sim_v_min")), 0)) ' field 4 = water velocity in link (v) - minimum of its values in time simulation
-        If Not dt.Columns.Contains("sim_ztrata_max") Then dt.Columns.Add(GetNewColumn(Of Double)("sim_ztrata_max", unEdService.GetLanguageCorrectTextOfItem(CStr("unEd.BOBO.name_sim_pressure_loss_max")), 0)) ' field 5 = pressure loss in link - maximum of its values in time simulation
-        If Not dt.Columns.Contains("sim_ztrata_min") Then dt.Columns.Add(GetNewColumn(Of Double)("sim_ztrata_min", unEdService.GetLanguageCorrectTextOfItem(CStr("unEd.BOBO.name_sim_pressure_loss_min")), 0)) ' field 6 = pressure loss in link - minimum of its values in time simulation
-        If Not dt.Columns.Contains("sim_wq_max") Then dt.Columns.Add(GetNewColumn(Of Double)("sim_wq_max", unEdService.GetLanguageCorrectTextOfItem(CStr("unEd.BOBO.name_sim_water_quality_max")), 0)) ' field 7 = water quality - maximum of its values in time simulation
-        If Not dt.Columns.Contains("sim_wq_min") Then dt.Columns.Add(GetNewColumn(Of Double)("sim_wq_min", unEdService.GetLanguageCorrectTextOfItem(CStr("unEd.BOBO.name_sim_water_quality_min")), 0)) ' field 8 = water quality - minimum of its values in time simulation
+        If Not dt.Columns.Contains("sim_prutok_max") Then dt.Columns.Add(GetNewColumn(Of Double)("sim_prutok_max", unEdService.GetLanguageCorrectTextOfItem("unEd.BOBO.name_sim_q_max"), 0)) ' field 1 = flow in link (Q) - maximum of its values in time simulation
+        If Not dt.Columns.Contains("sim_prutok_min") Then dt.Columns.Add(GetNewColumn(Of Double)("sim_prutok_min", unEdService.GetLanguageCorrectTextOfItem("unEd.BOBO.name_sim_q_min"), 0)) ' field 2 = flow in link (Q) - minimum of its values in time simulation
+        If Not dt.Columns.Contains("sim_rychlost_max") Then dt.Columns.Add(GetNewColumn(Of Double)("sim_rychlost_max", unEdService.GetLanguageCorrectTextOfItem("unEd.BOBO.name_sim_v_max"), 0)) ' field 3 = water velocity in link (v) - maximum of its values in time simulation
+        If Not dt.Columns.Contains("sim_rychlost_min") Then dt.Columns.Add(GetNewColumn(Of Double)("sim_rychlost_min", unEdService.GetLanguageCorrectTextOfItem("unEd.BOBO.name_sim_v_min"), 0)) ' field 4 = water velocity in link (v) - minimum of its values in time simulation
+        If Not dt.Columns.Contains("sim_ztrata_max") Then dt.Columns.Add(GetNewColumn(Of Double)("sim_ztrata_max", unEdService.GetLanguageCorrectTextOfItem("unEd.BOBO.name_sim_pressure_loss_max"), 0)) ' field 5 = pressure loss in link - maximum of its values in time simulation
+        If Not dt.Columns.Contains("sim_ztrata_min") Then dt.Columns.Add(GetNewColumn(Of Double)("sim_ztrata_min", unEdService.GetLanguageCorrectTextOfItem("unEd.BOBO.name_sim_pressure_loss_min"), 0)) ' field 6 = pressure loss in link - minimum of its values in time simulation
+        If Not dt.Columns.Contains("sim_wq_max") Then dt.Columns.Add(GetNewColumn(Of Double)("sim_wq_max", unEdService.GetLanguageCorrectTextOfItem("unEd.BOBO.name_sim_water_quality_max"), 0)) ' field 7 = water quality - maximum of its values in time simulation
+        If Not dt.Columns.Contains("sim_wq_min") Then dt.Columns.Add(GetNewColumn(Of Double)("sim_wq_min", unEdService.GetLanguageCorrectTextOfItem("unEd.BOBO.name_sim_water_quality_min"), 0)) ' field 8 = water quality - minimum of its values in time simulation
 
         ' set all values of fields for all features to 0
         Dim ub As Integer = dt.Rows.Count - 1
