@@ -35,7 +35,7 @@ Partial Class sellaTiaObvebexSelection
                 ' An unparsable entry becomes 0 and is written back so the box shows the value
                 ' used. With 0, any strictly higher neighbour is enough.
                 If Not Single.TryParse(sellaTiaObvebexMain.StringToNumber(txtSelectNodeDeadVolume_MinDepth.Text), LevelConstraint) Then
-                    LevelConstraint = CSng(0)
+                    LevelConstraint = 0
                     txtSelectNodeDeadVolume_MinDepth.Text = LevelConstraint.ToString
                 End If
                 sellaTiaObvebexMain.sellaTiaService.ProgressValue(ProgressValue)
@@ -224,11 +224,11 @@ Partial Class sellaTiaObvebexSelection
                 ' Unparsable entries fall back to 3 and 0.5 and are written back. This happens
                 ' only when enabled pipes exist.
                 If Not Single.TryParse(sellaTiaObvebexMain.StringToNumber(txtSelectPipesForRiders_MinDepth.Text), DepthConstraint) Then
-                    DepthConstraint = CSng(3)
+                    DepthConstraint = 3
                     txtSelectPipesForRiders_MinDepth.Text = DepthConstraint.ToString
                 End If
                 If Not Single.TryParse(sellaTiaObvebexMain.StringToNumber(txtSelectPipesForRiders_MaxHeight.Text), HeightConstraint) Then
-                    HeightConstraint = CSng(0.5)
+                    HeightConstraint = 0.5F
                     txtSelectPipesForRiders_MaxHeight.Text = HeightConstraint.ToString
                 End If
                 Dim ID As Integer
