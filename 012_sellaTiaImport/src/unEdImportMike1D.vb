@@ -354,7 +354,7 @@ Module unEdImportMike1D
                 .Item("c_tvar") = nodeshape
                 .Item("sirka") = nodearea
                 .Item("delka") = length
-                .Item("c_system_odvodneni") = CInt(3)
+                .Item("c_system_odvodneni") = 3
                 .Item("DATUM") = Now
                 .Item("poznamka") = type.ToString()
             End With
@@ -443,7 +443,7 @@ Module unEdImportMike1D
                         .Item("vytok") = f_reach_end_wl
 
                         FillProfileData(new_row, profile_type, f_profile_width, f_profile_height, strCrosssectionID, lm)
-                        .Item("c_system_odvodneni") = CInt(3)
+                        .Item("c_system_odvodneni") = 3
                     End If
 
                     ' Connections are made by node ID as read from the file, so the nodes must
@@ -570,7 +570,7 @@ Module unEdImportMike1D
 
                 With objCatchmentFeature.DataRow
                     .Item("plocha") = f_area
-                    .Item("c_system_odvodneni") = CInt(3)
+                    .Item("c_system_odvodneni") = 3
                     .Item("DATUM") = Now
                 End With
 
@@ -713,7 +713,7 @@ Module unEdImportMike1D
                 .Item("c_tvar") = CInt(shape)
                 .Item("sirka") = 1
                 .Item("delka") = 1
-                .Item("c_system_odvodneni") = CInt(3)
+                .Item("c_system_odvodneni") = 3
                 .Item("DATUM") = Now
             End With
 
@@ -783,7 +783,7 @@ Module unEdImportMike1D
                         objObjectFeature.SubType = SubType
 
                         With objObjectFeature.DataRow
-                            .Item("c_system_odvodneni") = CInt(3)
+                            .Item("c_system_odvodneni") = 3
                         End With
 
                         objObjectFeature.FromConnection = objFactory.GetNewFeatureConnection("k_uzel", str)
@@ -914,7 +914,7 @@ Module unEdImportMike1D
                         .Item("vytok") = outflow
 
                         FillProfileData(new_row, profile_type, f_profile_height, f_profile_width, s, lm)
-                        .Item("c_system_odvodneni") = CInt(3)
+                        .Item("c_system_odvodneni") = 3
                     End With
 
                     objReachFeature.FromConnection = objFactory.GetNewFeatureConnection("k_uzel", str)
