@@ -129,8 +129,8 @@ Module unEdImportMike1D
 
         r("nazev") = profile_name
         r("popis") = profile_type.ToString
-        r("sirka") = CSng(profile_width)
-        r("vyska") = CSng(profile_height)
+        r("sirka") = profile_width
+        r("vyska") = profile_height
 
         Dim GeometryType As Integer = 0
         If profile_type = enumCrossSectionType.cst_Res1DClosedPolygonCrossSection Then
@@ -710,7 +710,7 @@ Module unEdImportMike1D
             With objNodeFeature.DataRow
                 .Item("dno") = bed
                 .Item("teren") = terrain
-                .Item("c_tvar") = CInt(shape)
+                .Item("c_tvar") = shape
                 .Item("sirka") = 1
                 .Item("delka") = 1
                 .Item("c_system_odvodneni") = 3
