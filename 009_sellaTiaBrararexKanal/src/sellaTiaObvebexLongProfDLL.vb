@@ -398,7 +398,7 @@ Friend Class sellaTiaObvebexLongProfDLL
         For Each dataLine As IFeature In m_ListOfUsek
             If dataLine.sellaTiaID.Equals(object_id) AndAlso dataLine.Parent.Name.Equals(object_table) Then
                 If String.Equals(dataLine.Parent.Name, "k_usek") Then
-                    Select Case CStr(property_name)
+                    Select Case property_name
                         ' The value is a depth below the upstream node's terrain: terrain 250.0
                         ' and 2.0 store an upstream level of 248.0. end_depth works the same way
                         ' from the downstream node.
