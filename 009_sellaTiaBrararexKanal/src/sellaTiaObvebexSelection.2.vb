@@ -123,7 +123,7 @@ Partial Friend Class sellaTiaObvebexSelection
                 If text.Length > 0 Then
                     ' Calculates the rectangle in which the text has to be put 
                     Dim rectText As SizeF
-                    rectText = e.Graphics.MeasureString(CType(text, String), Me.Font)
+                    rectText = e.Graphics.MeasureString(text, Me.Font)
                     ' Text box has 5 px side margins and 2 px top margin, and is one measured
                     ' line tall.
                     r = RectangleF.FromLTRB(e.Bounds.Left + 5, e.Bounds.Top + 2, e.Bounds.Right - 5, e.Bounds.Top + 2 + rectText.Height)
@@ -133,7 +133,7 @@ Partial Friend Class sellaTiaObvebexSelection
                     ' stays readable.
                     sf.Trimming = StringTrimming.EllipsisPath
                     ' Draws the main text 
-                    e.Graphics.DrawString(CType(text, String), Me.Font, Brushes.Black, r, sf)
+                    e.Graphics.DrawString(text, Me.Font, Brushes.Black, r, sf)
                 End If
                 ' If the ListBox has focus, draw a focus rectangle around the selected item. 
                 If (e.State And DrawItemState.Focus) = DrawItemState.Focus OrElse (e.State And DrawItemState.Selected) = DrawItemState.Selected Then
