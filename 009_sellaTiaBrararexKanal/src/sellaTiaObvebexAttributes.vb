@@ -1377,8 +1377,7 @@ Friend Module sellaTiaObvebexAttributes
             Dim s_to As String = String.Empty
             If Not k_cerpadlo.ToConnection Is Nothing Then s_to = k_cerpadlo.ToConnection.FeatureID
 
-            Dim s_info As String = String.Format("ČS: {0} -> {1} ({2:n2}[m])", k_cerpadlo.sellaTiaID, s_to, length)
-            Return s_info
+            Return String.Format("ČS: {0} -> {1} ({2:n2}[m])", k_cerpadlo.sellaTiaID, s_to, length)
         Catch ex As Exception
             sellaTiaObvebexMain.GlobalWriteError("sellaTiaObvebexAttributes:GetPumpLongProfInfo", ex, "")
         End Try
@@ -1579,8 +1578,7 @@ Friend Module sellaTiaObvebexAttributes
             Dim s_to As String = String.Empty
             If Not k_preliv.ToConnection Is Nothing Then s_to = k_preliv.ToConnection.FeatureID
 
-            Dim s_info As String = String.Format("OK: {0} -> {1} ({2:n2}[m])", k_preliv.sellaTiaID, s_to, length)
-            Return s_info
+            Return String.Format("OK: {0} -> {1} ({2:n2}[m])", k_preliv.sellaTiaID, s_to, length)
         Catch ex As Exception
             sellaTiaObvebexMain.GlobalWriteError("sellaTiaObvebexAttributes:GetWeirLongProfInfo", ex, "")
         End Try
