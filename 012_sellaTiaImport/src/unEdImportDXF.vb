@@ -590,7 +590,7 @@ Module unEdImportDXF
                         'Načítání jednotlivých objektů a definic jejich stylu jako Styl Značky
                         Dim lstEntity As List(Of Typ_ENTITY) = tmpBlock.Entities
                         If lstEntity.Count > 0 Then
-                            Dim insgot As TypeLib.enumGraphicObjectType = 0
+                            Dim insgot As TypeLib.enumGraphicObjectType = TypeLib.enumGraphicObjectType.None
                             Dim prStyle As TypeLib.IGraphicObjectStyle = Nothing
                             Dim prObject As TypeLib.IGraphicObject = Nothing
                             Dim prVertexes As List(Of TypeLib.unEdPoint) = Nothing
@@ -603,7 +603,7 @@ Module unEdImportDXF
                                 ' Block content becomes the mark style in block coordinates, with
                                 ' no base point offset, scale or rotation.
                                 insgot = InsertEntityIntoVertexesAndStyle(tmpEntity, prVertexes, prStyle, 0.0#, 0.0#, 0.0#, 0)
-                                If insgot <> 0 AndAlso prStyle IsNot Nothing Then
+                                If insgot <> TypeLib.enumGraphicObjectType.None AndAlso prStyle IsNot Nothing Then
                                     prObject = unEdImportMain.objFactory.GetNewGraphicObject(insgot, prVertexes)
                                     prFeature = unEdImportMain.objFactory.GetNewFeature(prObject)
                                     prFeature.Style = prStyle
@@ -697,7 +697,7 @@ Module unEdImportDXF
                             ' loop, since only code 0 starts an entity.
                             tmpEntity = ReadEntity()
                             '
-                            insgot = 0
+                            insgot = TypeLib.enumGraphicObjectType.None
                             '
                             'Zjsíťování, zda se nejedná o objekt INSERT
                             If String.Equals(tmpEntity.type, "INSERT") = True Then
@@ -714,7 +714,7 @@ Module unEdImportDXF
                                 If unEdImportMain.Entity_InsertBlock_as_MarkStylePoint = True Then
                                     prStyle = Nothing
                                     insgot = InsertEntityIntoVertexesAndStyle(tmpEntity, prVertexes, prStyle, 0.0#, 0.0#, 0.0#)
-                                    If insgot <> 0 AndAlso prStyle IsNot Nothing Then
+                                    If insgot <> TypeLib.enumGraphicObjectType.None AndAlso prStyle IsNot Nothing Then
                                         InsertGraphicObjectIntoTable(tmpEntity, prVertexes, insgot, prStyle, objTablePoint, objTableText, objTablePolyline, objTablePolygon, tab_values)
                                     End If
                                 Else
@@ -729,7 +729,7 @@ Module unEdImportDXF
                                             ' have already been applied by
                                             ' GetListOfEntitiesFromBlock.
                                             insgot = InsertEntityIntoVertexesAndStyle(lstEntity.Item(b), prVertexes, prStyle, tmpEntity.Vertexes(0).X, tmpEntity.Vertexes(0).Y, tmpEntity.Vertexes(0).Z, tmpEntity.angle)
-                                            If insgot <> 0 AndAlso prStyle IsNot Nothing Then
+                                            If insgot <> TypeLib.enumGraphicObjectType.None AndAlso prStyle IsNot Nothing Then
                                                 InsertGraphicObjectIntoTable(lstEntity.Item(b), prVertexes, insgot, prStyle, objTablePoint, objTableText, objTablePolyline, objTablePolygon, tab_values)
                                             End If
                                         Next
@@ -741,7 +741,7 @@ Module unEdImportDXF
                                 ' starts from Nothing for every entity.
                                 prStyle = Nothing
                                 insgot = InsertEntityIntoVertexesAndStyle(tmpEntity, prVertexes, prStyle, 0.0#, 0.0#, 0.0#)
-                                If insgot <> 0 AndAlso prStyle IsNot Nothing Then
+                                If insgot <> TypeLib.enumGraphicObjectType.None AndAlso prStyle IsNot Nothing Then
                                     InsertGraphicObjectIntoTable(tmpEntity, prVertexes, insgot, prStyle, objTablePoint, objTableText, objTablePolyline, objTablePolygon, tab_values)
                                 End If
                             End If
@@ -2983,7 +2983,7 @@ Module unEdImportDXF
         'Function enumGraphicObjectType = 0 jestliže
         '1. Objekt nebyl nastaven na viditelný.
         '2. Objekt nenese geometrická data.
-        If tmpEntity.visible = False Then Return 0
+        If tmpEntity.visible = False Then Return TypeLib.enumGraphicObjectType.None
         '
         Try
             Dim intCount As Integer = 0
@@ -3057,13 +3057,13 @@ Module unEdImportDXF
                     Next
                 End If
             Else
-                Return 0
+                Return TypeLib.enumGraphicObjectType.None
             End If
             Dim colorPrivate As TypeLib.IColor = tmpPenStruct.Color
             colorPrivate.SetColor(tmpEntity.color)
             Call unEdImportMain.CopyColorToObject(colorPrivate, tmpPenStruct)
             '
-            enttype = 0
+            enttype = TypeLib.enumGraphicObjectType.None
             Select Case tmpEntity.type
                 Case "3DFACE", "SOLID", "TRACE"
                     enttype = TypeLib.enumGraphicObjectType.enumPolygon
@@ -3242,7 +3242,7 @@ Module unEdImportDXF
             unEdImportMain.GlobalWriteError("unEdImportDXF:InsertEntityIntoVertexesAndStyle", ex)
         End Try
         '
-        Return 0
+        Return TypeLib.enumGraphicObjectType.None
     End Function
 
     ''' <summary>
