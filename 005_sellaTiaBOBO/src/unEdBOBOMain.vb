@@ -1485,13 +1485,13 @@ Module unEdBOBOMain
     End Function
 
     ''' <summary>
-    ''' Point and multipoint tables give Node, and polygon tables give Catchment. Line tables are
+    ''' Point tables give Node, and polygon tables give Catchment. Line tables are
     ''' told apart by table name, with unknown line tables treated as Link. Any other feature type
     ''' keeps the Node default.
     ''' </summary>
     Public Function GetStructTypeFromFeature(ByVal fStruct As sellaTia.TypeLib.IFeature) As enumStructType
         Dim retType As enumStructType = enumStructType.Node
-        If fStruct.Parent.FeatureType = enumFeatureType.Point OrElse fStruct.Parent.FeatureType = enumFeatureType.Point Then
+        If fStruct.Parent.FeatureType = enumFeatureType.Point Then
             retType = enumStructType.Node
         ElseIf fStruct.Parent.FeatureType = enumFeatureType.Edge Then
             If fStruct.Parent.Name.Equals("k_usek") Then

@@ -479,7 +479,7 @@ Module unEdImportByGDAL
             objFeature.Style = objGraphicObjectStyle
             '   Add feature to feature collection.
             Select Case objFeature.GraphicObject.Type
-                Case enumGraphicObjectType.POINT, enumGraphicObjectType.POINT
+                Case enumGraphicObjectType.POINT
                     objTablePoint.FeatureAdd(objFeature)
                 Case enumGraphicObjectType.enumText
                     objTableText.FeatureAdd(objFeature)
