@@ -773,7 +773,7 @@ Module sellaTiaObvebexCalculation
             'Computation of line value in this step
             'In this step can be selected = true
             If FlowThroughLine = 0 Then
-                If OverSystem_Function = enumOverSystemFunction.SumOverLinks OrElse OverSystem_Function = enumOverSystemFunction.SumOverLinks Then
+                If OverSystem_Function = enumOverSystemFunction.SumOverLinks OrElse OverSystem_Function = enumOverSystemFunction.SumOverNodesAndLinks Then
                     ComputeSummaryOverLink(line)
                 ElseIf OverSystem_Function = enumOverSystemFunction.RationalMethod Then
                     ComputeSummaryRationalMethod_OverLink(line)

@@ -178,7 +178,7 @@ Friend Class unEdObvebexComputation
             ElseIf rbSumLinkAttrib.Checked Then
                 erCode = GlobalOverSystemRecomputeOrder(enumOverSystemFunction.SumOverLinks, cbSumAttribFrom.SelectedItem.ToString, cbSumAttribTo.SelectedItem.ToString)
             ElseIf rbSumNodeAndLinkAttrib.Checked Then
-                erCode = GlobalOverSystemRecomputeOrder(enumOverSystemFunction.SumOverLinks, cbSumAttribFrom.SelectedItem.ToString, cbSumAttribTo.SelectedItem.ToString)
+                erCode = GlobalOverSystemRecomputeOrder(enumOverSystemFunction.SumOverNodesAndLinks, cbSumAttribFrom.SelectedItem.ToString, cbSumAttribTo.SelectedItem.ToString)
             End If
 
 
