@@ -80,7 +80,7 @@ Partial Friend Module unEdExportMikeUrbanSimpleXML
             Dim byteArray(-1) As Byte
             Select Case graphic_object.Type
                 ' Point-like types use only the first vertex.
-                Case enumGraphicObjectType.point, enumGraphicObjectType.POINT, enumGraphicObjectType.POINT
+                Case enumGraphicObjectType.POINT
                     SetWKBPointToByteArray(graphic_object.Vertexes(0), byteArray)
                     wkbString = System.Convert.ToBase64String(byteArray)
                 Case enumGraphicObjectType.UsekObjekt

@@ -113,7 +113,7 @@ Module unEdImportGeomedia
                             ' GetNewFeatureTableForGeomediaGeometryDefinition.
                             Case enumGraphicObjectType.POINT : g.ShapeType = 10
                             Case enumGraphicObjectType.UsekObjekt, enumGraphicObjectType.ELLIPSE, enumGraphicObjectType.BOX : g.ShapeType = 1
-                            Case enumGraphicObjectType.enumPolygon, enumGraphicObjectType.BOX, enumGraphicObjectType.enumPolygon : g.ShapeType = 2
+                            Case enumGraphicObjectType.enumPolygon : g.ShapeType = 2
                         End Select
                     End If
                 End If
