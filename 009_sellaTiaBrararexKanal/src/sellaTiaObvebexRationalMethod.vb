@@ -952,10 +952,10 @@ Friend Module sellaTiaObvebexRationalMethod
 
                         dblValue = sellaTiaObvebexAttributes.GetPipeRoughness(ListOfUpstreamLinks.Item(i)) 'K(mm)
                         If dblValue <> Int32.MaxValue Then
-                            ' With HydraulicCalculationAuthor 0 the roughest inflow wins.
+                            ' With CalculationAuthor.STOKA the roughest inflow wins.
                             ' Otherwise values below 1 keep the smallest seen, starting from 1,
                             ' and values of 1 or more keep the largest.
-                            If HydraulicCalculationAuthor = 0 Then
+                            If HydraulicCalculationAuthor = CalculationAuthor.STOKA Then
                                 If dblValue > polovodi_roughness Then 'MAX bas roughness
                                     polovodi_roughness = dblValue
                                 End If
