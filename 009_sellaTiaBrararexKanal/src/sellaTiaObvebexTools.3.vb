@@ -621,7 +621,7 @@ Partial Friend Class sellaTiaObvebexTools
               If GetPipeConnectedCatchment(PipeList(j)).Length < 1 Then
 
                 'zjisteni o jake potrubi se jedna
-                pipeSubtype = GetNodeNetType(PipeList(j))
+                pipeSubtype = GetPipeNetType(PipeList(j))
                 If pipeSubtype = Integer.MaxValue Then pipeSubtype = -1
 
                 'zjisteni zdali ma povodi typ odpovidajici potrubi

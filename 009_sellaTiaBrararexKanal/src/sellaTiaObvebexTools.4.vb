@@ -256,7 +256,7 @@ Partial Friend Class sellaTiaObvebexTools
                 'Zpracovani dle typu sitetypu
                 Dim i As Integer
                 For i = 0 To lstOfPipes.Count - 1
-                    If GetNodeNetType(lstOfPipes(i)) = intCatchmentNetType Then lstReturn.Add(lstOfPipes(i))
+                    If GetPipeNetType(lstOfPipes(i)) = intCatchmentNetType Then lstReturn.Add(lstOfPipes(i))
                 Next
                 If lstReturn.Count > 0 Then Return lstReturn
 
@@ -275,14 +275,14 @@ Partial Friend Class sellaTiaObvebexTools
                         '1. Fekalni kanaliy
                         For i = 0 To lstOfPipes.Count - 1
                             ' lstReturn is empty here, so only type-3 entries are returned.
-                            If GetNodeNetType(lstOfPipes(i)) = 3 Then lstReturn.Add(lstOfPipes(i))
+                            If GetPipeNetType(lstOfPipes(i)) = 3 Then lstReturn.Add(lstOfPipes(i))
                         Next
                         If lstReturn.Count > 0 Then Return lstReturn
                         Return Nothing
                     Case 2
                         '1. Fekalni kanaliy
                         For i = 0 To lstOfPipes.Count - 1
-                            If GetNodeNetType(lstOfPipes(i)) = 3 Then lstReturn.Add(lstOfPipes(i))
+                            If GetPipeNetType(lstOfPipes(i)) = 3 Then lstReturn.Add(lstOfPipes(i))
                         Next
                         If lstReturn.Count > 0 Then Return lstReturn
                         Return Nothing
