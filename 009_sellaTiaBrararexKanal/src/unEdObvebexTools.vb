@@ -149,9 +149,9 @@ Partial Friend Class sellaTiaObvebexTools
                             ' Only type 3 uses a start level, taken from the upstream node's
                             ' invert. Other types, or a missing node or invert, use 0.
                             If new_comp_type = 3 Then
-                                Dim pumpPipe As IFeature = GetPipeUpstreamNode(pumpQuery(i))
-                                If pumpPipe IsNot Nothing Then
-                                    invert_level = GetNodeInvertLevel(pumpPipe)
+                                Dim upstreamNode As IFeature = GetPipeUpstreamNode(pumpQuery(i))
+                                If upstreamNode IsNot Nothing Then
+                                    invert_level = GetNodeInvertLevel(upstreamNode)
                                     If invert_level = Int32.MaxValue Then invert_level = 0
                                 End If
                             End If
