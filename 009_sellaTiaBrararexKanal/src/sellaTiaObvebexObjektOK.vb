@@ -306,13 +306,13 @@ Friend Class sellaTiaObvebexObjektOK
 
             ' A new curve is created only under a name that is not yet defined, and it is seeded
             ' from the crest level. The weir is linked to it only when Apply saves txt_QH.
-            If CommonData.IsRelationDataDefined(curve_name, 3) = False Then
+            If CommonData.IsRelationDataDefined(curve_name, enumDataType.HQ) = False Then
                 'Vytvorit QH krivku s nazvem a zadat spojeni
                 Dim _OverflowLevel As Double = 0
                 ' An empty or unparsable crest level seeds the curve at 0.
                 If Double.TryParse(txtCrestLevel.Text, _OverflowLevel) = False Then _OverflowLevel = 0.0
-                Dim rel_data As List(Of List(Of Double)) = CommonData.CreateNewRelationData(3, 10, _OverflowLevel, 0)
-                CommonData.SetRelationData(curve_name, 3, rel_data)
+                Dim rel_data As List(Of List(Of Double)) = CommonData.CreateNewRelationData(enumDataType.HQ, 10, _OverflowLevel, 0)
+                CommonData.SetRelationData(curve_name, enumDataType.HQ, rel_data)
                 txt_QH.Text = curve_name
             End If
 

@@ -93,7 +93,7 @@ Partial Friend Class sellaTiaObvebexTools
                                 SetNodeLength(dataQuery(i), length)
                             End If
                             Dim lst As List(Of List(Of Double)) = sellaTiaObvebexMain.CommonData.CreateNewObjectGeometryData(terainLev - invertLev, invertLev, width, length)
-                            sellaTiaObvebexMain.CommonData.SetRelationData(dataQuery(i).sellaTiaID, CType(1, enumDataType), lst)
+                            sellaTiaObvebexMain.CommonData.SetRelationData(dataQuery(i).sellaTiaID, enumDataType.enumObjectGeometry, lst)
                         End If
                     Next i
                 End If
@@ -251,8 +251,8 @@ Partial Friend Class sellaTiaObvebexTools
                         If dataTab.DataTable.Select(String.Format("nazev='{0}' and typ={1}", new_name.Replace("'", "''"), 3)).Length = 0 Then
                             Dim crest_level As Double = GetWeirCrestLevel(weirQuery(i))
                             If crest_level <> Int32.MaxValue Then
-                                Dim new_data As List(Of List(Of Double)) = sellaTiaObvebexMain.CommonData.CreateNewRelationData(CType(3, enumDataType), 10, crest_level, 0)
-                                sellaTiaObvebexMain.CommonData.SetRelationData(new_name, CType(3, enumDataType), new_data)				'//fill new data ...
+                                Dim new_data As List(Of List(Of Double)) = sellaTiaObvebexMain.CommonData.CreateNewRelationData(enumDataType.HQ, 10, crest_level, 0)
+                                sellaTiaObvebexMain.CommonData.SetRelationData(new_name, enumDataType.HQ, new_data)				'//fill new data ...
                                 SetWeirCurveName(weirQuery(i), new_name)
                             End If
                         End If
