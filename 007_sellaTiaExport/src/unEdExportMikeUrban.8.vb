@@ -89,16 +89,16 @@ Partial Module unEdExportMikeUrban
                 'a návazně i export geometrie a to je pro společné účely (klient-server) důležité.
 
                 'wkbPoint = 1
-            Case 1 'wkbPoint
+            Case enumWKBGeometry.WKBPoint
                 return_value = 1
                 ReDim x(return_value - 1)
                 ReDim y(return_value - 1)
                 GetPointFromByteArray(x(0), y(0), position, byte_array)
                 'wkbLineString = 2
-            Case 2 'wkbLineString
+            Case enumWKBGeometry.WKBLineString
                 return_value = GetLinearRingFromByteArray(x, y, position, byte_array)
                 'wkbPolygon = 3
-            Case 3 'wkbPolygon
+            Case enumWKBGeometry.WKBPolygon
                 ' Only the first ring is read, after skipping the ring count. Any further rings
                 ' stay unread, and the returned arrays hold the outer ring only.
                 Dim int_value As Integer = GetIntegerFromByteArray(position, byte_array)

@@ -610,7 +610,7 @@ Module unEdImportMain
             ' byte order = 1
             SetByteToByteArray(1, position, byte_array)
             ' type WKB = 1
-            SetIntegerToByteArray(1, position, byte_array)
+            SetIntegerToByteArray(sellaTia.Common.enumWKBGeometry.WKBPoint, position, byte_array)
             ' coordinates
             SetDoubleToByteArray(x, position, byte_array)
             SetDoubleToByteArray(y, position, byte_array)
@@ -627,7 +627,7 @@ Module unEdImportMain
             ' byte order = 1
             SetByteToByteArray(1, position, byte_array)
             ' type WKB = 2
-            SetIntegerToByteArray(2, position, byte_array)
+            SetIntegerToByteArray(sellaTia.Common.enumWKBGeometry.WKBLineString, position, byte_array)
             ' coordinates
             SetLinearRingToByteArray(x, y, position, byte_array)
         Catch ex As Exception
@@ -645,7 +645,7 @@ Module unEdImportMain
             ' byte order = 1
             SetByteToByteArray(1, position, byte_array)
             ' type WKB = 3
-            SetIntegerToByteArray(3, position, byte_array)
+            SetIntegerToByteArray(sellaTia.Common.enumWKBGeometry.WKBPolygon, position, byte_array)
             ' num LinearRings = 1
             SetIntegerToByteArray(1, position, byte_array)
             ' coordinates
