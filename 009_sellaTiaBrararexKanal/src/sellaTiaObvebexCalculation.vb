@@ -1141,8 +1141,8 @@ Module sellaTiaObvebexCalculation
         ' to 4 selects user, circle, egg, mouth or rectangle. Any other value returns False with
         ' the outputs untouched.
         SetCalculationSettings(vyp_drsnost_typ, drsnost)
-        If c_typ = 0 AndAlso wkbType <> 3 Then
-            SetProfileParameters(c_typ, sirka, vyska, 3, x, y)
+        If c_typ = 0 AndAlso wkbType <> enumWKBGeometry.WKBPolygon Then
+            SetProfileParameters(c_typ, sirka, vyska, enumWKBGeometry.WKBPolygon, x, y)
         Else
             SetProfileParameters(c_typ, sirka, vyska, wkbType, x, y)
         End If
@@ -1179,8 +1179,8 @@ Module sellaTiaObvebexCalculation
         ByRef Rskut As Double) As Boolean
 
         SetCalculationSettings(vyp_drsnost_typ, drsnost)
-        If c_typ = 0 AndAlso wkbType <> 3 Then
-            SetProfileParameters(c_typ, sirka, vyska, 3, x, y)
+        If c_typ = 0 AndAlso wkbType <> enumWKBGeometry.WKBPolygon Then
+            SetProfileParameters(c_typ, sirka, vyska, enumWKBGeometry.WKBPolygon, x, y)
         Else
             SetProfileParameters(c_typ, sirka, vyska, wkbType, x, y)
         End If
@@ -1218,8 +1218,8 @@ Module sellaTiaObvebexCalculation
         ByRef Rskut As Double) As Boolean
 
         SetCalculationSettings(vyp_drsnost_typ, drsnost)
-        If c_typ = 0 AndAlso wkbType <> 3 Then
-            SetProfileParameters(c_typ, sirka, vyska, 3, x, y)
+        If c_typ = 0 AndAlso wkbType <> enumWKBGeometry.WKBPolygon Then
+            SetProfileParameters(c_typ, sirka, vyska, enumWKBGeometry.WKBPolygon, x, y)
         Else
             SetProfileParameters(c_typ, sirka, vyska, wkbType, x, y)
         End If
@@ -1254,8 +1254,8 @@ Module sellaTiaObvebexCalculation
     ByRef R As Double) As Boolean
 
         SetCalculationSettings(vyp_drsnost_typ, drsnost)
-        If c_typ = 0 AndAlso wkbType <> 3 Then
-            SetProfileParameters(c_typ, sirka, vyska, 3, x, y)
+        If c_typ = 0 AndAlso wkbType <> enumWKBGeometry.WKBPolygon Then
+            SetProfileParameters(c_typ, sirka, vyska, enumWKBGeometry.WKBPolygon, x, y)
         Else
             SetProfileParameters(c_typ, sirka, vyska, wkbType, x, y)
         End If
@@ -1293,8 +1293,8 @@ Module sellaTiaObvebexCalculation
         ByRef arrR() As Double) As Boolean
 
         SetCalculationSettings(vyp_drsnost_typ, drsnost)
-        If c_typ = 0 AndAlso wkbType <> 3 Then
-            SetProfileParameters(c_typ, sirka, vyska, 3, x, y)
+        If c_typ = 0 AndAlso wkbType <> enumWKBGeometry.WKBPolygon Then
+            SetProfileParameters(c_typ, sirka, vyska, enumWKBGeometry.WKBPolygon, x, y)
         Else
             SetProfileParameters(c_typ, sirka, vyska, wkbType, x, y)
         End If
@@ -1335,8 +1335,8 @@ Module sellaTiaObvebexCalculation
                 ByRef arrQ() As Double) As Boolean
 
         SetCalculationSettings(vyp_drsnost_typ, drsnost)
-        If c_typ = 0 AndAlso wkbType <> 3 Then
-            SetProfileParameters(c_typ, sirka, vyska, 3, x, y)
+        If c_typ = 0 AndAlso wkbType <> enumWKBGeometry.WKBPolygon Then
+            SetProfileParameters(c_typ, sirka, vyska, enumWKBGeometry.WKBPolygon, x, y)
         Else
             SetProfileParameters(c_typ, sirka, vyska, wkbType, x, y)
         End If
@@ -1380,8 +1380,8 @@ Module sellaTiaObvebexCalculation
         Dim dSoucinitelNeprimostiPro_H_in As Double = 1.5
 
         SetCalculationSettings(vyp_drsnost_typ, drsnost, dSoucinitelNeprimostiPro_H_in)
-        If c_typ = 0 AndAlso wkbType <> 3 Then
-            SetProfileParameters(c_typ, sirka, vyska, 3, x, y)
+        If c_typ = 0 AndAlso wkbType <> enumWKBGeometry.WKBPolygon Then
+            SetProfileParameters(c_typ, sirka, vyska, enumWKBGeometry.WKBPolygon, x, y)
         Else
             SetProfileParameters(c_typ, sirka, vyska, wkbType, x, y)
         End If
@@ -1430,8 +1430,8 @@ Module sellaTiaObvebexCalculation
         Dim dSoucinitelNeprimostiPro_H_in As Double = 1.5
 
         SetCalculationSettings(vyp_drsnost_typ, drsnost, dSoucinitelNeprimostiPro_H_in)
-        If c_typ = 0 AndAlso wkbType <> 3 Then
-            SetProfileParameters(c_typ, sirka, vyska, 3, x, y)
+        If c_typ = 0 AndAlso wkbType <> enumWKBGeometry.WKBPolygon Then
+            SetProfileParameters(c_typ, sirka, vyska, enumWKBGeometry.WKBPolygon, x, y)
         Else
             SetProfileParameters(c_typ, sirka, vyska, wkbType, x, y)
         End If
@@ -1665,8 +1665,8 @@ Module sellaTiaObvebexCalculation
         ' Fixed roughness 0.014 with the table author and a fixed slope of 0.0001, whatever the
         ' pipe data.
         SetCalculationSettings(1, 0.014)
-        If c_typ = 0 AndAlso wkbType <> 3 Then
-            SetProfileParameters(c_typ, sirka, vyska, 3, x, y)
+        If c_typ = 0 AndAlso wkbType <> enumWKBGeometry.WKBPolygon Then
+            SetProfileParameters(c_typ, sirka, vyska, enumWKBGeometry.WKBPolygon, x, y)
         Else
             SetProfileParameters(c_typ, sirka, vyska, wkbType, x, y)
         End If
