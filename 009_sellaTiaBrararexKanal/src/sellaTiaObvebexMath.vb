@@ -776,7 +776,7 @@ Module sellaTiaObvebexMath
             End If
 
             If b Then
-                x1 = (CDbl(Math.Abs(PP.X - cp.X)) * Math.Abs(PP.X - cp.X)) + (CDbl(Math.Abs(PP.Y - cp.Y)) * Math.Abs(PP.Y - cp.Y))
+                x1 = (Math.Abs(PP.X - cp.X) * Math.Abs(PP.X - cp.X)) + (Math.Abs(PP.Y - cp.Y) * Math.Abs(PP.Y - cp.Y))
                 x1 = Math.Sqrt(x1)
                 Return x1
             End If
@@ -863,7 +863,7 @@ Module sellaTiaObvebexMath
             If sx <> cp.X Or sy <> cp.Y Then
                 cp.X = sx
                 cp.Y = sy
-                x1 = (CDbl(Math.Abs(PP.X - cp.X)) * Math.Abs(PP.X - cp.X)) + (CDbl(Math.Abs(PP.Y - cp.Y)) * Math.Abs(PP.Y - cp.Y))
+                x1 = (Math.Abs(PP.X - cp.X) * Math.Abs(PP.X - cp.X)) + (Math.Abs(PP.Y - cp.Y) * Math.Abs(PP.Y - cp.Y))
                 x1 = Math.Sqrt(x1)
             End If
 

@@ -2946,7 +2946,7 @@ Module unEdImportDXF
             End If
             '
             'Definition of arch height (distance midle point area form chord)
-            arch_width = CDbl(Math.Sqrt(Math.Pow(radius, 2.0#) - Math.Pow(prDistance / 2.0#, 2.0#)))
+            arch_width = Math.Sqrt(Math.Pow(radius, 2.0#) - Math.Pow(prDistance / 2.0#, 2.0#))
             ' arch_width is sqrt(r² − (d / 2)²), the distance from the chord midpoint to the
             ' circle centre. Both offset direction and size come from the bulge alone.
             Dim mustBeNearAch As TypeLib.unEdPoint = unEdImportMath.GetPointOnPerpendicularLine(start_point, middle_point, direction_of_jump * arch_width)
