@@ -69,7 +69,7 @@ namespace sellaTia.Brararex.Hydro
         internal static void SetCatchmentState(global::sellaTia.TypeLib.IFeature catchment, Int32 value = Int32.MaxValue)
         {
             if (value != NULL_VALUE)
-                catchment.DataRow["c_stav"] = (Int32)value;
+                catchment.DataRow["c_stav"] = value;
             else
                 catchment.DataRow["c_stav"] = System.DBNull.Value;
         }
@@ -88,7 +88,7 @@ namespace sellaTia.Brararex.Hydro
         internal static void SetCatchmentTypeOfDevelopment(global::sellaTia.TypeLib.IFeature catchment, Int32 value = Int32.MaxValue)
         {
             if (value != NULL_VALUE)
-                catchment.DataRow["c_zastavba_typ"] = (Int32)value;
+                catchment.DataRow["c_zastavba_typ"] = value;
             else
                 catchment.DataRow["c_zastavba_typ"] = System.DBNull.Value;
         }
@@ -149,7 +149,7 @@ namespace sellaTia.Brararex.Hydro
         internal static void SetCatchmentInhabitant(global::sellaTia.TypeLib.IFeature catchment, Int32 value = Int32.MaxValue)
         {
             if (value != NULL_VALUE)
-                catchment.DataRow["obyvatel"] = (Int32)value;
+                catchment.DataRow["obyvatel"] = value;
             else
                 catchment.DataRow["obyvatel"] = System.DBNull.Value;
         }
@@ -494,7 +494,7 @@ namespace sellaTia.Brararex.Hydro
         internal static void SetNodeInflowCategory(global::sellaTia.TypeLib.IFeature node_inflow, Int32 value = Int32.MaxValue)
         {
             if (value != NULL_VALUE)
-                node_inflow.DataRow["c_kategorie"] = (Int32)value;
+                node_inflow.DataRow["c_kategorie"] = value;
             else
                 node_inflow.DataRow["c_kategorie"] = System.DBNull.Value;
         }
@@ -514,7 +514,7 @@ namespace sellaTia.Brararex.Hydro
         internal static void SetNodeInflowState(global::sellaTia.TypeLib.IFeature node_inflow, Int32 value = Int32.MaxValue)
         {
             if (value != NULL_VALUE)
-                node_inflow.DataRow["c_stav"] = (Int32)value;
+                node_inflow.DataRow["c_stav"] = value;
             else
                 node_inflow.DataRow["c_stav"] = System.DBNull.Value;
         }

@@ -422,7 +422,7 @@ namespace sellaTia.Brararex.Hydro
                 // The same remove-then-add pattern makes this call repeatable on the same strip.
                 if (ts.Items.ContainsKey(this.strBaseName + "_Catchment"))
                     ts.Items.RemoveByKey(this.strBaseName + "_Catchment");
-                ToolStripItem tsbItem = ts.Items.Add("Povodí", (Image)Properties.Resources.info_edit_catchment.ToBitmap(), new EventHandler(this.ButtonAndMenuItem_Click));
+                ToolStripItem tsbItem = ts.Items.Add("Povodí", Properties.Resources.info_edit_catchment.ToBitmap(), new EventHandler(this.ButtonAndMenuItem_Click));
                 tsbItem.Name = this.strBaseName + "_Catchment";
                 // Items.Add appends, so the last item is the one just added. The tooltip therefore
                 // repeats its text, which stays hidden by the image-only style.
@@ -431,14 +431,14 @@ namespace sellaTia.Brararex.Hydro
               
                 if (ts.Items.ContainsKey(this.strBaseName + "_NodeInflow"))
                     ts.Items.RemoveByKey(this.strBaseName + "_NodeInflow");
-                tsbItem = ts.Items.Add("Bodový vtok", (Image)Properties.Resources.info_edit_node_inflow.ToBitmap(), new EventHandler(this.ButtonAndMenuItem_Click));
+                tsbItem = ts.Items.Add("Bodový vtok", Properties.Resources.info_edit_node_inflow.ToBitmap(), new EventHandler(this.ButtonAndMenuItem_Click));
                 tsbItem.Name = this.strBaseName + "_NodeInflow";
                 tsbItem.ToolTipText = ts.Items[ts.Items.Count - 1].Text;
                 tsbItem.DisplayStyle = ToolStripItemDisplayStyle.Image;
               
                 if (ts.Items.ContainsKey(this.strBaseName + "_RainGauge"))
                     ts.Items.RemoveByKey(this.strBaseName + "_RainGauge");
-                tsbItem = ts.Items.Add("Srážkoměr", (Image)Properties.Resources.info_edit_gauge.ToBitmap(), new EventHandler(this.ButtonAndMenuItem_Click));
+                tsbItem = ts.Items.Add("Srážkoměr", Properties.Resources.info_edit_gauge.ToBitmap(), new EventHandler(this.ButtonAndMenuItem_Click));
                 tsbItem.Name = this.strBaseName + "_RainGauge";
                 tsbItem.ToolTipText = ts.Items[ts.Items.Count - 1].Text;
                 tsbItem.DisplayStyle = ToolStripItemDisplayStyle.Image;
