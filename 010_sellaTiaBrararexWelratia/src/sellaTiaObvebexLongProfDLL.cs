@@ -126,7 +126,7 @@ namespace sellaTia.Brararex.Welratia
             // Skipped while no profile object exists yet.
             if (this.sellaTiaLP != null)
             {
-                sellaTiaLP.SetDrawingArea(picPic.ClientRectangle.Width, (float)picPic.ClientRectangle.Height);
+                sellaTiaLP.SetDrawingArea(picPic.ClientRectangle.Width, picPic.ClientRectangle.Height);
                 this.picPic.Refresh();
             }
         }
@@ -338,7 +338,7 @@ namespace sellaTia.Brararex.Welratia
 
                                         unEdObvebexAttributes.SetJunctionInvertLevel(objJunction, invert_level);
                                         sellaTiaObvebexLongitudinalSection.UpdateNodeToLongProfile(ref this.sellaTiaLP, objJunction, null, null);
-                                        this.sellaTiaLP.SetDrawingArea(picPic.ClientRectangle.Width, (float)picPic.ClientRectangle.Height);
+                                        this.sellaTiaLP.SetDrawingArea(picPic.ClientRectangle.Width, picPic.ClientRectangle.Height);
                                         this.picPic.Refresh();
                                     }
                                 }
@@ -599,7 +599,7 @@ namespace sellaTia.Brararex.Welratia
                                         new_invert_level = float.NaN;
                                         for (int i = 0, j = user_list.Count; i < j; i++)
                                         {
-                                            old_list[i].Z = (double)user_list[i].xyz.z;
+                                            old_list[i].Z = user_list[i].xyz.z;
                                             if (user_list[i].type == (int)EditableCrossSectionPointType.LeftInvert || user_list[i].type == (int)EditableCrossSectionPointType.RightInvert)
                                             {
                                                 // The last LeftInvert or RightInvert point wins. If

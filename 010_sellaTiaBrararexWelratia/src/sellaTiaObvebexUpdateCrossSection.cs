@@ -181,7 +181,7 @@ namespace sellaTia.Brararex.Welratia
                 for (int Index = 0; Index < _l_Cnt; Index++) {
                     // _mZ is indexed by the length of _mX, so the two arrays must always have the
                     // same length.
-                    _l_Points.Add((double)this._mX[Index], (double)this._mZ[Index]);
+                    _l_Points.Add(this._mX[Index], this._mZ[Index]);
                 }
 
                 // pridam linku s body do grafu
@@ -194,8 +194,8 @@ namespace sellaTia.Brararex.Welratia
                 for (int Index = 0; Index < _l_Cnt; Index++) {
                     ZedGraph.PointPairList _l_LineXZPoints = new ZedGraph.PointPairList();
                     // A vertical dashed line is drawn from elevation 0 up to Z at each station.
-                    _l_LineXZPoints.Add((double)this._mX[Index], 0);
-                    _l_LineXZPoints.Add((double)this._mX[Index], (double)this._mZ[Index]);
+                    _l_LineXZPoints.Add(this._mX[Index], 0);
+                    _l_LineXZPoints.Add(this._mX[Index], this._mZ[Index]);
 
                     ZedGraph.LineItem _l_SolidLine = this.XZGraph.GraphPane.AddCurve("", _l_LineXZPoints, Color.Red, ZedGraph.SymbolType.None);
                     _l_SolidLine.Line.Width = 1.0F;
