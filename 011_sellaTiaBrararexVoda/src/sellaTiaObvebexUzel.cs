@@ -484,7 +484,7 @@ namespace sellaTia.Brararex.Voda
             _mAcceleratedLoad = true;
             // _mQuery is set after SetQueryState, which always empties it. Single quotes are
             // doubled and a null id becomes empty, so the id A'1 gives the filter UNEDID = 'A''1'.
-            _mQuery = string.Format("UNEDID = '{0}'", (object)(sellatia_id ?? string.Empty).Replace("'", "''"));
+            _mQuery = string.Format("UNEDID = '{0}'", (sellatia_id ?? string.Empty).Replace("'", "''"));
             FillGridByTableData();
         }
         public void ShowFeature(string sellatia_id)
