@@ -69,7 +69,7 @@ internal partial class sellaTiaLPCanvas
 
         verticalTexts = m_DictionaryOfVerticalText[0].list_of_text;
         Font fontInProperSize = GetFontInProperSize(m_Settings.NodeTableTextFont);
-        ((SolidBrush)m_StandardBrush).Color = m_Settings.NodeTypePen[node.Type].Color;
+        m_StandardBrush.Color = m_Settings.NodeTypePen[node.Type].Color;
         // Label sizes are in tenths of a millimetre on paper: 30 gives a 3 mm spot-height mark and
         // 20 gives a 2 mm offset.
         int mm10h = 30;
@@ -407,7 +407,7 @@ internal partial class sellaTiaLPCanvas
         }
 
         Font fontInProperSize = GetFontInProperSize(m_Settings.NodeTableTextFont);
-        ((SolidBrush)m_StandardBrush).Color = m_Settings.NodeTypePen[node.Type].Color;
+        m_StandardBrush.Color = m_Settings.NodeTypePen[node.Type].Color;
         int mm10h = 30;
         int mm10dy = 20;
         RecalculateMetersTo10MM(position.X, position.Y, ref ix, ref iy);
@@ -560,7 +560,7 @@ internal partial class sellaTiaLPCanvas
         RecalculateUnitsToPixels(ix, iy, ref x, ref y);
         int pageX = x;
         int pageY = y;
-        ((SolidBrush)m_StandardBrush).Color = m_Settings.NodeTypePen[node.Type].Color;
+        m_StandardBrush.Color = m_Settings.NodeTypePen[node.Type].Color;
         if (!m_Settings.NodeTypeDirectLabel[node.Type].IsHorizontal)
         {
             g.TranslateTransform(x, y);
@@ -600,7 +600,7 @@ internal partial class sellaTiaLPCanvas
         float bottom = 0f;
         // Reference comparison: the pipe bottom is the node elevation minus the depth at whichever
         // end touches this node.
-        if ((object)link.EndNode == node)
+        if (link.EndNode == node)
         {
             bottom = node.Z - link.EndDepth;
         }
@@ -690,11 +690,11 @@ internal partial class sellaTiaLPCanvas
             // The pipe counts as parallel when its far end is the start node of the node's
             // incoming link, in either orientation.
             bool isParallelToLinkIn = false;
-            if ((object)link.EndNode == node && node.LinkIn != null && (object)link.StartNode == node.LinkIn.StartNode)
+            if (link.EndNode == node && node.LinkIn != null && link.StartNode == node.LinkIn.StartNode)
             {
                 isParallelToLinkIn = true;
             }
-            else if ((object)link.StartNode == node && node.LinkIn != null && (object)link.EndNode == node.LinkIn.StartNode)
+            else if (link.StartNode == node && node.LinkIn != null && link.EndNode == node.LinkIn.StartNode)
             {
                 isParallelToLinkIn = true;
             }

@@ -411,7 +411,7 @@ namespace sellaTia.LongProfile
             if (is_selected)
             {
                 g.DrawRectangle(Pens.Red, up_p[0].X, up_p[0].Y, up_p[1].X - up_p[0].X, up_p[1].Y - up_p[0].Y);
-                ((SolidBrush)m_StandardBrush).Color = Color.Red;
+                m_StandardBrush.Color = Color.Red;
                 if (left_right_both == 0)
                     g.FillRectangle(m_StandardBrush, up_p[0].X, up_p[0].Y, 1 + (up_p[1].X - up_p[0].X) / 2, up_p[1].Y - up_p[0].Y);
 
@@ -431,7 +431,7 @@ namespace sellaTia.LongProfile
             else
             {
                 g.DrawRectangle(pen, up_p[0].X, up_p[0].Y, up_p[1].X - up_p[0].X, up_p[1].Y - up_p[0].Y);
-                ((SolidBrush)m_StandardBrush).Color = pen.Color;
+                m_StandardBrush.Color = pen.Color;
                 if (left_right_both == 0)
                     g.FillRectangle(m_StandardBrush, up_p[0].X, up_p[0].Y, 1 + (up_p[1].X - up_p[0].X) / 2, up_p[1].Y - up_p[0].Y);
 
@@ -483,9 +483,9 @@ namespace sellaTia.LongProfile
                 }
 
                 if (is_selected)
-                    ((SolidBrush)m_StandardBrush).Color = Color.Red;
+                    m_StandardBrush.Color = Color.Red;
                 else
-                    ((SolidBrush)m_StandardBrush).Color = pen.Color;
+                    m_StandardBrush.Color = pen.Color;
                 g.FillPolygon(m_StandardBrush, args);
             }
             else if (left_right_both == 1)
@@ -506,9 +506,9 @@ namespace sellaTia.LongProfile
                 }
 
                 if (is_selected)
-                    ((SolidBrush)m_StandardBrush).Color = Color.Red;
+                    m_StandardBrush.Color = Color.Red;
                 else
-                    ((SolidBrush)m_StandardBrush).Color = pen.Color;
+                    m_StandardBrush.Color = pen.Color;
                 g.FillPolygon(m_StandardBrush, args);
             }
             else if (left_right_both == 2)
@@ -527,9 +527,9 @@ namespace sellaTia.LongProfile
                 }
 
                 if (is_selected)
-                    ((SolidBrush)m_StandardBrush).Color = Color.Red;
+                    m_StandardBrush.Color = Color.Red;
                 else
-                    ((SolidBrush)m_StandardBrush).Color = pen.Color;
+                    m_StandardBrush.Color = pen.Color;
                 g.FillPolygon(m_StandardBrush, args);
 
                 // The array is reused. Slot 0 keeps the centre and slots 1–14 are overwritten with
@@ -542,9 +542,9 @@ namespace sellaTia.LongProfile
                 }
 
                 if (is_selected)
-                    ((SolidBrush)m_StandardBrush).Color = Color.Red;
+                    m_StandardBrush.Color = Color.Red;
                 else
-                    ((SolidBrush)m_StandardBrush).Color = pen.Color;
+                    m_StandardBrush.Color = pen.Color;
                 g.FillPolygon(m_StandardBrush, args);
             }
         }

@@ -278,7 +278,7 @@ namespace sellaTia.LongProfile
                         iy = (int)(m_ScaleRate * m_Settings.LinkTypeDirectLabel[link.Type].Shift.Y);
                         px += ix;
                         py += iy;
-                        ((System.Drawing.SolidBrush)m_StandardBrush).Color = m_Settings.LinkTypePen[link.Type].Color;
+                        m_StandardBrush.Color = m_Settings.LinkTypePen[link.Type].Color;
                         List<cVerticalText> list_of_text = null;
                         DrawStringLocalVersion( ref list_of_text, g, label_text, name_font, m_StandardBrush, px, py, m_Settings.LinkTypeDirectLabel[link.Type].Format);
                         // ResetTransform clears the whole transform, not only the rotation added
@@ -313,7 +313,7 @@ namespace sellaTia.LongProfile
                 // end. Every item drawn in between shares them.
                 Font table_font = GetFontInProperSize(m_Settings.NodeTableTextFont);
 
-                ((System.Drawing.SolidBrush)m_StandardBrush).Color = table.DisplayColor;
+                m_StandardBrush.Color = table.DisplayColor;
 
                 cNode node_in = null;
                 List<cNode> nodelist_of_node_in = null;
@@ -861,10 +861,10 @@ namespace sellaTia.LongProfile
         /// </summary>
         private void DrawNodeTableGraphic_NodeDirections(Graphics g, cTable table, cNode node, int px0, int py0, int px1, int py1)
         {
-            PointF center = new PointF((float)px0, (float)((py0 + py1) / 2));
+            PointF center = new PointF(px0, (py0 + py1) / 2);
             PointF shift = new PointF();
             PointF intersection = new PointF();
-            int radius_pixels = (int)Math.Abs((py1 - py0) / 2);
+            int radius_pixels = Math.Abs((py1 - py0) / 2);
             float hPen_width = radius_pixels / 3f;
             RectangleF rectf = new RectangleF(center.X - hPen_width / 2, center.Y - hPen_width / 2, hPen_width, hPen_width);
             if (node.Shape == eShape.Circle)

@@ -179,7 +179,7 @@ namespace sellaTia.LongProfile
                     s_x -= shift_x;
                     s_y -= shift_y;
 
-                    ((SolidBrush)m_StandardBrush).Color = m_Settings.LinkTypePen[link.Type].Color;
+                    m_StandardBrush.Color = m_Settings.LinkTypePen[link.Type].Color;
 
                     List<cVerticalText> list_of_text = null;
                     DXF_DrawStringLocalVersion(ref list_of_text, ref dxf_sb, text, name_font, m_StandardBrush,
@@ -215,7 +215,7 @@ namespace sellaTia.LongProfile
             node_sf.Alignment = table.TextAlignment;
             node_sf.LineAlignment = table.TextLineAlignment;
 
-            ((SolidBrush)m_StandardBrush).Color = table.DisplayColor;
+            m_StandardBrush.Color = table.DisplayColor;
 
             List<cNode> list = null;
 
@@ -275,12 +275,12 @@ namespace sellaTia.LongProfile
                     node = m_LongitudinalSectionDefinition[0].EndNode;
                     RecalculateMetersTo10MM(node.Stationing, m_GridRect.Bottom, ref c_x, ref c_y);
                     p0.X = c_x;
-                    p0.Y = (float)(m_Settings.PageEdgeToZero.Y + table.DisplayPosition);
+                    p0.Y = m_Settings.PageEdgeToZero.Y + table.DisplayPosition;
 
                     node = m_LongitudinalSectionDefinition[m_LongitudinalSectionDefinition.Count - 1].StartNode;
                     RecalculateMetersTo10MM(node.Stationing, m_GridRect.Bottom, ref c_x, ref c_y);
                     p1.X = c_x;
-                    p1.Y = (float)(m_Settings.PageEdgeToZero.Y + table.DisplayPosition - table.DisplayHeight);
+                    p1.Y = m_Settings.PageEdgeToZero.Y + table.DisplayPosition - table.DisplayHeight;
 
                     sellaTiaLPDXF.GetEntity_RECT(ref dxf_sb, p0, p1, "NodeTable", false, pen_type, pen_thickness, pen_colorindex);
                 }
@@ -315,10 +315,10 @@ namespace sellaTia.LongProfile
 
             RecalculateMetersTo10MM(node.Stationing, m_GridRect.Bottom, ref c_xf, ref c_yf);
             p0.X = c_xf;
-            p0.Y = (float)(m_Settings.PageEdgeToZero.Y + table.DisplayPosition);
+            p0.Y = m_Settings.PageEdgeToZero.Y + table.DisplayPosition;
 
             p1.X = c_xf;
-            p1.Y = (float)(m_Settings.PageEdgeToZero.Y + table.DisplayPosition - table.DisplayHeight);
+            p1.Y = m_Settings.PageEdgeToZero.Y + table.DisplayPosition - table.DisplayHeight;
 
             // Vertical text is grouped by the whole-number top Y of the table. Two tables whose
             // tops round to the same integer share one text stripe.
@@ -451,7 +451,7 @@ namespace sellaTia.LongProfile
             sellaTiaLPDXF.GetPenStyleCharacteristics(m_StandardPen, ref pen_type, ref pen_thickness, ref pen_colorindex);
 
             // The text colour comes from the current standard brush colour, not from the pen.
-            pen_colorindex = sellaTiaLPDXF.GetACIFromColor(((SolidBrush)m_StandardBrush).Color);
+            pen_colorindex = sellaTiaLPDXF.GetACIFromColor(m_StandardBrush.Color);
             float text_rotation = 0;
             if (!table.TextIsHorizontal) { text_rotation = 90; }
 
@@ -623,10 +623,10 @@ namespace sellaTia.LongProfile
                                     {
                                         RecalculateMetersTo10MM(list[i].Stationing, m_GridRect.Bottom, ref c_x, ref c_y);
                                         p0.X = c_x;
-                                        p0.Y = (float)(m_Settings.PageEdgeToZero.Y + table.DisplayPosition);
+                                        p0.Y = m_Settings.PageEdgeToZero.Y + table.DisplayPosition;
 
                                         p1.X = c_x;
-                                        p1.Y = (float)(m_Settings.PageEdgeToZero.Y + table.DisplayPosition - table.DisplayHeight);
+                                        p1.Y = m_Settings.PageEdgeToZero.Y + table.DisplayPosition - table.DisplayHeight;
 
                                         if (table.DrawBoundary && !table.TextIsHorizontal)
                                         {
@@ -722,10 +722,10 @@ namespace sellaTia.LongProfile
                     {
                         RecalculateMetersTo10MM(list[iCount].Stationing, m_GridRect.Bottom, ref c_x, ref c_y);
                         p0.X = c_x;
-                        p0.Y = (float)(m_Settings.PageEdgeToZero.Y + table.DisplayPosition);
+                        p0.Y = m_Settings.PageEdgeToZero.Y + table.DisplayPosition;
 
                         p1.X = c_x;
-                        p1.Y = (float)(m_Settings.PageEdgeToZero.Y + table.DisplayPosition - table.DisplayHeight);
+                        p1.Y = m_Settings.PageEdgeToZero.Y + table.DisplayPosition - table.DisplayHeight;
 
                         if (table.DrawBoundary && !table.TextIsHorizontal)
                         {

@@ -117,7 +117,7 @@ namespace sellaTia.LongProfile
             StringFormat sf = new StringFormat();
             sf.Alignment = StringAlignment.Near;
             sf.LineAlignment = StringAlignment.Far;
-            ((SolidBrush)m_StandardBrush).Color = m_Settings.ReferencePlanePen.Color;
+            m_StandardBrush.Color = m_Settings.ReferencePlanePen.Color;
             f_ac = sellaTiaLPDXF.GetACIFromColor(m_Settings.ReferencePlanePen.Color);
 
             // The first datum point gives the height printed at the start of the line; the list
@@ -313,7 +313,7 @@ namespace sellaTia.LongProfile
                 }
                 // Text colour comes from the shared brush, so callers set that brush before
                 // calling.
-                f_ac = sellaTiaLPDXF.GetACIFromColor(((SolidBrush)m_StandardBrush).Color);
+                f_ac = sellaTiaLPDXF.GetACIFromColor(m_StandardBrush.Color);
                 sellaTiaLPDXF.GetEntity_TEXT(ref dxf_sb, p1, "AxisPlaneScale", text, f.Size, 0, sf.Alignment, sf.LineAlignment, false, lt, sc, f_ac);
                 sf.Dispose();
             }
@@ -360,7 +360,7 @@ namespace sellaTia.LongProfile
                 {
                     s.Alignment = StringAlignment.Near;
                 }
-                f_ac = sellaTiaLPDXF.GetACIFromColor(((SolidBrush)m_StandardBrush).Color);
+                f_ac = sellaTiaLPDXF.GetACIFromColor(m_StandardBrush.Color);
                 sellaTiaLPDXF.GetEntity_TEXT(ref dxf_sb, p, "AxisPlaneScale", text, f.Size, 0, s.Alignment, s.LineAlignment, false, lt, sc, f_ac);
                 s.Dispose();
             }
@@ -385,7 +385,7 @@ namespace sellaTia.LongProfile
             StringFormat s = new StringFormat();
             s.Alignment = StringAlignment.Far;
             s.LineAlignment = StringAlignment.Center;
-            ((SolidBrush)m_StandardBrush).Color = m_Settings.VerticalScalePen.Color;
+            m_StandardBrush.Color = m_Settings.VerticalScalePen.Color;
 
             switch (m_Settings.VerticalScaleStyle)
             {
@@ -422,15 +422,15 @@ namespace sellaTia.LongProfile
                 float dx = 0, dy = 0;
                 // The caption goes halfway between the page edge and the zero X; the int cast
                 // drops fractions.
-                p.X = (int)m_Settings.PageEdgeToZero.X / 2;
-                p.Y = (int)m_Settings.PageEdgeToZero.Y;
+                p.X = m_Settings.PageEdgeToZero.X / 2;
+                p.Y = m_Settings.PageEdgeToZero.Y;
                 RecalculateMetersTo10MM(m_GridRect.Left, (m_GridRect.Bottom + m_GridRect.Top)/2, ref dx, ref dy);
                 p2.X = dx;
                 p2.Y = dy;
                                 
                 s.Alignment = StringAlignment.Center;
                 s.LineAlignment = StringAlignment.Near;
-                ((SolidBrush)m_StandardBrush).Color = m_Settings.VerticalScalePen.Color;
+                m_StandardBrush.Color = m_Settings.VerticalScalePen.Color;
                 f_ac = sellaTiaLPDXF.GetACIFromColor(m_Settings.VerticalScalePen.Color);
                 // Its Y is moved to the height of the grid's vertical middle.
                 p.Y = p2.Y;
@@ -450,7 +450,7 @@ namespace sellaTia.LongProfile
         {
             string lt = ""; float sc = 0; int ac = 0; int f_ac = 0;
             sellaTiaLPDXF.GetPenStyleCharacteristics(m_Settings.VerticalScalePen, ref lt, ref sc, ref ac);
-            f_ac = sellaTiaLPDXF.GetACIFromColor(((SolidBrush)m_StandardBrush).Color);
+            f_ac = sellaTiaLPDXF.GetACIFromColor(m_StandardBrush.Color);
 
             PointF p1, p2;										//Рисовальные точки
             p1 = new PointF();
@@ -507,7 +507,7 @@ namespace sellaTia.LongProfile
         {
             string lt = ""; float sc = 0; int ac = 0; int f_ac = 0;
             sellaTiaLPDXF.GetPenStyleCharacteristics(m_Settings.VerticalScalePen, ref lt, ref sc, ref ac);
-            f_ac = sellaTiaLPDXF.GetACIFromColor(((SolidBrush)m_StandardBrush).Color);
+            f_ac = sellaTiaLPDXF.GetACIFromColor(m_StandardBrush.Color);
 
             PointF p1, p2;										//Рисовальные точки
             p1 = new PointF();
@@ -547,7 +547,7 @@ namespace sellaTia.LongProfile
         {
             string lt = ""; float sc = 0; int ac = 0; int f_ac = 0;
             sellaTiaLPDXF.GetPenStyleCharacteristics(m_Settings.VerticalScalePen, ref lt, ref sc, ref ac);
-            f_ac = sellaTiaLPDXF.GetACIFromColor(((SolidBrush)m_StandardBrush).Color);
+            f_ac = sellaTiaLPDXF.GetACIFromColor(m_StandardBrush.Color);
 
             PointF p1, p2;										//Рисовальные точки
             p1 = new PointF();
@@ -602,7 +602,7 @@ namespace sellaTia.LongProfile
         {
             string lt = ""; float sc = 0; int ac = 0; int f_ac = 0;
             sellaTiaLPDXF.GetPenStyleCharacteristics(m_Settings.VerticalScalePen, ref lt, ref sc, ref ac);
-            f_ac = sellaTiaLPDXF.GetACIFromColor(((SolidBrush)m_StandardBrush).Color);
+            f_ac = sellaTiaLPDXF.GetACIFromColor(m_StandardBrush.Color);
 
             PointF p1, p2;										//Рисовальные точки
             p1 = new PointF();
