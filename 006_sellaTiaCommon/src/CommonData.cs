@@ -50,8 +50,7 @@ namespace sellaTia.Common
         // Vrati relacni zaznam typu ../Common/enumDataType
         public bool GetRelationData(string data_name, enumDataType data_type, ref List<List<double>> data_list)
         {
-            bool bRes = unEdCommonMain.GetRelationData(data_name, data_type, ref data_list);
-            return bRes;
+            return unEdCommonMain.GetRelationData(data_name, data_type, ref data_list);
         }
         public void SetRelationData(string data_name, enumDataType data_type, List<List<double>> data_list)
         {
@@ -110,8 +109,7 @@ namespace sellaTia.Common
         /// </summary>
         public bool GetProfileParameters(string c_profil_nazev, ref double sirka, ref double vyska, ref enumWKBGeometry wkbType, ref double[] x, ref double[] y)
         {
-            bool bRes = unEdCommonMain.GetProfileParameters(c_profil_nazev, ref sirka, ref vyska, ref wkbType, ref x,ref y);
-            return bRes;
+            return unEdCommonMain.GetProfileParameters(c_profil_nazev, ref sirka, ref vyska, ref wkbType, ref x,ref y);
         }
 
         public void GetProfileShapeWidthAndHeight(double[] x, double[] y, enumWKBGeometry wkbType, ref double width, ref double height)
@@ -151,8 +149,7 @@ namespace sellaTia.Common
 
         public bool GetTrenchPatternDataParameters(string dataset, ref List<float> list_dn_max, ref List<float> list_width_add, ref List<float> list_bedding_depth)
         {
-            bool bRes = unEdCalcTrench.GetTrenchPatternDataParameters(dataset, ref list_dn_max, ref list_width_add, ref list_bedding_depth);
-            return bRes;
+            return unEdCalcTrench.GetTrenchPatternDataParameters(dataset, ref list_dn_max, ref list_width_add, ref list_bedding_depth);
         }
 
         public void TrenchesComputation()
@@ -212,8 +209,7 @@ namespace sellaTia.Common
         // Vrati formatovany string podle vstupnich parametru
         public string GetFormatedStringByAttributes(int numeric_body, int body_width = 0, string start_text = "", string end_text = "")
         {
-            string strResult = unEdCommonMain.GetFormatedStringByAttributes(numeric_body, body_width, start_text, end_text);
-            return strResult;
+            return unEdCommonMain.GetFormatedStringByAttributes(numeric_body, body_width, start_text, end_text);
         }
         // Nacte casovou radu ze souboru do seznamu hodnot X a Y
         public bool OpenFileOfTimeSeries(string sFile, ref List<double> listOfX, ref List<double> listOfY, string strEngineAndTSName = "" )
