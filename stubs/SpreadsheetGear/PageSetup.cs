@@ -33,12 +33,12 @@ namespace SpreadsheetGear
     // The numbers of these enums are ClosedXML's, so that a cast maps them.
     public enum PageOrientation
     {
-        Landscape = (int)XLPageOrientation.Landscape
+        Landscape = XLPageOrientation.Landscape
     }
 
     public enum PaperSize
     {
-        PaperA4 = (int)XLPaperSize.A4Paper
+        PaperA4 = XLPaperSize.A4Paper
     }
 
     internal sealed class PageSetup : IPageSetup

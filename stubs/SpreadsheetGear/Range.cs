@@ -71,12 +71,12 @@ namespace SpreadsheetGear
     // The numbers of these enums are ClosedXML's, so that a cast maps them.
     public enum LineStyle
     {
-        None = (int)XLBorderStyleValues.None
+        None = XLBorderStyleValues.None
     }
 
     public enum BorderWeight
     {
-        Medium = (int)XLBorderStyleValues.Medium
+        Medium = XLBorderStyleValues.Medium
     }
 
     public enum HAlign

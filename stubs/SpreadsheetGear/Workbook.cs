@@ -57,13 +57,13 @@ namespace SpreadsheetGear
     /// <summary>The error values of a formula; the numbers are ClosedXML's.</summary>
     public enum ValueError
     {
-        Null = (int)XLError.NullValue,
-        Div0 = (int)XLError.DivisionByZero,
-        Value = (int)XLError.IncompatibleValue,
-        Ref = (int)XLError.CellReference,
-        Name = (int)XLError.NameNotRecognized,
-        Num = (int)XLError.NumberInvalid,
-        NA = (int)XLError.NoValueAvailable
+        Null = XLError.NullValue,
+        Div0 = XLError.DivisionByZero,
+        Value = XLError.IncompatibleValue,
+        Ref = XLError.CellReference,
+        Name = XLError.NameNotRecognized,
+        Num = XLError.NumberInvalid,
+        NA = XLError.NoValueAvailable
     }
 
     internal sealed class Workbook : IWorkbook, IWorksheets

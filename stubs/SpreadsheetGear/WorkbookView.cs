@@ -179,7 +179,7 @@ namespace SpreadsheetGear.Windows.Forms
                 MessageBox.Show(this, ex.Message);
             }
             // Formulas may now give other values, and an entry in the last row or column adds another.
-            this.BeginInvoke((Action)this.ShowSheet);
+            this.BeginInvoke(this.ShowSheet);
         }
     }
 }
