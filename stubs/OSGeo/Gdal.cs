@@ -6,7 +6,7 @@ using System.Runtime.InteropServices;
 
 namespace OSGeo.GDAL
 {
-    internal static class N
+    internal static class Native
     {
         internal const string Lib = "libgdal.so.32";
         [DllImport(Lib)] internal static extern void GDALAllRegister();
@@ -66,11 +66,11 @@ namespace OSGeo.GDAL
 
     public static class Gdal
     {
-        public static void AllRegister() { N.GDALAllRegister(); }
-        public static void SetConfigOption(string key, string value) { N.CPLSetConfigOption(key, value); }
+        public static void AllRegister() { Native.GDALAllRegister(); }
+        public static void SetConfigOption(string key, string value) { Native.CPLSetConfigOption(key, value); }
         public static Dataset Open(string name, Access access)
         {
-            IntPtr h = N.GDALOpen(name, (int)access);
+            IntPtr h = Native.GDALOpen(name, (int)access);
             return h == IntPtr.Zero ? null : new Dataset(h);
         }
     }
@@ -85,15 +85,15 @@ namespace OSGeo.GDAL
     {
         internal readonly IntPtr h;
         internal Dataset(IntPtr h) { this.h = h; }
-        ~Dataset() { N.GDALClose(h); }
+        ~Dataset() { Native.GDALClose(h); }
 
-        public int RasterXSize { get { return N.GDALGetRasterXSize(h); } }
-        public int RasterYSize { get { return N.GDALGetRasterYSize(h); } }
-        public int RasterCount { get { return N.GDALGetRasterCount(h); } }
+        public int RasterXSize { get { return Native.GDALGetRasterXSize(h); } }
+        public int RasterYSize { get { return Native.GDALGetRasterYSize(h); } }
+        public int RasterCount { get { return Native.GDALGetRasterCount(h); } }
 
         public Driver GetDriver()
         {
-            IntPtr d = N.GDALGetDatasetDriver(h);
+            IntPtr d = Native.GDALGetDatasetDriver(h);
             return d == IntPtr.Zero ? null : new Driver(d);
         }
 
@@ -101,13 +101,13 @@ namespace OSGeo.GDAL
         public void GetGeoTransform(double[] transform)
         {
             double[] t = new double[6];
-            N.GDALGetGeoTransform(h, t);
+            Native.GDALGetGeoTransform(h, t);
             Array.Copy(t, transform, Math.Min(6, transform.Length));
         }
 
         public Band GetRasterBand(int band)
         {
-            IntPtr b = N.GDALGetRasterBand(h, band);
+            IntPtr b = Native.GDALGetRasterBand(h, band);
             return b == IntPtr.Zero ? null : new Band(b, this);
         }
     }
@@ -118,33 +118,33 @@ namespace OSGeo.GDAL
         private readonly Dataset ds; // the band lives as long as its dataset
         internal Band(IntPtr h, Dataset ds) { this.h = h; this.ds = ds; }
 
-        public int XSize { get { return N.GDALGetRasterBandXSize(h); } }
-        public int YSize { get { return N.GDALGetRasterBandYSize(h); } }
-        public DataType DataType { get { return (DataType)N.GDALGetRasterDataType(h); } }
+        public int XSize { get { return Native.GDALGetRasterBandXSize(h); } }
+        public int YSize { get { return Native.GDALGetRasterBandYSize(h); } }
+        public DataType DataType { get { return (DataType)Native.GDALGetRasterDataType(h); } }
 
-        public ColorInterp GetRasterColorInterpretation() { return (ColorInterp)N.GDALGetRasterColorInterpretation(h); }
-        public int GetOverviewCount() { return N.GDALGetOverviewCount(h); }
+        public ColorInterp GetRasterColorInterpretation() { return (ColorInterp)Native.GDALGetRasterColorInterpretation(h); }
+        public int GetOverviewCount() { return Native.GDALGetOverviewCount(h); }
 
         public Band GetOverview(int i)
         {
-            IntPtr o = N.GDALGetOverview(h, i);
+            IntPtr o = Native.GDALGetOverview(h, i);
             return o == IntPtr.Zero ? null : new Band(o, ds);
         }
 
         // A copy that the caller owns, so it outlives the dataset.
         public ColorTable GetRasterColorTable()
         {
-            IntPtr t = N.GDALGetRasterColorTable(h);
-            return t == IntPtr.Zero ? null : new ColorTable(N.GDALCloneColorTable(t));
+            IntPtr t = Native.GDALGetRasterColorTable(h);
+            return t == IntPtr.Zero ? null : new ColorTable(Native.GDALCloneColorTable(t));
         }
 
-        public void GetOffset(out double val, out int hasval) { val = N.GDALGetRasterOffset(h, out hasval); }
-        public void GetScale(out double val, out int hasval) { val = N.GDALGetRasterScale(h, out hasval); }
-        public void GetNoDataValue(out double val, out int hasval) { val = N.GDALGetRasterNoDataValue(h, out hasval); }
+        public void GetOffset(out double val, out int hasval) { val = Native.GDALGetRasterOffset(h, out hasval); }
+        public void GetScale(out double val, out int hasval) { val = Native.GDALGetRasterScale(h, out hasval); }
+        public void GetNoDataValue(out double val, out int hasval) { val = Native.GDALGetRasterNoDataValue(h, out hasval); }
 
         public int GetStatistics(int approx_ok, int force, out double min, out double max, out double mean, out double stddev)
         {
-            return N.GDALGetRasterStatistics(h, approx_ok, force, out min, out max, out mean, out stddev);
+            return Native.GDALGetRasterStatistics(h, approx_ok, force, out min, out max, out mean, out stddev);
         }
 
         public int ReadRaster(int xOff, int yOff, int xSize, int ySize, byte[] buffer, int buf_xSize, int buf_ySize, int pixelSpace, int lineSpace)
@@ -159,7 +159,7 @@ namespace OSGeo.GDAL
         private int Read(int xOff, int yOff, int xSize, int ySize, Array buffer, int bufX, int bufY, DataType type, int pixelSpace, int lineSpace)
         {
             GCHandle pin = GCHandle.Alloc(buffer, GCHandleType.Pinned);
-            try { return N.GDALRasterIO(h, 0, xOff, yOff, xSize, ySize, pin.AddrOfPinnedObject(), bufX, bufY, (int)type, pixelSpace, lineSpace); }
+            try { return Native.GDALRasterIO(h, 0, xOff, yOff, xSize, ySize, pin.AddrOfPinnedObject(), bufX, bufY, (int)type, pixelSpace, lineSpace); }
             finally { pin.Free(); }
         }
     }
@@ -173,15 +173,15 @@ namespace OSGeo.GDAL
     {
         internal readonly IntPtr h;
         internal ColorTable(IntPtr h) { this.h = h; }
-        public ColorTable(PaletteInterp palette) : this(N.GDALCreateColorTable((int)palette)) { }
-        ~ColorTable() { N.GDALDestroyColorTable(h); }
+        public ColorTable(PaletteInterp palette) : this(Native.GDALCreateColorTable((int)palette)) { }
+        ~ColorTable() { Native.GDALDestroyColorTable(h); }
 
-        public PaletteInterp GetPaletteInterpretation() { return (PaletteInterp)N.GDALGetPaletteInterpretation(h); }
+        public PaletteInterp GetPaletteInterpretation() { return (PaletteInterp)Native.GDALGetPaletteInterpretation(h); }
 
         // Nothing for an index the table does not hold.
         public ColorEntry GetColorEntry(int entry)
         {
-            IntPtr p = N.GDALGetColorEntry(h, entry);
+            IntPtr p = Native.GDALGetColorEntry(h, entry);
             if (p == IntPtr.Zero) return null;
             return new ColorEntry { c1 = Marshal.ReadInt16(p, 0), c2 = Marshal.ReadInt16(p, 2), c3 = Marshal.ReadInt16(p, 4) };
         }
@@ -189,7 +189,7 @@ namespace OSGeo.GDAL
         // Written opaque; the table grows to hold the index.
         public void SetColorEntry(int entry, ColorEntry centry)
         {
-            N.GDALSetColorEntry(h, entry, new short[] { centry.c1, centry.c2, centry.c3, 255 });
+            Native.GDALSetColorEntry(h, entry, new short[] { centry.c1, centry.c2, centry.c3, 255 });
         }
     }
 }

@@ -4,13 +4,13 @@
 // buffer, a read feature) owns its handle and frees it; one got by reference keeps its owner alive.
 using System;
 using System.Runtime.InteropServices;
-using G = OSGeo.GDAL.N;
+using GdalNative = OSGeo.GDAL.Native;
 
 namespace OSGeo.OGR
 {
-    internal static class N
+    internal static class Native
     {
-        const string Lib = G.Lib;
+        const string Lib = GdalNative.Lib;
         [DllImport(Lib)] internal static extern void OGRRegisterAll();
         [DllImport(Lib)] internal static extern IntPtr OGROpen(string name, int update, IntPtr driver);
         [DllImport(Lib)] internal static extern IntPtr OGRGetDriverByName(string name);
@@ -100,17 +100,17 @@ namespace OSGeo.OGR
 
     public static class Ogr
     {
-        public static void RegisterAll() { N.OGRRegisterAll(); }
+        public static void RegisterAll() { Native.OGRRegisterAll(); }
 
         public static DataSource Open(string utf8_path, int update)
         {
-            IntPtr h = N.OGROpen(utf8_path, update, IntPtr.Zero);
+            IntPtr h = Native.OGROpen(utf8_path, update, IntPtr.Zero);
             return h == IntPtr.Zero ? null : new DataSource(h);
         }
 
         public static Driver GetDriverByName(string name)
         {
-            IntPtr h = N.OGRGetDriverByName(name);
+            IntPtr h = Native.OGRGetDriverByName(name);
             return h == IntPtr.Zero ? null : new Driver(h);
         }
     }
@@ -120,11 +120,11 @@ namespace OSGeo.OGR
         internal readonly IntPtr h;
         internal Driver(IntPtr h) { this.h = h; }
 
-        public string GetName() { return G.Str(N.OGR_Dr_GetName(h)); }
+        public string GetName() { return GdalNative.Str(Native.OGR_Dr_GetName(h)); }
 
         public DataSource CreateDataSource(string utf8_path, string[] options)
         {
-            IntPtr ds = N.OGR_Dr_CreateDataSource(h, utf8_path, G.List(options));
+            IntPtr ds = Native.OGR_Dr_CreateDataSource(h, utf8_path, GdalNative.List(options));
             return ds == IntPtr.Zero ? null : new DataSource(ds);
         }
     }
@@ -138,26 +138,26 @@ namespace OSGeo.OGR
         // Closes the data source; a new file is written out here.
         public void Dispose()
         {
-            if (h != IntPtr.Zero) N.OGR_DS_Destroy(h);
+            if (h != IntPtr.Zero) Native.OGR_DS_Destroy(h);
             h = IntPtr.Zero;
             GC.SuppressFinalize(this);
         }
 
-        public void FlushCache() { N.GDALFlushCache(h); }
-        public int GetLayerCount() { return N.OGR_DS_GetLayerCount(h); }
-        public Layer GetLayerByIndex(int index) { return Layer.Wrap(N.OGR_DS_GetLayer(h, index), this); }
-        public Layer GetLayerByName(string layer_name) { return Layer.Wrap(N.OGR_DS_GetLayerByName(h, layer_name), this); }
+        public void FlushCache() { Native.GDALFlushCache(h); }
+        public int GetLayerCount() { return Native.OGR_DS_GetLayerCount(h); }
+        public Layer GetLayerByIndex(int index) { return Layer.Wrap(Native.OGR_DS_GetLayer(h, index), this); }
+        public Layer GetLayerByName(string layer_name) { return Layer.Wrap(Native.OGR_DS_GetLayerByName(h, layer_name), this); }
 
         public Driver GetDriver()
         {
-            IntPtr d = N.OGR_DS_GetDriver(h);
+            IntPtr d = Native.OGR_DS_GetDriver(h);
             return d == IntPtr.Zero ? null : new Driver(d);
         }
 
         public Layer CreateLayer(string name, OSGeo.OSR.SpatialReference srs, wkbGeometryType geom_type, string[] options)
         {
             IntPtr s = srs == null ? IntPtr.Zero : srs.h;
-            return Layer.Wrap(N.OGR_DS_CreateLayer(h, name, s, (int)geom_type, G.List(options)), this);
+            return Layer.Wrap(Native.OGR_DS_CreateLayer(h, name, s, (int)geom_type, GdalNative.List(options)), this);
         }
     }
 
@@ -168,17 +168,17 @@ namespace OSGeo.OGR
         private Layer(IntPtr h, DataSource ds) { this.h = h; this.ds = ds; }
         internal static Layer Wrap(IntPtr h, DataSource ds) { return h == IntPtr.Zero ? null : new Layer(h, ds); }
 
-        public string GetName() { return G.Str(N.OGR_L_GetName(h)); }
-        public wkbGeometryType GetGeomType() { return (wkbGeometryType)N.OGR_L_GetGeomType(h); }
-        public FeatureDefn GetLayerDefn() { return new FeatureDefn(N.OGR_L_GetLayerDefn(h), this); }
-        public int CreateField(FieldDefn field_def, int approx_ok) { return N.OGR_L_CreateField(h, field_def.h, approx_ok); }
-        public int CreateFeature(Feature feature) { return N.OGR_L_CreateFeature(h, feature.h); }
-        public void ResetReading() { N.OGR_L_ResetReading(h); }
-        public long GetFeatureCount(int force) { return N.OGR_L_GetFeatureCount(h, force); }
+        public string GetName() { return GdalNative.Str(Native.OGR_L_GetName(h)); }
+        public wkbGeometryType GetGeomType() { return (wkbGeometryType)Native.OGR_L_GetGeomType(h); }
+        public FeatureDefn GetLayerDefn() { return new FeatureDefn(Native.OGR_L_GetLayerDefn(h), this); }
+        public int CreateField(FieldDefn field_def, int approx_ok) { return Native.OGR_L_CreateField(h, field_def.h, approx_ok); }
+        public int CreateFeature(Feature feature) { return Native.OGR_L_CreateFeature(h, feature.h); }
+        public void ResetReading() { Native.OGR_L_ResetReading(h); }
+        public long GetFeatureCount(int force) { return Native.OGR_L_GetFeatureCount(h, force); }
 
         public Feature GetNextFeature()
         {
-            IntPtr f = N.OGR_L_GetNextFeature(h);
+            IntPtr f = Native.OGR_L_GetNextFeature(h);
             return f == IntPtr.Zero ? null : new Feature(f);
         }
     }
@@ -189,9 +189,9 @@ namespace OSGeo.OGR
         private readonly object owner;
         internal FeatureDefn(IntPtr h, object owner) { this.h = h; this.owner = owner; }
 
-        public string GetName() { return G.Str(N.OGR_FD_GetName(h)); }
-        public int GetFieldCount() { return N.OGR_FD_GetFieldCount(h); }
-        public FieldDefn GetFieldDefn(int i) { return FieldDefn.Wrap(N.OGR_FD_GetFieldDefn(h, i), this); }
+        public string GetName() { return GdalNative.Str(Native.OGR_FD_GetName(h)); }
+        public int GetFieldCount() { return Native.OGR_FD_GetFieldCount(h); }
+        public FieldDefn GetFieldDefn(int i) { return FieldDefn.Wrap(Native.OGR_FD_GetFieldDefn(h, i), this); }
     }
 
     public class FieldDefn
@@ -200,54 +200,54 @@ namespace OSGeo.OGR
         private readonly object owner; // null: this object owns the handle
         private FieldDefn(IntPtr h, object owner) { this.h = h; this.owner = owner; }
         internal static FieldDefn Wrap(IntPtr h, object owner) { return h == IntPtr.Zero ? null : new FieldDefn(h, owner); }
-        public FieldDefn(string name, FieldType field_type) : this(N.OGR_Fld_Create(name, (int)field_type), null) { }
-        ~FieldDefn() { if (owner == null) N.OGR_Fld_Destroy(h); }
+        public FieldDefn(string name, FieldType field_type) : this(Native.OGR_Fld_Create(name, (int)field_type), null) { }
+        ~FieldDefn() { if (owner == null) Native.OGR_Fld_Destroy(h); }
 
-        public void SetWidth(int width) { N.OGR_Fld_SetWidth(h, width); }
-        public int GetWidth() { return N.OGR_Fld_GetWidth(h); }
-        public string GetNameRef() { return G.Str(N.OGR_Fld_GetNameRef(h)); }
-        public FieldType GetFieldType() { return (FieldType)N.OGR_Fld_GetType(h); }
-        public FieldSubType GetSubType() { return (FieldSubType)N.OGR_Fld_GetSubType(h); }
+        public void SetWidth(int width) { Native.OGR_Fld_SetWidth(h, width); }
+        public int GetWidth() { return Native.OGR_Fld_GetWidth(h); }
+        public string GetNameRef() { return GdalNative.Str(Native.OGR_Fld_GetNameRef(h)); }
+        public FieldType GetFieldType() { return (FieldType)Native.OGR_Fld_GetType(h); }
+        public FieldSubType GetSubType() { return (FieldSubType)Native.OGR_Fld_GetSubType(h); }
     }
 
     public class Feature
     {
         internal IntPtr h;
         internal Feature(IntPtr h) { this.h = h; }
-        public Feature(FeatureDefn feature_def) : this(N.OGR_F_Create(feature_def.h)) { }
+        public Feature(FeatureDefn feature_def) : this(Native.OGR_F_Create(feature_def.h)) { }
         ~Feature() { Dispose(); }
 
         // Geometries and field definitions got from this feature are not to be used afterwards.
         public void Dispose()
         {
-            if (h != IntPtr.Zero) N.OGR_F_Destroy(h);
+            if (h != IntPtr.Zero) Native.OGR_F_Destroy(h);
             h = IntPtr.Zero;
             GC.SuppressFinalize(this);
         }
 
-        public long GetFID() { return N.OGR_F_GetFID(h); }
-        public int GetFieldCount() { return N.OGR_F_GetFieldCount(h); }
-        public int GetFieldIndex(string field_name) { return N.OGR_F_GetFieldIndex(h, field_name); }
-        public FieldDefn GetFieldDefnRef(int id) { return FieldDefn.Wrap(N.OGR_F_GetFieldDefnRef(h, id), this); }
+        public long GetFID() { return Native.OGR_F_GetFID(h); }
+        public int GetFieldCount() { return Native.OGR_F_GetFieldCount(h); }
+        public int GetFieldIndex(string field_name) { return Native.OGR_F_GetFieldIndex(h, field_name); }
+        public FieldDefn GetFieldDefnRef(int id) { return FieldDefn.Wrap(Native.OGR_F_GetFieldDefnRef(h, id), this); }
         public FieldType GetFieldType(int id) { return GetFieldDefnRef(id).GetFieldType(); }
-        public bool IsFieldSet(int id) { return N.OGR_F_IsFieldSet(h, id) != 0; }
-        public string GetFieldAsString(int id) { return G.Str(N.OGR_F_GetFieldAsString(h, id)); }
-        public int GetFieldAsInteger(int id) { return N.OGR_F_GetFieldAsInteger(h, id); }
-        public long GetFieldAsInteger64(int id) { return N.OGR_F_GetFieldAsInteger64(h, id); }
-        public double GetFieldAsDouble(int id) { return N.OGR_F_GetFieldAsDouble(h, id); }
-        public void SetField(int id, string value) { N.OGR_F_SetFieldString(h, id, value); }
-        public void SetField(int id, int value) { N.OGR_F_SetFieldInteger(h, id, value); }
-        public void SetField(int id, double value) { N.OGR_F_SetFieldDouble(h, id, value); }
+        public bool IsFieldSet(int id) { return Native.OGR_F_IsFieldSet(h, id) != 0; }
+        public string GetFieldAsString(int id) { return GdalNative.Str(Native.OGR_F_GetFieldAsString(h, id)); }
+        public int GetFieldAsInteger(int id) { return Native.OGR_F_GetFieldAsInteger(h, id); }
+        public long GetFieldAsInteger64(int id) { return Native.OGR_F_GetFieldAsInteger64(h, id); }
+        public double GetFieldAsDouble(int id) { return Native.OGR_F_GetFieldAsDouble(h, id); }
+        public void SetField(int id, string value) { Native.OGR_F_SetFieldString(h, id, value); }
+        public void SetField(int id, int value) { Native.OGR_F_SetFieldInteger(h, id, value); }
+        public void SetField(int id, double value) { Native.OGR_F_SetFieldDouble(h, id, value); }
 
         public void SetField(int id, int year, int month, int day, int hour, int minute, int second, int tzflag)
         {
-            N.OGR_F_SetFieldDateTime(h, id, year, month, day, hour, minute, second, tzflag);
+            Native.OGR_F_SetFieldDateTime(h, id, year, month, day, hour, minute, second, tzflag);
         }
 
         // The feature keeps its own copy of the geometry; 0 means success.
-        public int SetGeometry(Geometry geom) { return N.OGR_F_SetGeometry(h, geom == null ? IntPtr.Zero : geom.h); }
-        public Geometry GetGeometryRef() { return Geometry.Wrap(N.OGR_F_GetGeometryRef(h), this); }
-        public string GetStyleString() { return G.Str(N.OGR_F_GetStyleString(h)); }
+        public int SetGeometry(Geometry geom) { return Native.OGR_F_SetGeometry(h, geom == null ? IntPtr.Zero : geom.h); }
+        public Geometry GetGeometryRef() { return Geometry.Wrap(Native.OGR_F_GetGeometryRef(h), this); }
+        public string GetStyleString() { return GdalNative.Str(Native.OGR_F_GetStyleString(h)); }
     }
 
     public class Geometry
@@ -256,37 +256,37 @@ namespace OSGeo.OGR
         private readonly object owner; // null: this object owns the handle
         private Geometry(IntPtr h, object owner) { this.h = h; this.owner = owner; }
         internal static Geometry Wrap(IntPtr h, object owner) { return h == IntPtr.Zero ? null : new Geometry(h, owner); }
-        public Geometry(wkbGeometryType type) : this(N.OGR_G_CreateGeometry((int)type), null) { }
-        ~Geometry() { if (owner == null) N.OGR_G_DestroyGeometry(h); }
+        public Geometry(wkbGeometryType type) : this(Native.OGR_G_CreateGeometry((int)type), null) { }
+        ~Geometry() { if (owner == null) Native.OGR_G_DestroyGeometry(h); }
 
-        public wkbGeometryType GetGeometryType() { return (wkbGeometryType)N.OGR_G_GetGeometryType(h); }
-        public void AddPoint(double x, double y, double z) { N.OGR_G_AddPoint(h, x, y, z); }
+        public wkbGeometryType GetGeometryType() { return (wkbGeometryType)Native.OGR_G_GetGeometryType(h); }
+        public void AddPoint(double x, double y, double z) { Native.OGR_G_AddPoint(h, x, y, z); }
 
         // Adds a copy of other; 0 means success.
-        public int AddGeometry(Geometry other) { return N.OGR_G_AddGeometry(h, other.h); }
-        public int GetGeometryCount() { return N.OGR_G_GetGeometryCount(h); }
-        public Geometry GetGeometryRef(int geom) { return Wrap(N.OGR_G_GetGeometryRef(h, geom), this); }
-        public int GetPointCount() { return N.OGR_G_GetPointCount(h); }
+        public int AddGeometry(Geometry other) { return Native.OGR_G_AddGeometry(h, other.h); }
+        public int GetGeometryCount() { return Native.OGR_G_GetGeometryCount(h); }
+        public Geometry GetGeometryRef(int geom) { return Wrap(Native.OGR_G_GetGeometryRef(h, geom), this); }
+        public int GetPointCount() { return Native.OGR_G_GetPointCount(h); }
 
         // Fills x, y and, where the array has room, z (0 for a 2D geometry).
         public void GetPoint(int iPoint, double[] argout)
         {
             double x, y, z;
-            N.OGR_G_GetPoint(h, iPoint, out x, out y, out z);
+            Native.OGR_G_GetPoint(h, iPoint, out x, out y, out z);
             argout[0] = x; argout[1] = y;
             if (argout.Length > 2) argout[2] = z;
         }
 
-        public bool IsRing() { return N.OGR_G_IsRing(h) != 0; }
-        public bool Intersect(Geometry other) { return N.OGR_G_Intersects(h, other.h) != 0; }
-        public Geometry Intersection(Geometry other) { return Wrap(N.OGR_G_Intersection(h, other.h), null); }
-        public Geometry ConvexHull() { return Wrap(N.OGR_G_ConvexHull(h), null); }
-        public Geometry Buffer(double distance, int quadsecs) { return Wrap(N.OGR_G_Buffer(h, distance, quadsecs), null); }
+        public bool IsRing() { return Native.OGR_G_IsRing(h) != 0; }
+        public bool Intersect(Geometry other) { return Native.OGR_G_Intersects(h, other.h) != 0; }
+        public Geometry Intersection(Geometry other) { return Wrap(Native.OGR_G_Intersection(h, other.h), null); }
+        public Geometry ConvexHull() { return Wrap(Native.OGR_G_ConvexHull(h), null); }
+        public Geometry Buffer(double distance, int quadsecs) { return Wrap(Native.OGR_G_Buffer(h, distance, quadsecs), null); }
 
         // A collection of triangles as polygons (onlyEdges 0) or of edges as lines.
         public Geometry DelaunayTriangulation(double dfTolerance, int bOnlyEdges)
         {
-            return Wrap(N.OGR_G_DelaunayTriangulation(h, dfTolerance, bOnlyEdges), null);
+            return Wrap(Native.OGR_G_DelaunayTriangulation(h, dfTolerance, bOnlyEdges), null);
         }
     }
 }

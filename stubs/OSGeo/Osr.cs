@@ -3,13 +3,13 @@
 // (libgdal.so.32) by P/Invoke, which finds PROJ's own database.
 using System;
 using System.Runtime.InteropServices;
-using G = OSGeo.GDAL.N;
+using GdalNative = OSGeo.GDAL.Native;
 
 namespace OSGeo.OSR
 {
-    internal static class N
+    internal static class Native
     {
-        const string Lib = G.Lib;
+        const string Lib = GdalNative.Lib;
         [DllImport(Lib)] internal static extern void OSRSetPROJSearchPaths(string[] paths);
         [DllImport(Lib)] internal static extern IntPtr OSRNewSpatialReference(string wkt);
         [DllImport(Lib)] internal static extern void OSRRelease(IntPtr srs);
@@ -24,24 +24,24 @@ namespace OSGeo.OSR
 
     public static class Osr
     {
-        public static void SetPROJSearchPaths(string[] utf8_paths) { N.OSRSetPROJSearchPaths(G.List(utf8_paths)); }
+        public static void SetPROJSearchPaths(string[] utf8_paths) { Native.OSRSetPROJSearchPaths(GdalNative.List(utf8_paths)); }
     }
 
     public class SpatialReference
     {
         internal readonly IntPtr h;
-        public SpatialReference(string wkt) { h = N.OSRNewSpatialReference(wkt); }
-        ~SpatialReference() { N.OSRRelease(h); }
+        public SpatialReference(string wkt) { h = Native.OSRNewSpatialReference(wkt); }
+        ~SpatialReference() { Native.OSRRelease(h); }
 
-        public int ImportFromEPSG(int arg) { return N.OSRImportFromEPSG(h, arg); }
-        public void SetAxisMappingStrategy(AxisMappingStrategy strategy) { N.OSRSetAxisMappingStrategy(h, (int)strategy); }
+        public int ImportFromEPSG(int arg) { return Native.OSRImportFromEPSG(h, arg); }
+        public void SetAxisMappingStrategy(AxisMappingStrategy strategy) { Native.OSRSetAxisMappingStrategy(h, (int)strategy); }
     }
 
     public class CoordinateTransformation
     {
         internal readonly IntPtr h; // zero when PROJ finds no way between the two systems
-        public CoordinateTransformation(SpatialReference src, SpatialReference dst) { h = N.OCTNewCoordinateTransformation(src.h, dst.h); }
-        ~CoordinateTransformation() { if (h != IntPtr.Zero) N.OCTDestroyCoordinateTransformation(h); }
+        public CoordinateTransformation(SpatialReference src, SpatialReference dst) { h = Native.OCTNewCoordinateTransformation(src.h, dst.h); }
+        ~CoordinateTransformation() { if (h != IntPtr.Zero) Native.OCTDestroyCoordinateTransformation(h); }
 
         // Transforms x, y and, where the array holds it, z in place; a point that cannot be
         // transformed, or a transformation that could not be made, leaves the array as it was.
@@ -49,7 +49,7 @@ namespace OSGeo.OSR
         {
             if (h == IntPtr.Zero) return;
             double[] x = { inout[0] }, y = { inout[1] }, z = { inout.Length > 2 ? inout[2] : 0 };
-            if (N.OCTTransform(h, 1, x, y, z) == 0) return;
+            if (Native.OCTTransform(h, 1, x, y, z) == 0) return;
             inout[0] = x[0]; inout[1] = y[0];
             if (inout.Length > 2) inout[2] = z[0];
         }
