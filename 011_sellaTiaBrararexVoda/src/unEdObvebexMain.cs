@@ -1173,18 +1173,18 @@ namespace sellaTia.Brararex.Voda
 
                     if (dLength > 0 && dLength >= distance)
                     {
-                        int num = list_of_points.Count - 1;
+                        int segment_count = list_of_points.Count - 1;
                         // Never true, since dLength >= distance was just checked; the final vertex
                         // is instead found by the loop below.
                         if (dLength - distance < 0)
                         {
-                            segment_index = num - 1;
-                            return new unEdPoint(list_of_points[num].X, list_of_points[num].Y, list_of_points[num].Z);
+                            segment_index = segment_count - 1;
+                            return new unEdPoint(list_of_points[segment_count].X, list_of_points[segment_count].Y, list_of_points[segment_count].Z);
                         }
 
                         double distance_on_seg = distance;
                         unEdPoint pp = null;
-                        for (int i = 0; i < num; i++)
+                        for (int i = 0; i < segment_count; i++)
                         {
                             // distance_on_seg is what is left after subtracting the segments
                             // already passed. Example: segments 10 and 10 with a distance of 13
@@ -2251,9 +2251,9 @@ namespace sellaTia.Brararex.Voda
 
                                         if (ListOfWaterLines_SecondSet[j].Parent.DataTable.Columns.Contains("c_profil_nazev"))
                                         {
-                                            string str1 = sellaTiaObvebexAttributes.GetPipeProfileName(ListOfWaterLines_SecondSet[j]);
-                                            if (str1.Length > 0)
-                                                oCP.description = string.Format("{0}, {1}", oCP.description, str1);
+                                            string profile_name = sellaTiaObvebexAttributes.GetPipeProfileName(ListOfWaterLines_SecondSet[j]);
+                                            if (profile_name.Length > 0)
+                                                oCP.description = string.Format("{0}, {1}", oCP.description, profile_name);
                                         }
                                     }
                                     else
@@ -2263,9 +2263,9 @@ namespace sellaTia.Brararex.Voda
 
                                         if (ListOfWaterLines_SecondSet[j].Parent.DataTable.Columns.Contains("c_profil_nazev"))
                                         {
-                                            string str1 = sellaTiaObvebexAttributes.GetPipeProfileName(ListOfWaterLines_SecondSet[j]);
-                                            if (str1.Length > 0)
-                                                oCP.description = string.Format("{0}, {1}", oCP.description, str1);
+                                            string profile_name = sellaTiaObvebexAttributes.GetPipeProfileName(ListOfWaterLines_SecondSet[j]);
+                                            if (profile_name.Length > 0)
+                                                oCP.description = string.Format("{0}, {1}", oCP.description, profile_name);
                                         }
                                        
                                         // GetNodeNote is called on a line feature here; what it
@@ -2409,9 +2409,9 @@ namespace sellaTia.Brararex.Voda
 
                                     if (ListOfSewerLines[j].Parent.DataTable.Columns.Contains("c_profil_nazev"))
                                     {
-                                        string str1 = sellaTiaObvebexAttributes.GetPipeProfileName(ListOfSewerLines[j]);
-                                        if (str1.Length > 0)
-                                            oCP.description = string.Format("{0}, {1}", oCP.description, str1);
+                                        string profile_name = sellaTiaObvebexAttributes.GetPipeProfileName(ListOfSewerLines[j]);
+                                        if (profile_name.Length > 0)
+                                            oCP.description = string.Format("{0}, {1}", oCP.description, profile_name);
                                     }
 
                                     if (ListOfSewerLines[j].DataRow["c_system_odvodneni"].GetType() != typeof(System.DBNull))
@@ -2433,9 +2433,9 @@ namespace sellaTia.Brararex.Voda
 
                                     if (ListOfSewerLines[j].Parent.DataTable.Columns.Contains("c_profil_nazev"))
                                     {
-                                        string str1 = sellaTiaObvebexAttributes.GetPipeProfileName(ListOfSewerLines[j]);
-                                        if (str1.Length > 0)
-                                            oCP.description = string.Format("{0}, {1}", oCP.description, str1);
+                                        string profile_name = sellaTiaObvebexAttributes.GetPipeProfileName(ListOfSewerLines[j]);
+                                        if (profile_name.Length > 0)
+                                            oCP.description = string.Format("{0}, {1}", oCP.description, profile_name);
                                     }
 
                                     string str = sellaTiaObvebexAttributes.GetNodeNote(ListOfSewerLines[j]);
