@@ -131,8 +131,7 @@ namespace sellaTia.Brararex.Hydro
         /// <returns>True když je zpracován stisk tlačítka myši</returns>
         public Boolean Event_MouseDown(object sender, System.Windows.Forms.MouseEventArgs e, enumWorkingMode mode, double no_pixels_in_m, unEdPoint coor, List<string> list_of_tables)
         {
-            Boolean result = false;
-            return result;
+            return false;
         }
 
         /// <summary>
@@ -147,8 +146,7 @@ namespace sellaTia.Brararex.Hydro
         /// <returns>True když je zpracován pohyb myši</returns>
         public Boolean Event_MouseMove(object sender, System.Windows.Forms.MouseEventArgs e, enumWorkingMode mode, double no_pixels_in_m, unEdPoint coor, List<string> list_of_tables)
         {
-            Boolean result = false;
-            return result;
+            return false;
         }
 
         /// <summary>
@@ -245,8 +243,7 @@ namespace sellaTia.Brararex.Hydro
         /// <returns></returns> 
         public Boolean RedrawBackground(Graphics hDc, Rectangle drawRect, Rectangle canvasZoomRect, Point canvasMarginXY, double canvasScaleRate)
         {
-            Boolean result = false;
-            return result;
+            return false;
         }
 
         /// <summary>
@@ -260,8 +257,7 @@ namespace sellaTia.Brararex.Hydro
         /// <returns></returns> 
         public Boolean RedrawForeground(Graphics hDc, Rectangle drawRect, Rectangle canvasZoomRect, Point canvasMarginXY, double canvasScaleRate)
         {
-            Boolean result = false;
-            return result;
+            return false;
         }
 
         /// <summary>
