@@ -159,7 +159,7 @@ namespace sellaTia.Brararex.Hydro
                 && source_rain_gauge.SubType > 1 && source_rain_gauge.SubType < 4)
             {
                 string tsName = sellaTiaObvebexAttributes.GetRainGaugeTSName(source_rain_gauge);
-                if (source_rain_gauge.SubType == 2)
+                if (source_rain_gauge.SubType == (int)sellaTiaObvebexMain.sellaTiaRainGaugeSubType.urgstCasovyRadKlimatDataOut)
                 {
                     List<List<double>> xAndYData = new List<List<double>>();
                     if (new sellaTia.Common.CommonData().GetRelationData(tsName, sellaTia.Common.enumDataType.TimeSeries, ref xAndYData))
@@ -169,7 +169,7 @@ namespace sellaTia.Brararex.Hydro
                         return ppList;
                     }
                 }
-                else if (source_rain_gauge.SubType == 3)
+                else if (source_rain_gauge.SubType == (int)sellaTiaObvebexMain.sellaTiaRainGaugeSubType.urgstCasovyRadOdEnvisu)
                 {
                     List<double> XTimeSearies = new List<double>();
                     List<double> YTimeSearies = new List<double>();
