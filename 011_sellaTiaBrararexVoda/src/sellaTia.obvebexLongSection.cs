@@ -417,9 +417,9 @@ namespace sellaTia.Brararex.Voda
                     int lstCount = lstSourceNodes.Count;
                     for (int ind = 0; ind < lstCount; ind++)
                     {
-                        // 2147483647 marks a value not found yet. A real attribute equal to it
+                        // NULL_VALUE marks a value not found yet. A real attribute equal to it
                         // would be treated as missing.
-                        UPvalue = 2147483647;
+                        UPvalue = sellaTiaObvebexAttributes.NULL_VALUE;
                         OPTNodeInName = sellaTiaLP.GetNodeOptionalAttributName_In(lstSourceNodes[ind]);
                         // The incoming-side value is read from to_link under the mapped "In"
                         // column name. That column can differ from the node's own column name.
@@ -428,28 +428,28 @@ namespace sellaTia.Brararex.Voda
 
                         // This falls back to the node's own column, which is named like the
                         // optional attribute itself.
-                        if (UPvalue == 2147483647 && node.Parent.DataTable.Columns.Contains(lstSourceNodes[ind]) && node.DataRow[lstSourceNodes[ind]].GetType() != typeof(DBNull))
+                        if (UPvalue == sellaTiaObvebexAttributes.NULL_VALUE && node.Parent.DataTable.Columns.Contains(lstSourceNodes[ind]) && node.DataRow[lstSourceNodes[ind]].GetType() != typeof(DBNull))
                             UPvalue = Convert.ToSingle(node.DataRow[lstSourceNodes[ind]]);
 
-                        DOWNvalue = 2147483647;
+                        DOWNvalue = sellaTiaObvebexAttributes.NULL_VALUE;
                         OPTNodeOutName = sellaTiaLP.GetNodeOptionalAttributName_Out(lstSourceNodes[ind]);
                         if (OPTNodeOutName.Length > 0 && from_link != null && from_link.Parent.DataTable.Columns.Contains(OPTNodeOutName) && from_link.DataRow[OPTNodeOutName].GetType() != typeof(DBNull))
                             DOWNvalue = Convert.ToSingle(from_link.DataRow[OPTNodeOutName]);
 
-                        if (DOWNvalue == 2147483647 && node.Parent.DataTable.Columns.Contains(lstSourceNodes[ind]) && node.DataRow[lstSourceNodes[ind]].GetType() != typeof(DBNull))
+                        if (DOWNvalue == sellaTiaObvebexAttributes.NULL_VALUE && node.Parent.DataTable.Columns.Contains(lstSourceNodes[ind]) && node.DataRow[lstSourceNodes[ind]].GetType() != typeof(DBNull))
                             DOWNvalue = Convert.ToSingle(node.DataRow[lstSourceNodes[ind]]);
 
                         // With no value on either side, both sides take the node elevation. With
                         // one side found, it is copied to the other. The profile therefore always
                         // gets two real numbers.
-                        if (UPvalue == 2147483647 && DOWNvalue == 2147483647)
+                        if (UPvalue == sellaTiaObvebexAttributes.NULL_VALUE && DOWNvalue == sellaTiaObvebexAttributes.NULL_VALUE)
                         {
                             UPvalue = Convert.ToSingle(sellaTiaObvebexAttributes.GetNodeElevation(node));
                             DOWNvalue = UPvalue;
                         }
-                        else if (UPvalue == 2147483647 && DOWNvalue != 2147483647)
+                        else if (UPvalue == sellaTiaObvebexAttributes.NULL_VALUE && DOWNvalue != sellaTiaObvebexAttributes.NULL_VALUE)
                             UPvalue = DOWNvalue;
-                        else if (UPvalue != 2147483647 && DOWNvalue == 2147483647)
+                        else if (UPvalue != sellaTiaObvebexAttributes.NULL_VALUE && DOWNvalue == sellaTiaObvebexAttributes.NULL_VALUE)
                             DOWNvalue = UPvalue;
 
                         status = sellaTiaLP.NodeDataUpdate(node.sellaTiaID, lstSourceNodes[ind], UPvalue, DOWNvalue);

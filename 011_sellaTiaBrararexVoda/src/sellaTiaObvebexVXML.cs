@@ -15,7 +15,7 @@ namespace sellaTia.Brararex.Voda
         /// This is the sentinel the attribute helpers return for a missing numeric value, equal to
         /// int.MaxValue. It is compared with exact ==.
         /// </summary>
-        private const double NullValue = 2147483647;
+        private const double NullValue = sellaTiaObvebexAttributes.NULL_VALUE;
 
         /// <summary>
         /// ListOfUsek must be non-empty. An empty list, with pressure requested, throws at index 0,
