@@ -406,35 +406,33 @@ namespace sellaTia.Brararex.Voda
                     // rows, and a pipe whose upstream node is null adds no row but still
                     // advances the stationing in this loop.
                     Node = sellaTiaObvebexAttributes.GetPipeUpstreamNode(ListOfUsek[i1]);
+                    //calculation of pipe length
+                    if (string.Equals(ListOfUsek[i1].Parent.Name, "v_potrubi"))
                     {
-                        //calculation of pipe length
-                        if (string.Equals(ListOfUsek[i1].Parent.Name, "v_potrubi"))
-                        {
-                            pipe_Length = sellaTiaObvebexAttributes.GetPipeLength(ListOfUsek[i1]);
-                        }
-                        else
-                        {
-                            pipe_Length = unEdObvebexMain.LengthOfPolyline(ListOfUsek[i1].GraphicObject.Vertexes);
-                        }
-                        // A length equal to NullValue is replaced by 10 m. This keeps stationing
-                        // moving forward, so later rows do not pile up at the same station.
-                        if (pipe_Length == NullValue)
-                        {
-                            pipe_Length = 10;
-                        }
-                        // Rounding to 2 decimals before adding to the running sum has to match the
-                        // second loop. Both loops must produce the same stations, so terrain and
-                        // material rows line up. For example, lengths 12.345 and 7.001 give
-                        // stations 12.35 and 19.35.
-                        pipe_Length = System.Math.Round(pipe_Length, 2);
-                        stationing = stationing + pipe_Length;
-                        //the other nodes were processed after each iteration
-                        if (Node != null)
-                        {
-                            XmlElement terrain2 = CreateTopologyTerrainElement(xmlDoc, stationing, global_id, Node, ListOfUsek[i1], IsPressureHeight);
-                            global_id++;
-                            topology.AppendChild(terrain2);
-                        }
+                        pipe_Length = sellaTiaObvebexAttributes.GetPipeLength(ListOfUsek[i1]);
+                    }
+                    else
+                    {
+                        pipe_Length = unEdObvebexMain.LengthOfPolyline(ListOfUsek[i1].GraphicObject.Vertexes);
+                    }
+                    // A length equal to NullValue is replaced by 10 m. This keeps stationing
+                    // moving forward, so later rows do not pile up at the same station.
+                    if (pipe_Length == NullValue)
+                    {
+                        pipe_Length = 10;
+                    }
+                    // Rounding to 2 decimals before adding to the running sum has to match the
+                    // second loop. Both loops must produce the same stations, so terrain and
+                    // material rows line up. For example, lengths 12.345 and 7.001 give
+                    // stations 12.35 and 19.35.
+                    pipe_Length = System.Math.Round(pipe_Length, 2);
+                    stationing = stationing + pipe_Length;
+                    //the other nodes were processed after each iteration
+                    if (Node != null)
+                    {
+                        XmlElement terrain2 = CreateTopologyTerrainElement(xmlDoc, stationing, global_id, Node, ListOfUsek[i1], IsPressureHeight);
+                        global_id++;
+                        topology.AppendChild(terrain2);
                     }
                 }
                 #region USEKY
