@@ -1014,11 +1014,11 @@ namespace sellaTia.Brararex.Welratia
         }
         /// <summary>
         /// Sums the segment lengths from vertex start_index to end_index. An invalid or empty range
-        /// returns 0. Despite its name, the result is in coordinate units.
+        /// returns 0. The result is in coordinate units.
         /// </summary>
         internal static double LengthOfPolyline(List<unEdPoint> ListOfPoints, int start_index, int end_index)
         {
-            double distance_in_km = 0d;
+            double length = 0d;
             if (ListOfPoints.Count > 0 && start_index < end_index && start_index > -1 && end_index < ListOfPoints.Count)
             {
                 double dx;
@@ -1026,10 +1026,10 @@ namespace sellaTia.Brararex.Welratia
                 for (int i = start_index; i < end_index; i++)
                 {
                     dx = PointToPointDistance(ListOfPoints[i], ListOfPoints[i + 1]);
-                    distance_in_km += dx;
+                    length += dx;
                 }
             }
-            return distance_in_km;
+            return length;
         }
 
         /// <summary>
