@@ -919,7 +919,7 @@ namespace sellaTia.Brararex.Voda
                     int selIndex = this.cbSelectPointFeaturesConectedToSelectedLineFeatures.SelectedIndex;
 
                     int table_count = this.list_of_line_feature_names.Count;
-                    int point_feature_cnt = 0;
+                    int line_feature_cnt = 0;
                     int iProgress = 0;
 
                     for (int i = 0; i < table_count; i++)
@@ -929,12 +929,10 @@ namespace sellaTia.Brararex.Voda
                         line_features = sellaTiaObvebexFindSelect.GetSelectedFeatures(new string[] { this.list_of_line_feature_names[i] });
                         if (line_features != null && line_features.Count > 0)
                         {
-                            // Despite its name, this count is the number of selected line features
-                            // in the current table.
-                            point_feature_cnt = line_features.Count;
-                            for (int j = 0; j < point_feature_cnt; j++)
+                            line_feature_cnt = line_features.Count;
+                            for (int j = 0; j < line_feature_cnt; j++)
                             {
-                                iProgress = 100 * j / point_feature_cnt;
+                                iProgress = 100 * j / line_feature_cnt;
                                 unEdObvebexMain.unEdService.ProgressValue(iProgress);
 
                                 if (selIndex == 0 || selIndex == 1)
