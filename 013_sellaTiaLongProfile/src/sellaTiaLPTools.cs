@@ -918,23 +918,22 @@ namespace sellaTia.LongProfile
                         float start_z = starter.EndNode.Stationing;
                         float start_invert = starter.EndNode.Z - starter.EndDepth;
                         // Minimum depth at the start is duct height plus cover, e.g. 0.30 + 1.80 =
-                        // 2.10 m. It is compared with EndDepth, which is a depth, whatever the
-                        // name says.
-                        float min_invert = starter.DuctHeight + min_cover;
+                        // 2.10 m. It is compared with EndDepth, which is a depth.
+                        float min_depth = starter.DuctHeight + min_cover;
 
                         // A start point already at or below that depth is left as it is.
-                        if (starter.EndDepth < min_invert)
+                        if (starter.EndDepth < min_depth)
                         {
                             // If the node is already deep enough, only the link end is lowered to
                             // the minimum.
-                            if (starter.EndNode.DepthOrHeight >= min_invert)
+                            if (starter.EndNode.DepthOrHeight >= min_depth)
                             {
-                                starter.EndDepth = min_invert;
+                                starter.EndDepth = min_depth;
                             }
-                            else if (this.CanShiftNodeInvert(starter.EndNode, starter.EndNode.Z - min_invert))
+                            else if (this.CanShiftNodeInvert(starter.EndNode, starter.EndNode.Z - min_depth))
                             {
-                                starter.EndNode.DepthOrHeight = starter.EndNode.Z - min_invert;
-                                starter.EndDepth = min_invert;
+                                starter.EndNode.DepthOrHeight = starter.EndNode.Z - min_depth;
+                                starter.EndDepth = min_depth;
                             }
                         }
 
