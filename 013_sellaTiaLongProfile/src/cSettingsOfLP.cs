@@ -579,9 +579,8 @@ namespace sellaTia.LongProfile
         {
             // True means the edited item is a top-level bag property, so its Value is the whole
             // new object. False means Value is a single member of that object, and the handlers
-            // then patch only that member. The name says font, but it covers sizes, points and
-            // pens as well.
-            bool valueIsFont = true;
+            // then patch only that member.
+            bool valueIsWholeObject = true;
 
             string name_to_find = e.ChangedItem.PropertyDescriptor.Name;
             // When the parent is one of the bag's own descriptors, the change is inside an
@@ -590,7 +589,7 @@ namespace sellaTia.LongProfile
             if (e.ChangedItem.Parent != null && e.ChangedItem.Parent.PropertyDescriptor != null &&
                 e.ChangedItem.Parent.PropertyDescriptor.GetType() == typeof(sellaTiaPropertyDescriptor))
             {
-                valueIsFont = false;
+                valueIsWholeObject = false;
                 name_to_find = e.ChangedItem.Parent.PropertyDescriptor.Name;
             }
 
@@ -606,32 +605,32 @@ namespace sellaTia.LongProfile
             // not contain "m_Scale", so it still reaches its own branch.
             if (name_to_find.Contains("m_Page"))
             {
-                UpdateProperty_PageArrangements(e, name_to_find, valueIsFont);
+                UpdateProperty_PageArrangements(e, name_to_find, valueIsWholeObject);
                 return;
             }
 
 
             if (name_to_find.Contains("m_Scale"))
             {
-                UpdateProperty_ScaleDefinition(e, name_to_find, valueIsFont);
+                UpdateProperty_ScaleDefinition(e, name_to_find, valueIsWholeObject);
                 return;
             }
 
             if (name_to_find.Contains("m_ProfileName"))
             {
-                UpdateProperty_ProfileName(e, name_to_find, valueIsFont);
+                UpdateProperty_ProfileName(e, name_to_find, valueIsWholeObject);
                 return;
             }
 
             if (name_to_find.Contains("m_ReferencePlane"))
             {
-                UpdateProperty_ReferencePlane(e, name_to_find, valueIsFont);
+                UpdateProperty_ReferencePlane(e, name_to_find, valueIsWholeObject);
                 return;
             }
 
             if (name_to_find.Contains("m_Grid"))
             {
-                UpdateProperty_Grid(e, name_to_find, valueIsFont);
+                UpdateProperty_Grid(e, name_to_find, valueIsWholeObject);
                 return;
             }
 
@@ -639,7 +638,7 @@ namespace sellaTia.LongProfile
 
             if (name_to_find.Contains("m_VerticalScale"))
             {
-                UpdateProperty_VerticalScale(e, name_to_find, valueIsFont);
+                UpdateProperty_VerticalScale(e, name_to_find, valueIsWholeObject);
                 return;
             }
 
@@ -648,13 +647,13 @@ namespace sellaTia.LongProfile
 
             if (name_to_find.Contains("m_NodeTable"))
             {
-                UpdateProperty_NodeTables(e, name_to_find, valueIsFont);
+                UpdateProperty_NodeTables(e, name_to_find, valueIsWholeObject);
                 return;
             }
 
             if (name_to_find.Contains("m_LinkTable"))
             {
-                UpdateProperty_LinkTables(e, name_to_find, valueIsFont);
+                UpdateProperty_LinkTables(e, name_to_find, valueIsWholeObject);
                 return;
             }
 
@@ -666,14 +665,14 @@ namespace sellaTia.LongProfile
 
 
             // No field prefix matched, so the name is taken as a table key from the node or link
-            // definitions. valueIsFont is reused here to hold the parsed Show flag.
+            // definitions. valueIsWholeObject is reused here to hold the parsed Show flag.
             foreach (KeyValuePair<string, cTable> node_table in this.m_Def_NodeTables)
             {
                 if (string.Equals(e.ChangedItem.PropertyDescriptor.Name, node_table.Key))
                 {
                     // resolve: axis, vscale, ... etc.
-                    if (!Boolean.TryParse(e.ChangedItem.Value.ToString(), out valueIsFont)) { break; }
-                    node_table.Value.Show = valueIsFont;
+                    if (!Boolean.TryParse(e.ChangedItem.Value.ToString(), out valueIsWholeObject)) { break; }
+                    node_table.Value.Show = valueIsWholeObject;
                     break;
                 }
             }
@@ -683,8 +682,8 @@ namespace sellaTia.LongProfile
                 if (string.Equals(e.ChangedItem.PropertyDescriptor.Name, link_table.Key))
                 {
                     // resolve: axis, vscale, ... etc.
-                    if (!Boolean.TryParse(e.ChangedItem.Value.ToString(), out valueIsFont)) { return; }
-                    link_table.Value.Show = valueIsFont;
+                    if (!Boolean.TryParse(e.ChangedItem.Value.ToString(), out valueIsWholeObject)) { return; }
+                    link_table.Value.Show = valueIsWholeObject;
                     break;
                 }
             }
@@ -1030,7 +1029,7 @@ namespace sellaTia.LongProfile
         #region UpdateProperty
 
         /// <summary>
-        /// b carries valueIsFont from UpdateProperty. True replaces the whole struct, and false
+        /// b carries valueIsWholeObject from UpdateProperty. True replaces the whole struct, and false
         /// patches a single Width, Height, X or Y member.
         /// </summary>
         private void UpdateProperty_PageArrangements(PropertyValueChangedEventArgs e, string name_to_find, bool b)
