@@ -22,31 +22,31 @@ namespace sellaTia.LongProfile
 			// 100 and a position of 5000 give a height of 50.
 			this.m_MaxHeightByTables = this.m_Settings.ScaleVertical * (maxPositionOfTables / 10000f);
 			this.m_MinHeightByTables = this.m_Settings.ScaleVertical * (minPositionOfTables / 10000f);
-			float num = this.m_MinH - this.m_MinHeightByTables;
+			float min_elevation = this.m_MinH - this.m_MinHeightByTables;
 			// The vertical step aims at about ten grid lines over the height range. It is never
 			// below 1, and the table band divided by 10 caps it.
-			this.m_Grid_VerticalStep = (int)((this.m_MaxH - num) / 10f);
+			this.m_Grid_VerticalStep = (int)((this.m_MaxH - min_elevation) / 10f);
 			if (this.m_Grid_VerticalStep < 1)
 			{
 				this.m_Grid_VerticalStep = 1;
 			}
-			int num2 = (int)(this.m_MaxHeightByTables - this.m_MinHeightByTables) / 10;
-			if (num2 < 1)
+			int table_band_step = (int)(this.m_MaxHeightByTables - this.m_MinHeightByTables) / 10;
+			if (table_band_step < 1)
 			{
-				num2 = 1;
+				table_band_step = 1;
 			}
-			if (num2 < this.m_Grid_VerticalStep)
+			if (table_band_step < this.m_Grid_VerticalStep)
 			{
-				this.m_Grid_VerticalStep = num2;
+				this.m_Grid_VerticalStep = table_band_step;
 			}
 			// This snaps the lowest grid line to a whole multiple of the step at or just below
-			// num. The loop and the following check keep the line within one step of num.
-			float x = (float)((int)Math.Floor(num - (float)this.m_Grid_VerticalStep));
-			while (num < x)
+			// min_elevation. The loop and the following check keep the line within one step of it.
+			float x = (float)((int)Math.Floor(min_elevation - (float)this.m_Grid_VerticalStep));
+			while (min_elevation < x)
 			{
 				x -= (float)this.m_Grid_VerticalStep;
 			}
-			if (x + (float)this.m_Grid_VerticalStep < num)
+			if (x + (float)this.m_Grid_VerticalStep < min_elevation)
 			{
 				x += (float)this.m_Grid_VerticalStep;
 			}
@@ -123,44 +123,44 @@ namespace sellaTia.LongProfile
 		/// </summary>
 		private void RecalculateMaxMinPositionOfTables(ref float minPositionOfTables, ref float maxPositionOfTables)
 		{
-			foreach (KeyValuePair<string, cTable> current in this.m_Def_NodeTables)
+			foreach (KeyValuePair<string, cTable> node_table in this.m_Def_NodeTables)
 			{
-				if (current.Value.Show)
+				if (node_table.Value.Show)
 				{
-					if (current.Value.IsPartOfLongitudinalSection)
+					if (node_table.Value.IsPartOfLongitudinalSection)
 					{
-						if (minPositionOfTables < current.Value.DisplayPosition && current.Value.DisplayPosition > 0)
+						if (minPositionOfTables < node_table.Value.DisplayPosition && node_table.Value.DisplayPosition > 0)
 						{
-							minPositionOfTables = current.Value.DisplayPosition;
+							minPositionOfTables = node_table.Value.DisplayPosition;
 						}
 					}
 					else
 					{
 						// The test compares the table's lower edge, position minus height, which is
 						// also the value stored. The result therefore does not depend on table order.
-						if (maxPositionOfTables > current.Value.DisplayPosition - current.Value.DisplayHeight && current.Value.DisplayPosition > 0)
+						if (maxPositionOfTables > node_table.Value.DisplayPosition - node_table.Value.DisplayHeight && node_table.Value.DisplayPosition > 0)
 						{
-							maxPositionOfTables = current.Value.DisplayPosition - current.Value.DisplayHeight;
+							maxPositionOfTables = node_table.Value.DisplayPosition - node_table.Value.DisplayHeight;
 						}
 					}
 				}
 			}
-			foreach (KeyValuePair<string, cTable> current2 in this.m_Def_LinkTables)
+			foreach (KeyValuePair<string, cTable> link_table in this.m_Def_LinkTables)
 			{
-				if (current2.Value.Show)
+				if (link_table.Value.Show)
 				{
-					if (current2.Value.IsPartOfLongitudinalSection)
+					if (link_table.Value.IsPartOfLongitudinalSection)
 					{
-						if (minPositionOfTables < current2.Value.DisplayPosition && current2.Value.DisplayPosition > 0)
+						if (minPositionOfTables < link_table.Value.DisplayPosition && link_table.Value.DisplayPosition > 0)
 						{
-							minPositionOfTables = current2.Value.DisplayPosition;
+							minPositionOfTables = link_table.Value.DisplayPosition;
 						}
 					}
 					else
 					{
-						if (maxPositionOfTables > current2.Value.DisplayPosition - current2.Value.DisplayHeight && current2.Value.DisplayPosition > 0)
+						if (maxPositionOfTables > link_table.Value.DisplayPosition - link_table.Value.DisplayHeight && link_table.Value.DisplayPosition > 0)
 						{
-							maxPositionOfTables = current2.Value.DisplayPosition - current2.Value.DisplayHeight;
+							maxPositionOfTables = link_table.Value.DisplayPosition - link_table.Value.DisplayHeight;
 						}
 					}
 				}
@@ -171,29 +171,29 @@ namespace sellaTia.LongProfile
 		{
 			this.m_ListOfStationingReferencePlanePoints.Clear();
 			this.m_ListOfStationingReferencePlanePoints.Add(new PointF(this.m_GridRect.Left, this.m_GridRect.Bottom));
-			PointF item = this.m_ListOfStationingReferencePlanePoints[0];
-			if (item.Y + this.m_MaxHeightByTables < this.m_GridRect.Top)
+			PointF reference_point = this.m_ListOfStationingReferencePlanePoints[0];
+			if (reference_point.Y + this.m_MaxHeightByTables < this.m_GridRect.Top)
 			{
 				cNode endNode = this.m_LongitudinalSectionDefinition[0].EndNode;
-				float num = endNode.GetMaxElevation();
+				float max_elevation = endNode.GetMaxElevation();
 				while (endNode.LinkIn != null)
 				{
 					endNode = endNode.LinkIn.StartNode;
-					num = endNode.GetMaxElevation();
-					if (item.Y + this.m_MaxHeightByTables >= num)
+					max_elevation = endNode.GetMaxElevation();
+					if (reference_point.Y + this.m_MaxHeightByTables >= max_elevation)
 					{
 						continue;
 					}
-					item = default(PointF);
-					item.X = endNode.LinkOut.EndNode.Stationing;
-					item.Y = endNode.LinkOut.EndNode.GetMinElevation();
-					int num2 = (int)this.m_GridRect.Bottom;
-					while ((float)num2 < item.Y)
+					reference_point = default(PointF);
+					reference_point.X = endNode.LinkOut.EndNode.Stationing;
+					reference_point.Y = endNode.LinkOut.EndNode.GetMinElevation();
+					int grid_line = (int)this.m_GridRect.Bottom;
+					while ((float)grid_line < reference_point.Y)
 					{
-						num2 += this.m_Grid_VerticalStep;
+						grid_line += this.m_Grid_VerticalStep;
 					}
-					item.Y = (float)(num2 - this.m_Grid_VerticalStep) - this.m_MinHeightByTables;
-					this.m_ListOfStationingReferencePlanePoints.Add(item);
+					reference_point.Y = (float)(grid_line - this.m_Grid_VerticalStep) - this.m_MinHeightByTables;
+					this.m_ListOfStationingReferencePlanePoints.Add(reference_point);
 				}
 			}
 		}
@@ -207,105 +207,105 @@ namespace sellaTia.LongProfile
 		{
 			this.m_ListOfStationingReferencePlanePoints.Clear();
 			this.m_ListOfStationingReferencePlanePoints.Add(new PointF(this.m_GridRect.Left, this.m_GridRect.Bottom));
-			PointF item = this.m_ListOfStationingReferencePlanePoints[0];
+			PointF reference_point = this.m_ListOfStationingReferencePlanePoints[0];
 			// When the whole grid fits within the table band, one reference point is enough.
-			if (this.m_GridRect.Top - item.Y <= this.m_MaxHeightByTables)
+			if (this.m_GridRect.Top - reference_point.Y <= this.m_MaxHeightByTables)
 			{
 				return;
 			}
 			cNode startNode = this.m_LongitudinalSectionDefinition[0].EndNode;
-			float num = startNode.GetMaxElevation();
-			float num2 = startNode.GetMinElevation();
-			float num3 = 0f;
-			float num4 = 0f;
-			this.GetMaxMinElevationOfLink(this.m_LongitudinalSectionDefinition[0], ref num3, ref num4);
-			if (num < num3)
+			float max_elevation = startNode.GetMaxElevation();
+			float min_elevation = startNode.GetMinElevation();
+			float link_max_elevation = 0f;
+			float link_min_elevation = 0f;
+			this.GetMaxMinElevationOfLink(this.m_LongitudinalSectionDefinition[0], ref link_max_elevation, ref link_min_elevation);
+			if (max_elevation < link_max_elevation)
 			{
-				num = num3;
+				max_elevation = link_max_elevation;
 			}
-			if (num2 > num4)
+			if (min_elevation > link_min_elevation)
 			{
-				num2 = num4;
+				min_elevation = link_min_elevation;
 			}
 			// This raises the first reference level so that the first node's top, and the top of
 			// its link, still fits under the band. The level is then snapped to a grid line
 			// counted down from Rect.Top.
-			if (num - item.Y > this.m_MaxHeightByTables)
+			if (max_elevation - reference_point.Y > this.m_MaxHeightByTables)
 			{
-				item.Y = num - this.m_MaxHeightByTables;
-				int num5 = (int)this.m_GridRect.Top;
-				while ((float)num5 > item.Y)
+				reference_point.Y = max_elevation - this.m_MaxHeightByTables;
+				int grid_line = (int)this.m_GridRect.Top;
+				while ((float)grid_line > reference_point.Y)
 				{
-					num5 -= this.m_Grid_VerticalStep;
+					grid_line -= this.m_Grid_VerticalStep;
 				}
-				item.Y = (float)(num5 + this.m_Grid_VerticalStep);
-				this.m_ListOfStationingReferencePlanePoints[0] = item;
+				reference_point.Y = (float)(grid_line + this.m_Grid_VerticalStep);
+				this.m_ListOfStationingReferencePlanePoints[0] = reference_point;
 			}
 			// When a single node and its link span more than the band, no reference level can fit
 			// them. The band is widened to the full grid height and no further points are added.
-			if (num - num2 + (float)this.m_Grid_VerticalStep > this.m_MaxHeightByTables - this.m_MinHeightByTables)
+			if (max_elevation - min_elevation + (float)this.m_Grid_VerticalStep > this.m_MaxHeightByTables - this.m_MinHeightByTables)
 			{
 				this.m_MaxHeightByTables = this.m_GridRect.Top - this.m_GridRect.Bottom;
 				return;
 			}
-			float num6 = item.Y;
+			float reference_level = reference_point.Y;
 			// The walk follows LinkIn upstream, toward rising chainage. The first EndNode must
 			// have a LinkIn. The loop stops at the node that has none, so that node adds no point.
 			for (startNode = startNode.LinkIn.StartNode; startNode.LinkIn != null; startNode = startNode.LinkIn.StartNode)
 			{
-				num6 = item.Y;
-				num = startNode.GetMaxElevation();
-				num2 = startNode.GetMinElevation();
-				this.GetMaxMinElevationOfLink(startNode.LinkIn, ref num3, ref num4);
-				if (num < num3)
+				reference_level = reference_point.Y;
+				max_elevation = startNode.GetMaxElevation();
+				min_elevation = startNode.GetMinElevation();
+				this.GetMaxMinElevationOfLink(startNode.LinkIn, ref link_max_elevation, ref link_min_elevation);
+				if (max_elevation < link_max_elevation)
 				{
-					num = num3;
+					max_elevation = link_max_elevation;
 				}
-				if (num2 > num4)
+				if (min_elevation > link_min_elevation)
 				{
-					num2 = num4;
+					min_elevation = link_min_elevation;
 				}
 				// Nodes whose own range exceeds the band are skipped and keep the current level.
-				if (num - num2 + (float)this.m_Grid_VerticalStep > this.m_MaxHeightByTables - this.m_MinHeightByTables)
+				if (max_elevation - min_elevation + (float)this.m_Grid_VerticalStep > this.m_MaxHeightByTables - this.m_MinHeightByTables)
 				{
 					continue;
 				}
 				// When the node is too high for the current level, a new level is started at its
 				// bottom elevation. That level is snapped down to a grid line counted up from
 				// Rect.Bottom and lowered by m_MinHeightByTables.
-				if (num > num6 + this.m_MaxHeightByTables)
+				if (max_elevation > reference_level + this.m_MaxHeightByTables)
 				{
-					item = default(PointF);
-					item.X = startNode.Stationing;
-					item.Y = startNode.GetMinElevation();
-					int num7 = (int)this.m_GridRect.Bottom;
-					while ((float)num7 < item.Y)
+					reference_point = default(PointF);
+					reference_point.X = startNode.Stationing;
+					reference_point.Y = startNode.GetMinElevation();
+					int grid_line = (int)this.m_GridRect.Bottom;
+					while ((float)grid_line < reference_point.Y)
 					{
-						num7 += this.m_Grid_VerticalStep;
+						grid_line += this.m_Grid_VerticalStep;
 					}
-					item.Y = (float)(num7 - this.m_Grid_VerticalStep) - this.m_MinHeightByTables;
-					this.m_ListOfStationingReferencePlanePoints.Add(item);
+					reference_point.Y = (float)(grid_line - this.m_Grid_VerticalStep) - this.m_MinHeightByTables;
+					this.m_ListOfStationingReferencePlanePoints.Add(reference_point);
 				}
 				else
 				{
 					// When the node is too low for the current level, the new level is its top
 					// minus the band, snapped to a grid line counted down from Rect.Top.
-					if (num2 < num6 + this.m_MinHeightByTables)
+					if (min_elevation < reference_level + this.m_MinHeightByTables)
 					{
-						item = default(PointF);
-						item.X = startNode.Stationing;
-						item.Y = startNode.GetMaxElevation() - this.m_MaxHeightByTables;
-						int num7 = (int)this.m_GridRect.Top;
-						while ((float)num7 > item.Y)
+						reference_point = default(PointF);
+						reference_point.X = startNode.Stationing;
+						reference_point.Y = startNode.GetMaxElevation() - this.m_MaxHeightByTables;
+						int grid_line = (int)this.m_GridRect.Top;
+						while ((float)grid_line > reference_point.Y)
 						{
-							num7 -= this.m_Grid_VerticalStep;
+							grid_line -= this.m_Grid_VerticalStep;
 						}
-						item.Y = (float)(num7 + this.m_Grid_VerticalStep);
-						this.m_ListOfStationingReferencePlanePoints.Add(item);
+						reference_point.Y = (float)(grid_line + this.m_Grid_VerticalStep);
+						this.m_ListOfStationingReferencePlanePoints.Add(reference_point);
 					}
 				}
-				num = startNode.GetMaxElevation();
-				num2 = startNode.GetMinElevation();
+				max_elevation = startNode.GetMaxElevation();
+				min_elevation = startNode.GetMinElevation();
 			}
 		}
 
@@ -315,12 +315,12 @@ namespace sellaTia.LongProfile
 		/// </summary>
 		private void GetMaxMinElevationOfLink(cLink link, ref float h_max, ref float h_min)
 		{
-			float binormalValue = link.EndNode.GetMaxElevation();
-			float binormalValue2 = link.EndNode.GetMinElevation();
-			float binormalValue3 = link.StartNode.GetMaxElevation();
-			float binormalValue4 = link.StartNode.GetMinElevation();
-			h_max = Math.Max(binormalValue, binormalValue3);
-			h_min = Math.Min(binormalValue2, binormalValue4);
+			float end_max = link.EndNode.GetMaxElevation();
+			float end_min = link.EndNode.GetMinElevation();
+			float start_max = link.StartNode.GetMaxElevation();
+			float start_min = link.StartNode.GetMinElevation();
+			h_max = Math.Max(end_max, start_max);
+			h_min = Math.Min(end_min, start_min);
 			if (link.Route != null && link.Route.Count > 2)
 			{
 				int count = link.Route.Count;
@@ -406,16 +406,16 @@ namespace sellaTia.LongProfile
 		/// </summary>
 		private Font GetFontInProperSize(Font source_font)
 		{
-			float num = (float)(this.m_ScaleRate * (double)source_font.Size);
-			if (num > 0f)
+			float pixel_size = (float)(this.m_ScaleRate * (double)source_font.Size);
+			if (pixel_size > 0f)
 			{
-				num *= source_font.FontFamily.GetLineSpacing(FontStyle.Regular) / source_font.FontFamily.GetEmHeight(FontStyle.Regular);
+				pixel_size *= source_font.FontFamily.GetLineSpacing(FontStyle.Regular) / source_font.FontFamily.GetEmHeight(FontStyle.Regular);
 			}
 			else
 			{
-				num = 1f;
+				pixel_size = 1f;
 			}
-			return new Font(source_font.FontFamily, num, source_font.Style, GraphicsUnit.Pixel);
+			return new Font(source_font.FontFamily, pixel_size, source_font.Style, GraphicsUnit.Pixel);
 		}
 
 		/// <summary>
@@ -465,22 +465,22 @@ namespace sellaTia.LongProfile
 			if (this.m_Settings.NodeTypeAxis[node.Type].Top == eAxisPosition.Grid)
 			{
 				int currentIndexOfStationingReferencePlanePoint = this.GetCurrentIndexOfStationingReferencePlanePoint(node.Stationing);
-				float num = this.m_ListOfStationingReferencePlanePoints[currentIndexOfStationingReferencePlanePoint].Y + this.m_MaxHeightByTables;
-				if (num > this.m_GridRect.Top)
+				float band_top = this.m_ListOfStationingReferencePlanePoints[currentIndexOfStationingReferencePlanePoint].Y + this.m_MaxHeightByTables;
+				if (band_top > this.m_GridRect.Top)
 				{
-					num = this.m_GridRect.Top;
+					band_top = this.m_GridRect.Top;
 				}
-				this.RecalculateMetersTo10MM(node.Stationing, num, ref mm10x, ref mm10y);
+				this.RecalculateMetersTo10MM(node.Stationing, band_top, ref mm10x, ref mm10y);
 			}
 			else if (this.m_Settings.NodeTypeAxis[node.Type].Top == eAxisPosition.Link)
 			{
-				int currentIndexOfStationingReferencePlanePoint2 = this.GetCurrentIndexOfStationingReferencePlanePoint(node.Stationing);
-				float num2 = this.m_ListOfStationingReferencePlanePoints[currentIndexOfStationingReferencePlanePoint2].Y + this.m_MaxHeightByTables;
-				if (num2 > this.m_GridRect.Top)
+				int currentIndexOfStationingReferencePlanePoint = this.GetCurrentIndexOfStationingReferencePlanePoint(node.Stationing);
+				float band_top = this.m_ListOfStationingReferencePlanePoints[currentIndexOfStationingReferencePlanePoint].Y + this.m_MaxHeightByTables;
+				if (band_top > this.m_GridRect.Top)
 				{
-					num2 = this.m_GridRect.Top;
+					band_top = this.m_GridRect.Top;
 				}
-				this.RecalculateMetersTo10MM(node.Stationing, num2, ref mm10x, ref mm10y);
+				this.RecalculateMetersTo10MM(node.Stationing, band_top, ref mm10x, ref mm10y);
 			}
 			else
 			{
@@ -500,8 +500,8 @@ namespace sellaTia.LongProfile
 				{
 					if (this.m_Settings.NodeTypeAxis[node.Type].Top == eAxisPosition.Terrain)
 					{
-						float num3 = sellaTiaLPMain.GetNodeTerrain(node, this.m_LongitudinalSectionDefinition);
-						this.RecalculateMetersTo10MM(node.Stationing, num3, ref mm10x, ref mm10y);
+						float terrain = sellaTiaLPMain.GetNodeTerrain(node, this.m_LongitudinalSectionDefinition);
+						this.RecalculateMetersTo10MM(node.Stationing, terrain, ref mm10x, ref mm10y);
 					}
 					else
 					{
@@ -518,13 +518,13 @@ namespace sellaTia.LongProfile
 							{
 								// A missing or unnamed table falls back to the reference-plane
 								// top.
-								int currentIndexOfStationingReferencePlanePoint3 = this.GetCurrentIndexOfStationingReferencePlanePoint(node.Stationing);
-								float num4 = this.m_ListOfStationingReferencePlanePoints[currentIndexOfStationingReferencePlanePoint3].Y + this.m_MaxHeightByTables;
-								if (num4 > this.m_GridRect.Top)
+								int currentIndexOfStationingReferencePlanePoint = this.GetCurrentIndexOfStationingReferencePlanePoint(node.Stationing);
+								float band_top = this.m_ListOfStationingReferencePlanePoints[currentIndexOfStationingReferencePlanePoint].Y + this.m_MaxHeightByTables;
+								if (band_top > this.m_GridRect.Top)
 								{
-									num4 = this.m_GridRect.Top;
+									band_top = this.m_GridRect.Top;
 								}
-								this.RecalculateMetersTo10MM(node.Stationing, num4, ref mm10x, ref mm10y);
+								this.RecalculateMetersTo10MM(node.Stationing, band_top, ref mm10x, ref mm10y);
 							}
 						}
 					}
@@ -554,8 +554,8 @@ namespace sellaTia.LongProfile
 			}
 			else if (this.m_Settings.NodeTypeAxis[node.Type].Bottom == eAxisPosition.Link)
 			{
-				int currentIndexOfStationingReferencePlanePoint2 = this.GetCurrentIndexOfStationingReferencePlanePoint(node.Stationing);
-				this.RecalculateMetersTo10MM(node.Stationing, this.m_ListOfStationingReferencePlanePoints[currentIndexOfStationingReferencePlanePoint2].Y, ref mm10x, ref mm10y);
+				int currentIndexOfStationingReferencePlanePoint = this.GetCurrentIndexOfStationingReferencePlanePoint(node.Stationing);
+				this.RecalculateMetersTo10MM(node.Stationing, this.m_ListOfStationingReferencePlanePoints[currentIndexOfStationingReferencePlanePoint].Y, ref mm10x, ref mm10y);
 			}
 			else if (this.m_Settings.NodeTypeAxis[node.Type].Bottom == eAxisPosition.Z)
 			{
@@ -570,13 +570,13 @@ namespace sellaTia.LongProfile
 				}
 				else
 				{
-					int currentIndexOfStationingReferencePlanePoint3 = this.GetCurrentIndexOfStationingReferencePlanePoint(node.Stationing);
-					float num = this.m_ListOfStationingReferencePlanePoints[currentIndexOfStationingReferencePlanePoint3].Y + this.m_MaxHeightByTables;
-					if (num > this.m_GridRect.Top)
+					int currentIndexOfStationingReferencePlanePoint = this.GetCurrentIndexOfStationingReferencePlanePoint(node.Stationing);
+					float band_top = this.m_ListOfStationingReferencePlanePoints[currentIndexOfStationingReferencePlanePoint].Y + this.m_MaxHeightByTables;
+					if (band_top > this.m_GridRect.Top)
 					{
-						num = this.m_GridRect.Top;
+						band_top = this.m_GridRect.Top;
 					}
-					this.RecalculateMetersTo10MM(node.Stationing, num, ref mm10x, ref mm10y);
+					this.RecalculateMetersTo10MM(node.Stationing, band_top, ref mm10x, ref mm10y);
 				}
 			}
 			return new PointF(mm10x, mm10y);
@@ -592,7 +592,7 @@ namespace sellaTia.LongProfile
 			int count = this.m_LongitudinalSectionDefinition.Count;
 			if (count > 0)
 			{
-				PointF[] array = new PointF[2];
+				PointF[] corners = new PointF[2];
 				for (int i = 0; i < count; i++)
 				{
 					if (this.m_LongitudinalSectionDefinition[i].EndNode.Region != null && this.m_LongitudinalSectionDefinition[i].EndNode.Region.Count > 0)
@@ -602,11 +602,11 @@ namespace sellaTia.LongProfile
 						// easier to hit.
 						if (this.m_LongitudinalSectionDefinition[i].EndNode.Shape == eShape.CrossSection)
 						{
-							array[0] = this.m_LongitudinalSectionDefinition[i].EndNode.Region[1];
-							array[0].X -= 0.5f;
-							array[1] = this.m_LongitudinalSectionDefinition[i].EndNode.Region[5];
-							array[1].X += 0.5f;
-							if (sellaTiaLPMain.PointInRectBounds(array[0], array[1], pt))
+							corners[0] = this.m_LongitudinalSectionDefinition[i].EndNode.Region[1];
+							corners[0].X -= 0.5f;
+							corners[1] = this.m_LongitudinalSectionDefinition[i].EndNode.Region[5];
+							corners[1].X += 0.5f;
+							if (sellaTiaLPMain.PointInRectBounds(corners[0], corners[1], pt))
 							{
 								return this.m_LongitudinalSectionDefinition[i].EndNode;
 							}
@@ -625,11 +625,11 @@ namespace sellaTia.LongProfile
 				{
 					if (this.m_LongitudinalSectionDefinition[count - 1].StartNode.Shape == eShape.CrossSection)
 					{
-						array[0] = this.m_LongitudinalSectionDefinition[count - 1].StartNode.Region[1];
-						array[0].X -= 0.5f;
-						array[1] = this.m_LongitudinalSectionDefinition[count - 1].StartNode.Region[5];
-						array[1].X += 0.5f;
-						if (sellaTiaLPMain.PointInRectBounds(array[0], array[1], pt))
+						corners[0] = this.m_LongitudinalSectionDefinition[count - 1].StartNode.Region[1];
+						corners[0].X -= 0.5f;
+						corners[1] = this.m_LongitudinalSectionDefinition[count - 1].StartNode.Region[5];
+						corners[1].X += 0.5f;
+						if (sellaTiaLPMain.PointInRectBounds(corners[0], corners[1], pt))
 						{
 							return this.m_LongitudinalSectionDefinition[count - 1].StartNode;
 						}
@@ -642,20 +642,20 @@ namespace sellaTia.LongProfile
 						}
 					}
 				}
-				array[0].Y = this.m_GridRect.Top;
-				array[1].Y = this.m_GridRect.Bottom;
+				corners[0].Y = this.m_GridRect.Top;
+				corners[1].Y = this.m_GridRect.Bottom;
 				for (int j = 0; j < count; j++)
 				{
-					array[0].X = this.m_LongitudinalSectionDefinition[j].EndNode.Stationing - 1f;
-					array[1].X = this.m_LongitudinalSectionDefinition[j].EndNode.Stationing + 1f;
-					if (sellaTiaLPMain.PointInRectBounds(array[0], array[1], pt))
+					corners[0].X = this.m_LongitudinalSectionDefinition[j].EndNode.Stationing - 1f;
+					corners[1].X = this.m_LongitudinalSectionDefinition[j].EndNode.Stationing + 1f;
+					if (sellaTiaLPMain.PointInRectBounds(corners[0], corners[1], pt))
 					{
 						return this.m_LongitudinalSectionDefinition[j].EndNode;
 					}
 				}
-				array[0].X = this.m_LongitudinalSectionDefinition[count - 1].StartNode.Stationing - 1f;
-				array[1].X = this.m_LongitudinalSectionDefinition[count - 1].StartNode.Stationing + 1f;
-				if (sellaTiaLPMain.PointInRectBounds(array[0], array[1], pt))
+				corners[0].X = this.m_LongitudinalSectionDefinition[count - 1].StartNode.Stationing - 1f;
+				corners[1].X = this.m_LongitudinalSectionDefinition[count - 1].StartNode.Stationing + 1f;
+				if (sellaTiaLPMain.PointInRectBounds(corners[0], corners[1], pt))
 				{
 					return this.m_LongitudinalSectionDefinition[count - 1].StartNode;
 				}
@@ -681,16 +681,16 @@ namespace sellaTia.LongProfile
 		private cNode GetNodeByPoint_Terrain(PointF pt)
 		{
 			int count = this.m_ListOfNodes.Count;
-			PointF[] array = new PointF[2];
-			array[0].Y = this.m_GridRect.Top;
-			array[1].Y = this.m_GridRect.Bottom;
+			PointF[] corners = new PointF[2];
+			corners[0].Y = this.m_GridRect.Top;
+			corners[1].Y = this.m_GridRect.Bottom;
 			for (int i = 0; i < count; i++)
 			{
 				if (this.m_ListOfNodes[i].Type == eNodeType.Terrain)
 				{
-					array[0].X = this.m_ListOfNodes[i].Stationing - 1f;
-					array[1].X = this.m_ListOfNodes[i].Stationing + 1f;
-					if (sellaTiaLPMain.PointInRectBounds(array[0], array[1], pt))
+					corners[0].X = this.m_ListOfNodes[i].Stationing - 1f;
+					corners[1].X = this.m_ListOfNodes[i].Stationing + 1f;
+					if (sellaTiaLPMain.PointInRectBounds(corners[0], corners[1], pt))
 					{
 						return this.m_ListOfNodes[i];
 					}
@@ -711,16 +711,16 @@ namespace sellaTia.LongProfile
 					return this.m_ListOfNodes[i];
 				}
 			}
-			PointF[] array = new PointF[2];
-			array[0].Y = this.m_GridRect.Top;
-			array[1].Y = this.m_GridRect.Bottom;
+			PointF[] corners = new PointF[2];
+			corners[0].Y = this.m_GridRect.Top;
+			corners[1].Y = this.m_GridRect.Bottom;
 			for (int j = 0; j < count; j++)
 			{
 				if (this.m_ListOfNodes[j].Type == eNodeType.Crossing)
 				{
-					array[0].X = this.m_ListOfNodes[j].Stationing - 1f;
-					array[1].X = this.m_ListOfNodes[j].Stationing + 1f;
-					if (sellaTiaLPMain.PointInRectBounds(array[0], array[1], pt))
+					corners[0].X = this.m_ListOfNodes[j].Stationing - 1f;
+					corners[1].X = this.m_ListOfNodes[j].Stationing + 1f;
+					if (sellaTiaLPMain.PointInRectBounds(corners[0], corners[1], pt))
 					{
 						return this.m_ListOfNodes[j];
 					}
@@ -732,16 +732,16 @@ namespace sellaTia.LongProfile
 		private cNode GetNodeByPoint_ConnectedObject(PointF pt)
 		{
 			int count = this.m_ListOfNodes.Count;
-			PointF[] array = new PointF[2];
-			array[0].Y = this.m_GridRect.Top;
-			array[1].Y = this.m_GridRect.Bottom;
+			PointF[] corners = new PointF[2];
+			corners[0].Y = this.m_GridRect.Top;
+			corners[1].Y = this.m_GridRect.Bottom;
 			for (int i = 0; i < count; i++)
 			{
 				if (this.m_ListOfNodes[i].Type == eNodeType.ConnectedObject)
 				{
-					array[0].X = this.m_ListOfNodes[i].Stationing - 1f;
-					array[1].X = this.m_ListOfNodes[i].Stationing + 1f;
-					if (sellaTiaLPMain.PointInRectBounds(array[0], array[1], pt))
+					corners[0].X = this.m_ListOfNodes[i].Stationing - 1f;
+					corners[1].X = this.m_ListOfNodes[i].Stationing + 1f;
+					if (sellaTiaLPMain.PointInRectBounds(corners[0], corners[1], pt))
 					{
 						return this.m_ListOfNodes[i];
 					}
@@ -899,20 +899,20 @@ namespace sellaTia.LongProfile
 		{
 			// The length is start chainage minus end chainage, which is positive because start
 			// nodes lie at the higher chainage.
-			float num = link.StartNode.Stationing - link.EndNode.Stationing;
-			float num2 = link.StartNode.Z - link.StartDepth - (link.EndNode.Z - link.EndDepth);
+			float length = link.StartNode.Stationing - link.EndNode.Stationing;
+			float slope = link.StartNode.Z - link.StartDepth - (link.EndNode.Z - link.EndDepth);
 			// The slope is in per mille. For example, a 0.5 m drop over 100 m gives 5 ‰. A zero
 			// length yields infinity or NaN in float rather than an exception.
-			num2 = 1000f * (num2 / num);
+			slope = 1000f * (slope / length);
 			if (link.Type == eLinkType.Reach)
 			{
 				return string.Concat(new string[]
 				{
 					link.Name,
 					" - L = ",
-					num.ToString("n2"),
+					length.ToString("n2"),
 					" m, i = ",
-					num2.ToString("n2"),
+					slope.ToString("n2"),
 					" ‰"
 				});
 			}
@@ -922,9 +922,9 @@ namespace sellaTia.LongProfile
 				" - H = ",
 				link.DuctHeight.ToString(),
 				" m, L = ",
-				num.ToString("n2"),
+				length.ToString("n2"),
 				" m, i = ",
-				num2.ToString("n2"),
+				slope.ToString("n2"),
 				" ‰"
 			});
 		}
