@@ -88,13 +88,13 @@ namespace sellaTia.Brararex.Voda
         {
             scMain.Width = Width - scMain.Left - 25;
             scMain.Height = tlpDialogue.Top - scMain.Top - 5;
-            int num = scMain.Width - txtName.Left - 5;
+            int textBoxWidth = scMain.Width - txtName.Left - 5;
             // Keeps the name and description boxes at least 70 px wide when the form gets narrow.
-            if (num < 70)
+            if (textBoxWidth < 70)
             {
-                num = 70;
+                textBoxWidth = 70;
             }
-            txtName.Width = num;
+            txtName.Width = textBoxWidth;
             txtDescription.Width = txtName.Width;
         }
 
@@ -103,37 +103,37 @@ namespace sellaTia.Brararex.Voda
             // Save only applies when a main is selected and the parallel ID array holds entries.
             if (_mObjectID != null && _mObjectID.Length != 0 && lstList.SelectedIndex > -1)
             {
-                DataRow[] array = sTableRad.DataTable.Select($"OBJECTID={_mObjectID[lstList.SelectedIndex].ToString()}");
+                DataRow[] rows = sTableRad.DataTable.Select($"OBJECTID={_mObjectID[lstList.SelectedIndex].ToString()}");
                 // The old name is read before the row is overwritten. Segments still carry it and
                 // are found by it for the rename.
-                string text = string.Empty;
-                if (array[0]["nazev"].GetType() != typeof(DBNull))
+                string oldName = string.Empty;
+                if (rows[0]["nazev"].GetType() != typeof(DBNull))
                 {
-                    text = array[0]["nazev"].ToString();
+                    oldName = rows[0]["nazev"].ToString();
                 }
-                string text2 = txtName.Text.Trim();
+                string newName = txtName.Text.Trim();
                 // An empty or whitespace-only name saves nothing, so a main never loses its name
                 // here.
-                if (text2.Length > 0)
+                if (newName.Length > 0)
                 {
-                    array[0]["nazev"] = text2;
+                    rows[0]["nazev"] = newName;
                     if (txtDescription.Text.Trim().Length > 0)
                     {
-                        array[0]["popis"] = txtDescription.Text.Trim();
+                        rows[0]["popis"] = txtDescription.Text.Trim();
                     }
                     else
                     {
-                        array[0]["popis"] = DBNull.Value;
+                        rows[0]["popis"] = DBNull.Value;
                     }
 
                     // Skipped when the main had no name. Otherwise the lookup would match segments
                     // with an empty "c_rad" and "rename" unassigned segments.
-                    if (text.Length > 0)
-                        RenameWaterMainAttributeInLineTables(text, text2);
+                    if (oldName.Length > 0)
+                        RenameWaterMainAttributeInLineTables(oldName, newName);
 
                     // The list entry is replaced in place. Its position and the parallel ID array
                     // stay valid without a full relist.
-                    lstList.Items[lstList.SelectedIndex] = GetWaterMainString(array[0]);
+                    lstList.Items[lstList.SelectedIndex] = GetWaterMainString(rows[0]);
                     lstList.Refresh();
                 }
             }
@@ -157,16 +157,16 @@ namespace sellaTia.Brararex.Voda
                 // text showing.
                 txtName.Text = string.Empty;
                 txtDescription.Text = string.Empty;
-                DataRow[] array = sTableRad.DataTable.Select($"OBJECTID={_mObjectID[lstList.SelectedIndex].ToString()}");
-                if (array.Length != 0)
+                DataRow[] rows = sTableRad.DataTable.Select($"OBJECTID={_mObjectID[lstList.SelectedIndex].ToString()}");
+                if (rows.Length != 0)
                 {
-                    if (array[0]["nazev"].GetType() != typeof(DBNull))
+                    if (rows[0]["nazev"].GetType() != typeof(DBNull))
                     {
-                        txtName.Text = array[0]["nazev"].ToString();
+                        txtName.Text = rows[0]["nazev"].ToString();
                     }
-                    if (array[0]["popis"].GetType() != typeof(DBNull))
+                    if (rows[0]["popis"].GetType() != typeof(DBNull))
                     {
-                        txtDescription.Text = array[0]["popis"].ToString();
+                        txtDescription.Text = rows[0]["popis"].ToString();
                     }
                 }
             }
@@ -188,21 +188,21 @@ namespace sellaTia.Brararex.Voda
                 {
                     e.Graphics.FillRectangle(Brushes.LightGray, layoutRectangle);
                 }
-                string text = lstList.Items[e.Index].ToString();
+                string itemText = lstList.Items[e.Index].ToString();
                 // Vertical centre of the row, rounded down by integer division. For Top 20 and
                 // Bottom 39 it is 29, not 29.5.
-                float num = (e.Bounds.Top + e.Bounds.Bottom) / 2;
-                if (text.Length > 0)
+                float midline = (e.Bounds.Top + e.Bounds.Bottom) / 2;
+                if (itemText.Length > 0)
                 {
-                    SizeF sizeF = e.Graphics.MeasureString(text, Font);
+                    SizeF sizeF = e.Graphics.MeasureString(itemText, Font);
                     // Text starts 10 px in to leave room for the 4 px selection dot drawn at Left
                     // + 4. It is centred on the row's midline.
-                    layoutRectangle = RectangleF.FromLTRB(e.Bounds.Left + 10f, num - sizeF.Height / 2f, e.Bounds.Right - 5f, num + sizeF.Height / 2f);
+                    layoutRectangle = RectangleF.FromLTRB(e.Bounds.Left + 10f, midline - sizeF.Height / 2f, e.Bounds.Right - 5f, midline + sizeF.Height / 2f);
                     if (e.Index == lstList.TopIndex)
                     {
                         layoutRectangle.Width -= 20f;
                     }
-                    e.Graphics.DrawString(text, Font, Brushes.Black, layoutRectangle, new StringFormat
+                    e.Graphics.DrawString(itemText, Font, Brushes.Black, layoutRectangle, new StringFormat
                     {
                         Trimming = StringTrimming.EllipsisCharacter
                     });
@@ -215,8 +215,8 @@ namespace sellaTia.Brararex.Voda
                 // because the background is always repainted white or gray.
                 if ((e.State & DrawItemState.Selected) == DrawItemState.Selected)
                 {
-                    e.Graphics.FillEllipse(Brushes.DarkBlue, e.Bounds.Left + 4f, num - 2f, 4f, 4f);
-                    e.Graphics.DrawEllipse(Pens.DarkBlue, e.Bounds.Left + 4f, num - 2f, 4f, 4f);
+                    e.Graphics.FillEllipse(Brushes.DarkBlue, e.Bounds.Left + 4f, midline - 2f, 4f, 4f);
+                    e.Graphics.DrawEllipse(Pens.DarkBlue, e.Bounds.Left + 4f, midline - 2f, 4f, 4f);
                 }
             }
         }
@@ -289,23 +289,23 @@ namespace sellaTia.Brararex.Voda
         {
             if (lstList.Items.Count > 0 && MessageBox.Show(string.Format(unEdObvebexMain.UpdateLanguageOfTextItem("prompt_run_function"), toolDelete.Text), unEdObvebexMain.UpdateLanguageOfTextItem("prompt_attention"), MessageBoxButtons.YesNo, MessageBoxIcon.Question) == DialogResult.Yes && _mObjectID != null && _mObjectID.Length != 0 && lstList.SelectedIndex > -1)
             {
-                DataRow[] array = sTableRad.DataTable.Select($"OBJECTID={_mObjectID[lstList.SelectedIndex].ToString()}");
-                if (array.Length != 0)
+                DataRow[] rows = sTableRad.DataTable.Select($"OBJECTID={_mObjectID[lstList.SelectedIndex].ToString()}");
+                if (rows.Length != 0)
                 {
                     // RowRemove takes a row index, so the index is resolved from the found row
                     // first.
-                    int index = sTableRad.DataTable.Rows.IndexOf(array[0]);
+                    int index = sTableRad.DataTable.Rows.IndexOf(rows[0]);
                     sTableRad.RowRemove(index);
-                    string text = string.Empty;
-                    if (array[0]["nazev"].GetType() != typeof(DBNull))
+                    string mainName = string.Empty;
+                    if (rows[0]["nazev"].GetType() != typeof(DBNull))
                     {
-                        text = array[0]["nazev"].ToString();
+                        mainName = rows[0]["nazev"].ToString();
                     }
                     // A main without a name has no segments linked by name, so clearing is
                     // skipped. This also avoids matching segments whose "c_rad" is empty.
-                    if (text.Length > 0)
+                    if (mainName.Length > 0)
                     {
-                        ClearWaterMainAttributeInLineTables(text);
+                        ClearWaterMainAttributeInLineTables(mainName);
                     }
                     ListAllFeatures();
                 }
@@ -316,12 +316,12 @@ namespace sellaTia.Brararex.Voda
         {
             if (lstList.Items.Count > 0 && _mObjectID != null && _mObjectID.Length != 0 && lstList.SelectedIndex > -1)
             {
-                DataRow[] array = sTableRad.DataTable.Select($"OBJECTID={_mObjectID[lstList.SelectedIndex].ToString()}");
-                if (array.Length != 0 && array[0]["nazev"].GetType() != typeof(DBNull))
+                DataRow[] rows = sTableRad.DataTable.Select($"OBJECTID={_mObjectID[lstList.SelectedIndex].ToString()}");
+                if (rows.Length != 0 && rows[0]["nazev"].GetType() != typeof(DBNull))
                 {
                     // No ENABLED filter here: disabled segments of the main are selected too. The
                     // existing map selection is added to, not cleared.
-                    List<IFeature> lineFeaturesByQueryInTheRightOrder = sellaTiaObvebexFindSelect.GetLineFeaturesByQueryInTheRightOrder(sellaTiaObvebexFindSelect.GetListOfLineSystemFeatureTableNames("voda"), $"c_rad='{array[0]["nazev"].ToString().Replace("'", "''")}'");
+                    List<IFeature> lineFeaturesByQueryInTheRightOrder = sellaTiaObvebexFindSelect.GetLineFeaturesByQueryInTheRightOrder(sellaTiaObvebexFindSelect.GetListOfLineSystemFeatureTableNames("voda"), $"c_rad='{rows[0]["nazev"].ToString().Replace("'", "''")}'");
                     if (lineFeaturesByQueryInTheRightOrder != null && lineFeaturesByQueryInTheRightOrder.Count > 0)
                     {
                         int count = lineFeaturesByQueryInTheRightOrder.Count;
@@ -339,11 +339,11 @@ namespace sellaTia.Brararex.Voda
         {
             if (lstList.Items.Count > 0 && _mObjectID != null && _mObjectID.Length != 0 && lstList.SelectedIndex > -1)
             {
-                DataRow[] array = sTableRad.DataTable.Select($"OBJECTID={_mObjectID[lstList.SelectedIndex].ToString()}");
-                if (array.Length != 0 && array[0]["nazev"].GetType() != typeof(DBNull))
+                DataRow[] rows = sTableRad.DataTable.Select($"OBJECTID={_mObjectID[lstList.SelectedIndex].ToString()}");
+                if (rows.Length != 0 && rows[0]["nazev"].GetType() != typeof(DBNull))
                 {
                     // Profiles use only enabled segments, in the order the lookup returns.
-                    List<IFeature> lineFeaturesByQueryInTheRightOrder = sellaTiaObvebexFindSelect.GetLineFeaturesByQueryInTheRightOrder(sellaTiaObvebexFindSelect.GetListOfLineSystemFeatureTableNames("voda"), $"ENABLED=True and c_rad='{array[0]["nazev"].ToString().Replace("'", "''")}'");
+                    List<IFeature> lineFeaturesByQueryInTheRightOrder = sellaTiaObvebexFindSelect.GetLineFeaturesByQueryInTheRightOrder(sellaTiaObvebexFindSelect.GetListOfLineSystemFeatureTableNames("voda"), $"ENABLED=True and c_rad='{rows[0]["nazev"].ToString().Replace("'", "''")}'");
                     if (lineFeaturesByQueryInTheRightOrder != null && lineFeaturesByQueryInTheRightOrder.Count > 0)
                     {
                         Form form = null;
@@ -355,7 +355,7 @@ namespace sellaTia.Brararex.Voda
                         {
                             form = new unEdObvebexLongProfDLL();
                         }
-                        form.Text = array[0]["nazev"].ToString();
+                        form.Text = rows[0]["nazev"].ToString();
                         if (unEdObvebexMain.LongProfVersion == 5)
                         {
                             ((unEdObvebexLongProf)form).OpenLongProf(lineFeaturesByQueryInTheRightOrder);
@@ -370,7 +370,7 @@ namespace sellaTia.Brararex.Voda
                     }
                     else
                     {
-                        MessageBox.Show(string.Format(unEdObvebexMain.UpdateLanguageOfTextItem("prompt_no_water_main_in_line_tables"), array[0]["nazev"].ToString()), unEdObvebexMain.UpdateLanguageOfTextItem("prompt_error"), MessageBoxButtons.OK, MessageBoxIcon.Exclamation);
+                        MessageBox.Show(string.Format(unEdObvebexMain.UpdateLanguageOfTextItem("prompt_no_water_main_in_line_tables"), rows[0]["nazev"].ToString()), unEdObvebexMain.UpdateLanguageOfTextItem("prompt_error"), MessageBoxButtons.OK, MessageBoxIcon.Exclamation);
                     }
                 }
             }
@@ -381,7 +381,7 @@ namespace sellaTia.Brararex.Voda
             if (lstList.Items.Count > 0 && _mObjectID != null && _mObjectID.Length != 0)
             {
                 List<string> listOfLineSystemFeatureTableNames = sellaTiaObvebexFindSelect.GetListOfLineSystemFeatureTableNames("voda");
-                DataRow[] array = null;
+                DataRow[] rows = null;
                 List<IFeature> list = null;
                 // The folder is asked for before the scope question, so both scopes write to the
                 // same folder.
@@ -390,36 +390,36 @@ namespace sellaTia.Brararex.Voda
                 // exports only the selected main and opens it.
                 if (MessageBox.Show(unEdObvebexMain.UpdateLanguageOfTextItem("prompt_run_function_for_selected_water_main"), unEdObvebexMain.UpdateLanguageOfTextItem("prompt_attention"), MessageBoxButtons.YesNo, MessageBoxIcon.Question) != DialogResult.Yes)
                 {
-                    int num = _mObjectID.Length;
-                    for (int i = 0; i < num; i++)
+                    int mainCount = _mObjectID.Length;
+                    for (int i = 0; i < mainCount; i++)
                     {
-                        array = sTableRad.DataTable.Select($"OBJECTID={_mObjectID[i].ToString()}");
-                        if (array.Length != 0 && array[0]["nazev"].GetType() != typeof(DBNull))
+                        rows = sTableRad.DataTable.Select($"OBJECTID={_mObjectID[i].ToString()}");
+                        if (rows.Length != 0 && rows[0]["nazev"].GetType() != typeof(DBNull))
                         {
-                            list = sellaTiaObvebexFindSelect.GetLineFeaturesByQueryInTheRightOrder(listOfLineSystemFeatureTableNames, $"ENABLED=True and c_rad='{array[0]["nazev"].ToString().Replace("'", "''")}'");
+                            list = sellaTiaObvebexFindSelect.GetLineFeaturesByQueryInTheRightOrder(listOfLineSystemFeatureTableNames, $"ENABLED=True and c_rad='{rows[0]["nazev"].ToString().Replace("'", "''")}'");
                             // In batch mode a main without enabled segments is skipped silently.
                             if (list != null && list.Count > 0)
                             {
-                                sellaTiaObvebexVXML.SaveAndOpenLongProfFile(list, array[0]["nazev"].ToString(), bShowPressure: false, selectedDirectory, OpenAfterSaving: false);
+                                sellaTiaObvebexVXML.SaveAndOpenLongProfFile(list, rows[0]["nazev"].ToString(), bShowPressure: false, selectedDirectory, OpenAfterSaving: false);
                             }
                         }
                     }
                 }
                 else if (lstList.SelectedIndex > -1)
                 {
-                    array = sTableRad.DataTable.Select($"OBJECTID={_mObjectID[lstList.SelectedIndex].ToString()}");
-                    if (array.Length != 0 && array[0]["nazev"].GetType() != typeof(DBNull))
+                    rows = sTableRad.DataTable.Select($"OBJECTID={_mObjectID[lstList.SelectedIndex].ToString()}");
+                    if (rows.Length != 0 && rows[0]["nazev"].GetType() != typeof(DBNull))
                     {
-                        list = sellaTiaObvebexFindSelect.GetLineFeaturesByQueryInTheRightOrder(listOfLineSystemFeatureTableNames, $"ENABLED=True and c_rad='{array[0]["nazev"].ToString().Replace("'", "''")}'");
+                        list = sellaTiaObvebexFindSelect.GetLineFeaturesByQueryInTheRightOrder(listOfLineSystemFeatureTableNames, $"ENABLED=True and c_rad='{rows[0]["nazev"].ToString().Replace("'", "''")}'");
                         if (list != null && list.Count > 0)
                         {
-                            sellaTiaObvebexVXML.SaveAndOpenLongProfFile(list, array[0]["nazev"].ToString(), bShowPressure: false, selectedDirectory, OpenAfterSaving: true);
+                            sellaTiaObvebexVXML.SaveAndOpenLongProfFile(list, rows[0]["nazev"].ToString(), bShowPressure: false, selectedDirectory, OpenAfterSaving: true);
                         }
                         else
                         {
                             // The message names only the first line table, though all of them were
                             // searched.
-                            MessageBox.Show(string.Format(unEdObvebexMain.UpdateLanguageOfTextItem("prompt_no_water_main_in_table"), array[0]["nazev"].ToString(), listOfLineSystemFeatureTableNames[0]), unEdObvebexMain.UpdateLanguageOfTextItem("prompt_error"), MessageBoxButtons.OK, MessageBoxIcon.Exclamation);
+                            MessageBox.Show(string.Format(unEdObvebexMain.UpdateLanguageOfTextItem("prompt_no_water_main_in_table"), rows[0]["nazev"].ToString(), listOfLineSystemFeatureTableNames[0]), unEdObvebexMain.UpdateLanguageOfTextItem("prompt_error"), MessageBoxButtons.OK, MessageBoxIcon.Exclamation);
                         }
                     }
                 }
@@ -446,21 +446,21 @@ namespace sellaTia.Brararex.Voda
                     IGraphicObjectStyle graphicstyle = null;
                     IFeature feature = null;
                     List<unEdPoint> list = new List<unEdPoint>();
-                    DataRow[] array = null;
-                    int num = _mObjectID.Length;
-                    int num2 = 0;
-                    int num3 = 0;
-                    for (int i = 0; i < num; i++)
+                    DataRow[] rows = null;
+                    int mainCount = _mObjectID.Length;
+                    int progress = 0;
+                    int segmentCount = 0;
+                    for (int i = 0; i < mainCount; i++)
                     {
                         // Progress as a whole percent. For 3 mains it reports 0, 33 and 66.
-                        num2 = 100 * i / num;
-                        unEdObvebexMain.unEdService.ProgressValue(num2);
+                        progress = 100 * i / mainCount;
+                        unEdObvebexMain.unEdService.ProgressValue(progress);
                         // Mains that have a name but no enabled segments are reported one by one
                         // in a message box and left out of the table.
-                        array = sTableRad.DataTable.Select($"OBJECTID={_mObjectID[i]}");
-                        if (array.Length != 0 && array[0]["nazev"].GetType() != typeof(DBNull))
+                        rows = sTableRad.DataTable.Select($"OBJECTID={_mObjectID[i]}");
+                        if (rows.Length != 0 && rows[0]["nazev"].GetType() != typeof(DBNull))
                         {
-                            List<IFeature> lineFeaturesByQueryInTheRightOrder = sellaTiaObvebexFindSelect.GetLineFeaturesByQueryInTheRightOrder(listOfLineSystemFeatureTableNames, $"ENABLED=True and c_rad='{array[0]["nazev"].ToString().Replace("'", "''")}'");
+                            List<IFeature> lineFeaturesByQueryInTheRightOrder = sellaTiaObvebexFindSelect.GetLineFeaturesByQueryInTheRightOrder(listOfLineSystemFeatureTableNames, $"ENABLED=True and c_rad='{rows[0]["nazev"].ToString().Replace("'", "''")}'");
                             if (lineFeaturesByQueryInTheRightOrder != null && lineFeaturesByQueryInTheRightOrder.Count > 0)
                             {
                                 // The polyline follows the segments in the reverse of the order
@@ -469,11 +469,11 @@ namespace sellaTia.Brararex.Voda
                                 // The vertex buffer is reused for each main and must be emptied
                                 // before the next one.
                                 list.Clear();
-                                num3 = lineFeaturesByQueryInTheRightOrder.Count;
-                                for (int j = 0; j < num3; j++)
+                                segmentCount = lineFeaturesByQueryInTheRightOrder.Count;
+                                for (int j = 0; j < segmentCount; j++)
                                 {
                                     list.AddRange(lineFeaturesByQueryInTheRightOrder[j].GraphicObject.Vertexes);
-                                    if (j != num3 - 1)
+                                    if (j != segmentCount - 1)
                                     {
                                         // Drops each segment's last vertex, except on the final
                                         // segment, because the next segment starts at that same
@@ -496,12 +496,12 @@ namespace sellaTia.Brararex.Voda
                                     feature = featureTable.Features[featureTable.Features.Count - 1];
                                     // UNEDID carries the main's name. CreateWaterMainTable gives
                                     // that column the "name" caption.
-                                    feature.DataRow["UNEDID"] = array[0]["nazev"];
+                                    feature.DataRow["UNEDID"] = rows[0]["nazev"];
                                 }
                             }
                             else
                             {
-                                MessageBox.Show(string.Format(unEdObvebexMain.UpdateLanguageOfTextItem("prompt_no_water_main_in_line_tables"), array[0]["nazev"].ToString()), unEdObvebexMain.UpdateLanguageOfTextItem("status_error"), MessageBoxButtons.OK, MessageBoxIcon.Exclamation);
+                                MessageBox.Show(string.Format(unEdObvebexMain.UpdateLanguageOfTextItem("prompt_no_water_main_in_line_tables"), rows[0]["nazev"].ToString()), unEdObvebexMain.UpdateLanguageOfTextItem("status_error"), MessageBoxButtons.OK, MessageBoxIcon.Exclamation);
                             }
                         }
                     }
@@ -574,24 +574,24 @@ namespace sellaTia.Brararex.Voda
         private void ListAllFeatures()
         {
             lstList.Items.Clear();
-            string text = "ENABLED=True";
+            string filter = "ENABLED=True";
             if (_mQuery.Length > 0)
             {
-                text = text + " and " + _mQuery;
+                filter = filter + " and " + _mQuery;
             }
             // Rows are sorted by name, so the list order and the parallel ID array follow the
             // names, not the insertion order.
-            DataRow[] array = unEdObvebexMain.unEdService.get_Table("c_rad").DataTable.Select(text, "nazev asc");
-            if (array.Length != 0)
+            DataRow[] rows = unEdObvebexMain.unEdService.get_Table("c_rad").DataTable.Select(filter, "nazev asc");
+            if (rows.Length != 0)
             {
-                int num = array.Length;
+                int rowCount = rows.Length;
                 // The ID array is filled before the selection is set, because setting
                 // SelectedIndex runs lstList_SelectedIndexChanged, which reads it.
-                _mObjectID = new string[num];
-                for (int i = 0; i < num; i++)
+                _mObjectID = new string[rowCount];
+                for (int i = 0; i < rowCount; i++)
                 {
-                    _mObjectID[i] = array[i]["OBJECTID"].ToString();
-                    lstList.Items.Add(GetWaterMainString(array[i]));
+                    _mObjectID[i] = rows[i]["OBJECTID"].ToString();
+                    lstList.Items.Add(GetWaterMainString(rows[i]));
                 }
                 lstList.SelectedIndex = 0;
             }
@@ -689,38 +689,38 @@ namespace sellaTia.Brararex.Voda
                 // main. CreateLongSectionAndExportToDXF clears it before each profile.
                 LongProfile.sellaTiaLongProfile unEdLP = new LongProfile.sellaTiaLongProfile(DXFFormatFileName);
                 List<string> listOfLineSystemFeatureTableNames = sellaTiaObvebexFindSelect.GetListOfLineSystemFeatureTableNames("voda");
-                DataRow[] array = null;
+                DataRow[] rows = null;
                 List<IFeature> list = null;
                 string selectedDirectory = unEdObvebexMain.ShowFolderBrowserDialog(unEdObvebexMain.UpdateLanguageOfTextItem("save_long_profile_select_directory"), "");
-                string text = string.Empty;
-                double num = 0.0;
+                string filePath = string.Empty;
+                double sectionLength = 0.0;
                 // Same scope rule as the profile program export: "No" exports all listed mains,
                 // "Yes" only the selected one.
                 if (MessageBox.Show(unEdObvebexMain.UpdateLanguageOfTextItem("prompt_run_function_for_selected_water_main"), unEdObvebexMain.UpdateLanguageOfTextItem("prompt_attention"), MessageBoxButtons.YesNo, MessageBoxIcon.Question) != DialogResult.Yes)
                 {
-                    int num2 = _mObjectID.Length;
-                    int num3 = 1;
-                    for (int i = 0; i < num2; i++)
+                    int mainCount = _mObjectID.Length;
+                    int progress = 1;
+                    for (int i = 0; i < mainCount; i++)
                     {
-                        num3 = 100 * i / num2;
-                        unEdObvebexMain.unEdService.ProgressValue(num3);
-                        array = sTableRad.DataTable.Select($"OBJECTID={_mObjectID[i].ToString()}");
-                        if (array.Length != 0 && array[0]["nazev"].GetType() != typeof(DBNull))
+                        progress = 100 * i / mainCount;
+                        unEdObvebexMain.unEdService.ProgressValue(progress);
+                        rows = sTableRad.DataTable.Select($"OBJECTID={_mObjectID[i].ToString()}");
+                        if (rows.Length != 0 && rows[0]["nazev"].GetType() != typeof(DBNull))
                         {
-                            list = sellaTiaObvebexFindSelect.GetLineFeaturesByQueryInTheRightOrder(listOfLineSystemFeatureTableNames, $"ENABLED=True and c_rad='{array[0]["nazev"].ToString().Replace("'", "''")}'");
+                            list = sellaTiaObvebexFindSelect.GetLineFeaturesByQueryInTheRightOrder(listOfLineSystemFeatureTableNames, $"ENABLED=True and c_rad='{rows[0]["nazev"].ToString().Replace("'", "''")}'");
                             if (list != null && list.Count > 0)
                             {
-                                num = GetLengthOfLongSection(list);
+                                sectionLength = GetLengthOfLongSection(list);
                                 // Splitting applies only when it is enabled, the limit is above
                                 // 50, and the main is longer than the limit. Otherwise the main
                                 // goes into one file.
-                                if (CutLongSectionIntoParts && MaxLengthOfLongSectionPart > 50 && MaxLengthOfLongSectionPart < num)
+                                if (CutLongSectionIntoParts && MaxLengthOfLongSectionPart > 50 && MaxLengthOfLongSectionPart < sectionLength)
                                 {
-                                    text = CutAndCreateLonSectionAndExportToDXF(ref unEdLP, list, selectedDirectory, array[0]["nazev"].ToString(), MaxLengthOfLongSectionPart, GetTerrainBreaks);
+                                    filePath = CutAndCreateLonSectionAndExportToDXF(ref unEdLP, list, selectedDirectory, rows[0]["nazev"].ToString(), MaxLengthOfLongSectionPart, GetTerrainBreaks);
                                 }
                                 else
                                 {
-                                    text = CreateLongSectionAndExportToDXF(ref unEdLP, list, selectedDirectory, array[0]["nazev"].ToString(), GetTerrainBreaks);
+                                    filePath = CreateLongSectionAndExportToDXF(ref unEdLP, list, selectedDirectory, rows[0]["nazev"].ToString(), GetTerrainBreaks);
                                 }
                             }
                         }
@@ -731,31 +731,31 @@ namespace sellaTia.Brararex.Voda
                 }
                 else if (lstList.SelectedIndex > -1)
                 {
-                    array = sTableRad.DataTable.Select($"OBJECTID={_mObjectID[lstList.SelectedIndex].ToString()}");
-                    if (array.Length != 0 && array[0]["nazev"].GetType() != typeof(DBNull))
+                    rows = sTableRad.DataTable.Select($"OBJECTID={_mObjectID[lstList.SelectedIndex].ToString()}");
+                    if (rows.Length != 0 && rows[0]["nazev"].GetType() != typeof(DBNull))
                     {
-                        list = sellaTiaObvebexFindSelect.GetLineFeaturesByQueryInTheRightOrder(listOfLineSystemFeatureTableNames, $"ENABLED=True and c_rad='{array[0]["nazev"].ToString().Replace("'", "''")}'");
+                        list = sellaTiaObvebexFindSelect.GetLineFeaturesByQueryInTheRightOrder(listOfLineSystemFeatureTableNames, $"ENABLED=True and c_rad='{rows[0]["nazev"].ToString().Replace("'", "''")}'");
                         if (list != null && list.Count > 0)
                         {
-                            num = GetLengthOfLongSection(list);
-                            if (CutLongSectionIntoParts && MaxLengthOfLongSectionPart > 50 && MaxLengthOfLongSectionPart < num)
+                            sectionLength = GetLengthOfLongSection(list);
+                            if (CutLongSectionIntoParts && MaxLengthOfLongSectionPart > 50 && MaxLengthOfLongSectionPart < sectionLength)
                             {
-                                text = CutAndCreateLonSectionAndExportToDXF(ref unEdLP, list, selectedDirectory, array[0]["nazev"].ToString(), MaxLengthOfLongSectionPart, GetTerrainBreaks);
+                                filePath = CutAndCreateLonSectionAndExportToDXF(ref unEdLP, list, selectedDirectory, rows[0]["nazev"].ToString(), MaxLengthOfLongSectionPart, GetTerrainBreaks);
                             }
                             else
                             {
-                                text = CreateLongSectionAndExportToDXF(ref unEdLP, list, selectedDirectory, array[0]["nazev"].ToString(), GetTerrainBreaks);
+                                filePath = CreateLongSectionAndExportToDXF(ref unEdLP, list, selectedDirectory, rows[0]["nazev"].ToString(), GetTerrainBreaks);
                             }
-                            if (text.Length > 0)
+                            if (filePath.Length > 0)
                             {
                                 // A single export shows the path returned for the last written
                                 // file.
-                                MessageBox.Show($"{toolDXF.Text}:\n{text}", toolDXF.ToolTipText, MessageBoxButtons.OK, MessageBoxIcon.Asterisk);
+                                MessageBox.Show($"{toolDXF.Text}:\n{filePath}", toolDXF.ToolTipText, MessageBoxButtons.OK, MessageBoxIcon.Asterisk);
                             }
                         }
                         else
                         {
-                            MessageBox.Show(string.Format(unEdObvebexMain.UpdateLanguageOfTextItem("prompt_no_water_main_in_table"), array[0]["nazev"].ToString(), listOfLineSystemFeatureTableNames[0]), unEdObvebexMain.UpdateLanguageOfTextItem("prompt_error"), MessageBoxButtons.OK, MessageBoxIcon.Exclamation);
+                            MessageBox.Show(string.Format(unEdObvebexMain.UpdateLanguageOfTextItem("prompt_no_water_main_in_table"), rows[0]["nazev"].ToString(), listOfLineSystemFeatureTableNames[0]), unEdObvebexMain.UpdateLanguageOfTextItem("prompt_error"), MessageBoxButtons.OK, MessageBoxIcon.Exclamation);
                         }
                     }
                 }
@@ -771,39 +771,39 @@ namespace sellaTia.Brararex.Voda
         private string CutAndCreateLonSectionAndExportToDXF(ref LongProfile.sellaTiaLongProfile unEdLP, List<IFeature> ListOfUsek, string SelectedDirectory, string LongSectionName, int MaxLengthOfLongSectionPart, bool GetTerrainBreaks)
         {
             string result = string.Empty;
-            int num = ListOfUsek.Count;
-            int num2 = 1;
-            double num3 = 0.0;
-            double num4 = 0.0;
+            int segmentCount = ListOfUsek.Count;
+            int partNumber = 1;
+            double partLength = 0.0;
+            double segmentLength = 0.0;
             float Stationing = 0f;
             List<IFeature> list = new List<IFeature>();
-            for (int i = 0; i < num; i++)
+            for (int i = 0; i < segmentCount; i++)
             {
-                num4 = unEdObvebexMain.LengthOfPolyline(ListOfUsek[i].GraphicObject.Vertexes);
+                segmentLength = unEdObvebexMain.LengthOfPolyline(ListOfUsek[i].GraphicObject.Vertexes);
                 // When the next segment would overflow the current part, the part is written and
                 // that segment starts the next one. With segments 40, 30, 50 and a limit of 60 the
                 // parts are [40], [30], [50], starting at stations 0, 40 and 70.
-                if (num3 + num4 > (double)MaxLengthOfLongSectionPart)
+                if (partLength + segmentLength > (double)MaxLengthOfLongSectionPart)
                 {
-                    result = CreateLongSectionAndExportToDXF(ref unEdLP, list, SelectedDirectory, $"{LongSectionName}_{num2}", GetTerrainBreaks, Stationing);
+                    result = CreateLongSectionAndExportToDXF(ref unEdLP, list, SelectedDirectory, $"{LongSectionName}_{partNumber}", GetTerrainBreaks, Stationing);
                     list.Clear();
                     list.Add(ListOfUsek[i]);
                     // Stationing moves on by the finished part's length, so each part's chainage
                     // continues from where the previous part ended.
-                    Stationing += (float)num3;
-                    num3 = num4;
-                    num2++;
+                    Stationing += (float)partLength;
+                    partLength = segmentLength;
+                    partNumber++;
                 }
                 else
                 {
                     list.Add(ListOfUsek[i]);
-                    num3 += num4;
+                    partLength += segmentLength;
                 }
             }
             // Writes the remaining segments as the final part.
             if (list.Count > 0)
             {
-                result = CreateLongSectionAndExportToDXF(ref unEdLP, list, SelectedDirectory, $"{LongSectionName}_{num2}", GetTerrainBreaks, Stationing);
+                result = CreateLongSectionAndExportToDXF(ref unEdLP, list, SelectedDirectory, $"{LongSectionName}_{partNumber}", GetTerrainBreaks, Stationing);
             }
             return result;
         }
@@ -825,17 +825,17 @@ namespace sellaTia.Brararex.Voda
             unEdLP.RedrawCanvas(ClientRectangle);
             // LongProfTitle is a format string whose {0} takes the main or part name.
             unEdLP.SetLongitudinalSectionCaption(string.Format(unEdObvebexMain.LongProfTitle, LongSectionName));
-            string text = System.IO.Path.Combine(SelectedDirectory, LongSectionName) + ".dxf";
-            if (text.Length > 0)
+            string filePath = System.IO.Path.Combine(SelectedDirectory, LongSectionName) + ".dxf";
+            if (filePath.Length > 0)
             {
                 // An existing file of the same name is deleted first, so a re-export always
                 // replaces it.
-                if (System.IO.File.Exists(text))
+                if (System.IO.File.Exists(filePath))
                 {
-                    System.IO.File.Delete(text);
+                    System.IO.File.Delete(filePath);
                 }
-                unEdLP.DXFToFile(text);
-                return text;
+                unEdLP.DXFToFile(filePath);
+                return filePath;
             }
             return string.Empty;
         }
@@ -846,13 +846,13 @@ namespace sellaTia.Brararex.Voda
         /// </summary>
         private double GetLengthOfLongSection(List<IFeature> ListOfUsek)
         {
-            double num = 0.0;
+            double length = 0.0;
             int count = ListOfUsek.Count;
             for (int i = 0; i < count; i++)
             {
-                num += unEdObvebexMain.LengthOfPolyline(ListOfUsek[i].GraphicObject.Vertexes);
+                length += unEdObvebexMain.LengthOfPolyline(ListOfUsek[i].GraphicObject.Vertexes);
             }
-            return num;
+            return length;
         }
 
         protected override void Dispose(bool disposing)
