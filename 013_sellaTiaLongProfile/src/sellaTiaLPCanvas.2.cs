@@ -48,10 +48,10 @@ namespace sellaTia.LongProfile
 							string text = string.Format("{0:n2}m - {1:n1}‰", d, s);
 							// Moves the origin to the middle of the line so the label is rotated
 							// about that point; ResetTransform at the end of the method undoes it.
-							g.TranslateTransform((float)((v[1].X + v[0].X) / 2), (float)((v[1].Y + v[0].Y) / 2));
+							g.TranslateTransform((v[1].X + v[0].X) / 2, (v[1].Y + v[0].Y) / 2);
 							// The rotation angle is the pixel slope dy/dx times 45 degrees, so it
 							// matches the true angle only near a slope of 1 (45 degrees).
-							g.RotateTransform(45f * (float)(v[1].Y - v[0].Y) / (float)(v[1].X - v[0].X));
+							g.RotateTransform(45f * (v[1].Y - v[0].Y) / (v[1].X - v[0].X));
 							g.DrawString(text, SystemFonts.SmallCaptionFont, Brushes.DeepPink, 0f, 3f, sf);
 							break;
 						}
@@ -82,11 +82,11 @@ namespace sellaTia.LongProfile
 								sf.Alignment = StringAlignment.Near;
 								sf.LineAlignment = StringAlignment.Near;
 								string text = string.Format("{0:n2}m n.m.", y);
-								g.DrawString(text, SystemFonts.SmallCaptionFont, Brushes.DeepPink, (float)v[0].X, (float)v[0].Y, sf);
+								g.DrawString(text, SystemFonts.SmallCaptionFont, Brushes.DeepPink, v[0].X, v[0].Y, sf);
 								sf.Alignment = StringAlignment.Far;
 								sf.LineAlignment = StringAlignment.Far;
 								text = string.Format("{0:n2}m n.m.", y2);
-								g.DrawString(text, SystemFonts.SmallCaptionFont, Brushes.DeepPink, (float)v[1].X, (float)v[1].Y, sf);
+								g.DrawString(text, SystemFonts.SmallCaptionFont, Brushes.DeepPink, v[1].X, v[1].Y, sf);
 								// The next segment starts from this segment's end height plus the
 								// even share of the gap.
 								y = y2 + shift;
@@ -110,7 +110,7 @@ namespace sellaTia.LongProfile
 							sf.Alignment = StringAlignment.Far;
 							sf.LineAlignment = StringAlignment.Far;
 							string text = string.Format("{0:n2}m n.m.", y2);
-							g.DrawString(text, SystemFonts.SmallCaptionFont, Brushes.DeepPink, (float)v[1].X, (float)v[1].Y, sf);
+							g.DrawString(text, SystemFonts.SmallCaptionFont, Brushes.DeepPink, v[1].X, v[1].Y, sf);
 							break;
 						}
 
@@ -125,7 +125,7 @@ namespace sellaTia.LongProfile
 							sf.Alignment = StringAlignment.Near;
 							sf.LineAlignment = StringAlignment.Near;
 							string text = string.Format("{0:n2}m n.m.", y);
-							g.DrawString(text, SystemFonts.SmallCaptionFont, Brushes.DeepPink, (float)v[0].X, (float)v[0].Y, sf);
+							g.DrawString(text, SystemFonts.SmallCaptionFont, Brushes.DeepPink, v[0].X, v[0].Y, sf);
 							break;
 						}
 
@@ -209,7 +209,7 @@ namespace sellaTia.LongProfile
 						RecalculateUnitsToPixels(x_still, y_still, ref x2, ref y2);
 						// (x + x2) / 2 is integer division, so the centre can be half a pixel off,
 						// which is harmless for a 10 px ring.
-						g.DrawEllipse(m_DataCheckPen, (float)((x + x2) / 2) - 5f, (float)((y + y2) / 2) - 5f, 10f, 10f);
+						g.DrawEllipse(m_DataCheckPen, (x + x2) / 2 - 5f, (y + y2) / 2 - 5f, 10f, 10f);
 					}
 				}
 			}
@@ -230,7 +230,7 @@ namespace sellaTia.LongProfile
 						RecalculateUnitsToPixels(x_still, y_still, ref x, ref y);
 						RecalculateMetersTo10MM(v1[3].X, v1[3].Y, ref x_still, ref y_still);
 						RecalculateUnitsToPixels(x_still, y_still, ref x2, ref y2);
-						g.DrawEllipse(m_DataCheckPen, (float)((x + x2) / 2) - 5f, (float)((y + y2) / 2) - 5f, 10f, 10f);
+						g.DrawEllipse(m_DataCheckPen, (x + x2) / 2 - 5f, (y + y2) / 2 - 5f, 10f, 10f);
 					}
 				}
 			}
@@ -246,18 +246,18 @@ namespace sellaTia.LongProfile
 			int y = 0;
 			RecalculateUnitsToPixels(direct_label.Shift.X, direct_label.Shift.Y, ref x, ref y);
 			var ft = GetFontInProperSize(direct_label_font);
-			((SolidBrush)m_StandardBrush).Color = direct_label_color;
+			m_StandardBrush.Color = direct_label_color;
 			if (!direct_label.IsHorizontal)
 			{
 				// After translating, the label is drawn at the origin so that the rotation pivots
 				// on the label anchor.
-				g.TranslateTransform((float)x, (float)y);
+				g.TranslateTransform(x, y);
 				x = 0;
 				y = 0;
 				g.RotateTransform(-90f);
 			}
 
-			g.DrawString(direct_label_text, ft, m_StandardBrush, (float)x, (float)y, direct_label.Format);
+			g.DrawString(direct_label_text, ft, m_StandardBrush, x, y, direct_label.Format);
 			if (!direct_label.IsHorizontal)
 			{
 				g.ResetTransform();
@@ -289,7 +289,7 @@ namespace sellaTia.LongProfile
 			{
 				sf = new StringFormat();
 				ft = GetFontInProperSize(m_Settings.GridFont);
-				((SolidBrush)m_StandardBrush).Color = m_Settings.GridPen.Color;
+				m_StandardBrush.Color = m_Settings.GridPen.Color;
 			}
 
 			if (m_Settings.GridShowHorizontalLabels)
@@ -308,7 +308,7 @@ namespace sellaTia.LongProfile
 				g.DrawLine(m_Settings.GridPen, x, y, x2, y2);
 				if (m_Settings.GridShowHorizontalLabels)
 				{
-					g.DrawString(string.Format("{0:n1}", j), ft, m_StandardBrush, (float)x, (float)y, sf);
+					g.DrawString(string.Format("{0:n1}", j), ft, m_StandardBrush, x, y, sf);
 				}
 
 				// The horizontal step must be positive or this loop never ends; the same holds for
@@ -337,7 +337,7 @@ namespace sellaTia.LongProfile
 				// plane.
 				if (m_Settings.GridShowVerticalLabels && j != (int)m_GridRect.Bottom)
 				{
-					g.DrawString(string.Format("{0:n1}", j), ft, m_StandardBrush, (float)x, (float)y, sf);
+					g.DrawString(string.Format("{0:n1}", j), ft, m_StandardBrush, x, y, sf);
 				}
 			}
 
@@ -374,15 +374,15 @@ namespace sellaTia.LongProfile
 			sf.Alignment = StringAlignment.Near;
 			sf.LineAlignment = StringAlignment.Far;
 			Font ft = GetFontInProperSize(m_Settings.ReferencePlaneFont);
-			((SolidBrush)m_StandardBrush).Color = m_Settings.ReferencePlanePen.Color;
+			m_StandardBrush.Color = m_Settings.ReferencePlanePen.Color;
 			string text = string.Format(m_Settings.ReferencePlaneFormat, m_ListOfStationingReferencePlanePoints[0].Y);
 			if (m_Settings.ReferencePlaneStyle == eReferencePlaneStyle.Text)
 			{
-				g.DrawString(text, ft, m_StandardBrush, (float)x, (float)y, sf);
+				g.DrawString(text, ft, m_StandardBrush, x, y, sf);
 			}
 			else if (m_Settings.ReferencePlaneStyle == eReferencePlaneStyle.SpotHeight)
 			{
-				DrawElevationLabel_SpotHeight(g, (int)(m_Settings.PageEdgeToZero.X - m_Settings.ReferencePlaneOffset), (int)m_Settings.PageEdgeToZero.Y, 50, 30, f: ft, text: text);
+				DrawElevationLabel_SpotHeight(g, m_Settings.PageEdgeToZero.X - m_Settings.ReferencePlaneOffset, m_Settings.PageEdgeToZero.Y, 50, 30, f: ft, text: text);
 			}
 
 			if (m_ListOfStationingReferencePlanePoints.Count > 1)
@@ -415,7 +415,7 @@ namespace sellaTia.LongProfile
 					RecalculateUnitsToPixels(x_still, y_still - 10f, ref x, ref y);
 					RecalculateUnitsToPixels(x_still, y_still + 10f, ref x2, ref y2);
 					g.DrawLine(m_Settings.ReferencePlanePen, x, y, x2, y2);
-					g.DrawString(string.Format("{0:n1}", j), ft, m_StandardBrush, (float)x, (float)y, sf);
+					g.DrawString(string.Format("{0:n1}", j), ft, m_StandardBrush, x, y, sf);
 					j = j + m_Grid_HorizontalStep;
 				}
 			}
@@ -453,11 +453,11 @@ namespace sellaTia.LongProfile
 				var sz1 = g.MeasureString(text, f);
 				if (to_left)
 				{
-					g.DrawLine(m_StandardPen, (float)x2, (float)y2, (float)x2 - sz1.Width, (float)y2);
+					g.DrawLine(m_StandardPen, x2, y2, x2 - sz1.Width, y2);
 				}
 				else
 				{
-					g.DrawLine(m_StandardPen, (float)x2, (float)y2, (float)x2 + sz1.Width, (float)y2);
+					g.DrawLine(m_StandardPen, x2, y2, x2 + sz1.Width, y2);
 				}
 			}
 			else if (to_left)
@@ -540,7 +540,7 @@ namespace sellaTia.LongProfile
 					RecalculateUnitsToPixels(mm10x, mm10y + mm10h, ref x, ref y);
 				}
 
-				g.DrawString(text, f, m_StandardBrush, (float)x, (float)y, sf);
+				g.DrawString(text, f, m_StandardBrush, x, y, sf);
 				sf.Dispose();
 			}
 		}
@@ -558,11 +558,11 @@ namespace sellaTia.LongProfile
 				var sz1 = g.MeasureString(text, f);
 				if (to_left)
 				{
-					g.DrawLine(m_StandardPen, (float)x, (float)y, (float)x - sz1.Width, (float)y);
+					g.DrawLine(m_StandardPen, x, y, x - sz1.Width, y);
 				}
 				else
 				{
-					g.DrawLine(m_StandardPen, (float)x, (float)y, (float)x + sz1.Width, (float)y);
+					g.DrawLine(m_StandardPen, x, y, x + sz1.Width, y);
 				}
 
 				var sf = new StringFormat();
@@ -576,7 +576,7 @@ namespace sellaTia.LongProfile
 					sf.Alignment = StringAlignment.Near;
 				}
 
-				g.DrawString(text, f, m_StandardBrush, (float)x, (float)y, sf);
+				g.DrawString(text, f, m_StandardBrush, x, y, sf);
 				sf.Dispose();
 			}
 			else if (to_left)
@@ -599,7 +599,7 @@ namespace sellaTia.LongProfile
 			sf.Alignment = StringAlignment.Far;
 			sf.LineAlignment = StringAlignment.Center;
 			Font ft = GetFontInProperSize(m_Settings.VerticalScaleFont);
-			((SolidBrush)m_StandardBrush).Color = m_Settings.VerticalScalePen.Color;
+			m_StandardBrush.Color = m_Settings.VerticalScalePen.Color;
 			switch (m_Settings.VerticalScaleStyle)
 			{
 				case eVerticalScaleStyle.Axis:
@@ -658,12 +658,12 @@ namespace sellaTia.LongProfile
 				// replaced here.
 				ft.Dispose();
 				ft = GetFontInProperSize(m_Settings.NodeTableCaptionFont);
-				((SolidBrush)m_StandardBrush).Color = m_Settings.VerticalScalePen.Color;
-				g.TranslateTransform((float)x, (float)y2);
+				m_StandardBrush.Color = m_Settings.VerticalScalePen.Color;
+				g.TranslateTransform(x, y2);
 				x = 0;
 				y2 = 0;
 				g.RotateTransform(-90f);
-				g.DrawString(m_Settings.VerticalScaleCaption, ft, m_StandardBrush, (float)x, (float)y2, sf);
+				g.DrawString(m_Settings.VerticalScaleCaption, ft, m_StandardBrush, x, y2, sf);
 				g.ResetTransform();
 			}
 
@@ -711,7 +711,7 @@ namespace sellaTia.LongProfile
 
 				if (m_Settings.VerticalScaleShowLabels)
 				{
-					g.DrawString(j.ToString("N1"), vs_font, m_StandardBrush, (float)x2, (float)y2, sf);
+					g.DrawString(j.ToString("N1"), vs_font, m_StandardBrush, x2, y2, sf);
 				}
 
 				j += m_Grid_VerticalStep;
@@ -744,7 +744,7 @@ namespace sellaTia.LongProfile
 				g.DrawLine(m_Settings.VerticalScalePen, x, y, x2, y2);
 				if (m_Settings.VerticalScaleShowLabels)
 				{
-					g.DrawString(j.ToString("N1"), vs_font, m_StandardBrush, (float)x2, (float)y2, sf);
+					g.DrawString(j.ToString("N1"), vs_font, m_StandardBrush, x2, y2, sf);
 				}
 
 				j += m_Grid_VerticalStep;
@@ -777,7 +777,7 @@ namespace sellaTia.LongProfile
 				g.DrawLine(m_Settings.VerticalScalePen, x, y, x2, y2);
 				if (m_Settings.VerticalScaleShowLabels)
 				{
-					g.DrawString(j.ToString("N1"), vs_font, m_StandardBrush, (float)x2, (float)y2, sf);
+					g.DrawString(j.ToString("N1"), vs_font, m_StandardBrush, x2, y2, sf);
 				}
 
 				// Four minor ticks split each major step into fifths.
@@ -836,7 +836,7 @@ namespace sellaTia.LongProfile
 				{
 					RecalculateMetersTo10MM(m_GridRect.Left, j, ref x_still, ref y_still);
 					RecalculateUnitsToPixels(m_Settings.PageEdgeToZero.X - m_Settings.VerticalScaleOffset - 20, y_still, ref x2, ref y2);
-					g.DrawString(j.ToString("N1"), vs_font, m_StandardBrush, (float)x2, (float)y2, sf);
+					g.DrawString(j.ToString("N1"), vs_font, m_StandardBrush, x2, y2, sf);
 				}
 
 				j += m_Grid_VerticalStep;

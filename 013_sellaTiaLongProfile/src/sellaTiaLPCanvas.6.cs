@@ -66,7 +66,7 @@ namespace sellaTia.LongProfile
                     }
                     list_of_text = m_DictionaryOfVerticalText[0].list_of_text;
 
-                    ((SolidBrush)m_StandardBrush).Color = m_Settings.NodeTypePen[node.Type].Color;
+                    m_StandardBrush.Color = m_Settings.NodeTypePen[node.Type].Color;
 
                     // These are label sizes in 10 mm paper units: 30 is the label height, and 20
                     // is the sideways offset, of which half (10) is applied to x.
@@ -377,7 +377,7 @@ namespace sellaTia.LongProfile
 
                 if (definable_location_for_label)
                 {
-                    ((SolidBrush)m_StandardBrush).Color = m_Settings.NodeTypePen[node.Type].Color;
+                    m_StandardBrush.Color = m_Settings.NodeTypePen[node.Type].Color;
                     int mm10h = 30;        // milyen legyen a felirat 
                     int mm10dy = 20;       // plusz eltolja
 
@@ -524,7 +524,7 @@ namespace sellaTia.LongProfile
                             text_rotation = 90;
                         }
 
-                        ((SolidBrush)m_StandardBrush).Color = m_Settings.NodeTypePen[node.Type].Color;
+                        m_StandardBrush.Color = m_Settings.NodeTypePen[node.Type].Color;
                         DXF_DrawStringLocalVersion(ref list_of_text, ref dxf_sb, text, name_font, m_StandardBrush, x, y, text_rotation, "NodeLabel", m_Settings.NodeTypeDirectLabel[node.Type].Format);
                     }
                 }

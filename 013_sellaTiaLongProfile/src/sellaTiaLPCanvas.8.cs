@@ -153,8 +153,8 @@ namespace sellaTia.LongProfile
                 sf = new StringFormat();
                 sf.Alignment = table.TextAlignment;
                 sf.LineAlignment = table.TextLineAlignment;
-                ((SolidBrush)m_StandardBrush).Color = table.DisplayColor;
-                text_colour_index = sellaTiaLPDXF.GetACIFromColor(((SolidBrush)m_StandardBrush).Color);
+                m_StandardBrush.Color = table.DisplayColor;
+                text_colour_index = sellaTiaLPDXF.GetACIFromColor(m_StandardBrush.Color);
                 // Area-style tables take precedence. A table whose only attribute is
                 // link_computed_slope is drawn segment by segment from elevation breakpoints; all
                 // other tables are drawn per link.
@@ -294,10 +294,10 @@ namespace sellaTia.LongProfile
                     // while the Y values come from the table's position below the page zero point.
                     RecalculateMetersTo10MM((float)low_base_stationing, m_GridRect.Bottom, ref px, ref py);
                     pt1.X = px;
-                    pt1.Y = (float)(m_Settings.PageEdgeToZero.Y + table.DisplayPosition);
+                    pt1.Y = m_Settings.PageEdgeToZero.Y + table.DisplayPosition;
                     RecalculateMetersTo10MM((float)high_stationing, m_GridRect.Bottom, ref px, ref py);
                     pt2.X = px;
-                    pt2.Y = (float)(m_Settings.PageEdgeToZero.Y + table.DisplayPosition - table.DisplayHeight);
+                    pt2.Y = m_Settings.PageEdgeToZero.Y + table.DisplayPosition - table.DisplayHeight;
                     if (table.DrawBoundary)
                     {
                         sellaTiaLPDXF.GetEntity_RECT(ref dxf_sb, pt1, pt2, "LinkTable", false, line_type, thickness, color_index);
@@ -331,10 +331,10 @@ namespace sellaTia.LongProfile
             }
             RecalculateMetersTo10MM((float)low_base_stationing, m_GridRect.Bottom, ref px, ref py);
             pt1.X = px;
-            pt1.Y = (float)(m_Settings.PageEdgeToZero.Y + table.DisplayPosition);
+            pt1.Y = m_Settings.PageEdgeToZero.Y + table.DisplayPosition;
             RecalculateMetersTo10MM((float)high_stationing, m_GridRect.Bottom, ref px, ref py);
             pt2.X = px;
-            pt2.Y = (float)(m_Settings.PageEdgeToZero.Y + table.DisplayPosition - table.DisplayHeight);
+            pt2.Y = m_Settings.PageEdgeToZero.Y + table.DisplayPosition - table.DisplayHeight;
             if (table.DrawBoundary)
             {
                 sellaTiaLPDXF.GetEntity_RECT(ref dxf_sb, pt1, pt2, "LinkTable", false, line_type, thickness, color_index);
@@ -377,10 +377,10 @@ namespace sellaTia.LongProfile
                 link_length = (float)current.GetValueOfAttribute("link_computed_length");
                 RecalculateMetersTo10MM((float)current.EndNode.Stationing, m_GridRect.Bottom, ref px, ref py);
                 pt1.X = px;
-                pt1.Y = (float)(m_Settings.PageEdgeToZero.Y + table.DisplayPosition);
+                pt1.Y = m_Settings.PageEdgeToZero.Y + table.DisplayPosition;
                 RecalculateMetersTo10MM((float)current.StartNode.Stationing, m_GridRect.Bottom, ref px, ref py);
                 pt2.X = px;
-                pt2.Y = (float)(m_Settings.PageEdgeToZero.Y + table.DisplayPosition - table.DisplayHeight);
+                pt2.Y = m_Settings.PageEdgeToZero.Y + table.DisplayPosition - table.DisplayHeight;
                 string cmp_txt = sellaTiaLPMain.GetLinkTableText(table, current);
                 for (cLink next = current.StartNode.LinkIn; next != null && !object.ReferenceEquals(current, m_LongitudinalSectionDefinition[m_LongitudinalSectionDefinition.Count - 1]); next = next.StartNode.LinkIn)
                 {
@@ -395,7 +395,7 @@ namespace sellaTia.LongProfile
                     link_length += link_addition;
                     RecalculateMetersTo10MM((float)next.StartNode.Stationing, m_GridRect.Bottom, ref px, ref py);
                     pt2.X = px;
-                    pt2.Y = (float)(m_Settings.PageEdgeToZero.Y + table.DisplayPosition - table.DisplayHeight);
+                    pt2.Y = m_Settings.PageEdgeToZero.Y + table.DisplayPosition - table.DisplayHeight;
                     // current moves forward as links are merged, so the step below continues from
                     // the last merged link and does not draw it again.
                     current = next;
@@ -514,7 +514,7 @@ namespace sellaTia.LongProfile
                     {
                         RecalculateMetersTo10MM((float)low_base_stationing, m_GridRect.Bottom, ref px, ref py);
                         pt1.X = px;
-                        pt1.Y = (float)(m_Settings.PageEdgeToZero.Y + table.DisplayPosition);
+                        pt1.Y = m_Settings.PageEdgeToZero.Y + table.DisplayPosition;
                         // The closing edge of a cell depends on direction: reversed data ends at
                         // the previous breakpoint, normal data at the one where the value changes.
                         if (sellaTiaLPMain.ReverseData)
@@ -526,7 +526,7 @@ namespace sellaTia.LongProfile
                             RecalculateMetersTo10MM((float)stationingList[i], m_GridRect.Bottom, ref px, ref py);
                         }
                         pt2.X = px;
-                        pt2.Y = (float)(m_Settings.PageEdgeToZero.Y + table.DisplayPosition - table.DisplayHeight);
+                        pt2.Y = m_Settings.PageEdgeToZero.Y + table.DisplayPosition - table.DisplayHeight;
                         if (table.DrawBoundary)
                         {
                             sellaTiaLPDXF.GetEntity_RECT(ref dxf_sb, pt1, pt2, "LinkTable", false, line_type, thickness, color_index);
@@ -568,11 +568,11 @@ namespace sellaTia.LongProfile
                 }
                 RecalculateMetersTo10MM((float)low_base_stationing, m_GridRect.Bottom, ref px, ref py);
                 pt1.X = px;
-                pt1.Y = (float)(m_Settings.PageEdgeToZero.Y + table.DisplayPosition);
+                pt1.Y = m_Settings.PageEdgeToZero.Y + table.DisplayPosition;
                 // The final cell always runs to the start stationing of the last link visited.
                 RecalculateMetersTo10MM((float)high_stationing, m_GridRect.Bottom, ref px, ref py);
                 pt2.X = px;
-                pt2.Y = (float)(m_Settings.PageEdgeToZero.Y + table.DisplayPosition - table.DisplayHeight);
+                pt2.Y = m_Settings.PageEdgeToZero.Y + table.DisplayPosition - table.DisplayHeight;
                 if (table.DrawBoundary)
                 {
                     sellaTiaLPDXF.GetEntity_RECT(ref dxf_sb, pt1, pt2, "LinkTable", false, line_type, thickness, color_index);
@@ -620,8 +620,8 @@ namespace sellaTia.LongProfile
                 sf = new StringFormat();
                 sf.Alignment = StringAlignment.Near;
                 sf.LineAlignment = StringAlignment.Near;
-                ((SolidBrush)m_StandardBrush).Color = Color.Black;
-                colours_index = sellaTiaLPDXF.GetACIFromColor(((SolidBrush)m_StandardBrush).Color);
+                m_StandardBrush.Color = Color.Black;
+                colours_index = sellaTiaLPDXF.GetACIFromColor(m_StandardBrush.Color);
                 ttl_sub_count = 0;
                 ttl_count = 0;
                 dxf_j = 0F;
@@ -632,7 +632,7 @@ namespace sellaTia.LongProfile
                 // placed at the highest top edge among the visible link tables.
                 if (m_Settings.TextLegendVerticalPosition != int.MinValue)
                 {
-                    text_position.Y = (float)m_Settings.TextLegendVerticalPosition;
+                    text_position.Y = m_Settings.TextLegendVerticalPosition;
                 }
                 else
                 {
@@ -642,7 +642,7 @@ namespace sellaTia.LongProfile
                         {
                             if (text_position.Y < (m_Settings.PageEdgeToZero.Y + kvp.Value.DisplayPosition))
                             {
-                                text_position.Y = (float)(m_Settings.PageEdgeToZero.Y + kvp.Value.DisplayPosition);
+                                text_position.Y = m_Settings.PageEdgeToZero.Y + kvp.Value.DisplayPosition;
                             }
                         }
                     }
@@ -687,17 +687,17 @@ namespace sellaTia.LongProfile
             pt1 = default(PointF);
             pt2 = default(PointF);
             pt1.X = m_Settings.PageMargins.Width;
-            pt1.Y = (float)(m_Settings.PageEdgeToZero.Y + table.DisplayPosition);
-            pt2.X = (float)(m_Settings.PageEdgeToZero.X - m_Settings.VerticalScaleOffset);
-            pt2.Y = (float)(m_Settings.PageEdgeToZero.Y + table.DisplayPosition - table.DisplayHeight);
+            pt1.Y = m_Settings.PageEdgeToZero.Y + table.DisplayPosition;
+            pt2.X = m_Settings.PageEdgeToZero.X - m_Settings.VerticalScaleOffset;
+            pt2.Y = m_Settings.PageEdgeToZero.Y + table.DisplayPosition - table.DisplayHeight;
             if (table.CaptionIsInside && table.DrawBoundary)
             {
                 // Only this caption rectangle passes argb, not an ACI colour index, as its colour
                 // argument.
                 sellaTiaLPDXF.GetEntity_RECT(ref dxf_sb, pt1, pt2, LayerName, false, linetype, thickness, argb);
             }
-            ((SolidBrush)m_StandardBrush).Color = table.DisplayColor;
-            colours_index = sellaTiaLPDXF.GetACIFromColor(((SolidBrush)m_StandardBrush).Color);
+            m_StandardBrush.Color = table.DisplayColor;
+            colours_index = sellaTiaLPDXF.GetACIFromColor(m_StandardBrush.Color);
             sf = new StringFormat();
             sf.Alignment = text_alignment;
             sf.LineAlignment = StringAlignment.Center;

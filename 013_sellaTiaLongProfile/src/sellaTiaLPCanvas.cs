@@ -41,21 +41,21 @@ namespace sellaTia.LongProfile
 			}
 			// This snaps the lowest grid line to a whole multiple of the step at or just below
 			// min_elevation. The loop and the following check keep the line within one step of it.
-			float x = (float)((int)Math.Floor(min_elevation - (float)this.m_Grid_VerticalStep));
+			float x = (int)Math.Floor(min_elevation - this.m_Grid_VerticalStep);
 			while (min_elevation < x)
 			{
-				x -= (float)this.m_Grid_VerticalStep;
+				x -= this.m_Grid_VerticalStep;
 			}
-			if (x + (float)this.m_Grid_VerticalStep < min_elevation)
+			if (x + this.m_Grid_VerticalStep < min_elevation)
 			{
-				x += (float)this.m_Grid_VerticalStep;
+				x += this.m_Grid_VerticalStep;
 			}
 			float top = x;
-			x += (float)this.m_Grid_VerticalStep;
+			x += this.m_Grid_VerticalStep;
 			float bottom = x;
 			// bottom ends as the first grid line at or above m_MaxH plus one step, so the highest
 			// elevation always has a line above it.
-			for (; x < this.m_MaxH + (float)this.m_Grid_VerticalStep; x += (float)this.m_Grid_VerticalStep)
+			for (; x < this.m_MaxH + this.m_Grid_VerticalStep; x += this.m_Grid_VerticalStep)
 			{
 				bottom = x;
 			}
@@ -106,8 +106,8 @@ namespace sellaTia.LongProfile
 			}
 			// Left is truncated to a multiple of the step. The empty loop walks right up to the
 			// first multiple that is at or past the last node's chainage.
-			left = (int)(left / (float)this.m_Grid_HorizontalStep) * this.m_Grid_HorizontalStep;
-			for (right = left; right < startNode.Stationing; right += (float)this.m_Grid_HorizontalStep)
+			left = (int)(left / this.m_Grid_HorizontalStep) * this.m_Grid_HorizontalStep;
+			for (right = left; right < startNode.Stationing; right += this.m_Grid_HorizontalStep)
 			{
 			}
 			// The arguments are passed as (left, bottom, right, top). Rect.Top therefore holds the
@@ -188,11 +188,11 @@ namespace sellaTia.LongProfile
 					reference_point.X = endNode.LinkOut.EndNode.Stationing;
 					reference_point.Y = endNode.LinkOut.EndNode.GetMinElevation();
 					int grid_line = (int)this.m_GridRect.Bottom;
-					while ((float)grid_line < reference_point.Y)
+					while (grid_line < reference_point.Y)
 					{
 						grid_line += this.m_Grid_VerticalStep;
 					}
-					reference_point.Y = (float)(grid_line - this.m_Grid_VerticalStep) - this.m_MinHeightByTables;
+					reference_point.Y = grid_line - this.m_Grid_VerticalStep - this.m_MinHeightByTables;
 					this.m_ListOfStationingReferencePlanePoints.Add(reference_point);
 				}
 			}
@@ -234,16 +234,16 @@ namespace sellaTia.LongProfile
 			{
 				reference_point.Y = max_elevation - this.m_MaxHeightByTables;
 				int grid_line = (int)this.m_GridRect.Top;
-				while ((float)grid_line > reference_point.Y)
+				while (grid_line > reference_point.Y)
 				{
 					grid_line -= this.m_Grid_VerticalStep;
 				}
-				reference_point.Y = (float)(grid_line + this.m_Grid_VerticalStep);
+				reference_point.Y = grid_line + this.m_Grid_VerticalStep;
 				this.m_ListOfStationingReferencePlanePoints[0] = reference_point;
 			}
 			// When a single node and its link span more than the band, no reference level can fit
 			// them. The band is widened to the full grid height and no further points are added.
-			if (max_elevation - min_elevation + (float)this.m_Grid_VerticalStep > this.m_MaxHeightByTables - this.m_MinHeightByTables)
+			if (max_elevation - min_elevation + this.m_Grid_VerticalStep > this.m_MaxHeightByTables - this.m_MinHeightByTables)
 			{
 				this.m_MaxHeightByTables = this.m_GridRect.Top - this.m_GridRect.Bottom;
 				return;
@@ -266,7 +266,7 @@ namespace sellaTia.LongProfile
 					min_elevation = link_min_elevation;
 				}
 				// Nodes whose own range exceeds the band are skipped and keep the current level.
-				if (max_elevation - min_elevation + (float)this.m_Grid_VerticalStep > this.m_MaxHeightByTables - this.m_MinHeightByTables)
+				if (max_elevation - min_elevation + this.m_Grid_VerticalStep > this.m_MaxHeightByTables - this.m_MinHeightByTables)
 				{
 					continue;
 				}
@@ -279,11 +279,11 @@ namespace sellaTia.LongProfile
 					reference_point.X = startNode.Stationing;
 					reference_point.Y = startNode.GetMinElevation();
 					int grid_line = (int)this.m_GridRect.Bottom;
-					while ((float)grid_line < reference_point.Y)
+					while (grid_line < reference_point.Y)
 					{
 						grid_line += this.m_Grid_VerticalStep;
 					}
-					reference_point.Y = (float)(grid_line - this.m_Grid_VerticalStep) - this.m_MinHeightByTables;
+					reference_point.Y = grid_line - this.m_Grid_VerticalStep - this.m_MinHeightByTables;
 					this.m_ListOfStationingReferencePlanePoints.Add(reference_point);
 				}
 				else
@@ -296,11 +296,11 @@ namespace sellaTia.LongProfile
 						reference_point.X = startNode.Stationing;
 						reference_point.Y = startNode.GetMaxElevation() - this.m_MaxHeightByTables;
 						int grid_line = (int)this.m_GridRect.Top;
-						while ((float)grid_line > reference_point.Y)
+						while (grid_line > reference_point.Y)
 						{
 							grid_line -= this.m_Grid_VerticalStep;
 						}
-						reference_point.Y = (float)(grid_line + this.m_Grid_VerticalStep);
+						reference_point.Y = grid_line + this.m_Grid_VerticalStep;
 						this.m_ListOfStationingReferencePlanePoints.Add(reference_point);
 					}
 				}
@@ -354,8 +354,8 @@ namespace sellaTia.LongProfile
 		/// </summary>
 		private void RecalculatePixelsToUnits(int px, int py, ref float x, ref float y)
 		{
-			x = (float)((double)this.m_ZoomRect.Left + (double)px / this.m_ScaleRate);
-			y = (float)((double)this.m_ZoomRect.Top - (double)py / this.m_ScaleRate);
+			x = (float)((double)this.m_ZoomRect.Left + px / this.m_ScaleRate);
+			y = (float)((double)this.m_ZoomRect.Top - py / this.m_ScaleRate);
 		}
 
 		/// <summary>
@@ -512,7 +512,7 @@ namespace sellaTia.LongProfile
 								// X still comes from the chainage, but Y is replaced by the
 								// table's lower edge on paper.
 								this.RecalculateMetersTo10MM(node.Stationing, node.Z, ref mm10x, ref mm10y);
-								mm10y = this.m_Settings.PageEdgeToZero.Y + (float)this.m_Def_NodeTables[this.m_Settings.NodeTypeAxis[node.Type].TopTableName].DisplayPosition - (float)this.m_Def_NodeTables[this.m_Settings.NodeTypeAxis[node.Type].TopTableName].DisplayHeight;
+								mm10y = this.m_Settings.PageEdgeToZero.Y + (float)this.m_Def_NodeTables[this.m_Settings.NodeTypeAxis[node.Type].TopTableName].DisplayPosition - this.m_Def_NodeTables[this.m_Settings.NodeTypeAxis[node.Type].TopTableName].DisplayHeight;
 							}
 							else
 							{
@@ -534,7 +534,7 @@ namespace sellaTia.LongProfile
 			// it is.
 			if (this.m_Settings.NodeTypeAxis[node.Type].AddDistance > 0)
 			{
-				mm10y += (float)this.m_Settings.NodeTypeAxis[node.Type].AddDistance;
+				mm10y += this.m_Settings.NodeTypeAxis[node.Type].AddDistance;
 			}
 			return new PointF(mm10x, mm10y);
 		}

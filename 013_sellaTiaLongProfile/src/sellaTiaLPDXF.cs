@@ -227,7 +227,7 @@ namespace sellaTia.LongProfile
 		private static string EncodeNonAsciiCharacters( string unicode_text ) {
 		 StringBuilder retval = new StringBuilder();
 			try{
-				int decValue = (int)0;
+				int decValue = 0;
 				foreach (char c in unicode_text) {
 					decValue = Convert.ToInt32(c);
 					if ( decValue > 127 ) {

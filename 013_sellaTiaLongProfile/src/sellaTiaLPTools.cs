@@ -1239,7 +1239,7 @@ namespace sellaTia.LongProfile
                     // incoming link.
                     this_link = this_node.LinkIn;
                 }
-                while (this_link != null && (object)this_node != (object)this.m_ListOfLinks[this.m_EndIndex - 1].StartNode);
+                while (this_link != null && this_node != this.m_ListOfLinks[this.m_EndIndex - 1].StartNode);
 
                 #endregion
             }

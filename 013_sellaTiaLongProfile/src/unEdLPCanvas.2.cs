@@ -30,7 +30,7 @@ namespace sellaTia.LongProfile
                 // integer; the arrow spans 4*d vertically (center ±2d), so it fills the strip.
                 // Example: py0=100, py1=140 gives d=10, center Y=120, arrow tip 50 px from px0.
                 float d = (Math.Abs(py1 - py0)) / 4;
-                PointF center = new PointF((float)px0, (float)((py1 + py0) / 2));
+                PointF center = new PointF(px0, (py1 + py0) / 2);
                 
                 g.DrawLine(this.m_StandardPen, px0, py0, px1, py1);
 
@@ -183,7 +183,7 @@ namespace sellaTia.LongProfile
                 }
 
                 Font table_font = GetFontInProperSize(m_Settings.LinkTableTextFont);
-                ((SolidBrush)(this.m_StandardBrush)).Color = table.DisplayColor;
+                this.m_StandardBrush.Color = table.DisplayColor;
 
 
                 if (table.IsAreaStyle)
@@ -318,7 +318,7 @@ namespace sellaTia.LongProfile
                     RecalculateUnitsToPixels(f0, m_Settings.PageEdgeToZero.Y + table.DisplayPosition, ref x0, ref y0);
                     RecalculateMetersTo10MM(f2, this.m_GridRect.Bottom, ref f0, ref g0);
                     RecalculateUnitsToPixels(f0, m_Settings.PageEdgeToZero.Y + table.DisplayPosition - table.DisplayHeight, ref x1, ref y1);
-                    if (table.DrawBoundary) { g.DrawRectangle(this.m_StandardPen, (int)x0, (int)y0, x1 - x0, y1 - y0); }
+                    if (table.DrawBoundary) { g.DrawRectangle(this.m_StandardPen, x0, y0, x1 - x0, y1 - y0); }
 
                     if (t0.Length < 1) { t0 = table.EmptyText; }
                     if (table.IsLengthSummary)
@@ -348,7 +348,7 @@ namespace sellaTia.LongProfile
             RecalculateUnitsToPixels(f0, m_Settings.PageEdgeToZero.Y + table.DisplayPosition, ref x0, ref y0);
             RecalculateMetersTo10MM(f2, this.m_GridRect.Bottom, ref f0, ref g0);
             RecalculateUnitsToPixels(f0, m_Settings.PageEdgeToZero.Y + table.DisplayPosition - table.DisplayHeight, ref x1, ref y1);
-            if (table.DrawBoundary) { g.DrawRectangle(this.m_StandardPen, (int)x0, (int)y0, x1 - x0, y1 - y0); }
+            if (table.DrawBoundary) { g.DrawRectangle(this.m_StandardPen, x0, y0, x1 - x0, y1 - y0); }
 
             if (t0.Length < 1) { t0 = table.EmptyText; }
             if (table.IsLengthSummary)
@@ -420,7 +420,7 @@ namespace sellaTia.LongProfile
                         break;
                     }
                 }
-                if (table.DrawBoundary) { g.DrawRectangle(this.m_StandardPen, (int)x0, (int)y0, x1 - x0, y1 - y0); }
+                if (table.DrawBoundary) { g.DrawRectangle(this.m_StandardPen, x0, y0, x1 - x0, y1 - y0); }
 
                 if (t0.Length < 1) { t0 = table.EmptyText; }
                 if (table.IsLengthSummary)
@@ -537,7 +537,7 @@ namespace sellaTia.LongProfile
                             RecalculateMetersTo10MM(f[i], this.m_GridRect.Bottom, ref f0, ref g0);
                         }
                         RecalculateUnitsToPixels(f0, m_Settings.PageEdgeToZero.Y + table.DisplayPosition - table.DisplayHeight, ref x1, ref y1);
-                        if (table.DrawBoundary) { g.DrawRectangle(this.m_StandardPen, (int)x0, (int)y0, x1 - x0, y1 - y0); }
+                        if (table.DrawBoundary) { g.DrawRectangle(this.m_StandardPen, x0, y0, x1 - x0, y1 - y0); }
 
                         if (t0.Length < 1) { t0 = table.EmptyText; }
                         if (table.IsLengthSummary)
@@ -579,7 +579,7 @@ namespace sellaTia.LongProfile
                 // walked.
                 RecalculateMetersTo10MM(f2, this.m_GridRect.Bottom, ref f0, ref g0);
                 RecalculateUnitsToPixels(f0, m_Settings.PageEdgeToZero.Y + table.DisplayPosition - table.DisplayHeight, ref x1, ref y1);
-                if (table.DrawBoundary) { g.DrawRectangle(this.m_StandardPen, (int)x0, (int)y0, x1 - x0, y1 - y0); }
+                if (table.DrawBoundary) { g.DrawRectangle(this.m_StandardPen, x0, y0, x1 - x0, y1 - y0); }
 
                 if (t0.Length < 1) { t0 = table.EmptyText; }
                 if (table.IsLengthSummary)
@@ -610,7 +610,7 @@ namespace sellaTia.LongProfile
                 }
 
                 Font table_font = GetFontInProperSize(m_Settings.LinkTableTextFont);
-                ((SolidBrush)(this.m_StandardBrush)).Color = Color.Black;
+                this.m_StandardBrush.Color = Color.Black;
 
                 int x0 = 0;
                 int y0 = 0;
@@ -626,7 +626,7 @@ namespace sellaTia.LongProfile
 
                 if (m_Settings.TextLegendVerticalPosition != Int32.MinValue)
                 {
-                    point.Y = (float)m_Settings.TextLegendVerticalPosition;
+                    point.Y = m_Settings.TextLegendVerticalPosition;
                 }
                 else
                 {
@@ -636,7 +636,7 @@ namespace sellaTia.LongProfile
                         {
                             if (point.Y < m_Settings.PageEdgeToZero.Y + link_table.Value.DisplayPosition)
                             {
-                                point.Y = (float)(m_Settings.PageEdgeToZero.Y + link_table.Value.DisplayPosition);
+                                point.Y = m_Settings.PageEdgeToZero.Y + link_table.Value.DisplayPosition;
                             }
                         }
                     }
@@ -672,11 +672,11 @@ namespace sellaTia.LongProfile
             RecalculateUnitsToPixels(m_Settings.PageEdgeToZero.X - m_Settings.VerticalScaleOffset, m_Settings.PageEdgeToZero.Y + table.DisplayPosition - table.DisplayHeight, ref x1, ref y1);
             if (table.CaptionIsInside && table.DrawBoundary) 
             {
-                g.DrawRectangle(this.m_StandardPen, (int)x0, (int)y0, x1 - x0, y1 - y0);
+                g.DrawRectangle(this.m_StandardPen, x0, y0, x1 - x0, y1 - y0);
             }
 
             Font table_font = GetFontInProperSize(table_caption_font);
-            ((SolidBrush)(this.m_StandardBrush)).Color = table.DisplayColor;
+            this.m_StandardBrush.Color = table.DisplayColor;
             StringFormat sf = new StringFormat();
             {
                 sf.Alignment = text_alignment;
@@ -860,7 +860,7 @@ namespace sellaTia.LongProfile
             direct_label_px = direct_label.Shift.X;
             direct_label_py = direct_label.Shift.Y;
 
-            ((SolidBrush)(this.m_StandardBrush)).Color = direct_label_color;
+            this.m_StandardBrush.Color = direct_label_color;
             float direct_label_angle = 0.0f;
             // A non-horizontal label is rotated 90 degrees.
             if (!direct_label.IsHorizontal)
