@@ -298,7 +298,7 @@ namespace sellaTia.Brararex.Voda
                             // Keep these two additions together. Splitting or reordering them
                             // would misalign the combo indexes with the file list.
                             m_ListOfLPFormatFileNames.Add(fullName);
-                            cbDXFPattern.Items.Add((object)name);
+                            cbDXFPattern.Items.Add(name);
                         }
                     }
                 }

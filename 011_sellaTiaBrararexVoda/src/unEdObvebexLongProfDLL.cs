@@ -110,7 +110,7 @@ namespace sellaTia.Brararex.Voda
             {
                 // Resize can fire before a profile exists, so the drawing area is passed on only
                 // when one does.
-                unEdLP.SetDrawingArea(picPic.ClientRectangle.Width, (float)picPic.ClientRectangle.Height);
+                unEdLP.SetDrawingArea(picPic.ClientRectangle.Width, picPic.ClientRectangle.Height);
                 this.picPic.Refresh();
             }
         }

@@ -899,7 +899,7 @@ namespace sellaTia.Brararex.Voda
             // Y is measured down from Top, because map Y grows upward while screen Y grows
             // downward. For example, margin 5, scale 0.5, Top 2000 and Y 18 give 5 + 0.5·(2000 −
             // 1800) = 105.
-            dblXm = canvasMarginXY.Y + canvasScaleRate * (((long)canvasZoomRect.Top) - (100 * dblY));
+            dblXm = canvasMarginXY.Y + canvasScaleRate * (canvasZoomRect.Top - (100 * dblY));
             py = (int)dblXm;
         }
         /// <summary>
