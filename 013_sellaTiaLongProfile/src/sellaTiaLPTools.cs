@@ -914,8 +914,7 @@ namespace sellaTia.LongProfile
 
 
                         cLink starter = this.m_ListOfLinks[this.m_StartIndex];
-                        // start_z and end_z hold stationing here, not elevation.
-                        float start_z = starter.EndNode.Stationing;
+                        float start_stationing = starter.EndNode.Stationing;
                         float start_invert = starter.EndNode.Z - starter.EndDepth;
                         // Minimum depth at the start is duct height plus cover, e.g. 0.30 + 1.80 =
                         // 2.10 m. It is compared with EndDepth, which is a depth.
@@ -940,13 +939,13 @@ namespace sellaTia.LongProfile
                         start_invert = starter.EndNode.Z - starter.EndDepth;
 
                         cLink finisher = this.m_ListOfLinks[this.m_EndIndex - 1];
-                        float end_z = finisher.StartNode.Stationing;
+                        float end_stationing = finisher.StartNode.Stationing;
                         float end_invert = finisher.StartNode.Z - finisher.StartDepth;
 
                         // This is the gap between the real end invert and the one the slope alone
                         // would reach. Example: start 100.00, end 101.50, 200 m at 5 ‰ gives 1.50
                         // − 1.00 = 0.50 m. With three links in the range that is 0.25 m per step.
-                        float delta_invert = (end_invert - start_invert) - ((end_z - start_z) * slope_per_mile);
+                        float delta_invert = (end_invert - start_invert) - ((end_stationing - start_stationing) * slope_per_mile);
                         delta_invert /= (this.m_EndIndex - this.m_StartIndex - 1);
 
                         cLink link = null;
@@ -965,11 +964,11 @@ namespace sellaTia.LongProfile
                             {
                                 break;
                             }
-                            start_z = link.EndNode.Stationing;
-                            end_z = link.StartNode.Stationing;
+                            start_stationing = link.EndNode.Stationing;
+                            end_stationing = link.StartNode.Stationing;
                             // Within one link the invert follows the slope exactly: 40 m at 5 ‰
                             // rises 0.20 m.
-                            end_invert = (end_z - start_z) * (this.m_ValueOfFunctionEffect / 1000f);
+                            end_invert = (end_stationing - start_stationing) * (this.m_ValueOfFunctionEffect / 1000f);
                             end_invert += start_invert;
 
                             // Both link ends are written, so each link carries its own end depths
@@ -1011,7 +1010,7 @@ namespace sellaTia.LongProfile
                     slope_per_mile /= 1000f;
 
                     cLink up_linker = this.m_ListOfLinks[this.m_StartIndex];
-                    float start_z = up_linker.EndNode.Stationing;
+                    float start_stationing = up_linker.EndNode.Stationing;
                     float start_invert = up_linker.EndNode.Z - up_linker.EndDepth;
                     float end_invert = start_invert;
 
@@ -1043,7 +1042,7 @@ namespace sellaTia.LongProfile
 
                         // Example: at 5 ‰, a node 40 m further along the stationing sits 0.20 m
                         // above the start invert.
-                        end_invert = (up_linker.StartNode.Stationing - start_z) * (this.m_ValueOfFunctionEffect / 1000f);
+                        end_invert = (up_linker.StartNode.Stationing - start_stationing) * (this.m_ValueOfFunctionEffect / 1000f);
                         end_invert += start_invert;
 
                         if (this.CanShiftNodeInvert(up_linker.StartNode, end_invert)) { up_linker.StartNode.DepthOrHeight = up_linker.StartNode.Z - end_invert; }
@@ -1076,9 +1075,9 @@ namespace sellaTia.LongProfile
                     slope_per_mile /= 1000f;
 
                     cLink down_linker = this.m_ListOfLinks[this.m_EndIndex - 1];
-                    float start_z = down_linker.StartNode.Stationing;
+                    float start_stationing = down_linker.StartNode.Stationing;
                     float start_invert = down_linker.StartNode.Z - down_linker.StartDepth;
-                    float end_z = start_z;
+                    float end_stationing = start_stationing;
                     float end_invert = start_invert;
 
                     down_linker = null;
@@ -1105,10 +1104,10 @@ namespace sellaTia.LongProfile
                             break;
                         }
 
-                        end_z = down_linker.EndNode.Stationing;
+                        end_stationing = down_linker.EndNode.Stationing;
                         // Example: anchor 101.00 at 300 m, node at 260 m, 5 ‰ gives 101.00 − 40 ×
                         // 0.005 = 100.80.
-                        end_invert = (start_z - end_z) * (this.m_ValueOfFunctionEffect / 1000f);
+                        end_invert = (start_stationing - end_stationing) * (this.m_ValueOfFunctionEffect / 1000f);
                         end_invert = start_invert - end_invert;
 
                         if (this.CanShiftNodeInvert(down_linker.EndNode, end_invert)) { down_linker.EndNode.DepthOrHeight = down_linker.EndNode.Z - end_invert; }
@@ -1363,7 +1362,7 @@ namespace sellaTia.LongProfile
                     slope_per_mile /= 1000f;
 
                     cLink up_linker = this.m_ListOfLinks[this.m_StartIndex];
-                    float start_z = up_linker.EndNode.Stationing;
+                    float start_stationing = up_linker.EndNode.Stationing;
                     // For a cross-section link the start bed comes from the node depth; other
                     // shapes take it from the link's end depth.
                     float start_invert = up_linker.EndNode.Z - up_linker.EndNode.DepthOrHeight;
@@ -1391,7 +1390,7 @@ namespace sellaTia.LongProfile
                             break;
                         }
 
-                        end_invert = (up_linker.StartNode.Stationing - start_z) * (this.m_ValueOfFunctionEffect / 1000f);
+                        end_invert = (up_linker.StartNode.Stationing - start_stationing) * (this.m_ValueOfFunctionEffect / 1000f);
                         end_invert += start_invert;
 
                         // This can raise a bed as well as lower it. When it raises one,
