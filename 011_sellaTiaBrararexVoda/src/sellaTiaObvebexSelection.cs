@@ -290,8 +290,8 @@ namespace sellaTia.Brararex.Voda
 
             if (file_in.Count > 0)
             {
-                int num = file_in.Count;
-                for (int i = 0; i < num; i++)
+                int file_count = file_in.Count;
+                for (int i = 0; i < file_count; i++)
                 {
                     this.lstFileIn.Items.Add(file_in[i]);
                 }
