@@ -1,4 +1,0 @@
-Partial Class sellaTiaObvebexTools
-    Inherits System.Windows.Forms.Form
-
-End Class
