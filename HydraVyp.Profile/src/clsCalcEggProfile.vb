@@ -270,17 +270,17 @@ Public Class clsCalcEggProfile
         Dim h_step_default As Integer = 10 'миллиметров, по умолчанию
 
         ' A MinStep of zero or less keeps 10 mm. Otherwise it is converted to whole millimetres
-        ' with CInt, so 0.0125 m becomes 12 mm, and anything under 0.5 mm becomes 0.
+        ' with CInt, so 0.0125 m becomes 12 mm, and anything under 0.5 mm becomes 1 mm.
         If MinStep > 0 Then
             'корректировка по заданному шагу
-            h_step_default = CInt(MinStep * 1000) 'миллиметров, переводим из метров
+            h_step_default = Math.Max(1, CInt(MinStep * 1000)) 'миллиметров, переводим из метров
         End If
 
-        ' The step count is rounded with CInt. For example, Width 1.0 with 10 mm gives 1500 / 10 =
+        ' The step count is rounded down. For example, Width 1.0 with 10 mm gives 1500 / 10 =
         ' 150, i.e. 151 points. With 7 mm it gives 214, so the last computed depth is 1.498 m.
         Dim h_last_i As Integer
         'вычисляем последний шаг
-        h_last_i = CInt(1000 * means_profile_height / h_step_default)
+        h_last_i = CInt(Math.Floor(Math.Round(1000 * means_profile_height / h_step_default, 6)))
 
         Dim h_step As Double
         h_step = h_step_default / 1000 'метры, переводим из миллиметров
@@ -339,7 +339,7 @@ Public Class clsCalcEggProfile
         Dim h_step_default As Integer = 10 'миллиметров, по умолчанию
 
         'вычисляем последний шаг
-        Dim h_last_i As Integer = CInt(1000 * means_profile_height / h_step_default)
+        Dim h_last_i As Integer = CInt(Math.Floor(Math.Round(1000 * means_profile_height / h_step_default, 6)))
 
         'Переводим шаг в метры
         Dim h_step As Double = h_step_default / 1000
