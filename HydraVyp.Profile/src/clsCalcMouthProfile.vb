@@ -355,10 +355,10 @@ Public Class clsCalcMouthProfile
         ' MinStep is in metres and becomes whole millimetres. The default step is 10 mm.
         If MinStep > 0 Then count_by_100mm = 1000 * MinStep
 
-        ' Assigning to an Integer rounds to the nearest whole number, so the last depth can fall a
-        ' little below or above h_max. Example: Width 2.366 gives 1500.044 / 10, which rounds to
-        ' 150 steps, so the last depth is 1.500 against h_max 1.500044.
-        i = 1000 * h_max / count_by_100mm
+        ' The step count is rounded down, so the last depth can fall a little below h_max but never
+        ' above it. Example: Width 2.366 gives 1500.044 / 10, which rounds down to 150 steps, so
+        ' the last depth is 1.500 against h_max 1.500044.
+        i = CInt(System.Math.Floor(1000 * h_max / count_by_100mm))
         dH = count_by_100mm / 1000
 
         ReDim h(i), w(i), s(i), p(i), r(i)
@@ -377,7 +377,7 @@ Public Class clsCalcMouthProfile
         ' jen pro jistotu, aby se odladil drobný rozdíl (namísto např. 42,939 může být obejnou i těsně pod tou hodnotou, což pak vede k tomu, že v přehledu je ten "zlom od půlkruhu ke stěnám" schovaný v numerickém rozdílu - je drobně po něm namísto že to jde na tu hodnotu už v přechozí mezerše)
         If h(i) < h_max Then
             ' Only H and W are replaced here. S, P and R keep the values integrated up to the last
-            ' regular step, and nothing changes when the last depth lies above h_max.
+            ' regular step.
             h(i) = h_max : w(i) = 0
         End If
 
@@ -393,7 +393,7 @@ Public Class clsCalcMouthProfile
         h_max = Me.Width / 2 * (1.268)
         count_by_100mm = 10
         ' This table always uses 10 mm steps and has no MinStep.
-        i = 1000 * h_max / count_by_100mm
+        i = CInt(System.Math.Floor(1000 * h_max / count_by_100mm))
         dH = count_by_100mm / 1000
 
         ReDim hwspr_array(i)
