@@ -349,7 +349,7 @@ Public Class clsCalcRectangleProfile
 
         count_by_100mm = 10
         ' MinStep is in metres and becomes whole millimetres. The default step is 10 mm.
-        If MinStep > 0 Then count_by_100mm = 1000 * MinStep
+        If MinStep > 0 Then count_by_100mm = Math.Max(1, CInt(1000 * MinStep))
 
         ' Assigning to an Integer rounds, and no crown adjustment follows, so the last depth can
         ' sit up to half a step off Height. Example: Height 1.507 gives 150.7, which rounds to 151
