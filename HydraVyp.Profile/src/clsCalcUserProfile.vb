@@ -465,8 +465,10 @@ Public Class clsCalcUserProfile
 	''' - rychlostní výšky, výstupní rychlost, místní ztráty a ztráty třením
 	''' </summary>
 	Public Function PressureFlow_GetValuesByFlowAndLength(length As Double, Qreal As Double, V_in As Double, ByRef hv_in As Double, ByRef V_out As Double, ByRef hv_out As Double, ByRef hm As Double, ByRef hf As Double) As Boolean Implements iCalcProfile.PressureFlow_GetValuesByFlowAndLength
-		' This does not trigger Recompute_HWSPR. If no other query has run since the outline
-		' was set, S and R are 0.
+		' The curves are computed first if no other query has run since the outline was set.
+		If m_H Is Nothing Then
+			Recompute_HWSPR()
+		End If
 		Dim S As Double = 0
 		Dim R As Double = 0
 		GetSR_Full(S, R)
@@ -489,7 +491,10 @@ Public Class clsCalcUserProfile
 	''' </summary>
 	Public Function GetValuesByWaterDepthAndSlopeAndLength(slope As Double, length As Double, H_in As Double, H_out As Double, V_in As Double, ByRef hv_in As Double, ByRef Q As Double, ByRef V_out As Double, ByRef hv_out As Double, ByRef hm As Double, ByRef hf As Double) As Boolean Implements iCalcProfile.GetValuesByWaterDepthAndSlopeAndLength
 
-		' As above, S and R come from the cached curves and are 0 if none have been computed.
+		' As above, S and R come from the cached curves, which are computed first if needed.
+		If m_H Is Nothing Then
+			Recompute_HWSPR()
+		End If
 		Dim S As Double = 0
 		Dim R As Double = 0
 		GetSR_Full(S, R)
@@ -653,6 +658,10 @@ Public Class clsCalcUserProfile
 			Next
 		End If
 
+		If m_W Is Nothing Then
+			m_H = Nothing
+			Exit Sub
+		End If
 		System.Array.Copy(YR, m_H, YR.Length)
 	End Sub
 
@@ -677,11 +686,11 @@ Public Class clsCalcUserProfile
 		End If
 
 		Dim xn As Double = Double.Epsilon
-		' If Qreal - Q has the same sign at depth 0 and at the top, no root is bracketed and 0
-		' is returned. This covers a flow above the full-depth flow, since S is 0 at the
-		' lowest level.
+		' If Qreal - Q has the same sign at depth 0 and at the top, no root is bracketed. A flow
+		' above the full-depth flow then gives the top level, as the other profiles give the
+		' full section; a negative flow gives 0.
 		If test_an * test_bn > 0 Then
-			xn = 0
+			If test_bn > 0 Then xn = bn Else xn = 0
 		Else
 
 			Dim Binterval As Double = 0
@@ -973,8 +982,8 @@ Public Class clsCalcUserProfile
 	''' funkce vypočte interpolovanou hodnotu podle zadaných souřadnic
 	''' </summary>
 	Private Function GetInterpolatedValue(x0 As Double, y0 As Double, x1 As Double, y1 As Double, y_interp As Double) As Double
-		' A horizontal segment returns its end value x1. Results are rounded to 3 decimals,
-		' and this also applies when W, S, P and R are interpolated by depth. Segment (0.443,
+		' A horizontal segment returns its end value x1. Results are not rounded, and this
+		' also applies when W, S, P and R are interpolated by depth. Segment (0.443,
 		' 0.05) to (0.623, 0.1) at 0.075 gives 0.443 + 0.025 * 0.18 / 0.05 = 0.533.
 		Dim delta As Double = 0
 		Dim temp As Double = y_interp - y0
@@ -983,7 +992,7 @@ Public Class clsCalcUserProfile
 		Else 'lomené linie
 			delta = temp * (x1 - x0) / (y1 - y0)
 		End If
-		Return Round(x0 + delta, 3)
+		Return x0 + delta
 	End Function
 
 	''' <summary>
@@ -1003,7 +1012,7 @@ Public Class clsCalcUserProfile
 	Private Sub CalculateWSPR(ByRef XL() As Double, ByRef YL() As Double, ByRef XR() As Double, ByRef YR() As Double, ByRef W() As Double, ByRef S() As Double, ByRef P() As Double, ByRef R() As Double)
 
 		Dim i_max As Integer = YL.Length - 1
-		' An exception leaves W, S, P and R filled only up to the failing level.
+		' An exception sets W to Nothing and leaves S, P and R filled only up to the failing level.
 		Try
 			ReDim W(i_max)
 			ReDim S(i_max)
@@ -1039,7 +1048,7 @@ Public Class clsCalcUserProfile
 				End If
 			Next
 		Catch ex As Exception
-
+			W = Nothing
 		End Try
 	End Sub
 
