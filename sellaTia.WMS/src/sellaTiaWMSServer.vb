@@ -169,6 +169,7 @@ Friend Class sellaTiaWMSServer
                 mDrawingRect = Rectangle.Inflate(drawRect, 0, 0)
                 ' Clearing the image is what lets GetMapFromWeb and GetImageFromResponseStream
                 ' fetch again, since both do nothing while an image is held.
+                If mStreamImage IsNot Nothing Then mStreamImage.Dispose()
                 mStreamImage = Nothing
                 'preparation of parameters
                 ' Nastavení parametru BBOX :
@@ -228,8 +229,16 @@ Friend Class sellaTiaWMSServer
         If mStreamImage Is Nothing AndAlso mResponse IsNot Nothing Then
             ' A text/xml reply is a service exception document rather than an image, so the image
             ' stays Nothing. The response is closed in both cases.
-            If Not String.Equals(mResponse.ContentType, "text/xml") Then mStreamImage = Image.FromStream(mResponse.GetResponseStream())
-            mResponse.Close()
+            Try
+                If Not String.Equals(mResponse.ContentType, "text/xml") Then
+                    Dim msImage As New System.IO.MemoryStream
+                    mResponse.GetResponseStream().CopyTo(msImage)
+                    msImage.Position = 0
+                    mStreamImage = Image.FromStream(msImage)
+                End If
+            Finally
+                mResponse.Close()
+            End Try
         End If
     End Sub
     Friend Sub DrawImage(hDc As Graphics)
@@ -283,24 +292,27 @@ Friend Class sellaTiaWMSServer
         Dim SW As System.IO.StreamWriter, dPrecission As Double, dValue As Double
         If My.Computer.FileSystem.FileExists(sFileName) Then My.Computer.FileSystem.DeleteFile(sFileName)
         SW = New System.IO.StreamWriter(sFileName)
-        ' Coordinates are kept in hundredths, so dividing by 100 gives metres. For example, Left 0
-        ' and Right 100000 give 1000 m, and at 500 px wide that is 2 m per pixel.
-        dPrecission = Math.Abs(mBoundingRect.Left - mBoundingRect.Right) / 100       'v metrech
-        dPrecission /= mStreamImage.Width
-        SW.WriteLine(String.Format("{0:0.000000}", dPrecission))                     'velikost pixelu v map. jednotkách v horizontálním směru
-        SW.WriteLine("0")                                           'otočení
-        SW.WriteLine("0")                                           'otočení
-        dValue = Math.Abs(mBoundingRect.Bottom - mBoundingRect.Top) / 100            'v metrech
-        dValue /= mStreamImage.Height
-        ' The Y pixel size is written negative because image rows run downward while map Y runs
-        ' upward.
-        SW.WriteLine(String.Format("-{0:0.000000}", dValue))           'velikost pixelu v map. jednotkách ve vertikálním směru
-        ' A world file gives the centre of the top-left pixel, so the edge is shifted by half a
-        ' pixel. At 2 m per pixel, X is Left/100 + 1.
-        SW.WriteLine(String.Format("{0}", mBoundingRect.Left / 100 + dPrecission / 2))                        'souřadnice X světové středu levého horního (nízkého) pixelu
-        ' Top is treated as the upper map edge here, so the first row's centre lies half a pixel
-        ' below it.
-        SW.WriteLine(String.Format("{0}", mBoundingRect.Top / 100 - dValue / 2))                        'souřadnice Y světové středu levého horního (nízkého) pixelu
-        SW.Close()
+        Try
+            ' Coordinates are kept in hundredths, so dividing by 100 gives metres. For example, Left 0
+            ' and Right 100000 give 1000 m, and at 500 px wide that is 2 m per pixel.
+            dPrecission = Math.Abs(mBoundingRect.Left - mBoundingRect.Right) / 100       'v metrech
+            dPrecission /= mStreamImage.Width
+            SW.WriteLine(String.Format(System.Globalization.CultureInfo.InvariantCulture, "{0:0.000000}", dPrecission))                     'velikost pixelu v map. jednotkách v horizontálním směru
+            SW.WriteLine("0")                                           'otočení
+            SW.WriteLine("0")                                           'otočení
+            dValue = Math.Abs(mBoundingRect.Bottom - mBoundingRect.Top) / 100            'v metrech
+            dValue /= mStreamImage.Height
+            ' The Y pixel size is written negative because image rows run downward while map Y runs
+            ' upward.
+            SW.WriteLine(String.Format(System.Globalization.CultureInfo.InvariantCulture, "-{0:0.000000}", dValue))           'velikost pixelu v map. jednotkách ve vertikálním směru
+            ' A world file gives the centre of the top-left pixel, so the edge is shifted by half a
+            ' pixel. At 2 m per pixel, X is Left/100 + 1.
+            SW.WriteLine(String.Format(System.Globalization.CultureInfo.InvariantCulture, "{0}", mBoundingRect.Left / 100 + dPrecission / 2))                        'souřadnice X světové středu levého horního (nízkého) pixelu
+            ' Top is treated as the upper map edge here, so the first row's centre lies half a pixel
+            ' below it.
+            SW.WriteLine(String.Format(System.Globalization.CultureInfo.InvariantCulture, "{0}", mBoundingRect.Top / 100 - dValue / 2))                        'souřadnice Y světové středu levého horního (nízkého) pixelu
+        Finally
+            SW.Close()
+        End Try
     End Sub
 End Class
