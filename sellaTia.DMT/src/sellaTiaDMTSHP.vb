@@ -25,7 +25,9 @@ Module sellaTiaDMTSHP
 							nProgressvalue = CInt((100 * iFeat) / (nEntities + 1))
 							unEdDMTMain.unEdService.ProgressValue(nProgressvalue)
 						End If
-						ReadTriangleFromShapeFile(ShapeLib.SHPReadObject(hSHP, iFeat))
+						Dim hSHPO As IntPtr = ShapeLib.SHPReadObject(hSHP, iFeat)
+						ReadTriangleFromShapeFile(hSHPO)
+						ShapeLib.SHPDestroyObject(hSHPO)
 					Next
 
 				End If

@@ -1,7 +1,7 @@
 // Stand-in: the members of the shapelib wrapper (class ShapeLib over the shapelib C library) that sellaTia calls,
 // over the served NetTopologySuite.IO.Esri.Shapefile reader. SHPOpen reads the whole .shp file; its handle holds the
 // shapes read. SHPReadObject hands back, as shapelib does, an unmanaged SHPObject with unmanaged vertex arrays, which
-// the callers read with Marshal and never free (shapelib's SHPDestroyObject is not called either).
+// the callers read with Marshal and free with SHPDestroyObject.
 using System;
 using System.Linq;
 using System.Runtime.InteropServices;
@@ -49,6 +49,13 @@ public class ShapeLib
         var ptr = Marshal.AllocHGlobal(Marshal.SizeOf(o));
         Marshal.StructureToPtr(o, ptr, false);
         return ptr;
+    }
+
+    public static void SHPDestroyObject(IntPtr hSHPO)
+    {
+        var o = Marshal.PtrToStructure<SHPObject>(hSHPO);
+        Marshal.FreeHGlobal(o.padfX); Marshal.FreeHGlobal(o.padfY); Marshal.FreeHGlobal(o.padfZ);
+        Marshal.FreeHGlobal(hSHPO);
     }
 
     public static void SHPClose(IntPtr hSHP) => GCHandle.FromIntPtr(hSHP).Free();
