@@ -70,8 +70,9 @@ Partial Public Class unEdDMT
                     ' Loading runs only when the chosen path names an existing file.
                     If My.Computer.FileSystem.FileExists(dmtFileName) Then sellaTiaDMTTin.LoadDMTModel(dmtFileName)
                 Case strBaseName & "_Tools"
-                    Dim frmDMTTools As New unEdDMTTools
-                    frmDMTTools.ShowDialog(unEdDMTMain.unEdService.GetMainForm)
+                    Using frmDMTTools As New unEdDMTTools
+                        frmDMTTools.ShowDialog(unEdDMTMain.unEdService.GetMainForm)
+                    End Using
                 Case strBaseName & "_MikeUrban"
                     Dim dmtFileName As String = unEdDMTMain.ShowOpenFileDialogue(1)
                     If My.Computer.FileSystem.FileExists(dmtFileName) Then unEdDMTMikeUrban.UpdateDataOfMikeUrbanProject(dmtFileName)
