@@ -65,7 +65,7 @@ Friend Class unEdDMTAtlas
             Dim FI As IO.FileInfo = My.Computer.FileSystem.GetFileInfo(strFileName)
             ' Any of the three files may be chosen; the path before its extension is the common
             ' base for .bod, .hrn and .trj.
-            Dim index As Integer = strFileName.IndexOf(FI.Extension)
+            Dim index As Integer = strFileName.LastIndexOf(FI.Extension)
             If index > -1 Then
                 Dim strFilePath As String = strFileName.Substring(0, index)
                 ' All three files must exist, otherwise nothing is read and False is returned.
@@ -163,9 +163,9 @@ Friend Class unEdDMTAtlas
     Private Function ReadAtlasTinFile_BOD(ByVal strFileName As String) As Boolean
         Try
             Dim bRead() As Byte = My.Computer.FileSystem.ReadAllBytes(strFileName)
-            ' "/" divides as Double and CInt rounds to nearest, ties to even; a file of 15 bytes
-            ' or fewer gives 0 records and False.
-            Dim pocet_radek As Integer = CInt(bRead.Length / 30)
+            ' "\" divides as Integer and drops a trailing partial record; a file of fewer than 30
+            ' bytes gives 0 records and False.
+            Dim pocet_radek As Integer = bRead.Length \ 30
             If pocet_radek > 0 Then
                 ' ReDim(n) makes n + 1 elements; 1 to n are filled.
                 ReDim _mPoleBodu(pocet_radek)
@@ -206,8 +206,8 @@ Friend Class unEdDMTAtlas
     Private Function ReadAtlasTinFile_HRN(ByVal strFileName As String) As Boolean
         Try
             Dim bRead() As Byte = My.Computer.FileSystem.ReadAllBytes(strFileName)
-            ' Same scheme with 18-byte records; 9 bytes or fewer give False.
-            Dim pocet_radek As Integer = CInt(bRead.Length / 18)
+            ' Same scheme with 18-byte records; fewer than 18 bytes give False.
+            Dim pocet_radek As Integer = bRead.Length \ 18
             If pocet_radek > 0 Then
                 ReDim _mPoleHran(pocet_radek)
                 Dim position As Integer = 0
@@ -245,8 +245,8 @@ Friend Class unEdDMTAtlas
     Private Function ReadAtlasTinFile_TRJ(ByVal strFileName As String) As Boolean
         Try
             Dim bRead() As Byte = My.Computer.FileSystem.ReadAllBytes(strFileName)
-            ' Same scheme with 14-byte records; 7 bytes or fewer give False.
-            Dim pocet_radek As Integer = CInt(bRead.Length / 14)
+            ' Same scheme with 14-byte records; fewer than 14 bytes give False.
+            Dim pocet_radek As Integer = bRead.Length \ 14
             If pocet_radek > 0 Then
                 ReDim _mPoleTrojuhelniku(pocet_radek)
                 Dim position As Integer = 0
