@@ -130,10 +130,10 @@ Module unEdDMTLandXML
                                 str_line = GetElementAttributeValue(listOfPoints(loopIter), "id")
                                 If str_line.Length > 0 Then
                                     If Integer.TryParse(str_line, index_first_space) Then
-                                        ' Maps point id to node position. A duplicate id throws,
+                                        ' Maps point id to list position. A duplicate id throws,
                                         ' and the catch stops the remaining points while keeping
                                         ' those already added.
-                                        dict_of_point_indexes.Add(index_first_space, loopIter)
+                                        dict_of_point_indexes.Add(index_first_space, sellaTiaDMTTin.ListOfPoints.Count - 1)
                                     End If
                                 End If
                             End If
