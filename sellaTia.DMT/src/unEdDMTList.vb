@@ -47,8 +47,9 @@ Friend Class unEdDMTList
                         boundsRect.Width = boundsRect.Width - 20
                     End If
 
-                    Dim drawFormat As New StringFormat With {.Trimming = StringTrimming.EllipsisCharacter}
-                    e.Graphics.DrawString(buf, Me.Font, Brushes.Black, boundsRect, drawFormat)
+                    Using drawFormat As New StringFormat With {.Trimming = StringTrimming.EllipsisCharacter}
+                        e.Graphics.DrawString(buf, Me.Font, Brushes.Black, boundsRect, drawFormat)
+                    End Using
                 End If
 
                 If (e.State And DrawItemState.Focus) = DrawItemState.Focus Then
