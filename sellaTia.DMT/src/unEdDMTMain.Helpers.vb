@@ -18,8 +18,8 @@ Module unEdDMTMain
     ''' <summary>
     ''' Acts only while the service is Nothing: loads the "sellaTia" assembly and creates the first type
     ''' whose simple name is exactly "unEdServis" through its parameterless constructor. If none
-    ''' matches, the field stays Nothing, and errors caught here are dropped because
-    ''' GlobalWriteError needs the service.
+    ''' matches, the field stays Nothing, and errors caught here are also shown in a message box
+    ''' because GlobalWriteError needs the service.
     ''' </summary>
     Friend Sub CreateInstanceOfUnEdService()
         Try
@@ -40,6 +40,7 @@ Module unEdDMTMain
                 End If
             End If
         Catch ex As Exception
+            MessageBox.Show(ex.Message, "ERROR", MessageBoxButtons.OK, MessageBoxIcon.Error)
             GlobalWriteError("unEdDMTMain:CreateInstanceOfUnEdService", ex)
         End Try
     End Sub
@@ -101,8 +102,9 @@ Module unEdDMTMain
     ''' </summary>
     Friend Function ShowOpenFileDialogue(WhatType As Short) As String
         ShowOpenFileDialogue = ""
+        Dim fDlg As OpenFileDialog = Nothing
         Try
-            Dim fDlg As New OpenFileDialog
+            fDlg = New OpenFileDialog
             With fDlg
                 If WhatType = 0 Then
                     .Title = unEdService.GetLanguageCorrectTextOfItem("unEd.DMT.open_0_title")
@@ -127,6 +129,8 @@ Module unEdDMTMain
             fDlg = Nothing
         Catch ex As Exception
             Call GlobalWriteError("unEdDMTMain:ShowOpenFileDialogue", ex)
+        Finally
+            If fDlg IsNot Nothing Then fDlg.Dispose()
         End Try
     End Function
 
@@ -137,7 +141,7 @@ Module unEdDMTMain
     ''' parses, the fully replaced text is returned.
     ''' </summary>
     Friend Function StringToNumber(strText As String) As String
-        Dim CurrentDecimalPoint As String = Globalization.CultureInfo.CurrentUICulture.NumberFormat.NumberDecimalSeparator
+        Dim CurrentDecimalPoint As String = Globalization.CultureInfo.CurrentCulture.NumberFormat.NumberDecimalSeparator
         Dim decimal_points_arr() As String = New String() {".", ",", "#"}
         Dim number_dbl As Double = 0
 
