@@ -25,7 +25,7 @@ Module unEdDMTMikeUrban
                 Case ".MUP"
                     mdbFileName = OpenMupFileReturnMdbName(strFileName)
             End Select
-            If mdbFileName.Length > 0 Then
+            If Not String.IsNullOrEmpty(mdbFileName) Then
                 If My.Computer.FileSystem.FileExists(mdbFileName) Then
                     dbCon = GetOleDBConnection(mdbFileName)
                     If (Not dbCon Is Nothing) Then
