@@ -80,9 +80,9 @@ Friend Class clsFeatureConnection
         Get
             ' Each check guards the next: the table lookup runs only for a non-empty name that is
             ' a key, and the feature lookup only for a non-empty ID.
-            If (_mFeatureTable.Length > 0) Then
+            If Not String.IsNullOrEmpty(_mFeatureTable) Then
                 If (objTables.ContainsKey(_mFeatureTable)) Then
-                    If (_mFeatureID.Length > 0) Then
+                    If Not String.IsNullOrEmpty(_mFeatureID) Then
                         If Not (objTables(_mFeatureTable).Feature(_mFeatureID) Is Nothing) Then
                             Return True
                         End If
