@@ -195,6 +195,7 @@ Friend Class clsGraphicObject
                 For i As Integer = 0 To numof
                     If this_obj.Part(i) Is Nothing = False Then
                         Dim child_obj As New clsGraphicObject
+                        child_obj.ChangeGraphicObjectType(this_obj.Part(i).Type)
                         child_obj.Copy(this_obj.Part(i))
 
                         _mParts.Add(child_obj)
