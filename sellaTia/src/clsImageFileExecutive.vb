@@ -299,7 +299,22 @@ Module DeclarePVW32DLL
 
     <DllImport("PVW32Lt.dll")> Friend Function PVCloseImage(ByVal Img As Integer) As Integer
     End Function
-    <DllImport("PVW32Lt.dll")> Friend Function PVDrawImage(ByVal Img As Integer, ByVal hdc As Integer, ByVal x As Integer, ByVal y As Integer, ByVal lpDCRect As Rectangle) As Integer
+    <StructLayout(LayoutKind.Sequential)>
+    Private Structure RECT
+        Dim Left As Int32
+        Dim Top As Int32
+        Dim Right As Int32
+        Dim Bottom As Int32
+    End Structure
+    <DllImport("PVW32Lt.dll", EntryPoint:="PVDrawImage")> Private Function PVDrawImageNative(ByVal Img As Integer, ByVal hdc As Integer, ByVal x As Integer, ByVal y As Integer, ByRef lpDCRect As RECT) As Integer
+    End Function
+    Friend Function PVDrawImage(ByVal Img As Integer, ByVal hdc As Integer, ByVal x As Integer, ByVal y As Integer, ByVal lpDCRect As Rectangle) As Integer
+        Dim r As RECT
+        r.Left = lpDCRect.Left
+        r.Top = lpDCRect.Top
+        r.Right = lpDCRect.Right
+        r.Bottom = lpDCRect.Bottom
+        Return PVDrawImageNative(Img, hdc, x, y, r)
     End Function
     <DllImport("PVW32Lt.dll")> Friend Function PVGetDLLVersion() As Integer
     End Function
