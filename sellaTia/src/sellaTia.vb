@@ -39,11 +39,12 @@ Friend Class unEdToConnectionTypeEditor : Inherits UITypeEditor
             ' The descriptor must be an unEdPropertyDescriptor; any other type throws here, is
             ' logged below, and the incoming value is returned.
             Dim prop_value As unEdPropertyItem = CType(context.PropertyDescriptor, unEdPropertyDescriptor).Item
-            Dim my_container As unEdFrmGridEdit = New unEdFrmGridEdit
-            my_container.TableName = prop_value.TableName
-            my_container.FeatureIndex = prop_value.FeatureIndex
-            my_container.FillPropertyGrid(5, Nothing, Nothing)
-            _mEditorService.ShowDialog(my_container)
+            Using my_container As unEdFrmGridEdit = New unEdFrmGridEdit
+                my_container.TableName = prop_value.TableName
+                my_container.FeatureIndex = prop_value.FeatureIndex
+                my_container.FillPropertyGrid(5, Nothing, Nothing)
+                _mEditorService.ShowDialog(my_container)
+            End Using
             ' The dialog result is not checked; the value is always re-read from the table
             ' after the dialog closes.
             value = unEdDeclare.objTables.Item(prop_value.TableName).Features.Item(prop_value.FeatureIndex).ToConnection
