@@ -156,7 +156,7 @@ Module unEdAdmin
                                             Try
                                                 objCommand.ExecuteNonQuery()
                                             Catch ex As Exception
-
+                                                unEdMain.GlobalWriteError("unEdAdmin:RenameStructuresInTargetProject", ex, "", "unEd")
                                             End Try
                                         Next
                                     Next
