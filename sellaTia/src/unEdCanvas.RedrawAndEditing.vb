@@ -3,6 +3,8 @@ Imports sellaTia.TypeLib
 
 Partial Friend Class unEdCanvas
 
+    Private _mModeCursor As Cursor = Nothing
+
     ''' <summary>
     ''' Draws the layers in fixed order: plugin background, rasters, feature tables, grids, then the
     ''' edit overlays. Later layers paint over earlier ones.
@@ -232,6 +234,8 @@ Partial Friend Class unEdCanvas
                 End If
             End If
 
+            If bDispose Then hDc.Dispose()
+
         Catch ex As Exception
             GlobalWriteError("unEdCanvas:Redraw", ex, "", "unEd")
         Finally
@@ -352,7 +356,7 @@ Partial Friend Class unEdCanvas
         Try
             Dim resetEditItems As Boolean = True
 
-            Dim objICONmemStream As IO.MemoryStream
+            Dim objICONmemStream As IO.MemoryStream = Nothing
             Select Case _mvarWorkingMode
                 Case enumWorkingMode.wmNoMode '0
                     picPic.Cursor = Cursors.Default
@@ -432,6 +436,14 @@ Partial Friend Class unEdCanvas
                     picPic.Cursor = New Cursor(objICONmemStream)
 
             End Select
+            If Not _mModeCursor Is Nothing AndAlso Not _mModeCursor Is picPic.Cursor Then
+                _mModeCursor.Dispose()
+                _mModeCursor = Nothing
+            End If
+            If Not objICONmemStream Is Nothing Then
+                _mModeCursor = picPic.Cursor
+                objICONmemStream.Dispose()
+            End If
             ' These resets happen on every mode change, including the modes that keep edited
             ' objects.
             _mHlpZoom.Width = -100
