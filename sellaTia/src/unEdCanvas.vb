@@ -464,7 +464,9 @@ Partial Friend Class unEdCanvas
                 End If
                 ' The scale must be recalculated for the new rectangle before the shift below,
                 ' which converts with the new rate.
-                ScaleRateRecalcul(picPic.Width, picPic.Height, picPic.CreateGraphics, 0)
+                Using _gr As Graphics = picPic.CreateGraphics
+                    ScaleRateRecalcul(picPic.Width, picPic.Height, _gr, 0)
+                End Using
                 _xsm = _mvarZoomRect.Left
                 _ysm = _mvarZoomRect.Top
                 _xse = _mvarZoomRect.Right
