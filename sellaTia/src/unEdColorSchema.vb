@@ -286,9 +286,9 @@ Module unEdColorSchema
         'length of predefined ramp and current index, simply add every next color from predefined ramp
         iCurrIndex = 0
         ' Sets how many colors each interpolated gap yields. Example: 5 predefined colors and 12
-        ' ranges give 12 / 5 = 2.4, CInt(2.9) = 3, so incr = 4. Each run of 4 drops its first
-        ' entry, which is the previous predefined color, and adds up to 3 colors.
-        incr = 1 + CInt(0.5 + (num_ranges / lstPredefined.Count))
+        ' ranges give 11 colors after the first over 4 gaps, Ceiling(2.75) = 3, so incr = 4. Each
+        ' run of 4 drops its first entry, which is the previous predefined color, and adds up to 3 colors.
+        incr = 1 + CInt(Math.Ceiling((num_ranges - 1) / Math.Max(1, lstPredefined.Count - 1)))
 
         For iActualIndex = 0 To lstPredefined.Count - 1
           ' The first predefined color is always copied. A later one is copied directly once the
