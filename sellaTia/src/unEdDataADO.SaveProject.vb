@@ -661,8 +661,8 @@ Partial Module unEdDataADO
                         c += 1
                     End If
                 Next
-                dbDataAdapter.Update(tblADO)
             End If
+            dbDataAdapter.Update(tblADO)
         Catch ex As Exception
             '...error handler
             GlobalWriteError("unEdDataADO:SaveOpenFormsTable", ex, "", "unEd")
