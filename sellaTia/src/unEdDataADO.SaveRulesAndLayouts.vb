@@ -426,10 +426,10 @@ CheckPrimaryKey:
                     cmd.ExecuteNonQuery()
                     For i As Integer = 0 To dtChanges.Rows.Count - 1
                         ' SetAdded is only allowed on unchanged rows, so modified rows are
-                        ' accepted first. Every row then goes in as an insert into the freshly
-                        ' created table.
+                        ' accepted first. Every row that is not deleted then goes in as an insert
+                        ' into the freshly created table.
                         If dtChanges.Rows(i).RowState = DataRowState.Modified Then dtChanges.Rows(i).AcceptChanges()
-                        If dtChanges.Rows(i).RowState <> DataRowState.Added Then dtChanges.Rows(i).SetAdded()
+                        If dtChanges.Rows(i).RowState <> DataRowState.Added AndAlso dtChanges.Rows(i).RowState <> DataRowState.Deleted Then dtChanges.Rows(i).SetAdded()
                     Next
                 End If
 
@@ -481,7 +481,7 @@ CheckPrimaryKey:
                     Dim iReturn As Integer = daUpdate.Update(dtChanges)
                     ' When the batch update reports no affected rows, each changed row is replayed
                     ' as a literal SQL statement. The statement is built by putting the parameter
-                    ' values into the ? marks in order.
+                    ' values into the ? marks in order; null and date values are bound as parameters.
                     If iReturn = 0 AndAlso .DataTable.PrimaryKey.Length > 0 Then
                         For index As Integer = 0 To dtChanges.Rows.Count - 1
                             If dtChanges.Rows(index).RowState = DataRowState.Added Then
@@ -495,26 +495,39 @@ CheckPrimaryKey:
                             End If
                             If Not IsNothing(cmd) Then
                                 strSQL = cmd.CommandText
+                                Dim iPos As Integer = 0
+                                Dim lstParams As New List(Of OleDbParameter)
                                 For ip As Integer = 0 To cmd.Parameters.Count - 1
-                                    cmd.Parameters.Item(ip).Value = dtChanges.Rows(index).Item(cmd.Parameters.Item(ip).SourceColumn)
+                                    cmd.Parameters.Item(ip).Value = dtChanges.Rows(index).Item(cmd.Parameters.Item(ip).SourceColumn, cmd.Parameters.Item(ip).SourceVersion)
                                     ' iReturn is reused here as the position of the next unfilled
-                                    ' ? mark. Each substitution removes one mark, so the marks are
-                                    ' filled left to right.
-                                    iReturn = strSQL.IndexOf("?")
+                                    ' ? mark. The search starts after the last filled mark, so the
+                                    ' marks are filled left to right.
+                                    iReturn = strSQL.IndexOf("?", iPos)
+                                    Dim iTail As Integer = strSQL.Length - iReturn - 1
                                     Select Case cmd.Parameters(ip).OleDbType
                                         Case OleDb.OleDbType.BSTR, OleDb.OleDbType.Char, OleDb.OleDbType.WChar, _
                                              OleDb.OleDbType.VarChar, OleDb.OleDbType.LongVarChar, OleDb.OleDbType.VarWChar, OleDb.OleDbType.LongVarWChar
-                                            strSQL = strSQL.Substring(0, iReturn) & "'" & cmd.Parameters.Item(ip).Value & "'" & strSQL.Substring(iReturn + 1)
+                                            strSQL = strSQL.Substring(0, iReturn) & "'" & Convert.ToString(cmd.Parameters.Item(ip).Value).Replace("'", "''") & "'" & strSQL.Substring(iReturn + 1)
                                         Case OleDb.OleDbType.Binary, OleDb.OleDbType.VarBinary, OleDb.OleDbType.LongVarBinary
                                             ' Bytes become a hex literal: {&H1A, &H2B} gives
                                             ' "1A-2B" from BitConverter and "0x1A2B" once the
                                             ' dashes are removed.
                                             strSQL = strSQL.Substring(0, iReturn) & "0x" & BitConverter.ToString(CType(cmd.Parameters.Item(ip).Value, Byte())).Replace("-", "") & strSQL.Substring(iReturn + 1)
                                         Case Else
-                                            strSQL = strSQL.Substring(0, iReturn) & cmd.Parameters.Item(ip).Value & strSQL.Substring(iReturn + 1)
+                                            ' Null and date values keep their ? mark and are passed
+                                            ' as parameters of the statement.
+                                            If IsDBNull(cmd.Parameters.Item(ip).Value) OrElse TypeOf cmd.Parameters.Item(ip).Value Is Date Then
+                                                Dim prm As New OleDbParameter("p" & (lstParams.Count + 1).ToString, cmd.Parameters.Item(ip).OleDbType)
+                                                prm.Value = cmd.Parameters.Item(ip).Value
+                                                lstParams.Add(prm)
+                                            Else
+                                                strSQL = strSQL.Substring(0, iReturn) & cmd.Parameters.Item(ip).Value & strSQL.Substring(iReturn + 1)
+                                            End If
                                     End Select
+                                    iPos = strSQL.Length - iTail
                                 Next ip
                                 cmd = New OleDbCommand(strSQL, dbCon)
+                                cmd.Parameters.AddRange(lstParams.ToArray())
                                 cmd.ExecuteNonQuery()
                             End If
                         Next
