@@ -761,7 +761,11 @@ Partial Friend Module unEdDataADO
                             newDbCommand.ExecuteNonQuery()
                             '
                             ' setta stato "Added" a tutte le righe della tabella
-                            For i = 0 To .DataTable.Rows.Count - 1
+                            For i = .DataTable.Rows.Count - 1 To 0 Step -1
+                                If .DataTable.Rows(i).RowState = DataRowState.Deleted Then
+                                    .DataTable.Rows(i).AcceptChanges()
+                                    Continue For
+                                End If
                                 If .DataTable.Rows(i).RowState = DataRowState.Modified Then
                                     .DataTable.Rows(i).AcceptChanges()
                                 End If
@@ -783,6 +787,7 @@ Partial Friend Module unEdDataADO
         Catch ex As Exception
             GlobalWriteError("unEdDataADO:CreateDatabaseStructure", ex, "", "unEd")
             statusForm = UpdateLanguageOfItem("message.database_structure_fail")
+            Throw
         Finally
             If newDbCommand IsNot Nothing Then
                 newDbCommand.Dispose()
