@@ -69,6 +69,9 @@ Module unEdDataRelation
                 ElseIf dt_data.Columns(col_value).DataType Is GetType(Long) Then
                     ' Kiểu giá trị string hoặc có kiểu dữ liệu là long
                     rel = From data As DataRow In dt_data Where data.Field(Of Long)(col_value) = Long.Parse(CStr(rel_value)) Select data.Field(Of String)(col_show)
+                Else
+                    Dim key As Object = System.ComponentModel.TypeDescriptor.GetConverter(dt_data.Columns(col_value).DataType).ConvertFromString(CStr(rel_value))
+                    rel = From data As DataRow In dt_data Where Object.Equals(data(col_value), key) Select data.Field(Of String)(col_show)
                 End If
             Else
                 ' CInt and CLng round non-integral numbers to even, so 2.5 matches key 2 and
@@ -82,6 +85,9 @@ Module unEdDataRelation
                 ElseIf dt_data.Columns(col_value).DataType Is GetType(Long) Then
                     ' Kiểu giá trị khác string hoặc có kiểu dữ liệu là long
                     rel = From data As DataRow In dt_data Where data.Field(Of Long)(col_value) = CLng(rel_value) Select data.Field(Of String)(col_show)
+                Else
+                    Dim key As Object = Convert.ChangeType(rel_value, dt_data.Columns(col_value).DataType)
+                    rel = From data As DataRow In dt_data Where Object.Equals(data(col_value), key) Select data.Field(Of String)(col_show)
                 End If
             End If
             ' The query is deferred and runs here. A DBNull in an Integer or Long key column
