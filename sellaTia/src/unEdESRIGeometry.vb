@@ -27,7 +27,7 @@ Module unEdESRIGeometry
     Private Function GetByteArrayFromPoint(ByVal graphic_object As TypeLib.IGraphicObject) As Byte()
         Try
             ' PointZ content is 4 bytes of shape type followed by four doubles: X, Y, Z and M.
-            Dim byte_array(36) As Byte
+            Dim byte_array(35) As Byte
             Dim position As Integer = 0
             ' 11 marks PointZ.
             SetIntegerToByteArray(11, position, byte_array)
@@ -72,6 +72,7 @@ Module unEdESRIGeometry
                     Array.Copy(points, 0, vertexes, position, points.Length)
                     position += points.Length
                 Next
+                n_parts += 1
             Else
                 part_indexes(0) = 0
                 ' A single part needs no copy; the object's own list is used as it is.
@@ -81,7 +82,7 @@ Module unEdESRIGeometry
             ' Layout of a PolyLineZ record without the optional M block: 44 bytes of type, box and
             ' counts, 4 per part index, 16 per XY pair, 16 for the Z range and 8 per Z. One part
             ' of 3 vertexes gives 44 + 4 + 48 + 16 + 24 = 136.
-            Dim byte_array(44 + 4 * (n_parts) + 16 * n_vertexes + 16 + 8 * n_vertexes) As Byte
+            Dim byte_array(44 + 4 * (n_parts) + 16 * n_vertexes + 16 + 8 * n_vertexes - 1) As Byte
 
             ' The Z range is seeded from the first vertex. With no vertexes this throws, and the
             ' caller gets an empty array after the error is logged.
@@ -149,13 +150,14 @@ Module unEdESRIGeometry
                     Array.Copy(points, 0, vertexes, position, points.Length)
                     position += points.Length
                 Next
+                n_parts += 1
             Else
                 part_indexes(0) = 0
                 vertexes = graphic_object.Vertexes.ToArray
             End If
 
             ' Same layout as the polyline record; only the shape type differs.
-            Dim byte_array(44 + 4 * (n_parts) + 16 * n_vertexes + 16 + 8 * n_vertexes) As Byte
+            Dim byte_array(44 + 4 * (n_parts) + 16 * n_vertexes + 16 + 8 * n_vertexes - 1) As Byte
 
             Dim z_min As Double = vertexes(0).Z
             Dim z_max As Double = vertexes(0).Z
