@@ -14,14 +14,20 @@ Friend NotInheritable Class unEdFrmAboutBox
   Private Sub unEdAboutBox_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
     'update language
     Dim strSplashFileName As String = My.Computer.FileSystem.CombinePath(My.Application.Info.DirectoryPath, "unEd_splash.png")
-    ' The splash image must sit next to the executable; FromFile throws if it is missing and keeps
-    ' the file locked while the image is in use.
-    Me.BackgroundImage = System.Drawing.Image.FromFile(strSplashFileName)
+    ' The splash image must sit next to the executable; FromFile throws if it is missing. A copy
+    ' is shown so the file is not kept locked.
+    Using imgSplash As System.Drawing.Image = System.Drawing.Image.FromFile(strSplashFileName)
+      Me.BackgroundImage = New System.Drawing.Bitmap(imgSplash)
+    End Using
 
     ' Generic translation runs first so that LocalUpdateLanguage can overwrite texts with
     ' product-specific values.
     unEdLanguage.UpdateLanguageOfForm(Me, True)
     LocalUpdateLanguage
+  End Sub
+
+  Private Sub unEdAboutBox_Disposed(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Disposed
+    If Me.BackgroundImage IsNot Nothing Then Me.BackgroundImage.Dispose()
   End Sub
 #End Region
 
