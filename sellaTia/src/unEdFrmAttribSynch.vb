@@ -122,6 +122,19 @@ Public Class unEdFrmAttribSynch
         Catch ex As Exception
             unEdMain.GlobalWriteError("unEdFrmAttribSynch:cmdApply_Click", ex, "", "unEd")
 
+            'MDI form status, progress and editable data are reset
+            Dim mdiForm As unEdMDIForm = TryCast(My.Application.OpenForms("unEdMDIForm"), unEdMDIForm)
+            If mdiForm IsNot Nothing Then
+                mdiForm.status.Text = unEdLanguage.UpdateLanguageOfItem("status.ready")
+                mdiForm.progress.Visible = False
+                mdiForm.progress.Value = 0
+                Try
+                    mdiForm.RefreshListOfData()
+                Catch exRefresh As Exception
+                    unEdMain.GlobalWriteError("unEdFrmAttribSynch:cmdApply_Click", exRefresh, "", "unEd")
+                End Try
+            End If
+
             'MDI form cursor is set
             Me.Cursor = Cursors.Default
         End Try
