@@ -99,7 +99,7 @@ Friend Class unEdFrmColumnStructure
                     Me.Cursor = System.Windows.Forms.Cursors.WaitCursor
                     ' DBNull cells are never copied. Text goes into a numeric column only if
                     ' IsNumeric accepts it. All other values are assigned as they are, and a
-                    ' failed conversion throws out of the whole loop.
+                    ' value that fails to convert leaves its cell empty.
                     For i = 0 To objTable.Rows.Count - 1
                         Dim bolIsOK As Boolean = False
                         If Not String.Equals(objTable.Rows(i).Item(objColumn.ColumnName).GetType().FullName, "System.DBNull") Then
@@ -124,11 +124,16 @@ Friend Class unEdFrmColumnStructure
                         End If
                         If bolIsOK Then
                             ' Zkuste kopírovat hodnotu
-                            objTable.Rows(i).Item(objNewColumn.ColumnName) = objTable.Rows(i).Item(objColumn.ColumnName)
+                            Try
+                                objTable.Rows(i).Item(objNewColumn.ColumnName) = objTable.Rows(i).Item(objColumn.ColumnName)
+                            Catch
+                                ' The cell stays empty.
+                            End Try
                         End If
                     Next
                     Call objNewColumn.Dispose()
                     Me.Cursor = System.Windows.Forms.Cursors.Default
+                    objColumn = objNewColumn
                 Else
 
                     ' Pouze zkopíruje nové nastavení sloupce do původních hodnot
