@@ -82,15 +82,16 @@ Friend Class unEdFrmDataRelation
                             .order_column = ""
                         End If
                     End With
-                    ' PrepareDialogForDisplaying rebuilds lstList and selects row 0, so the row
-                    ' position is saved first and restored afterwards.
+                    ' PrepareDialogForDisplaying rebuilds lstList and selects row 0, so the added
+                    ' relation is looked up in the rebuilt list and selected again.
                     If index = -1 Then
                         objDataRelations.Add(Me.sDR)
-                        index = Me.lstList.SelectedIndex
+                        index = objDataRelations.Count - 1
                         PrepareDialogForDisplaying()
-                        Me.lstList.SelectedIndex = index
+                        Me.lstList.SelectedIndex = Me.lstList.Items.IndexOf(objDataRelations(index))
                     Else
                         objDataRelations(index) = Me.sDR
+                        Me.lstList.Items(Me.lstList.SelectedIndex) = Me.sDR
                     End If
                 End If
             End If
@@ -142,7 +143,7 @@ Friend Class unEdFrmDataRelation
                     rect.Width -= 15
                 End If
 
-                Dim sf As New StringFormat
+                Using sf As New StringFormat
                 ' Long names are cut with an ellipsis instead of wrapping into the caption line.
                 sf.Trimming = StringTrimming.EllipsisCharacter
 
@@ -153,6 +154,7 @@ Friend Class unEdFrmDataRelation
                 rect.Offset(0, sizeString.Height)
 
                 e.Graphics.DrawString(txt, Me.Font, Brushes.Black, rect, sf)
+                End Using
             End If
         Catch ex As Exception
             GlobalWriteError("unEdFrmDataRelation:lstList_DrawItem", ex, "", "unEd")
@@ -174,6 +176,7 @@ Friend Class unEdFrmDataRelation
                 Me.sDR = CType(Me.lstList.SelectedItem, structDataRelations)
                 ' Setting cmbRelTable raises its SelectedIndexChanged, which refills the column
                 ' combos from sDR.
+                Me.cmbRelTable.SelectedIndex = -1
                 If Me.sDR.rel_table.Length > 0 Then
                     Me.cmbRelTable.SelectedIndex = Me.cmbRelTable.Items.IndexOf(Me.sDR.rel_table)
                 Else
@@ -235,7 +238,9 @@ Friend Class unEdFrmDataRelation
                 Else
                     ' The first column is the default only when no row is selected or
                     ' objDataRelations is empty.
-                    Me.cmbRelColumn.SelectedIndex = 0
+                    If Me.cmbRelColumn.Items.Count > 0 Then
+                        Me.cmbRelColumn.SelectedIndex = 0
+                    End If
                     Me.cmbShowColumn.SelectedIndex = 0
                     Me.cmbOrderColumn.SelectedIndex = 0
                 End If
@@ -245,6 +250,8 @@ Friend Class unEdFrmDataRelation
                 Else
                     Me.lblRelTableDesc.Text = ""
                 End If
+            Else
+                Me.lblRelTableDesc.Text = ""
             End If
         Catch ex As Exception
             GlobalWriteError("unEdFrmDataRelation:cmbRelTable_SelectedIndexChanged", ex, "", "unEd")
