@@ -17,6 +17,10 @@ Friend Class unEdFrmDataToFeature
     ''' Nothing means the pair has no fixed VALUE.
     ''' </summary>
     Private lstValueList As New List(Of Object)
+    ''' <summary>
+    ''' Index of the pair for which the CASE editor was last opened.
+    ''' </summary>
+    Private iCaseEditIndex As Integer = -1
 
 	''' <summary>
 	''' Class constructor.
@@ -79,7 +83,13 @@ Friend Class unEdFrmDataToFeature
             ' Zmena kurzoru na defoultni
             Cursor = Windows.Forms.Cursors.Default
         Catch ex As Exception
-            ' Only the cursor is restored here.
+            ' The flags, the progress bar and the cursor are restored here.
+            IsReSetingHistory = False
+            bGlobalStopRedrawing = False
+            Dim frmMain As unEdMDIForm = TryCast(My.Application.OpenForms.Item("unEdMDIForm"), unEdMDIForm)
+            If frmMain IsNot Nothing Then
+                frmMain.progress.Visible = False
+            End If
             GlobalWriteError("unEdFrmDataToFeature:cmdApply_Click", ex, "", "unEd")
             ' Zmena kurzoru na defoultni
             Cursor = Windows.Forms.Cursors.Default
@@ -239,6 +249,7 @@ Friend Class unEdFrmDataToFeature
 			' IndexFromPoint returns -1 over empty space below the items, so no menu appears
 			' there.
 			If lstDataFlowDef.IndexFromPoint(MP) > -1 Then
+                lstDataFlowDef.SelectedIndex = lstDataFlowDef.IndexFromPoint(MP)
                 ContextMenuStrip1.Show(lstDataFlowDef, e.Location)
             End If
 		Catch ex As Exception
@@ -254,7 +265,7 @@ Friend Class unEdFrmDataToFeature
 
 		Try
 			e.DrawBackground()
-			If e.State = DrawItemState.Focus OrElse e.State = DrawItemState.Selected Then
+			If (e.State And DrawItemState.Focus) = DrawItemState.Focus OrElse (e.State And DrawItemState.Selected) = DrawItemState.Selected Then
                 e.DrawFocusRectangle()
             End If
 
@@ -323,12 +334,14 @@ Friend Class unEdFrmDataToFeature
             End If
 
 			' VALUE and CASE are exclusive, so setting a value drops any CASE list.
-			lstCaseList(lstDataFlowDef.SelectedIndex).Clear()
-			lstValueList(lstDataFlowDef.SelectedIndex) = InputBox(UpdateLanguageOfItem("unEdFrmDataToFeature.set_value"), String.Format("[{0}].[{1}]", cmbTargetTable.SelectedItem.ToString, lstTargetColumn.Item(lstDataFlowDef.SelectedIndex)), "", -1, -1)
+			Dim sValue As String = InputBox(UpdateLanguageOfItem("unEdFrmDataToFeature.set_value"), String.Format("[{0}].[{1}]", cmbTargetTable.SelectedItem.ToString, lstTargetColumn.Item(lstDataFlowDef.SelectedIndex)), "", -1, -1)
             ' InputBox returns an empty string on Cancel as well as on empty input, and both clear
             ' the value.
-            If lstValueList(lstDataFlowDef.SelectedIndex).ToString.Length < 1 Then
+            If sValue.Length < 1 Then
                 lstValueList(lstDataFlowDef.SelectedIndex) = Nothing
+            Else
+                lstCaseList(lstDataFlowDef.SelectedIndex).Clear()
+                lstValueList(lstDataFlowDef.SelectedIndex) = sValue
             End If
             lstDataFlowDef.Invalidate()
 		Catch ex As Exception
@@ -345,6 +358,7 @@ Friend Class unEdFrmDataToFeature
 	Private Sub ctxMenuCase_Click(sender As Object, e As System.EventArgs) Handles ctxMenuCase.Click
 		Try
 			If lstDataFlowDef.SelectedIndex > -1 Then
+				iCaseEditIndex = lstDataFlowDef.SelectedIndex
 				' The VALUE is dropped as soon as the CASE editor opens, even if the user then
 				' closes it without saving.
 				lstValueList(lstDataFlowDef.SelectedIndex) = Nothing
@@ -431,12 +445,12 @@ Friend Class unEdFrmDataToFeature
 	''' <remarks></remarks>
 	Public Sub FillCaseListOfSelectedItem(ListOfDataX As List(Of Object), ListOfDataY As List(Of Object))
 		Try
-			' The cases go to whichever row is selected when this call arrives. With no selection
-			' they are discarded.
-			If lstDataFlowDef.SelectedIndex < 0 Then
+			' The cases go to the row for which the editor was opened. With no such row they are
+			' discarded.
+			If iCaseEditIndex < 0 OrElse iCaseEditIndex >= lstCaseList.Count Then
                 Exit Sub
             End If
-			Dim caseCollection As List(Of structCase) = lstCaseList.Item(lstDataFlowDef.SelectedIndex)
+			Dim caseCollection As List(Of structCase) = lstCaseList.Item(iCaseEditIndex)
 
 			' Incoming pairs replace the existing CASE list rather than merging into it.
 			caseCollection.Clear()
