@@ -23,8 +23,8 @@ Friend Class unEdFrmErrorLog : Inherits WeifenLuo.WinFormsUI.Docking.DockContent
             Dim sbList As New System.Text.StringBuilder
             Dim k As Integer
             For k = 0 To Me.lstView.Items.Count - 1
-                ' Items are joined with no separator, so "A" and "B" are copied as "AB".
-                sbList.Append(Me.lstView.Items(k))
+                ' Each item is copied on its own line.
+                sbList.Append(Me.lstView.Items(k)).AppendLine()
             Next
             System.Windows.Forms.Clipboard.SetText(sbList.ToString)
             sbList.Clear()
