@@ -75,7 +75,7 @@ Public Class unEdFrmJoin
 
     Private Sub cbTargetJoinColumn_SelectedIndexChanged(sender As Object, e As EventArgs) Handles cbTargetJoinColumn.SelectedIndexChanged
         ' With no connected table there is nothing to list, which is the case on the first fill.
-        If cbConnectedTable.Items.Count > 0 Then
+        If cbConnectedTable.Items.Count > 0 AndAlso cbTargetJoinColumn.SelectedIndex > -1 Then
             cbConnectedJoinColumn.Items.Clear()
             Dim target_column As DataColumn = objTables(cbTargetTable.SelectedItem.ToString).DataTable.Columns(cbTargetJoinColumn.SelectedItem.ToString)
             ' Offers only columns of exactly the target join column's type, so the Equals
@@ -273,6 +273,7 @@ Public Class unEdFrmJoin
                                            ByVal boolTargetJoinUnEdID As Boolean,
                                            ByVal s As unEdServis)
         ' All four column lists must have a selection before the match starts.
+        If cbTargetJoinColumn.SelectedIndex < 0 OrElse cbConnectedJoinColumn.SelectedIndex < 0 OrElse cbTargetFillColumn.SelectedIndex < 0 OrElse cbConnectedFillColumn.SelectedIndex < 0 Then Exit Sub
         Dim strTargetJoinColumnName As String = cbTargetJoinColumn.SelectedItem.ToString
         Dim strConnectedJoinColumnName As String = cbConnectedJoinColumn.SelectedItem.ToString
         Dim strTargetFillColumnName As String = cbTargetFillColumn.SelectedItem.ToString
@@ -294,7 +295,7 @@ Public Class unEdFrmJoin
                         ' Equals compares boxed values by type as well as value, so a boxed Int32
                         ' never equals a boxed Int64. This is why the connected join list only
                         ' offers columns of the target join column's type.
-                        If (target_f.DataRow(strTargetJoinColumnName).Equals(list_of_connected_features.Item(connected_ix).DataRow(strConnectedJoinColumnName))) Then
+                        If Not IsDBNull(target_f.DataRow(strTargetJoinColumnName)) AndAlso (target_f.DataRow(strTargetJoinColumnName).Equals(list_of_connected_features.Item(connected_ix).DataRow(strConnectedJoinColumnName))) Then
                             'Úprava atributů
                             If boolTargetJoinUnEdID Then target_f.DataRow.Item("CONNECTED_UNEDID") = list_of_connected_features.Item(connected_ix).sellaTiaID
                             ' Target rows with no match keep their previous fill value. Each Apply
@@ -320,6 +321,7 @@ Public Class unEdFrmJoin
                                            ByVal min_distance As Single,
                                            ByVal boolTargetJoinUnEdID As Boolean,
                                            ByVal s As unEdServis)
+        If cbTargetFillColumn.SelectedIndex < 0 OrElse cbConnectedFillColumn.SelectedIndex < 0 Then Exit Sub
         Dim strTargetFillColumnName As String = cbTargetFillColumn.SelectedItem.ToString
         Dim strConnectedFillColumnName As String = cbConnectedFillColumn.SelectedItem.ToString
         Dim target_maxindex As Integer = list_of_target_features.Count - 1
