@@ -53,9 +53,10 @@ Friend Class unEdFrmLabelDef
                     bounds.Width -= 15
                 End If
 
-                Dim sf As New StringFormat
-                sf.Trimming = StringTrimming.EllipsisCharacter
-                e.Graphics.DrawString(strText, Font, Brushes.Black, bounds, sf)
+                Using sf As New StringFormat
+                    sf.Trimming = StringTrimming.EllipsisCharacter
+                    e.Graphics.DrawString(strText, Font, Brushes.Black, bounds, sf)
+                End Using
             End If
         Catch ex As Exception
             GlobalWriteError("unEdFrmLabelDef:lstList_DrawItem", ex)
@@ -174,7 +175,7 @@ Friend Class unEdFrmLabelDef
     End Sub
 
     Private Sub lblFont_Click(sender As Object, e As System.EventArgs) Handles lblFont.Click
-        Dim dlg As New FontDialog
+        Using dlg As New FontDialog
         dlg.Font = lblFont.Font
         dlg.Color = lblFont.ForeColor
         dlg.ShowColor = True
@@ -188,6 +189,7 @@ Friend Class unEdFrmLabelDef
             font = New Font(dlg.Font.FontFamily, 16, dlg.Font.Style, GraphicsUnit.Pixel)
             lblAligment.Font = font
         End If
+        End Using
     End Sub
 
     Private Sub lblAligment_MouseUp(sender As Object, e As System.Windows.Forms.MouseEventArgs) Handles lblAligment.MouseUp
@@ -476,9 +478,11 @@ Friend Class unEdFrmLabelDef
                     ' is selected again.
                     If i = -1 Then
                         objLabelDefinition.Add(sLD)
-                        i = lstList.SelectedIndex
+                        Dim newLD As structLabelDef = sLD
+                        If mOnlyLabel.Length > 0 Then mOnlyLabel = sLD.target_table
                         Call PrepareDialogForDisplaying()
-                        lstList.SelectedIndex = i
+                        lstList.SelectedIndex = lstList.Items.IndexOf(newLD)
+                        sLD = newLD
                     Else
                         objLabelDefinition(i) = sLD
                     End If
@@ -487,7 +491,7 @@ Friend Class unEdFrmLabelDef
                     ' On a rename, the existing table is re-keyed in objTables under the new name.
                     ' Any plan window showing the old table swaps it for the new one.
                     If Not String.Equals(old_table_name, sLD.target_table) Then
-                        If objTables.ContainsKey(old_table_name) Then
+                        If objTables.ContainsKey(old_table_name) AndAlso Not objTables.ContainsKey(sLD.target_table) Then
                             Dim annotationTable As TypeLib.IFeatureTable = objTables.Item(old_table_name)
                             objTables.Remove(old_table_name)
                             annotationTable.Name = sLD.target_table
@@ -495,7 +499,7 @@ Friend Class unEdFrmLabelDef
                             objTables.Add(annotationTable.Name, DirectCast(annotationTable, clsFeatureTable))
                             ' Lets the filtered list in PrepareDialogForDisplaying find the
                             ' renamed definition.
-                            mOnlyLabel = sLD.target_table
+                            If mOnlyLabel.Length > 0 Then mOnlyLabel = sLD.target_table
                         End If
 
                         If frmMain.dockPanel.DocumentsCount > 0 Then
