@@ -214,7 +214,9 @@ Friend Class unEdFrmLayout
                 ' (100,100) and move to (130,90), and the copy is drawn 30 px right and 10 px up.
                 ' The layout itself is moved only on release.
                 destrect.Offset(CInt(e.X - MovePoints(4).X), CInt(e.Y - MovePoints(4).Y))
-                picPic.CreateGraphics().DrawImage(MyBmp, destrect)
+                Using gPan As Graphics = picPic.CreateGraphics()
+                    gPan.DrawImage(MyBmp, destrect)
+                End Using
 
             ElseIf e.Button = Windows.Forms.MouseButtons.Left Then
                 '`Probíhá pohyb myši se stisknutým levým tlaèítkem
@@ -224,7 +226,7 @@ Friend Class unEdFrmLayout
                 If MouseAction = enumLayoutMouseMove.mmObject OrElse _
                    MouseAction = enumLayoutMouseMove.mmObjectVertex OrElse _
                    MouseAction = enumLayoutMouseMove.mmInsert Then
-                    Dim g As Graphics = picPic.CreateGraphics()
+                    Using g As Graphics = picPic.CreateGraphics()
                     Dim destrect As Rectangle = Rectangle.FromLTRB(0, 0, MyBmp.Width, MyBmp.Height)
 
 
@@ -272,6 +274,7 @@ Friend Class unEdFrmLayout
 
                     End If
                     g.DrawRectangle(Pens.Red, destrect)
+                    End Using
                 End If
 
             End If
@@ -590,6 +593,8 @@ Friend Class unEdFrmLayout
             sf.LineAlignment = StringAlignment.Center
             sf.Trimming = StringTrimming.EllipsisCharacter
             e.Graphics.DrawString(strName, fnt, Brushes.Black, rect, sf)
+            sf.Dispose()
+            fnt.Dispose()
 
         Catch ex As Exception
             GlobalWriteError("unEdFrmLayout:lstList_DrawItem", ex, "", "unEd")
@@ -763,7 +768,7 @@ Friend Class unEdFrmLayout
     Public Overloads Sub Redraw(Optional ByVal zoom_all As Boolean = False)
         Try
             'vytvoøím si graphics z bitmapy
-            Dim myGraph As Graphics = Graphics.FromImage(Me.MyBmp)
+            Using myGraph As Graphics = Graphics.FromImage(Me.MyBmp)
             With myGraph
                 '1) restart graphics
                 myGraph.CompositingMode = System.Drawing.Drawing2D.CompositingMode.SourceOver
@@ -779,6 +784,7 @@ Friend Class unEdFrmLayout
 
             '2) kresleni vsech objektu
             Call _mReportLayout.Redraw(myGraph, picPic.Width, picPic.Height, False)
+            End Using
 
 
             ' picPic is refreshed itself: under Mono Me.Refresh repaints only the form's direct children.
