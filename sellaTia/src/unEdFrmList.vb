@@ -108,8 +108,7 @@ Friend Class unEdFrmList
 
     Private Sub txtFilter_TextChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles txtFilter.TextChanged
         Dim search_phrase As String = txtFilter.Text.Trim
-        ' An empty or all-space phrase changes nothing, so the list keeps whatever the last
-        ' non-empty phrase left in it.
+        ' An empty or all-space phrase shows the full list again.
         If search_phrase.Length > 0 Then
             ' Relies on a List method that keeps the filter box visible having run first, since
             ' only those fill full_list_data.
@@ -119,14 +118,25 @@ Friend Class unEdFrmList
                     ' Like treats the phrase as a pattern that must match the whole item, not as a
                     ' substring. "Road" matches only "Road"; "Road*" or "*oad*" are needed for
                     ' partial hits, and ?, #, * and [ ] keep their pattern meaning.
-                    Dim results = full_list_data.Where(Function(s) s Like search_phrase).Select(Function(s) s)
-                    If results.Count > 0 Then
-                        For i = 0 To results.Count - 1
-                            .Add(results(i))
-                        Next
-                    End If
+                    Try
+                        Dim results = full_list_data.Where(Function(s) s Like search_phrase).Select(Function(s) s)
+                        If results.Count > 0 Then
+                            For i = 0 To results.Count - 1
+                                .Add(results(i))
+                            Next
+                        End If
+                    Catch ex As ArgumentException
+                        ' An incomplete pattern (e.g. an unclosed bracket) matches nothing.
+                    End Try
                 End With
             End If
+        ElseIf full_list_data IsNot Nothing Then
+            With lstList.Items
+                .Clear()
+                For i = 0 To full_list_data.Count - 1
+                    .Add(full_list_data(i))
+                Next
+            End With
         End If
     End Sub
 
