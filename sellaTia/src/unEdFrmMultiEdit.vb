@@ -169,9 +169,9 @@ Friend Class unEdFrmMultiEdit
                         End If
                     Else
                         If cmbValue.SelectedIndex > -1 Then
-                            ' The stored value is taken from column index 3 of the selected
-                            ' related row.
-                            item &= CType(cmbValue.SelectedItem, DataRowView)(3).ToString
+                            ' The stored value is taken from the configured related column of
+                            ' the selected related row.
+                            item &= CType(cmbValue.SelectedItem, DataRowView)(cmbValue.ValueMember).ToString
                         Else
                             item = ""
                         End If
