@@ -652,10 +652,14 @@ Partial Friend Class unEdFrmPlan
                     ' A 9x9 swatch is drawn inside the third icon cell, the one whose click opens
                     ' the colour dialog.
                     rF = RectangleF.FromLTRB(e.Bounds.Left + 45 + 3, e.Bounds.Top + sF.Height + 2 + 3, e.Bounds.Left + 45 + 3 + 9, e.Bounds.Top + sF.Height + 2 + 3 + 9)
-                    e.Graphics.FillRectangle(New SolidBrush(col_ColorRasterStyle), rF)
+                    Using brushRasterStyle As New SolidBrush(col_ColorRasterStyle)
+                        e.Graphics.FillRectangle(brushRasterStyle, rF)
+                    End Using
 
                 End If
                 structTable = Nothing
+                sTextFormat.Dispose()
+                font.Dispose()
             End If
 
         Catch ex As Exception
