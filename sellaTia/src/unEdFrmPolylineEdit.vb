@@ -161,10 +161,10 @@ Public Class unEdFrmPolylineEdit
             For iPoint As Integer = 0 To m_EdgeGraphicObject.Vertexes.Count - 2
                 lstVertexes.Items.Add(String.Format("{0}. {1:#0.0##},{2:#0.0##} -> {3:#0.0##},{4:#0.0##}", iPoint + 1, m_EdgeGraphicObject.Vertexes(iPoint).X, m_EdgeGraphicObject.Vertexes(iPoint).Y, m_EdgeGraphicObject.Vertexes(iPoint + 1).X, m_EdgeGraphicObject.Vertexes(iPoint + 1).Y))
             Next
+            ' Clear has already reset the selection to -1, so this always raises SelectedIndexChanged,
+            ' which fills the edit boxes for the first segment.
+            lstVertexes.SelectedIndex = 0
         End If
-        ' Clear has already reset the selection to -1, so this always raises SelectedIndexChanged,
-        ' which fills the edit boxes for the first segment.
-        lstVertexes.SelectedIndex = 0
     End Sub
 
     Private Sub UpdateStartCoor()
@@ -244,6 +244,7 @@ Public Class unEdFrmPolylineEdit
                     NewAngle = NewAzimuth - PrevAzimuth + 180
                 End If
                 If NewAngle < 0 Then NewAngle += 360
+                If NewAngle > 360 Then NewAngle -= 360
 
                 ' The end vertex is rebuilt only when the angle really changed. This step uses
                 ' LineLength, which already holds any new length from above.
@@ -261,6 +262,7 @@ Public Class unEdFrmPolylineEdit
                     ' that azimuth.
                     NewEndVertex.X = VertexList(lstVertexes.SelectedIndex).X + LineLength * Math.Cos(DialogueAngle)
                     NewEndVertex.Y = VertexList(lstVertexes.SelectedIndex).Y + LineLength * Math.Sin(DialogueAngle)
+                    NewEndVertex.Z = VertexList(lstVertexes.SelectedIndex + 1).Z
                     VertexList(lstVertexes.SelectedIndex + 1) = NewEndVertex
                 End If
             End If
