@@ -215,6 +215,7 @@ Friend Class unEdFrmPrint
     Private Sub btnPage_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnPage.Click
         Try
             Dim pgDialog As New PageSetupDialog
+            Dim mOriginal As Margins = CType(pg.DefaultPageSettings.Margins.Clone, Margins)
             pgDialog.Document = pg
             With pgDialog
                 'konverze mm -> 0,01 inch na obou OS stejne
@@ -235,6 +236,8 @@ Friend Class unEdFrmPrint
                 pg.DefaultPageSettings = pgDialog.PageSettings
                 pg.PrinterSettings = pgDialog.PrinterSettings
                 PrepareShowDialog()
+            Else
+                pg.DefaultPageSettings.Margins = mOriginal
             End If
             pgDialog.Dispose()
         Catch ex As Exception
@@ -360,10 +363,13 @@ Friend Class unEdFrmPrint
 #Region "Tisky"
 
     Private Function PrintDataGridView(ByVal DataGrid As System.Windows.Forms.DataGridView, ByVal hDc As Graphics, ByVal pxMargins As Point, ByVal pxPrintAreaWidth As Integer, ByVal pxPrintAreaHeight As Integer) As Boolean
+        Dim pb As Pen = Nothing
+        Dim sbText As SolidBrush = Nothing
+        Dim sf As StringFormat = Nothing
         Try
-            Dim pb As Pen = New Pen(DataGrid.GridColor, 1.0!)
-            Dim sbText As SolidBrush = New SolidBrush(DataGrid.ForeColor)
-            Dim sf As StringFormat = New StringFormat()
+            pb = New Pen(DataGrid.GridColor, 1.0!)
+            sbText = New SolidBrush(DataGrid.ForeColor)
+            sf = New StringFormat()
             '
             sf.FormatFlags = StringFormatFlags.NoWrap
             sf.Trimming = StringTrimming.EllipsisCharacter
@@ -425,7 +431,7 @@ Friend Class unEdFrmPrint
                         End Select
 
                         hDc.DrawRectangle(pb, drawPoint.X, drawPoint.Y, hcCell.Size.Width * soft, hcCell.Size.Height * soft2)
-                        If Not hcCell.Value.GetType Is GetType(System.DBNull) Then
+                        If hcCell.Value IsNot Nothing AndAlso Not hcCell.Value.GetType Is GetType(System.DBNull) Then
                             hDc.DrawString(hcCell.Value.ToString, DataGrid.Font, sbText, New RectangleF(drawPoint.X, drawPoint.Y, hcCell.Size.Width * soft, hcCell.Size.Height * soft2), sf)
                         End If
                         'nasobeno koeficientem
@@ -514,7 +520,7 @@ Friend Class unEdFrmPrint
                     drawPoint.Y = CInt(drawPoint.Y + (DataGrid.Rows(RowCount).Height * soft2))
                     ' This counter is the only page-to-page state, and it is read again on the
                     ' next PrintPage call.
-                    _mCurrentRow += 1
+                    _mCurrentRow = RowCount + 1
                     ' The page breaks only after a row has crossed the bottom edge, so that row is
                     ' already drawn on this page and the next page starts with the row after it.
                     If (drawPoint.Y > pxPrintAreaHeight + pxMargins.Y) Then
@@ -530,6 +536,10 @@ Friend Class unEdFrmPrint
 
         Catch ex As Exception
             GlobalWriteError("unEdFrmPrint:PrintDataGridView", ex, "", "unEd")
+        Finally
+            If pb IsNot Nothing Then pb.Dispose()
+            If sbText IsNot Nothing Then sbText.Dispose()
+            If sf IsNot Nothing Then sf.Dispose()
         End Try
         ' Also reached after an exception, which ends the document at the current page.
         Return False
