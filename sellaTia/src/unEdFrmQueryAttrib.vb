@@ -122,7 +122,8 @@ Friend Class unEdFrmQueryAttrib
                     Next
 
                     ' Setting SelectedIndex fires lstColumn_SelectedIndexChanged while
-                    ' mColumnSelectedIndex still holds the old index, which resets the value list.
+                    ' mColumnSelectedIndex still holds the old index, which resets the value list
+                    ' when the index changes.
                     .SelectedIndex = 0
                     mColumnSelectedIndex = 0
                 Else
@@ -131,7 +132,9 @@ Friend Class unEdFrmQueryAttrib
                 End If
             End With
 
+            If Not lstValue.DataSource Is Nothing Then lstValue.DataSource = Nothing
             lstValue.Items.Clear()
+            lstValue.Enabled = False
 
 
         Catch ex As Exception
@@ -253,14 +256,14 @@ Friend Class unEdFrmQueryAttrib
                     ' expression compares the source column with the key.
                     If Not .DataSource Is Nothing Then
                         If blnStringColumn = True Then
-                            txtValue.SelectedText = "'" & DirectCast(.SelectedItem, System.Data.DataRowView)(.ValueMember).ToString & "'"
+                            txtValue.SelectedText = "'" & DirectCast(.SelectedItem, System.Data.DataRowView)(.ValueMember).ToString.Replace("'", "''") & "'"
                         Else
                             txtValue.SelectedText = " " & DirectCast(.SelectedItem, System.Data.DataRowView)(.ValueMember).ToString
                         End If
 
                     Else
                         If blnStringColumn = True Then
-                            txtValue.SelectedText = "'" & .Items(.SelectedIndex).ToString & "'"
+                            txtValue.SelectedText = "'" & .Items(.SelectedIndex).ToString.Replace("'", "''") & "'"
                         Else
                             txtValue.SelectedText = " " & .Items(.SelectedIndex).ToString
                         End If
@@ -460,11 +463,13 @@ Friend Class unEdFrmQueryAttrib
 
             If Me.lstColumn.Items.Count > 0 Then
                 Me.lstColumn.SelectedIndex = Me.lstColumn.Items.IndexOf(column_name)
-                ' Prefills the expression as "column = " and puts the caret at the end, so the
-                ' user only types the value.
-                Me.txtValue.Text = Me.lstColumn.Items(Me.lstColumn.SelectedIndex).ToString & " = "
-                txtValue.SelectionStart = txtValue.TextLength
-                Me.txtValue.Focus()
+                If Me.lstColumn.SelectedIndex > -1 Then
+                    ' Prefills the expression as "column = " and puts the caret at the end, so the
+                    ' user only types the value.
+                    Me.txtValue.Text = Me.lstColumn.Items(Me.lstColumn.SelectedIndex).ToString & " = "
+                    txtValue.SelectionStart = txtValue.TextLength
+                    Me.txtValue.Focus()
+                End If
             End If
         End If
 
@@ -656,8 +661,8 @@ Friend Class unEdFrmQueryAttrib
                 Dim tmp_table As DataTable = objTables(current_table).DataTable
 
                 ' Disabled rows and nulls are excluded, so null values never form a duplicate
-                ' group. The column name goes into the filter as it is.
-                Dim tmp_rows() As DataRow = tmp_table.Select(String.Format("ENABLED=true AND not {0} is null", tmp_column))
+                ' group. The column name goes into the filter in brackets.
+                Dim tmp_rows() As DataRow = tmp_table.Select(String.Format("ENABLED=true AND not [{0}] is null", tmp_column.Replace("\", "\\").Replace("]", "\]")))
 
                 If Not tmp_rows Is Nothing AndAlso tmp_rows.Count > 0 Then
 
