@@ -118,9 +118,9 @@ Public Class unEdFrmRaster
     End Sub
 
     Private Sub gridColorTable_CellClick(ByVal sender As Object, ByVal e As System.Windows.Forms.DataGridViewCellEventArgs) Handles gridColorTable.CellClick
-        If gridColorTable.Columns(e.ColumnIndex).Name.Equals("colColor") Then
+        If e.RowIndex >= 0 AndAlso e.ColumnIndex >= 0 AndAlso gridColorTable.Columns(e.ColumnIndex).Name.Equals("colColor") Then
             Dim cd As New Windows.Forms.ColorDialog
-            cd.Color = gridColorTable.CurrentCell.Value
+            cd.Color = gridColorTable.CurrentCell.Style.BackColor
             If cd.ShowDialog() = Windows.Forms.DialogResult.OK Then
                 gridColorTable.CurrentCell.Style.BackColor = cd.Color
                 ' Moving the current cell to the value column stops the selection colour from
@@ -155,7 +155,7 @@ Public Class unEdFrmRaster
 
         If e.Index >= 0 Then
             e.DrawBackground()
-            If e.State = DrawItemState.Focus OrElse e.State = DrawItemState.Selected Then
+            If (e.State And DrawItemState.Focus) = DrawItemState.Focus OrElse (e.State And DrawItemState.Selected) = DrawItemState.Selected Then
                 e.DrawFocusRectangle()
             End If
             rect = e.Bounds
@@ -174,11 +174,12 @@ Public Class unEdFrmRaster
                 ' if too long.
                 rect = RectangleF.FromLTRB(e.Bounds.Left + 5, e.Bounds.Top + 2, e.Bounds.Right - 5, e.Bounds.Bottom - 5)
                 brush = Brushes.Black
-                Dim sf As StringFormat = New StringFormat
-                sf.Alignment = StringAlignment.Center
-                sf.LineAlignment = StringAlignment.Center
-                sf.Trimming = StringTrimming.EllipsisCharacter
-                e.Graphics.DrawString(text, Me.Font, brush, rect, sf)
+                Using sf As StringFormat = New StringFormat
+                    sf.Alignment = StringAlignment.Center
+                    sf.LineAlignment = StringAlignment.Center
+                    sf.Trimming = StringTrimming.EllipsisCharacter
+                    e.Graphics.DrawString(text, Me.Font, brush, rect, sf)
+                End Using
             End If
         End If
     End Sub
