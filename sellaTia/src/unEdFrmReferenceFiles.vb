@@ -57,11 +57,11 @@ Friend Class unEdFrmReferenceFiles
                     If itemIndex * itemHeight > e.Location.Y Then itemIndex -= 1
                     Dim helpVariable3 As Integer = e.Location.Y - itemIndex * itemHeight
 
-                    If helpVariable2 < helpVariable3 And helpVariable3 < lstList.ItemHeight - helpVariable2 Then
+                    If helpVariable2 < helpVariable3 And helpVariable3 < lstList.ItemHeight - helpVariable2 AndAlso lstList.TopIndex + itemIndex = lstList.SelectedIndex Then
                         ' Matches the check box drawn at Left + 5 with a width of 16.
                         If e.Location.X > 5 And e.Location.X < 21 Then
-                            ' This uses the selected row, not itemIndex, so it relies on the click
-                            ' having already selected the row under the mouse.
+                            ' The row under the mouse is the selected row (checked above), so the
+                            ' selected row is used.
                             Dim reference_file As structReferenceFile = dict_of_tables.Item(lstList.Items.Item(lstList.SelectedIndex).ToString)
                             ' structReferenceFile is a value type, so the changed copy has to be
                             ' written back into the dictionary.
@@ -118,9 +118,10 @@ Friend Class unEdFrmReferenceFiles
                 ' The path sits between the check box and the open button, and EllipsisPath
                 ' shortens it in the middle.
                 helpRectangle = RectangleF.FromLTRB(e.Bounds.Left + 25, e.Bounds.Top + 2, e.Bounds.Right - 25, e.Bounds.Top + 2 + size.Height)
-                Dim sf As New StringFormat
-                sf.Trimming = StringTrimming.EllipsisPath
-                e.Graphics.DrawString(text, Font, Brushes.Black, helpRectangle, sf)
+                Using sf As New StringFormat
+                    sf.Trimming = StringTrimming.EllipsisPath
+                    e.Graphics.DrawString(text, Font, Brushes.Black, helpRectangle, sf)
+                End Using
             End If
 
             helpPoint = dBmpPublic("open")
