@@ -97,7 +97,7 @@ Public Class unEdFrmSettings
 
         ' Draw the background and focus rectangle.
         e.DrawBackground()
-        If e.State = DrawItemState.Focus OrElse e.State = DrawItemState.Selected Then
+        If (e.State And DrawItemState.Focus) = DrawItemState.Focus OrElse (e.State And DrawItemState.Selected) = DrawItemState.Selected Then
             e.DrawFocusRectangle()
         End If
 
@@ -118,11 +118,12 @@ Public Class unEdFrmSettings
         If txt.Length > 0 Then
             rect = RectangleF.FromLTRB(e.Bounds.Left + 5, e.Bounds.Top + 2, _
                 e.Bounds.Right - 5, e.Bounds.Bottom - 5)
-            Dim string_format As New StringFormat
-            string_format.Alignment = StringAlignment.Center
-            string_format.LineAlignment = StringAlignment.Center
-            string_format.Trimming = StringTrimming.EllipsisCharacter
-            e.Graphics.DrawString(txt, Font, Brushes.Black, rect, string_format)
+            Using string_format As New StringFormat
+                string_format.Alignment = StringAlignment.Center
+                string_format.LineAlignment = StringAlignment.Center
+                string_format.Trimming = StringTrimming.EllipsisCharacter
+                e.Graphics.DrawString(txt, Font, Brushes.Black, rect, string_format)
+            End Using
         End If
     End Sub
 
