@@ -43,4 +43,11 @@ Friend NotInheritable Class unEdFrmSplash
         lblWaitInfo.Refresh()
         lblProductAndVersion.Refresh()
     End Sub
+
+    Private Sub unEdFrmSplash_Disposed(sender As Object, e As EventArgs) Handles Me.Disposed
+        'release the background image and its file
+        If BackgroundImage IsNot Nothing Then
+            BackgroundImage.Dispose()
+        End If
+    End Sub
 End Class
