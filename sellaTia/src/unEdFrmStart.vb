@@ -31,12 +31,16 @@ Public Class unEdFrmStart
                 Dim FileName As List(Of String) = Nothing
                 FileName = unEdSystemDialogues.ShowOpenFileDialogue(FileTypeCategory.Project, unEdLanguage.UpdateLanguageOfItem("dialogue.open_project"), False, True, "")
                 ' If the dialogue returns nothing or not exactly one file, ProjectName keeps its
-                ' previous value and the form still closes with OK.
+                ' previous value and the form stays open.
                 If Not FileName Is Nothing Then
                     'Check and open
                     If FileName.Count = 1 Then
                         unEdDeclare.ApplicationInfo.ProjectName = FileName.Item(0)
+                    Else
+                        Exit Sub
                     End If
+                Else
+                    Exit Sub
                 End If
             Else
                 ' Nothing to assign, because ProjectName still holds the path shown in
