@@ -751,28 +751,28 @@ Friend Class unEdFrmStyle
     End Sub
 
     Private Sub lblAligment_MouseUp(ByVal sender As System.Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles lblAligment.MouseUp
-        ' The label is 70 px square but the zones are uneven: columns and rows split at 20 and 30,
-        ' giving bands of 20, 10 and 40 px. For example, a click at (25, 50) selects BottomCenter.
-        If e.Location.X < 20 Then 'levy cast
-            If e.Location.Y < 20 Then 'nahore
+        ' The label is split into three equal columns and rows, so a click near its centre
+        ' selects MiddleCenter.
+        If e.Location.X < Me.lblAligment.ClientSize.Width / 3 Then 'levy cast
+            If e.Location.Y < Me.lblAligment.ClientSize.Height / 3 Then 'nahore
                 Me.lblAligment.TextAlign = ContentAlignment.TopLeft
-            ElseIf e.Location.Y < 30 Then 'uprostred
+            ElseIf e.Location.Y < Me.lblAligment.ClientSize.Height * 2 / 3 Then 'uprostred
                 Me.lblAligment.TextAlign = ContentAlignment.MiddleLeft
             Else 'dole
                 Me.lblAligment.TextAlign = ContentAlignment.BottomLeft
             End If
-        ElseIf e.Location.X < 30 Then ' strede
-            If e.Location.Y < 20 Then 'nahore
+        ElseIf e.Location.X < Me.lblAligment.ClientSize.Width * 2 / 3 Then ' strede
+            If e.Location.Y < Me.lblAligment.ClientSize.Height / 3 Then 'nahore
                 Me.lblAligment.TextAlign = ContentAlignment.TopCenter
-            ElseIf e.Location.Y < 30 Then 'uprostred
+            ElseIf e.Location.Y < Me.lblAligment.ClientSize.Height * 2 / 3 Then 'uprostred
                 Me.lblAligment.TextAlign = ContentAlignment.MiddleCenter
             Else 'dole
                 Me.lblAligment.TextAlign = ContentAlignment.BottomCenter
             End If
         Else 'prava cast
-            If e.Location.Y < 20 Then 'nahore
+            If e.Location.Y < Me.lblAligment.ClientSize.Height / 3 Then 'nahore
                 Me.lblAligment.TextAlign = ContentAlignment.TopRight
-            ElseIf e.Location.Y < 30 Then 'uprostred
+            ElseIf e.Location.Y < Me.lblAligment.ClientSize.Height * 2 / 3 Then 'uprostred
                 Me.lblAligment.TextAlign = ContentAlignment.MiddleRight
             Else 'dole
                 Me.lblAligment.TextAlign = ContentAlignment.BottomRight
