@@ -200,6 +200,7 @@ Public Class unEdFrmSubTypeEdit
         _wordBreakForm.Trimming = System.Drawing.StringTrimming.EllipsisCharacter
 
         e.Graphics.DrawString(_text, Me.Font, Brushes.Black, _wordBreakTextField, _wordBreakForm)
+        _wordBreakForm.Dispose()
       Catch ex As Exception
         unEdMain.GlobalWriteError("unEdFrmSubTypeEdit:lstList_DrawItem", ex, "", "unEd")
       End Try
@@ -216,6 +217,7 @@ Public Class unEdFrmSubTypeEdit
       _newRow = unEdDeclare.objTables.Item(_mDataRelation.rel_table).DataTable.NewRow
       ' doplnim mu nejaka data
       _newId = unEdDeclare.objTables.Item(_mDataRelation.rel_table).DataTable.Compute(String.Format("Max({0})", _mDataRelation.rel_column), "")
+      If _newId Is DBNull.Value Then _newId = 0
       ' The new relation value is the current maximum plus one. For example, a maximum of 7 gives
       ' 8, and the same number goes into the display text.
       _newRow.Item(_mDataRelation.rel_column) = Convert.ToInt32(_newId) + 1
