@@ -354,7 +354,7 @@ Friend Class unEdFrmTableDataset
                     End With
                 End With
             End If
-            cbTableDataset.SelectedIndex = 0
+            If cbTableDataset.Items.Count > 0 Then cbTableDataset.SelectedIndex = 0
         Else
             cmdOK.Enabled = False
         End If
