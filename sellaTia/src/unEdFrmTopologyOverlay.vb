@@ -118,13 +118,14 @@ Friend Class unEdFrmTopologyOverlay
                         e.Bounds.Right - 2, _
                         e.Bounds.Bottom - 2)
                     '
-                    Dim string_format As StringFormat = New StringFormat()
-                    string_format.LineAlignment = StringAlignment.Center
-                    string_format.Alignment = StringAlignment.Center
-                    string_format.Trimming = StringTrimming.EllipsisCharacter
-                    '
-                    e.Graphics.DrawString(item_text, Me.Font, _
-                        Brushes.Black, field_rect, string_format)
+                    Using string_format As StringFormat = New StringFormat()
+                        string_format.LineAlignment = StringAlignment.Center
+                        string_format.Alignment = StringAlignment.Center
+                        string_format.Trimming = StringTrimming.EllipsisCharacter
+                        '
+                        e.Graphics.DrawString(item_text, Me.Font, _
+                            Brushes.Black, field_rect, string_format)
+                    End Using
                     '
                 End If
                 '
