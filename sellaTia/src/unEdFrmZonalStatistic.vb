@@ -659,9 +659,9 @@ Public Class unEdFrmZonalStatistic
         'the median
         If Not (ListOfCounts.Count <= 2) Then
             ' Takes the entry in the middle of the count-sorted list, not the median of the values
-            ' themselves. CInt rounds half to even, so 3 entries give index 2, 4 give 2 and 5 give
+            ' themselves. Integer division truncates, so 3 entries give index 1, 4 give 2 and 5 give
             ' 2.
-            index = CInt(ListOfCounts.Count / 2)
+            index = ListOfCounts.Count \ 2
             If boolFillValues Then
                 values.Add("zs_median_value", ListOfValues(index))
                 values.Add("zs_median_count", ListOfCounts(index))
