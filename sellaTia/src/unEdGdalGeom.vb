@@ -394,8 +394,10 @@ Module unEdGDALGeom
             Dim Point_1 As unEdPoint = convex_hull(i)
             Dim Point_2 As unEdPoint
             If i = NumOfVertOfConvexHull Then Point_2 = convex_hull(0) Else Point_2 = convex_hull(i + 1)
-            ' Point_0 stays the hull's preceding vertex for the whole walk, so every candidate
-            ' angle is measured against the same reference direction.
+            ' Point_0 starts as the hull's preceding vertex and then follows the walk, so every
+            ' candidate angle is measured from the direction just walked, turning towards the
+            ' inside of the hull; the candidate turned furthest is the next border vertex.
+            Dim inside_is_counterclockwise As Boolean = GetAngleBetweenThreePoints_Oriented(Point_0, Point_1, Point_2) < 180
             Do
                 '                                next point
                 delaunayTrianglesAmbientingPoint = GetIndexesOfTrianglesWithVertexInPoint(Point_1, list_of_triangles)
@@ -419,7 +421,10 @@ Module unEdGDALGeom
                 End If
                 angle_1 = GetAngleBetweenThreePoints(Point_0, Point_1, Point_2)  ' convex hull's angle
                 For k As Integer = 0 To pointsToConsider.Count - 1
-                    angle_2 = GetAngleBetweenThreePoints(Point_0, Point_1, pointsToConsider(k))
+                    angle_2 = GetAngleBetweenThreePoints_Oriented(Point_0, Point_1, pointsToConsider(k))
+                    If Not inside_is_counterclockwise Then angle_2 = 360 - angle_2
+                    ' The point just walked from is never the next one.
+                    If PointToPointDistance(Point_0, pointsToConsider(k), False) < 0.05 Then angle_2 = 0
                     'makes sure the angle dif is minimal and the PointsToConsider in on the right side of the convex hull
                     If k = 0 Then
                         ' The first candidate seeds the minimum. The difference is signed, so a
@@ -430,6 +435,7 @@ Module unEdGDALGeom
                         min_diff = angle_1 - angle_2 : indexOfSmallestVariationAngle = k
                     End If
                 Next
+                Point_0 = Point_1
                 Point_1 = pointsToConsider(indexOfSmallestVariationAngle)
                 list_retVal.Add(Point_1)
                 dist_curr_next = PointToPointDistance(Point_1, Point_2, False)
