@@ -388,12 +388,15 @@ Module unEdInfo
                     ' every child's value takes part in the maximum.
                     If tempVersion.Length < 1 Then
                         For Each subKey As String In tempKey.GetSubKeyNames() ' look at resulting subfolders v1, v2, v3
-                            tempVersion = DirectCast(tempKey.OpenSubKey(subKey).GetValue("Version", String.Empty), String)
+                            Using childKey As RegistryKey = tempKey.OpenSubKey(subKey)
+                                tempVersion = DirectCast(childKey.GetValue("Version", String.Empty), String)
+                            End Using
                             UpdateDotNetVersionFromString(tempVersion, max1, max2, max3)
                         Next
                     Else
                         UpdateDotNetVersionFromString(tempVersion, max1, max2, max3)
                     End If
+                    tempKey.Close()
                 End If
             Next
             regKey.Close()
