@@ -551,8 +551,9 @@ Friend Class unEdLayoutObject
 
         Try
             Dim rect As Rectangle = Rectangle.FromLTRB(mPosition.X, mPosition.Y, mPosition.X + mSize.Width, mPosition.Y + mSize.Height)
-            Dim reg As Region = New Region(rect)
-            IsInsideRectangle = reg.IsVisible(check_point)
+            Using reg As Region = New Region(rect)
+                IsInsideRectangle = reg.IsVisible(check_point)
+            End Using
         Catch ex As Exception
             GlobalWriteError("unEdLayoutObject:IsInsideRectangle", ex, "", "unEd")
         End Try
@@ -1395,6 +1396,7 @@ Friend Class unEdLayoutObject
                     End If
 
                     If Not IsNothing(b) Then b.Dispose()
+                    strFormat.Dispose()
                     f.Dispose()
                 End If
             End With
