@@ -432,8 +432,8 @@ Module unEdMath
     End Function
 
     ''' <summary>
-    ''' AddressLength is a percentage of the total length. The direction comes from AngleOfLine plus
-    ''' 180 degrees, and the computed point is then replaced by its projection onto segment i, which
+    ''' AddressLength is a percentage of the total length. The direction comes from AngleOfLine,
+    ''' and the computed point is then replaced by its projection onto segment i, which
     ''' keeps it on that segment. An empty list returns Nothing.
     ''' </summary>
     Public Function PointOnPolylineFromDistance_old(ByVal sVertexes As List(Of unEdPoint), ByVal AddressLength As Double, ByRef from_vertex_index As Integer) As unEdPoint
@@ -455,7 +455,7 @@ Module unEdMath
                         L += LineSegmentLength 'the profile length and adding the index of the vertex
                         If L >= LenghtOfPolylineFromAddress Then        'the suppposed point is middle linesegment the profile
                             from_vertex_index = i
-                            Dim angle As Double = AngleOfLine(sVertexes, i) + 180.0 'angle of the line in absis x
+                            Dim angle As Double = AngleOfLine(sVertexes, i) 'angle of the line in absis x
                             If angle >= 360.0 Then angle -= 360.0
                             angle = angle * Math.PI / 180.0                         'conversion angle to radians
                             L -= LineSegmentLength 'the substraction of the absis x from the lenght of the polyline with the length of the index vertex
@@ -476,7 +476,7 @@ Module unEdMath
         Return result_point
     End Function
     ''' <summary>
-    ''' The same walk as the list version, without the 180 degree turn and without the final
+    ''' The same walk as the list version, without the final
     ''' projection. The coordinates are rounded with CInt. An empty array returns (0,0).
     ''' </summary>
     Public Function PointOnPolylineFromDistance_old(ByVal sVertexes As Point(), ByVal AddressLength As Double, ByRef from_vertex_index As Integer) As Point
@@ -1696,6 +1696,7 @@ Module unEdMath
                     End If
                 Next i
                 If Not is_from_start Then result_list.Reverse()
+                If Not is_from_start Then line_vertexes.Reverse()
             End If
         End If
 
@@ -1760,8 +1761,8 @@ Module unEdMath
                 ' result is dropped below so that point appears once.
                 Dim MinArr0 As List(Of unEdPoint) = InputListOfPoints.Take(index + 1).ToList()
                 Dim MinArr1 As List(Of unEdPoint) = InputListOfPoints.Skip(index).ToList()
-                RamerDouglasPeucker(MinArr0, epsilon, RecResults1)
-                RamerDouglasPeucker(MinArr1, epsilon, RecResults2)
+                If MinArr0.Count > 2 Then RamerDouglasPeucker(MinArr0, epsilon, RecResults1) Else RecResults1.AddRange(MinArr0)
+                If MinArr1.Count > 2 Then RamerDouglasPeucker(MinArr1, epsilon, RecResults2) Else RecResults2.AddRange(MinArr1)
 
                 ' Build the result list
                 OutputListOfPoints.AddRange(RecResults1.Take(RecResults1.Count - 1))
@@ -2396,26 +2397,27 @@ Module unEdMath
         Try
             Dim Aslide As Double = 0
             Dim ci As New unEdPoint()
+            Dim ox As Double = 0.0
+            Dim oy As Double = 0.0
             If sPoints.Count > 1000 Then
-                CG.X = sPoints(0).X
-                CG.Y = sPoints(0).Y
-            Else
-                CG.X = 0.0
-                CG.Y = 0.0
+                ox = sPoints(0).X
+                oy = sPoints(0).Y
             End If
+            CG.X = 0.0
+            CG.Y = 0.0
             For i As Integer = 1 To sPoints.Count - 2
                 Centroid3(sPoints(0), sPoints(i), sPoints(i + 1), ci)
                 Dim ak As Double = Area2(sPoints(0), sPoints(i), sPoints(i + 1))
-                CG.X = CG.X + ak * ci.X
-                CG.Y = CG.Y + ak * ci.Y
+                CG.X = CG.X + ak * (ci.X - 3 * ox)
+                CG.Y = CG.Y + ak * (ci.Y - 3 * oy)
                 Aslide += ak
             Next i
 
             If Aslide <> 0.0 Then
-                CG.X = CG.X / (3 * Aslide)
+                CG.X = CG.X / (3 * Aslide) + ox
             End If
             If Aslide <> 0.0 Then
-                CG.Y = CG.Y / (3 * Aslide)
+                CG.Y = CG.Y / (3 * Aslide) + oy
             End If
         Catch ex As Exception
             GlobalWriteError("unEdMath:FindCG", ex, "", "unEd")
@@ -2452,7 +2454,7 @@ Module unEdMath
             Else
                 Dim smb As Double = SmernicePrimky(a, b)
                 Dim smc As Double = SmernicePrimky(a, c)
-                T = (smb <> smc)
+                T = (smb <> smc) AndAlso Not (Double.IsNaN(smb) AndAlso Double.IsNaN(smc))
             End If
         End If
         Return T
@@ -2522,11 +2524,11 @@ Module unEdMath
             Dim k3 As Double = 0.0
             Dim q1 As Double = 0.0
             If k1 = 0.0 Then
-                k3 = Double.NaN
-                q1 = m1.X
-            ElseIf Double.IsNaN(k1) Then
                 k3 = 0.0
                 q1 = m1.Y
+            ElseIf Double.IsNaN(k1) Then
+                k3 = Double.NaN
+                q1 = m1.X
             Else
                 k3 = -(1 / k1)
                 q1 = m1.Y - (k3 * m1.X)
@@ -2535,11 +2537,11 @@ Module unEdMath
             Dim k4 As Double = 0.0
             Dim q2 As Double = 0.0
             If k2 = 0.0 Then
-                k4 = Double.NaN
-                q2 = m2.X
-            ElseIf Double.IsNaN(k2) Then
                 k4 = 0.0
                 q2 = m2.Y
+            ElseIf Double.IsNaN(k2) Then
+                k4 = Double.NaN
+                q2 = m2.X
             Else
                 k4 = -(1 / k2)
                 q2 = m2.Y - (k4 * m2.X)
@@ -2581,9 +2583,9 @@ Module unEdMath
         Dim tmp_cpt1 As New unEdPoint()
         Dim tmp_cpt2 As New unEdPoint()
         Dim tmp_cpt3 As New unEdPoint()
-        Dim dist1 As Double = PointToLineDistance(triangle(0), triangle(1), pt, tmp_cpt1)
-        Dim dist2 As Double = PointToLineDistance(triangle(1), triangle(2), pt, tmp_cpt2)
-        Dim dist3 As Double = PointToLineDistance(triangle(2), triangle(0), pt, tmp_cpt3)
+        Dim dist1 As Double = Math.Abs(PointToLineDistance(triangle(0), triangle(1), pt, tmp_cpt1))
+        Dim dist2 As Double = Math.Abs(PointToLineDistance(triangle(1), triangle(2), pt, tmp_cpt2))
+        Dim dist3 As Double = Math.Abs(PointToLineDistance(triangle(2), triangle(0), pt, tmp_cpt3))
         If dist1 < dist2 AndAlso dist1 < dist3 Then
             cpt.Copy(tmp_cpt1)
         ElseIf dist2 < dist1 AndAlso dist2 < dist3 Then
@@ -2783,9 +2785,9 @@ Module unEdMath
                 Dim angle As Double = AngleOfLine(arrPoints, i)
                 If angle >= 360.0 Then angle = angle - 360.0
                 Dim uhol As Double = (angle * Math.PI) / 180
-                arr_offset_vertexes(pom_poz_x_2).X = CInt(arrPoints(i).X + (axis_separation * Math.Sin(uhol)))
+                arr_offset_vertexes(pom_poz_x_2).X = CInt(arrPoints(i).X - (axis_separation * Math.Sin(uhol)))
                 arr_offset_vertexes(pom_poz_x_2).Y = CInt(arrPoints(i).Y + (axis_separation * Math.Cos(uhol)))
-                arr_offset_vertexes(pom_poz_x_2 + 1).X = CInt(arrPoints(i + 1).X + (axis_separation * Math.Sin(uhol)))
+                arr_offset_vertexes(pom_poz_x_2 + 1).X = CInt(arrPoints(i + 1).X - (axis_separation * Math.Sin(uhol)))
                 arr_offset_vertexes(pom_poz_x_2 + 1).Y = CInt(arrPoints(i + 1).Y + (axis_separation * Math.Cos(uhol)))
                 pom_poz_x_2 = pom_poz_x_2 + 2
             Next
