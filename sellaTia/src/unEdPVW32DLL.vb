@@ -177,28 +177,31 @@ Friend  Class unEdPVW32DLL
                 ' four Int16 values (8 bytes), six doubles, then eight TRN doubles.
                 If i_IRF_Info.Size < System.Runtime.InteropServices.Marshal.SizeOf(GetType(DeclarePVW32DLL.IRF_FormatSpecificInfo)) Then
                     Dim pFileFW_IMG As System.IO.FileStream = New System.IO.FileStream(strFileName, System.IO.FileMode.Open, System.IO.FileAccess.Read, System.IO.FileShare.Read)
-                    Dim rw_file As System.IO.BinaryReader = New System.IO.BinaryReader(pFileFW_IMG)
-                    'Size, Width, Height, Bits per cel
-                    rw_file.ReadInt16()
-                    rw_file.ReadInt16()
-                    rw_file.ReadInt16()
-                    rw_file.ReadInt16()
-                    i_IRF_Info.X_OR = rw_file.ReadDouble()
-                    i_IRF_Info.Y_OR = rw_file.ReadDouble()
-                    i_IRF_Info.Z_OR = rw_file.ReadDouble()
-                    i_IRF_Info.X_DL = rw_file.ReadDouble()
-                    i_IRF_Info.Y_DL = rw_file.ReadDouble()
-                    i_IRF_Info.Z_DL = rw_file.ReadDouble()
-                    i_IRF_Info.TRN(0) = rw_file.ReadDouble()
-                    i_IRF_Info.TRN(1) = rw_file.ReadDouble()
-                    i_IRF_Info.TRN(2) = rw_file.ReadDouble()
-                    i_IRF_Info.TRN(3) = rw_file.ReadDouble()
-                    i_IRF_Info.TRN(4) = rw_file.ReadDouble()
-                    i_IRF_Info.TRN(5) = rw_file.ReadDouble()
-                    i_IRF_Info.TRN(6) = rw_file.ReadDouble()
-                    i_IRF_Info.TRN(7) = rw_file.ReadDouble()
-                    pFileFW_IMG.Close()
-                    pFileFW_IMG.Dispose()
+                    Try
+                        Dim rw_file As System.IO.BinaryReader = New System.IO.BinaryReader(pFileFW_IMG)
+                        'Size, Width, Height, Bits per cel
+                        rw_file.ReadInt16()
+                        rw_file.ReadInt16()
+                        rw_file.ReadInt16()
+                        rw_file.ReadInt16()
+                        i_IRF_Info.X_OR = rw_file.ReadDouble()
+                        i_IRF_Info.Y_OR = rw_file.ReadDouble()
+                        i_IRF_Info.Z_OR = rw_file.ReadDouble()
+                        i_IRF_Info.X_DL = rw_file.ReadDouble()
+                        i_IRF_Info.Y_DL = rw_file.ReadDouble()
+                        i_IRF_Info.Z_DL = rw_file.ReadDouble()
+                        i_IRF_Info.TRN(0) = rw_file.ReadDouble()
+                        i_IRF_Info.TRN(1) = rw_file.ReadDouble()
+                        i_IRF_Info.TRN(2) = rw_file.ReadDouble()
+                        i_IRF_Info.TRN(3) = rw_file.ReadDouble()
+                        i_IRF_Info.TRN(4) = rw_file.ReadDouble()
+                        i_IRF_Info.TRN(5) = rw_file.ReadDouble()
+                        i_IRF_Info.TRN(6) = rw_file.ReadDouble()
+                        i_IRF_Info.TRN(7) = rw_file.ReadDouble()
+                    Finally
+                        pFileFW_IMG.Close()
+                        pFileFW_IMG.Dispose()
+                    End Try
                     mUpperLeft.X = i_IRF_Info.TRN(3) / 1000
                     mUpperLeft.Y = i_IRF_Info.TRN(7) / 1000
                     mLowerRight.X = mUpperLeft.X + pImgInfo.Width * i_IRF_Info.TRN(5) / 1000
@@ -233,7 +236,7 @@ Friend  Class unEdPVW32DLL
                     lineaDati = System.Text.RegularExpressions.Regex.Split(str, vbLf)
                 End If
                 If lineaDati.Length > 5 Then
-                    Dim strNumberSeparator As String = Globalization.CultureInfo.CurrentUICulture.NumberFormat.NumberDecimalSeparator
+                    Dim strNumberSeparator As String = Globalization.CultureInfo.CurrentCulture.NumberFormat.NumberDecimalSeparator
                     ' The files store "." as the decimal separator while CDbl parses by culture,
                     ' so "." is replaced with the current separator first.
                     Dim dblRisX As Double = CDbl(lineaDati(0).Trim.Replace(".", strNumberSeparator))
@@ -266,7 +269,7 @@ Friend  Class unEdPVW32DLL
                 sr.Dispose()
                 Dim lineaDati() As String = System.Text.RegularExpressions.Regex.Split(str, System.Environment.NewLine)
                 If lineaDati.Length > 6 Then
-                    Dim strNumberSeparator As String = Globalization.CultureInfo.CurrentUICulture.NumberFormat.NumberDecimalSeparator
+                    Dim strNumberSeparator As String = Globalization.CultureInfo.CurrentCulture.NumberFormat.NumberDecimalSeparator
                     Dim pUnPts() As sellaTia.TypeLib.unEdPoint = {}
                     Dim pPts() As System.Drawing.Point = {}
                     For j As Integer = 0 To lineaDati.Length - 1
@@ -372,10 +375,13 @@ Friend  Class unEdPVW32DLL
                         Call DeclarePVW32DLL.PVSetBkHandle(h_Img, GetStockObject(0))
                         Call DeclarePVW32DLL.PVSetBWColors(h_Img, transparentColor, System.Drawing.ColorTranslator.ToWin32(System.Drawing.Color.White))
                     End If
-                    Dim hrgn As Integer
+                    Dim hrgn As Integer = CreateRectRgn(0, 0, 0, 0)
                     ' The current clip region is saved, so drawing is limited to drawRect and the
                     ' caller's clipping is restored afterwards.
-                    Call GetClipRgn(lngDc32, hrgn)
+                    If GetClipRgn(lngDc32, hrgn) <> 1 Then
+                        Call DeleteObject(hrgn)
+                        hrgn = 0
+                    End If
                     Dim hRgnDrawRect As Integer = CreateRectRgn(drawRect.Left, drawRect.Top, drawRect.Left + drawRect.Width, drawRect.Top + drawRect.Height)
                     Call SelectClipRgn(lngDc32, hRgnDrawRect)
 
@@ -389,6 +395,7 @@ Friend  Class unEdPVW32DLL
                     ' The temporary region is deleted only after the saved region has been
                     ' selected back.
                     Call DeleteObject(hRgnDrawRect)
+                    If hrgn <> 0 Then Call DeleteObject(hrgn)
                 End If
             End If
         Catch ex As Exception
