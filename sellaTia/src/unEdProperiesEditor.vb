@@ -67,6 +67,7 @@ Module unEdProperiesEditor
 
         _mTableName = ""
         _mFeatureIndex = -1
+        pb = Nothing
         propGrid.SelectedObject = Nothing
         lblProp.Text = UpdateLanguageOfItem("unEdFrmProperties.Text")
 
@@ -200,7 +201,7 @@ Module unEdProperiesEditor
                                                 pgi.DisplayMember = objDataRelations(Index).show_column
                                                 pgi.ValueMember = objDataRelations(Index).rel_column
                                                 pgi.CustomEditor = New unEdDataTableTypeEditor
-                                                pgi.SelectedValue = CInt(row(t))
+                                                If TypeOf row(t) Is DBNull Then pgi.SelectedValue = Nothing Else pgi.SelectedValue = CInt(row(t))
                                                 pgi.DefaultValue = Value
                                             End If
                                         End If
