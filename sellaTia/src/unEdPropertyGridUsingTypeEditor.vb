@@ -650,6 +650,7 @@ Friend Class unEdListTypeEditor
                         value = Me._mList.Text
                     End If
                     Me._mEditorService.CloseDropDown()
+                    RemoveHandler Me._mList.SelectedIndexChanged, AddressOf SelectedItem
 
                 Else
                     Return MyBase.EditValue(provider, value)
@@ -666,8 +667,8 @@ Friend Class unEdListTypeEditor
 
     Private Sub SelectedItem(ByVal sender As Object, ByVal e As System.EventArgs)
         If Me._mEditorService IsNot Nothing Then
-            If Me._mList.SelectedValue IsNot Nothing Then
-                Me._mSelectedValue = Me._mList.SelectedValue
+            If Me._mList.SelectedItem IsNot Nothing Then
+                Me._mSelectedValue = Me._mList.SelectedItem
             End If
             Me._mEditorService.CloseDropDown()
         End If
@@ -722,6 +723,7 @@ Friend Class unEdGraphicObjectTypeEditor
                     ' The editor service shows the form modal to the grid and blocks until it
                     ' closes.
                     Me._mEditorService.ShowDialog(frmGridEdit)
+                    frmGridEdit.Dispose()
                     ' The dialog result is not checked. The value is re-read from the feature
                     ' afterwards, so whatever the form wrote to the feature becomes the new
                     ' value.
@@ -846,6 +848,7 @@ Friend Class unEdFromConnectionTypeEditor
 
                         Me._mEditorService.ShowDialog(frmGridEdit)
                         value = objTables(item.TableName).Features(item.FeatureIndex).FromConnection
+                        .Dispose()
                     End With
                 Else
                     Return MyBase.EditValue(provider, value)
