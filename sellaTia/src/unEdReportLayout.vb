@@ -610,7 +610,9 @@ Friend Class unEdReportLayout
             fY = (e.Y - DXY.Y) / mNoPixelsInMM
 
             'jelenleg látott változást a képen előállítja.
-            ScaleRateRecalcul_DrawPage(CType(sender, PictureBox).CreateGraphics, CType(sender, PictureBox).Width, CType(sender, PictureBox).Height)
+            Using gScale As Graphics = CType(sender, PictureBox).CreateGraphics
+                ScaleRateRecalcul_DrawPage(gScale, CType(sender, PictureBox).Width, CType(sender, PictureBox).Height)
+            End Using
 
             ' The same point in pixels at the new scale, still with the old Offset.
             fX = DXY.X + fX * mNoPixelsInMM
@@ -621,13 +623,14 @@ Friend Class unEdReportLayout
             ' Shifts the pan by the cursor drift. Example: if the point moved from 200 to 260 px,
             ' Offset.X goes down by 60.
             Offset.Y = Offset.Y + (e.Y - fY)
-            Dim hDC As Graphics = CType(sender, PictureBox).CreateGraphics
-            hDC.CompositingMode = Drawing.Drawing2D.CompositingMode.SourceOver
-            hDC.CompositingQuality = Drawing2D.CompositingQuality.HighSpeed
-            hDC.InterpolationMode = Drawing2D.InterpolationMode.Low
-            hDC.PixelOffsetMode = Drawing2D.PixelOffsetMode.Half
+            Using hDC As Graphics = CType(sender, PictureBox).CreateGraphics
+                hDC.CompositingMode = Drawing.Drawing2D.CompositingMode.SourceOver
+                hDC.CompositingQuality = Drawing2D.CompositingQuality.HighSpeed
+                hDC.InterpolationMode = Drawing2D.InterpolationMode.Low
+                hDC.PixelOffsetMode = Drawing2D.PixelOffsetMode.Half
 
-            Redraw(hDC, CType(sender, PictureBox).Width, CType(sender, PictureBox).Height)
+                Redraw(hDC, CType(sender, PictureBox).Width, CType(sender, PictureBox).Height)
+            End Using
 
         Catch ex As Exception
             unEdMain.GlobalWriteError("unEdReportLayout:MouseWheel", ex, "", "unEd")
