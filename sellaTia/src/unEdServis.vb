@@ -433,12 +433,12 @@ Public Class unEdServis
       ' native table.
       If TypeOf (sT) Is clsFeatureTable Then
         'predpokladam, ze jiz je nastaveno vse
-        If objTables.ContainsKey(sT.Name) Then
+        While objTables.ContainsKey(sT.Name)
           ' On a name clash the current time is appended without zero padding, so 9:05:07 gives
           ' "_957". The caller's object is renamed, because sT is the same object that gets
           ' stored.
           sT.Name &= "_" & System.DateTime.Now.Hour.ToString & System.DateTime.Now.Minute.ToString & System.DateTime.Now.Second.ToString
-        End If
+        End While
         objTables.Add(sT.Name, sT)
       Else
         ' A foreign table with an empty name is silently ignored.
@@ -765,7 +765,7 @@ Public Class unEdServis
       ' mark returned is always upper case.
       Dim i As Integer = unEdDeclare.ApplicationInfo.Language.ToUpper.IndexOf("LNG-")
       Dim ii As Integer = unEdDeclare.ApplicationInfo.Language.ToUpper.IndexOf(".XML")
-      If i <> 0 AndAlso ii <> 0 AndAlso ii - i - 4 > 0 Then
+      If i > -1 AndAlso ii > -1 AndAlso ii - i - 4 > 0 Then
         Return unEdDeclare.ApplicationInfo.Language.ToUpper.Substring(i + 4, ii - i - 4)
       End If
     End If
