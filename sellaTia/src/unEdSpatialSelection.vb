@@ -460,9 +460,16 @@ Module unEdSpatialSelection
     Private Function Region_Point_Intersection(ByVal source_feature As IFeature, ByVal target_feature As IFeature) As Boolean
         Try
             Dim nearest_point As New unEdPoint
-            ' The source outline is measured as stored, and no closing side is added to an open
-            ' list. A point inside the region away from the outline does not match.
-            If PointToPolylineDistance(source_feature.GraphicObject.Vertexes, target_feature.GraphicObject.Vertexes(0), nearest_point, False) < eps Then
+            Dim vertexes1 As List(Of unEdPoint)
+            ' The source outline is closed as needed, so its closing side is measured too. A point
+            ' inside the region away from the outline does not match.
+            If Equals(source_feature.GraphicObject.Vertexes(0), source_feature.GraphicObject.Vertexes(source_feature.GraphicObject.Vertexes.Count - 1)) Then 'je region
+                vertexes1 = source_feature.GraphicObject.Vertexes
+            Else
+                vertexes1 = GetHardCopyOfListOfVertexes(source_feature.GraphicObject.Vertexes)
+                vertexes1.Add(New unEdPoint(vertexes1(0).X, vertexes1(0).Y, 0))
+            End If
+            If PointToPolylineDistance(vertexes1, target_feature.GraphicObject.Vertexes(0), nearest_point, False) < eps Then
                 Return True
             End If
         Catch ex As System.Exception
@@ -509,9 +516,16 @@ Module unEdSpatialSelection
         Try
             Dim points As New List(Of unEdPoint)
             Dim indexes As New List(Of Int32)
-            ' Both vertex lists are passed as stored. No closing side is added to the source
-            ' region here.
-            IntersectionOfTwoPolylines(source_feature.GraphicObject.Vertexes, target_feature.GraphicObject.Vertexes, points, indexes)
+            Dim vertexes1 As List(Of unEdPoint)
+            ' The target edge is passed as stored. The source region is closed as needed, so its
+            ' closing side takes part in the crossing test.
+            If Equals(source_feature.GraphicObject.Vertexes(0), source_feature.GraphicObject.Vertexes(source_feature.GraphicObject.Vertexes.Count - 1)) Then 'je region
+                vertexes1 = source_feature.GraphicObject.Vertexes
+            Else
+                vertexes1 = GetHardCopyOfListOfVertexes(source_feature.GraphicObject.Vertexes)
+                vertexes1.Add(New unEdPoint(vertexes1(0).X, vertexes1(0).Y, 0))
+            End If
+            IntersectionOfTwoPolylines(vertexes1, target_feature.GraphicObject.Vertexes, points, indexes)
             If points.Count > 0 Then
                 Return True
             End If
