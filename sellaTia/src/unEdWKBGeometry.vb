@@ -53,6 +53,13 @@ Module unEdWKBGeometry
         wkbTinZM = 3016
     End Enum
 
+    ' Set from the order marker of the geometry being read. True when its values are big-endian.
+    <System.ThreadStatic> Private wkb_big_endian As Boolean
+
+    ' Nesting level of GetGraphicObjectFromWKBByteArray, so only the outermost call reads the
+    ' optional object-type byte.
+    <System.ThreadStatic> Private wkb_read_depth As Integer
+
     ''' <summary>
     ''' The WKB of the graphic object, its type in the spare last byte so that a rectangle or an
     ''' ellipse reads back as such. Unsupported types give an empty array.
@@ -216,12 +223,13 @@ Module unEdWKBGeometry
     ''' </summary>
     Public Function GetGraphicObjectFromWKBByteArray(ByRef position As Integer, ByVal byte_array() As Byte, ByVal GraphicObjectType As TypeLib.enumGraphicObjectType) As clsGraphicObject
         Try
+            wkb_read_depth += 1
             Dim graphic_object As TypeLib.IGraphicObject = Nothing
             ' Arrays of 3 bytes or fewer return Nothing without reading.
             If byte_array.Length > 3 Then
-                ' This is read only to advance past the order marker. Its value does not change
-                ' how numbers are decoded.
+                ' A marker of 0 means the integers and doubles of this geometry are big-endian.
                 Dim byte_endian As Byte = GetByteFromByteArray(position, byte_array)
+                wkb_big_endian = (byte_endian = 0)
                 Dim geometry_type As Integer = GetIntegerFromByteArray(position, byte_array)
                 ' A code outside the enum matches no Case below and leaves graphic_object Nothing.
                 Dim wkb_geometry_type As WKBGeometryType = CType(geometry_type, WKBGeometryType)
@@ -289,10 +297,10 @@ Module unEdWKBGeometry
                         End If
                 End Select
 
-                ' The optional object-type byte is read only when exactly one byte is left after
-                ' the geometry. A value of 0 keeps the type the caller passed in. Any other value
-                ' is cast to enumGraphicObjectType.
-                If byte_array.Length = position + 1 Then
+                ' The optional object-type byte is read only by the outermost call, when exactly
+                ' one byte is left after the geometry. A value of 0 keeps the type the caller
+                ' passed in. Any other value is cast to enumGraphicObjectType.
+                If wkb_read_depth = 1 AndAlso byte_array.Length = position + 1 Then
                     Dim type As Byte = GetByteFromByteArray(position, byte_array)
                     If type <> 0 Then
                         DirectCast(graphic_object, clsGraphicObject).ChangeGraphicObjectType(CType(type, TypeLib.enumGraphicObjectType))
@@ -305,6 +313,8 @@ Module unEdWKBGeometry
         Catch exception As Exception
             GlobalWriteError("unEdWKBGeometry:GetGraphicObjectFromWKBByteArray", exception, "", "unEd")
             Return Nothing
+        Finally
+            wkb_read_depth -= 1
         End Try
     End Function
 
@@ -335,6 +345,7 @@ Module unEdWKBGeometry
 
         Catch exc As Exception
             GlobalWriteError("unEdWKBGeometry:GetEdgeGraphicObjectFromByteArray", exc, "", "unEd")
+            Throw
         End Try
         Return DirectCast(graphic_object, clsGraphicObject)
     End Function
@@ -344,7 +355,7 @@ Module unEdWKBGeometry
         Try
             Dim count As Integer = GetIntegerFromByteArray(position, byte_array)
             ' Each ring needs at least its 4-byte vertex count. A larger ring count throws, and
-            ' the error is logged with the still-empty object returned.
+            ' the error is logged and passed on to the caller.
             CheckCountAgainstRemainingBytes(count, 4, position, byte_array)
             If count > 0 Then
                 graphic_object.Vertexes = GetLinearRingFromByteArray(position, byte_array, wkb_geometry_type)
@@ -371,6 +382,7 @@ Module unEdWKBGeometry
             End If
         Catch exc As Exception
             GlobalWriteError("unEdWKBGeometry:GetRegionGraphicObjectFromByteArray", exc, "", "unEd")
+            Throw
         End Try
         Return DirectCast(graphic_object, clsGraphicObject)
     End Function
@@ -467,6 +479,7 @@ Module unEdWKBGeometry
             Next
         Catch exception As Exception
             GlobalWriteError("unEdWKBGeometry:GetLinearRingFromByteArray", exception, "", "unEd")
+            Throw
         End Try
         Return vertexes
     End Function
@@ -476,6 +489,17 @@ Module unEdWKBGeometry
         ' 24-byte elements allow 4, so a count of 5 throws. A count of zero or less never throws.
         If count > 0 AndAlso count > (byte_array.Length - position) \ element_size Then
             Throw New System.IO.InvalidDataException("Element count exceeds the remaining data.")
+        End If
+    End Sub
+
+    Private Sub CopyValueBytes(ByVal byte_array() As Byte, ByVal position As Integer, ByVal p As IntPtr, ByVal size As Integer)
+        If wkb_big_endian AndAlso System.BitConverter.IsLittleEndian Then
+            Dim value_bytes(size - 1) As Byte
+            Array.Copy(byte_array, position, value_bytes, 0, size)
+            Array.Reverse(value_bytes)
+            System.Runtime.InteropServices.Marshal.Copy(value_bytes, 0, p, size)
+        Else
+            System.Runtime.InteropServices.Marshal.Copy(byte_array, position, p, size)
         End If
     End Sub
 
@@ -537,7 +561,7 @@ Module unEdWKBGeometry
         Try
             ' position moves only after the copy succeeds. On a short array the result is 0 and
             ' position stays put.
-            System.Runtime.InteropServices.Marshal.Copy(byte_array, position, p, 4)
+            CopyValueBytes(byte_array, position, p, 4)
             position += 4
             GetIntegerFromByteArray = CInt(System.Runtime.InteropServices.Marshal.PtrToStructure(p, GetType(Integer)))
         Catch exception As Exception
@@ -551,7 +575,7 @@ Module unEdWKBGeometry
         Dim p As IntPtr = System.Runtime.InteropServices.Marshal.AllocHGlobal(8)
         GetDoubleFromByteArray = 0
         Try
-            System.Runtime.InteropServices.Marshal.Copy(byte_array, position, p, 8)
+            CopyValueBytes(byte_array, position, p, 8)
             position += 8
             GetDoubleFromByteArray = CDbl(System.Runtime.InteropServices.Marshal.PtrToStructure(p, GetType(Double)))
         Catch exception As Exception
