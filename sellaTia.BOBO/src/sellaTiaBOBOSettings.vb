@@ -27,6 +27,7 @@ Public Class sellaTiaBOBOSettings
         txtTimeLimit.Text = StringToNumber(txtTimeLimit.Text)
         txtTimeGap.Text = StringToNumber(txtTimeGap.Text)
         txtLTSGap.Text = StringToNumber(txtLTSGap.Text)
+        txtWeirDilutionRateTimeStepShift.Text = StringToNumber(txtWeirDilutionRateTimeStepShift.Text)
         ' Non-numeric text keeps that setting's previous value, while the other settings are still
         ' applied and saved. CInt rounds halves to even, so 6.5 becomes 6 and 7.5 becomes 8.
         If IsNumeric(txtWaterLevelLimit.Text) Then
