@@ -81,6 +81,7 @@ Friend Class sellaTiaBOBOSheet
     End Sub
 
     Private Sub mnuExportToExcel_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles mnuExportToExcel.Click
+        Dim lock_held As Boolean = False
         Try
 
             Dim dialog_file_name As String = ShowSaveFileDialogue(0, unEdService.GetLanguageCorrectTextOfItem("unEd.BOBO.dialogue_save_as"))
@@ -95,6 +96,7 @@ Friend Class sellaTiaBOBOSheet
                 If My.Computer.FileSystem.FileExists(dialog_file_name) Then My.Computer.FileSystem.DeleteFile(dialog_file_name)
                 With dataGrid
                     .GetLock()
+                    lock_held = True
                     ' Excel8 is the Excel 97-2003 .xls format.
                     .ActiveWorkbook.SaveAs(dialog_file_name, SpreadsheetGear.FileFormat.Excel8)
                 End With
@@ -103,7 +105,7 @@ Friend Class sellaTiaBOBOSheet
         Catch ex As Exception
             GlobalWriteError("sellaTiaBOBOSheet:mnuExportToExcel_Click", ex)
         Finally
-            dataGrid.ReleaseLock()
+            If lock_held Then dataGrid.ReleaseLock()
             Me.Cursor = System.Windows.Forms.Cursors.Default
         End Try
     End Sub
