@@ -61,40 +61,43 @@ Module sellaTiaBoboMike1D
     ' The reads below must follow the file layout: an ignored Int32, node, reach and catchment
     ' counts, times, then node, reach and catchment blocks.
     brs_M1Dres = New BinaryReader(New FileStream(strM1DresFilename, FileMode.Open))
-    If Not brs_M1Dres Is Nothing Then
-      unEdService.StatusValue(unEdService.GetLanguageCorrectTextOfItem("unEd.BOBO.status_loading_result_file"))
-      unEdService.ProgressValue(0)
+    Try
+        If Not brs_M1Dres Is Nothing Then
+          unEdService.StatusValue(unEdService.GetLanguageCorrectTextOfItem("unEd.BOBO.status_loading_result_file"))
+          unEdService.ProgressValue(0)
 
-      brs_M1Dres.ReadInt32() 'start_of_block - 1. radek
-      count_nodes = brs_M1Dres.ReadInt32()
-      count_reaches = brs_M1Dres.ReadInt32()
-      count_catchments = brs_M1Dres.ReadInt32()
+          brs_M1Dres.ReadInt32() 'start_of_block - 1. radek
+          count_nodes = brs_M1Dres.ReadInt32()
+          count_reaches = brs_M1Dres.ReadInt32()
+          count_catchments = brs_M1Dres.ReadInt32()
 
-      ReadTimeSequence(brs_M1Dres)
+          ReadTimeSequence(brs_M1Dres)
 
-      ' The shared result dictionary is cleared, so results of a previously opened file are
-      ' dropped.
-      If TSDataResult Is Nothing Then TSDataResult = New Dictionary(Of structTSLocation, clsResultTSData)
-      TSDataResult.Clear()
-      ' Reaches are read only when the file has at least one node.
-      If count_nodes > 0 Then
-        ReadNodeResults(count_nodes, brs_M1Dres)
-        If count_reaches > 0 Then
-          ReadReachResults(count_reaches, brs_M1Dres)
-        End If
-      End If
-      If count_catchments > 0 Then
-        ReadCatchmentResults(count_catchments, brs_M1Dres)
-      End If
-      brs_M1Dres.Close()
+          ' The shared result dictionary is cleared, so results of a previously opened file are
+          ' dropped.
+          If TSDataResult Is Nothing Then TSDataResult = New Dictionary(Of structTSLocation, clsResultTSData)
+          TSDataResult.Clear()
+          ' Reaches are read whenever the file has at least one reach.
+          If count_nodes > 0 Then
+            ReadNodeResults(count_nodes, brs_M1Dres)
+          End If
+          If count_reaches > 0 Then
+            ReadReachResults(count_reaches, brs_M1Dres)
+          End If
+          If count_catchments > 0 Then
+            ReadCatchmentResults(count_catchments, brs_M1Dres)
+          End If
+          brs_M1Dres.Close()
 
-      ' The result is True only if at least one location was loaded. A file with only times
-      ' returns False.
-      If TSDataResult.Count > 0 Then OpenMouseMike1DResultFile = True
+          ' The result is True only if at least one location was loaded. A file with only times
+          ' returns False.
+          If TSDataResult.Count > 0 Then OpenMouseMike1DResultFile = True
 
-    End If 'if brs_M1Dres <> nil
+        End If 'if brs_M1Dres <> nil
 
+    Finally
     If brs_M1Dres IsNot Nothing Then brs_M1Dres.Dispose()
+    End Try
   End Function
 
   Private Sub ReadTimeSequence(ByVal brs_M1Dres As BinaryReader)
