@@ -224,6 +224,7 @@ Friend Class unEdBOBOEpanetAnalysis
 
                                         Dim IsFounded As Boolean = False
                                         Dim ActualDemand As Single = 0.0
+                                        Dim IsExported As Boolean = True
 
                                         For ii = 0 To NumOfSteps
                                             unEdService.StatusValue(String.Format(unEdService.GetLanguageCorrectTextOfItem("unEd.BOBO.status_processing_analysis_add"), ii, NumOfSteps))
@@ -236,22 +237,26 @@ Friend Class unEdBOBOEpanetAnalysis
                                             ActualDemand = MinDemand + (ii * StepDemand)
 
                                             'Set demand for EPANET simulation
-                                            ExportEpanetFile(inpName, uzel, ActualDemand)
+                                            If Not ExportEpanetFile(inpName, uzel, ActualDemand) Then
+                                                IsExported = False
+                                                Exit For
+                                            End If
 
-                                            Dim newProcess As New Process
-                                            With newProcess
-                                                .StartInfo.FileName = EpanetFilePath
-                                                .StartInfo.Arguments = argument
-                                                .StartInfo.WorkingDirectory = inpFile.DirectoryName
-                                                .StartInfo.CreateNoWindow = True
-                                                .StartInfo.UseShellExecute = False
-                                                .StartInfo.RedirectStandardOutput = True
-                                                ' The process must exit before its result file is
-                                                ' read, so every step blocks the UI thread for a
-                                                ' full solver run.
-                                                .Start()
-                                                .WaitForExit()
-                                            End With
+                                            Using newProcess As New Process
+                                                With newProcess
+                                                    .StartInfo.FileName = EpanetFilePath
+                                                    .StartInfo.Arguments = argument
+                                                    .StartInfo.WorkingDirectory = inpFile.DirectoryName
+                                                    .StartInfo.CreateNoWindow = True
+                                                    .StartInfo.UseShellExecute = False
+                                                    .StartInfo.RedirectStandardOutput = True
+                                                    ' The process must exit before its result file is
+                                                    ' read, so every step blocks the UI thread for a
+                                                    ' full solver run.
+                                                    .Start()
+                                                    .WaitForExit()
+                                                End With
+                                            End Using
 
                                             ' Reset on every step, so only the current demand's
                                             ' result decides whether the loop stops.
@@ -272,7 +277,7 @@ Friend Class unEdBOBOEpanetAnalysis
                                         ' No demand within the range pushed any node below its
                                         ' limit. The last demand is evaluated again with
                                         ' IsSingleEvent True, so its table is still shown.
-                                        If Not IsFounded Then
+                                        If Not IsFounded AndAlso IsExported Then
                                             If CalcDuration.TotalMinutes > 0 Then
                                                 IsFounded = InvestigateRemainingCapacity(uzel, cbHeightAttribure.SelectedItem.ToString, RadiusValue, PressureValue, enbName, DemandMultiplier, ActualDemand, True)
                                             Else
