@@ -106,7 +106,7 @@ Friend Class unEdBOBOGraph
         ' only once both match.
         Dim sl_result As New structTSLocation(enumStructType.Node, unEdBOBOMain.TSCompareDef(key).compared_TS_name)
         sl_result.StructType = unEdBOBOMain.GetStructTypeFromTSType(unEdBOBOMain.TSCompareDef(key).compared_TS_enum_type)
-        If Not unEdBOBOMain.TSDataResult Is Nothing AndAlso unEdBOBOMain.TSDataResult.ContainsKey(sl_result) Then
+        If Not unEdBOBOMain.TSDataResult Is Nothing AndAlso unEdBOBOMain.TSDataResult.ContainsKey(sl_result) AndAlso unEdBOBOMain.TSDataResult(sl_result).TSType.IndexOf(unEdBOBOMain.TSCompareDef(key).compared_TS_enum_type) >= 0 Then
             _mTSDataResultShow = True
         End If
 
@@ -143,7 +143,7 @@ Friend Class unEdBOBOGraph
         ' part of the key.
         Dim sl_result As New structTSLocation(enumStructType.Node, fStruct.sellaTiaID)
         sl_result.StructType = unEdBOBOMain.GetStructTypeFromFeature(fStruct)
-        If Not unEdBOBOMain.TSDataResult Is Nothing AndAlso unEdBOBOMain.TSDataResult.ContainsKey(sl_result) Then
+        If Not unEdBOBOMain.TSDataResult Is Nothing AndAlso unEdBOBOMain.TSDataResult.ContainsKey(sl_result) AndAlso unEdBOBOMain.TSDataResult(sl_result).TSType.IndexOf(ts_type) >= 0 Then
             _mTSDataResultShow = True
             _mTSKeyLocation = New structTSLocation(sl_result.StructType, sl_result.StructName)
             _mTSIndex = unEdBOBOMain.TSDataResult(sl_result).TSType.IndexOf(ts_type)
