@@ -155,7 +155,7 @@ Public Class unEdBOBOMPS
         Try
             e.DrawBackground()
 
-            If e.State = DrawItemState.Focus OrElse e.State = DrawItemState.Selected Then
+            If (e.State And DrawItemState.Focus) = DrawItemState.Focus OrElse (e.State And DrawItemState.Selected) = DrawItemState.Selected Then
                 e.DrawFocusRectangle()
             End If
 
@@ -183,6 +183,7 @@ Public Class unEdBOBOMPS
                 ' Trims the middle of long paths, so the file name at the end stays visible.
                 sf.Trimming = StringTrimming.EllipsisPath
                 e.Graphics.DrawString(lItemText, Me.Font, Brushes.Black, lTextRect, sf)
+                sf.Dispose()
             End If
         Catch ex As Exception
             GlobalWriteError("unEdBOBOMPS:lstExtremPRF_DrawItem", ex, "")
@@ -321,8 +322,8 @@ Public Class unEdBOBOMPS
 
                     Next
                     ' The trailing run after the last gap is added only when it spans at least
-                    ' three time steps.
-                    If (lPreviousIndex + 1) < (TSTimeResult.Count - 1) Then
+                    ' two time steps.
+                    If (lPreviousIndex + 1) < TSTimeResult.Count Then
                         lStructEvents.StartDateTime = Date.FromOADate(TSTimeResult(lPreviousIndex))
                         lStructEvents.StartDouble = TSTimeResult(lPreviousIndex)
 
