@@ -410,7 +410,7 @@ Module unEdBoboSewerResultEvaluation
           ElseIf (lst_PipeOrifice(j).Parent.Name = "k_otvor") Then
             structTS.StructType = enumStructType.Orifice
           End If
-          discharge_index = TSDataResult(structTS).TSType.IndexOf(enumTSType.MOUSE_LinkDischarge)
+          If (TSDataResult.ContainsKey(structTS)) Then discharge_index = TSDataResult(structTS).TSType.IndexOf(enumTSType.MOUSE_LinkDischarge) Else discharge_index = -1
           If (discharge_index > -1) Then
             maxQ = TSDataResult(structTS).TSData(discharge_index).Max
             ' Only links whose peak discharge exceeds 0.0001 count as an emergency overflow. The
@@ -490,7 +490,7 @@ Module unEdBoboSewerResultEvaluation
                   ' 0.0001, moved by WeirDilutionRateTimeStepShift steps. 0 takes that step, 1 the
                   ' next and -1 the previous; any other value interpolates linearly between
                   ' neighbouring steps. A positive shift needs a step after the first overrun, and
-                  ' a negative one needs a step before it.
+                  ' a negative one uses the first step itself when no step precedes it.
                   If (WeirDilutionRateTimeStepShift = 0) Then
                     contFlow += lstFlow_PipeOrifice(numOfOverflows)
                   ElseIf (WeirDilutionRateTimeStepShift > 0) Then
@@ -506,9 +506,9 @@ Module unEdBoboSewerResultEvaluation
                     End If
                   Else
                     If (WeirDilutionRateTimeStepShift = -1) Then
-                      contFlow += lstFlow_PipeOrifice(numOfOverflows - 1)
+                      contFlow += lstFlow_PipeOrifice(Math.Max(numOfOverflows - 1, 0))
                     Else
-                      tmpF1 = lstFlow_PipeOrifice(numOfOverflows - 1)
+                      tmpF1 = lstFlow_PipeOrifice(Math.Max(numOfOverflows - 1, 0))
                       tmpF2 = lstFlow_PipeOrifice(numOfOverflows)
                       ' Negative fractional shift interpolates between k-1 and k with weight 1 +
                       ' shift. With shift -0.25, Q(k-1) = 0.1 and Q(k) = 0.5 this adds 0.1 + 0.4 *
