@@ -202,17 +202,18 @@ Public Class unEdBOBOTSCompare
             Try
                 Call e.DrawBackground()
 
-                ' e.State is a flags value; these tests match only when it equals exactly Focus or
-                ' exactly Selected.
-                If (e.State = DrawItemState.Focus) OrElse (e.State = DrawItemState.Selected) Then
+                ' e.State is a flags value, so the Focus flag is tested on its own.
+                If (e.State And DrawItemState.Focus) = DrawItemState.Focus Then
                     Call e.DrawFocusRectangle()
                 End If
 
                 Dim rectBounds As RectangleF = e.Bounds
                 Call rectBounds.Inflate(-1, -1)
                 ' Rows alternate between gray (even) and white (odd). The fill is inset by one
-                ' pixel and paints over the background drawn above.
-                If (e.Index Mod 2) <> 0 Then
+                ' pixel; a selected row keeps the highlight background drawn above.
+                If (e.State And DrawItemState.Selected) = DrawItemState.Selected Then
+                    ' Keep the selection highlight.
+                ElseIf (e.Index Mod 2) <> 0 Then
                     Call e.Graphics.FillRectangle(Brushes.White, rectBounds)
                 Else
                     Call e.Graphics.FillRectangle(Brushes.LightGray, rectBounds)
@@ -223,10 +224,11 @@ Public Class unEdBOBOTSCompare
                 If (sMes.Length > 0) Then
                     Dim strSzMes As SizeF = e.Graphics.MeasureString(sMes, Me.Font)
                     Dim strRecMes As RectangleF = RectangleF.FromLTRB(e.Bounds.Left + 5, e.Bounds.Top + 2, e.Bounds.Right - 5, e.Bounds.Top + 2 + strSzMes.Height)
-                    Dim sFormMes As New StringFormat
-                    ' EllipsisPath keeps the end of a long name and elides the middle.
-                    sFormMes.Trimming = StringTrimming.EllipsisPath
-                    Call e.Graphics.DrawString(sMes, Me.Font, Brushes.Black, strRecMes, sFormMes)
+                    Using sFormMes As New StringFormat
+                        ' EllipsisPath keeps the end of a long name and elides the middle.
+                        sFormMes.Trimming = StringTrimming.EllipsisPath
+                        Call e.Graphics.DrawString(sMes, Me.Font, Brushes.Black, strRecMes, sFormMes)
+                    End Using
                 End If
             Catch exc As Exception
                 GlobalWriteError("unEdBOBOTSCompare:lstFileIn_DrawItem", exc, "")
@@ -324,7 +326,8 @@ Public Class unEdBOBOTSCompare
 
                 Call RefreshListOfItems()
 
-                If Me.lstItems.Items.Count > 0 Then Me.lstItems.SelectedIndex = (Me.lstItems.Items.Count - 1)
+                Me.lstItems.ClearSelected()
+                If Me.lstItems.Items.Count > 0 Then Me.lstItems.SelectedIndex = Me.lstItems.Items.IndexOf(sKey)
             End If
         End If
     End Sub
