@@ -908,7 +908,7 @@ Module sellaTiaExportDXF
 #Region " Entities "
     ''' <summary>
     ''' Writes the entity type and layer, then the style groups. When drawing as default, the entity
-    ''' takes CONTINUOUS and colour 256 (BYLAYER), so the layer record decides. Otherwise the
+    ''' takes linetype BYLAYER and colour 256 (BYLAYER), so the layer record decides. Otherwise the
     ''' linetype and colour are written explicitly, and colour 0 means BYBLOCK.
     ''' </summary>
     Private Sub GetEntity_CommonGroupCodes(ByRef dxf_sb As System.Text.StringBuilder, KindName As String, LayerName As String, bDrawAsDefault As Boolean, line_type As String, thickness As Single, color_index As Integer, Optional bShowThickness As Boolean = False)
@@ -920,11 +920,11 @@ Module sellaTiaExportDXF
             GetSequenceOfCodes(dxf_sb, 6, line_type)
             GetSequenceOfCodes(dxf_sb, 62, color_index.ToString)
             ' Passing bShowThickness as True suppresses group 39; POLYLINE and VERTEX pass True.
-            If Not bShowThickness Then GetSequenceOfCodes(dxf_sb, 39, thickness.ToString) 'thickness, default=0
+            If Not bShowThickness Then GetSequenceOfCodes(dxf_sb, 39, "0") 'thickness, default=0
             If dxf_version >= 1014 Then GetSequenceOfCodes(dxf_sb, 48, "1")  'Linetype scale
             If dxf_version >= 1014 Then GetSequenceOfCodes(dxf_sb, 370, "0")  'Lineweight
         Else
-            GetSequenceOfCodes(dxf_sb, 6, "CONTINUOUS")
+            GetSequenceOfCodes(dxf_sb, 6, "BYLAYER")
             GetSequenceOfCodes(dxf_sb, 62, "256")
         End If
     End Sub
@@ -1057,7 +1057,7 @@ Module sellaTiaExportDXF
 
     ''' <summary>
     ''' Each vertex becomes its own VERTEX entity, and SEQEND closes the list. A closed polyline
-    ''' gets flag 1 only.
+    ''' gets flag 9, closed and 3D.
     ''' </summary>
     Private Sub GetEntity_POLYLINE(ByRef dxf_sb As System.Text.StringBuilder, vertexes As List(Of unEdPoint), LayerName As String, is_closed As Boolean, bDrawAsDefault As Boolean, Optional line_type As String = "", Optional thickness As Single = 0, Optional color_index As Integer = 0)
         GetEntity_CommonGroupCodes(dxf_sb, "POLYLINE", LayerName, bDrawAsDefault, line_type, thickness, color_index, True)
@@ -1068,7 +1068,7 @@ Module sellaTiaExportDXF
         'dash at the first vertex and continues in a regular pattern to the last vertex,
         'where it will also terminate with a dash.
         If is_closed Then
-            GetSequenceOfCodes(dxf_sb, 70, "1")
+            GetSequenceOfCodes(dxf_sb, 70, "9")
         Else
             GetSequenceOfCodes(dxf_sb, 70, "8")
         End If
