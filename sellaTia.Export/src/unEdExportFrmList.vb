@@ -244,7 +244,7 @@ Friend Class unEdExportFrmList
                 lstList.SelectedIndex = 0
             End If
         Catch ex As Exception
-
+            GlobalWriteError("unEdExportFrmList:ListAllMapPlans", ex, "")
         End Try
     End Sub
     ''' <summary>
