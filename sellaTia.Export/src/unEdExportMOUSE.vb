@@ -1110,10 +1110,9 @@ Module unEdExportMOUSE
             ' The weir lookup runs only when no pump matched, so a dataset shared by a pump and a
             ' weir is written as TypeNo 2.
             If iType = 0 Then
-                ' Weirs are matched on their poznamka column here, while GetUNDLineMouseWeirs
-                ' takes a weir's DATASETID from c_qh_nazev. Renaming either column affects only
-                ' its own side.
-                Dim rOverflow As List(Of sellaTia.TypeLib.IFeature) = unEdExportMain.unEdService.Table("k_preliv").SelectFeatures($"ENABLED=True and poznamka='{data_to_insert.Item("nazev").ToString.Replace("'", "''")}'")
+                ' Weirs are matched on their c_qh_nazev column here, the same column from which
+                ' GetUNDLineMouseWeirs takes a weir's DATASETID. Renaming it affects both sides.
+                Dim rOverflow As List(Of sellaTia.TypeLib.IFeature) = unEdExportMain.unEdService.Table("k_preliv").SelectFeatures($"ENABLED=True and c_qh_nazev='{data_to_insert.Item("nazev").ToString.Replace("'", "''")}'")
                 If rOverflow IsNot Nothing AndAlso rOverflow.Count > 0 Then iType = 6
             End If
 
