@@ -173,28 +173,32 @@ Partial Module unEdExportMikeUrban
                 End If
             Next
 
-            ' Each table is saved on its own and failures are ignored, so one failing table does
+            ' Each table is saved on its own and failures are logged, so one failing table does
             ' not stop the others. AcceptChanges runs only after a successful Update, which keeps
             ' the pending changes of a failed table.
             Try
                 sDTNodeAda.Update(sDTNode)
                 sDTNode.AcceptChanges()
             Catch ex As Exception
+                GlobalWriteError("unEdExportMikeUrban:SaveNodeTable", ex, "msm_Node")
             End Try
             Try
                 sDTNodeShapeIndexAda.Update(sDTNodeShapeIndex)
                 sDTNodeShapeIndex.AcceptChanges()
             Catch ex As Exception
+                GlobalWriteError("unEdExportMikeUrban:SaveNodeTable", ex, "msm_Node_SHAPE_Index")
             End Try
             Try
                 sDTTabAda.Update(sDTTab)
                 sDTTab.AcceptChanges()
             Catch ex As Exception
+                GlobalWriteError("unEdExportMikeUrban:SaveNodeTable", ex, "ms_Tab")
             End Try
             Try
                 sDTTabDAda.Update(sDTTabD)
                 sDTTabD.AcceptChanges()
             Catch ex As Exception
+                GlobalWriteError("unEdExportMikeUrban:SaveNodeTable", ex, "ms_TabD")
             End Try
 
             sDTNode.Dispose() : sDTNode = Nothing
@@ -611,11 +615,13 @@ Partial Module unEdExportMikeUrban
                 sDTLinkAda.Update(sDTLink)
                 sDTLink.AcceptChanges()
             Catch ex As Exception
+                GlobalWriteError("unEdExportMikeUrban:SaveLinkTable", ex, "msm_Link")
             End Try
             Try
                 sDTLinkShapeIndexAda.Update(sDTLinkShapeIndex)
                 sDTLinkShapeIndex.AcceptChanges()
             Catch ex As Exception
+                GlobalWriteError("unEdExportMikeUrban:SaveLinkTable", ex, "msm_Link_SHAPE_Index")
             End Try
 
             sDTLink.Dispose() : sDTLink = Nothing
