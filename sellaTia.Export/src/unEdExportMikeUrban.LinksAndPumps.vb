@@ -214,7 +214,7 @@ Partial Module unEdExportMikeUrban
                 ' A new ms_Tab row takes the next OBJECTID after the current maximum, or 1 for an
                 ' empty table. It is filled before Rows.Add, so Compute does not see the
                 ' half-built row.
-                If sDTTab.Rows.Count < 1 Then
+                If sDTTab.Rows.Count < 1 OrElse IsDBNull(sDTTab.Compute("MAX(OBJECTID)", "")) Then
                     rowTab.Item("OBJECTID") = 1
                 Else
                     rowTab.Item("OBJECTID") = CInt(sDTTab.Compute("MAX(OBJECTID)", "")) + 1
@@ -276,7 +276,7 @@ Partial Module unEdExportMikeUrban
             For io = 0 To i
                 Dim rowTD As DataRow
                 rowTD = sDTTabD.NewRow
-                If sDTTabD.Rows.Count < 1 Then
+                If sDTTabD.Rows.Count < 1 OrElse IsDBNull(sDTTabD.Compute("MAX(OBJECTID)", "")) Then
                     rowTD.Item("OBJECTID") = 1
                 Else
                     rowTD.Item("OBJECTID") = CInt(sDTTabD.Compute("MAX(OBJECTID)", "")) + 1
@@ -448,21 +448,25 @@ Partial Module unEdExportMikeUrban
                         sDAPump.Update(sDTPump)
                         sDTPump.AcceptChanges()
                     Catch ex As Exception
+                        GlobalWriteError("unEdExportMikeUrban:SavePumpTable", ex, "msm_Pump")
                     End Try
                     Try
                         sDAPumpShapeIndex.Update(sDTPumpShapeIndex)
                         sDTPumpShapeIndex.AcceptChanges()
                     Catch ex As Exception
+                        GlobalWriteError("unEdExportMikeUrban:SavePumpTable", ex, "msm_Pump_SHAPE_Index")
                     End Try
                     Try
                         sDATab.Update(sDTTab)
                         sDTTab.AcceptChanges()
                     Catch ex As Exception
+                        GlobalWriteError("unEdExportMikeUrban:SavePumpTable", ex, "ms_Tab")
                     End Try
                     Try
                         sDATabD.Update(sDTTabD)
                         sDTTabD.AcceptChanges()
                     Catch ex As Exception
+                        GlobalWriteError("unEdExportMikeUrban:SavePumpTable", ex, "ms_TabD")
                     End Try
 
                     sDTPump.Dispose()
