@@ -56,6 +56,8 @@ Partial Module unEdExportMikeUrban
 
             row("Description") = strDesc
 
+            If h Is Nothing OrElse Q Is Nothing Then Exit Sub
+
             'Reset value in table ms_TabD
             Dim rows() As DataRow
             ' All existing points of this curve are removed first, then rewritten with Sqn
@@ -69,12 +71,11 @@ Partial Module unEdExportMikeUrban
                 Next
             End If
 
-            ' If GetPumpCurve failed before filling h, h is Nothing and this line throws. The
-            ' handler below then logs it, leaving the old points deleted and no new ones written.
+            ' h is filled here, because a failed read returns above before any point is deleted.
             icount = h.Length - 1
             For rowIndex As Integer = 0 To icount
                 Dim newRow As DataRow = sDTTabD.NewRow
-                If sDTTabD.Rows.Count < 1 Then
+                If IsDBNull(sDTTabD.Compute("MAX(OBJECTID)", "")) Then
                     newRow("OBJECTID") = 1
                 Else
                     ' The maximum is recomputed for every point, so consecutive points get
@@ -168,9 +169,9 @@ Partial Module unEdExportMikeUrban
         Try
 
             Dim fColl As List(Of IFeature) = unEdService.Table("k_preliv").SelectFeatures("ENABLED=True")
-            ' When no weir is enabled, this whole block is skipped, so disabled weirs are not
-            ' removed from the model either.
-            If fColl IsNot Nothing AndAlso fColl.Count > 0 Then
+            If fColl Is Nothing Then fColl = New List(Of IFeature)
+            ' When no weir is enabled and synchronization is off, this whole block is skipped.
+            If fColl.Count > 0 OrElse boolSynchronization = True Then
                 Dim idxGridSize As Double = GetSpatialIndexGridSize(dbCon, "msm_Weir")
                 Dim sTableStructData As IFeatureTable = unEdService.Table("c_data")
                 Dim sDTWeir As DataTable = Nothing : Dim sDAWeir As OleDbDataAdapter = Nothing : GetDataTableAdapter(dbCon, "SELECT * FROM msm_Weir order by OBJECTID", sDTWeir, sDAWeir)
@@ -212,13 +213,13 @@ Partial Module unEdExportMikeUrban
 
                 'Save weir data;
                 Try
-                    ' Each table is saved in its own Try, so a failure in one is discarded without
-                    ' logging and the next table is still saved. AcceptChanges runs only after a
+                    ' Each table is saved in its own Try, so a failure in one is logged and the
+                    ' next table is still saved. AcceptChanges runs only after a
                     ' successful Update.
                     sDAWeir.Update(sDTWeir)
                     sDTWeir.AcceptChanges()
                 Catch ex1 As Exception
-
+                    GlobalWriteError("unEdExportMikeUrban:SaveWeirTable", ex1, "")
                 End Try
 
                 'Save shape index data;
@@ -226,7 +227,7 @@ Partial Module unEdExportMikeUrban
                     sDAWeirShapeIndex.Update(sDTWeirShapeIndex)
                     sDTWeirShapeIndex.AcceptChanges()
                 Catch ex1 As Exception
-
+                    GlobalWriteError("unEdExportMikeUrban:SaveWeirTable", ex1, "")
                 End Try
 
                 'Save Curve data;
@@ -234,14 +235,14 @@ Partial Module unEdExportMikeUrban
                     sDATab.Update(sDTTab)
                     sDTTab.AcceptChanges()
                 Catch ex1 As Exception
-
+                    GlobalWriteError("unEdExportMikeUrban:SaveWeirTable", ex1, "")
                 End Try
 
                 Try
                     sDATabD.Update(sDTTabD)
                     sDTTabD.AcceptChanges()
                 Catch ex1 As Exception
-
+                    GlobalWriteError("unEdExportMikeUrban:SaveWeirTable", ex1, "")
                 End Try
 
                 ' These objects are disposed only when no exception occurred above.
@@ -439,8 +440,8 @@ Partial Module unEdExportMikeUrban
         Try
             Dim rows() As DataRow
             ' The curve tables are removed only for Q-H weirs that have a curve name. A null
-            ' MethodNo makes CInt throw, so the weir is logged and left in place.
-            If CInt(row("MethodNo")) = 1 AndAlso row("QHID").GetType IsNot GetType(DBNull) Then
+            ' MethodNo skips the curve tables.
+            If row("MethodNo").GetType IsNot GetType(DBNull) AndAlso CInt(row("MethodNo")) = 1 AndAlso row("QHID").GetType IsNot GetType(DBNull) Then
                 rows = sDTTab.Select(String.Format("MUID='{0}'", row("QHID")))
                 If rows.Length > 0 Then
                     rows(0).Delete()
@@ -519,7 +520,7 @@ Partial Module unEdExportMikeUrban
             icount = h.Length - 1
             For rowIndex As Integer = 0 To icount
                 Dim row As DataRow = sDTTabD.NewRow
-                If sDTTabD.Rows.Count < 1 Then
+                If IsDBNull(sDTTabD.Compute("MAX(OBJECTID)", "")) Then
                     row("OBJECTID") = 1
                 Else
                     row("OBJECTID") = CInt(sDTTabD.Compute("MAX(OBJECTID)", "")) + 1
