@@ -69,13 +69,14 @@ Partial Module unEdExportMikeUrban
                     End If
                 Next i
 
-                ' Each table is written on its own. A failed Update is swallowed, and
-                ' AcceptChanges runs only after a successful one, so one failing table does not
+                ' Each table is written on its own. A failed Update of the orifice table is logged,
+                ' and AcceptChanges runs only after a successful one, so one failing table does not
                 ' stop the others.
                 Try
                     daOrifice.Update(dtOrifice)
                     dtOrifice.AcceptChanges()
                 Catch ex As Exception
+                    unEdExportMain.GlobalWriteError("unEdExportMikeUrban:SaveOrificeTable", ex, "")
                 End Try
 
                 Try
@@ -139,7 +140,10 @@ Partial Module unEdExportMikeUrban
                 ' A new OBJECTID is one above the largest in the loaded table, so if the largest
                 ' is 41 the new row gets 42. IDs are assigned only here, one at a time, so rows
                 ' inserted in the same run keep counting up.
-                ID = CInt(sDTOrifice.Compute("MAX(OBJECTID)", "")) + 1
+                Dim maxID As Object = sDTOrifice.Compute("MAX(OBJECTID)", "")
+                If maxID IsNot DBNull.Value Then
+                    ID = CInt(maxID) + 1
+                End If
             End If
             row.Item("OBJECTID") = ID
             row.Item("MUID") = k_otvor.sellaTiaID
@@ -400,6 +404,7 @@ Partial Module unEdExportMikeUrban
                     daCatchment.Update(dtCatchment)
                     dtCatchment.AcceptChanges()
                 Catch ex As Exception
+                    unEdExportMain.GlobalWriteError("unEdExportMikeUrban:SaveCatchmentTable", ex, "")
                 End Try
 
                 Try
