@@ -431,11 +431,12 @@ Partial Module unEdExportMikeUrban
                 rows(0).Delete()
                 rows = sDTCatchConLink.Select(String.Format("CatchConID={0}", CatchCon_MUID))
                 If rows.Length > 0 Then
+                    Dim CatchConLink_ID As Integer = CInt(rows(0).Item("OBJECTID"))
                     rows(0).Delete()
-                End If
-                rows = sDTCatchConLinkShapeIndex.Select(String.Format("IndexedObjectId={0}", CatchCon_MUID))
-                If rows.Length > 0 Then
-                    rows(0).Delete()
+                    rows = sDTCatchConLinkShapeIndex.Select(String.Format("IndexedObjectId={0}", CatchConLink_ID))
+                    If rows.Length > 0 Then
+                        rows(0).Delete()
+                    End If
                 End If
             End If
             'shape index
@@ -505,16 +506,18 @@ Partial Module unEdExportMikeUrban
                     End If
                 Next
                 Try
-                    ' A failing Update is dropped without logging, and AcceptChanges does not run.
+                    ' A failing Update is logged, and AcceptChanges does not run.
                     ' The shape index save is still attempted independently.
                     sDTLoadAllocdta.Update(sDTLoadAlloc)
                     sDTLoadAlloc.AcceptChanges()
                 Catch ex As Exception
+                    GlobalWriteError("unEdExportMikeUrban:SavePointInflowToLoadAllocation", ex, "")
                 End Try
                 Try
                     sDTLoadAllocdtaShapeIndex.Update(sDTLoadAllocShapeIndex)
                     sDTLoadAllocShapeIndex.AcceptChanges()
                 Catch ex As Exception
+                    GlobalWriteError("unEdExportMikeUrban:SavePointInflowToLoadAllocation", ex, "")
                 End Try
                 sDTLoadAlloc.Dispose()
                 sDTLoadAlloc = Nothing
