@@ -569,6 +569,8 @@ Partial Module unEdExportMikeUrban
                     sDaExp_HParA.Update(sDTExp_HParA)
                     sDTExp_HParA.AcceptChanges()
                 Catch ex As Exception
+                    ' report an error
+                    GlobalWriteError("unEdExportMikeUrban:UpdateTable_msm_HParA", ex, "")
                 End Try
 
                 sDTExp_HParA.Dispose()
@@ -650,6 +652,8 @@ Partial Module unEdExportMikeUrban
                     sDaExp_PasReg.Update(sDTExp_PasReg)
                     sDTExp_PasReg.AcceptChanges()
                 Catch ex As Exception
+                    ' report an error
+                    GlobalWriteError("unEdExportMikeUrban:UpdateTable_msm_PasReg", ex, "")
                 End Try
 
                 sDTExp_PasReg.Dispose()
