@@ -192,7 +192,7 @@ Partial Module unEdExportMikeUrban
 
     Private Function GetNodeDiameterWidth_ByConnectedLink(ByVal uzel As IFeature) As Double
         'Pomocí této funkce se stanoví vhodný průměr(šířka) uzlu na základě maximální šířky usek
-        Dim return_value As Double = 1.0
+        Dim return_value As Double = 0.0
         Try
             Dim uzel_width As Double = 0.0
             Dim related_usek As List(Of IFeature) = Nothing
@@ -206,8 +206,8 @@ Partial Module unEdExportMikeUrban
                     End If
                 Next
             End If
-            ' The running maximum starts at 1.0 and only grows, so a node with no connected link
-            ' wider than 1.0 gets 1.2. Wider values are rounded up by about 0.1 to one decimal:
+            ' The running maximum starts at 0.0, so a node with no connected link wider than 0.6
+            ' gets 1.0, and up to 1.0 gets 1.2. Wider values are rounded up by about 0.1 to one decimal:
             ' 1.23 gives CInt(13.3) = 13, so 1.3. CInt rounds exact halves to the even integer.
             If return_value <= 0.6 Then
                 return_value = 1.0
