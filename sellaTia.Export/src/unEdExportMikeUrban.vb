@@ -324,7 +324,9 @@ Partial Module unEdExportMikeUrban
                 Else
                     primary_key_name = sDataTable.Columns(0).ColumnName
                 End If
-                Dim cmd_add_primary_key As String = String.Format("ALTER TABLE {0} ADD PRIMARY KEY ({1})", sDataTable.TableName, primary_key_name)
+                Dim table_name As String = sDataTable.TableName
+                If table_name.Length = 0 Then table_name = GetTableNameFromSelect(sql)
+                Dim cmd_add_primary_key As String = String.Format("ALTER TABLE {0} ADD PRIMARY KEY ({1})", table_name, primary_key_name)
                 Dim altercmd As New OleDbCommand(cmd_add_primary_key, dbCon)
                 ' This changes the table definition in the file permanently. If the chosen column
                 ' holds duplicates or nulls, it fails and the error ends this method with the
@@ -461,6 +463,17 @@ Partial Module unEdExportMikeUrban
         Return ret_parameter
     End Function
 
+    ''' <summary>
+    ''' Returns the word that follows FROM in a select command, or an empty string.
+    ''' </summary>
+    Private Function GetTableNameFromSelect(ByVal sql As String) As String
+        Dim sql_words As String() = sql.Split(New Char() {" "c}, StringSplitOptions.RemoveEmptyEntries)
+        For i As Integer = 0 To sql_words.Length - 2
+            If String.Equals(sql_words(i), "FROM", StringComparison.OrdinalIgnoreCase) Then Return sql_words(i + 1)
+        Next
+        Return String.Empty
+    End Function
+
 #Region "SaveMaterialTable"
     ''' <summary>
     ''' Save data to Material Table
@@ -490,7 +503,7 @@ Partial Module unEdExportMikeUrban
                             If Not c_material_rows_disabled(i)("nazev").GetType() Is GetType(DBNull) Then
                                 ' Materials are matched to MUID by name, so a renamed material is
                                 ' inserted as a new row.
-                                Dim rows As DataRow() = sDataTable.Select(String.Format("MUID='{0}'", c_material_rows_disabled(i)("nazev")))
+                                Dim rows As DataRow() = sDataTable.Select(String.Format("MUID='{0}'", c_material_rows_disabled(i)("nazev").ToString().Replace("'", "''")))
                                 If rows.Length > 0 Then
                                     DeleteMaterial(c_material_rows_disabled(i), rows(0))
                                 End If
@@ -511,7 +524,7 @@ Partial Module unEdExportMikeUrban
                     End If
                     ' Rows without a name are skipped.
                     If Not c_material_rows(i)("nazev").GetType() Is GetType(DBNull) Then
-                        Dim rows As DataRow() = sDataTable.Select(String.Format("MUID='{0}'", c_material_rows(i)("nazev")))
+                        Dim rows As DataRow() = sDataTable.Select(String.Format("MUID='{0}'", c_material_rows(i)("nazev").ToString().Replace("'", "''")))
                         If rows.Length > 0 Then
                             UpdateMaterial(c_material_rows(i), rows(0))
                         Else
@@ -520,11 +533,12 @@ Partial Module unEdExportMikeUrban
                     End If
                 Next
                 Try
-                    ' Save errors are ignored here. AcceptChanges runs only after a successful
+                    ' Save errors are logged here. AcceptChanges runs only after a successful
                     ' save.
                     dbAdapter.Update(sDataTable)
                     sDataTable.AcceptChanges()
                 Catch ex As Exception
+                    GlobalWriteError("unEdExportMikeUrban:SaveMaterialTable", ex, "")
                 End Try
 
                 sDataTable.Dispose()
@@ -627,7 +641,7 @@ Partial Module unEdExportMikeUrban
                     If c_profil_rows_disabled.Length > 0 Then
                         For i As Integer = 0 To c_profil_rows_disabled.Length - 1
                             If Not c_profil_rows_disabled(i)("nazev").GetType() Is GetType(DBNull) Then
-                                Dim rows As DataRow() = sDataTable.Select(String.Format("MUID='{0}'", c_profil_rows_disabled(i)("nazev")))
+                                Dim rows As DataRow() = sDataTable.Select(String.Format("MUID='{0}'", c_profil_rows_disabled(i)("nazev").ToString().Replace("'", "''")))
                                 If rows.Length > 0 Then
                                     DeleteProfile(c_profil_rows_disabled(i), rows(0), sDT)
                                 End If
@@ -645,7 +659,7 @@ Partial Module unEdExportMikeUrban
                         unEdExportMain.unEdService.ProgressValue(progress_value)
                     End If
                     If Not c_profil_rows(i)("nazev").GetType() Is GetType(DBNull) Then
-                        Dim rows As DataRow() = sDataTable.Select(String.Format("MUID='{0}'", c_profil_rows(i)("nazev")))
+                        Dim rows As DataRow() = sDataTable.Select(String.Format("MUID='{0}'", c_profil_rows(i)("nazev").ToString().Replace("'", "''")))
                         If rows.Length > 0 Then
                             UpdateProfile(c_profil_rows(i), rows(0), sDT)
                         Else
@@ -659,11 +673,13 @@ Partial Module unEdExportMikeUrban
                     dbAdapter.Update(sDataTable)
                     sDataTable.AcceptChanges()
                 Catch ex As Exception
+                    GlobalWriteError("unEdExportMikeUrban:SaveProfileTable", ex, "")
                 End Try
                 Try
                     dbAdapterD.Update(sDT)
                     sDT.AcceptChanges()
                 Catch ex As Exception
+                    GlobalWriteError("unEdExportMikeUrban:SaveProfileTable", ex, "")
                 End Try
 
                 sDataTable.Dispose()
