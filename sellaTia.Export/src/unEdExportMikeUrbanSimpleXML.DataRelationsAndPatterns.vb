@@ -40,7 +40,7 @@ Partial Module unEdExportMikeUrbanSimpleXML
                         ' the right end is higher, after it when the start is higher, and none
                         ' when they are equal.
                         Dim LastWZ As Single = wz_data(index_min_wz)     '= beginning
-                        If LastWZ < wz_data(index_bed_right_water_level) Then
+                        If LastWZ <= wz_data(index_bed_right_water_level) Then
                             LastWZ = wz_data(index_bed_right_water_level)
                             ResistanceGmlLastMark = True
                         End If
@@ -88,8 +88,8 @@ Partial Module unEdExportMikeUrbanSimpleXML
                                     xml_row.Attributes.Append(CreateAttribute(xmlDoc, "Marks", "2"))
                                     xml_row.Attributes.Append(CreateAttribute(xmlDoc, "MarksValue", "2"))
                                 ElseIf j = index_bed_right_water_level Then
-                                    ' Mark 3 goes on the loop's last row only when that row is the
-                                    ' higher end. Otherwise the closing row after the loop carries
+                                    ' Mark 3 goes on the loop's last row only when that row is not the
+                                    ' lower end. Otherwise the closing row after the loop carries
                                     ' it, so it appears exactly once.
                                     If ResistanceGmlLastMark Then
                                         xml_row.Attributes.Append(CreateAttribute(xmlDoc, "Marks", "3"))
@@ -624,12 +624,11 @@ Partial Module unEdExportMikeUrbanSimpleXML
         Dim x_data As Double() = Nothing
         Dim y_data_1 As Double() = Nothing
         Dim y_data_2 As Double() = Nothing
-        If GetRelationData(row, x_data, y_data_1, y_data_2) Then
+        If GetRelationData(row, x_data, y_data_1, y_data_2) AndAlso y_data_1.Length > 1 Then
             ' Step of the first interval, rounded to whole minutes and kept in days, with y_data_1
             ' read as times in days. Example: 0.0 and 0.0416667 give 60 minutes, or 0.0416667
             ' days. Every row uses this one step, so uneven spacing later in the pattern is not
-            ' reflected. At least two points are needed; with fewer this throws, and the caller's
-            ' handler then returns the group without any rows.
+            ' reflected. At least two points are needed; a pattern with fewer gets no rows.
             Dim time_step As Double = Math.Round((y_data_1(1) - y_data_1(0)) * (24 * 60), 0) / (24 * 60)
             Dim dt As Double = 0
 
