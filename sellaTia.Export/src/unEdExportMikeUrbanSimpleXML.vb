@@ -173,7 +173,7 @@ Partial Friend Module unEdExportMikeUrbanSimpleXML
                 'WEIR
                 unEdService.StatusValue(unEdService.GetLanguageCorrectTextOfItem("unEd.Export.status_exporting_weir_table"))
                 unEdService.StartProgress()
-                xml_group = CreateWeirTableElement(xmlDoc, dictPumpAllOptionalAttributes, boolSelectionOnly)
+                xml_group = CreateWeirTableElement(xmlDoc, dictWeirAllOptionalAttributes, boolSelectionOnly)
                 If xml_group IsNot Nothing Then
                     xml_Mu.AppendChild(xml_group)
                 End If
