@@ -453,10 +453,9 @@ Partial Friend Class sellaTiaObvebexTools
                             dataRows(0).Item("nazev") = materialName
                         Else
                             ' The code is the first two characters, so "PVC150" looks up "PV". A
-                            ' one-character name makes Substring throw, which also ends the run in
-                            ' the Catch.
+                            ' one-character name is used whole as its code.
                             dataRows = (From row In sTableC_Material.DataTable _
-                                        Where row.Field(Of String)("znacka") = materialName.Substring(0, 2) _
+                                        Where row.Field(Of String)("znacka") = materialName.Substring(0, Math.Min(2, materialName.Length)) _
                                         Select row)
                             If dataRows.Count > 0 Then
                                 dataRows(0).Item("ENABLED") = True
@@ -466,7 +465,7 @@ Partial Friend Class sellaTiaObvebexTools
                                 ' keeps its own name.
                                 Dim k As Double = 0.0025
                                 Dim n_ As Double = 0.014
-                                InsertNewMaterial(sTableC_Material, materialName, materialName.Substring(0, 2), k, n_)
+                                InsertNewMaterial(sTableC_Material, materialName, materialName.Substring(0, Math.Min(2, materialName.Length)), k, n_)
                             End If
                             dataRows = Nothing
                         End If
