@@ -588,7 +588,7 @@ Friend Module sellaTiaObvebexAttributes
     Friend Sub SetPipeUpstreamLevel(ByRef usek As IFeature, Optional ByVal value As Double = Integer.MaxValue)
         If Not value = Integer.MaxValue Then
             Dim node As IFeature = GetPipeUpstreamNode(usek)
-            If Not GetNodeInvertLevel(node) = Integer.MaxValue Then
+            If Not node Is Nothing AndAlso Not GetNodeInvertLevel(node) = Integer.MaxValue Then
                 If Math.Round(GetNodeInvertLevel(node), 3) < Math.Round(value, 3) Then ' záměrně je tenhle krok navíc, aby zbytečně nepsal hodnoty (pokud to není potřeba)
                     usek.DataRow("vtok") = Math.Round(value, 3)
                 Else
@@ -598,8 +598,8 @@ Friend Module sellaTiaObvebexAttributes
                 ' When the node has no invert yet, it takes the value as its invert. The pipe
                 ' column must be written after this call: SetNodeInvertLevel clears every pipe
                 ' starting here whose level is not above the new invert, and that would include
-                ' this value.
-                SetNodeInvertLevel(node, Math.Round(value, 3))
+                ' this value. Without an upstream node, only the pipe column is written.
+                If Not node Is Nothing Then SetNodeInvertLevel(node, Math.Round(value, 3))
                 usek.DataRow("vtok") = Math.Round(value, 3)
             End If
         Else
