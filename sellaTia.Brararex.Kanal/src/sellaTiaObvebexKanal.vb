@@ -423,6 +423,8 @@ Public Class sellaTiaObvebexKanal
             'insert item
             If owner_menu.DropDownItems.ContainsKey(strBaseName & "_Tools_Kanal") Then _
                 owner_menu.DropDownItems.RemoveByKey(strBaseName & "_Tools_Kanal")
+            If owner_menu.DropDownItems.ContainsKey(strBaseName & "_ToolsTrench") Then _
+                owner_menu.DropDownItems.RemoveByKey(strBaseName & "_ToolsTrench")
             separator = "mnuToolsSeparator"
             ' Looked up again because Data report and its separator were inserted before it.
             i = owner_menu.DropDownItems.IndexOfKey(separator)
@@ -606,17 +608,21 @@ Public Class sellaTiaObvebexKanal
                             ' ShowDialog blocks until the dialogue closes, while the Show
                             ' cases above leave their window open beside the main form.
                             dlg.ShowDialog(sellaTiaObvebexMain.sellaTiaService.GetMainForm)
+                            dlg.Dispose()
                         Case strBaseName & "_Settings"
                             Dim dlgSt As unEdObvebexSettings
                             dlgSt = New unEdObvebexSettings()
                             dlgSt.ShowDialog(sellaTiaObvebexMain.sellaTiaService.GetMainForm)
+                            dlgSt.Dispose()
                         Case strBaseName & "_DataCheck"
                             Dim dlgCh As unEdObvebexDataCheck
                             dlgCh = New unEdObvebexDataCheck()
                             dlgCh.ShowDialog(sellaTiaObvebexMain.sellaTiaService.GetMainForm)
+                            dlgCh.Dispose()
                         Case strBaseName & "_Tools"
                             dlgT = New sellaTiaObvebexTools()
                             dlgT.ShowDialog(sellaTiaObvebexMain.sellaTiaService.GetMainForm)
+                            dlgT.Dispose()
                         Case strBaseName & "_Crossing_Settings"
                             Dim dlgCr As sellaTia.Common.unEdCrossing
                             dlgCr = New sellaTia.Common.unEdCrossing()
@@ -628,6 +634,7 @@ Public Class sellaTiaObvebexKanal
                             Dim dlgVp As unEdObvebexComputation
                             dlgVp = New unEdObvebexComputation()
                             dlgVp.ShowDialog(sellaTiaObvebexMain.sellaTiaService.GetMainForm)
+                            dlgVp.Dispose()
                         Case strBaseName & "_DataReport"
                             sellaTiaObvebexMain.CommonData.ShowSpreadsheetOfDataReport()
                         Case strBaseName & "_LongProfOfSelection"
