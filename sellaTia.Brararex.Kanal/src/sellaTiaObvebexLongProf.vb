@@ -1351,8 +1351,8 @@ Friend Class sellaTiaObvebexLongProf
                 Else
                     _mdblScaleRate = 0.0001
                 End If
-                _mdblScaleRateX = (dbRight - dbLeft) / _mLongLatScale
-                _mdblScaleRateY = dblWidth / _mdblScaleRate
+                _mdblScaleRateX = dbRight - dbLeft
+                _mdblScaleRateY = dblWidth / _mdblScaleRate * _mLongLatScale
                 dbLeft = dbLeft - (_mdblScaleRateY - _mdblScaleRateX) / 2
                 dbRight = dbRight + (_mdblScaleRateY - _mdblScaleRateX) / 2
             End If
@@ -2009,7 +2009,7 @@ Friend Class sellaTiaObvebexLongProf
                     slope = (comp_upstr_invert - comp_dwnstr_invert) / length
                 End If
 
-                Dim terrain_slope As Double = (end_terrain_level - start_terrain_level) / length
+                Dim terrain_slope As Double = 0
                 If length <> 0 AndAlso end_terrain_level <> Int32.MaxValue AndAlso start_terrain_level <> Int32.MaxValue Then
                     terrain_slope = (end_terrain_level - start_terrain_level) / length
                 End If
