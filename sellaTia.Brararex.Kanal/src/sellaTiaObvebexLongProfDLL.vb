@@ -324,7 +324,7 @@ Friend Class sellaTiaObvebexLongProfDLL
 
         For Each dataLine As IFeature In m_ListOfUsek
             If dataLine.sellaTiaID.Equals(object_id) AndAlso dataLine.Parent.Name.Equals(object_table) Then
-                sellaTiaService.HighlightFeature("k_usek", dataLine.Index, True)
+                sellaTiaService.HighlightFeature(dataLine.Parent.Name, dataLine.Index, True)
                 If String.Equals(dataLine.Parent.Name, "k_usek") Then
                     If sellaTiaService.MouseUpShiftKeyShowProperties <> My.Computer.Keyboard.ShiftKeyDown Then
                         'ShiftKey reverse value
@@ -511,14 +511,14 @@ Friend Class sellaTiaObvebexLongProfDLL
                         Else
                             If sellaTiaService.Tables.ContainsKey(m_ListOfUsek(0).FromConnection.FeatureTable) Then
                                 dataNode = sellaTiaService.Table(m_ListOfUsek(0).FromConnection.FeatureTable).Feature(lstNodeNames(i))
-                                If Not dataNode Is Nothing Then
-                                    sellaTiaObvebexAttributes.SetNodeStationing(dataNode, dbl_stationing)
-                                Else
-                                    If sellaTiaService.Tables.ContainsKey(m_ListOfUsek(0).ToConnection.FeatureTable) Then
-                                        dataNode = sellaTiaService.Table(m_ListOfUsek(0).ToConnection.FeatureTable).Feature(lstNodeNames(i))
-                                        If Not dataNode Is Nothing Then
-                                            sellaTiaObvebexAttributes.SetNodeStationing(dataNode, dbl_stationing)
-                                        End If
+                            End If
+                            If Not dataNode Is Nothing Then
+                                sellaTiaObvebexAttributes.SetNodeStationing(dataNode, dbl_stationing)
+                            Else
+                                If sellaTiaService.Tables.ContainsKey(m_ListOfUsek(0).ToConnection.FeatureTable) Then
+                                    dataNode = sellaTiaService.Table(m_ListOfUsek(0).ToConnection.FeatureTable).Feature(lstNodeNames(i))
+                                    If Not dataNode Is Nothing Then
+                                        sellaTiaObvebexAttributes.SetNodeStationing(dataNode, dbl_stationing)
                                     End If
                                 End If
                             End If
