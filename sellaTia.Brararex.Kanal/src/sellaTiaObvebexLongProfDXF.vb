@@ -12,6 +12,11 @@ Class sellaTiaObvebexLongProfDXF
     End Sub
 
     Private Sub btnDXFApply_Click(sender As System.Object, e As System.EventArgs) Handles btnDXFApply.Click
+        Dim lMaxLength As Integer
+        If chbDXFCutLongProf.Checked AndAlso Not Integer.TryParse(sellaTiaObvebexMain.StringToNumber(txtDXFMaxLength.Text), lMaxLength) Then
+            txtDXFMaxLength.Focus()
+            Exit Sub
+        End If
         DialogResult = System.Windows.Forms.DialogResult.OK
         ' Hiding keeps the form and its controls alive, so the caller can still read the
         ' properties after the dialog returns.
@@ -33,6 +38,10 @@ Class sellaTiaObvebexLongProfDXF
         Get
             ' This relies on the combo box and the file list sharing the same order, as kept by
             ' FillComboItems.
+            If Me.m_ListOfLPFormatFileNames Is Nothing OrElse Me.cbDXFPattern.SelectedIndex < 0 Then
+                ' No template listed: an empty name makes the long profile use its own sewer format.
+                Return String.Empty
+            End If
             Return Me.m_ListOfLPFormatFileNames.Item(Me.cbDXFPattern.SelectedIndex)
         End Get
     End Property
