@@ -18,7 +18,8 @@ Module sellaTiaObvebexLongitudinalSection
             sellaTiaObvebexMain.sellaTiaService.StartProgress()
 
             ' Ziskani seznamu objektu ze systemove tabulky
-            Dim ListOfFeatures As List(Of IFeature) = GetLineFeaturesSelectionInTheRightOrder(unEdObvebexFindSelect.GetListOfLineSystemFeatureTableNames("kanal"))
+            Dim TableNames As List(Of String) = unEdObvebexFindSelect.GetListOfLineSystemFeatureTableNames("kanal")
+            Dim ListOfFeatures As List(Of IFeature) = GetLineFeaturesSelectionInTheRightOrder(TableNames)
 
             ' Nothing comes back for an empty, broken or branched selection; the inconsistent case
             ' has already shown its own message.
@@ -43,7 +44,7 @@ Module sellaTiaObvebexLongitudinalSection
 
                 ' Zobrazí se příslušný objekt
                 frm.Show(sellaTiaObvebexMain.sellaTiaService.GetMainForm())
-            Else
+            ElseIf TableNames Is Nothing OrElse Not TableNames.Any(Function(t) sellaTiaObvebexMain.sellaTiaService.Table(t).Features.AsEnumerable().Any(Function(ft) ft.Enabled AndAlso ft.Selected)) Then
                 MessageBox.Show(sellaTiaObvebexMain.UpdateLanguageOfTextItem("prompt_no_selection_in_line_feature_table"), sellaTiaObvebexMain.UpdateLanguageOfTextItem("prompt_error"), MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
             End If
         Catch ex As Exception
@@ -241,7 +242,7 @@ Module sellaTiaObvebexLongitudinalSection
                     ' one flowing into the start of the last one, so the tail runs upstream and
                     ' index 0 ends as the most downstream feature. Only the first match is taken,
                     ' so at a junction the other branch stays outside the chain.
-                    features = (From ft As IFeature In fs Where ls_of_sort(ls_of_sort.Count - 1).FromConnection IsNot Nothing AndAlso ls_of_sort(ls_of_sort.Count - 1).FromConnection.IsValid Select ft).Where(Function(ft) ft.ToConnection IsNot Nothing AndAlso ft.ToConnection.IsValid AndAlso String.Equals(ft.ToConnection.FeatureTable, ls_of_sort(ls_of_sort.Count - 1).FromConnection.FeatureTable)).Where(Function(ft) String.Equals(ft.ToConnection.FeatureID, ls_of_sort(ls_of_sort.Count - 1).FromConnection.FeatureID)).Select(Function(ft) ft)
+                    features = (From ft As IFeature In fs Where ls_of_sort(ls_of_sort.Count - 1).FromConnection IsNot Nothing AndAlso ls_of_sort(ls_of_sort.Count - 1).FromConnection.IsValid Select ft).Where(Function(ft) Not ls_of_sort.Contains(ft) AndAlso ft.ToConnection IsNot Nothing AndAlso ft.ToConnection.IsValid AndAlso String.Equals(ft.ToConnection.FeatureTable, ls_of_sort(ls_of_sort.Count - 1).FromConnection.FeatureTable)).Where(Function(ft) String.Equals(ft.ToConnection.FeatureID, ls_of_sort(ls_of_sort.Count - 1).FromConnection.FeatureID)).Select(Function(ft) ft)
 
                     If features.Count > 0 Then
                         ls_of_sort.Add(features(0))
@@ -251,7 +252,7 @@ Module sellaTiaObvebexLongitudinalSection
                     ' Grows the head the other way. A feature whose FromConnection matches the
                     ' ToConnection of the first element is the next one downstream, so it is
                     ' inserted at index 0.
-                    features = (From ft As IFeature In fs Where ls_of_sort(0).ToConnection IsNot Nothing AndAlso ls_of_sort(0).ToConnection.IsValid Select ft).Where(Function(ft) ft.FromConnection IsNot Nothing AndAlso ft.FromConnection.IsValid AndAlso String.Equals(ft.FromConnection.FeatureTable, ls_of_sort(0).ToConnection.FeatureTable)).Where(Function(ft) String.Equals(ft.FromConnection.FeatureID, ls_of_sort(0).ToConnection.FeatureID)).Select(Function(ft) ft)
+                    features = (From ft As IFeature In fs Where ls_of_sort(0).ToConnection IsNot Nothing AndAlso ls_of_sort(0).ToConnection.IsValid Select ft).Where(Function(ft) Not ls_of_sort.Contains(ft) AndAlso ft.FromConnection IsNot Nothing AndAlso ft.FromConnection.IsValid AndAlso String.Equals(ft.FromConnection.FeatureTable, ls_of_sort(0).ToConnection.FeatureTable)).Where(Function(ft) String.Equals(ft.FromConnection.FeatureID, ls_of_sort(0).ToConnection.FeatureID)).Select(Function(ft) ft)
 
                     If features.Count > 0 Then
                         ls_of_sort.Insert(0, features(0))
