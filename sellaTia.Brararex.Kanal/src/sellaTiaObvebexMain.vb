@@ -65,8 +65,11 @@ Module sellaTiaObvebexMain
                 End If
             End If
         Catch ex As Exception
-            ' Errors raised before sellaTiaService is set are not reported anywhere, because
+            ' Errors raised before sellaTiaService is set are shown in a message box, because
             ' GlobalWriteError needs the service.
+            If sellaTiaObvebexMain.sellaTiaService Is Nothing Then
+                MessageBox.Show(ex.Message, "ERROR", MessageBoxButtons.OK, MessageBoxIcon.Error)
+            End If
             sellaTiaObvebexMain.GlobalWriteError("sellaTiaObvebexMain:CreateInstanceOfSellaTiaService", ex)
         End Try
     End Sub
@@ -345,9 +348,9 @@ Module sellaTiaObvebexMain
 
     Friend Sub DataGridViewPasteData(ByRef DataGrid As DataGridView, Optional ByVal boolAddRowsIfNeeded As Boolean = False)
         Try
-            ' Windows clipboard rows end in CR LF, so splitting on CR leaves a last piece that
-            ' holds only LF. That piece is dropped below.
-            Dim astrClipboardRows() As String = Clipboard.GetText.Split(vbCr)
+            ' Windows clipboard rows end in CR LF, which is turned into CR before splitting, so
+            ' the last piece is empty. That piece is dropped below.
+            Dim astrClipboardRows() As String = Clipboard.GetText.Replace(vbCrLf, vbCr).Split(vbCr)
             If astrClipboardRows.Length < 1 Then Exit Sub
             If astrClipboardRows(astrClipboardRows.Length - 1).Trim.Length < 1 Then
                 Dim LL As List(Of String) = astrClipboardRows.ToList
@@ -705,11 +708,11 @@ Module sellaTiaObvebexMain
                 Dim tableUsek As IFeatureTable = sellaTiaService.Table("k_usek")
                 Dim tableNode As IFeatureTable = sellaTiaService.Table("k_uzel")
                 Dim pocet As Double = original_usek_length / distance
-                ' CInt rounds to the nearest value, half to even, so the decrement turns it
-                ' into a floor. Example: 35 / 10 = 3.5 rounds to 4, which is above 3.5, so 3
+                ' CInt rounds to the nearest value, half to even, so the decrement keeps it
+                ' below pocet. Example: 35 / 10 = 3.5 rounds to 4, which is above 3.5, so 3
                 ' cuts are made and a 5-long piece is left.
                 Dim no_cut_of_last As Integer = CInt(pocet)
-                If no_cut_of_last > pocet Then
+                If no_cut_of_last >= pocet Then
                     no_cut_of_last -= 1
                 End If
                 Dim original_spad As Double = sellaTiaObvebexAttributes.GetPipeUpstreamLevel(usek, False)
@@ -780,8 +783,10 @@ Module sellaTiaObvebexMain
                     '??? CHTELO BY TO HLEDAT I VYSKOVE KÓTY NA PRUBEZICH SUSEDNICH USEKU ???
 
                     pocet = original_invert - counter * distance * subslope 'mame prvni usek a druhy usek (usek_A ma délku distance a usek_B menší)
+                    If original_invert = CDbl(Integer.MaxValue) Then pocet = Integer.MaxValue
                     sellaTiaObvebexAttributes.SetNodeInvertLevel(new_node, pocet)
                     pocet = original_spad - counter * distance * sursubslope
+                    If original_spad = CDbl(Integer.MaxValue) Then pocet = Integer.MaxValue
                     sellaTiaObvebexAttributes.SetNodeTerrainLevel(new_node, pocet)
 
                     sellaTiaObvebexAttributes.SetPipeLength(new_usek, distance)
@@ -1407,11 +1412,11 @@ Module sellaTiaObvebexMain
             For i As Integer = 0 To i_max
                 selected_sewer_lines_FirstSet = sellaTiaService.Table(slSystemNames.Item(i)).SelectFeatures("ENABLED=True")
                 If selected_sewer_lines_FirstSet IsNot Nothing AndAlso selected_sewer_lines_FirstSet.Count > 0 Then
-                    ' j starts at i, so each pair of tables is handled once, and each table is
-                    ' also paired with itself. Within one table, both orders of a crossing
+                    ' j starts at 0, so each pair of tables is handled in both orders, and each
+                    ' table is also paired with itself. Within one table, both orders of a crossing
                     ' pair are computed, so two crossing pipes give two points, one recorded
                     ' on each pipe.
-                    For j As Integer = i To j_max
+                    For j As Integer = 0 To j_max
                         selected_sewer_lines_SecondSet = sellaTiaService.Table(slSystemNames.Item(j)).SelectFeatures("ENABLED=True")
                         If selected_sewer_lines_SecondSet IsNot Nothing AndAlso selected_sewer_lines_SecondSet.Count > 0 Then
                             Dim ListOfCrossingPointsOfSewers As List(Of structCrossingPoint) = GetCrossingPointsOfSewers(selected_sewer_lines_FirstSet, selected_sewer_lines_SecondSet)
@@ -1473,6 +1478,7 @@ Module sellaTiaObvebexMain
                 Dim ListOfResult As New List(Of structCrossingSideRun)
                 Dim csr As New structCrossingSideRun
                 For i As Integer = 0 To list_of_rows.Length - 1
+                    csr = New structCrossingSideRun
                     csr.vrstva = list_of_rows(i)("vrstva").ToString
                     csr.druh_siti = list_of_rows(i)("druh_siti").ToString
                     If list_of_rows(i)("krizeni").GetType IsNot GetType(System.DBNull) Then
@@ -1655,11 +1661,11 @@ Module sellaTiaObvebexMain
                                             'jinak se vyska bodu sekani dopocte podle kóty [UpstreamLevel] a [DownstreamLevel]
                                             length_of_pipe = sellaTiaObvebexMath.LengthOfPolyline(sv_list_vertexes_second_set)
                                             If length_of_pipe <> CDbl(Integer.MaxValue) AndAlso length_of_pipe <> 0 Then
-                                                ' The distance is measured in a straight line from
-                                                ' the crossed pipe's first vertex, not along it.
+                                                ' The distance is measured along the crossed pipe
+                                                ' from its first vertex.
                                                 ' Example: levels 100.0 and 99.0, length 50 and a
                                                 ' point 20 away give 99.6.
-                                                length_of_pipe_to_dist = sellaTiaObvebexMath.PointToPointDistance(sv_list_vertexes_second_set.Item(0), list_of_intersection_vertexes.Item(k), False)
+                                                sellaTiaObvebexMath.PointToPolylineDistance(sv_list_vertexes_second_set, list_of_intersection_vertexes.Item(k), Nothing, length_of_pipe_to_dist, False)
                                                 xp.point.Z = bottom_level_spad_of_pipe - length_of_pipe_to_dist * ((bottom_level_spad_of_pipe - bottom_level_invert_of_pipe) / length_of_pipe)
                                             End If
                                         End If
@@ -1689,7 +1695,7 @@ Module sellaTiaObvebexMain
                                         If Not filtered_row Is Nothing AndAlso filtered_row.Length = 1 Then
                                             xp.description = filtered_row(0)("nazev").ToString
                                         Else
-                                            MessageBox.Show("ListOfSewerLines_SecondSet : " & ListOfSewerLines_SecondSet(j).SubType.ToString)
+                                            System.Diagnostics.Debug.WriteLine("ListOfSewerLines_SecondSet : " & ListOfSewerLines_SecondSet(j).SubType.ToString)
                                         End If
                                     End If
                                     If ListOfSewerLines_SecondSet(j).Parent.DataTable.Columns.Contains("c_profil_nazev") Then
@@ -1701,7 +1707,9 @@ Module sellaTiaObvebexMain
                                     net_type_index = sellaTiaObvebexAttributes.GetPipeNetType(ListOfSewerLines_SecondSet.Item(j))
                                     If net_type_index > -1 AndAlso net_type_index <> Integer.MaxValue Then
                                         filtered_row = sellaTiaService.Table("c_system_odvodneni").DataTable.Select(String.Format("hodnota={0}", net_type_index))
-                                        xp.description = String.Format("{0} ({1})", xp.description, filtered_row(0)("nazev").ToString)
+                                        If filtered_row IsNot Nothing AndAlso filtered_row.Length > 0 Then
+                                            xp.description = String.Format("{0} ({1})", xp.description, filtered_row(0)("nazev").ToString)
+                                        End If
                                     End If
                                 Else
                                     ' Features from other tables get no size. Their note, or
