@@ -385,7 +385,7 @@ Module sellaTiaObvebexMath
                         ol = ol + dxy
                         If ol >= length Then
                             from_vertex_index = i
-                            Dim angle As Double = AngleOfLine(sVertexes, i) + 180
+                            Dim angle As Double = AngleOfLine(sVertexes, i)
 
                             If angle >= 360 Then angle -= 360
 
@@ -953,8 +953,8 @@ Module sellaTiaObvebexMath
             Dim A As Double 'A = area
             Dim Cp As New unEdPoint
             If sPoints.Count > 1000 Then
-                CG.X = sPoints.Item(0).X
-                CG.Y = sPoints.Item(0).Y
+                CG.X = 0.0D
+                CG.Y = 0.0D
             Else
                 CG.X = 0.0D
                 CG.Y = 0.0D
