@@ -123,7 +123,7 @@ Friend Class sellaTiaObvebexObjektCS
         Try
             ' The guard skips events fired while the combo is bound but ValueMember is still
             ' empty, when SelectedValue is not the numeric code yet. Values 1 and 2 enable
-            ' constant flow. Value 3 shows the curve picker instead, and -1 disables both.
+            ' constant flow. Values 3 and 4 show the curve picker instead, and -1 disables both.
             If Not Me.cbCalcType.SelectedItem Is Nothing AndAlso Me.cbCalcType.ValueMember.Length > 0 Then
                 Select Case CInt(Me.cbCalcType.SelectedValue)
                     Case -1
@@ -138,7 +138,7 @@ Friend Class sellaTiaObvebexObjektCS
                         Me.txtQconst.Enabled = True
                         Me.btn_dHQ.Visible = False
 
-                    Case 3 'čerpací křivka [m3/s]
+                    Case 3, 4 'čerpací křivka [m3/s]
                         Me.txtQconst.Enabled = False
                         Me.btn_dHQ.Visible = True
 
@@ -212,8 +212,9 @@ Friend Class sellaTiaObvebexObjektCS
     ''' gives dHQ. Any other subtype returns without showing the list.
     ''' </summary>
     Private Sub btn_dHQ_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles btn_dHQ.Click
+        Dim frmListOfQH As sellaTia.Common.sellaTiaList = Nothing
         Try
-            Dim frmListOfQH As New sellaTia.Common.sellaTiaList
+            frmListOfQH = New sellaTia.Common.sellaTiaList
             frmListOfQH.Text = sellaTiaObvebexMain.UpdateLanguageOfTextItem("list_of_dHQ_curves")
             Dim obj_type As enumDataType = enumDataType.dHQ
             If Not Me.cbCalcType.SelectedItem Is Nothing AndAlso Me.cbCalcType.ValueMember.Length > 0 Then
@@ -255,6 +256,10 @@ Friend Class sellaTiaObvebexObjektCS
             End If
         Catch ex As Exception
             sellaTiaObvebexMain.GlobalWriteError("sellaTiaObvebexObjektCS:btn_dHQ_Click", ex, "")
+        Finally
+            If Not frmListOfQH Is Nothing Then
+                frmListOfQH.Dispose()
+            End If
         End Try
     End Sub
 
@@ -355,6 +360,7 @@ Friend Class sellaTiaObvebexObjektCS
             Dim dialogue As New sellaTia.Common.sellaTiaRelationData
             dialogue.ShowSelectedByQuery(String.Format("nazev='{0}' and typ={1}", curve_name.Replace("'", "''"), Convert.ToInt32(curve_type)))
             dialogue.ShowDialog(Me)
+            dialogue.Dispose()
         End If
     End Sub
 
@@ -983,6 +989,8 @@ Friend Class sellaTiaObvebexObjektCS
                 'právě v konstruktoru může dojít k tomu, že se název nestihne načíst
                 If Me.DataGrid.Rows.Count < 1 Then
                     Me.AccelerateDialogueLoad(Me._mSellaTiaID)
+                Else
+                    Me.DataGrid.Rows(Me._mRowIndex).Cells("UNEDID").Value = Me._mSellaTiaID
                 End If
 
                 Me.DoRenamingInConnectedObjects(old_name, Me._mSellaTiaID)
