@@ -321,6 +321,7 @@ Friend Class sellaTiaObvebexObjektOK
             ' used for Q-H curves throughout this form.
             myForm.ShowSelectedByQuery(String.Format("nazev='{0}' and typ={1}", curve_name.Replace("'", "''"), 3))
             myForm.ShowDialog(Me)
+            myForm.Dispose()
         End If
     End Sub
 
@@ -415,6 +416,7 @@ Friend Class sellaTiaObvebexObjektOK
                 ' Entering query mode empties the grid and every field, so only the values the
                 ' user types become conditions.
                 _mIsQuery = True
+                _mSellaTiaID = String.Empty
                 DataGrid.DataSource = Nothing
                 DataGrid.RowCount = 0
                 txtFromNode.Text = ""
@@ -928,6 +930,7 @@ Friend Class sellaTiaObvebexObjektOK
     ''' Writes the form back to the weir feature and its grid cells.
     ''' </summary>
     Private Sub SetDataObjektOK()
+        Dim reload_grid As Boolean = False
         Try
             ' Exit Sub still runs the Finally block, so ShowFeature and the long-profile refresh
             ' happen even when nothing is loaded.
@@ -955,14 +958,14 @@ Friend Class sellaTiaObvebexObjektOK
 
             Dim _TmpSellaTiaID As String = objectBF.sellaTiaID
             ' Renaming goes through the feature, which carries the new ID to the connections that
-            ' name it. If the grid is empty, it is reloaded with just the renamed feature, so
-            ' ShowFeature in Finally can find a row.
+            ' name it. If the grid is empty, it is reloaded in Finally, after the fields are written,
+            ' with just the renamed feature, so ShowFeature can find a row.
             objectBF.sellaTiaID = txtSellaTiaID.Text
             _mSellaTiaID = objectBF.sellaTiaID
             If String.Equals(_TmpSellaTiaID, _mSellaTiaID) = False Then
                 txtSellaTiaID.Text = _mSellaTiaID
                 If DataGrid.Rows.Count < 1 Then 'Vyber jediny objekt
-                    AccelerateDialogueLoad(_mSellaTiaID)
+                    reload_grid = True
                 End If
                 DoRenamingInConnectedObjects(_TmpSellaTiaID, _mSellaTiaID)
             End If
@@ -979,9 +982,9 @@ Friend Class sellaTiaObvebexObjektOK
                 objectBF.SubType = selected_value
 
                 'Sloupec combo je typu int nebo long. V gridu eviduji po typu int ale DB zaznam je typu long: 11.11.2013
-                If DataGrid.Rows(_mRowIndex).Cells("SUB_TYPE").Value.GetType() Is GetType(Integer) Then
+                If _mRowIndex > -1 AndAlso DataGrid.Rows(_mRowIndex).Cells("SUB_TYPE").Value.GetType() Is GetType(Integer) Then
                     DataGrid.Rows(_mRowIndex).Cells("SUB_TYPE").Value = selected_value
-                ElseIf DataGrid.Rows(_mRowIndex).Cells("SUB_TYPE").Value.GetType() Is GetType(Long) Then
+                ElseIf _mRowIndex > -1 AndAlso DataGrid.Rows(_mRowIndex).Cells("SUB_TYPE").Value.GetType() Is GetType(Long) Then
                     DataGrid.Rows(_mRowIndex).Cells("SUB_TYPE").Value = CType(selected_value, Long)
                 End If
             End If
@@ -996,9 +999,9 @@ Friend Class sellaTiaObvebexObjektOK
             SetWeirNetType(objectBF, selected_value)
 
             'Sloupec combo je typu int nebo long. V gridu eviduji po typu int ale DB zaznam je typu long: 11.11.2013
-            If DataGrid.Rows(_mRowIndex).Cells("c_system_odvodneni").Value.GetType() Is GetType(Integer) Then
+            If _mRowIndex > -1 AndAlso DataGrid.Rows(_mRowIndex).Cells("c_system_odvodneni").Value.GetType() Is GetType(Integer) Then
                 DataGrid.Rows(_mRowIndex).Cells("c_system_odvodneni").Value = selected_value
-            ElseIf DataGrid.Rows(_mRowIndex).Cells("c_system_odvodneni").Value.GetType() Is GetType(Long) Then
+            ElseIf _mRowIndex > -1 AndAlso DataGrid.Rows(_mRowIndex).Cells("c_system_odvodneni").Value.GetType() Is GetType(Long) Then
                 DataGrid.Rows(_mRowIndex).Cells("c_system_odvodneni").Value = CType(selected_value, Long)
             End If
             selected_value = -1
@@ -1030,9 +1033,9 @@ Friend Class sellaTiaObvebexObjektOK
             SetWeirOverflowShape(objectBF, selected_value)
 
             'Sloupec combo je typu int nebo long. V gridu eviduji po typu int ale DB zaznam je typu long: 11.11.2013
-            If DataGrid.Rows(_mRowIndex).Cells("c_profil_typ").Value.GetType() Is GetType(Integer) Then
+            If _mRowIndex > -1 AndAlso DataGrid.Rows(_mRowIndex).Cells("c_profil_typ").Value.GetType() Is GetType(Integer) Then
                 DataGrid.Rows(_mRowIndex).Cells("c_profil_typ").Value = selected_value
-            ElseIf DataGrid.Rows(_mRowIndex).Cells("c_profil_typ").Value.GetType() Is GetType(Long) Then
+            ElseIf _mRowIndex > -1 AndAlso DataGrid.Rows(_mRowIndex).Cells("c_profil_typ").Value.GetType() Is GetType(Long) Then
                 DataGrid.Rows(_mRowIndex).Cells("c_profil_typ").Value = CType(selected_value, Long)
             End If
 
@@ -1069,6 +1072,7 @@ Friend Class sellaTiaObvebexObjektOK
             GlobalWriteError("sellaTiaObvebexObjektOK:SetDataObjektOK", ex, "")
         Finally
             'Obnovit editacni formular aktualizovanym prvkem
+            If reload_grid = True Then AccelerateDialogueLoad(_mSellaTiaID)
             ShowFeature(_mSellaTiaID)
             RefreshAllLongProfForms()
         End Try
