@@ -773,6 +773,7 @@ Friend Module sellaTiaObvebexRationalMethod
                         rs_fraction = 0
                         If Lcelk <> 0 Then
                             L = sellaTiaObvebexAttributes.GetPipeLength(.Item(i), False)
+                            If L = Int32.MaxValue Then L = 0
                             rs_fraction = catchment_area * (L / Lcelk)
                         Else
                             rs_fraction = catchment_area / (iLast + 1)
@@ -818,12 +819,13 @@ Friend Module sellaTiaObvebexRationalMethod
                         rs_fraction = 0 : rs_red_fraction = 0
                         If Lcelk <> 0 Then
                             L = sellaTiaObvebexAttributes.GetPipeLength(.Item(i), False)
+                            If L = Int32.MaxValue Then L = 0
 
                             rs_fraction = catchment_area * (L / Lcelk)
                             rs_red_fraction = runoff_coeff * rs_fraction
                         Else
                             rs_fraction = catchment_area / (iLast + 1)
-                            rs_red_fraction = runoff_coeff * rs_fraction / (iLast + 1)
+                            rs_red_fraction = runoff_coeff * rs_fraction
                         End If
                         .Item(i).DataRow.Item("rm_d_plocha") = Math.Round(rs_fraction, 7)
                         .Item(i).DataRow.Item("rm_d_plocha_red") = Math.Round(rs_red_fraction, 7)
@@ -1346,8 +1348,8 @@ Friend Module sellaTiaObvebexRationalMethod
     ''' water depth. Pipes use pressure flow above i_to_2 and uniform flow below. Orifices use the
     ''' wall-opening outflow, and weirs of type above 3 use overflow. The capacities are then scaled
     ''' to the flow. Example: capacities 0.3 and 0.1 with 0.2 to distribute give 0.15 and 0.05,
-    ''' which are shares of 0.75 and 0.25. When all capacities are 0, or the scaled sum does not
-    ''' match exactly, every downstream link gets the share 1 / count.
+    ''' which are shares of 0.75 and 0.25. When all capacities are 0, every downstream link gets
+    ''' the share 1 / count.
     ''' </summary>
     Private Sub UpdateSummaryRationalMethod_OtherLinks(ByVal node As IFeature, ByVal flow_to_distribute As Double, ByVal ListOfDownstreamLinks As List(Of IFeature), ByVal num_of_links As Integer, ByVal bIsOutflowLink() As Boolean, ByVal arr_water_depth() As Double)
         Try
@@ -1432,7 +1434,7 @@ Friend Module sellaTiaObvebexRationalMethod
             'GET FRACTION OF TOTAL FLOW
             '--------------------------
             Dim arr_spc_frac_acd As Double() = New Double(i) {}
-            If flow_to_distribute <> 0 AndAlso arr_spc_flow_acd.Sum = flow_to_distribute Then
+            If flow_to_distribute <> 0 AndAlso TotalOutflow <> 0 Then
                 For j As Integer = 0 To i
                     If arr_spc_flow_acd(j) > 0 Then arr_spc_frac_acd(j) = arr_spc_flow_acd(j) / flow_to_distribute Else arr_spc_frac_acd(j) = 0
                 Next
@@ -2325,7 +2327,7 @@ Friend Module sellaTiaObvebexRationalMethod
                     ElseIf c_diagram.Item(iI).time <= time_to_zone_end + add_up_to_5min_diagram Then
                         transfer_list.Add(New structMasloFlowDiagramRecord(c_diagram.Item(iI).time, flow_diagram.Item(iZone).area))
                     ElseIf c_diagram.Item(iI).time <= time_to_zone_end + add_up_to_5min_diagram + zone_end_diff_time Then
-                        ratio_hood = LinearInterpolation(time_to_zone_end, flow_diagram.Item(iZone).area, time_to_zone_end + add_up_to_5min_diagram + zone_end_diff_time, 0, c_diagram.Item(iI).time)
+                        ratio_hood = LinearInterpolation(time_to_zone_end + add_up_to_5min_diagram, flow_diagram.Item(iZone).area, time_to_zone_end + add_up_to_5min_diagram + zone_end_diff_time, 0, c_diagram.Item(iI).time)
                         transfer_list.Add(New structMasloFlowDiagramRecord(c_diagram.Item(iI).time, ratio_hood))
                     Else
                         transfer_list.Add(New structMasloFlowDiagramRecord(c_diagram.Item(iI).time, 0))
