@@ -21,7 +21,7 @@ Partial Class sellaTiaObvebexSelection
             ' A disabled c_stoka row with the same name is re-enabled instead of a second row
             ' being added.
             If set_as_sewer Then
-                Dim dtRows As DataRow() = sellaTiaObvebexMain.sellaTiaService.Table("c_stoka").DataTable.Select(String.Format("nazev='{0}'", strSelectionName))
+                Dim dtRows As DataRow() = sellaTiaObvebexMain.sellaTiaService.Table("c_stoka").DataTable.Select(String.Format("nazev='{0}'", strSelectionName.Replace("'", "''")))
                 If dtRows.Length > 0 Then
                     If CBool(dtRows(0)("ENABLED")) Then
                         Windows.Forms.MessageBox.Show(String.Format(sellaTiaObvebexMain.UpdateLanguageOfTextItem("prompt_sewer_pipeline_already_exists"), strSelectionName),
@@ -118,7 +118,7 @@ Partial Class sellaTiaObvebexSelection
         Try
             Dim a_set_selected As Boolean = True
             If set_as_sewer Then
-                Dim dtRows As DataRow() = sellaTiaObvebexMain.sellaTiaService.Table("c_stoka").DataTable.Select(String.Format("nazev='{0}'", strSelectionName))
+                Dim dtRows As DataRow() = sellaTiaObvebexMain.sellaTiaService.Table("c_stoka").DataTable.Select(String.Format("nazev='{0}'", strSelectionName.Replace("'", "''")))
                 If dtRows.Length > 0 Then
                     If CBool(dtRows(0)("ENABLED")) Then
                         Windows.Forms.MessageBox.Show(String.Format(sellaTiaObvebexMain.UpdateLanguageOfTextItem("prompt_sewer_pipeline_already_exists"), strSelectionName),
@@ -291,7 +291,7 @@ Partial Class sellaTiaObvebexSelection
             Dim list_of_pipe_layers = unEdObvebexFindSelect.GetListOfLineSystemFeatureTableNames("kanal")
             Dim list_of_selected_pipes = sellaTiaObvebexLongitudinalSection.GetLineFeaturesByQueryInTheRightOrder(list_of_pipe_layers,
                                                                                                            String.Format("ENABLED=True and c_stoka='{0}'",
-                                                                                                                         c_stoka))
+                                                                                                                         c_stoka.Replace("'", "''")))
             If list_of_selected_pipes IsNot Nothing Then
                 Dim xmlDoc As Xml.XmlDocument = New Xml.XmlDocument
                 Dim xmlProcesingInstruction = xmlDoc.CreateXmlDeclaration("1.0", String.Empty, String.Empty)
@@ -330,9 +330,9 @@ Partial Class sellaTiaObvebexSelection
         Try
             Dim list_of_selected_pipes As List(Of IFeature) = sellaTiaObvebexLongitudinalSection.GetTableFeaturesByQueryInTheRightOrder("k_usek",
                                                                                                                                  String.Format("ENABLED=True and c_stoka='{0}'",
-                                                                                                                                               c_stoka))
+                                                                                                                                               c_stoka.Replace("'", "''")))
             If list_of_selected_pipes IsNot Nothing AndAlso list_of_selected_pipes.Count > 0 Then
-                Dim sw As IO.StreamWriter = New IO.StreamWriter(strFileName, False, System.Text.Encoding.Default)
+                Using sw As IO.StreamWriter = New IO.StreamWriter(strFileName, False, System.Text.Encoding.Default)
                 sw.WriteLine("[LongProfiles]")
                 sw.WriteLine("[Profile]")
                 For f_index As Integer = 0 To list_of_selected_pipes.Count - 1
@@ -345,6 +345,7 @@ Partial Class sellaTiaObvebexSelection
                 sw.Flush()
                 sw.Close()
                 sw.Dispose()
+                End Using
             End If
         Catch ex As Exception
             sellaTiaObvebexMain.GlobalWriteError("sellaTiaObvebexSelection:SaveSewer_LPF", ex, "")
@@ -360,7 +361,7 @@ Partial Class sellaTiaObvebexSelection
             Dim list_of_pipe_layers = unEdObvebexFindSelect.GetListOfLineSystemFeatureTableNames("kanal")
             Dim list_of_selected_pipes = sellaTiaObvebexLongitudinalSection.GetLineFeaturesByQueryInTheRightOrder(list_of_pipe_layers,
                                                                                                            String.Format("ENABLED=True and c_stoka='{0}'",
-                                                                                                                         c_stoka))
+                                                                                                                         c_stoka.Replace("'", "''")))
             If list_of_selected_pipes IsNot Nothing Then
                 Dim sw As IO.StreamWriter = New IO.StreamWriter(strFileName, False, System.Text.Encoding.Default)
                 Dim list_of_id As IEnumerable(Of String) = Nothing
