@@ -41,10 +41,14 @@ Partial Friend Class sellaTiaObvebexSelection
                     For iRow As Integer = 0 To dtUniqueValue.Rows.Count - 1 Step 1
                         ' Doubled single quotes keep a value like A'B inside the quoted literal of
                         ' the filter expression.
-                        oIDs = sellaTiaObvebexMain.sellaTiaService.Table(strTableName).SelectObjectIDs(String.Format(strExpressFormat, dtUniqueValue.Rows(iRow).Item(0).ToString.Replace("'", "''")))
+                        Dim strFilter As String = String.Format(strExpressFormat, Convert.ToString(dtUniqueValue.Rows(iRow).Item(0), System.Globalization.CultureInfo.InvariantCulture).Replace("'", "''"))
+                        If dtUniqueValue.Rows(iRow).IsNull(0) AndAlso Not strExpressFormat.EndsWith("'") Then
+                            strFilter = String.Concat("ENABLED=True and ", strColumnName, " IS NULL")
+                        End If
+                        oIDs = sellaTiaObvebexMain.sellaTiaService.Table(strTableName).SelectObjectIDs(strFilter)
                         ' A value with no enabled rows gets no file.
                         If Not oIDs Is Nothing AndAlso oIDs.Count > 0 Then
-                            Dim strFile As String = String.Concat(strFileNameTemplate, dtUniqueValue.Rows(iRow).Item(0).ToString, fiFile.Extension)
+                            Dim strFile As String = String.Concat(strFileNameTemplate, ToFileNamePart(dtUniqueValue.Rows(iRow).Item(0).ToString), fiFile.Extension)
                             ' Any extension other than .xml or .mus, in any letter case, writes
                             ' nothing.
                             If String.Equals(fiFile.Extension.ToUpper, ".XML") Then
@@ -61,5 +65,12 @@ Partial Friend Class sellaTiaObvebexSelection
             sellaTiaObvebexMain.GlobalWriteError("sellaTiaDataXML:SaveSelectionByUniqueValue", ex, "")
         End Try
     End Sub
+
+    Private Function ToFileNamePart(ByVal strValue As String) As String
+        For Each c As Char In System.IO.Path.GetInvalidFileNameChars()
+            strValue = strValue.Replace(c, "_"c)
+        Next
+        Return strValue
+    End Function
 
 End Class
