@@ -367,7 +367,7 @@ Partial Friend Class sellaTiaObvebexTools
             connectedNode = sellaTiaService.Table("k_uzel").Feature(CatchmentList.Item(i).ToConnection.FeatureID)
             If IsUpstrNode Then
               PipeList = GetNodeConnectedPipesLeadingOut(connectedNode)
-              If PipeList Is Nothing Then PipeList = GetNodeConnectedPipesLeadingOut(connectedNode)
+              If PipeList Is Nothing Then PipeList = GetNodeConnectedPipesLeadingIn(connectedNode)
             Else
               PipeList = GetNodeConnectedPipesLeadingIn(connectedNode)
               If PipeList Is Nothing Then PipeList = GetNodeConnectedPipesLeadingOut(connectedNode)
@@ -709,7 +709,7 @@ Partial Friend Class sellaTiaObvebexTools
 
         ' Only catchments that already have a connection are used. Every outgoing pipe of that
         ' node gets the catchment ID, replacing any earlier link.
-        If CatchmentList.Item(i).ToConnection.IsValid Then
+        If CatchmentList.Item(i).ToConnection IsNot Nothing AndAlso CatchmentList.Item(i).ToConnection.IsValid Then
 
           ConnectedNode = GetCatchmentConnectedNode(CatchmentList.Item(i))
           If ConnectedNode IsNot Nothing Then
