@@ -152,9 +152,11 @@ Partial Friend Class sellaTiaObvebexTools
                     If PipeHeight = Int32.MaxValue Then PipeHeight = 0.0R
                     ' Slope as a fraction, from the upper node invert down to the main pipe axis
                     ' over the connection's polyline length. Invert 301.00, main invert 299.80 and
-                    ' height 0.40 give an axis of 300.00, and over 25 a slope of 0.04. Without an
-                    ' upper invert, minSlope / 1000 is used instead: 20 gives 0.02.
+                    ' height 0.40 give an axis of 300.00, and over 25 a slope of 0.04. The slope is
+                    ' kept between minSlope / 1000 and maxSlope / 1000. Without an upper invert,
+                    ' minSlope / 1000 is used instead: 20 gives 0.02.
                     HC_Slope = (UpstreamNodeInvert - (DayCurve_AbsoluteAddress + PipeHeight / 2.0R)) / PipeLength
+                    HC_Slope = Max(minSlope / 1000.0R, Min(maxSlope / 1000.0R, HC_Slope))
                 Else
                     HC_Slope = minSlope / 1000.0R
                 End If
@@ -323,6 +325,7 @@ Partial Friend Class sellaTiaObvebexTools
 
                 UpstreamNodeTerrain = GetNodeTerrainLevel(UpstreamNode)
                 DownstreamNodeTerrain = GetNodeTerrainLevel(DownstreamNode)
+                If UpstreamNodeTerrain = Int32.MaxValue OrElse DownstreamNodeTerrain = Int32.MaxValue Then Continue For
                 UpstreamNodeTerrain -= minDepth
                 DownstreamNodeTerrain -= minDepth
                 ' Length is the straight distance between the two node points, not the selected
@@ -601,8 +604,10 @@ Partial Friend Class sellaTiaObvebexTools
                     ' DownstreamPipeInvert is now the upstream level, so the slope is positive
                     ' when the new upstream end is higher. Old levels 100.50 and 100.00 over 50
                     ' give -10.
-                    PipeSlope = (DownstreamPipeInvert - UpstreamPipeInvert) / PipeLength * 1000.0R
-                    sellaTiaObvebexAttributes.SetPipeSlope(pipes(ix), PipeSlope)
+                    If UpstreamPipeInvert <> Int32.MaxValue AndAlso DownstreamPipeInvert <> Int32.MaxValue AndAlso PipeLength <> Int32.MaxValue Then
+                        PipeSlope = (DownstreamPipeInvert - UpstreamPipeInvert) / PipeLength * 1000.0R
+                        sellaTiaObvebexAttributes.SetPipeSlope(pipes(ix), PipeSlope)
+                    End If
                 Next
 
             Else
