@@ -358,8 +358,9 @@ Partial Friend Class sellaTiaObvebexTools
                         ' appended to the start pipe's line.
                         For index As Integer = 1 To lstVertexes.Length - 1
                             If index = lstVertexes.Length - 1 Then
-                                If oNode.DataRow("dno").GetType IsNot GetType(System.DBNull) Then
-                                    lstVertexes(index).Z = CDbl(oNode.DataRow("dno"))
+                                Dim oEndNode As sellaTia.TypeLib.IFeature = sellaTiaObvebexAttributes.GetPipeDownstreamNode(lstOfFeatures(iIndexEnd))
+                                If oEndNode IsNot Nothing AndAlso oEndNode.DataRow("dno").GetType IsNot GetType(System.DBNull) Then
+                                    lstVertexes(index).Z = CDbl(oEndNode.DataRow("dno"))
                                 End If
                             End If
                             lstOfFeatures(iIndexStart).GraphicObject.Vertexes.Add(lstVertexes(index))
