@@ -92,8 +92,9 @@ Partial Friend Class sellaTiaObvebexUsek
         Dim oFeatures As List(Of sellaTia.TypeLib.IFeature) = GetListOfDisplayedFeatures()
         If oFeatures Is Nothing OrElse oFeatures.Count = 0 Then Exit Sub
         ' Map redrawing stays off while the vertexes of all segments are rewritten. It is switched
-        ' back on only after the last segment.
+        ' back on after the last segment, or when a segment fails.
         sellaTiaObvebexMain.sellaTiaService.GlobalStopRedrawing = True
+        Try
         Dim oGraphicObject As sellaTia.TypeLib.IGraphicObject = Nothing
         Dim oVertexes As List(Of sellaTia.TypeLib.unEdPoint) = Nothing
         Dim dLevelI As Double = 0, dLevelK As Double = 0, dZ As Double = 0, dTotalDistance As Double = 0, iVertLast As Integer = 0
@@ -123,7 +124,11 @@ Partial Friend Class sellaTiaObvebexUsek
             oGraphicObject.ExtendsRefresh()
             oFeatures(iFeature).GraphicObject = oGraphicObject
         Next
-        sellaTiaObvebexMain.sellaTiaService.GlobalStopRedrawing = False
+        Catch ex As System.Exception
+            sellaTiaObvebexMain.GlobalWriteError("sellaTiaObvebexUsek:toolFillVertexesByInvert_Click", ex, "")
+        Finally
+            sellaTiaObvebexMain.sellaTiaService.GlobalStopRedrawing = False
+        End Try
     End Sub
 
     Private Sub toolQuery_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles toolQuery.Click
