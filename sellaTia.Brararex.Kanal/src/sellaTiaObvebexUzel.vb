@@ -361,7 +361,7 @@ Friend Class sellaTiaObvebexUzel
                 list_of_vertexes = sellaTia_geo_object.Vertexes
                 double_value = sellaTiaObvebexAttributes.GetNodeInvertLevel(list_of_features(i))
                 ' Only the first vertex gets the invert level as Z.
-                list_of_vertexes(0).Z = double_value
+                If double_value <> Integer.MaxValue Then list_of_vertexes(0).Z = double_value
                 ' This follows the same write-back order as SetDataUzlu: set Vertexes, refresh
                 ' extents, then assign GraphicObject to the feature again.
                 sellaTia_geo_object.Vertexes = list_of_vertexes
@@ -853,6 +853,8 @@ Friend Class sellaTiaObvebexUzel
                     ' With no rows there is no row to update, so the grid is refilled with just
                     ' this node under its new name.
                     Me.AccelerateDialogueLoad(_mSellaTiaID)
+                Else
+                    Me.DataGrid.Rows(_mRowIndex).Cells("UNEDID").Value = _mSellaTiaID
                 End If
 
                 Me.DoRenamingInConnectedObjects(str_sellatia_id_original, _mSellaTiaID)
@@ -919,6 +921,7 @@ Friend Class sellaTiaObvebexUzel
                 ' Empty or non-numeric text stores Integer.MaxValue, the marker that the level is
                 ' unset.
                 sellaTiaObvebexAttributes.SetNodeInvertLevel(uzel, Integer.MaxValue)
+                Me.DataGrid.Rows(_mRowIndex).Cells("dno").Value = Nothing
             End If
 
             If Me.txtTerrain.Text.Length > 0 AndAlso Double.TryParse(Me.txtTerrain.Text, double_value) Then
@@ -926,6 +929,7 @@ Friend Class sellaTiaObvebexUzel
                 Me.DataGrid.Rows(_mRowIndex).Cells("teren").Value = double_value.ToString("N3")
             Else
                 sellaTiaObvebexAttributes.SetNodeTerrainLevel(uzel, Integer.MaxValue)
+                Me.DataGrid.Rows(_mRowIndex).Cells("teren").Value = Nothing
             End If
 
             sellaTiaObvebexAttributes.SetNodeNote(uzel, Me.txtNote.Text)
