@@ -312,11 +312,11 @@ Partial Friend Class sellaTiaObvebexSelection
                             ' The selection name is the file name up to its first dot, e.g.
                             ' Trunk.A.mus gives Trunk. A dot always exists here because the
                             ' extension matched.
-                            LoadDataSelection_MUS(lstFileIn.Items([iF]).ToString, oFI.Name.Substring(0, oFI.Name.IndexOf(".")), sFieldName, chkSetSelected.Checked, rbSetNameLongProf.Checked)
+                            LoadDataSelection_MUS(lstFileIn.Items([iF]).ToString, oFI.Name.Substring(0, oFI.Name.IndexOf(".")), sFieldName, chkSetSelected.Checked, chkSetName.Checked AndAlso rbSetNameLongProf.Checked)
                         Case ".LPF" 'LPF
-                            LoadDataSelection_LPF(lstFileIn.Items([iF]).ToString, oFI.Name.Substring(0, oFI.Name.IndexOf(".")), sFieldName, chkSetSelected.Checked, rbSetNameLongProf.Checked)
+                            LoadDataSelection_LPF(lstFileIn.Items([iF]).ToString, oFI.Name.Substring(0, oFI.Name.IndexOf(".")), sFieldName, chkSetSelected.Checked, chkSetName.Checked AndAlso rbSetNameLongProf.Checked)
                         Case ".XML" ' XML hydraulic model
-                            LoadDataSelection_XML(lstFileIn.Items([iF]).ToString, oFI.Name.Substring(0, oFI.Name.IndexOf(".")), sFieldName, chkSetSelected.Checked, rbSetNameLongProf.Checked)
+                            LoadDataSelection_XML(lstFileIn.Items([iF]).ToString, oFI.Name.Substring(0, oFI.Name.IndexOf(".")), sFieldName, chkSetSelected.Checked, chkSetName.Checked AndAlso rbSetNameLongProf.Checked)
                     End Select
                 Next
                 sellaTiaService.EndProgress()
@@ -384,9 +384,8 @@ Partial Friend Class sellaTiaObvebexSelection
                 SR.Close()
                 SR.Dispose()
 
-                ' Lines are split on Environment.NewLine, which is CRLF on Windows. A file with
-                ' bare LF line ends arrives as one line and is read as a single section name.
-                Dim strLine() As String = Regex.Split(strData, System.Environment.NewLine)
+                ' Lines are split on CRLF, bare LF or bare CR line ends.
+                Dim strLine() As String = Regex.Split(strData, "\r\n|\n|\r")
                 Dim new_section As Boolean = False
                 Dim section_name As String = String.Empty
                 Dim pos As Integer = 0
