@@ -131,7 +131,7 @@ Public Class unEdObvebexSettings
                e.DrawBackground()
 
                ' Ohraničení položky, pokud je to třeba
-               If ((e.State = DrawItemState.Focus) OrElse (e.State = DrawItemState.Selected)) Then
+               If (((e.State And DrawItemState.Focus) = DrawItemState.Focus) OrElse ((e.State And DrawItemState.Selected) = DrawItemState.Selected)) Then
                    e.DrawFocusRectangle()
                End If
 
@@ -151,11 +151,12 @@ Public Class unEdObvebexSettings
                strText = lbList.Items.Item(e.Index).ToString
                If strText.Length > 0 Then
                    rect = RectangleF.FromLTRB(e.Bounds.Left + 5, e.Bounds.Top + 2, e.Bounds.Right - 5, e.Bounds.Bottom - 5)
-                   Dim sf As New StringFormat
-                   sf.Alignment = StringAlignment.Center
-                   sf.LineAlignment = StringAlignment.Center
-                   sf.Trimming = StringTrimming.EllipsisCharacter		' Pokud se text nevleze, dává ...
-                   e.Graphics.DrawString(strText, Me.Font, Brushes.Black, rect, sf)
+                   Using sf As New StringFormat
+                       sf.Alignment = StringAlignment.Center
+                       sf.LineAlignment = StringAlignment.Center
+                       sf.Trimming = StringTrimming.EllipsisCharacter		' Pokud se text nevleze, dává ...
+                       e.Graphics.DrawString(strText, Me.Font, Brushes.Black, rect, sf)
+                   End Using
                End If
 
            End If
