@@ -75,7 +75,7 @@ Partial Friend Class sellaTiaObvebexTools
               'prevedu ji do blizsi jine vysky
               pipeLevelFrom = pipeTerrainLevelTo - pipeLevelFrom
               'prohodim
-              If pipeInvertLevelTo > pipeLevelFrom Then
+              If pipeLevelFrom > pipeInvertLevelTo Then
                 SetPipeDownstreamLevel(selectedPipes(i), pipeLevelFrom)
               Else
                 SetPipeDownstreamLevel(selectedPipes(i), 2147483647.0)
@@ -92,8 +92,8 @@ Partial Friend Class sellaTiaObvebexTools
               'prevedu ji do blizsi jine vysky
               pipeLevelTo = pipeTerrainLevelFrom - pipeLevelTo
               'prohodim
-              If pipeInvertLevelFrom > pipeLevelTo Then
-                SetPipeUpstreamLevel(selectedPipes(i), pipeTerrainLevelFrom - pipeLevelTo)
+              If pipeLevelTo > pipeInvertLevelFrom Then
+                SetPipeUpstreamLevel(selectedPipes(i), pipeLevelTo)
               Else
                 SetPipeUpstreamLevel(selectedPipes(i), 2147483647.0)
               End If
@@ -439,9 +439,10 @@ Partial Friend Class sellaTiaObvebexTools
                 pipeFeatureTable.FeatureAdd(newConnectionPipe)
                 If newConnectionPipe IsNot Nothing Then
                   newConnectionPipe.SubType = 50
-                  ' A zero distance means the manhole lies on the pipe line, so the length is
-                  ' taken from the two end points.
-                  If floatDist = 0 Then floatDist = PointToPointDistance(nodeFrom, nodeTo, False)
+                  ' A zero distance means the manhole lies on the pipe line, and an address of 0 or
+                  ' 100 moves the end point onto a node. In both cases the length is taken from the
+                  ' two end points.
+                  If floatDist = 0 OrElse floatAddress = 0 OrElse floatAddress = 100 Then floatDist = PointToPointDistance(nodeFrom, nodeTo, False)
                   SetPipeLength(newConnectionPipe, floatDist)
                   SetPipeProfileType(newConnectionPipe, 1)
                   SetPipeProfileName(newConnectionPipe, "DN200")
@@ -503,6 +504,7 @@ Partial Friend Class sellaTiaObvebexTools
     If floatVertexDist - floatPipeLength - rezerva < 0.5 Then
       'ma padnout na uzel
       If address < 50 Then address = 0 Else address = 100
+      If nodeFeature IsNot Nothing Then point_to.Copy(nodeFeature.GraphicObject.Vertexes(0))
     End If
     ' The address is a percentage along the pipe: 0 at the upstream node, 100 at the downstream
     ' one. It comes back unchanged unless it lies too close to a node, and then it becomes exactly
