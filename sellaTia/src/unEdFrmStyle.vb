@@ -603,7 +603,7 @@ Friend Class unEdFrmStyle
             ' Draw the background of the ListBox control for each item.
             e.DrawBackground()
             ' If the ListBox has focus, draw a focus rectangle around the selected item.
-            If e.State = DrawItemState.Focus OrElse e.State = DrawItemState.Selected Then e.DrawFocusRectangle()
+            If (e.State And DrawItemState.Focus) = DrawItemState.Focus OrElse (e.State And DrawItemState.Selected) = DrawItemState.Selected Then e.DrawFocusRectangle()
             ' Each item is 32 px high. Shrinking by 1 gives a 30 px white box, then by 4 more
             ' gives a 22 px drawing area with its centre line at the item's middle.
             r = e.Bounds
@@ -627,7 +627,7 @@ Friend Class unEdFrmStyle
             ' Draw the background of the ListBox control for each item.
             e.DrawBackground()
             ' If the ListBox has focus, draw a focus rectangle around the selected item.
-            If e.State = DrawItemState.Focus OrElse e.State = DrawItemState.Selected Then e.DrawFocusRectangle()
+            If (e.State And DrawItemState.Focus) = DrawItemState.Focus OrElse (e.State And DrawItemState.Selected) = DrawItemState.Selected Then e.DrawFocusRectangle()
             r = e.Bounds
             r.Inflate(-1, -1)
             e.Graphics.FillRectangle(Brushes.White, r)
@@ -663,7 +663,7 @@ Friend Class unEdFrmStyle
             e.DrawBackground()
 
             ' If the ListBox has focus, draw a focus rectangle around the selected item.
-            If e.State = DrawItemState.Focus OrElse e.State = DrawItemState.Selected Then e.DrawFocusRectangle()
+            If (e.State And DrawItemState.Focus) = DrawItemState.Focus OrElse (e.State And DrawItemState.Selected) = DrawItemState.Selected Then e.DrawFocusRectangle()
 
             r = e.Bounds
             r.Inflate(-1, -1)
@@ -691,7 +691,7 @@ Friend Class unEdFrmStyle
             ' Draw the background of the ListBox control for each item.
             e.DrawBackground()
             ' If the ListBox has focus, draw a focus rectangle around the selected item.
-            If e.State = DrawItemState.Focus OrElse e.State = DrawItemState.Selected Then e.DrawFocusRectangle()
+            If (e.State And DrawItemState.Focus) = DrawItemState.Focus OrElse (e.State And DrawItemState.Selected) = DrawItemState.Selected Then e.DrawFocusRectangle()
             r = e.Bounds
             r.Inflate(-1, -1)
             e.Graphics.FillRectangle(Brushes.White, r)
