@@ -135,7 +135,7 @@ Public Class unEdFrmSubTypeEdit
     If e.Index >= 0 Then
       Try
         e.DrawBackground()
-        If e.State = DrawItemState.Focus OrElse e.State = DrawItemState.Selected Then
+        If (e.State And DrawItemState.Focus) = DrawItemState.Focus OrElse (e.State And DrawItemState.Selected) = DrawItemState.Selected Then
           e.DrawFocusRectangle()
         End If
 
