@@ -93,8 +93,8 @@ Friend Class unEdFrmTopologyOverlay
             Try
                 '
                 e.DrawBackground()
-                If e.State = DrawItemState.Focus OrElse _
-                    e.State = DrawItemState.Selected Then
+                If (e.State And DrawItemState.Focus) = DrawItemState.Focus OrElse _
+                    (e.State And DrawItemState.Selected) = DrawItemState.Selected Then
                     e.DrawFocusRectangle()
                 End If
                 '
