@@ -83,7 +83,7 @@ Friend Class unEdFrmTableCopy
             If e.Index < 0 Then Exit Sub
 
             e.DrawBackground()
-            If e.State = DrawItemState.Focus OrElse e.State = DrawItemState.Selected Then e.DrawFocusRectangle()
+            If (e.State And DrawItemState.Focus) = DrawItemState.Focus OrElse (e.State And DrawItemState.Selected) = DrawItemState.Selected Then e.DrawFocusRectangle()
 
             Dim r As RectangleF = CType(e.Bounds, Drawing.RectangleF)
             r.Inflate(-1, -1)
@@ -122,6 +122,8 @@ Friend Class unEdFrmTableCopy
                 r = RectangleF.FromLTRB(loc.X - 1, loc.Y - 1, loc.X + 15, loc.Y + 15)
 
                 e.Graphics.DrawImage(hBmpPublic, e.Bounds.Left, e.Bounds.Top + (e.Bounds.Height - r.Height) / 2, r, GraphicsUnit.Pixel)
+                StringFormat.Dispose()
+                drawFont.Dispose()
 
             End If
 
