@@ -542,7 +542,7 @@ namespace sellaTia.Brararex.Voda
                 return;
 
             e.DrawBackground();
-            if (e.State == DrawItemState.Focus || e.State == DrawItemState.Selected)
+            if ((e.State & DrawItemState.Focus) == DrawItemState.Focus || (e.State & DrawItemState.Selected) == DrawItemState.Selected)
             {
                 e.DrawFocusRectangle();
             }
@@ -574,6 +574,7 @@ namespace sellaTia.Brararex.Voda
                 drawFormat.LineAlignment = StringAlignment.Center;
                 drawFormat.Trimming = StringTrimming.EllipsisCharacter;
                 e.Graphics.DrawString(sItemText, this.Font, Brushes.Black, rect, drawFormat);
+                drawFormat.Dispose();
             }
         }
 #endregion
