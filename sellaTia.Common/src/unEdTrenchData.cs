@@ -64,7 +64,7 @@ public partial class unEdTrenchData
 		try
 		{
 			e.DrawBackground();
-			if (e.State == DrawItemState.Focus || e.State == DrawItemState.Selected)
+			if ((e.State & DrawItemState.Focus) == DrawItemState.Focus || (e.State & DrawItemState.Selected) == DrawItemState.Selected)
 			{
 				e.DrawFocusRectangle();
 			}
@@ -92,6 +92,7 @@ public partial class unEdTrenchData
 				StringFormat tmpStringFormat = new StringFormat();
 				tmpStringFormat.Trimming = StringTrimming.EllipsisCharacter;
 				e.Graphics.DrawString(tmpCurrLstItem, this.Font, Brushes.Black, tmpRect, tmpStringFormat);
+				tmpStringFormat.Dispose();
 			}
 		}
 		catch (Exception ex)
