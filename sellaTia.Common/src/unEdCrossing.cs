@@ -401,9 +401,9 @@ namespace sellaTia.Common
 			}
 			try {
 				e.DrawBackground();
-				// The focus rectangle is drawn only when the state is exactly Focus or exactly
-				// Selected, not for combined states.
-				if (e.State == DrawItemState.Focus || e.State == DrawItemState.Selected) {
+				// The focus rectangle is drawn when the state holds Focus or Selected, alone or
+				// combined with other states.
+				if ((e.State & DrawItemState.Focus) == DrawItemState.Focus || (e.State & DrawItemState.Selected) == DrawItemState.Selected) {
 					e.DrawFocusRectangle();
 				}
 				RectangleF tArea = e.Bounds;
@@ -425,6 +425,7 @@ namespace sellaTia.Common
 					StringFormat tFormat = new StringFormat();
 					tFormat.Trimming = StringTrimming.EllipsisCharacter;
 					e.Graphics.DrawString(tText, this.Font, Brushes.Black, tArea, tFormat);
+					tFormat.Dispose();
 				}
 			} catch (Exception ex) {
 				unEdCommonMain.GlobalWriteError("unEdCrossing:lstList_DrawItem", ex, "");
