@@ -490,6 +490,7 @@ namespace sellaTia.Brararex.Voda
                     stringFormat.Trimming = StringTrimming.EllipsisPath;
 
                     e.Graphics.DrawString(text, this.lstFileIn.Font, Brushes.Black, rc, stringFormat);
+                    stringFormat.Dispose();
                 }
 
                 // The focus rectangle also marks selected rows, not only the focused one.
