@@ -202,10 +202,10 @@ namespace sellaTia.Brararex.Voda
                     {
                         layoutRectangle.Width -= 20f;
                     }
-                    e.Graphics.DrawString(itemText, Font, Brushes.Black, layoutRectangle, new StringFormat
+                    using (StringFormat format = new StringFormat { Trimming = StringTrimming.EllipsisCharacter })
                     {
-                        Trimming = StringTrimming.EllipsisCharacter
-                    });
+                        e.Graphics.DrawString(itemText, Font, Brushes.Black, layoutRectangle, format);
+                    }
                 }
                 if ((e.State & DrawItemState.Focus) == DrawItemState.Focus)
                 {
