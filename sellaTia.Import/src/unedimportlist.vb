@@ -55,6 +55,7 @@ Friend Class unEdImportList
                     Dim format As StringFormat = New StringFormat()
                     format.Trimming = StringTrimming.EllipsisCharacter
                     e.Graphics.DrawString(lbxText, Me.Font, Brushes.Black, stringRect, format)
+                    format.Dispose()
 
                 End If
 
