@@ -179,6 +179,7 @@ Partial Public Class sellaTiaObvebexSewer
                 ' Names longer than the row end with an ellipsis.
                 sf.Trimming = StringTrimming.EllipsisCharacter
                 e.Graphics.DrawString(Text, Font, Brushes.Black, r, sf)
+                sf.Dispose()
             End If
             If (e.State And DrawItemState.Focus) = DrawItemState.Focus Then e.DrawFocusRectangle()
             If (e.State And DrawItemState.Selected) = DrawItemState.Selected Then
