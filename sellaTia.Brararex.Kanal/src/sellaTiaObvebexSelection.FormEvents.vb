@@ -134,6 +134,7 @@ Partial Friend Class sellaTiaObvebexSelection
                     sf.Trimming = StringTrimming.EllipsisPath
                     ' Draws the main text 
                     e.Graphics.DrawString(text, Me.Font, Brushes.Black, r, sf)
+                    sf.Dispose()
                 End If
                 ' If the ListBox has focus, draw a focus rectangle around the selected item. 
                 If (e.State And DrawItemState.Focus) = DrawItemState.Focus OrElse (e.State And DrawItemState.Selected) = DrawItemState.Selected Then
