@@ -122,6 +122,31 @@ Namespace DataCommands
         End Sub
 
         <Fact>
+        Public Sub QueryByAttributes_QuotesAListedValueWithAnApostrophe_AndFindsDuplicatesOfAColumnWithASpace()
+            Table("wells", enumFeatureType.Point, "well owner", GetType(String))
+            Add("wells", "W1", 1, 1).DataRow("well owner") = "O'Neil"
+            Add("wells", "W2", 2, 2).DataRow("well owner") = "O'Neil"
+            Add("wells", "W3", 3, 3).DataRow("well owner") = "city"
+            Dim frm = Shown(Of unEdFrmQueryAttrib)()
+            frm.cbSystemTablesOnly.Checked = False
+            frm.cmbTable.SelectedItem = "wells"
+            frm.lstColumn.SelectedItem = "well owner"
+            Click(frm.btnValues)
+            frm.txtValue.Text = "[well owner] = "
+            frm.txtValue.SelectionStart = frm.txtValue.TextLength
+            ' a double-click on the value puts it into the expression at the caret
+            frm.lstValue.SelectedItem = "O'Neil"
+            frm.GetType.GetMethod("lstValue_MouseDoubleClick", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(frm, {frm.lstValue, New MouseEventArgs(MouseButtons.Left, 2, 5, 5, 0)})
+            Click(frm.cmdApply)
+            Assert.Equal({"W1", "W2"}, Selected("wells"))
+            objTables("wells").SetSelectedAllFeatures(False)
+            frm.tcSelectType.SelectedTab = frm.tpFunction
+            frm.rbFunctionDuplicityByAttribute.Checked = True
+            Click(frm.cmdApply)
+            Assert.Equal({"W1", "W2"}, Selected("wells"))
+        End Sub
+
+        <Fact>
         Public Sub QueryByLocation_SelectsTheTargetFeaturesInsideTheSource()
             Table("zones", enumFeatureType.Region)
             Square("zones", "Z1", 0, 0, 10)
