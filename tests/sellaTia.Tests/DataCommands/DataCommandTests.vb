@@ -247,6 +247,28 @@ Namespace DataCommands
         End Sub
 
         <Fact>
+        Public Sub ZonalStatistic_TakesTheMedianFromTheMiddleOfThreeValues()
+            ' six 5 m cells of one zone: the value 1 three times, 2 twice and 3 once
+            Table("cells", enumFeatureType.Point, "value", GetType(Integer))
+            Dim values() As Integer = {1, 1, 1, 2, 2, 3}
+            For i As Integer = 0 To 5
+                Add("cells", "C" & i, (i Mod 3) * 5 + 2.5, (i \ 3) * 5 + 2.5).DataRow("value") = values(i)
+            Next
+            Table("zones", enumFeatureType.Region)
+            Add("zones", "Z1", 0, 0, 0, 10, 15, 10, 15, 0)
+            Dim frm = Shown(Of unEdFrmZonalStatistic)()
+            frm.cbSourceTable.SelectedItem = "cells"
+            frm.cbSourceColumn.SelectedItem = "value"
+            frm.cbTargetTable.SelectedItem = "zones"
+            frm.txtWX.Text = "5"
+            frm.txtHY.Text = "5"
+            frm.chkTargetSelectedOnly.Checked = False
+            Click(frm.cmdApply)
+            Dim zone As DataRow = objTables("zs_zones_cells").DataTable.Rows.Find("Z1")
+            Assert.Equal({3, 1.0F, 2.0F}, {zone("zs_variety_count"), zone("zs_majority_1_value"), zone("zs_median_value")})
+        End Sub
+
+        <Fact>
         Public Sub CoordinateTransformation_FromWgs84ToSJtsk()
             Table("gps", enumFeatureType.Point)
             Add("gps", "G1", 14.42, 50.087)
