@@ -328,6 +328,28 @@ Namespace DataCommands
         End Sub
 
         <Fact>
+        Public Sub MultipleDataEdit_StoresTheCodeOfTheValueChosenFromACodeList()
+            Table("pipes", enumFeatureType.Edge, "material", GetType(Integer))
+            Add("pipes", "P1", 0, 0, 1, 1).Selected = True
+            Table("materials", enumFeatureType.ftNonSpatial, "name", GetType(String), "code", GetType(Integer))
+            For Each material In {("PVC", 7), ("steel", 9)}
+                Dim row As DataRow = objTables("materials").DataTable.NewRow
+                row("name") = material.Item1
+                row("code") = material.Item2
+                objTables("materials").DataTable.Rows.Add(row)
+            Next
+            objDataRelations.Add(New structDataRelations With {.src_table = "pipes", .src_column = "material", .rel_table = "materials", .rel_column = "code", .show_column = "name"})
+            Dim frm = Shown(Of unEdFrmMultiEdit)()
+            frm.cbSystemTablesOnly.Checked = False
+            frm.cmbTable.SelectedItem = "pipes"
+            frm.cmbColumn.SelectedItem = "material"
+            frm.cmbValue.SelectedIndex = 1
+            Click(frm.btnTransfer)
+            Click(frm.cmdApply)
+            Assert.Equal(9, objTables("pipes").Feature("P1").DataRow("material"))
+        End Sub
+
+        <Fact>
         Public Sub AttributeSynchronizationByFile_CopiesColumnsBetweenProjectTables()
             Table("survey", enumFeatureType.Point, "name", GetType(String), "level", GetType(Double))
             Add("survey", "S1", 0, 0).DataRow("name") = "N2"
