@@ -350,6 +350,27 @@ Namespace DataCommands
         End Sub
 
         <Fact>
+        Public Sub PolylineEditor_KeepsAnAngleLeftAsShown_AndTheHeightOfATurnedEnd()
+            Table("pipes", enumFeatureType.Edge)
+            Dim pipe As IFeature = Add("pipes", "P1", 0, 0, -10, -7)
+            Dim vertexes As List(Of unEdPoint) = pipe.GraphicObject.Vertexes
+            vertexes(1).Z = 250
+            pipe.GraphicObject.Vertexes = vertexes
+            Dim frm As New unEdFrmPolylineEdit With {.TableName = "pipes", .FeatureIndex = 0}
+            opened.Add(frm)
+            frm.Show()
+            frm.rbAttrib.Checked = True
+            ' the first segment points south-west; its angle and length are applied as shown
+            frm.cmdApply.PerformClick()
+            Dim lastVertex = Function() objTables("pipes").Feature("P1").GraphicObject.Vertex(1)
+            Assert.Equal({-10.0, -7.0, 250.0}, {lastVertex().X, lastVertex().Y, lastVertex().Z})
+            frm.nudAngle.Value = 90
+            frm.cmdApply.PerformClick()
+            Assert.Equal(250.0, lastVertex().Z)
+            Assert.NotEqual(-10.0, lastVertex().X)
+        End Sub
+
+        <Fact>
         Public Sub AttributeSynchronizationByFile_CopiesColumnsBetweenProjectTables()
             Table("survey", enumFeatureType.Point, "name", GetType(String), "level", GetType(Double))
             Add("survey", "S1", 0, 0).DataRow("name") = "N2"
