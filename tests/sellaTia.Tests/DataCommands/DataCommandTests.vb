@@ -371,6 +371,18 @@ Namespace DataCommands
         End Sub
 
         <Fact>
+        Public Sub SubTypes_TheFirstNewSubTypeOfAnEmptyCodeListGetsCodeOne()
+            Table("pipes", enumFeatureType.Edge)
+            Table("pipe_types", enumFeatureType.ftNonSpatial, "code", GetType(Integer), "name", GetType(String), "STYLE", GetType(Byte()))
+            objDataRelations.Add(New structDataRelations With {.src_table = "pipes", .src_column = "SUB_TYPE", .rel_table = "pipe_types", .rel_column = "code", .show_column = "name"})
+            Using frm As New unEdFrmSubTypeEdit With {.FeatureTable = "pipes"}
+                frm.ctxNew.PerformClick()
+                Assert.Equal({1}, objTables("pipe_types").DataTable.Rows.Cast(Of DataRow).Select(Function(r) CInt(r("code"))))
+                Assert.Equal(1, frm.lstList.Items.Count)
+            End Using
+        End Sub
+
+        <Fact>
         Public Sub AttributeSynchronizationByFile_CopiesColumnsBetweenProjectTables()
             Table("survey", enumFeatureType.Point, "name", GetType(String), "level", GetType(Double))
             Add("survey", "S1", 0, 0).DataRow("name") = "N2"
