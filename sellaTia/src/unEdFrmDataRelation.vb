@@ -115,7 +115,7 @@ Friend Class unEdFrmDataRelation
             Dim sDR As structDataRelations = CType(Me.lstList.Items(e.Index), structDataRelations)
             e.DrawBackground()
 
-            If e.State = DrawItemState.Focus OrElse e.State = DrawItemState.Selected Then
+            If (e.State And DrawItemState.Focus) = DrawItemState.Focus OrElse (e.State And DrawItemState.Selected) = DrawItemState.Selected Then
                 e.DrawFocusRectangle()
             End If
 
