@@ -28,7 +28,7 @@ Friend Class unEdFrmLabelDef
 
             e.DrawBackground()
 
-            If e.State = DrawItemState.Focus OrElse e.State = DrawItemState.Selected Then
+            If (e.State And DrawItemState.Focus) = DrawItemState.Focus OrElse (e.State And DrawItemState.Selected) = DrawItemState.Selected Then
                 e.DrawFocusRectangle()
             End If
 
