@@ -534,7 +534,7 @@ Friend Class unEdFrmLayout
             ' DrawItem is called with index -1 for an empty list.
             If e.Index < 0 Then Exit Sub
             e.DrawBackground()
-            If (e.State = DrawItemState.Focus) OrElse (e.State = DrawItemState.Selected) Then e.DrawFocusRectangle()
+            If (e.State And DrawItemState.Focus) = DrawItemState.Focus OrElse (e.State And DrawItemState.Selected) = DrawItemState.Selected Then e.DrawFocusRectangle()
 
             '`Definování velikosti každého objektu v listu
             Dim rect As RectangleF = e.Bounds
