@@ -314,6 +314,7 @@ Friend Class unEdFrmDataToFeature
 					e.Graphics.DrawString(sText, fntBold, Brushes.BlueViolet, rc, sf)
 					fntBold.Dispose()
 				End If
+				sf.Dispose()
 			End If
 
 		Catch ex As Exception
