@@ -90,6 +90,7 @@ Friend Class unEdFrmList
                 draw_format = New StringFormat
                 draw_format.Trimming = StringTrimming.EllipsisCharacter
                 e.Graphics.DrawString(draw_text, Font, Brushes.Black, draw_rect, draw_format)
+                draw_format.Dispose()
             End If
             If (e.State And DrawItemState.Focus) = DrawItemState.Focus Then
                 e.DrawFocusRectangle()
