@@ -93,7 +93,7 @@ Public Class unEdFrmJoin
     End Sub
 
     Private Sub cbTargetFillColumn_SelectedIndexChanged(sender As Object, e As EventArgs) Handles cbTargetFillColumn.SelectedIndexChanged
-        If cbConnectedTable.Items.Count > 0 Then
+        If cbConnectedTable.Items.Count > 0 AndAlso cbTargetFillColumn.SelectedIndex > -1 Then
             cbConnectedFillColumn.Items.Clear()
             Dim target_column As DataColumn = objTables(cbTargetTable.SelectedItem.ToString).DataTable.Columns(cbTargetFillColumn.SelectedItem.ToString)
             ' Offers only columns of the target fill column's type, so the copied value fits the
