@@ -488,6 +488,26 @@ Namespace DataCommands
             Assert.Equal(2, objTables.Count)
         End Sub
 
+        <Fact>
+        Public Sub JoinTables_ByAttribute_JoinsNoFeatureWithoutAKey()
+            Table("nodes", enumFeatureType.Point, "name", GetType(String), "level", GetType(Double))
+            Add("nodes", "N1", 0, 0)
+            Add("nodes", "N2", 5, 5).DataRow("name") = "A"
+            Table("survey", enumFeatureType.Point, "name", GetType(String), "level", GetType(Double))
+            Add("survey", "S1", 9, 9).DataRow("level") = 1.0
+            Add("survey", "S2", 7, 7).DataRow("name") = "A"
+            objTables("survey").Feature("S2").DataRow("level") = 2.0
+            Dim frm = Shown(Of unEdFrmJoin)()
+            frm.cbTargetTable.SelectedItem = "nodes"
+            frm.cbConnectedTable.SelectedItem = "survey"
+            frm.rbJoinByAttribute.Checked = True
+            frm.cbTargetJoinColumn.SelectedItem = "name"
+            frm.cbConnectedJoinColumn.SelectedItem = "name"
+            frm.cbTargetFillColumn.SelectedItem = "level"
+            Click(frm.cmdApply)
+            Assert.Equal({"", "2"}, objTables("nodes").Features.Select(Function(f) f.DataRow("level").ToString))
+            Assert.Equal({"N2"}, Selected("nodes"))
+        End Sub
     End Class
 
 End Namespace
