@@ -57,15 +57,15 @@ Namespace DataCommands
         End Function
 
         ''' <summary>
-        ''' Clicks the button; a message box that the click shows is closed, and its text returned.
+        ''' Clicks the button; a message box that the click shows is closed (or given the answer), and its text returned.
         ''' </summary>
-        Private Shared Function Click(button As Button) As String
+        Private Shared Function Click(button As Button, Optional answer As DialogResult = DialogResult.None) As String
             Dim message As String = Nothing
             Using t As New Timer With {.Interval = 100}
                 AddHandler t.Tick, Sub()
                                        For Each box As Form In Application.OpenForms.Cast(Of Form).Where(Function(f) f.GetType.Name = "MessageBoxForm").ToList
                                            message = CStr(box.GetType.GetField("msgbox_text", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(box))
-                                           box.Close()
+                                           If answer = DialogResult.None Then box.Close() Else box.DialogResult = answer
                                        Next
                                    End Sub
                 t.Start()
@@ -507,6 +507,25 @@ Namespace DataCommands
             Click(frm.cmdApply)
             Assert.Equal({"", "2"}, objTables("nodes").Features.Select(Function(f) f.DataRow("level").ToString))
             Assert.Equal({"N2"}, Selected("nodes"))
+        End Sub
+
+        <Fact>
+        Public Sub DataRelations_OfOneCodeList_AreEachSavedOnceWithTheirOwnColumns()
+            Table("pipes", enumFeatureType.Edge, "material", GetType(String), "owner", GetType(String))
+            Table("materials", enumFeatureType.ftNonSpatial, "code", GetType(String), "name", GetType(String))
+            objDataRelations.Add(New structDataRelations With {.src_table = "pipes", .src_column = "material", .rel_table = "materials", .rel_column = "code", .show_column = "name", .order_column = "name"})
+            objDataRelations.Add(New structDataRelations With {.src_table = "pipes", .src_column = "owner", .rel_table = "materials", .rel_column = "code", .show_column = "code", .order_column = "code"})
+            Dim frm As New unEdFrmDataRelation With {.TableName = "pipes"}
+            opened.Add(frm)
+            frm.Show()
+            frm.lstList.SelectedIndex = 1
+            Assert.Equal("code", frm.cmbShowColumn.SelectedItem)
+            frm.cmbOrderColumn.SelectedItem = "name"
+            Click(frm.cmdApply, DialogResult.Yes)
+            frm.lstList.SelectedIndex = 0
+            frm.lstList.SelectedIndex = 1
+            Click(frm.cmdApply, DialogResult.Yes)
+            Assert.Equal({"name", "name"}, objDataRelations.Select(Function(r) r.order_column))
         End Sub
     End Class
 
