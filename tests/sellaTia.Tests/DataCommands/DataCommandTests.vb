@@ -527,6 +527,27 @@ Namespace DataCommands
             Click(frm.cmdApply, DialogResult.Yes)
             Assert.Equal({"name", "name"}, objDataRelations.Select(Function(r) r.order_column))
         End Sub
+
+        <Fact>
+        Public Sub LabelDefinitions_RenamingATargetTable_KeepsTheOtherDefinitionsAndTables()
+            Table("wells", enumFeatureType.Point)
+            For Each target In {"wells_names", "wells_depths"}
+                Table(target, enumFeatureType.enumText)
+                objLabelDefinition.Add(New structLabelDef With {.description = target, .source_table = "wells", .target_table = target,
+                                                               .target_value = "[UNEDID]", .Font = New Global.sellaTia.Style.clsFont With {.Name = "Arial", .Size = 3.5}})
+            Next
+            Dim frm As New unEdFrmLabelDef
+            frm.SetTableName("wells")
+            opened.Add(frm)
+            frm.Show()
+            frm.txtExisting.Text = "wells_ids"
+            frm.mnuSave.PerformClick()
+            Assert.Equal(2, frm.lstList.Items.Count)
+            ' renamed onto the table of the other definition, the old table stays
+            frm.txtExisting.Text = "wells_depths"
+            frm.mnuSave.PerformClick()
+            Assert.True(objTables.ContainsKey("wells_ids"))
+        End Sub
     End Class
 
 End Namespace
