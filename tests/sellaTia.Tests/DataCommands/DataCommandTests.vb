@@ -548,6 +548,22 @@ Namespace DataCommands
             frm.mnuSave.PerformClick()
             Assert.True(objTables.ContainsKey("wells_ids"))
         End Sub
+
+        <Fact>
+        Public Sub TableStructure_ChangingTheType_CopiesTheValuesThatConvert_AndSetsTheNewDefault()
+            Table("wells", enumFeatureType.Point, "depth", GetType(String))
+            Add("wells", "W1", 0, 0).DataRow("depth") = "3000000000"
+            Add("wells", "W2", 5, 5).DataRow("depth") = "7"
+            Dim frm As New unEdFrmColumnStructure With {.TableName = "wells", .FieldName = "depth"}
+            Assert.True(frm.PrepareDialogForDisplaying())
+            opened.Add(frm)
+            frm.Show()
+            frm.cmbAdjDataType.SelectedItem = "System.Int32"
+            frm.txtAdjDefaultValue.Text = "0"
+            frm.cmdApply.PerformClick()
+            Assert.Equal({"", "7"}, objTables("wells").Features.Select(Function(f) f.DataRow("depth").ToString))
+            Assert.Equal(0, objTables("wells").DataTable.Columns("depth").DefaultValue)
+        End Sub
     End Class
 
 End Namespace
