@@ -564,6 +564,35 @@ Namespace DataCommands
             Assert.Equal({"", "7"}, objTables("wells").Features.Select(Function(f) f.DataRow("depth").ToString))
             Assert.Equal(0, objTables("wells").DataTable.Columns("depth").DefaultValue)
         End Sub
+
+        <Fact>
+        Public Sub DataTransfer_ACaseListSavedAfterAnotherPairIsSelected_GoesToThePairItWasOpenedFor()
+            Table("survey", enumFeatureType.Point, "kind", GetType(String))
+            Add("survey", "S1", 1, 2).DataRow("kind") = "MH"
+            Table("nodes", enumFeatureType.Point, "type", GetType(String), "owner", GetType(String))
+            Dim frm As New unEdFrmDataToFeature
+            Assert.True(frm.PrepareDialogForDisplaying())
+            opened.Add(frm)
+            frm.Show()
+            frm.cmbSourceTable.SelectedItem = "survey"
+            frm.cmbTargetTable.SelectedItem = "nodes"
+            frm.cmbSourceColumn.SelectedItem = "kind"
+            frm.chkSelectedOnly.Checked = False
+            For Each target In {"type", "owner"}
+                frm.cmbTargetColumn.SelectedItem = target
+                frm.btnTransfer.PerformClick()
+            Next
+            frm.lstDataFlowDef.SelectedIndex = 0
+            frm.ctxMenuCase.PerformClick()
+            Dim editor As unEdFrmGridEdit = Application.OpenForms.OfType(Of unEdFrmGridEdit).Last
+            editor.DataGrid.Rows.Add("manhole", "MH")
+            frm.lstDataFlowDef.SelectedIndex = 1
+            editor.cmdOK.PerformClick()
+            Click(frm.cmdApply)
+            Dim node As IFeature = objTables("nodes").Features.Single
+            Assert.Equal({"manhole", "MH"}, {node.DataRow("type"), node.DataRow("owner")})
+        End Sub
+
     End Class
 
 End Namespace
