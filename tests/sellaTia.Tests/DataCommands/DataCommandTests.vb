@@ -593,6 +593,20 @@ Namespace DataCommands
             Assert.Equal({"manhole", "MH"}, {node.DataRow("type"), node.DataRow("owner")})
         End Sub
 
+
+        <Fact>
+        Public Sub ListDialog_ClearingTheFilter_OffersEveryColumnAgain()
+            Table("pipes", enumFeatureType.Edge, "material", GetType(String))
+            Dim frm As New unEdFrmList
+            frm.ListAllFields("pipes")
+            opened.Add(frm)
+            frm.Show()
+            frm.txtFilter.Text = "mat*"
+            Assert.Equal({"material"}, frm.lstList.Items.Cast(Of String))
+            frm.txtFilter.Text = "["
+            frm.txtFilter.Text = ""
+            Assert.Equal(objTables("pipes").DataTable.Columns.Cast(Of DataColumn).Count(Function(c) c.DataType IsNot GetType(Byte())), frm.lstList.Items.Count)
+        End Sub
     End Class
 
 End Namespace
