@@ -1137,6 +1137,7 @@ Friend Class unEdMDIForm
             'new form
             frm = New unEdFrmAboutBox
             frm.ShowDialog()
+            frm.Dispose()
         Catch exc As Exception
             Call unEdMain.GlobalWriteError("unEdMDIForm:mnuHelpAbout_Click", exc, "", "unEd")
         End Try
