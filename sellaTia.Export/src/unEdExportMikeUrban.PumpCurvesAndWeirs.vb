@@ -16,7 +16,7 @@ Partial Module unEdExportMikeUrban
                 UpdatePumpCurveTables(k_cerpadlo, dt, rows(0), sDTTabD)
             Else
                 row = sDTTab.NewRow
-                If sDTTab.Rows.Count < 1 Then
+                If IsDBNull(sDTTab.Compute("MAX(OBJECTID)", "")) Then
                     row("OBJECTID") = 1
                 Else
                     row("OBJECTID") = CInt(sDTTab.Compute("MAX(OBJECTID)", "")) + 1
@@ -269,7 +269,7 @@ Partial Module unEdExportMikeUrban
 
             Dim recordID As Integer = 1
             Dim row As DataRow = sDTWeir.NewRow
-            If sDTWeir.Rows.Count > 0 Then recordID = CInt(sDTWeir.Compute("MAX(OBJECTID)", "")) + 1
+            If Not IsDBNull(sDTWeir.Compute("MAX(OBJECTID)", "")) Then recordID = CInt(sDTWeir.Compute("MAX(OBJECTID)", "")) + 1
             ' OBJECTID must be set before UpdateWeir runs, because the shape index row is keyed on
             ' it. The row is added to the table only after all its fields are filled.
             row("OBJECTID") = recordID
@@ -477,7 +477,7 @@ Partial Module unEdExportMikeUrban
                 UpdateWeirCurveTables(k_preliv, dt, rows(0), sDTTabD)
             Else
                 row = sDTTab.NewRow
-                If sDTTab.Rows.Count < 1 Then
+                If IsDBNull(sDTTab.Compute("MAX(OBJECTID)", "")) Then
                     row("OBJECTID") = 1
                 Else
                     row("OBJECTID") = CInt(sDTTab.Compute("MAX(OBJECTID)", "")) + 1
@@ -505,6 +505,7 @@ Partial Module unEdExportMikeUrban
             ' Weir curves are always stored with TypeNo 6, whatever their source.
             new_row("TypeNo") = 6
             new_row("Description") = strDesc
+            If h Is Nothing OrElse Q Is Nothing Then Exit Sub
 
             'Reset value in table ms_TabD
             Dim rows() As DataRow
