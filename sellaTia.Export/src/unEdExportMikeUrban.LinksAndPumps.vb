@@ -255,6 +255,7 @@ Partial Module unEdExportMikeUrban
             ' The description is always overwritten, including with the fallback text when no
             ' curve was found.
             row.Item("Description") = strDESC
+            If h Is Nothing OrElse Q Is Nothing Then Exit Sub
 
 
             Dim rowsTD() As DataRow
@@ -508,7 +509,7 @@ Partial Module unEdExportMikeUrban
             'výpočet objectid
             Dim rowNew As DataRow
             rowNew = sDTPump.NewRow
-            If sDTPump.Rows.Count > 0 Then
+            If Not IsDBNull(sDTPump.Compute("MAX(OBJECTID)", "")) Then
                 idn = CInt(sDTPump.Compute("MAX(OBJECTID)", "")) + 1
             End If
             ' OBJECTID is assigned before UpdatePump because the shape-index row it creates copies
