@@ -30,7 +30,7 @@ Partial Module unEdExportMikeUrban
                     new_row = sDT.NewRow
                     ' The id is recomputed for each vertex, so rows added in this loop get
                     ' consecutive ids. With MAX 41, three vertices get 42, 43 and 44.
-                    If sDT.Rows.Count < 1 Then
+                    If IsDBNull(sDT.Compute("MAX(OBJECTID)", "")) Then
                         new_row("OBJECTID") = 1
                     Else
                         new_row("OBJECTID") = CInt(sDT.Compute("MAX(OBJECTID)", "")) + 1
@@ -229,7 +229,7 @@ Partial Module unEdExportMikeUrban
             ' A new id is the current maximum plus one, or 1 for an empty table.
             Dim intNextID As Integer = 1
             Dim row As DataRow = sDTNode.NewRow
-            If sDTNode.Rows.Count > 0 Then
+            If Not IsDBNull(sDTNode.Compute("MAX(OBJECTID)", "")) Then
                 intNextID = CInt(sDTNode.Compute("MAX(OBJECTID)", "")) + 1
             End If
 
@@ -395,7 +395,7 @@ Partial Module unEdExportMikeUrban
                 UpdateGeometryTables(uzel, geometry_dt, row(0), sDTTabD)
             Else
                 Dim row_new As DataRow = sDTTab.NewRow
-                If sDTTab.Rows.Count < 1 Then
+                If IsDBNull(sDTTab.Compute("MAX(OBJECTID)", "")) Then
                     row_new("OBJECTID") = 1
                 Else
                     row_new("OBJECTID") = CInt(sDTTab.Compute("MAX(OBJECTID)", "")) + 1
@@ -423,6 +423,7 @@ Partial Module unEdExportMikeUrban
             ' TypeNo 31 marks the ms_Tab entry that this geometry writes.
             row("TypeNo") = 31
             row("Description") = strDesc
+            If h Is Nothing OrElse Sc Is Nothing OrElse Sa Is Nothing Then Exit Sub
 
             ' All table rows for this node are replaced. Old rows are deleted, then one row is
             ' written per height level with Sqn counting from 1 and Value1..3 = h, Sc, Sa.
@@ -439,7 +440,7 @@ Partial Module unEdExportMikeUrban
             num_of_rows = h.Length - 1
             For i = 0 To num_of_rows
                 Dim new_row As DataRow = sDTTabD.NewRow
-                If sDTTabD.Rows.Count < 1 Then
+                If IsDBNull(sDTTabD.Compute("MAX(OBJECTID)", "")) Then
                     new_row("OBJECTID") = 1
                 Else
                     new_row("OBJECTID") = CInt(sDTTabD.Compute("MAX(OBJECTID)", "")) + 1
@@ -645,7 +646,7 @@ Partial Module unEdExportMikeUrban
         Try
             Dim intNextID As Integer = 1
             Dim row As DataRow = sDTLink.NewRow
-            If sDTLink.Rows.Count > 0 Then
+            If Not IsDBNull(sDTLink.Compute("MAX(OBJECTID)", "")) Then
                 intNextID = CInt(sDTLink.Compute("MAX(OBJECTID)", "")) + 1
             End If
 
