@@ -69,7 +69,7 @@ Partial Module unEdExportMikeUrban
                     End If
                 Next i
 
-                ' Each table is written on its own. A failed Update of the orifice table is logged,
+                ' Each table is written on its own. A failed Update is logged,
                 ' and AcceptChanges runs only after a successful one, so one failing table does not
                 ' stop the others.
                 Try
@@ -83,18 +83,21 @@ Partial Module unEdExportMikeUrban
                     daOrificeShapeIndex.Update(dtOrificeShapeIndex)
                     dtOrificeShapeIndex.AcceptChanges()
                 Catch ex As Exception
+                    unEdExportMain.GlobalWriteError("unEdExportMikeUrban:SaveOrificeTable", ex, "")
                 End Try
 
                 Try
                     daProfil.Update(dtProfil)
                     dtProfil.AcceptChanges()
                 Catch ex As Exception
+                    unEdExportMain.GlobalWriteError("unEdExportMikeUrban:SaveOrificeTable", ex, "")
                 End Try
 
                 Try
                     daProfilD.Update(dtProfilD)
                     dtProfilD.AcceptChanges()
                 Catch ex As Exception
+                    unEdExportMain.GlobalWriteError("unEdExportMikeUrban:SaveOrificeTable", ex, "")
                 End Try
 
                 dtOrifice.Dispose()
@@ -411,30 +414,35 @@ Partial Module unEdExportMikeUrban
                     daCatchmentShapeIndex.Update(dtCatchmentShapeIndex)
                     dtCatchmentShapeIndex.AcceptChanges()
                 Catch ex As Exception
+                    unEdExportMain.GlobalWriteError("unEdExportMikeUrban:SaveCatchmentTable", ex, "")
                 End Try
 
                 Try
                     daCatchCon.Update(dtCatchCon)
                     dtCatchCon.AcceptChanges()
                 Catch ex As Exception
+                    unEdExportMain.GlobalWriteError("unEdExportMikeUrban:SaveCatchmentTable", ex, "")
                 End Try
 
                 Try
                     daCatchConLink.Update(dtCatchConLink)
                     dtCatchConLink.AcceptChanges()
                 Catch ex As Exception
+                    unEdExportMain.GlobalWriteError("unEdExportMikeUrban:SaveCatchmentTable", ex, "")
                 End Try
 
                 Try
                     daCatchConLinkShapeIndex.Update(dtCatchConLinkShapeIndex)
                     dtCatchConLinkShapeIndex.AcceptChanges()
                 Catch ex As Exception
+                    unEdExportMain.GlobalWriteError("unEdExportMikeUrban:SaveCatchmentTable", ex, "")
                 End Try
 
                 Try
                     daHModA.Update(dtHModA)
                     dtHModA.AcceptChanges()
                 Catch ex As Exception
+                    unEdExportMain.GlobalWriteError("unEdExportMikeUrban:SaveCatchmentTable", ex, "")
                 End Try
 
                 dtCatchment.Dispose()
@@ -486,7 +494,7 @@ Partial Module unEdExportMikeUrban
         Try
             Dim ID As Integer = 1
             Dim row As DataRow = sDTCatchment.NewRow
-            If sDTCatchment.Rows.Count > 0 Then
+            If Not IsDBNull(sDTCatchment.Compute("MAX(OBJECTID)", "")) Then
                 ID = CInt(sDTCatchment.Compute("MAX(OBJECTID)", "")) + 1
             End If
             row.Item("OBJECTID") = ID
