@@ -196,7 +196,7 @@ Partial Module unEdExportMikeUrban
                 Else
                     'add new CatchCon to table
                     Dim newrowCatchCon As DataRow = sDTCatchCon.NewRow
-                    If sDTCatchCon.Rows.Count > 0 Then
+                    If Not IsDBNull(sDTCatchCon.Compute("MAX(OBJECTID)", "")) Then
                         ' A new connection gets MAX(OBJECTID) + 1, or 1 for an empty table, as
                         ' both OBJECTID and MUID. Added rows count towards the maximum, so inserts
                         ' in one run get distinct ids.
@@ -215,7 +215,7 @@ Partial Module unEdExportMikeUrban
                 Else
                     'add new CatchConnLink to table
                     Dim newrowCatchCon As DataRow = sDTCatchConLink.NewRow
-                    If sDTCatchConLink.Rows.Count < 1 Then
+                    If IsDBNull(sDTCatchConLink.Compute("MAX(OBJECTID)", "")) Then
                         newrowCatchCon("OBJECTID") = 1
                     Else
                         newrowCatchCon("OBJECTID") = CInt(sDTCatchConLink.Compute("MAX(OBJECTID)", "")) + 1
@@ -246,7 +246,7 @@ Partial Module unEdExportMikeUrban
                 UpdateHModATable(povodi, rows(0), sOptionalAttributes, False)
             Else
                 Dim newrow As DataRow = sDTHModA.NewRow
-                If sDTHModA.Rows.Count < 1 Then
+                If IsDBNull(sDTHModA.Compute("MAX(OBJECTID)", "")) Then
                     newrow("OBJECTID") = 1
                 Else
                     newrow("OBJECTID") = CInt(sDTHModA.Compute("MAX(OBJECTID)", "")) + 1
@@ -537,7 +537,7 @@ Partial Module unEdExportMikeUrban
         Try
             Dim NetID As Integer = 1
             Dim LoadedAllocrow As DataRow = sDTLoadAlloc.NewRow
-            If sDTLoadAlloc.Rows.Count > 0 Then
+            If Not IsDBNull(sDTLoadAlloc.Compute("MAX(OBJECTID)", "")) Then
                 NetID = CInt(sDTLoadAlloc.Compute("MAX(OBJECTID)", "")) + 1
             End If
             LoadedAllocrow("OBJECTID") = NetID
