@@ -556,7 +556,7 @@ Partial Module unEdExportMikeUrban
             Dim row As DataRow = sDataTable.NewRow()
             ' New ids continue from the highest OBJECTID. The row is added after its values are
             ' set, so the next insert sees it. Example: highest 7 gives 8.
-            If sDataTable.Rows.Count < 1 Then
+            If IsDBNull(sDataTable.Compute("MAX(OBJECTID)", "")) Then
                 row("OBJECTID") = 1
             Else
                 row("OBJECTID") = CInt(sDataTable.Compute("MAX(OBJECTID)", "")) + 1
@@ -699,7 +699,7 @@ Partial Module unEdExportMikeUrban
     Private Sub InsertNewProfile(ByVal data_to_insert As DataRow, ByRef sDataTable As DataTable, ByRef sDT As DataTable)
         Try
             Dim row As DataRow = sDataTable.NewRow()
-            If sDataTable.Rows.Count < 1 Then
+            If IsDBNull(sDataTable.Compute("MAX(OBJECTID)", "")) Then
                 row("OBJECTID") = 1
             Else
                 row("OBJECTID") = CInt(sDataTable.Compute("MAX(OBJECTID)", "")) + 1
