@@ -112,9 +112,9 @@ Partial Module unEdExportMikeUrban
     Private Sub SaveNodeTable(ByVal dbCon As OleDb.OleDbConnection, ByRef sOptionalAttributes As Dictionary(Of String, DataColumn))
         Try
             Dim sNodes As List(Of IFeature) = unEdService.Table("k_uzel").SelectFeatures("ENABLED=True")
-            ' With no enabled nodes the method returns before anything is loaded, so
-            ' synchronization deletions are not done either.
-            If sNodes Is Nothing OrElse sNodes.Count < 1 Then Exit Sub
+            ' With no enabled nodes the method returns before anything is loaded, unless
+            ' synchronization deletions are to be done.
+            If sNodes Is Nothing OrElse (sNodes.Count < 1 AndAlso boolSynchronization = False) Then Exit Sub
 
             Dim idxGridSize As Double = GetSpatialIndexGridSize(dbCon, "msm_Node")
             Dim sTableStructData As IFeatureTable = unEdService.Table("c_data")
@@ -559,7 +559,7 @@ Partial Module unEdExportMikeUrban
     Private Sub SaveLinkTable(ByVal dbCon As OleDb.OleDbConnection, ByRef sOptionalAttributes As Dictionary(Of String, DataColumn))
         Try
             Dim sLinks As List(Of IFeature) = unEdService.Table("k_usek").SelectFeatures("ENABLED=True")
-            If sLinks Is Nothing OrElse sLinks.Count < 1 Then Exit Sub
+            If sLinks Is Nothing OrElse (sLinks.Count < 1 AndAlso boolSynchronization = False) Then Exit Sub
 
             Dim idxGridSize As Double = GetSpatialIndexGridSize(dbCon, "msm_Link")
             Dim sTableStructData As IFeatureTable = unEdService.Table("c_data")
