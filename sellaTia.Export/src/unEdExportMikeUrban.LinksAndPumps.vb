@@ -385,7 +385,7 @@ Partial Module unEdExportMikeUrban
         Try
             Dim sListPump As List(Of TypeLib.IFeature) = unEdService.Table("k_cerpadlo").SelectFeatures("ENABLED=True")
             If Not sListPump Is Nothing Then
-                If sListPump.Count > 0 Then
+                If sListPump.Count > 0 OrElse boolSynchronization Then
                     ' The grid size is read once per export and used for every pump's shape-index
                     ' row.
                     Dim sIndexGridData As Double = GetSpatialIndexGridSize(dbCon, "msm_Pump")
