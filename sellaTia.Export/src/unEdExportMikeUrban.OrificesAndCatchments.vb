@@ -14,7 +14,7 @@ Partial Module unEdExportMikeUrban
         Try
 
             Dim Orifice As List(Of IFeature) = unEdExportMain.unEdService.Table("k_otvor").SelectFeatures("ENABLED=True")
-            If Orifice IsNot Nothing AndAlso Orifice.Count > 0 Then
+            If Orifice IsNot Nothing AndAlso (Orifice.Count > 0 OrElse boolSynchronization) Then
                 Dim idxGridSize As Double = GetSpatialIndexGridSize(dbCon, "msm_Orifice")
                 Dim TabStructData As IFeatureTable = unEdExportMain.unEdService.Table("c_data")
 
@@ -343,7 +343,7 @@ Partial Module unEdExportMikeUrban
     Private Sub SaveCatchmentTable(ByVal dbCon As OleDbConnection, ByRef sOptionalAttributes As Dictionary(Of String, DataColumn))
         Try
             Dim Catchment As List(Of IFeature) = unEdExportMain.unEdService.Table("povodi").SelectFeatures("ENABLED=True")
-            If Catchment IsNot Nothing AndAlso Catchment.Count > 0 Then
+            If Catchment IsNot Nothing AndAlso (Catchment.Count > 0 OrElse boolSynchronization) Then
                 Dim idxGridSize As Double = GetSpatialIndexGridSize(dbCon, "ms_Catchment")
                 ' Catchments and their connection links have separate spatial index grid sizes.
                 Dim idxGridSizeConLink As Double = GetSpatialIndexGridSize(dbCon, "msm_CatchConLink")
