@@ -458,9 +458,9 @@ Partial Module unEdExportMikeUrban
     Private Sub SavePointInflowToLoadAllocation(ByVal dbCon As OleDb.OleDbConnection, ByRef sOptionalAttributes As Dictionary(Of String, DataColumn))
         Try
             ' Only enabled features with SUB_TYPE=1 and c_kategorie=1 are exported. If none match,
-            ' no table is loaded, and disabled features are not removed either.
+            ' no table is loaded, unless disabled features are to be removed.
             Dim uzlovy_vtoky As List(Of IFeature) = unEdService.Table("uzlovy_vtok").SelectFeatures("ENABLED=True and SUB_TYPE=1 and c_kategorie=1")
-            If uzlovy_vtoky IsNot Nothing AndAlso uzlovy_vtoky.Count > 0 Then
+            If uzlovy_vtoky IsNot Nothing AndAlso (uzlovy_vtoky.Count > 0 OrElse boolSynchronization = True) Then
                 'ms_LALoadAlloc 
                 Dim idxGridSize As Double = GetSpatialIndexGridSize(dbCon, "ms_LALoadAlloc")
                 'create and fill datatable with ms_LALoadAlloc
