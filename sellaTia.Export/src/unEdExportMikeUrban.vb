@@ -486,9 +486,9 @@ Partial Module unEdExportMikeUrban
             Dim c_material_table As IFeatureTable = unEdExportMain.unEdService.Table("c_material")
             ' select enabled row
             Dim c_material_rows As DataRow() = c_material_table.DataTable.Select("ENABLED=True")
-            ' With no enabled materials nothing is written, and in synchronization the disabled
-            ' ones are not removed either.
-            If c_material_rows.Length > 0 Then
+            ' With no enabled materials nothing is written, unless synchronization removes the
+            ' disabled ones.
+            If c_material_rows.Length > 0 OrElse boolSynchronization = True Then
                 Dim sDataTable As DataTable = Nothing
                 Dim dbAdapter As OleDbDataAdapter = Nothing
                 GetDataTableAdapter(dbCon, "SELECT * FROM ms_Material order by OBJECTID", sDataTable, dbAdapter)
@@ -625,7 +625,7 @@ Partial Module unEdExportMikeUrban
             Dim c_profile_table As IFeatureTable = unEdExportMain.unEdService.Table("c_profil_nazev")
             ' select enabled row
             Dim c_profil_rows As DataRow() = c_profile_table.DataTable.Select("ENABLED=True")
-            If c_profil_rows.Length > 0 Then
+            If c_profil_rows.Length > 0 OrElse boolSynchronization = True Then
                 Dim sDataTable As DataTable = Nothing
                 Dim dbAdapter As OleDbDataAdapter = Nothing
                 ' Profiles are kept in ms_CRS and their shape data in ms_CRSD. Both are loaded so
