@@ -203,6 +203,17 @@ Namespace Export
             Assert.Matches("Line = 'N1', 'C1', 1, 120, 0.50000", File.ReadAllText(Output("sewer.hgf")))
         End Sub
 
+        ''' <summary> A tabular weir names its Q-H dataset in c_qh_nazev; the dataset goes into the file as a weir's (TypeNo 6). </summary>
+        <Fact>
+        Public Sub MouseExport_WritesTheDatasetOfATabularWeir()
+            ExportProject.SetValues(objTables("c_data").DataTable.Rows.Add(), "nazev=QH1 typ=2")
+            ExportProject.Connect(ExportProject.AddFeature("k_preliv", enumGraphicObjectType.UsekObjekt, "W1", "uroven_hrany=102.5 sirka=2 c_vypocet_typ=4 c_qh_nazev=QH1 poznamka=overflow", 0, 0, 50, 0), "k_uzel", "N1", "k_uzel", "N2")
+            unEdExportMOUSE.SaveUNDFile(Output("weir.und"))
+            Dim und As String = File.ReadAllText(Output("weir.und"))
+            Assert.Matches("WEIR = 'W1', 'N1'.*'QH1'", und)
+            Assert.Matches("DataSetID = 'QH1'\s+TypeNo = 6", und)
+        End Sub
+
         ''' <summary>
         ''' The MIKE URBAN Simple XML groups the missing builders write: nodes, links with their ends, the
         ''' catchment, its connection and hydrology, the load allocation; geometry as WKB.
