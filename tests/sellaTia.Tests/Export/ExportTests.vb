@@ -239,6 +239,17 @@ Namespace Export
             Assert.Equal(100.0, BitConverter.ToDouble(shape, 25))
         End Sub
 
+        Private Function SimpleXmlRows(file_name As String, group As String, attribute As String) As String()
+            Return XDocument.Load(file_name).Root.Elements("Group").Where(Function(g) g.Attribute("Name").Value = group).Elements("Rows").Elements("R").Select(Function(r) CStr(r.Attribute(attribute))).ToArray
+        End Function
+
+        ''' <summary> A manhole without a width of its own takes 1 m from its pipes of 0.3 m, as do N1 and N2 theirs. </summary>
+        <Fact>
+        Public Sub MikeUrbanSimpleXmlExport_GivesAManholeWithoutAWidthTheDiameterOfItsPipes()
+            objTables("k_uzel").Feature("N3").DataRow("sirka") = DBNull.Value
+            unEdExportMikeUrbanSimpleXML.SaveMikeUrbanSimpleXMLFile(Output("mu.xml"), False)
+            Assert.Equal({"1", "1", "1"}, SimpleXmlRows(Output("mu.xml"), "msm_Node", "Diameter"))
+        End Sub
         <Fact>
         Public Sub DxfExport_ReadsBackWithItsEntities()
             sellaTiaExportDXF.SaveDXFFile(Output("sewer.dxf"), New List(Of String) From {"k_uzel", "k_usek", "povodi"})
