@@ -250,6 +250,20 @@ Namespace Export
             unEdExportMikeUrbanSimpleXML.SaveMikeUrbanSimpleXMLFile(Output("mu.xml"), False)
             Assert.Equal({"1", "1", "1"}, SimpleXmlRows(Output("mu.xml"), "msm_Node", "Diameter"))
         End Sub
+
+        ''' <summary> A pattern of one point has no time step and gets no rows; the next pattern keeps its own. </summary>
+        <Fact>
+        Public Sub MikeUrbanSimpleXmlExport_WritesThePatternsBesideOneOfASinglePoint()
+            For Each p As String() In {({"PT1", "1"}), ({"PT2", "2"})}
+                Dim pattern As DataRow = objTables("c_data").DataTable.Rows.Add()
+                ExportProject.SetValues(pattern, "nazev=" & p(0) & " typ=5")
+                pattern("h1") = {1, 2, 0, 0, 0, CInt(p(1)), 0, 0, 0}.Select(Function(b) CByte(b)).Concat({0, 0.5, 0.25, 1.5}.Take(2 * CInt(p(1))).SelectMany(Function(v) BitConverter.GetBytes(v))).ToArray
+            Next
+            unEdExportMikeUrbanSimpleXML.SaveMikeUrbanSimpleXMLFile(Output("mu.xml"), False)
+            Assert.Equal({"PT2", "PT2"}, SimpleXmlRows(Output("mu.xml"), "ms_DPPatternD", "PatternID"))
+            Assert.Equal({"06:00:00", "12:00:00"}, SimpleXmlRows(Output("mu.xml"), "ms_DPPatternD", "IntervalEnd"))
+        End Sub
+
         <Fact>
         Public Sub DxfExport_ReadsBackWithItsEntities()
             sellaTiaExportDXF.SaveDXFFile(Output("sewer.dxf"), New List(Of String) From {"k_uzel", "k_usek", "povodi"})
