@@ -273,6 +273,16 @@ Namespace Export
             Assert.Single(layers("povodi"))
         End Sub
 
+        ''' <summary> Drawn in the table's default look, the pipes take the linetype of their layer, which is dashed. </summary>
+        <Fact>
+        Public Sub DxfExport_DrawsTheDefaultLookByLayer()
+            CType(objTables("k_usek").DefaultStyle, IGraphicObjectEdgeStyle).Pen.DashStyle = Drawing.Drawing2D.DashStyle.Dash
+            sellaTiaExportDXF.SaveDXFFile(Output("dash.dxf"), New List(Of String) From {"k_usek"})
+            Dim dxf As String = File.ReadAllText(Output("dash.dxf"))
+            Assert.Matches("LAYER\s+2\s+k_usek\s+70\s+0\s+62\s+\d+\s+6\s+DASH\s", dxf)
+            Assert.Equal(2, Text.RegularExpressions.Regex.Matches(dxf, "LINE\s+8\s+k_usek\s+6\s+BYLAYER\s").Count)
+        End Sub
+
         <Fact>
         Public Sub ShpExport_ReadsBackWithItsFeatures()
             unEdExportByGdal.GeneralVectorDriverFileSave(folder, New List(Of String) From {"k_uzel", "k_usek", "povodi"}, "SHP")
