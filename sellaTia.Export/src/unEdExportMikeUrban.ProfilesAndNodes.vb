@@ -15,7 +15,7 @@ Partial Module unEdExportMikeUrban
             ' All existing rows for this cross-section are removed before the rewrite, even when
             ' the new shape turns out invalid. In that case the profile is left with no shape rows
             ' and the function returns -1.
-            Dim rows() As DataRow = sDT.Select(String.Format("CrsID='{0}'", data_to_insert("nazev")))
+            Dim rows() As DataRow = sDT.Select(String.Format("CrsID='{0}'", data_to_insert("nazev").ToString().Replace("'", "''")))
             If rows.Length > 0 Then
                 For i = 0 To rows.Length - 1
                     rows(i).Delete()
@@ -90,7 +90,7 @@ Partial Module unEdExportMikeUrban
                               ByRef row As DataRow,
                               ByRef sDT As DataTable)
         Try
-            Dim rows() As DataRow = sDT.Select(String.Format("CrsID='{0}'", data_to_delete("nazev")))
+            Dim rows() As DataRow = sDT.Select(String.Format("CrsID='{0}'", data_to_delete("nazev").ToString().Replace("'", "''")))
             If rows.Length > 0 Then
                 For i = 0 To rows.Length - 1
                     rows(i).Delete()
