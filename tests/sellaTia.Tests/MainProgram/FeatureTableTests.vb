@@ -160,6 +160,28 @@ Namespace MainProgram
             End Try
         End Sub
 
+        ''' <summary>
+        ''' Tables a plug-in adds under a name the project holds already all come in, each under a new name.
+        ''' </summary>
+        <Fact>
+        Public Sub TablesAddedUnderATakenName_AllComeIn()
+            MainWindow.Form()
+            Dim service As New unEdServis
+            Dim names As New List(Of String)
+            Try
+                For i As Integer = 1 To 3
+                    Dim t As IFeatureTable = NewTable("imported", enumFeatureType.Point)
+                    service.AddTable(t)
+                    names.Add(t.Name)
+                Next
+                Assert.Equal(3, names.Where(Function(n) objTables.ContainsKey(n)).Distinct.Count)
+            Finally
+                For Each n As String In names
+                    objTables.Remove(n)
+                Next
+            End Try
+        End Sub
+
     End Class
 
 End Namespace
