@@ -296,6 +296,39 @@ Namespace MapWindow
             End Using
         End Sub
 
+        ''' <summary>
+        ''' The property grid shows a pipe's sub-type by the name its relation gives the code (a small
+        ''' integer, as an Access project stores it), and shows a pipe whose sub-type is empty.
+        ''' </summary>
+        <Fact>
+        Public Sub PropertyGrid_ShowsTheSubTypeNameOfItsCode_AndAPipeWithoutSubType()
+            Dim properties As New unEdFrmProperties
+            InitialisePropertyGrid(properties.propGrid, properties.lblList)
+            CreateNewTable("pipe_kinds", "unassigned", enumFeatureType.ftNonSpatial, "pipe kinds")
+            Dim kinds As DataTable = objTables("pipe_kinds").DataTable
+            kinds.Columns.Add("code", GetType(Short))
+            kinds.Columns.Add("name", GetType(String))
+            kinds.Rows.Add(Nothing, True, False, 1, "sewer")
+            kinds.Rows.Add(Nothing, True, False, 2, "drain")
+            objDataRelations.Add(New structDataRelations With {.src_table = "pipes", .src_column = "SUB_TYPE", .rel_table = "pipe_kinds",
+                                                               .rel_column = "code", .show_column = "name", .order_column = "code"})
+            objTables("pipes").Feature("P1").DataRow("SUB_TYPE") = 2
+            objTables("pipes").Feature("P2").DataRow("SUB_TYPE") = DBNull.Value
+            Dim shown = Function(index As Integer) As String
+                            unEdProperiesEditor.TableName = "pipes"
+                            unEdProperiesEditor.FeatureIndex = index
+                            unEdProperiesEditor.FillPropertyGrid()
+                            Dim root As GridItem = properties.propGrid.SelectedGridItem
+                            Do While root.Parent IsNot Nothing
+                                root = root.Parent
+                            Loop
+                            Dim items = root.GridItems.Cast(Of GridItem).SelectMany(Function(c) c.GridItems.Cast(Of GridItem))
+                            Return String.Join(" ", {"UNEDID", "SUB_TYPE"}.Select(Function(n) items.First(Function(i) i.PropertyDescriptor.Name = n).Value))
+                        End Function
+            Assert.Equal("P1 drain", shown(0))
+            Assert.Equal("P2 ", shown(1))
+        End Sub
+
     End Class
 
 End Namespace
