@@ -711,11 +711,11 @@ set_level:      .Item(0, iRowIndex).Value = UpdateLanguageOfItem("unEdFrmGridEdi
                     DataGrid.Item(iColumnIndex, iRow).Value = uniqueValues(iRow)
                 Next
                 ' When the source column (1) is filled and a relation exists, column 0 gets the
-                ' related value for each source value. A value CInt cannot convert throws, and the
-                ' rest of column 0 stays unfilled.
+                ' related value for each source value, and nothing for an empty one. A value CInt
+                ' cannot convert throws, and the rest of column 0 stays unfilled.
                 If iRelationIndex > -1 AndAlso iColumnIndex = 1 Then
                     For iRow As Integer = 0 To uniqueValues.Count - 1
-                        DataGrid.Item(0, iRow).Value = GetDataRelationValue(iRelationIndex, CInt(uniqueValues(iRow)))
+                        DataGrid.Item(0, iRow).Value = If(IsDBNull(uniqueValues(iRow)), Nothing, GetDataRelationValue(iRelationIndex, CInt(uniqueValues(iRow))))
                     Next
                 End If
             Else
