@@ -353,7 +353,7 @@ Module unEdFeatures
             Dim target As clsFeatureTable = objTables(target_table)
             Dim sources As List(Of IFeature) = objTables(source_table).Features.FindAll(Function(s) s.Enabled AndAlso (s.Selected OrElse Not selected_only))
             For i As Integer = 0 To sources.Count - 1
-                Dim go As New clsGraphicObject
+                Dim go As New clsGraphicObject(sources(i).GraphicObject.Type)
                 go.Copy(sources(i).GraphicObject)
                 Dim f As IFeature = New clsFeature(go)
                 target.FeatureAdd(f)
