@@ -607,6 +607,35 @@ Namespace DataCommands
             frm.txtFilter.Text = ""
             Assert.Equal(objTables("pipes").DataTable.Columns.Cast(Of DataColumn).Count(Function(c) c.DataType IsNot GetType(Byte())), frm.lstList.Items.Count)
         End Sub
+
+        ''' <summary>
+        ''' Data to features: the features made from a region table keep their geometry in the saved project.
+        ''' </summary>
+        <Fact>
+        Public Sub DataToFeatures_KeepTheirGeometryInTheSavedProject()
+            Table("parcels", enumFeatureType.Region)
+            Square("parcels", "R1", 0, 0, 10)
+            Table("zones", enumFeatureType.Region)
+            Dim frm As New unEdFrmDataToFeature
+            opened.Add(frm)
+            frm.PrepareDialogForDisplaying()
+            frm.Show()
+            frm.cmbSourceTable.SelectedItem = "parcels"
+            frm.cmbTargetTable.SelectedItem = "zones"
+            frm.chkSelectedOnly.Checked = False
+            frm.cmdApply.PerformClick()
+            ApplicationInfo.ProjectName = IO.Path.Combine(IO.Path.GetTempPath(), "sellaTia_data_to_features_" & Guid.NewGuid.ToString("N") & ".h4db")
+            Try
+                unEdDataSQLite.SaveSQLiteDataFile()
+                NullProjectObjects()
+                unEdDataSQLite.LoadSQLiteDataFile(ApplicationInfo.ProjectName)
+                Dim zone As IExtends = objTables("zones").Features.Single.GraphicObject.Extends
+                Assert.Equal(New Double() {0, 0, 10, 10}, {zone.Xmin, zone.Ymin, zone.Xmax, zone.Ymax})
+            Finally
+                IO.File.Delete(ApplicationInfo.ProjectName)
+            End Try
+        End Sub
+
     End Class
 
 End Namespace
