@@ -64,7 +64,9 @@ Module unEdFeatures
     ''' </summary>
     Public Sub CreateNewTable(ByVal table_name As String, ByVal dataset As String, ByVal FeatureType As enumFeatureType, Optional ByVal description As String = "")
         Try
-            If objTables.ContainsKey(table_name) Then table_name &= "_" & Now.Hour.ToString & Now.Minute.ToString & Now.Second.ToString
+            While objTables.ContainsKey(table_name)
+                table_name &= "_" & Now.Hour.ToString & Now.Minute.ToString & Now.Second.ToString
+            End While
             Dim t As clsFeatureTable = GetNewTable(table_name, FeatureType, True)
             t.DataSet = dataset
             ' a table the program makes keeps its rows in the project; the loaders set the source they read
