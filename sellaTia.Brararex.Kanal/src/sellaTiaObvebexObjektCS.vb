@@ -455,6 +455,7 @@ Friend Class sellaTiaObvebexObjektCS
                 Me.FillGridByTableData(False)
             Else
                 Me._mIsQuery = True
+                Me._mSellaTiaID = String.Empty
 
                 Me.DataGrid.DataSource = Nothing
                 Me.DataGrid.RowCount = 0
