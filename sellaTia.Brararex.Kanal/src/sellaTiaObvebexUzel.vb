@@ -395,6 +395,7 @@ Friend Class sellaTiaObvebexUzel
                 Me.FillGridByTableData()
             Else
                 _mIsQuery = True
+                _mSellaTiaID = String.Empty
                 ' Entering query mode empties the grid and fields so they act as a blank query
                 ' form. Coordinates stay filled but are disabled by SetQueryState.
                 Me.DataGrid.DataSource = Nothing
