@@ -145,6 +145,7 @@ Partial Friend Class sellaTiaObvebexUsek
                 FillGridByTableData()
             Else
                 _mIsQuery = True
+                _mSellaTiaID = String.Empty
 
                 ' Entering query mode empties the grid and the fields so that they can take filter
                 ' criteria.
