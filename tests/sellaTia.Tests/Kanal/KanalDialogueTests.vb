@@ -96,6 +96,65 @@ Namespace Kanal
             Next
         End Sub
 
+        ''' <summary>
+        ''' A query that finds nothing, then Apply: the node, pipe, pump and weir shown before keep their id and nodes.
+        ''' </summary>
+        <Fact>
+        Public Sub EditorsLeaveTheShownFeatureAloneAfterAQueryWithoutMatch()
+            SewerNetwork.Build()
+            For Each id As String In {"CS1", "OK1"}
+                Dim f As IFeature = SewerNetwork.AddFeature(If(id = "CS1", "k_cerpadlo", "k_preliv"), enumGraphicObjectType.UsekObjekt, id, 50, 0, 0, 50, 20, 0)
+                f.FromConnection = objFactory.GetNewFeatureConnection("k_uzel", "N2")
+                f.ToConnection = objFactory.GetNewFeatureConnection("k_uzel", "N3")
+            Next
+            For Each shown As String() In {({"k_uzel", "N2"}), ({"k_usek", "P2"}), ({"k_cerpadlo", "CS1"}), ({"k_preliv", "OK1"})}
+                Assert.True(SewerNetwork.Plugin.RunFunction("EditByDialogue", shown(0), shown(1)))
+                Using editor As Form = Application.OpenForms.Cast(Of Form).Last
+                    Dim click = Sub(handler As String) editor.GetType.GetMethod(handler, Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(editor, {editor, EventArgs.Empty})
+                    click("toolQuery_Click")
+                    editor.Controls.Find("txtSellaTiaID", True).Single.Text = "none"
+                    click("toolSelect_Click")
+                    CType(editor.Controls.Find("btnApply", True).Single, Button).PerformClick()
+                End Using
+                Dim feature As IFeature = sellaTiaService.Table(shown(0)).Feature(shown(1))
+                Assert.NotNull(feature)
+                If shown(0) <> "k_uzel" Then Assert.Equal("N2", feature.FromConnection.FeatureID)
+            Next
+        End Sub
+
+        <Fact>
+        Public Sub PumpEditorKeepsTheQdHCurveType()
+            SewerNetwork.Build()
+            Dim pump As IFeature = SewerNetwork.AddFeature("k_cerpadlo", enumGraphicObjectType.UsekObjekt, "CS1", 50, 0, 0, 50, 20, 0)
+            pump.DataRow("c_vypocet_typ") = 4
+            Assert.True(SewerNetwork.Plugin.RunFunction("EditByDialogue", "k_cerpadlo", "CS1"))
+            Using editor As sellaTiaObvebexObjektCS = Application.OpenForms.OfType(Of sellaTiaObvebexObjektCS).Single
+                editor.btnApply.PerformClick()
+            End Using
+            Assert.Equal(4, CInt(pump.DataRow("c_vypocet_typ")))
+        End Sub
+
+        ''' <summary>
+        ''' The tools dialogue swaps the levels of a selected pipe by depth: each end takes the other end's depth below
+        ''' its own terrain (N2: terrain 104.5, invert 101.75; N3: terrain 104.0, invert 101.5).
+        ''' </summary>
+        <Fact>
+        Public Sub ToolsSwapThePipeLevelsByDepth()
+            SewerNetwork.Build()
+            Dim pipe As IFeature = sellaTiaService.Table("k_usek").Feature("P2")
+            pipe.DataRow("vtok") = 102.6
+            pipe.DataRow("vytok") = 102.0
+            pipe.Selected = True
+            Using tools As New sellaTiaObvebexTools
+                tools.Show()
+                tools.tcTab.SelectedTab = tools.tpSelectionTools
+                tools.rbSwapSelectedPipesConnections.Checked = True
+                tools.cbSwapSelectedPipesConnections.SelectedIndex = 1
+                tools.cmdApply.PerformClick()
+            End Using
+            Assert.Equal({102.5, 102.1}, {CDbl(pipe.DataRow("vtok")), CDbl(pipe.DataRow("vytok"))})
+        End Sub
+
         <Fact>
         Public Sub NodeRenamedInTheEditorKeepsItsPipesAndCatchment()
             SewerNetwork.Build()
