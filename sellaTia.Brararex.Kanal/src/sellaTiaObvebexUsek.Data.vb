@@ -322,8 +322,8 @@ Partial Friend Class sellaTiaObvebexUsek
             If (Not String.Equals(sNewID, Me._mSellaTiaID)) Then
                 Me.txtSellaTiaID.Text = Me._mSellaTiaID
                 ' AccelerateDialogueLoad is called with the new ID only when the grid holds no
-                ' rows.
-                If (Me.DataGrid.Rows.Count < 1) Then Me.AccelerateDialogueLoad(Me._mSellaTiaID)
+                ' rows; otherwise the pipe's row takes the new ID.
+                If (Me.DataGrid.Rows.Count < 1) Then Me.AccelerateDialogueLoad(Me._mSellaTiaID) Else Me.DataGrid.Rows.Item(Me._mRowIndex).Cells("UNEDID").Value = Me._mSellaTiaID
                 Me.DoRenamingInConnectedObjects(sNewID, Me._mSellaTiaID)
             End If
 
