@@ -103,6 +103,8 @@ Partial Friend Class sellaTiaObvebexUsek
             oVertexes = oGraphicObject.Vertexes
             dLevelI = sellaTiaObvebexAttributes.GetPipeUpstreamLevel(oFeatures(iFeature), False)
             dLevelK = sellaTiaObvebexAttributes.GetPipeDownstreamLevel(oFeatures(iFeature), False)
+            ' A segment that misses a level (Integer.MaxValue) keeps its vertexes.
+            If dLevelI = Integer.MaxValue OrElse dLevelK = Integer.MaxValue Then Continue For
             ' A line with only two vertexes gets just its end levels, because the inner loop does
             ' not run. With one vertex, the downstream level overwrites the upstream one. With no
             ' vertexes, the index here is -1.
