@@ -48,10 +48,9 @@ Partial Class sellaTiaObvebexSelection
                 s.Close()
                 s.Dispose()
 
-                ' Lines are split on Environment.NewLine, so the file must use this machine's line
-                ' ending. A trailing newline leaves an empty last entry, which the length check
-                ' skips.
-                Dim a_lines() As String = (System.Text.RegularExpressions.Regex.Split(c_txt, Environment.NewLine))
+                ' Lines are split on CRLF, bare LF or bare CR line ends. A trailing newline leaves
+                ' an empty last entry, which the length check skips.
+                Dim a_lines() As String = (System.Text.RegularExpressions.Regex.Split(c_txt, "\r\n|\n|\r"))
                 Dim arrValueOfLine As String() = Nothing
 
                 Dim lineDelimiters As String() = {"=", ","}
