@@ -196,6 +196,11 @@ namespace sellaTia.Brararex.Voda
         }
         private void btnDXFApply_Click(object sender, EventArgs e)
         {
+            if (chbDXFCutLongProf.Checked && !Int32.TryParse(unEdObvebexMain.StringToNumber(txtDXFMaxLength.Text), out Int32 max_length))
+            {
+                txtDXFMaxLength.Focus();
+                return;
+            }
             this.DialogResult = DialogResult.OK;
             // Hide keeps the form and its controls alive, so the caller can read the properties
             // after the dialog returns.
@@ -216,10 +221,11 @@ namespace sellaTia.Brararex.Voda
 
         #region PROPERTIES
         /// <summary>
-        /// Valid only after a template has been listed and selected. The file list and the combo
-        /// items are filled in the same order, so the selected index picks the matching file.
+        /// The file list and the combo items are filled in the same order, so the selected index
+        /// picks the matching file. With no template listed, the empty name makes the long profile
+        /// use its own default format.
         /// </summary>
-        internal String DXFFormatFileName => m_ListOfLPFormatFileNames[cbDXFPattern.SelectedIndex];
+        internal String DXFFormatFileName => (m_ListOfLPFormatFileNames == null || cbDXFPattern.SelectedIndex < 0) ? String.Empty : m_ListOfLPFormatFileNames[cbDXFPattern.SelectedIndex];
         internal Boolean CutLongSectionIntoParts => chbDXFCutLongProf.Checked;
         internal Int32 MaxLengthOfLongSectionPart
         {
