@@ -156,6 +156,23 @@ Namespace Kanal
         End Sub
 
         <Fact>
+        Public Sub EditorsListARenamedFeatureUnderItsNewId()
+            SewerNetwork.Build()
+            Dim pump As IFeature = SewerNetwork.AddFeature("k_cerpadlo", enumGraphicObjectType.UsekObjekt, "CS1", 50, 0, 0, 50, 20, 0)
+            pump.FromConnection = objFactory.GetNewFeatureConnection("k_uzel", "N2")
+            pump.ToConnection = objFactory.GetNewFeatureConnection("k_uzel", "N3")
+            For Each renamed As String() In {({"k_uzel", "N2"}), ({"k_usek", "P2"}), ({"k_cerpadlo", "CS1"})}
+                Assert.True(SewerNetwork.Plugin.RunFunction("EditByDialogue", renamed(0), renamed(1)))
+                Using editor As Form = Application.OpenForms.Cast(Of Form).Last
+                    editor.Controls.Find("txtSellaTiaID", True).Single.Text = renamed(1) & "-new"
+                    CType(editor.Controls.Find("btnApply", True).Single, Button).PerformClick()
+                    Dim grid As DataGridView = CType(editor.Controls.Find("DataGrid", True).Single, DataGridView)
+                    Assert.Contains(renamed(1) & "-new", grid.Rows.Cast(Of DataGridViewRow).Select(Function(r) CStr(r.Cells("UNEDID").Value)))
+                End Using
+            Next
+        End Sub
+
+        <Fact>
         Public Sub NodeRenamedInTheEditorKeepsItsPipesAndCatchment()
             SewerNetwork.Build()
             Assert.True(SewerNetwork.Plugin.RunFunction("EditByDialogue", "k_uzel", "N2"))
@@ -196,6 +213,25 @@ Namespace Kanal
             Dim grid As New SpreadsheetGear.Windows.Forms.WorkbookView
             FillGridBySelectionList_StationingAndWaterLevel(grid, {"P3", "P2", "P1"}.Select(Function(p) sellaTiaService.Table("k_usek").Feature(p)).ToList)
             Assert.Equal({"N4", "N3", "N2", "N1"}, {"B2", "B3", "B4", "B5"}.Select(Function(c) grid.ActiveWorksheet.EvaluateValue(c)))
+        End Sub
+
+        ''' <summary>
+        ''' Line-up over the whole profile from the outlet N4 (terrain 103.5) to N1, whose terrain is unset: the
+        ''' inner nodes without terrain get the outlet's terrain.
+        ''' </summary>
+        <Fact>
+        Public Sub LongProfileLineUpKeepsTheTerrainLevelWhenAnEndHasNone()
+            SewerNetwork.Build()
+            For Each n As String In {"N1", "N2", "N3"}
+                sellaTiaService.Table("k_uzel").Feature(n).DataRow("teren") = DBNull.Value
+            Next
+            Using profile As New sellaTiaObvebexLongProf
+                profile.Show()
+                profile.OpenLongProf({"P3", "P2", "P1"}.Select(Function(p) sellaTiaService.Table("k_usek").Feature(p)).ToList)
+                profile.toolLineUp.PerformClick()
+                profile.btnApply.PerformClick()
+            End Using
+            Assert.Equal({103.5, 103.5}, {"N3", "N2"}.Select(Function(n) CDbl(sellaTiaService.Table("k_uzel").Feature(n).DataRow("teren"))))
         End Sub
 
         <Fact>
