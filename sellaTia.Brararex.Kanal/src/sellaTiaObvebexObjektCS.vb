@@ -948,6 +948,7 @@ Friend Class sellaTiaObvebexObjektCS
     End Sub
 
     Private Sub SetDataObjektCS()
+        Dim reload_grid As Boolean = False
         Try
             If Me._mSellaTiaID.Length < 1 Then
                 Exit Sub
@@ -989,7 +990,7 @@ Friend Class sellaTiaObvebexObjektCS
                 Me.txtSellaTiaID.Text = Me._mSellaTiaID
                 'právě v konstruktoru může dojít k tomu, že se název nestihne načíst
                 If Me.DataGrid.Rows.Count < 1 Then
-                    Me.AccelerateDialogueLoad(Me._mSellaTiaID)
+                    reload_grid = True
                 Else
                     Me.DataGrid.Rows(Me._mRowIndex).Cells("UNEDID").Value = Me._mSellaTiaID
                 End If
@@ -1004,13 +1005,13 @@ Friend Class sellaTiaObvebexObjektCS
                 End If
             End If
             ' Keep the grid cell the same Int32/Int64 type it was filled with, so the combo column
-            ' can still match it to a code table row. This and the system column below assume
-            ' _mRowIndex is the grid row of the pump being saved.
+            ' can still match it to a code table row. This and the system column below write no
+            ' cell while the grid is empty (_mRowIndex -1).
             If edited_object.SubType <> ival Then
                 edited_object.SubType = ival
-                If Me.DataGrid.Rows(Me._mRowIndex).Cells("SUB_TYPE").Value.GetType Is GetType(System.Int32) Then
+                If Me._mRowIndex > -1 AndAlso Me.DataGrid.Rows(Me._mRowIndex).Cells("SUB_TYPE").Value.GetType Is GetType(System.Int32) Then
                     Me.DataGrid.Rows(Me._mRowIndex).Cells("SUB_TYPE").Value = ival
-                ElseIf Me.DataGrid.Rows(Me._mRowIndex).Cells("SUB_TYPE").Value.GetType Is GetType(System.Int64) Then
+                ElseIf Me._mRowIndex > -1 AndAlso Me.DataGrid.Rows(Me._mRowIndex).Cells("SUB_TYPE").Value.GetType Is GetType(System.Int64) Then
                     Me.DataGrid.Rows(Me._mRowIndex).Cells("SUB_TYPE").Value = CLng(ival)
                 End If
             End If
@@ -1023,9 +1024,9 @@ Friend Class sellaTiaObvebexObjektCS
                 End If
             End If
             sellaTiaObvebexAttributes.SetPumpNetType(edited_object, ival)
-            If Me.DataGrid.Rows(Me._mRowIndex).Cells("c_system_odvodneni").Value.GetType Is GetType(System.Int32) Then
+            If Me._mRowIndex > -1 AndAlso Me.DataGrid.Rows(Me._mRowIndex).Cells("c_system_odvodneni").Value.GetType Is GetType(System.Int32) Then
                 Me.DataGrid.Rows(Me._mRowIndex).Cells("c_system_odvodneni").Value = ival
-            ElseIf Me.DataGrid.Rows(Me._mRowIndex).Cells("c_system_odvodneni").Value.GetType Is GetType(System.Int64) Then
+            ElseIf Me._mRowIndex > -1 AndAlso Me.DataGrid.Rows(Me._mRowIndex).Cells("c_system_odvodneni").Value.GetType Is GetType(System.Int64) Then
                 Me.DataGrid.Rows(Me._mRowIndex).Cells("c_system_odvodneni").Value = CLng(ival)
             End If
 
@@ -1084,6 +1085,7 @@ Friend Class sellaTiaObvebexObjektCS
             sellaTiaObvebexMain.GlobalWriteError("sellaTiaObvebexObjektCS:SetDataObjektCS", ex, "")
         Finally
             'přenačtení dat odpovídající řádku protože je zde velká pravděpodobnost změny názvu
+            If reload_grid = True Then Me.AccelerateDialogueLoad(Me._mSellaTiaID)
             Me.ShowFeature(Me._mSellaTiaID)
 
             'přenačíst otevřená okna s dlouhým průsekem
