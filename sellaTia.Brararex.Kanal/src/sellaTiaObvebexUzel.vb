@@ -829,6 +829,7 @@ Friend Class sellaTiaObvebexUzel
 
     Private Sub SetDataUzlu()
         ' funkce pro uložení dat o uzlu
+        Dim reload_grid As Boolean = False
         Try
 
             If _mSellaTiaID.Length < 1 Then
@@ -851,9 +852,9 @@ Friend Class sellaTiaObvebexUzel
 
                 ' nelze načíst aktuální řádek dp DataGrid
                 If Me.DataGrid.Rows.Count < 1 Then
-                    ' With no rows there is no row to update, so the grid is refilled with just
-                    ' this node under its new name.
-                    Me.AccelerateDialogueLoad(_mSellaTiaID)
+                    ' With no rows there is no row to update, so once the fields are written the
+                    ' grid is refilled with just this node under its new name.
+                    reload_grid = True
                 Else
                     Me.DataGrid.Rows(_mRowIndex).Cells("UNEDID").Value = _mSellaTiaID
                 End If
@@ -876,9 +877,9 @@ Friend Class sellaTiaObvebexUzel
                 ' A SUB_TYPE cell holds Int32 or Int64 to match the lookup column type chosen
                 ' during filling. The new value must keep that type or the combo cell cannot match
                 ' it to an item.
-                If Me.DataGrid.Rows(_mRowIndex).Cells("SUB_TYPE").Value.GetType Is GetType(Integer) Then
+                If _mRowIndex > -1 AndAlso Me.DataGrid.Rows(_mRowIndex).Cells("SUB_TYPE").Value.GetType Is GetType(Integer) Then
                     Me.DataGrid.Rows(_mRowIndex).Cells("SUB_TYPE").Value = int_value
-                ElseIf Me.DataGrid.Rows(_mRowIndex).Cells("SUB_TYPE").Value.GetType Is GetType(Int64) Then
+                ElseIf _mRowIndex > -1 AndAlso Me.DataGrid.Rows(_mRowIndex).Cells("SUB_TYPE").Value.GetType Is GetType(Int64) Then
                     Me.DataGrid.Rows(_mRowIndex).Cells("SUB_TYPE").Value = CType(int_value, Int64)
                 End If
             End If
@@ -917,20 +918,20 @@ Friend Class sellaTiaObvebexUzel
             'XY nelze měnit-------------------------------------------------------------------------------
             If Me.txtInvert.Text.Length > 0 AndAlso Double.TryParse(Me.txtInvert.Text, double_value) Then
                 sellaTiaObvebexAttributes.SetNodeInvertLevel(uzel, double_value)
-                Me.DataGrid.Rows(_mRowIndex).Cells("dno").Value = double_value.ToString("N3")
+                If _mRowIndex > -1 Then Me.DataGrid.Rows(_mRowIndex).Cells("dno").Value = double_value.ToString("N3")
             Else
                 ' Empty or non-numeric text stores Integer.MaxValue, the marker that the level is
                 ' unset.
                 sellaTiaObvebexAttributes.SetNodeInvertLevel(uzel, Integer.MaxValue)
-                Me.DataGrid.Rows(_mRowIndex).Cells("dno").Value = Nothing
+                If _mRowIndex > -1 Then Me.DataGrid.Rows(_mRowIndex).Cells("dno").Value = Nothing
             End If
 
             If Me.txtTerrain.Text.Length > 0 AndAlso Double.TryParse(Me.txtTerrain.Text, double_value) Then
                 sellaTiaObvebexAttributes.SetNodeTerrainLevel(uzel, double_value)
-                Me.DataGrid.Rows(_mRowIndex).Cells("teren").Value = double_value.ToString("N3")
+                If _mRowIndex > -1 Then Me.DataGrid.Rows(_mRowIndex).Cells("teren").Value = double_value.ToString("N3")
             Else
                 sellaTiaObvebexAttributes.SetNodeTerrainLevel(uzel, Integer.MaxValue)
-                Me.DataGrid.Rows(_mRowIndex).Cells("teren").Value = Nothing
+                If _mRowIndex > -1 Then Me.DataGrid.Rows(_mRowIndex).Cells("teren").Value = Nothing
             End If
 
             sellaTiaObvebexAttributes.SetNodeNote(uzel, Me.txtNote.Text)
@@ -957,6 +958,7 @@ Friend Class sellaTiaObvebexUzel
         Finally
             ' This runs even after an error. It reloads the fields from the stored node, so the
             ' dialog shows what was actually saved, and it updates the long profile forms.
+            If reload_grid = True Then Me.AccelerateDialogueLoad(_mSellaTiaID)
             Me.ShowFeature(_mSellaTiaID)
             sellaTiaObvebexMain.RefreshAllLongProfForms()
         End Try
