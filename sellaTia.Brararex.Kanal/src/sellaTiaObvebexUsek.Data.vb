@@ -289,6 +289,7 @@ Partial Friend Class sellaTiaObvebexUsek
     ''' </summary>
     Private Sub SetDataUseku()
 
+        Dim reload_grid As Boolean = False
         Try
             If (_mSellaTiaID.Length < 1) Then
                 Return
@@ -321,9 +322,9 @@ Partial Friend Class sellaTiaObvebexUsek
             Me._mSellaTiaID = fPipe.sellaTiaID
             If (Not String.Equals(sNewID, Me._mSellaTiaID)) Then
                 Me.txtSellaTiaID.Text = Me._mSellaTiaID
-                ' AccelerateDialogueLoad is called with the new ID only when the grid holds no
-                ' rows; otherwise the pipe's row takes the new ID.
-                If (Me.DataGrid.Rows.Count < 1) Then Me.AccelerateDialogueLoad(Me._mSellaTiaID) Else Me.DataGrid.Rows.Item(Me._mRowIndex).Cells("UNEDID").Value = Me._mSellaTiaID
+                ' AccelerateDialogueLoad is called with the new ID, once the fields are written, only
+                ' when the grid holds no rows; otherwise the pipe's row takes the new ID.
+                If (Me.DataGrid.Rows.Count < 1) Then reload_grid = True Else Me.DataGrid.Rows.Item(Me._mRowIndex).Cells("UNEDID").Value = Me._mSellaTiaID
                 Me.DoRenamingInConnectedObjects(sNewID, Me._mSellaTiaID)
             End If
 
@@ -399,7 +400,7 @@ Partial Friend Class sellaTiaObvebexUsek
                 sellaTiaObvebexAttributes.SetPipeLength(fPipe, dVal)
                 ' The grid cell is updated only for a valid number. When the field is cleared, the
                 ' cell keeps its old text.
-                Me.DataGrid.Rows.Item(Me._mRowIndex).Cells("delka").Value = dVal.ToString("N3")
+                If (Me._mRowIndex > -1) Then Me.DataGrid.Rows.Item(Me._mRowIndex).Cells("delka").Value = dVal.ToString("N3")
             Else
                 sellaTiaObvebexAttributes.SetPipeLength(fPipe, Integer.MaxValue)
             End If
@@ -407,7 +408,7 @@ Partial Friend Class sellaTiaObvebexUsek
             '8.SKLON
             If (Me.txtSlope.Text.Length > 0 AndAlso Double.TryParse(Me.txtSlope.Text, dVal)) Then
                 sellaTiaObvebexAttributes.SetPipeSlope(fPipe, dVal)
-                Me.DataGrid.Rows.Item(Me._mRowIndex).Cells("sklon").Value = dVal.ToString("N3")
+                If (Me._mRowIndex > -1) Then Me.DataGrid.Rows.Item(Me._mRowIndex).Cells("sklon").Value = dVal.ToString("N3")
             Else
                 sellaTiaObvebexAttributes.SetPipeSlope(fPipe, Integer.MaxValue)
             End If
@@ -487,7 +488,7 @@ Partial Friend Class sellaTiaObvebexUsek
             ' Width and height are saved after this block, so values derived from the profile type
             ' are the ones that get stored.
             sellaTiaObvebexAttributes.SetPipeProfileName(fPipe, Me.txtProfileName.Text)
-            Me.DataGrid.Rows.Item(Me._mRowIndex).Cells("c_profil_nazev").Value = Me.txtProfileName.Text
+            If (Me._mRowIndex > -1) Then Me.DataGrid.Rows.Item(Me._mRowIndex).Cells("c_profil_nazev").Value = Me.txtProfileName.Text
 
             '11.PROFIL - SIRKA
             If (Me.txtProfileWidth.Text.Length > 0 AndAlso Double.TryParse(Me.txtProfileWidth.Text, dVal)) Then
@@ -505,7 +506,7 @@ Partial Friend Class sellaTiaObvebexUsek
 
             '13.MATERIAL
             sellaTiaObvebexAttributes.SetPipeMaterialName(fPipe, Me.txtMaterial.Text)
-            Me.DataGrid.Rows.Item(Me._mRowIndex).Cells("c_material").Value = Me.txtMaterial.Text
+            If (Me._mRowIndex > -1) Then Me.DataGrid.Rows.Item(Me._mRowIndex).Cells("c_material").Value = Me.txtMaterial.Text
 
             '14.CATCHMENT
             sellaTiaObvebexAttributes.SetPipeConnectedCatchment(fPipe, Me.txtCatchment.Text)
@@ -520,6 +521,7 @@ Partial Friend Class sellaTiaObvebexUsek
             sellaTiaObvebexMain.GlobalWriteError("sellaTiaObvebexUsek:SetDataUseku", ex, "")
         Finally
             '"zvyraznit vybrany objekt"
+            If (reload_grid) Then Me.AccelerateDialogueLoad(Me._mSellaTiaID)
             Me.ShowFeature(Me._mSellaTiaID)
 
             sellaTiaObvebexMain.RefreshAllLongProfForms()
