@@ -122,6 +122,30 @@ Namespace Kanal
             Next
         End Sub
 
+        ''' <summary>
+        ''' The node, pipe, pump and weir editors with an empty grid (show selected, with nothing selected): Apply renames
+        ''' the feature still shown and saves the note typed with the new name.
+        ''' </summary>
+        <Fact>
+        Public Sub EditorsSaveARenamedFeatureWhileTheGridIsEmpty()
+            SewerNetwork.Build()
+            For Each id As String In {"CS1", "OK1"}
+                Dim f As IFeature = SewerNetwork.AddFeature(If(id = "CS1", "k_cerpadlo", "k_preliv"), enumGraphicObjectType.UsekObjekt, id, 50, 0, 0, 50, 20, 0)
+                f.FromConnection = objFactory.GetNewFeatureConnection("k_uzel", "N2")
+                f.ToConnection = objFactory.GetNewFeatureConnection("k_uzel", "N3")
+            Next
+            For Each shown As String() In {({"k_uzel", "N2"}), ({"k_usek", "P2"}), ({"k_cerpadlo", "CS1"}), ({"k_preliv", "OK1"})}
+                Assert.True(SewerNetwork.Plugin.RunFunction("EditByDialogue", shown(0), shown(1)))
+                Using editor As Form = Application.OpenForms.Cast(Of Form).Last
+                    editor.GetType.GetMethod("toolDataIn_Click", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(editor, {editor, EventArgs.Empty})
+                    editor.Controls.Find("txtSellaTiaID", True).Single.Text = shown(1) & "-new"
+                    editor.Controls.Find("txtNote", True).Single.Text = "checked"
+                    CType(editor.Controls.Find("btnApply", True).Single, Button).PerformClick()
+                End Using
+                Assert.Equal("checked", CStr(sellaTiaService.Table(shown(0)).Feature(shown(1) & "-new").DataRow("poznamka")))
+            Next
+        End Sub
+
         <Fact>
         Public Sub PumpEditorKeepsTheQdHCurveType()
             SewerNetwork.Build()
