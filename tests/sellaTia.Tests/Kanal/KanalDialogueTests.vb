@@ -230,6 +230,25 @@ Namespace Kanal
             End Using
         End Sub
 
+        ''' <summary>
+        ''' Load selection of the long-profile file O'Brien.lpf, naming a sewer: its pipes take the sewer's name.
+        ''' </summary>
+        <Fact>
+        Public Sub SelectionLoadNamesThePipesOfALongProfileFile()
+            SewerNetwork.Build()
+            Dim file As String = IO.Path.Combine(IO.Path.GetTempPath(), "O'Brien.lpf")
+            IO.File.WriteAllText(file, String.Join(vbCrLf, "[LongProfiles]", "[Profile]", "PIPE = 'N1', 'N2', 1", "PIPE = 'N2', 'N3', 1", "EndSect   // Profile", ""))
+            Using selection As New sellaTiaObvebexSelection
+                selection.Show()
+                selection.tcTab.SelectedTab = selection.tpLoadSelection
+                selection.lstFileIn.Items.Add(file)
+                selection.chkSetName.Checked = True
+                selection.rbSetNameLongProf.Checked = True
+                selection.cmbApply.PerformClick()
+            End Using
+            Assert.Equal({"O'Brien", "O'Brien", "A"}, {"P1", "P2", "P3"}.Select(Function(p) CStr(sellaTiaService.Table("k_usek").Feature(p).DataRow("c_stoka"))))
+        End Sub
+
         <Fact>
         Public Sub LongProfileToTableFillsTheSheet()
             SewerNetwork.Build()
