@@ -249,6 +249,28 @@ Namespace Kanal
             Assert.Equal({"O'Brien", "O'Brien", "A"}, {"P1", "P2", "P3"}.Select(Function(p) CStr(sellaTiaService.Table("k_usek").Feature(p).DataRow("c_stoka"))))
         End Sub
 
+        ''' <summary>
+        ''' Save selection by the unique values of the manholes' notes, one of them "1/2", which no file name can hold:
+        ''' the other note still gets its file.
+        ''' </summary>
+        <Fact>
+        Public Sub SelectionSavedByUniqueValueWritesTheFileOfEachValue()
+            SewerNetwork.Build()
+            For Each n As String In {"N1", "N2", "N3", "N4"}
+                sellaTiaService.Table("k_uzel").Feature(n).DataRow("poznamka") = If(n = "N1", "1/2", "old")
+            Next
+            Dim folder As String = IO.Directory.CreateDirectory(IO.Path.Combine(IO.Path.GetTempPath(), "kanal_unique")).FullName
+            IO.File.Delete(IO.Path.Combine(folder, "sel_old.mus"))
+            Using selection As New sellaTiaObvebexSelection
+                selection.Show()
+                selection.cbSaveSelectionByUniqueValue_Tables.SelectedIndex = 0
+                selection.cbSaveSelectionByUniqueValue_Columns.SelectedItem = "poznamka"
+                ' As Save selection calls it with the file name chosen in its dialogue.
+                selection.GetType.GetMethod("SaveSelectionByUniqueValue", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(selection, {IO.Path.Combine(folder, "sel.mus")})
+            End Using
+            Assert.Equal({"msm_Node", "N2", "N3", "N4"}, IO.File.ReadAllLines(IO.Path.Combine(folder, "sel_old.mus")))
+        End Sub
+
         <Fact>
         Public Sub LongProfileToTableFillsTheSheet()
             SewerNetwork.Build()
