@@ -281,6 +281,7 @@ namespace sellaTia.Brararex.Voda
                 else
                 {
                     _mIsQuery = true;
+                    _mSellaTiaID = string.Empty;
                     DataGrid.DataSource = null;
                     DataGrid.RowCount = 0;
                     txtSellaTiaID.Text = string.Empty;
