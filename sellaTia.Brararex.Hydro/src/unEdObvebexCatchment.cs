@@ -406,6 +406,7 @@ namespace sellaTia.Brararex.Hydro
             {
                 // start Query mode
                 _mIsQuery = true;
+                _mUnEdID = string.Empty;
 
                 // Entering query mode empties the grid and the fields, so that the fields can take
                 // criteria.
