@@ -428,6 +428,7 @@ namespace sellaTia.Brararex.Hydro
                 // Entering query mode empties the grid and every edit box, so the boxes start
                 // blank as filter inputs.
                 _mIsQuery = true;
+                _mSellaTiaID = string.Empty;
                 this.DataGrid.DataSource = null;
                 this.DataGrid.RowCount = 0;
 
