@@ -288,6 +288,7 @@ namespace sellaTia.Brararex.Hydro
                 // Entering query mode clears the grid and fields so that they serve as filter
                 // inputs.
                 _mIsQuery = true;
+                _mSellaTiaID = string.Empty;
                 DataGrid.DataSource = null;
                 DataGrid.RowCount = 0;
 
