@@ -504,6 +504,7 @@ namespace sellaTia.Brararex.Welratia
 				// conditions. Clearing txtInvert and txtTerrain also clears the depth through
 				// TextChanged.
 				_mIsQuery = true;
+				_mUnEdID = string.Empty;
 
 				// set controls
 				DataGrid.DataSource = null;
