@@ -377,6 +377,7 @@ namespace sellaTia.Brararex.Welratia
             if (!_mIsQuery)
             {
                 _mIsQuery = true;
+                _mSellaTiaID = string.Empty;
                 DataGrid.DataSource = null;
                 DataGrid.RowCount = 0;
                 this.tbSellaTiaId.Text = String.Empty;
