@@ -320,6 +320,7 @@ namespace sellaTia.Brararex.Welratia
             else
             {
                 _mIsQuery = true;
+                _mUnEdID = string.Empty;
                 // In query mode the grid is emptied and the fields are cleared so they can serve
                 // as query inputs.
                 this.DataGrid.DataSource = null;
