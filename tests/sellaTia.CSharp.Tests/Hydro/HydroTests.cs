@@ -190,6 +190,22 @@ namespace sellaTia.CSharp.Tests.Hydro
             Assert.Equal(1, Service.get_Table("uzlovy_vtok").get_Feature("X2").DataRow["c_oblast"]);
         }
 
+        [Theory]
+        [InlineData("povodi", "txtUnEdID")]
+        [InlineData("uzlovy_vtok", "txtSellaTiaID")]
+        [InlineData("rain_gauge", "tbSellaTiaId")]
+        public void Editor_AppliedAfterAQueryWithoutMatch_LeavesTheFeatureShownBefore(string table, string id_box)
+        {
+            BuildProject();
+            Assert.True(Plugin.RunFunction("EditByDialogue", table, "X2"));
+            Form form = Application.OpenForms.Cast<Form>().Single(f => f.GetType().Assembly == typeof(unEdObvebexHydro).Assembly);
+            Click(form, "toolQuery_Click");
+            Control<TextBox>(form, id_box).Text = "none";
+            Click(form, "toolSelect_Click");
+            Click(form, "bApply_Click");
+            Assert.NotNull(Service.get_Table(table).get_Feature("X2"));
+        }
+
         [Fact]
         public void NodeInflowEditor_SelectsByTheTypedConstantFlowCriterion()
         {

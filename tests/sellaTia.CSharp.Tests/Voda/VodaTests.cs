@@ -156,6 +156,19 @@ namespace sellaTia.CSharp.Tests.Voda
             Assert.Equal(43.2, (double)j2.DataRow["potreba"]);
         }
 
+        [Fact]
+        public void NodeEditor_AppliedAfterAQueryWithoutMatch_LeavesTheNodeShownBefore()
+        {
+            BuildNetwork();
+            Assert.True(Plugin.RunFunction("EditByDialogue", "v_uzel", "J2"));
+            sellaTiaObvebexUzel editor = Application.OpenForms.OfType<sellaTiaObvebexUzel>().Single();
+            Click(editor, "toolQuery_Click");
+            Control<TextBox>(editor, "txtSellaTiaID").Text = "none";
+            Click(editor, "toolSelect_Click");
+            Click(editor, "btnApply_Click");
+            Assert.NotNull(Service.get_Table("v_uzel").get_Feature("J2"));
+        }
+
         /// <summary>
         /// After J2 (subtype, state and valve status past their lists' first rows) was shown, a query
         /// on the name alone lists every node, and J4, without a subtype, state or status, shows empty

@@ -120,6 +120,22 @@ namespace sellaTia.CSharp.Tests.Welratia
         }
 
         [Theory]
+        [InlineData("r_junction", "J2", "tbUnEdId")]
+        [InlineData("r_reach", "R2", "tbUnEdId")]
+        [InlineData("r_cross_section", "CS2", "tbSellaTiaId")]
+        public void Editor_AppliedAfterAQueryWithoutMatch_LeavesTheFeatureShownBefore(string table, string id, string id_box)
+        {
+            BuildRiver();
+            Assert.True(Plugin.RunFunction("EditByDialogue", table, id));
+            Form form = Application.OpenForms.Cast<Form>().Single(f => f.Name != "unEdMDIForm" && f.Visible);
+            Click(form, "toolQuery_Click");
+            Control<TextBox>(form, id_box).Text = "none";
+            Click(form, "toolSelect_Click");
+            Click(form, "bApply_Click");
+            Assert.NotNull(Service.get_Table(table).get_Feature(id));
+        }
+
+        [Theory]
         [InlineData("r_junction", "J2", "txtTerrain", "110.5", "teren", 110.5)]
         [InlineData("r_reach", "R2", "txtLength", "", "length", null)]
         [InlineData("r_cross_section", "CS2", "tbDescription", "weir", "description", "weir")]
