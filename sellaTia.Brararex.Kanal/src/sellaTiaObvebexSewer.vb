@@ -220,7 +220,7 @@ Partial Public Class sellaTiaObvebexSewer
                 If StrName.Length > 0 Then
                     ' Names are checked for uniqueness in c_stoka, because segments link to their
                     ' sewer only through the name.
-                    If sTableStoka.DataTable.Select(String.Format("nazev='{0}'", StrName)).Length > 0 Then
+                    If sTableStoka.DataTable.Select(String.Format("nazev='{0}'", StrName.Replace("'", "''"))).Length > 0 Then
                         'THE SEWER PIPELINE IS ALREADY EXISTING
                         System.Windows.Forms.MessageBox.Show(String.Format(sellaTiaObvebexMain.UpdateLanguageOfTextItem("prompt_sewer_pipeline_already_exists"), StrName), _
                                                              sellaTiaObvebexMain.UpdateLanguageOfTextItem("prompt_attention"), _
@@ -299,7 +299,7 @@ Partial Public Class sellaTiaObvebexSewer
                             Dim ListOfLayers As Generic.List(Of String) = unEdObvebexFindSelect.GetListOfLineSystemFeatureTableNames("kanal")
                             ' Unlike the profile and export functions, this filter has no ENABLED
                             ' condition, so disabled segments are selected too.
-                            Dim Ltmp As Generic.List(Of sellaTia.TypeLib.IFeature) = sellaTiaObvebexLongitudinalSection.GetLineFeaturesByQueryInTheRightOrder(ListOfLayers, String.Format("c_stoka='{0}'", draSewer(0).Item("nazev").ToString))
+                            Dim Ltmp As Generic.List(Of sellaTia.TypeLib.IFeature) = sellaTiaObvebexLongitudinalSection.GetLineFeaturesByQueryInTheRightOrder(ListOfLayers, String.Format("c_stoka='{0}'", draSewer(0).Item("nazev").ToString.Replace("'", "''")))
 
                             If Not (Ltmp Is Nothing) AndAlso Ltmp.Count > 0 Then
                                 For i As Integer = 0 To Ltmp.Count - 1
@@ -332,7 +332,7 @@ Partial Public Class sellaTiaObvebexSewer
                             Dim ListOfLayers As Generic.List(Of String) = unEdObvebexFindSelect.GetListOfLineSystemFeatureTableNames("kanal")
                             ' Only enabled segments go into the profile, in the order returned by
                             ' GetLineFeaturesByQueryInTheRightOrder.
-                            Dim Ltmp As Generic.List(Of sellaTia.TypeLib.IFeature) = sellaTiaObvebexLongitudinalSection.GetLineFeaturesByQueryInTheRightOrder(ListOfLayers, String.Format("ENABLED=True and c_stoka='{0}'", draSewer(0).Item("nazev").ToString))
+                            Dim Ltmp As Generic.List(Of sellaTia.TypeLib.IFeature) = sellaTiaObvebexLongitudinalSection.GetLineFeaturesByQueryInTheRightOrder(ListOfLayers, String.Format("ENABLED=True and c_stoka='{0}'", draSewer(0).Item("nazev").ToString.Replace("'", "''")))
 
                             If Not (Ltmp Is Nothing) AndAlso Ltmp.Count > 0 Then
                                 Dim frmLongProf As System.Windows.Forms.Form = Nothing
@@ -394,7 +394,7 @@ Partial Public Class sellaTiaObvebexSewer
                         dra = sTableStoka.DataTable.Select(String.Format("OBJECTID={0}", _mObjectID(i).ToString))
                         If dra.Length > 0 Then
                             If Not (dra(0).Item("nazev").GetType Is GetType(System.DBNull)) Then
-                                lstUseksTmp = sellaTiaObvebexLongitudinalSection.GetLineFeaturesByQueryInTheRightOrder(ListOfLayers, String.Format("ENABLED=True and c_stoka='{0}'", dra(0).Item("nazev").ToString))
+                                lstUseksTmp = sellaTiaObvebexLongitudinalSection.GetLineFeaturesByQueryInTheRightOrder(ListOfLayers, String.Format("ENABLED=True and c_stoka='{0}'", dra(0).Item("nazev").ToString.Replace("'", "''")))
                                 If Not (lstUseksTmp Is Nothing) AndAlso lstUseksTmp.Count > 0 Then
                                     sellaTiaObvebexSXML.SaveAndOpenLongProfFile(lstUseksTmp, dra(0).Item("nazev").ToString, SelectedDirectory, False)
                                 End If
@@ -406,7 +406,7 @@ Partial Public Class sellaTiaObvebexSewer
                         dra = sTableStoka.DataTable.Select(String.Format("OBJECTID={0}", _mObjectID(lstList.SelectedIndex).ToString))
                         If dra.Length > 0 Then
                             If Not (dra(0).Item("nazev").GetType Is GetType(System.DBNull)) Then
-                                lstUseksTmp = sellaTiaObvebexLongitudinalSection.GetLineFeaturesByQueryInTheRightOrder(ListOfLayers, String.Format("ENABLED=True and c_stoka='{0}'", dra(0).Item("nazev").ToString))
+                                lstUseksTmp = sellaTiaObvebexLongitudinalSection.GetLineFeaturesByQueryInTheRightOrder(ListOfLayers, String.Format("ENABLED=True and c_stoka='{0}'", dra(0).Item("nazev").ToString.Replace("'", "''")))
                                 If Not (lstUseksTmp Is Nothing) AndAlso lstUseksTmp.Count > 0 Then
                                     ' The single-sewer branch passes True as the last argument and
                                     ' reports a sewer with no enabled segments; the batch branch
@@ -491,7 +491,7 @@ Partial Public Class sellaTiaObvebexSewer
                                 ' Conditions and identifiers are added in pairs, so the two arrays
                                 ' stay the same length and index-aligned. Unnamed sewers add to
                                 ' neither.
-                                LsCondition.Add(String.Format("ENABLED=True and c_stoka='{0}'", dra(i).Item("nazev").ToString))
+                                LsCondition.Add(String.Format("ENABLED=True and c_stoka='{0}'", dra(i).Item("nazev").ToString.Replace("'", "''")))
                                 lsTableIdentifierValues.Add(dra(i).Item("nazev").ToString)
                             End If
                         Next
@@ -513,7 +513,7 @@ Partial Public Class sellaTiaObvebexSewer
                             If Not (dra(0).Item("nazev").GetType Is GetType(System.DBNull)) Then
                                 Dim LsCondition(), lsTableIdentifierValues() As String
                                 ReDim LsCondition(0), lsTableIdentifierValues(0)
-                                LsCondition(0) = String.Format("ENABLED=True and c_stoka='{0}'", dra(0).Item("nazev").ToString)
+                                LsCondition(0) = String.Format("ENABLED=True and c_stoka='{0}'", dra(0).Item("nazev").ToString.Replace("'", "''"))
                                 lsTableIdentifierValues(0) = dra(0).Item("nazev").ToString
                                 sellaTiaObvebexMain.CommonData.OpenSpreadsheetReportTable(file, LsCondition, lsTableIdentifierValues)
                             End If
@@ -560,7 +560,7 @@ Partial Public Class sellaTiaObvebexSewer
                         If dra.Length > 0 Then
                             If Not (dra(0).Item("nazev").GetType Is GetType(System.DBNull)) Then
                                 'NAZEV V POLI C_STOKA
-                                lstUseks = sellaTiaObvebexLongitudinalSection.GetLineFeaturesByQueryInTheRightOrder(lstOfSystemLayer, String.Format("ENABLED=True and c_stoka='{0}'", dra(0).Item("nazev").ToString))
+                                lstUseks = sellaTiaObvebexLongitudinalSection.GetLineFeaturesByQueryInTheRightOrder(lstOfSystemLayer, String.Format("ENABLED=True and c_stoka='{0}'", dra(0).Item("nazev").ToString.Replace("'", "''")))
                                 If Not lstUseks Is Nothing AndAlso lstUseks.Count > 0 Then
                                     'CREATE LIST OF LINES AND AUGMENT THEM
                                     lstUseks.Reverse()
@@ -775,7 +775,7 @@ Partial Public Class sellaTiaObvebexSewer
 
             ' Matches on the old name without an ENABLED condition, so disabled segments are
             ' renamed as well.
-            Dim lstUseks As Generic.List(Of sellaTia.TypeLib.IFeature) = sellaTiaObvebexLongitudinalSection.GetLineFeaturesByQueryInTheRightOrder(unEdObvebexFindSelect.GetListOfLineSystemFeatureTableNames("kanal"), String.Format("c_stoka='{0}'", strExistingName))
+            Dim lstUseks As Generic.List(Of sellaTia.TypeLib.IFeature) = sellaTiaObvebexLongitudinalSection.GetLineFeaturesByQueryInTheRightOrder(unEdObvebexFindSelect.GetListOfLineSystemFeatureTableNames("kanal"), String.Format("c_stoka='{0}'", strExistingName.Replace("'", "''")))
             ' 1.2.2013 - only if atrribut has to be changed
             If Not (lstUseks Is Nothing) AndAlso lstUseks.Count > 0 Then
                 For i As Integer = 0 To lstUseks.Count - 1
@@ -792,7 +792,7 @@ Partial Public Class sellaTiaObvebexSewer
         Try
 
             ' Matches without an ENABLED condition, so disabled segments are cleared as well.
-            Dim lstUseks As Generic.List(Of sellaTia.TypeLib.IFeature) = sellaTiaObvebexLongitudinalSection.GetLineFeaturesByQueryInTheRightOrder(unEdObvebexFindSelect.GetListOfLineSystemFeatureTableNames("kanal"), String.Format("c_stoka='{0}'", strName))
+            Dim lstUseks As Generic.List(Of sellaTia.TypeLib.IFeature) = sellaTiaObvebexLongitudinalSection.GetLineFeaturesByQueryInTheRightOrder(unEdObvebexFindSelect.GetListOfLineSystemFeatureTableNames("kanal"), String.Format("c_stoka='{0}'", strName.Replace("'", "''")))
             ' 1.2.2013 - only if atrribut has to be changed
             If Not (lstUseks Is Nothing) AndAlso lstUseks.Count > 0 Then
                 For i As Integer = 0 To lstUseks.Count - 1
@@ -854,7 +854,7 @@ Partial Public Class sellaTiaObvebexSewer
                         dra = sTableStoka.DataTable.Select(String.Format("OBJECTID={0}", _mObjectID(i).ToString))
                         If dra.Length > 0 Then
                             If Not (dra(0).Item("nazev").GetType Is GetType(System.DBNull)) Then
-                                lstUseks = sellaTiaObvebexLongitudinalSection.GetLineFeaturesByQueryInTheRightOrder(ListOfLayers, String.Format("ENABLED=True and c_stoka='{0}'", dra(0).Item("nazev").ToString))
+                                lstUseks = sellaTiaObvebexLongitudinalSection.GetLineFeaturesByQueryInTheRightOrder(ListOfLayers, String.Format("ENABLED=True and c_stoka='{0}'", dra(0).Item("nazev").ToString.Replace("'", "''")))
                                 If (Not (lstUseks Is Nothing) AndAlso lstUseks.Count > 0) Then
                                     ' GET THE LENGTH OF LONG SECTION TO SAVE IT TO THE DXF FILE
                                     LengthOfOneLongSection = GetLengthOfLongSection(lstUseks)
@@ -878,7 +878,7 @@ Partial Public Class sellaTiaObvebexSewer
                         dra = sTableStoka.DataTable.Select(String.Format("OBJECTID={0}", _mObjectID(lstList.SelectedIndex).ToString))
                         If dra.Length > 0 Then
                             If Not (dra(0).Item("nazev").GetType Is GetType(System.DBNull)) Then
-                                lstUseks = sellaTiaObvebexLongitudinalSection.GetLineFeaturesByQueryInTheRightOrder(ListOfLayers, String.Format("ENABLED=True and c_stoka='{0}'", dra(0).Item("nazev").ToString))
+                                lstUseks = sellaTiaObvebexLongitudinalSection.GetLineFeaturesByQueryInTheRightOrder(ListOfLayers, String.Format("ENABLED=True and c_stoka='{0}'", dra(0).Item("nazev").ToString.Replace("'", "''")))
                                 If (Not (lstUseks Is Nothing) AndAlso lstUseks.Count > 0) Then
                                     ' GET THE LENGTH OF LONG SECTION TO SAVE IT TO THE DXF FILE
                                     LengthOfOneLongSection = GetLengthOfLongSection(lstUseks)
