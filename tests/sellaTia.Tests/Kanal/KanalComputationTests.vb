@@ -100,5 +100,27 @@ Namespace Kanal
             RunCrossingComputation()
             Assert.Equal({"X1 x P2", "P2 x X1", "W1 x P1"}, ListOfCrossingPoints.Select(Function(c) c.sellatia_id & " x " & c.system_feature_sellatia_id))
         End Sub
+
+        ''' <summary>
+        ''' A weir drawn across P1 and a pipe P4 across P2 whose net type has no row in the code list: each crossing
+        ''' is recorded on both features, also across the two tables.
+        ''' </summary>
+        <Fact>
+        Public Sub CrossingsAreRecordedOnBothTablesAndWithAnUnlistedNetType()
+            SewerNetwork.Build()
+            SewerNetwork.AddFeature("k_preliv", enumGraphicObjectType.UsekObjekt, "OK1", 25, -20, 0, 25, 20, 0)
+            SewerNetwork.AddFeature("k_usek", enumGraphicObjectType.UsekObjekt, "P4", 75, -20, 0, 75, 20, 0).DataRow("c_system_odvodneni") = 9
+            sellaTiaService.Table("krizeni_soubeh").DataTable.Rows.Add()("vrstva") = "r_reach"
+            RunCrossingComputation()
+            Assert.Equal({"OK1 on P1", "P1 on OK1", "P2 on P4", "P4 on P2"}, ListOfCrossingPoints.Select(Function(c) c.sellatia_id & " on " & c.system_feature_sellatia_id).OrderBy(Function(s) s))
+        End Sub
+
+        <Fact>
+        Public Sub CutInDistanceOfAPipeOfWholeMultipleLeavesNoEmptyPipe()
+            SewerNetwork.Build()
+            CutPipeInDistanceByInsertingNewNodes(sellaTiaService.Table("k_usek").Feature("P1"), 25)
+            Assert.Equal({25.0, 25.0, 50.0, 50.0}, sellaTiaService.Table("k_usek").Features.Select(Function(p) Math.Round(LengthOfPolyline(p.GraphicObject.Vertexes), 6)).OrderBy(Function(d) d))
+            Assert.Equal(5, sellaTiaService.Table("k_uzel").Features.Count)
+        End Sub
     End Class
 End Namespace
