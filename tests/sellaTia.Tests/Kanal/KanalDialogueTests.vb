@@ -308,5 +308,21 @@ Namespace Kanal
                 Assert.NotNull(New LongProfile.sellaTiaLongProfile(dxf.DXFFormatFileName))
             End Using
         End Sub
+
+        ''' <summary>
+        ''' A selection that closes a ring, P1 to P3 and P4 from N4 back to N1, is put in order for the long profile
+        ''' once, and the ordering ends.
+        ''' </summary>
+        <Fact>
+        Public Sub LongProfileOfASelectedRingEnds()
+            SewerNetwork.Build()
+            Dim ring As IFeature = SewerNetwork.AddFeature("k_usek", enumGraphicObjectType.UsekObjekt, "P4", 150, 0, 0, 0, 0, 0)
+            ring.FromConnection = objFactory.GetNewFeatureConnection("k_uzel", "N4")
+            ring.ToConnection = objFactory.GetNewFeatureConnection("k_uzel", "N1")
+            sellaTiaService.Table("k_usek").Features.ForEach(Sub(p) p.Selected = True)
+            Dim order = Threading.Tasks.Task.Run(Function() GetLineFeaturesSelectionInTheRightOrder(unEdObvebexFindSelect.GetListOfLineSystemFeatureTableNames("kanal")))
+            Assert.True(order.Wait(20000))
+            Assert.Equal(4, order.Result.Distinct.Count)
+        End Sub
     End Class
 End Namespace
