@@ -145,8 +145,8 @@ namespace sellaTia.Brararex.Welratia
                     // NACTENI ASSEMBLY sellaTia.unEdServis
                     System.Reflection.Assembly Ass = System.Reflection.Assembly.Load("sellaTia");
                     // Assembly.Load throws rather than returning null when the assembly is
-                    // missing, so that failure reaches the catch. GlobalWriteError reports nothing
-                    // there, because the service is still null.
+                    // missing, so that failure reaches the catch. There it is shown in a message box,
+                    // because GlobalWriteError needs the service.
                     if (Ass != null)
                     {
                         // VYTVORENI OBJEKTU SE SLUZBAMI unEdServis
@@ -169,6 +169,8 @@ namespace sellaTia.Brararex.Welratia
             }
             catch (Exception ex)
             {
+                if (sellaTiaService == null)
+                    MessageBox.Show(ex.Message, "ERROR", MessageBoxButtons.OK, MessageBoxIcon.Error);
                 GlobalWriteError("sellaTiaObvebexMain:CreateInstanceOfSellaTiaService", ex, "");
             }
         } // CreateInstanceOfSellaTiaService
