@@ -114,8 +114,8 @@ namespace sellaTia.Brararex.Voda
                 if (unEdService == null)
                 {
                     // Assembly.Load throws rather than returning null when the assembly cannot be
-                    // found, so the failure is usually reported through the catch and
-                    // GlobalWriteError, not the message box.
+                    // found, so the failure is usually reported through the catch, not the
+                    // message box below.
                     System.Reflection.Assembly asm = System.Reflection.Assembly.Load("sellaTia");
                     if (asm != null)
                     {
@@ -140,7 +140,9 @@ namespace sellaTia.Brararex.Voda
             catch (Exception ex)
             {
                 // When this fails, unEdService is still null and GlobalWriteError reports nothing,
-                // so the error is lost silently.
+                // so the error is shown in a message box.
+                if (unEdService == null)
+                    MessageBox.Show(ex.Message, "ERROR", MessageBoxButtons.OK, MessageBoxIcon.Error);
                 GlobalWriteError("unEdObvebexMain:CreateInstanceOfUnEdService", ex);
             }
         }
