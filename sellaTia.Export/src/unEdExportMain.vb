@@ -49,6 +49,9 @@ Module unEdExportMain
                 End If
             End If
         Catch ex As Exception
+            If unEdService Is Nothing Then
+                MessageBox.Show(ex.Message, "ERROR", MessageBoxButtons.OK, MessageBoxIcon.Error)
+            End If
             GlobalWriteError("unEdExportMain:CreateInstanceOfUnEdService", ex)
         End Try
     End Sub
