@@ -45,6 +45,9 @@ Module unEdStyleMain
                 End If
             End If
         Catch ex As Exception
+            If unEdService Is Nothing Then
+                MessageBox.Show(ex.Message, "ERROR", MessageBoxButtons.OK, MessageBoxIcon.Error)
+            End If
             GlobalWriteError("unEdObvebexMain:CreateInstanceOfUnEdService", ex)
         End Try
     End Sub
