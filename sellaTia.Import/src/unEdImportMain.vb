@@ -846,6 +846,9 @@ Module unEdImportMain
                 End If
             End If
         Catch ex As Exception
+            If unEdService Is Nothing Then
+                MessageBox.Show(ex.Message, "ERROR", MessageBoxButtons.OK, MessageBoxIcon.Error)
+            End If
             GlobalWriteError("unEdImportMain:CreateInstanceOfUnEdService", ex)
         End Try
     End Sub
