@@ -27,8 +27,8 @@ namespace sellaTia.Common
 
         /// <summary>
         /// Finds the unEdServis type by name in the unEd assembly and creates it once. Every other
-        /// helper here dereferences unEdService, so this must run first. A load failure is only
-        /// logged, and because logging needs the service, it goes nowhere.
+        /// helper here dereferences unEdService, so this must run first. A load failure is shown
+        /// in a message box, because logging needs the service.
         /// </summary>
         public static void CreateInstanceOfUnEdService()
         {
@@ -60,6 +60,8 @@ namespace sellaTia.Common
             }
             catch (System.Exception ex)
             {
+                if (unEdService == null)
+                    MessageBox.Show(ex.Message, "ERROR", MessageBoxButtons.OK, MessageBoxIcon.Error);
                 unEdCommonMain.GlobalWriteError("unEdObvebexMain:CreateInstanceOfUnEdService", ex, "");
             }
         }
