@@ -1786,7 +1786,7 @@ Module sellaTiaObvebexMain
                                         'jinak se vyska bodu sekani dopocte podle kóty [UpstreamLevel] a [DownstreamLevel]
                                         length_of_pipe = sellaTiaObvebexMath.LengthOfPolyline(sv_list_vertexes_second_set)
                                         If length_of_pipe <> CDbl(Integer.MaxValue) AndAlso length_of_pipe <> 0 Then
-                                            length_of_pipe_to_dist = sellaTiaObvebexMath.PointToPointDistance(sv_list_vertexes_second_set.Item(0), list_of_intersection_vertexes.Item(k), False)
+                                            sellaTiaObvebexMath.PointToPolylineDistance(sv_list_vertexes_second_set, list_of_intersection_vertexes.Item(k), Nothing, length_of_pipe_to_dist, False)
                                             xp.point.Z = bottom_level_spad_of_pipe - length_of_pipe_to_dist * ((bottom_level_spad_of_pipe - bottom_level_invert_of_pipe) / length_of_pipe)
                                         End If
                                     End If
