@@ -122,5 +122,27 @@ Namespace Kanal
             Assert.Equal({25.0, 25.0, 50.0, 50.0}, sellaTiaService.Table("k_usek").Features.Select(Function(p) Math.Round(LengthOfPolyline(p.GraphicObject.Vertexes), 6)).OrderBy(Function(d) d))
             Assert.Equal(5, sellaTiaService.Table("k_uzel").Features.Count)
         End Sub
+
+        ''' <summary>
+        ''' A sewer X1 and a water pipe W1, each bent, from 103 down to 101 over 15 + 40 m, crossed 35 m along: the
+        ''' level of each crossing is taken at that distance along the bent pipe.
+        ''' </summary>
+        <Fact>
+        Public Sub CrossingLevelIsTakenAlongABentPipe()
+            SewerNetwork.Build()
+            Dim sewer As IFeature = SewerNetwork.AddFeature("k_usek", enumGraphicObjectType.UsekObjekt, "X1", 60, -20, 0, 75, -20, 0, 75, 20, 0)
+            sewer.DataRow("vtok") = 103.0
+            sewer.DataRow("vytok") = 101.0
+            Draw("v_uzel", "J1", 10, -20, 10, -20).DataRow("dno") = 103.0
+            Draw("v_uzel", "J2", 25, 20, 25, 20).DataRow("dno") = 101.0
+            Dim water As IFeature = SewerNetwork.AddFeature("v_potrubi", enumGraphicObjectType.UsekObjekt, "W1", 10, -20, 0, 25, -20, 0, 25, 20, 0)
+            water.FromConnection = objFactory.GetNewFeatureConnection("v_uzel", "J1")
+            water.ToConnection = objFactory.GetNewFeatureConnection("v_uzel", "J2")
+            sellaTiaService.Table("krizeni_soubeh").DataTable.Rows.Add()("vrstva") = "r_reach"
+            RunCrossingComputation()
+            For Each id As String In {"X1", "W1"}
+                Assert.Equal(103 - 35 * 2 / 55, ListOfCrossingPoints.Single(Function(c) c.sellatia_id = id).point.Z, 6)
+            Next
+        End Sub
     End Class
 End Namespace
