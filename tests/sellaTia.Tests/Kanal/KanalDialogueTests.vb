@@ -324,5 +324,18 @@ Namespace Kanal
             Assert.True(order.Wait(20000))
             Assert.Equal(4, order.Result.Distinct.Count)
         End Sub
+
+        <Fact>
+        Public Sub MaterialRegenerationCataloguesAOneLetterMaterial()
+            SewerNetwork.Build()
+            sellaTiaService.Table("k_usek").Feature("P1").DataRow("c_material") = "X"
+            Using tools As New sellaTiaObvebexTools
+                tools.Show()
+                tools.tcTab.SelectedTab = tools.tpRegFunc
+                tools.rbMaterialRegeneration.Checked = True
+                tools.cmdApply.PerformClick()
+            End Using
+            Assert.Equal({"X"}, objTables("c_material").DataTable.Select("nazev='X'").Select(Function(r) r("znacka").ToString))
+        End Sub
     End Class
 End Namespace
