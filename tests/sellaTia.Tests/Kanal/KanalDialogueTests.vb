@@ -337,5 +337,19 @@ Namespace Kanal
             End Using
             Assert.Equal({"X"}, objTables("c_material").DataTable.Select("nazev='X'").Select(Function(r) r("znacka").ToString))
         End Sub
+
+        <Fact>
+        Public Sub SimplificationEndsTheMergedPipeAtTheLastNodeInvert()
+            SewerNetwork.Build()
+            sellaTiaService.Table("k_usek").Features.ForEach(Sub(p) p.Selected = True)
+            Using tools As New sellaTiaObvebexTools
+                tools.Show()
+                tools.tcTab.SelectedTab = tools.tpSimplification
+                tools.cmdApply.PerformClick()
+            End Using
+            Dim merged As IFeature = sellaTiaService.Table("k_usek").Feature("P1")
+            Assert.Equal("N4", merged.ToConnection.FeatureID)
+            Assert.Equal(101.25, merged.GraphicObject.Vertexes.Last.Z)
+        End Sub
     End Class
 End Namespace
