@@ -351,5 +351,17 @@ Namespace Kanal
             Assert.Equal("N4", merged.ToConnection.FeatureID)
             Assert.Equal(101.25, merged.GraphicObject.Vertexes.Last.Z)
         End Sub
+
+        <Fact>
+        Public Sub PipeEditorSavesTheInletLevelOfAPipeWithoutNodes()
+            SewerNetwork.Build()
+            SewerNetwork.AddFeature("k_usek", enumGraphicObjectType.UsekObjekt, "X1", 0, 20, 0, 50, 20, 0)
+            Assert.True(SewerNetwork.Plugin.RunFunction("EditByDialogue", "k_usek", "X1"))
+            Using editor As sellaTiaObvebexUsek = Application.OpenForms.OfType(Of sellaTiaObvebexUsek).Single
+                editor.txtUpLevel.Text = "103"
+                editor.btnApply.PerformClick()
+            End Using
+            Assert.Equal(103.0, CDbl(sellaTiaService.Table("k_usek").Feature("X1").DataRow("vtok")))
+        End Sub
     End Class
 End Namespace
