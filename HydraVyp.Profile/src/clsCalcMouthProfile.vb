@@ -353,7 +353,7 @@ Public Class clsCalcMouthProfile
         h_max = Me.Width / 2 * (1.268)
         count_by_100mm = 10
         ' MinStep is in metres and becomes whole millimetres. The default step is 10 mm.
-        If MinStep > 0 Then count_by_100mm = 1000 * MinStep
+        If MinStep > 0 Then count_by_100mm = Math.Max(1, CInt(1000 * MinStep))
 
         ' The step count is rounded down, so the last depth can fall a little below h_max but never
         ' above it. Example: Width 2.366 gives 1500.044 / 10, which rounds down to 150 steps, so
