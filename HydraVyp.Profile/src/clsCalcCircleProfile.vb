@@ -198,7 +198,7 @@ Public Class clsCalcCircleProfile
     ''' </summary>
     Private Sub GetHWSPR(ByRef hwspr_array() As modMain.structHWSPR, Optional ByVal MinStep As Double = (-1.0))
         Dim h_step_default As Integer = 10 'milimetry
-        If MinStep > 0 Then h_step_default = CInt(MinStep * 1000)
+        If MinStep > 0 Then h_step_default = Math.Max(1, CInt(MinStep * 1000))
 
         Dim h_last_i As Integer = CInt(1000 * m_Diameter / h_step_default)
         Dim h_step As Double = h_step_default / 1000
