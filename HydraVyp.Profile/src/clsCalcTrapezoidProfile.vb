@@ -239,7 +239,7 @@ Public Class clsCalcTrapezoidProfile
     'Set height step:
     Dim minStep_mm As Integer = 10
     'If optional MinStep argument is set then compute step in millimeters:
-    If MinStep > 0 Then minStep_mm = Math.Round(1000 * MinStep)
+    If MinStep > 0 Then minStep_mm = Math.Max(1, Math.Round(1000 * MinStep))
     'Get all possible step indexes:
     Dim max_index As Integer = 1000 * m_Height / minStep_mm
     'Get step for fraction:
