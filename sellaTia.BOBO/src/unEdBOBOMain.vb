@@ -323,13 +323,13 @@ Module unEdBOBOMain
 
     ''' <summary>
     ''' Returns text, not a number. Input that already parses under the current culture comes back
-    ''' unchanged. Otherwise ".", "," and "#" are replaced in turn by the UI culture's decimal
+    ''' unchanged. Otherwise ".", "," and "#" are replaced in turn by the current culture's decimal
     ''' separator until the text parses. Replacements accumulate, so a failed attempt's substitution
     ''' stays in the text for the next one. Text that never parses is returned in its last, changed
     ''' form.
     ''' </summary>
     Friend Function StringToNumber(ByVal strText As String) As String
-        Dim strLocale As String = System.Globalization.CultureInfo.CurrentUICulture.NumberFormat.NumberDecimalSeparator
+        Dim strLocale As String = System.Globalization.CultureInfo.CurrentCulture.NumberFormat.NumberDecimalSeparator
         'possible strings to change
         Dim strArray() As String = {".", ",", "#"}
         Dim dblNum As Double = 0.0
