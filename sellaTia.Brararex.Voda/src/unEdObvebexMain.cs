@@ -366,7 +366,7 @@ namespace sellaTia.Brararex.Voda
 
         /// <summary>
         /// Returns the text, not a number. When it does not parse in the current culture, each of
-        /// ".", "," and "#" is replaced in turn by the UI culture's decimal separator until it
+        /// ".", "," and "#" is replaced in turn by the current culture's decimal separator until it
         /// parses. Example under a comma culture: "3.5" becomes "3,5". Text that never parses comes
         /// back with all three characters replaced.
         /// </summary>
@@ -378,7 +378,7 @@ namespace sellaTia.Brararex.Voda
                 if (!double.TryParse(strText, out dVal))
                 {
                     // 1) number can contains : "." "," or '#', replace all by decimal separator
-                    string strDecimal = System.Globalization.CultureInfo.CurrentUICulture.NumberFormat.NumberDecimalSeparator;
+                    string strDecimal = System.Globalization.CultureInfo.CurrentCulture.NumberFormat.NumberDecimalSeparator;
                     string[] aSeparators = new string[] { ".", ",", "#" };
                     int ns = aSeparators.Length;
                     for (int i = 0; i < ns; i++)
