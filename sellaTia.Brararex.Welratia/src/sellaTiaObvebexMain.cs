@@ -307,7 +307,7 @@ namespace sellaTia.Brararex.Welratia
                 if (double.TryParse(strText, out dval) == false)
                 {
                     // budeme zkoušet čárku místo tečky
-                    string strChar = CultureInfo.CurrentUICulture.NumberFormat.NumberDecimalSeparator;
+                    string strChar = CultureInfo.CurrentCulture.NumberFormat.NumberDecimalSeparator;
                     string[] strChars = new string[] { ".", ",", "#" };
                     for (int i = 0, loopTo = strChars.Length; i < loopTo; i++)
                     {
