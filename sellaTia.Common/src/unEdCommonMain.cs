@@ -165,7 +165,7 @@ namespace sellaTia.Common
                 double number = 0.0;
                 if (double.TryParse(str, out number))
                 {
-                    string decimal_separator = CultureInfo.CurrentUICulture.NumberFormat.NumberDecimalSeparator;
+                    string decimal_separator = CultureInfo.CurrentCulture.NumberFormat.NumberDecimalSeparator;
                     if (str.Contains(decimal_separator))
                     {
                         str = str.Replace(decimal_separator, ".");
@@ -187,7 +187,7 @@ namespace sellaTia.Common
         /// </summary>
         internal static string StringToNumber(string strText)
         {
-            string CurrentSeparator = CultureInfo.CurrentUICulture.NumberFormat.NumberDecimalSeparator;
+            string CurrentSeparator = CultureInfo.CurrentCulture.NumberFormat.NumberDecimalSeparator;
             string[] NumberSeparators = { ".", ",", "#" };
             double number = 0.0;
             if (!double.TryParse(strText, out number))
