@@ -1220,7 +1220,7 @@ Module unEdImportMain
         Try
             strResult = obj.ToString()
             If IsNumeric(obj) Then
-                Dim strDecimalSeparator As String = System.Globalization.CultureInfo.CurrentUICulture.NumberFormat.NumberDecimalSeparator
+                Dim strDecimalSeparator As String = System.Globalization.CultureInfo.CurrentCulture.NumberFormat.NumberDecimalSeparator
                 If strResult.Contains(strDecimalSeparator) Then strResult = strResult.Replace(strDecimalSeparator, ".")
             End If
         Catch ex As Exception
@@ -1237,7 +1237,7 @@ Module unEdImportMain
     ''' </summary>
     Friend Function StringToNumber(strText As String) As String
         Try
-            Dim strDecimalSeparator As String = System.Globalization.CultureInfo.CurrentUICulture.NumberFormat.NumberDecimalSeparator
+            Dim strDecimalSeparator As String = System.Globalization.CultureInfo.CurrentCulture.NumberFormat.NumberDecimalSeparator
             Dim strNewDecimalSeparators() As String = {".", ",", "#"}
             Dim dblTest As Double = 0.0
             If Not Double.TryParse(strText, dblTest) Then
