@@ -27,7 +27,7 @@ Module sellaTiaWMSMain
         Try
             strResult = obj.ToString()
             If IsNumeric(obj) Then
-                Dim strDecimalSeparator As String = System.Globalization.CultureInfo.CurrentUICulture.NumberFormat.NumberDecimalSeparator
+                Dim strDecimalSeparator As String = System.Globalization.CultureInfo.CurrentCulture.NumberFormat.NumberDecimalSeparator
                 If strResult.Contains(strDecimalSeparator) Then strResult = strResult.Replace(strDecimalSeparator, ".")
             End If
         Catch ex As Exception
