@@ -325,9 +325,9 @@ Friend Class unEdGDALRaster
                     End If
                 End If
                 If strAr.Length > 5 Then
-                    Dim separator As String = Globalization.CultureInfo.CurrentUICulture.NumberFormat.NumberDecimalSeparator
+                    Dim separator As String = Globalization.CultureInfo.CurrentCulture.NumberFormat.NumberDecimalSeparator
                     ' The six lines are, in order: pixel width, two rotation terms, pixel height,
-                    ' then x and y of the upper-left pixel centre. The "." is swapped for the UI
+                    ' then x and y of the upper-left pixel centre. The "." is swapped for the current
                     ' culture's decimal separator before parsing.
                     mPixelSize.X = Convert.ToSingle(strAr(0).Trim.Replace(".", separator)) 'Width: unit coordinates
                     Dim rb As Double = CType(strAr(1).Trim.Replace(".", separator), Double) 'rotation about the y axis
@@ -360,7 +360,7 @@ Friend Class unEdGDALRaster
                 sw.Dispose()
                 Dim strAr() As String = Regex.Split(strContent, Environment.NewLine)
                 If strAr.Length > 6 Then
-                    Dim separator As String = Globalization.CultureInfo.CurrentUICulture.NumberFormat.NumberDecimalSeparator
+                    Dim separator As String = Globalization.CultureInfo.CurrentCulture.NumberFormat.NumberDecimalSeparator
                     Dim cRasterPoints() As unEdPoint = {}
                     Dim cPixelPosition() As Point = {}
                     For iAr As Integer = 0 To strAr.Length - 1
