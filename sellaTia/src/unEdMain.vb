@@ -855,7 +855,7 @@ Module unEdMain
             ' Only numeric values are changed. For example, 3.5 shown as "3,5" in a culture using
             ' a comma becomes "3.5". Non-numeric values are returned as their ToString text.
             If IsNumeric(obj) Then
-                Dim strDecSep As String = System.Globalization.CultureInfo.CurrentUICulture.NumberFormat.NumberDecimalSeparator
+                Dim strDecSep As String = System.Globalization.CultureInfo.CurrentCulture.NumberFormat.NumberDecimalSeparator
                 If strText.Contains(strDecSep) Then strText = strText.Replace(strDecSep, ".")
             End If
         Catch ex As Exception
@@ -869,7 +869,7 @@ Module unEdMain
     Public Function StringToNumber(ByVal strText As String) As String
         'Convert string to number
         'funkce nastaví string do formátu udaném znaake current culture
-        Dim strSeparator As String = System.Globalization.CultureInfo.CurrentUICulture.NumberFormat.NumberDecimalSeparator
+        Dim strSeparator As String = System.Globalization.CultureInfo.CurrentCulture.NumberFormat.NumberDecimalSeparator
         ' The replacements build on each other: each pass replaces one more separator and keeps
         ' the earlier replacements. With a comma culture, "2.5" becomes "2,5". If no pass parses,
         ' all three characters have been replaced in the returned text.
