@@ -52,6 +52,17 @@ Namespace DMT
         End Sub
 
         <Fact>
+        Public Sub LoadDMTModel_LandXml_FacesFindTheirPointsById_AfterASkippedPoint()
+            Dim file As String = Path.Combine(Path.GetTempPath(), "sellaTia_dmt_surface.xml")
+            ' P holds "northing easting height"; point 2 has no coordinates and is skipped.
+            IO.File.WriteAllText(file, "<LandXML xmlns=""http://www.landxml.org/schema/LandXML-1.2""><Surfaces><Surface name=""S""><Definition surfType=""TIN""><Pnts>" &
+                "<P id=""1"">0 0 1</P><P id=""2"">5</P><P id=""3"">0 10 11</P><P id=""4"">10 0 21</P></Pnts><Faces><F>1 3 4</F></Faces></Definition></Surface></Surfaces></LandXML>")
+            sellaTiaDMTTin.LoadDMTModel(file)
+            Assert.Equal(3, sellaTiaDMTTin.ListOfPoints.Count)
+            Assert.Equal(9, sellaTiaDMTTin.GetZValue(2, 3), 6)
+        End Sub
+
+        <Fact>
         Public Sub GetZValue_InsideATriangleIsThePlaneHeight_OutsideZero()
             UseSquareTin(True)
             Assert.Equal(9, sellaTiaDMTTin.GetZValue(2, 3), 6)
