@@ -92,6 +92,52 @@ Namespace HydraVypProfile
             Assert.InRange(Q, 0.99 * S * V, 1.01 * S * V)
         End Sub
 
+        ''' <summary>
+        ''' The curves at the 0.05 m step that 009 asks for end at the crown, with zero width there,
+        ''' also where the height is not a whole number of steps.
+        ''' </summary>
+        <Theory>
+        <InlineData("Egg", 0.25, 0.375)>
+        <InlineData("Mouth", 1.0, 0.634)>
+        Public Sub Curves_EndAtTheCrown(shape As String, width As Double, height As Double)
+            Dim profile As Object = CallByName(NewCalculation(), shape, Microsoft.VisualBasic.CallType.Get)
+            profile.Width = width
+            Dim H, W, S, P, R As Double()
+
+            Assert.True(profile.ProfileCharacteristics_GetAllCurves(H, W, S, P, R, 0.05))
+            Assert.Equal(height, H.Last(), 9)
+            Assert.Equal(0.0, W.Last())
+            Assert.True(H.Zip(H.Skip(1), Function(a, b) a < b).All(Function(rising) rising))
+        End Sub
+
+        ''' <summary>
+        ''' A user outline, a box 1 m wide and 1 m high, set as 009 sets it before a pressure or
+        ''' uniform flow query.
+        ''' </summary>
+        Private Shared Function NewUserBox() As clsCalcUserProfile
+            Dim user As clsCalcUserProfile = NewCalculation().User
+            user.SetProfileDefinition({-0.5, 0.5, 0.5, -0.5}, {0.0, 0.0, 1.0, 1.0})
+            Return user
+        End Function
+
+        <Fact>
+        Public Sub User_PressureFlow_RightAfterTheOutlineIsSet_UsesTheFullSection()
+            Dim hv_in, V_out, hv_out, hm, hf As Double
+            Assert.True(NewUserBox().PressureFlow_GetValuesByFlowAndLength(50, 0.5, 0, hv_in, V_out, hv_out, hm, hf))
+            Assert.Equal(0.5, V_out, 6)
+        End Sub
+
+        <Fact>
+        Public Sub User_UniformFlow_FlowAboveCapacity_GivesTheFullSection()
+            Dim user As clsCalcUserProfile = NewUserBox()
+            Dim Qcap, Vcap, H, V, W, S, R As Double
+            Assert.True(user.Capacity_GetValues(i, Qcap, Vcap))
+
+            Assert.True(user.UniformFlow_GetValuesByFlowAndSlope(i, 2 * Qcap, H, V, W, S, R))
+            Assert.Equal(1.0, H, 6)
+            Assert.Equal(Vcap, V, 6)
+        End Sub
+
         <Fact>
         Public Sub Egg_DepthOutsideProfile_AboveCrownIsFull_BelowInvertIsDry()
             Dim calc As clsCalc = NewCalculation()
