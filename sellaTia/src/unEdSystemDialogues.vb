@@ -8,8 +8,9 @@ Module unEdSystemDialogues
     ''' </summary>
     Friend Function ShowOpenFileDialogue(WhatType As Short, strTitle As String, boolMultiSelect As Boolean, boolCheckFileExists As Boolean, Optional strFileName As String = "") As List(Of String)
         Dim lstReturn As New List(Of String)
+        Dim dlg As OpenFileDialog = Nothing
         Try
-            Dim dlg As New OpenFileDialog
+            dlg = New OpenFileDialog
             With dlg
                 .Title = strTitle
                 ' An empty remembered folder is replaced by My Documents and stored back, so later
@@ -80,10 +81,10 @@ Module unEdSystemDialogues
                     ApplicationInfo.DirectoryPath = fi.DirectoryName
                 End If
             End If
-            dlg.Dispose()
-            dlg = Nothing
         Catch ex As Exception
             GlobalWriteError("unEdSystemDialogues:ShowOpenFileDialogue", ex, "", "unEd")
+        Finally
+            If dlg IsNot Nothing Then dlg.Dispose()
         End Try
         Return lstReturn
     End Function
@@ -93,8 +94,9 @@ Module unEdSystemDialogues
     ''' </summary>
     Friend Function ShowSaveFileDialogue(WhatType As Short, strTitle As String) As String
         Dim strReturn As String = String.Empty
+        Dim dlg As SaveFileDialog = Nothing
         Try
-            Dim dlg As New SaveFileDialog
+            dlg = New SaveFileDialog
             With dlg
                 .Title = strTitle
                 If WhatType = 0 Then
@@ -122,9 +124,10 @@ Module unEdSystemDialogues
                 Dim fi As FileInfo = My.Computer.FileSystem.GetFileInfo(strReturn)
                 ApplicationInfo.DirectoryPath = fi.DirectoryName
             End If
-            dlg.Dispose()
         Catch ex As Exception
             GlobalWriteError("unEdSystemDialogues:ShowOpenFileDialogue", ex, "", "unEd")
+        Finally
+            If dlg IsNot Nothing Then dlg.Dispose()
         End Try
         Return strReturn
     End Function
@@ -135,8 +138,9 @@ Module unEdSystemDialogues
     ''' </summary>
     Friend Function ShowFolderBrowserDialog(strTitle As String) As String
         Dim strReturn As String = String.Empty
+        Dim f As FolderBrowserDialog = Nothing
         Try
-            Dim f As New FolderBrowserDialog
+            f = New FolderBrowserDialog
             f.Description = strTitle
             f.RootFolder = Environment.SpecialFolder.MyComputer
             With f
@@ -161,9 +165,10 @@ Module unEdSystemDialogues
                 strReturn = f.SelectedPath
                 ApplicationInfo.DirectoryPath = strReturn
             End If
-            f.Dispose()
         Catch ex As Exception
             GlobalWriteError("unEdSystemDialogues:ShowFolderBrowserDialog", ex, "", "unEd")
+        Finally
+            If f IsNot Nothing Then f.Dispose()
         End Try
         Return strReturn
     End Function
