@@ -194,9 +194,10 @@ Module unEdBOBOMain
         'write selected files to the list
         Dim lstToRet As New List(Of String)
 
+        Dim ofdDialog As OpenFileDialog = Nothing
         Try
             'showing file dialog
-            Dim ofdDialog As New OpenFileDialog
+            ofdDialog = New OpenFileDialog
             With ofdDialog
                 .Title = strTitle
                 .Multiselect = boolMultiSelect
@@ -253,10 +254,10 @@ Module unEdBOBOMain
                 ' the one remembered.
                 unEdService.ActiveDirectory = strApplicationPath
             End If
-            ofdDialog.Dispose()
-            ofdDialog = Nothing
         Catch ex As Exception
             GlobalWriteError("unEdBOBOMain:ShowOpenFileDialogue", ex)
+        Finally
+            If ofdDialog IsNot Nothing Then ofdDialog.Dispose()
         End Try
 
         Return lstToRet
@@ -268,9 +269,10 @@ Module unEdBOBOMain
     ''' </summary>
     Friend Function ShowSaveFileDialogue(ByVal WhatType As Short, ByVal strTitle As String) As String
         Dim returned_path As String = ""
+        Dim sfdDialog As SaveFileDialog = Nothing
         Try
             'showing file dialog
-            Dim sfdDialog As New SaveFileDialog
+            sfdDialog = New SaveFileDialog
             With sfdDialog
                 .Title = strTitle
                 If WhatType = 0 Then
@@ -298,9 +300,10 @@ Module unEdBOBOMain
                 strApplicationPath = My.Computer.FileSystem.GetFileInfo(returned_path).DirectoryName
                 unEdService.ActiveDirectory = strApplicationPath
             End If
-            sfdDialog.Dispose()
         Catch ex As Exception
             GlobalWriteError("unEdImportMain:ShowOpenFileDialogue", ex)
+        Finally
+            If sfdDialog IsNot Nothing Then sfdDialog.Dispose()
         End Try
         Return returned_path
     End Function
