@@ -573,9 +573,10 @@ namespace sellaTia.Brararex.Voda
         /// </summary>
         internal static string ShowSaveFileDialogue(short WhatType, string strFileName = "", bool ChangeActiveDirecory = true)
         {
+            SaveFileDialog dlg = null;
             try
             {
-                SaveFileDialog dlg = new SaveFileDialog();
+                dlg = new SaveFileDialog();
                 dlg.Title = UpdateLanguageOfTextItem("save_title");
                 if (WhatType == 0)
                     dlg.Filter = UpdateLanguageOfTextItem("save_filter_0");
@@ -605,14 +606,16 @@ namespace sellaTia.Brararex.Voda
                 }
                 else
                     strFileName = string.Empty;
-
-                dlg.Dispose();
             }
             catch (Exception ex)
             {
                 // The tag reads ShowOpenFileDialogue here too, so errors from both dialogs show
                 // under that one name in the log.
                 GlobalWriteError("unEdObvebexMain:ShowOpenFileDialogue", ex);
+            }
+            finally
+            {
+                if (dlg != null) dlg.Dispose();
             }
             return strFileName;
         }
