@@ -403,9 +403,10 @@ namespace sellaTia.Brararex.Welratia
         /// </summary>
         internal static string ShowSaveFileDialogue(short WhatType, string strFileName = "", bool ChangeActiveDirecory = true)
         {
+            SaveFileDialog dlg = null;
             try
             {
-                SaveFileDialog dlg = new SaveFileDialog();
+                dlg = new SaveFileDialog();
                 dlg.Title = sellaTiaService.GetLanguageCorrectTextOfItem("sellaTia.Brararex.Welratia.save_title");
                 if (WhatType == 0)
                 {
@@ -440,11 +441,14 @@ namespace sellaTia.Brararex.Welratia
                 }
                 else
                     strFileName = string.Empty;
-                dlg.Dispose();
             }
             catch (Exception ex)
             {
                 GlobalWriteError("sellaTiaObvebexMain:ShowOpenFileDialogue", ex, "");
+            }
+            finally
+            {
+                if (dlg != null) dlg.Dispose();
             }
             return strFileName;
         } // ShowSaveFileDialogue
