@@ -2512,9 +2512,10 @@ namespace sellaTia.Common
         /// </summary>
         internal static string ShowSaveFileDialogue(short WhatType, string strFileName = "", bool ChangeActiveDirecory = true)
         {
+            SaveFileDialog sfd = null;
             try
             {
-                SaveFileDialog sfd = new SaveFileDialog();
+                sfd = new SaveFileDialog();
                 sfd.Title = unEdService.GetLanguageCorrectTextOfItem("unEd.Common.save_title");
                 if (WhatType == 0)
                 {
@@ -2547,11 +2548,14 @@ namespace sellaTia.Common
                 {
                     strFileName = string.Empty;
                 }
-                sfd.Dispose();
             }
             catch (Exception exception)
             {
                 unEdCommonMain.GlobalWriteError("unEdObvebexMain:ShowOpenFileDialogue", exception, "");
+            }
+            finally
+            {
+                if (sfd != null) sfd.Dispose();
             }
             return strFileName;
         }
