@@ -63,6 +63,24 @@ Namespace DMT
         End Sub
 
         <Fact>
+        Public Sub LoadDMTModel_LandXml_ReadsDecimalPoints_UnderACommaCultureWithAnEnglishUI()
+            Dim file As String = Path.Combine(Path.GetTempPath(), "sellaTia_dmt_surface_decimals.xml")
+            IO.File.WriteAllText(file, "<LandXML xmlns=""http://www.landxml.org/schema/LandXML-1.2""><Surfaces><Surface name=""S""><Definition surfType=""TIN""><Pnts>" &
+                "<P id=""1"">0.5 0.5 2.5</P><P id=""2"">0.5 10.5 12.5</P><P id=""3"">10.5 0.5 22.5</P></Pnts><Faces><F>1 2 3</F></Faces></Definition></Surface></Surfaces></LandXML>")
+            Dim thread As Threading.Thread = Threading.Thread.CurrentThread
+            Dim culture As Globalization.CultureInfo = thread.CurrentCulture, ui_culture As Globalization.CultureInfo = thread.CurrentUICulture
+            thread.CurrentCulture = New Globalization.CultureInfo("cs-CZ")
+            thread.CurrentUICulture = New Globalization.CultureInfo("en-US")
+            Try
+                sellaTiaDMTTin.LoadDMTModel(file)
+            Finally
+                thread.CurrentCulture = culture
+                thread.CurrentUICulture = ui_culture
+            End Try
+            Assert.Equal({"0.5 0.5 2.5", "10.5 0.5 12.5", "0.5 10.5 22.5"}, sellaTiaDMTTin.ListOfPoints.Select(Function(p) $"{p.X} {p.Y} {p.Z}"))
+        End Sub
+
+        <Fact>
         Public Sub GetZValue_InsideATriangleIsThePlaneHeight_OutsideZero()
             UseSquareTin(True)
             Assert.Equal(9, sellaTiaDMTTin.GetZValue(2, 3), 6)
