@@ -483,7 +483,7 @@ Module unEdBoboSewerResultEvaluation
                 ElseIf (lst_PipeOrifice(j).Parent.Name = "k_otvor") Then
                   structTSPipeOrifice.StructType = enumStructType.Orifice
                 End If
-                discharge_index_PipeOrifice = TSDataResult(structTSPipeOrifice).TSType.IndexOf(enumTSType.MOUSE_LinkDischarge)
+                If (TSDataResult.ContainsKey(structTSPipeOrifice)) Then discharge_index_PipeOrifice = TSDataResult(structTSPipeOrifice).TSType.IndexOf(enumTSType.MOUSE_LinkDischarge) Else discharge_index_PipeOrifice = -1
                 If (discharge_index_PipeOrifice > -1) Then
                   lstFlow_PipeOrifice = TSDataResult(structTSPipeOrifice).TSData(discharge_index_PipeOrifice)
                   ' The continuing flow is read at the first step where the weir discharge exceeds
