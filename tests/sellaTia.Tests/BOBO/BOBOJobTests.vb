@@ -244,6 +244,27 @@ Namespace BOBO
         End Sub
 
         ''' <summary>
+        ''' A MIKE 1D result with reaches but no nodes: the reaches are read all the same.
+        ''' </summary>
+        <Fact>
+        Public Sub ResultFileWithoutNodes_ReadsTheReaches()
+            Dim result As String = Path.Combine(folder, "reaches.res1d")
+            File.WriteAllText(result, "")
+            Using w As New BinaryWriter(File.Create(Path.Combine(folder, "reaches.M1Dres")))
+                w.Write(0) : w.Write(0) : w.Write(1) : w.Write(0)
+                w.Write(times.Count)
+                times.ForEach(Sub(t) w.Write(t))
+                w.Write("P1") : w.Write(CByte(1))
+                For i As Integer = 1 To 4
+                    w.Write(13)
+                    For Each v As Single In Wave(0, 0.25F) : w.Write(v) : Next
+                Next
+            End Using
+            Assert.True(OpenMouseMike1DResultFile(result))
+            Assert.Equal(1.5, TSDataResult(New structTSLocation(enumStructType.Link, "P1")).TSData(0).Max, 5)
+        End Sub
+
+        ''' <summary>
         ''' Overload by discharge: P1 carries more than 1.07 x its capacity for about 17 minutes, one
         ''' overload; "Show" fills the docked sheet with the settings, the overloads and their classes.
         ''' </summary>
