@@ -265,6 +265,28 @@ Namespace BOBO
         End Sub
 
         ''' <summary>
+        ''' A pump whose outgoing pipe P2 has no result: the time limit, set to 0 while the pumps are
+        ''' evaluated, is put back.
+        ''' </summary>
+        <Fact>
+        Public Sub StandardEvaluation_PumpWithAPipeMissingInTheResult_KeepsTheTimeLimit()
+            Dim result As String = MakeSewerProjectAndResult()
+            AddFeature(objTables("k_cerpadlo"), "K1", 0, 0, 0, 5).FromConnection = objFactory.GetNewFeatureConnection("k_uzel", "N1")
+            AddFeature(objTables("k_usek"), "P2", 0, 0, 0, -50).FromConnection = objFactory.GetNewFeatureConnection("k_uzel", "N1")
+            Dim saved As Integer = TimeLimit
+            TimeLimit = 5
+            Using form As New unEdBOBOStandard
+                form.Show()
+                form.txtExtremPRF.Text = result
+                form.cbWeirPump.Checked = True
+                form.btnOK.PerformClick()
+            End Using
+            Dim kept As Integer = TimeLimit
+            TimeLimit = saved
+            Assert.Equal(5, kept)
+        End Sub
+
+        ''' <summary>
         ''' Overload by discharge: P1 carries more than 1.07 x its capacity for about 17 minutes, one
         ''' overload; "Show" fills the docked sheet with the settings, the overloads and their classes.
         ''' </summary>
