@@ -287,6 +287,22 @@ Namespace BOBO
         End Sub
 
         ''' <summary>
+        ''' Long-term series: a gap of a day splits the 13 steps into two events, the last of two steps.
+        ''' </summary>
+        <Fact>
+        Public Sub OverloadCalculation_LongTermSeries_KeepsALastEventOfTwoSteps()
+            times(11) += 1 : times(12) += 1
+            Dim result As String = MakeSewerProjectAndResult()
+            Using form As New unEdBOBOMPS
+                form.Show()
+                form.lstExtremPRF.Items.Add(result)
+                form.rbMultipleEvents.Checked = True
+                form.btnRunOverloading.PerformClick()
+                Assert.Equal({times(0), times(11)}, ListOfEvents.Select(Function(e) e.StartDouble))
+            End Using
+        End Sub
+
+        ''' <summary>
         ''' Overload by discharge: P1 carries more than 1.07 x its capacity for about 17 minutes, one
         ''' overload; "Show" fills the docked sheet with the settings, the overloads and their classes.
         ''' </summary>
