@@ -162,6 +162,32 @@ Namespace DataCommands
             Assert.Equal({"W1"}, Selected("wells"))
         End Sub
 
+        ''' <summary>
+        ''' "Intersects" from a region stored without its closing vertex: a point on the closing side and a
+        ''' line crossing only that side are selected, a point inside is not.
+        ''' </summary>
+        <Fact>
+        Public Sub QueryByLocation_Intersects_TakesTheClosingSideOfTheRegion()
+            Table("zones", enumFeatureType.Region)
+            Square("zones", "Z1", 0, 0, 10)
+            Table("wells", enumFeatureType.Point)
+            Add("wells", "W1", 5, 0)
+            Add("wells", "W2", 5, 5)
+            Table("drains", enumFeatureType.Edge)
+            Add("drains", "L1", 5, -5, 5, 5)
+            Add("drains", "L2", 20, -5, 20, 5)
+            Dim frm = Shown(Of unEdFrmQuerySpace)()
+            For Each target As String In {"wells", "drains"}
+                frm.lstTargetTable.SetItemChecked(frm.lstTargetTable.Items.IndexOf(target), True)
+            Next
+            frm.cmbSourceTable.SelectedItem = "zones"
+            frm.chkSelectedOnly.Checked = False
+            frm.cmbSpatialSelectionMethod.SelectedIndex = 0
+            Click(frm.cmdApply)
+            Assert.Equal({"W1"}, Selected("wells"))
+            Assert.Equal({"L1"}, Selected("drains"))
+        End Sub
+
         <Fact>
         Public Sub JoinTables_CopiesTheValueOfTheFeatureAtTheSamePlace()
             Table("nodes", enumFeatureType.Point, "level", GetType(Double))
