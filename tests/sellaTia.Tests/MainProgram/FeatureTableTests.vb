@@ -104,6 +104,30 @@ Namespace MainProgram
         End Sub
 
         ''' <summary>
+        ''' The SHAPE column as other programs and a saved line of several parts leave it: big-endian WKB
+        ''' is read in its order, and the type in the last byte is that of the whole line.
+        ''' </summary>
+        <Fact>
+        Public Sub CopiedTable_ReadsBigEndianWKB_AndTheTypeOfALineOfParts()
+            Dim pipes As IFeatureTable = NewTable("pipes", enumFeatureType.Edge)
+            ' LINESTRING (1 2, 3 4), big-endian
+            Dim wkb As New List(Of Byte) From {0, 0, 0, 0, 2, 0, 0, 0, 2}
+            For Each v As Double In {1, 2, 3, 4}
+                wkb.AddRange(BitConverter.GetBytes(v).Reverse)
+            Next
+            AddFeature(pipes, enumGraphicObjectType.UsekObjekt, "P1", 0, 0, 0, 10, 0).DataRow("SHAPE") = wkb.ToArray
+            Dim line As IGraphicObject = factory.GetNewGraphicObject(enumGraphicObjectType.LINESTRING3D, New List(Of unEdPoint) From {New unEdPoint(0, 0, 0), New unEdPoint(10, 0, 0)})
+            line.PartAdd(factory.GetNewGraphicObject(enumGraphicObjectType.LINESTRING3D, New List(Of unEdPoint) From {New unEdPoint(0, 5, 0), New unEdPoint(10, 5, 0)}))
+            pipes.FeatureAdd(factory.GetNewFeature(line, pipes.Features.Count, "P2"))
+
+            Dim copy As IFeatureTable = unEdFeatures.GetNewTable("copy", enumFeatureType.Edge, True)
+            copy.Copy(pipes)
+
+            Assert.Equal(New Double() {1, 2, 3, 4}, copy.Feature("P1").GraphicObject.Vertexes.SelectMany(Function(v) {v.X, v.Y}))
+            Assert.Equal(enumGraphicObjectType.LINESTRING3D, copy.Feature("P2").GraphicObject.Type)
+        End Sub
+
+        ''' <summary>
         ''' Upstream and downstream neighbours follow the From and To connections of the project's
         ''' tables; swapping the connections turns the pipe round.
         ''' </summary>
