@@ -188,6 +188,26 @@ Namespace DataCommands
             Assert.Equal({"L1"}, Selected("drains"))
         End Sub
 
+        ''' <summary>
+        ''' Voronoi cells of a 3 x 3 grid of points 10 apart: the middle point's cell is the square halfway
+        ''' to its neighbours, its corners the centres of the circles through the right-angled triangles.
+        ''' </summary>
+        <Fact>
+        Public Sub Diagrams_VoronoiCellOfTheMiddleOfAGrid_IsItsSquare()
+            Table("wells", enumFeatureType.Point)
+            For i As Integer = 0 To 8
+                Add("wells", "W" & i, 10 * (i Mod 3), 10 * (i \ 3))
+            Next
+            Dim frm = Shown(Of unEdFrmDiagrams)()
+            frm.cmbSourceTable.SelectedItem = "wells"
+            frm.chkSelectedOnly.Checked = False
+            frm.lstList.SelectedIndex = 2
+            Dim name As String = frm.txtNewTable.Text
+            Click(frm.cmdApply)
+            Assert.Contains(objTables(name).Features, Function(f) f.GraphicObject.Vertexes.All(Function(v) {5.0, 15.0}.Contains(Math.Round(v.X, 6)) AndAlso {5.0, 15.0}.Contains(Math.Round(v.Y, 6))) AndAlso
+                                Math.Abs(Math.Abs(unEdMath.AreaOfPolygon(f.GraphicObject)) - 100) < 0.000001)
+        End Sub
+
         <Fact>
         Public Sub JoinTables_CopiesTheValueOfTheFeatureAtTheSamePlace()
             Table("nodes", enumFeatureType.Point, "level", GetType(Double))
