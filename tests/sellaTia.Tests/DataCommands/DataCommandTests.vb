@@ -358,6 +358,25 @@ Namespace DataCommands
             Assert.Equal(25.0, objTables("pipes").Feature("P1").DataRow("area"))
         End Sub
 
+        ''' <summary>
+        ''' The centroid of a polygon of more than 1000 vertices (taken relative to its first vertex): a
+        ''' regular 1200-gon round (1000, 2000).
+        ''' </summary>
+        <Fact>
+        Public Sub FieldCalculator_CentroidOfAPolygonOfManyVertexes()
+            Table("parcels", enumFeatureType.Region, "cx", GetType(Double))
+            Add("parcels", "Z1", Enumerable.Range(0, 1200).SelectMany(Function(i) {1000 + 10 * Math.Cos(i * Math.PI / 600), 2000 + 10 * Math.Sin(i * Math.PI / 600)}).ToArray)
+            Dim frm As New unEdFrmFieldCalculator
+            Assert.True(frm.SetAndPrepareDialogForDisplaying(True))
+            opened.Add(frm)
+            frm.Show()
+            frm.cmbDestTable.SelectedItem = "parcels"
+            frm.cmbDestColumn.SelectedItem = "cx"
+            frm.txtValue.Text = "CentroidX()"
+            Click(frm.cmdApply)
+            Assert.Equal(1000.0, CDbl(objTables("parcels").Feature("Z1").DataRow("cx")), 3)
+        End Sub
+
         <Fact>
         Public Sub MultipleDataEdit_FillsTheColumnOfTheSelectedRecords()
             Table("pipes", enumFeatureType.Edge, "material", GetType(String))
