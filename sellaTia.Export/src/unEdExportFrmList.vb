@@ -155,6 +155,7 @@ Friend Class unEdExportFrmList
                     sf = New StringFormat()
                     sf.Trimming = StringTrimming.EllipsisCharacter
                     e.Graphics.DrawString(strItem, Me.Font, Brushes.Black, r, sf)
+                    sf.Dispose()
                 End If
 
                 ' Mám na starosti focus rectangle.
