@@ -146,7 +146,7 @@ Module sellaTiaObvebexMain
     End Function
 
     ''' <summary>
-    ''' The UI culture's decimal separator is turned into ".", so "3,25" becomes "3.25".
+    ''' The current culture's decimal separator is turned into ".", so "3,25" becomes "3.25".
     ''' Non-numeric values are returned as they are, and Nothing gives "" after the error is
     ''' logged.
     ''' </summary>
@@ -155,7 +155,7 @@ Module sellaTiaObvebexMain
         Try
             s = obj.ToString
             If IsNumeric(obj) Then
-                Dim NumDecSep As String = Globalization.CultureInfo.CurrentUICulture.NumberFormat.NumberDecimalSeparator
+                Dim NumDecSep As String = Globalization.CultureInfo.CurrentCulture.NumberFormat.NumberDecimalSeparator
                 If s.Contains(NumDecSep) Then
                     s = s.Replace(NumDecSep, ".")
                 End If
@@ -168,11 +168,11 @@ Module sellaTiaObvebexMain
 
     ''' <summary>
     ''' Returns text, not a number. If the text does not parse, ".", "," and "#" are replaced in
-    ''' turn by the UI culture's decimal separator, the replacements add up, and the loop stops
+    ''' turn by the current culture's decimal separator, the replacements add up, and the loop stops
     ''' at the first one that parses. Example with ",": "0.05" becomes "0,05".
     ''' </summary>
     Friend Function StringToNumber(ByVal strText As String) As String
-        Dim NumDecSep As String = Globalization.CultureInfo.CurrentUICulture.NumberFormat.NumberDecimalSeparator
+        Dim NumDecSep As String = Globalization.CultureInfo.CurrentCulture.NumberFormat.NumberDecimalSeparator
         Dim enGroupSeparator() As String = {".", ",", "#"}
         Dim dResult As Double = 0.0
         If Double.TryParse(strText, dResult) = False Then
