@@ -411,8 +411,9 @@ Module sellaTiaObvebexMain
         ' WhatType 0 allows several files and 1 allows one. Any other value shows the dialog
         ' with no title or filter. Cancel or an error gives an empty list.
         Dim lstFiles As New List(Of String)
+        Dim odOpenDialogue As OpenFileDialog = Nothing
         Try
-            Dim odOpenDialogue As New OpenFileDialog
+            odOpenDialogue = New OpenFileDialog
             With odOpenDialogue
                 .Multiselect = False
                 If WhatType = 0 Then
@@ -453,10 +454,10 @@ Module sellaTiaObvebexMain
                     sellaTiaService.ActiveDirectory = strApplicationPath
                 End If
             End If
-            odOpenDialogue.Dispose()
-            odOpenDialogue = Nothing
         Catch ex As Exception
             sellaTiaObvebexMain.GlobalWriteError("sellaTiaObvebexMain:ShowOpenFileDialogue", ex)
+        Finally
+            If odOpenDialogue IsNot Nothing Then odOpenDialogue.Dispose()
         End Try
         Return lstFiles
     End Function
@@ -468,8 +469,9 @@ Module sellaTiaObvebexMain
     ''' <returns>Funkce vrací absolutní jméno vybraného souboru</returns>
     ''' <remarks></remarks>
     Friend Function ShowSaveFileDialogue(ByVal WhatType As Short, Optional ByVal strFileName As String = "", Optional ByVal ChangeActiveDirecory As Boolean = True) As String
+        Dim objSaveFileDialog As SaveFileDialog = Nothing
         Try
-            Dim objSaveFileDialog As New SaveFileDialog
+            objSaveFileDialog = New SaveFileDialog
             With objSaveFileDialog
                 .Title = UpdateLanguageOfTextItem("save_title")
                 If WhatType = 0 Then
@@ -501,9 +503,10 @@ Module sellaTiaObvebexMain
             Else
                 strFileName = String.Empty
             End If
-            objSaveFileDialog.Dispose()
         Catch ex As Exception
             sellaTiaObvebexMain.GlobalWriteError("sellaTiaObvebexMain:ShowOpenFileDialogue", ex)
+        Finally
+            If objSaveFileDialog IsNot Nothing Then objSaveFileDialog.Dispose()
         End Try
         Return strFileName
     End Function
@@ -517,8 +520,9 @@ Module sellaTiaObvebexMain
     ''' <remarks></remarks>
     Friend Function ShowFolderBrowserDialog(ByVal strTitle As String) As String
         Dim strDirectory As String = String.Empty
+        Dim fbdFolderDialog As FolderBrowserDialog = Nothing
         Try
-            Dim fbdFolderDialog As New FolderBrowserDialog
+            fbdFolderDialog = New FolderBrowserDialog
             With fbdFolderDialog
                 .Description = strTitle
                 .RootFolder = Environment.SpecialFolder.MyComputer
@@ -541,9 +545,10 @@ Module sellaTiaObvebexMain
                 strApplicationPath = strDirectory
                 sellaTiaService.ActiveDirectory = strApplicationPath
             End If
-            fbdFolderDialog.Dispose()
         Catch ex As Exception
             sellaTiaObvebexMain.GlobalWriteError("sellaTiaObvebexMain:ShowFolderBrowserDialog", ex)
+        Finally
+            If fbdFolderDialog IsNot Nothing Then fbdFolderDialog.Dispose()
         End Try
         Return strDirectory
     End Function
