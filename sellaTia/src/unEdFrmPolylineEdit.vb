@@ -49,7 +49,7 @@ Public Class unEdFrmPolylineEdit
             If ObjectExists = True Then
                 ' Edits go to this copy, so the feature in the layer stays as it was until Apply
                 ' writes the copy back.
-                m_EdgeGraphicObject = New clsGraphicObject
+                m_EdgeGraphicObject = New clsGraphicObject(objTables(m_TableName).Features(m_FeatureIndex).GraphicObject.Type)
                 m_EdgeGraphicObject.Copy(objTables(m_TableName).Features(m_FeatureIndex).GraphicObject)
             Else
                 m_EdgeGraphicObject = Nothing
