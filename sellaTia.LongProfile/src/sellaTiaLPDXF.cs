@@ -589,9 +589,9 @@ namespace sellaTia.LongProfile
 				// thickness only in few entities
 				if(bShowThickness)
 				{
-					// Code 39 is extrusion thickness in DXF. Only LINE, POLYLINE and VERTEX
-					// request it.
-					GetSequenceOfCodes(ref dxf_sb, 39, thickness.ToString());
+					// Code 39 is extrusion thickness in DXF, so it is written as 0: the entities stay
+					// flat. Only LINE, POLYLINE and VERTEX request it.
+					GetSequenceOfCodes(ref dxf_sb, 39, "0");
 				}				
 			}
 			// layer attributes
@@ -816,10 +816,11 @@ namespace sellaTia.LongProfile
 
 		 // START ENTITY -> POLYLINE
 			GetSequenceOfCodes(ref dxf_sb, 66, "1");	// 1 = Vertexes follow; AS ALWAYS
-			// Flag 1 closes the polyline. An open one gets 8, marking it a 3D polyline.
+			// Flag 9 closes the polyline and marks it 3D, as its vertexes are. An open one gets 8,
+			// marking it a 3D polyline.
 			if(is_closed)
 			{
-				GetSequenceOfCodes(ref dxf_sb, 70, "1");	// closed polyline
+				GetSequenceOfCodes(ref dxf_sb, 70, "9");	// closed 3D polyline
 			}
 			else // otherwise not closed polyline
 			{
