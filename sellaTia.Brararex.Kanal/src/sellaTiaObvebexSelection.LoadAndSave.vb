@@ -332,18 +332,18 @@ Partial Class sellaTiaObvebexSelection
                                                                                                                                                c_stoka.Replace("'", "''")))
             If list_of_selected_pipes IsNot Nothing AndAlso list_of_selected_pipes.Count > 0 Then
                 Using sw As IO.StreamWriter = New IO.StreamWriter(strFileName, False, System.Text.Encoding.Default)
-                sw.WriteLine("[LongProfiles]")
-                sw.WriteLine("[Profile]")
-                For f_index As Integer = 0 To list_of_selected_pipes.Count - 1
-                    sw.WriteLine(String.Format("PIPE = '{0}', '{1}', 1",
-                                               sellaTiaObvebexAttributes.GetPipeUpstreamNode(list_of_selected_pipes(f_index)).sellaTiaID,
-                                               sellaTiaObvebexAttributes.GetPipeDownstreamNode(list_of_selected_pipes(f_index)).sellaTiaID))
-                Next
-                sw.WriteLine("EndSect   // Profile")
-                sw.WriteLine("EndSect   // LongProfiles")
-                sw.Flush()
-                sw.Close()
-                sw.Dispose()
+                    sw.WriteLine("[LongProfiles]")
+                    sw.WriteLine("[Profile]")
+                    For f_index As Integer = 0 To list_of_selected_pipes.Count - 1
+                        sw.WriteLine(String.Format("PIPE = '{0}', '{1}', 1",
+                                                   sellaTiaObvebexAttributes.GetPipeUpstreamNode(list_of_selected_pipes(f_index)).sellaTiaID,
+                                                   sellaTiaObvebexAttributes.GetPipeDownstreamNode(list_of_selected_pipes(f_index)).sellaTiaID))
+                    Next
+                    sw.WriteLine("EndSect   // Profile")
+                    sw.WriteLine("EndSect   // LongProfiles")
+                    sw.Flush()
+                    sw.Close()
+                    sw.Dispose()
                 End Using
             End If
         Catch ex As Exception

@@ -95,37 +95,37 @@ Partial Friend Class sellaTiaObvebexUsek
         ' back on after the last segment, or when a segment fails.
         sellaTiaObvebexMain.sellaTiaService.GlobalStopRedrawing = True
         Try
-        Dim oGraphicObject As sellaTia.TypeLib.IGraphicObject = Nothing
-        Dim oVertexes As List(Of sellaTia.TypeLib.unEdPoint) = Nothing
-        Dim dLevelI As Double = 0, dLevelK As Double = 0, dZ As Double = 0, dTotalDistance As Double = 0, iVertLast As Integer = 0
-        For iFeature As Integer = 0 To oFeatures.Count - 1
-            oGraphicObject = oFeatures(iFeature).GraphicObject
-            oVertexes = oGraphicObject.Vertexes
-            dLevelI = sellaTiaObvebexAttributes.GetPipeUpstreamLevel(oFeatures(iFeature), False)
-            dLevelK = sellaTiaObvebexAttributes.GetPipeDownstreamLevel(oFeatures(iFeature), False)
-            ' A segment that misses a level (Integer.MaxValue) keeps its vertexes.
-            If dLevelI = Integer.MaxValue OrElse dLevelK = Integer.MaxValue Then Continue For
-            ' A line with only two vertexes gets just its end levels, because the inner loop does
-            ' not run. With one vertex, the downstream level overwrites the upstream one. With no
-            ' vertexes, the index here is -1.
-            iVertLast = oVertexes.Count - 1
-            oVertexes(0).Z = dLevelI
-            oVertexes(iVertLast).Z = dLevelK
-            dTotalDistance = 0
-            Dim dTotalLength As Double = sellaTiaObvebexMath.LengthOfPolyline(oVertexes)
-            For iVert As Integer = 1 To iVertLast - 1
-                ' dTotalDistance adds up segment by segment, so it is the distance along the
-                ' polyline to vertex iVert, not the straight distance from vertex 0.
-                dTotalDistance += sellaTiaObvebexMath.PointToPointDistance(oVertexes(iVert - 1), oVertexes(iVert), False)
-                ' The level is taken between dLevelI at distance 0 and dLevelK at dTotalLength, at
-                ' the running distance of this vertex.
-                dZ = sellaTiaObvebexMath.LinearInterpolation(0, dLevelI, dTotalLength, dLevelK, dTotalDistance)
-                oVertexes(iVert).Z = dZ
-            Next iVert
-            oGraphicObject.Vertexes = oVertexes
-            oGraphicObject.ExtendsRefresh()
-            oFeatures(iFeature).GraphicObject = oGraphicObject
-        Next
+            Dim oGraphicObject As sellaTia.TypeLib.IGraphicObject = Nothing
+            Dim oVertexes As List(Of sellaTia.TypeLib.unEdPoint) = Nothing
+            Dim dLevelI As Double = 0, dLevelK As Double = 0, dZ As Double = 0, dTotalDistance As Double = 0, iVertLast As Integer = 0
+            For iFeature As Integer = 0 To oFeatures.Count - 1
+                oGraphicObject = oFeatures(iFeature).GraphicObject
+                oVertexes = oGraphicObject.Vertexes
+                dLevelI = sellaTiaObvebexAttributes.GetPipeUpstreamLevel(oFeatures(iFeature), False)
+                dLevelK = sellaTiaObvebexAttributes.GetPipeDownstreamLevel(oFeatures(iFeature), False)
+                ' A segment that misses a level (Integer.MaxValue) keeps its vertexes.
+                If dLevelI = Integer.MaxValue OrElse dLevelK = Integer.MaxValue Then Continue For
+                ' A line with only two vertexes gets just its end levels, because the inner loop does
+                ' not run. With one vertex, the downstream level overwrites the upstream one. With no
+                ' vertexes, the index here is -1.
+                iVertLast = oVertexes.Count - 1
+                oVertexes(0).Z = dLevelI
+                oVertexes(iVertLast).Z = dLevelK
+                dTotalDistance = 0
+                Dim dTotalLength As Double = sellaTiaObvebexMath.LengthOfPolyline(oVertexes)
+                For iVert As Integer = 1 To iVertLast - 1
+                    ' dTotalDistance adds up segment by segment, so it is the distance along the
+                    ' polyline to vertex iVert, not the straight distance from vertex 0.
+                    dTotalDistance += sellaTiaObvebexMath.PointToPointDistance(oVertexes(iVert - 1), oVertexes(iVert), False)
+                    ' The level is taken between dLevelI at distance 0 and dLevelK at dTotalLength, at
+                    ' the running distance of this vertex.
+                    dZ = sellaTiaObvebexMath.LinearInterpolation(0, dLevelI, dTotalLength, dLevelK, dTotalDistance)
+                    oVertexes(iVert).Z = dZ
+                Next iVert
+                oGraphicObject.Vertexes = oVertexes
+                oGraphicObject.ExtendsRefresh()
+                oFeatures(iFeature).GraphicObject = oGraphicObject
+            Next
         Catch ex As System.Exception
             sellaTiaObvebexMain.GlobalWriteError("sellaTiaObvebexUsek:toolFillVertexesByInvert_Click", ex, "")
         Finally

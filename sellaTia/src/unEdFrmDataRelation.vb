@@ -144,16 +144,16 @@ Friend Class unEdFrmDataRelation
                 End If
 
                 Using sf As New StringFormat
-                ' Long names are cut with an ellipsis instead of wrapping into the caption line.
-                sf.Trimming = StringTrimming.EllipsisCharacter
+                    ' Long names are cut with an ellipsis instead of wrapping into the caption line.
+                    sf.Trimming = StringTrimming.EllipsisCharacter
 
-                e.Graphics.DrawString(txt, Me.Font, Brushes.Black, rect, sf)
+                    e.Graphics.DrawString(txt, Me.Font, Brushes.Black, rect, sf)
 
-                txt = objTables(Me.mTableName).DataTable.Columns(sDR.src_column).Caption
-                ' Move down one line height to draw the caption beneath.
-                rect.Offset(0, sizeString.Height)
+                    txt = objTables(Me.mTableName).DataTable.Columns(sDR.src_column).Caption
+                    ' Move down one line height to draw the caption beneath.
+                    rect.Offset(0, sizeString.Height)
 
-                e.Graphics.DrawString(txt, Me.Font, Brushes.Black, rect, sf)
+                    e.Graphics.DrawString(txt, Me.Font, Brushes.Black, rect, sf)
                 End Using
             End If
         Catch ex As Exception

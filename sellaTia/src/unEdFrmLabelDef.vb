@@ -176,19 +176,19 @@ Friend Class unEdFrmLabelDef
 
     Private Sub lblFont_Click(sender As Object, e As System.EventArgs) Handles lblFont.Click
         Using dlg As New FontDialog
-        dlg.Font = lblFont.Font
-        dlg.Color = lblFont.ForeColor
-        dlg.ShowColor = True
-        If dlg.ShowDialog = Windows.Forms.DialogResult.OK Then
-            ' Only family, style and colour are taken from the dialog; its size is dropped.
-            Dim font As New Font(dlg.Font.FontFamily, 12, dlg.Font.Style, GraphicsUnit.Pixel)
-            lblFont.Font = font
-            lblFont.Text = font.Name
-            lblFont.ForeColor = dlg.Color
+            dlg.Font = lblFont.Font
+            dlg.Color = lblFont.ForeColor
+            dlg.ShowColor = True
+            If dlg.ShowDialog = Windows.Forms.DialogResult.OK Then
+                ' Only family, style and colour are taken from the dialog; its size is dropped.
+                Dim font As New Font(dlg.Font.FontFamily, 12, dlg.Font.Style, GraphicsUnit.Pixel)
+                lblFont.Font = font
+                lblFont.Text = font.Name
+                lblFont.ForeColor = dlg.Color
 
-            font = New Font(dlg.Font.FontFamily, 16, dlg.Font.Style, GraphicsUnit.Pixel)
-            lblAligment.Font = font
-        End If
+                font = New Font(dlg.Font.FontFamily, 16, dlg.Font.Style, GraphicsUnit.Pixel)
+                lblAligment.Font = font
+            End If
         End Using
     End Sub
 

@@ -227,53 +227,53 @@ Friend Class unEdFrmLayout
                    MouseAction = enumLayoutMouseMove.mmObjectVertex OrElse _
                    MouseAction = enumLayoutMouseMove.mmInsert Then
                     Using g As Graphics = picPic.CreateGraphics()
-                    Dim destrect As Rectangle = Rectangle.FromLTRB(0, 0, MyBmp.Width, MyBmp.Height)
+                        Dim destrect As Rectangle = Rectangle.FromLTRB(0, 0, MyBmp.Width, MyBmp.Height)
 
 
-                    ' MyBmp is not changed while dragging, so copying it over picPic erases the
-                    ' previous rubber band before the new one is drawn.
-                    g.DrawImage(MyBmp, destrect) 'vymaze starou
+                        ' MyBmp is not changed while dragging, so copying it over picPic erases the
+                        ' previous rubber band before the new one is drawn.
+                        g.DrawImage(MyBmp, destrect) 'vymaze starou
 
-                    If MouseAction = enumLayoutMouseMove.mmObject Then
+                        If MouseAction = enumLayoutMouseMove.mmObject Then
 
-                        ' kresli jen tyky
-                        destrect = System.Drawing.Rectangle.FromLTRB(MovePoints(0).X, _
-                                                                     MovePoints(0).Y, _
-                                                                     MovePoints(2).X, _
-                                                                     MovePoints(2).Y)
-                        ' This is only a preview. The corners themselves move by the drag delta
-                        ' once, in MouseUp.
-                        destrect.Offset(CInt(e.X - MovePoints(4).X), CInt(e.Y - MovePoints(4).Y))
+                            ' kresli jen tyky
+                            destrect = System.Drawing.Rectangle.FromLTRB(MovePoints(0).X, _
+                                                                         MovePoints(0).Y, _
+                                                                         MovePoints(2).X, _
+                                                                         MovePoints(2).Y)
+                            ' This is only a preview. The corners themselves move by the drag delta
+                            ' once, in MouseUp.
+                            destrect.Offset(CInt(e.X - MovePoints(4).X), CInt(e.Y - MovePoints(4).Y))
 
-                    ElseIf MouseAction = enumLayoutMouseMove.mmObjectVertex OrElse _
-                           MouseAction = enumLayoutMouseMove.mmInsert Then
+                        ElseIf MouseAction = enumLayoutMouseMove.mmObjectVertex OrElse _
+                               MouseAction = enumLayoutMouseMove.mmInsert Then
 
-                        ' SelectedIndex must be 0-3 here. For a vertex drag,
-                        ' WhatIsGoingToBeSelected sets it; for an insert, MouseDown sets it to 2.
-                        MovePoints(Me.SelectedIndex) = e.Location
-                        '`Pokud je pozice vrcholový bod tak se updatujou jeho sousedi
-                        Select Case SelectedIndex
-                            Case 0
-                                MovePoints(1).Y = MovePoints(0).Y
-                                MovePoints(3).X = MovePoints(0).X
-                            Case 1
-                                MovePoints(0).Y = MovePoints(1).Y
-                                MovePoints(2).X = MovePoints(1).X
-                            Case 2
-                                MovePoints(3).Y = MovePoints(2).Y
-                                MovePoints(1).X = MovePoints(2).X
-                            Case 3
-                                MovePoints(2).Y = MovePoints(3).Y
-                                MovePoints(0).X = MovePoints(3).X
-                        End Select
+                            ' SelectedIndex must be 0-3 here. For a vertex drag,
+                            ' WhatIsGoingToBeSelected sets it; for an insert, MouseDown sets it to 2.
+                            MovePoints(Me.SelectedIndex) = e.Location
+                            '`Pokud je pozice vrcholový bod tak se updatujou jeho sousedi
+                            Select Case SelectedIndex
+                                Case 0
+                                    MovePoints(1).Y = MovePoints(0).Y
+                                    MovePoints(3).X = MovePoints(0).X
+                                Case 1
+                                    MovePoints(0).Y = MovePoints(1).Y
+                                    MovePoints(2).X = MovePoints(1).X
+                                Case 2
+                                    MovePoints(3).Y = MovePoints(2).Y
+                                    MovePoints(1).X = MovePoints(2).X
+                                Case 3
+                                    MovePoints(2).Y = MovePoints(3).Y
+                                    MovePoints(0).X = MovePoints(3).X
+                            End Select
 
-                        destrect = System.Drawing.Rectangle.FromLTRB(MovePoints(0).X, _
-                                                                    MovePoints(0).Y, _
-                                                                    MovePoints(2).X, _
-                                                                    MovePoints(2).Y)
+                            destrect = System.Drawing.Rectangle.FromLTRB(MovePoints(0).X, _
+                                                                        MovePoints(0).Y, _
+                                                                        MovePoints(2).X, _
+                                                                        MovePoints(2).Y)
 
-                    End If
-                    g.DrawRectangle(Pens.Red, destrect)
+                        End If
+                        g.DrawRectangle(Pens.Red, destrect)
                     End Using
                 End If
 
@@ -769,21 +769,21 @@ Friend Class unEdFrmLayout
         Try
             'vytvoøím si graphics z bitmapy
             Using myGraph As Graphics = Graphics.FromImage(Me.MyBmp)
-            With myGraph
-                '1) restart graphics
-                myGraph.CompositingMode = System.Drawing.Drawing2D.CompositingMode.SourceOver
-                myGraph.CompositingQuality = System.Drawing.Drawing2D.CompositingQuality.HighSpeed
-                myGraph.InterpolationMode = System.Drawing.Drawing2D.InterpolationMode.Low
-                myGraph.PixelOffsetMode = System.Drawing.Drawing2D.PixelOffsetMode.Half
-            End With
+                With myGraph
+                    '1) restart graphics
+                    myGraph.CompositingMode = System.Drawing.Drawing2D.CompositingMode.SourceOver
+                    myGraph.CompositingQuality = System.Drawing.Drawing2D.CompositingQuality.HighSpeed
+                    myGraph.InterpolationMode = System.Drawing.Drawing2D.InterpolationMode.Low
+                    myGraph.PixelOffsetMode = System.Drawing.Drawing2D.PixelOffsetMode.Half
+                End With
 
-            If zoom_all Then
-                ' The zoom is fitted to picPic's size before the objects are drawn with it.
-                Call _mReportLayout.SetLayoutZoomMax(myGraph, picPic.Width, picPic.Height)
-            End If
+                If zoom_all Then
+                    ' The zoom is fitted to picPic's size before the objects are drawn with it.
+                    Call _mReportLayout.SetLayoutZoomMax(myGraph, picPic.Width, picPic.Height)
+                End If
 
-            '2) kresleni vsech objektu
-            Call _mReportLayout.Redraw(myGraph, picPic.Width, picPic.Height, False)
+                '2) kresleni vsech objektu
+                Call _mReportLayout.Redraw(myGraph, picPic.Width, picPic.Height, False)
             End Using
 
 
