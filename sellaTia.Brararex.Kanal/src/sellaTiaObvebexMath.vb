@@ -952,13 +952,8 @@ Module sellaTiaObvebexMath
         Try
             Dim A As Double 'A = area
             Dim Cp As New unEdPoint
-            If sPoints.Count > 1000 Then
-                CG.X = 0.0D
-                CG.Y = 0.0D
-            Else
-                CG.X = 0.0D
-                CG.Y = 0.0D
-            End If
+            CG.X = 0.0D
+            CG.Y = 0.0D
             ' Each fan triangle adds its vertex sum, three times its centroid, weighted by twice
             ' its signed area; dividing by 3 * A gives the area-weighted centroid for either
             ' winding.

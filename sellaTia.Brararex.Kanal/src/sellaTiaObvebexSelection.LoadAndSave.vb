@@ -342,8 +342,6 @@ Partial Class sellaTiaObvebexSelection
                     sw.WriteLine("EndSect   // Profile")
                     sw.WriteLine("EndSect   // LongProfiles")
                     sw.Flush()
-                    sw.Close()
-                    sw.Dispose()
                 End Using
             End If
         Catch ex As Exception

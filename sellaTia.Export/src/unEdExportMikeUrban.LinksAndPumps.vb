@@ -214,7 +214,7 @@ Partial Module unEdExportMikeUrban
                 ' A new ms_Tab row takes the next OBJECTID after the current maximum, or 1 for an
                 ' empty table. It is filled before Rows.Add, so Compute does not see the
                 ' half-built row.
-                If sDTTab.Rows.Count < 1 OrElse IsDBNull(sDTTab.Compute("MAX(OBJECTID)", "")) Then
+                If IsDBNull(sDTTab.Compute("MAX(OBJECTID)", "")) Then
                     rowTab.Item("OBJECTID") = 1
                 Else
                     rowTab.Item("OBJECTID") = CInt(sDTTab.Compute("MAX(OBJECTID)", "")) + 1
@@ -277,7 +277,7 @@ Partial Module unEdExportMikeUrban
             For io = 0 To i
                 Dim rowTD As DataRow
                 rowTD = sDTTabD.NewRow
-                If sDTTabD.Rows.Count < 1 OrElse IsDBNull(sDTTabD.Compute("MAX(OBJECTID)", "")) Then
+                If IsDBNull(sDTTabD.Compute("MAX(OBJECTID)", "")) Then
                     rowTD.Item("OBJECTID") = 1
                 Else
                     rowTD.Item("OBJECTID") = CInt(sDTTabD.Compute("MAX(OBJECTID)", "")) + 1
