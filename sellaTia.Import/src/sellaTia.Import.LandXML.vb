@@ -4,8 +4,10 @@ Module unEdImportLandXML
 
 #Region "API constants"
 
-    Private Const foot_to_meter As Single = 0.3048
-    Private Const inch_to_milimeter As Single = 25.4
+    Private Const foot_to_meter As Double = 0.3048
+    Private Const inch_to_milimeter As Double = 25.4
+    Private Const us_survey_foot_to_meter As Double = 1200.0 / 3937.0
+    Private Const mile_to_meter As Double = 1609.344
     ''' <summary>
     ''' Units a file may declare; every length is converted from one of these to meters.
     ''' </summary>
@@ -14,17 +16,25 @@ Module unEdImportLandXML
 
         Metric_millimeter
 
+        Metric_centimeter
+
+        Metric_kilometer
+
         Imperial_foot
 
+        Imperial_usSurveyFoot
+
         Imperial_inch
+
+        Imperial_mile
     End Enum
 #End Region
 
 #Region "API variables"
     ''' <summary>
     ''' Module-level state, set by LoadUnits and read by every conversion below. LoadLandXmlFile
-    ''' does not reset these, so a file without a Units element is read with the units left by the
-    ''' load before it.
+    ''' resets these to their defaults before each file, so a file without a Units element is read
+    ''' in meters and millimeters.
     ''' </summary>
     Private linearUnit As enumUnit = enumUnit.Metric_meter
     Private diameterUnit As enumUnit = enumUnit.Metric_millimeter
@@ -59,7 +69,9 @@ Module unEdImportLandXML
                 nsm.AddNamespace("ns", GetElementAttributeValue(root, "xmlns"))
 
                 ' Units is read only when exactly one such element exists. Otherwise every value
-                ' keeps the units already held in linearUnit and diameterUnit.
+                ' uses the default units set here in linearUnit and diameterUnit.
+                linearUnit = enumUnit.Metric_meter
+                diameterUnit = enumUnit.Metric_millimeter
                 Dim collNodes As XmlNodeList = root.SelectNodes("ns:Units", nsm)
                 If collNodes.Count = 1 Then LoadUnits(collNodes(0), nsm)
 
@@ -156,10 +168,18 @@ Module unEdImportLandXML
             Return enumUnit.Metric_meter
         ElseIf str.Equals("millimeter") Then
             Return enumUnit.Metric_millimeter
+        ElseIf str.Equals("centimeter") Then
+            Return enumUnit.Metric_centimeter
+        ElseIf str.Equals("kilometer") Then
+            Return enumUnit.Metric_kilometer
         ElseIf str.Equals("foot") Then
             Return enumUnit.Imperial_foot
+        ElseIf str.Equals("USSurveyFoot") Then
+            Return enumUnit.Imperial_usSurveyFoot
         ElseIf str.Equals("inch") Then
             Return enumUnit.Imperial_inch
+        ElseIf str.Equals("mile") Then
+            Return enumUnit.Imperial_mile
         Else
             Return enumUnit.Metric_meter
         End If
@@ -284,6 +304,14 @@ Module unEdImportLandXML
                     ' One feature is made per profile, each combining the horizontal line with
                     ' that profile's points.
                     lstVertical = LoadProfile(elNode, nsm, lst_ProfSurf_name, lst_ProfAlign_name)
+                    If lstVertical Is Nothing Then
+                        objNewFeature = CreateNewFeature(counter, TypeLib.enumGraphicObjectType.UsekObjekt, lstHorizontal)
+                        objTableAlignments.FeatureAdd(objNewFeature)
+                        If str_name.Length > 0 Then objNewFeature.DataRow("Alignment_name") = str_name
+                        If strAlignments_name.Length > 0 Then objNewFeature.DataRow("Alignments_name") = strAlignments_name
+                        counter += 1
+                        Continue For
+                    End If
                     For j As Integer = 0 To lstVertical.Count - 1
                         lstIntersectionPoints = unEdImportMath.GetIntersectionOfHorizontalAndVerticalPointLists(lstHorizontal, lstVertical(j))
                         objNewFeature = CreateNewFeature(counter, TypeLib.enumGraphicObjectType.UsekObjekt, lstIntersectionPoints)
@@ -1205,9 +1233,8 @@ Module unEdImportLandXML
 #Region "Load Elements of LandXML"
 
     Private Function LoadPnt2D3D(ByVal root As XmlNode) As TypeLib.unEdPoint
-        ' Only the space character separates values. Values separated by tabs or line breaks stay
-        ' joined in one token.
-        Dim strNumbers() As String = root.InnerText.Split(New String() {" "}, StringSplitOptions.RemoveEmptyEntries)
+        ' Spaces, tabs and line breaks all separate values.
+        Dim strNumbers() As String = root.InnerText.Split(New Char() {" "c, ControlChars.Tab, ControlChars.Cr, ControlChars.Lf}, StringSplitOptions.RemoveEmptyEntries)
         Dim objPnt As New TypeLib.unEdPoint
         ' LandXML writes northing before easting, so the first value goes to Y and the second to
         ' X. Fewer than two numbers raises an index error. Z is set only when exactly three
@@ -1220,7 +1247,7 @@ Module unEdImportLandXML
     End Function
 
     Private Function LoadPntList2D(ByVal root As XmlNode) As List(Of TypeLib.unEdPoint)
-        Dim strNumbers() As String = root.InnerText.Split(New String() {" "}, StringSplitOptions.RemoveEmptyEntries)
+        Dim strNumbers() As String = root.InnerText.Split(New Char() {" "c, ControlChars.Tab, ControlChars.Cr, ControlChars.Lf}, StringSplitOptions.RemoveEmptyEntries)
         Dim objPnt As TypeLib.unEdPoint = Nothing
         Dim lstPoints As New List(Of TypeLib.unEdPoint)
 
@@ -1236,7 +1263,7 @@ Module unEdImportLandXML
     End Function
 
     Private Function LoadPntList3D(ByVal root As XmlNode) As List(Of TypeLib.unEdPoint)
-        Dim strNumbers() As String = root.InnerText.Split(New String() {" "}, StringSplitOptions.RemoveEmptyEntries)
+        Dim strNumbers() As String = root.InnerText.Split(New Char() {" "c, ControlChars.Tab, ControlChars.Cr, ControlChars.Lf}, StringSplitOptions.RemoveEmptyEntries)
         Dim objPnt As TypeLib.unEdPoint = Nothing
         Dim lstPoints As New List(Of TypeLib.unEdPoint)
 
@@ -1295,6 +1322,14 @@ Module unEdImportLandXML
         Select Case unit
             Case enumUnit.Imperial_foot
                 Return dblVal * foot_to_meter
+            Case enumUnit.Imperial_usSurveyFoot
+                Return dblVal * us_survey_foot_to_meter
+            Case enumUnit.Imperial_mile
+                Return dblVal * mile_to_meter
+            Case enumUnit.Metric_centimeter
+                Return dblVal / 100
+            Case enumUnit.Metric_kilometer
+                Return dblVal * 1000
             Case enumUnit.Imperial_inch
                 Return dblVal * inch_to_milimeter / 1000
             Case enumUnit.Metric_meter
