@@ -415,6 +415,7 @@ Public Class unEdImport
             ' ShowDialog.
             Dim frmImportTXT_Dialog As New unEdImportTXT() With {.FileName = lstFilesNames(0)}
             frmImportTXT_Dialog.ShowDialog(unEdImportMain.unEdService.GetMainForm())
+            frmImportTXT_Dialog.Dispose()
 
         End Select
 
@@ -894,7 +895,7 @@ Public Class unEdImport
 
     Catch ex As Exception
       unEdImportMain.GlobalWriteError("unEdImport:ImportZALBETORCanalSurveyData", ex, "")
-      intReturn = 1
+      intReturn = 0
     End Try
 
     Return intReturn
