@@ -134,6 +134,7 @@ Module unEdImportArcGIS
                     ' Rows with a null shape are skipped together with their attribute values.
                     If Not TypeOf dt.Rows.Item(i).Item(g.FieldName) Is System.DBNull Then
                         Dim r As sellaTia.TypeLib.IGraphicObject = GetGraphicObjectFromArcGISMDBByteArray(CType(dt.Rows(i).Item(g.FieldName), Byte()))
+                        If r Is Nothing Then Continue For
                         Dim s As sellaTia.TypeLib.IGraphicObjectStyle = objFactory.GetNewGraphicObjectStyle(r.Type)
                         Dim sd As sellaTia.TypeLib.IGraphicObjectStyle = unEdFeatureTable.DefaultStyle
                         sd.Copy(s)
