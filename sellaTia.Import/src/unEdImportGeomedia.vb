@@ -53,7 +53,7 @@ Module unEdImportGeomedia
                 g.FieldName = sArrCommand(2)
                 g.Description = sArrCommand(1)
                 g.ShapeType = -1
-                unEdService.StatusValue(unEdService.GetLanguageCorrectTextOfItem("unEd.Import.status_importing_table" & g.TableName)) '"Importing table "
+                unEdService.StatusValue(unEdService.GetLanguageCorrectTextOfItem("unEd.Import.status_importing_table") & g.TableName) '"Importing table "
                 LoadGeomediaFeatureTable(dbCon, g)
             Else
                 Dim listGDBGeomCol As New List(Of GDB_GeomColumns)
@@ -83,7 +83,7 @@ Module unEdImportGeomedia
                         ' An empty table name means no match was found, and that selection is
                         ' skipped.
                         If g.TableName.Length > 0 Then
-                            unEdService.StatusValue(unEdService.GetLanguageCorrectTextOfItem("unEd.Import.status_importing_table" & listSelectedFeatureTablesToImport(i))) '"Importing table "
+                            unEdService.StatusValue(unEdService.GetLanguageCorrectTextOfItem("unEd.Import.status_importing_table") & listSelectedFeatureTablesToImport(i)) '"Importing table "
                             LoadGeomediaFeatureTable(dbCon, g)
                         End If
                     Next
