@@ -83,11 +83,11 @@ Partial Module unEdImportMIKE11
                     If ListOfM11Points IsNot Nothing OrElse ListOfM11Branches IsNot Nothing Then
                         'read M11 cross-sections
                         If strXNSFile.Length > 0 Then
-                            ' The cross-section name is expected to contain ".xns11" in any letter
-                            ' case. The file with the same base name and a .txt extension is read
-                            ' instead, e.g. "river.xns11" becomes "river.txt".
+                            ' For a name containing ".xns11" in any letter case, the file with the
+                            ' same base name and a .txt extension is read instead, e.g.
+                            ' "river.xns11" becomes "river.txt". Any other name is read as given.
                             Dim intPos As Integer = strXNSFile.ToLower.IndexOf(".xns11")
-                            strXNSFile = strXNSFile.Substring(0, intPos) & ".txt"
+                            If intPos >= 0 Then strXNSFile = strXNSFile.Substring(0, intPos) & ".txt"
                             strXNSFile = IO.Path.Combine(fiSim.DirectoryName, strXNSFile.Trim)
                             If IO.File.Exists(strXNSFile) = True Then OpenXNSFile(strXNSFile)
                         End If
@@ -1763,7 +1763,9 @@ Partial Module unEdImportMIKE11
                         Else
                             'if defined bound chainage is not identical to any point on the branch then defined bound point has to be on the branch line, in this case new point will be created
                             Dim newPoint As sellaTia.TypeLib.unEdPoint = CreateM11UnEdPointFromBranchesChainage(ListOfM11Branches(ListOfM11Boundaries.Item(i).branch_name), ListOfM11Boundaries.Item(i).chainage)
-                            listOfPoints.Add(newPoint)
+                            If newPoint IsNot Nothing Then
+                                listOfPoints.Add(newPoint)
+                            End If
                         End If
                         'create boundary feature?
                         If listOfPoints.Count = 1 Then
