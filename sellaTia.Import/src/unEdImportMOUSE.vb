@@ -406,20 +406,22 @@ Friend Module unEdImportMOUSE
 
                                             Case "MATERIALNO"
                                                 '---material
-                                                Select Case CInt(arrData(k))
-                                                    Case 1 To 3
-                                                        rowUsek("c_material") = "beton"
-                                                    Case 4
-                                                        rowUsek("c_material") = "plast"
-                                                    Case 5
-                                                        rowUsek("c_material") = "ocel"
-                                                    Case 6
-                                                        rowUsek("c_material") = "kamenina"
-                                                    Case 7
-                                                        rowUsek("c_material") = "zdivo"
-                                                    Case 8
-                                                        rowUsek("c_material") = "nedefinováno"
-                                                End Select
+                                                If arrData(k).Trim.Length > 0 Then
+                                                    Select Case CInt(arrData(k))
+                                                        Case 1 To 3
+                                                            rowUsek("c_material") = "beton"
+                                                        Case 4
+                                                            rowUsek("c_material") = "plast"
+                                                        Case 5
+                                                            rowUsek("c_material") = "ocel"
+                                                        Case 6
+                                                            rowUsek("c_material") = "kamenina"
+                                                        Case 7
+                                                            rowUsek("c_material") = "zdivo"
+                                                        Case 8
+                                                            rowUsek("c_material") = "nedefinováno"
+                                                    End Select
+                                                End If
 
                                             Case "UPLEVEL"
                                                 'vtok
