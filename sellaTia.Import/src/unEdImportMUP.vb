@@ -7,9 +7,8 @@ Module unEdImportMUP
 #Region "Import *.mdb a *.xml ze systému Mike Urban to produktové databáze unEd"
 
 ''' <summary>
-''' Set only by CheckEnvironmentalVariablesConfig, and only to True. Nothing in this module sets it
-''' back to False, so once one imported database reports Manning M it stays True for every later
-''' call in the same process.
+''' Set only by CheckEnvironmentalVariablesConfig, which resets it to False for each imported
+''' database and sets it to True when that database reports Manning M.
 ''' </summary>
 Private boolIsManningM As Boolean = False
 
@@ -405,7 +404,7 @@ Private boolIsManningM As Boolean = False
                             TACoeff = 1.0R
                         End If
 
-                        pDr = sTable_msm_HParA.DataTable.Select(String.Format("MUID='{0}'", MUID))
+                        pDr = sTable_msm_HParA.DataTable.Select(String.Format("MUID='{0}'", MUID.Replace("'", "''")))
                         If pDr.Length > 0 Then
                             UpdateHParA(pDr(0), RedFactor, InitLoss, ConcTime, TAMethodNo, TACurveID, TACoeff)
                         Else
@@ -1275,8 +1274,8 @@ Private boolIsManningM As Boolean = False
                 runoffModelTypeNo = CType(pdTable_Model.Rows(0).Item(0), Integer)
             End If
             ' The LEFT JOIN keeps catchments without a connection, with NodeID null. A catchment
-            ' with several msm_CatchCon rows appears once per row and is imported as that many
-            ' features, all with the same unEdID.
+            ' with several msm_CatchCon rows appears once per row; only the first of those rows
+            ' is imported.
             Dim strSQL As String = "SELECT ms_Catchment.*, msm_CatchCon.TypeNo, msm_CatchCon.NodeID FROM ms_Catchment LEFT JOIN msm_CatchCon ON ms_Catchment.MUID = msm_CatchCon.CatchID"
             Dim pdTable As DataTable = GetDataTable(dbCon, strSQL)
             If pdTable.Rows.Count > 0 Then
@@ -1287,6 +1286,7 @@ Private boolIsManningM As Boolean = False
                 Dim i As Integer
                 Dim i_Persons_exists As Integer
                 Dim tempDouble As Double = 0.0R
+                Dim seenCatchIDs As New HashSet(Of String)
                 unEdService.ProgressValue(i_percentage)
 
                 For i = 0 To i_max
@@ -1295,7 +1295,7 @@ Private boolIsManningM As Boolean = False
                         unEdService.ProgressValue(i_percentage)
                     End If
 
-                    If TypeOf pdTable.Rows(i).Item(g.FieldName) Is Byte() Then
+                    If TypeOf pdTable.Rows(i).Item(g.FieldName) Is Byte() AndAlso (TypeOf pdTable.Rows(i).Item("MUID") Is DBNull OrElse seenCatchIDs.Add(pdTable.Rows(i).Item("MUID").ToString.Trim)) Then
                         Dim geo As IGraphicObject = GetGraphicObjectFromArcGISMDBByteArray(CType(pdTable.Rows(i).Item(g.FieldName), Byte()))
                         ' Only this loader checks for a missing geometry object; rows whose bytes
                         ' produce none are skipped.
@@ -1975,11 +1975,11 @@ Private boolIsManningM As Boolean = False
                         Else
                             m_n = 0.014R
                         End If
-                        pDr = sTableMaterial.DataTable.Select(String.Format("nazev='{0}'", m_Name))
+                        pDr = sTableMaterial.DataTable.Select(String.Format("nazev='{0}'", m_Name.Replace("'", "''")))
                         If pDr.Length > 0 Then
                             UpdateMaterial(pDr(0), m_k, m_n)
                         Else
-                            InsertNewMaterial(sTableMaterial, m_Name, m_Name.ToString.Substring(0, 2), m_k, m_n)
+                            InsertNewMaterial(sTableMaterial, m_Name, m_Name.ToString.Substring(0, Math.Min(2, m_Name.Length)), m_k, m_n)
                         End If
                     End If
                 Next i
@@ -2044,7 +2044,8 @@ Private boolIsManningM As Boolean = False
                             End If
 
                             Dim geom_byte_array() As Byte = New Byte() {}
-                            Dim datatype As Integer = CType(pdTable.Rows(i).Item("TypeNo"), Integer)
+                            Dim datatype As Integer = -1
+                            If Not TypeOf pdTable.Rows(i).Item("TypeNo") Is DBNull Then datatype = CType(pdTable.Rows(i).Item("TypeNo"), Integer)
                             ' TypeNo below 3 is stored as an open line string (datatype 2); 3 or
                             ' above is stored as a polygon (datatype 1).
                             If datatype < 3 Then datatype = 2 Else datatype = 1
@@ -2122,7 +2123,7 @@ Private boolIsManningM As Boolean = False
     ''' </summary>
     Friend Function ProfileAlreadyExists(ByRef sTableProfil As IFeatureTable, ByVal CrsID As String, ByRef width As Double, ByRef height As Double) As Boolean
         Try
-            Dim pDefQuery As String = String.Format("nazev='{0}'", CrsID)
+            Dim pDefQuery As String = String.Format("nazev='{0}'", CrsID.Replace("'", "''"))
             Dim pDrCol() As DataRow
             pDrCol = sTableProfil.DataTable.Select(pDefQuery)
             If pDrCol.Length > 0 Then
@@ -2277,6 +2278,7 @@ Private boolIsManningM As Boolean = False
     Private Sub CheckEnvironmentalVariablesConfig(ByVal dbCon As OleDb.OleDbConnection)
         'cs_Manning
         'cs_Darcy-Weisbach
+        boolIsManningM = False
         Dim pdTable As DataTable = GetDataTable(dbCon, "SELECT * FROM m_CFGUEnvItem")
         Dim pdFiltr() As DataRow = pdTable.Select("Item='cs_Manning'")
         If pdFiltr.Length > 0 AndAlso CType(pdFiltr(0)("Unit"), String) = "Manning" Then
