@@ -421,7 +421,7 @@ Friend Module unEdImportMath
                     If index_segment = 0 Then
                         position_pp = 0.0
                     Else
-                        position_pp = LengthOfPolyline(polyline_points, 0, index_segment - 1)
+                        position_pp = LengthOfPolyline(polyline_points, 0, index_segment)
                     End If
                     length_of_segment = PointToPointDistance(polyline_points(index_segment), checked_point)
                     position_pp = position_pp + length_of_segment
@@ -1220,7 +1220,7 @@ Friend Module unEdImportMath
             If angle_start > angle_end Then
                 segment_angle = angle_end - angle_start
             Else
-                segment_angle = (360 - angle_start) + angle_end
+                segment_angle = angle_end - angle_start - 360
             End If
         End If
 
