@@ -138,7 +138,7 @@ Module unEdImportMike1D
         ElseIf profile_type = enumCrossSectionType.cst_Res1DOpenCrossSection Then
             GeometryType = 2
         End If
-        GeometryType = 1
+        If GeometryType = 0 Then GeometryType = 1
 
         Dim buffSHAPE() As Byte = Nothing
         Dim idx As Integer = 0
@@ -180,7 +180,7 @@ Module unEdImportMike1D
         ' An ID that already exists in the table gets an underscore and the current tick count
         ' appended, so the new feature does not share its unedid. Otherwise the ID from the file
         ' is kept.
-        Dim f As List(Of Integer) = sTable.SelectIndexes(String.Format("unedid='{0}'", point_name))
+        Dim f As List(Of Integer) = sTable.SelectIndexes(String.Format("unedid='{0}'", Replace(point_name, "'", "''")))
         If f IsNot Nothing AndAlso f.Count > 0 Then
             point_name = String.Format("{0}_{1}", point_name, Now.Ticks)
             objPointFeature.sellaTiaID = point_name
@@ -196,7 +196,7 @@ Module unEdImportMike1D
         Dim sTable As IFeatureTable = unEdService.Table(table_name)
         Dim objLineFeature As IFeature = CreateNewEdgeFeature(-1, line_name, pt_list)
         ' Same renaming rule as for points: an existing unedid gets the tick count appended.
-        Dim f As List(Of Integer) = sTable.SelectIndexes(String.Format("unedid='{0}'", line_name))
+        Dim f As List(Of Integer) = sTable.SelectIndexes(String.Format("unedid='{0}'", Replace(line_name, "'", "''")))
         If f IsNot Nothing AndAlso f.Count > 0 Then
             line_name = String.Format("{0}_{1}", line_name, Now.Ticks)
             objLineFeature.sellaTiaID = line_name
@@ -212,7 +212,7 @@ Module unEdImportMike1D
         Dim sTable As IFeatureTable = unEdService.Table(table_name)
         Dim objPolygonFeature As IFeature = CreateNewRegionFeature(-1, polygon_name, pt_list)
         ' Same renaming rule as for points: an existing unedid gets the tick count appended.
-        Dim f As List(Of Integer) = sTable.SelectIndexes(String.Format("unedid='{0}'", polygon_name))
+        Dim f As List(Of Integer) = sTable.SelectIndexes(String.Format("unedid='{0}'", Replace(polygon_name, "'", "''")))
         If f IsNot Nothing AndAlso f.Count > 0 Then
             polygon_name = String.Format("{0}_{1}", polygon_name, Now.Ticks)
             objPolygonFeature.sellaTiaID = polygon_name
@@ -225,77 +225,79 @@ Module unEdImportMike1D
     Private Sub ReadMike1DTopoFile(ByVal strTopoFileName As String)
 
         Dim brs_M1Dbin As New BinaryReader(New FileStream(strTopoFileName, FileMode.Open))
-        With brs_M1Dbin
+        Try
+            With brs_M1Dbin
 
-            ' Header: an Int32 that is skipped, then the node, reach and catchment counts. The
-            ' records follow in that order and must be read in that order, because each record's
-            ' length depends on its own fields.
-            .ReadInt32()
-            Dim node_count As Integer = .ReadInt32
-            Dim reach_count As Integer = .ReadInt32
-            Dim catchment_count As Integer = .ReadInt32
+                ' Header: an Int32 that is skipped, then the node, reach and catchment counts. The
+                ' records follow in that order and must be read in that order, because each record's
+                ' length depends on its own fields.
+                .ReadInt32()
+                Dim node_count As Integer = .ReadInt32
+                Dim reach_count As Integer = .ReadInt32
+                Dim catchment_count As Integer = .ReadInt32
 
-            Dim old_proc_value As Integer = 0
+                Dim old_proc_value As Integer = 0
 
-            'načteme uzly
-            If node_count > 0 Then
-                ' Counts are turned into last indexes for the inclusive For loops. With that, the
-                ' final item gives exactly 100 percent: with 201 nodes, node_count becomes 200 and
-                ' i = 100 reports 50.
-                node_count -= 1
-                For i As Integer = 0 To node_count
-                    ' The node_count > 0 test avoids dividing by zero when there is a single item;
-                    ' the resulting NaN or Infinity would make CInt throw.
-                    If node_count > 0 AndAlso CInt((100 * i) / node_count) <> old_proc_value Then
-                        old_proc_value = CInt((100 * i) / node_count)
-                        unEdService.ProgressValue(old_proc_value)
-                    End If
-
-                    LoadNode(brs_M1Dbin)
-
-                Next
-
-                'načteme úseky
-                If reach_count > 0 Then
-                    reach_count -= 1
-                    Dim lang_mark As String = unEdService.GetLanguageMark
-                    Dim sTableProfil As IFeatureTable = unEdService.Table("c_profil_nazev")
-                    For i As Integer = 0 To reach_count
-                        If reach_count > 0 AndAlso CInt((100 * i) / reach_count) <> old_proc_value Then
-                            old_proc_value = CInt((100 * i) / reach_count)
+                'načteme uzly
+                If node_count > 0 Then
+                    ' Counts are turned into last indexes for the inclusive For loops. With that, the
+                    ' final item gives exactly 100 percent: with 201 nodes, node_count becomes 200 and
+                    ' i = 100 reports 50.
+                    node_count -= 1
+                    For i As Integer = 0 To node_count
+                        ' The node_count > 0 test avoids dividing by zero when there is a single item;
+                        ' the resulting NaN or Infinity would make CInt throw.
+                        If node_count > 0 AndAlso CInt((100 * i) / node_count) <> old_proc_value Then
+                            old_proc_value = CInt((100 * i) / node_count)
                             unEdService.ProgressValue(old_proc_value)
                         End If
 
-                        LoadReach(brs_M1Dbin, sTableProfil, lang_mark)
+                        LoadNode(brs_M1Dbin)
+
+                    Next
+
+                    'načteme úseky
+                    If reach_count > 0 Then
+                        reach_count -= 1
+                        Dim lang_mark As String = unEdService.GetLanguageMark
+                        Dim sTableProfil As IFeatureTable = unEdService.Table("c_profil_nazev")
+                        For i As Integer = 0 To reach_count
+                            If reach_count > 0 AndAlso CInt((100 * i) / reach_count) <> old_proc_value Then
+                                old_proc_value = CInt((100 * i) / reach_count)
+                                unEdService.ProgressValue(old_proc_value)
+                            End If
+
+                            LoadReach(brs_M1Dbin, sTableProfil, lang_mark)
+
+                        Next
+
+                    End If
+
+                End If
+
+                'načteme povodí
+                If catchment_count > 0 Then
+                    catchment_count -= 1
+                    For i As Integer = 0 To catchment_count
+                        If catchment_count > 0 AndAlso CInt((100 * i) / catchment_count) <> old_proc_value Then
+                            old_proc_value = CInt((100 * i) / catchment_count)
+                            unEdService.ProgressValue(old_proc_value)
+                        End If
+
+                        LoadCatchment(brs_M1Dbin)
 
                     Next
 
                 End If
 
+                brs_M1Dbin.Close()
+
+            End With
+        Finally
+            If brs_M1Dbin IsNot Nothing Then
+                brs_M1Dbin.Dispose()
             End If
-
-            'načteme povodí
-            If catchment_count > 0 Then
-                catchment_count -= 1
-                For i As Integer = 0 To catchment_count
-                    If catchment_count > 0 AndAlso CInt((100 * i) / catchment_count) <> old_proc_value Then
-                        old_proc_value = CInt((100 * i) / catchment_count)
-                        unEdService.ProgressValue(old_proc_value)
-                    End If
-
-                    LoadCatchment(brs_M1Dbin)
-
-                Next
-
-            End If
-
-            brs_M1Dbin.Close()
-
-        End With
-
-        If brs_M1Dbin IsNot Nothing Then
-            brs_M1Dbin.Dispose()
-        End If
+        End Try
 
     End Sub
 
@@ -593,68 +595,70 @@ Module unEdImportMike1D
             pembin_version = 1
         End If
         Dim brs_Pembin As BinaryReader = New BinaryReader(New FileStream(strBinFileName, FileMode.Open))
+        Try
 
-        With brs_Pembin
+            With brs_Pembin
 
-            Dim manhole_count As Integer = .ReadInt32
-            Dim structure_count As Integer = .ReadInt32
-            Dim pipe_count As Integer = .ReadInt32
+                Dim manhole_count As Integer = .ReadInt32
+                Dim structure_count As Integer = .ReadInt32
+                Dim pipe_count As Integer = .ReadInt32
 
-            Dim old_proc_value As Integer = 0
+                Dim old_proc_value As Integer = 0
 
-            'načteme šachty
-            If manhole_count > 0 Then
-                manhole_count -= 1
-                For i As Integer = 0 To manhole_count
-                    If manhole_count > 0 AndAlso CInt((100 * i) / manhole_count) <> old_proc_value Then
-                        old_proc_value = CInt((100 * i) / manhole_count)
-                        unEdService.ProgressValue(old_proc_value)
+                'načteme šachty
+                If manhole_count > 0 Then
+                    manhole_count -= 1
+                    For i As Integer = 0 To manhole_count
+                        If manhole_count > 0 AndAlso CInt((100 * i) / manhole_count) <> old_proc_value Then
+                            old_proc_value = CInt((100 * i) / manhole_count)
+                            unEdService.ProgressValue(old_proc_value)
+                        End If
+
+                        LoadManhole(brs_Pembin)
+
+                    Next
+
+                    'načteme objekty
+                    If structure_count > 0 Then
+                        structure_count -= 1
+                        For i As Integer = 0 To structure_count
+                            If structure_count > 0 AndAlso CInt((100 * i) / structure_count) <> old_proc_value Then
+                                old_proc_value = CInt((100 * i) / structure_count)
+                                unEdService.ProgressValue(old_proc_value)
+                            End If
+
+                            LoadStructure(brs_Pembin, pembin_version)
+
+                        Next
+
                     End If
 
-                    LoadManhole(brs_Pembin)
+                    'načteme potrubí
+                    If pipe_count > 0 Then
+                        Dim lang_mark As String = unEdService.GetLanguageMark
+                        pipe_count -= 1
+                        For i As Integer = 0 To pipe_count
+                            If pipe_count > 0 AndAlso CInt((100 * i) / pipe_count) <> old_proc_value Then
+                                old_proc_value = CInt((100 * i) / pipe_count)
+                                unEdService.ProgressValue(old_proc_value)
+                            End If
 
-                Next
+                            LoadPipe(brs_Pembin, pembin_version, lang_mark)
 
-                'načteme objekty
-                If structure_count > 0 Then
-                    structure_count -= 1
-                    For i As Integer = 0 To structure_count
-                        If structure_count > 0 AndAlso CInt((100 * i) / structure_count) <> old_proc_value Then
-                            old_proc_value = CInt((100 * i) / structure_count)
-                            unEdService.ProgressValue(old_proc_value)
-                        End If
+                        Next
 
-                        LoadStructure(brs_Pembin, pembin_version)
-
-                    Next
-
-                End If
-
-                'načteme potrubí
-                If pipe_count > 0 Then
-                    Dim lang_mark As String = unEdService.GetLanguageMark
-                    pipe_count -= 1
-                    For i As Integer = 0 To pipe_count
-                        If pipe_count > 0 AndAlso CInt((100 * i) / pipe_count) <> old_proc_value Then
-                            old_proc_value = CInt((100 * i) / pipe_count)
-                            unEdService.ProgressValue(old_proc_value)
-                        End If
-
-                        LoadPipe(brs_Pembin, pembin_version, lang_mark)
-
-                    Next
+                    End If
 
                 End If
 
+                brs_Pembin.Close()
+
+            End With
+        Finally
+            If brs_Pembin IsNot Nothing Then
+                brs_Pembin.Dispose()
             End If
-
-            brs_Pembin.Close()
-
-        End With
-
-        If brs_Pembin IsNot Nothing Then
-            brs_Pembin.Dispose()
-        End If
+        End Try
 
     End Sub
 
