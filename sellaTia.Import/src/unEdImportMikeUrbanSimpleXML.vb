@@ -39,8 +39,8 @@ Module unEdImportMikeUrbanSimpleXML
                     _dicOptionalAttributesUzel, _
                     _dicOptionalAttributesPotrubi, _
                     _dicOptionalAttributesCS, _
-                    _dicOptionalAttributesOtvor, _
                     _dicOptionalAttributesPrelivUsek, _
+                    _dicOptionalAttributesOtvor, _
                     _dicOptionalAttributesPovodi, _
                     _dicOptionalAttributesUzlovyVtok _
                     )
@@ -190,7 +190,7 @@ Module unEdImportMikeUrbanSimpleXML
 
                             Case "msm_Orifice"
                                 unEdService.StatusValue(unEdService.GetLanguageCorrectTextOfItem("unEd.Import.status_importing_orifice_table"))
-                                LoadOrificeTable(nodeList.Item(i), sTableOV, sTableUzelVykres, sTableProfil, sTableProfilType, _dicOptionalAttributesPrelivUsek)
+                                LoadOrificeTable(nodeList.Item(i), sTableOV, sTableUzelVykres, sTableProfil, sTableProfilType, _dicOptionalAttributesOtvor)
 
                             Case "ms_Catchment"
                                 unEdService.StatusValue(unEdService.GetLanguageCorrectTextOfItem("unEd.Import.status_importing_catchments_table"))
