@@ -112,7 +112,7 @@ Module unEdImportObvebex3
                             Dim n As Double
                             ' The short code defaults to the first two characters of the name and
                             ' is replaced when znacka is filled in.
-                            Dim znacka As String = MaterialID.ToString().Substring(0, 2)
+                            Dim znacka As String = MaterialID.ToString().Substring(0, Math.Min(2, MaterialID.Length))
                             If (Not Object.ReferenceEquals(dt.Rows(iRow).Item("znacka").GetType(), GetType(System.DBNull))) Then
                                 znacka = CStr(dt.Rows(iRow).Item("znacka"))
                             End If
@@ -579,7 +579,7 @@ Module unEdImportObvebex3
                                 'Test if material already exist
                                 If MaterialAlreadyExists(sTableMaterial, sMaterialID) = False Then
                                     'Insert of new material
-                                    InsertNewMaterial(sTableMaterial, sMaterialID, sMaterialID.ToString().Substring(0, 2), 0.000001, 100.0)
+                                    InsertNewMaterial(sTableMaterial, sMaterialID, sMaterialID.ToString().Substring(0, Math.Min(2, sMaterialID.Length)), 0.000001, 100.0)
                                 End If
                                 o_curDataRow("c_material") = sMaterialID
                             End If
@@ -960,7 +960,7 @@ Module unEdImportObvebex3
 
                             ' From here c_DataRows holds this catchment's pipe rows instead of its
                             ' vertex rows. The checks and lookups below refer to these pipe rows.
-                            c_DataRows = q_potrubi.Select(String.Format("id_povodi={0}", dt.Rows(iRow).Item("id")))
+                            c_DataRows = q_potrubi.Select(String.Format("id_povodi={0} AND id_sachta_horni IS NOT NULL AND id_sachta_dolni IS NOT NULL", dt.Rows(iRow).Item("id")))
 
                             If (Not c_DataRows Is Nothing) AndAlso c_DataRows.Count > 0 Then
                                 niCount = c_DataRows.Count - 1
@@ -1003,7 +1003,7 @@ Module unEdImportObvebex3
                             ' value is written.
                             If (Not c_DataRows Is Nothing) AndAlso (c_DataRows.Count > 0) AndAlso (selectedLineSurface > -1) Then
                                 'Set water system type
-                                Dim sTyp As String = CStr(c_DataRows(selectedLineSurface).Item("typ"))
+                                Dim sTyp As String = c_DataRows(selectedLineSurface).Item("typ").ToString()
                                 If (sTyp.Contains("splaskova")) Then
                                     o_curDataRow("c_system_odvodneni") = 1
                                 ElseIf (sTyp.Contains("destova")) Then
