@@ -40,6 +40,12 @@ Module unEdImportSWMM
     Friend Sub OpenINPFile(ByVal strFile As String)
         Try
 
+            SI_Units = True
+            FlowUnits = "CMS"
+            InfiltrationModel = "HORTON"
+            LinkOffset_Depth = True
+            StartDay = Now.Date
+
             Dim arrFileLines As String() = GetTextFileContentAsStringArray(strFile)
             If arrFileLines IsNot Nothing AndAlso arrFileLines.Length > 1 Then
                 Dim strLine As String = String.Empty
@@ -330,7 +336,7 @@ Module unEdImportSWMM
                             LinkOffset_Depth = False
                         End If
 
-                    ElseIf (strLine.Contains("START_DATE")) Then
+                    ElseIf (strLine.StartsWith("START_DATE")) Then
                         arrField = strLine.Split(separators, StringSplitOptions.RemoveEmptyEntries)
                         ' The date is split on / or - in month/day/year order. Any count of
                         ' parts other than three leaves StartDay unchanged.
@@ -2701,6 +2707,7 @@ Module unEdImportSWMM
             Dim arrSeparators As String() = New String() {" ", vbTab}
 
             Dim strLine, strCurveID, curveType, strComment As String
+            Dim strNextComment As String = String.Empty
             strLine = String.Empty
             strCurveID = String.Empty
             curveType = String.Empty
@@ -2753,9 +2760,9 @@ Module unEdImportSWMM
 
                     ElseIf (strLine.Substring(0, 1).Equals(";")) Then
                         If (strLine.Length > 1) Then
-                            strComment = strLine.Substring(1)
+                            strNextComment = strLine.Substring(1)
                         Else
-                            strComment = String.Empty
+                            strNextComment = String.Empty
                         End If
                         Continue For
 
@@ -2785,6 +2792,8 @@ Module unEdImportSWMM
                             End If
 
                             strCurveID = arrField(0)
+                            strComment = strNextComment
+                            strNextComment = String.Empty
                             lstOfX = New List(Of Double)
                             lstOfY = New List(Of Double)
                         End If
