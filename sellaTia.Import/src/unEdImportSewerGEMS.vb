@@ -147,8 +147,9 @@ Friend Module unEdImportSewerGEMS
         ' Opens the file, reads the active scenario and its alternative chains, then imports
         ' nodes, links, catchments and selection sets in that order. Cross-section positions
         ' are adjusted last.
+        Dim dbConnection As SQLiteConnection = Nothing
         Try
-            Dim dbConnection As SQLiteConnection = New SQLiteConnection("Data Source=" & strFile)
+            dbConnection = New SQLiteConnection("Data Source=" & strFile)
             If Not dbConnection Is Nothing Then
                 ' open connection
                 dbConnection.Open()
@@ -182,6 +183,7 @@ Friend Module unEdImportSewerGEMS
                                     ' Recreated for every import, because node loaders use
                                     ' Add, which throws on a repeated ID.
                                     NodeParentTableDict = New Dictionary(Of Integer, String)
+                                    CrossSectionInOutPointsDict = Nothing
 
                                     ' update struktury tabulek podle obsahu pro import
                                     UpdateStructureOfTables()
@@ -312,6 +314,8 @@ Friend Module unEdImportSewerGEMS
             ' Any exception is only logged, including one from a missing table or column in an
             ' element query. Nothing here removes features that were already added.
             GlobalWriteError("unEdImportSewerGEMS:OpenSewerGemsSQLiteDatabase", ex, "")
+        Finally
+            If dbConnection IsNot Nothing Then dbConnection.Dispose()
         End Try
     End Sub
 #End Region
@@ -636,7 +640,7 @@ Friend Module unEdImportSewerGEMS
             Dim AlternativeID As Integer = GetTheRightAlternativeID(dbCon, "Manhole_HMIUserDefinedExtensions_Data", DomainElementID, AlternativeTypeID.UserDataExtensions)
             Dim sql As String = String.Format("select MH_Data_Source from Manhole_HMIUserDefinedExtensions_Data where DomainElementID={0} and AlternativeID={1}", DomainElementID, AlternativeID)
             Dim ReturnedValue As Object = GetSingleValue(dbCon, sql)
-            If ReturnedValue IsNot DBNull.Value Then
+            If ReturnedValue IsNot Nothing AndAlso ReturnedValue IsNot DBNull.Value Then
                 data_source = CInt(ReturnedValue)
             End If
         End If
@@ -956,6 +960,7 @@ Friend Module unEdImportSewerGEMS
                                     Elevation(ii) = Math.Round(FeetToMeters * Elevation(ii), 3)
                                 End If
                             Next
+                            IrreguReader.Close()
 
                             ' Height is the elevation range, e.g. 100.5, 99.0 and 100.2 m give
                             ' 1.5 m.
@@ -1321,7 +1326,7 @@ Friend Module unEdImportSewerGEMS
             row("sirka") = 1
             row("delka") = 1
 
-            ftrk.ToConnection = objFactory.GetNewFeatureConnection("k_usek", HMITopologyReferenceNodeLinkID.ToString, 50)
+            If ElementIdLabelDict.ContainsKey(HMITopologyReferenceNodeLinkID) Then ftrk.ToConnection = objFactory.GetNewFeatureConnection("k_usek", ElementIdLabelDict.Item(HMITopologyReferenceNodeLinkID), 50)
 
             row("c_system_odvodneni") = 1
 
@@ -1749,6 +1754,7 @@ Friend Module unEdImportSewerGEMS
                                             ManningsN(jj) = Convert.ToDouble(IrreguReader("IrregularChannelCollection_ManningsN"))
                                         End If
                                     Next
+                                    IrreguReader.Close()
 
                                     ' diameter and height are passed ByRef down to
                                     ' GetProfileWidthAndHeight. They may therefore be replaced
@@ -1781,6 +1787,7 @@ Friend Module unEdImportSewerGEMS
 
                                 InsertUserProfile(UserShapeLabel, ConduitShape, diameter, height, slope_L, slope_P)
                             End If
+                            If trapReader IsNot Nothing Then trapReader.Close()
 
                         Case 2  ' circular
                             ' Circular pipes ignore span and rise and use ConduitDiameter for
@@ -1894,6 +1901,7 @@ Friend Module unEdImportSewerGEMS
                                                 vekt_h(jj) = Math.Round(FeetToMeters * vekt_h(jj), 3)
                                             End If
                                         Next
+                                        IrreguReader.Close()
 
                                         InsertUserHWProfile(UserShapeLabel, vekt_w, vekt_h, diameter, height)
                                     End If
@@ -2815,7 +2823,7 @@ Friend Module unEdImportSewerGEMS
         Dim ftr As sellaTia.TypeLib.IFeature = unEdImportMain.CreateNewPointFeature(-1, ElementIdLabelDict.Item(DomainElementID), p)
 
         ' uprava identifikatoru objektu, identifikator musi byt unikatni
-        Dim LisOfSelectedIndexes As List(Of Integer) = tbl.SelectIndexes(String.Format("unedid='{0}'", ElementIdLabelDict.Item(DomainElementID)))
+        Dim LisOfSelectedIndexes As List(Of Integer) = tbl.SelectIndexes(String.Format("unedid='{0}'", ElementIdLabelDict.Item(DomainElementID).Replace("'", "''")))
         If LisOfSelectedIndexes IsNot Nothing AndAlso LisOfSelectedIndexes.Count > 0 Then
             ElementIdLabelDict.Item(DomainElementID) = String.Format("{0}_{1}", ElementIdLabelDict.Item(DomainElementID), DomainElementID)
             ftr.sellaTiaID = ElementIdLabelDict.Item(DomainElementID)
@@ -2840,7 +2848,7 @@ Friend Module unEdImportSewerGEMS
         Dim ftr As sellaTia.TypeLib.IFeature = unEdImportMain.CreateNewEdgeFeature(-1, ElementIdLabelDict.Item(DomainElementID), pt_list)
 
         ' uprava identifikatoru objektu, identifikator musi byt unikatni
-        Dim LisOfSelectedIndexes As List(Of Integer) = tbl.SelectIndexes(String.Format("unedid='{0}'", ElementIdLabelDict.Item(DomainElementID)))
+        Dim LisOfSelectedIndexes As List(Of Integer) = tbl.SelectIndexes(String.Format("unedid='{0}'", ElementIdLabelDict.Item(DomainElementID).Replace("'", "''")))
         If LisOfSelectedIndexes IsNot Nothing AndAlso LisOfSelectedIndexes.Count > 0 Then
             ElementIdLabelDict.Item(DomainElementID) = String.Format("{0}_{1}", ElementIdLabelDict.Item(DomainElementID), DomainElementID)
             ftr.sellaTiaID = ElementIdLabelDict.Item(DomainElementID)
@@ -2857,7 +2865,7 @@ Friend Module unEdImportSewerGEMS
         Dim ftr As sellaTia.TypeLib.IFeature = unEdImportMain.CreateNewRegionFeature(-1, ElementIdLabelDict.Item(DomainElementID), pt_list)
 
         ' uprava identifikatoru objektu, identifikator musi byt unikatni
-        Dim LisOfSelectedIndexes As List(Of Integer) = tbl.SelectIndexes(String.Format("unedid='{0}'", ElementIdLabelDict.Item(DomainElementID)))
+        Dim LisOfSelectedIndexes As List(Of Integer) = tbl.SelectIndexes(String.Format("unedid='{0}'", ElementIdLabelDict.Item(DomainElementID).Replace("'", "''")))
         If LisOfSelectedIndexes IsNot Nothing AndAlso LisOfSelectedIndexes.Count > 0 Then
             ElementIdLabelDict.Item(DomainElementID) = String.Format("{0}_{1}", ElementIdLabelDict.Item(DomainElementID), DomainElementID)
             ftr.sellaTiaID = ElementIdLabelDict.Item(DomainElementID)
@@ -2994,7 +3002,7 @@ Friend Module unEdImportSewerGEMS
         SetWKBPolygonToByteArray(dX, dY, iPos, SHAPEArray)
         unEdImportMUP.GetProfileWidthAndHeight(dX, dY, iNumber, ProfileWidth, ProfileHeight)
 
-        Dim strWhere As String = String.Format("nazev='{0}'", strProfileID)
+        Dim strWhere As String = String.Format("nazev='{0}'", strProfileID.Replace("'", "''"))
         Dim rows() As DataRow = tbl.DataTable.Select(strWhere)
         If rows.Length > 0 Then
             rows(0)("popis") = strProfileID
