@@ -49,10 +49,10 @@ Module unEdImportStructZALBETOR
             arr_file_names = {"pipe.txt", "pipes.txt", "pipe.csv", "pipes.csv", "pipe.prn", "pipes.prn"}
             For idx = 0 To arr_file_names.Count - 1
                 If My.Computer.FileSystem.FileExists(My.Computer.FileSystem.CombinePath(strFolderName, arr_file_names(idx))) Then
-                    ' Reading the line name also registers it in c_stoka. A file whose name is
-                    ' already registered is skipped, and the loop tries the next candidate file
-                    ' name.
-                    Dim strSewerPipeName As String = CheckAndGetSewerPipeLineName(arr_file_names(idx))
+                    ' Reading the line name also registers it in c_stoka. The line name comes
+                    ' from the survey folder name. If that name is already registered, every
+                    ' candidate file is skipped.
+                    Dim strSewerPipeName As String = CheckAndGetSewerPipeLineName(strFolderName)
                     If strSewerPipeName.Length > 0 Then
                         bln_result = ReadStringArray_ZALBETORSewerSurvey_Pipe(GetTextFileContentAsStringArray(My.Computer.FileSystem.CombinePath(strFolderName, arr_file_names(idx))), strSewerPipeName)
                         If bln_result Then
@@ -646,6 +646,9 @@ Module unEdImportStructZALBETOR
                     row("c_profil_typ") = 0
 
                     If Not Double.IsNaN(dbl_sewer_height) AndAlso Not Double.IsNaN(dbl_sewer_width) Then
+                        row("vyska") = dbl_sewer_height
+                        row("sirka") = dbl_sewer_width
+
                         dbl_basket_arc_width = dbl_sewer_width / 2
                         If strData.Length > 10 AndAlso strData(10).Length > 0 AndAlso Not Double.TryParse(StringToNumber(strData(10)), dbl_basket_arc_width) Then
                             dbl_basket_arc_width = dbl_sewer_width / 2
@@ -761,8 +764,8 @@ Module unEdImportStructZALBETOR
 
             ' A depth that was missing or unreadable falls back to the invert stored on the
             ' manhole itself.
-            If Double.IsNaN(dbl_start_bottom_q) Then dbl_start_bottom_q = CDbl(sTableUzel.Feature(strData(1)).DataRow("dno"))
-            If Double.IsNaN(dbl_end_bottom_q) Then dbl_end_bottom_q = CDbl(sTableUzel.Feature(strData(2)).DataRow("dno"))
+            If Double.IsNaN(dbl_start_bottom_q) AndAlso Not IsDBNull(sTableUzel.Feature(strData(1)).DataRow("dno")) Then dbl_start_bottom_q = CDbl(sTableUzel.Feature(strData(1)).DataRow("dno"))
+            If Double.IsNaN(dbl_end_bottom_q) AndAlso Not IsDBNull(sTableUzel.Feature(strData(2)).DataRow("dno")) Then dbl_end_bottom_q = CDbl(sTableUzel.Feature(strData(2)).DataRow("dno"))
 
             dbl_value_03 = unEdImportMath.PointToPointDistance(sTableUzel.Feature(strData(1)).GraphicObject.Vertexes(0),
                                                                sTableUzel.Feature(strData(2)).GraphicObject.Vertexes(0))
