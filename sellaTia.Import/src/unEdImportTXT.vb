@@ -60,7 +60,7 @@ Public Class unEdImportTXT
 
             mFileName = Value
             objFile = My.Computer.FileSystem.GetFileInfo(mFileName)
-            strTextFileName = objFile.Name.Substring(0, objFile.Name.IndexOf(objFile.Extension))
+            strTextFileName = objFile.Name.Substring(0, objFile.Name.Length - objFile.Extension.Length)
             Me.Text = unEdImportMain.unEdService.GetLanguageCorrectTextOfItem(String.Format("unEd.Import.{0}.Text_file", Me.Name)) & strTextFileName
             ' The file must be read before the preview is drawn, because
             ' DisplayDataAccordingToDelimiter works only from arrFile.
@@ -478,7 +478,7 @@ Public Class unEdImportTXT
         Dim objFile As FileInfo
         objFile = My.Computer.FileSystem.GetFileInfo(mFileName)
         ' The extension is cut off to form the name, for example "site A.txt" gives "site A".
-        strName = objFile.Name.Substring(0, objFile.Name.IndexOf(objFile.Extension))
+        strName = objFile.Name.Substring(0, objFile.Name.Length - objFile.Extension.Length)
         strName = unEdImportMain.RemoveDiacritismFromText(strName.Trim)
         ' Spaces become underscores, so "site A" gives the table name "site_A".
         If (strName.Contains(" ")) Then
