@@ -43,11 +43,15 @@ Public Class clsBrush
                 _mType = .Type
                 If _mType = enumBrushType.NoBrush OrElse _mType = enumBrushType.SolidColor Then
                     If .GetBrush IsNot Nothing AndAlso .GetBrush.[GetType]() Is GetType(SolidBrush) Then
-                        _mBrush = DirectCast(.GetBrush.Clone(), SolidBrush)
+                        Dim nb As Brush = DirectCast(.GetBrush.Clone(), SolidBrush)
+                        If _mBrush IsNot Nothing Then _mBrush.Dispose()
+                        _mBrush = nb
                     End If
                 ElseIf _mType = enumBrushType.Hatched Then
                     If .GetBrush IsNot Nothing AndAlso .GetBrush.[GetType]() Is GetType(HatchBrush) Then
-                        _mBrush = DirectCast(.GetBrush.Clone(), HatchBrush)
+                        Dim nb As Brush = DirectCast(.GetBrush.Clone(), HatchBrush)
+                        If _mBrush IsNot Nothing Then _mBrush.Dispose()
+                        _mBrush = nb
                     End If
                 End If
             End With
@@ -64,7 +68,8 @@ Public Class clsBrush
         Set(value As enumBrushType)
             ' Colours carry across the change. Solid to hatched uses the solid colour as
             ' foreground on a white background with a cross hatch. Hatched to solid keeps only
-            ' the hatch background colour.
+            ' the hatch background colour. Solid to no-brush and back keeps the colour, made
+            ' opaque again for a solid fill.
             If _mType <> value Then
                 Dim fore_color As Color = Color.Blue
                 Dim backgr_color As Color = Color.White
@@ -72,6 +77,7 @@ Public Class clsBrush
 
                 If _mBrush.[GetType]() Is GetType(SolidBrush) Then
                     fore_color = DirectCast(_mBrush, SolidBrush).Color
+                    If value <> enumBrushType.Hatched Then backgr_color = Color.FromArgb(255, fore_color)
                 End If
                 If _mBrush.[GetType]() Is GetType(HatchBrush) Then
                     fore_color = DirectCast(_mBrush, HatchBrush).ForegroundColor
@@ -233,10 +239,14 @@ Public Class clsBrush
                 Else
                     _mType = enumBrushType.SolidColor
                 End If
-                _mBrush = DirectCast(b.Clone(), SolidBrush)
+                Dim nb As Brush = DirectCast(b.Clone(), SolidBrush)
+                If _mBrush IsNot Nothing Then _mBrush.Dispose()
+                _mBrush = nb
             ElseIf b.[GetType]() Is GetType(HatchBrush) Then
                 _mType = enumBrushType.Hatched
-                _mBrush = DirectCast(b.Clone(), HatchBrush)
+                Dim nb As Brush = DirectCast(b.Clone(), HatchBrush)
+                If _mBrush IsNot Nothing Then _mBrush.Dispose()
+                _mBrush = nb
             End If
         Catch ex As Exception
             Call GlobalWriteError("clsBrush:SetBrush", ex, "")
