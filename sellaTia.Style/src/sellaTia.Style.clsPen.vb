@@ -36,7 +36,9 @@ Public Class clsPen
         If obj IsNot Nothing Then
             With DirectCast(obj, IPen)
                 ' Clones so the source keeps its own pen.
+                Dim oldPen As Pen = MyClass._mPen
                 MyClass._mPen = DirectCast(.GetPen().Clone(), Pen)
+                If oldPen IsNot Nothing Then oldPen.Dispose()
             End With
         End If
 
