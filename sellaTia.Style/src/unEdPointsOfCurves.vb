@@ -127,8 +127,8 @@ Public Module unEdPointsOfCurves
 
     '{# Compute sums of the powers of x #}
     nP = UBound(Data) + 1
-    ReDim Sum(TPCarrer - 1), SumY(TPCarrer - 1)
-    For i = 0 To TPCarrer - 1
+    ReDim Sum(TPCarrer), SumY(TPCarrer)
+    For i = 0 To TPCarrer
         For j = 0 To nP - 1
             Sum(i) += Data(j).X ^ (i + 1) 'x^(0+1) (n=0), x^(1+1) (n=1)...
             SumY(i) += Data(j).X ^ i * Data(j).Y  'x^0*y (n=0), x^1*y
