@@ -440,7 +440,7 @@ Module unEdStyleMain
             If (root Is Nothing) Then Return mPen
             Dim s As String = ""
             s = GetElementAttributeValue(root, "dash_style")
-            mPen.DashStyle = CInt(s)
+            If IsNumeric(s) Then mPen.DashStyle = CInt(s)
 
             s = GetElementAttributeValue(root, "width")
             If IsNumeric(s) Then mPen.Width = CSng(s)
@@ -707,7 +707,7 @@ Module unEdStyleMain
                 ' The first with_mark is drawn at the first point and the second at the last, each
                 ' shifted by its Center. Points in between get no mark.
                 DrawUnEdStyleMarkOnDC(hDc, sMultiMark.WithMark(0).Name, arrPoints(0).X, arrPoints(0).Y, mark_size, canvasScaleRate, canvasCurrentScale, NoPixelsInMM, mark_shift:=sMultiMark.WithMark(0).Center,thema_style:=thema_style,is_thema:=(thema_style IsNot Nothing))
-                DrawUnEdStyleMarkOnDC(hDc, sMultiMark.WithMark(1).Name, arrPoints(n).X, arrPoints(n).Y, mark_size, canvasScaleRate, canvasCurrentScale, NoPixelsInMM, mark_shift:=sMultiMark.WithMark(1).Center,thema_style:=thema_style,is_thema:=(thema_style IsNot Nothing))
+                If sMultiMark.WithMark.Count > 1 Then DrawUnEdStyleMarkOnDC(hDc, sMultiMark.WithMark(1).Name, arrPoints(n).X, arrPoints(n).Y, mark_size, canvasScaleRate, canvasCurrentScale, NoPixelsInMM, mark_shift:=sMultiMark.WithMark(1).Center,thema_style:=thema_style,is_thema:=(thema_style IsNot Nothing))
             End If
             sMultimark=Nothing
         End If
