@@ -38,7 +38,7 @@ Module unEdImportMain
             ' get initial information about file
             Dim infoOFile As IO.FileInfo = My.Computer.FileSystem.GetFileInfo(strFileName)
             ' adjust table name (remove diacritism, blank space and other special characters)
-            Dim strTableName As String = infoOFile.Name.Substring(0, infoOFile.Name.IndexOf(infoOFile.Extension))
+            Dim strTableName As String = infoOFile.Name.Substring(0, infoOFile.Name.Length - infoOFile.Extension.Length)
             ' Example: "Šachta 1-A.dxf" becomes "Sachta_1_A", giving "Sachta_1_A_POINT",
             ' "Sachta_1_A_TEXT" and so on. Only spaces and hyphens are replaced; other characters
             ' pass through.
@@ -241,7 +241,7 @@ Module unEdImportMain
             ' get initial information about file
             Dim infoOFile As IO.FileInfo = My.Computer.FileSystem.GetFileInfo(strFileName)
             ' adjust table name (remove diacritism, blank space and other special characters)
-            Dim strTableName As String = infoOFile.Name.Substring(0, infoOFile.Name.IndexOf(infoOFile.Extension))
+            Dim strTableName As String = infoOFile.Name.Substring(0, infoOFile.Name.Length - infoOFile.Extension.Length)
             strTableName = unEdImportMain.RemoveDiacritismFromText(strTableName.Trim)
             If strTableName.Contains(" ") Then strTableName = strTableName.Replace(" ", "_")
             If strTableName.Contains("-") Then strTableName = strTableName.Replace("-", "_")
