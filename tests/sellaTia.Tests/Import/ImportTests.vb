@@ -461,6 +461,30 @@ Namespace Import
             Assert.Equal("0.04:00", objTables("epanet_settings").DataTable.Rows(0)("calc_duration"))
         End Sub
 
+        ''' <summary> A file in US survey feet, then one without Units: the second is read in meters. </summary>
+        <Fact>
+        Public Sub LandXml_Units_ConvertOnlyTheFileThatDeclaresThem()
+            unEdImportLandXML.LoadLandXmlFile(WriteFile("feet.xml", "<LandXML xmlns=""http://www.landxml.org/schema/LandXML-1.2"">",
+                                                        "<Units><Imperial linearUnit=""USSurveyFoot""/></Units>", "<CgPoints><CgPoint>3937 39370</CgPoint></CgPoints>", "</LandXML>"))
+            unEdImportLandXML.LoadLandXmlFile(WriteFile("plain.xml", "<LandXML xmlns=""http://www.landxml.org/schema/LandXML-1.2"">",
+                                                        "<CgPoints><CgPoint>10 20</CgPoint></CgPoints>", "</LandXML>"))
+            Dim feet As unEdPoint = objTables("feet_CgPoints").Features(0).GraphicObject.Vertex(0)
+            Dim plain As unEdPoint = objTables("plain_CgPoints").Features(0).GraphicObject.Vertex(0)
+            Assert.Equal({12000.0, 1200.0, 20.0, 10.0}, {Math.Round(feet.X, 6), Math.Round(feet.Y, 6), plain.X, plain.Y})
+        End Sub
+
+        ''' <summary> An empty Profile and a tab between a point's values cost the group none of its alignments. </summary>
+        <Fact>
+        Public Sub LandXml_Alignments_WithAnEmptyProfile_KeepTheirHorizontalLine()
+            unEdImportLandXML.LoadLandXmlFile(WriteFile("road.xml", "<LandXML xmlns=""http://www.landxml.org/schema/LandXML-1.2"">", "<Alignments>",
+                                                        "<Alignment name=""A1""><CoordGeom><Line><Start>0 0</Start><End>0" & vbTab & "100</End></Line></CoordGeom><Profile name=""P""/></Alignment>",
+                                                        "<Alignment name=""A2""><CoordGeom><Line><Start>0 0</Start><End>50 0</End></Line></CoordGeom></Alignment>",
+                                                        "</Alignments>", "</LandXML>"))
+            Dim alignments As clsFeatureTable = TableEndingWith("_Alignments")
+            Assert.Equal({"A1", "A2"}, alignments.Features.Select(Function(f) f.DataRow("Alignment_name").ToString))
+            Assert.Equal(100.0, alignments.Features(0).GraphicObject.Vertex(1).X)
+        End Sub
+
     End Class
 
 End Namespace
