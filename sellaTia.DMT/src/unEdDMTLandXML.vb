@@ -91,8 +91,8 @@ Module unEdDMTLandXML
     End Sub
 
     ''' <summary>
-    ''' Each P text must hold three space-separated values; entries with fewer separators or a
-    ''' leading space are skipped. The first value goes to Y and the second to X; Z takes the rest
+    ''' Each P text must hold three values, separated by spaces, tabs or line breaks; entries with
+    ''' fewer values are skipped. The first value goes to Y and the second to X; Z takes the rest
     ''' of the text.
     ''' </summary>
     Private Sub LoadSurfacePoints(root As XmlNode, nsm As XmlNamespaceManager, ByRef dict_of_point_indexes As Dictionary(Of Integer, Integer))
@@ -114,7 +114,7 @@ Module unEdDMTLandXML
                             unEdService.ProgressValue(last_percent)
                         End If
                         'SAVE POINTS INTO TIN MODULE
-                        str_line = listOfPoints(loopIter).InnerText
+                        str_line = String.Join(" ", listOfPoints(loopIter).InnerText.Split(New Char() {" "c, ControlChars.Tab, ControlChars.Cr, ControlChars.Lf}, StringSplitOptions.RemoveEmptyEntries))
                         index_first_space = str_line.IndexOf(" ")
                         If index_first_space > 0 Then
                             index_second_space = str_line.IndexOf(" ", index_first_space + 1)
@@ -167,7 +167,7 @@ Module unEdDMTLandXML
                             unEdService.ProgressValue(last_percent)
                         End If
                         'SAVE TRIANGLES INTO TIN MODULE
-                        str_line = listOfFaces(loopIter).InnerText
+                        str_line = String.Join(" ", listOfFaces(loopIter).InnerText.Split(New Char() {" "c, ControlChars.Tab, ControlChars.Cr, ControlChars.Lf}, StringSplitOptions.RemoveEmptyEntries))
                         index_first_space = str_line.IndexOf(" ")
                         If index_first_space > 0 Then
                             index_second_space = str_line.IndexOf(" ", index_first_space + 1)
