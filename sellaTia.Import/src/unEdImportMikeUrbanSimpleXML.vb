@@ -863,10 +863,9 @@ Module unEdImportMikeUrbanSimpleXML
                                 UpdateMaterial(dtr(0), dblEQRough, dblManning)
                             Else
                                 ' A new material's abbreviation is the first two characters of its
-                                ' name, so Concrete gives Co. A name shorter than two characters
-                                ' makes Substring throw, which ends the rest of this group through
-                                ' the Catch.
-                                strMaterialAbbr = strMaterialName.ToString.Substring(0, 2)
+                                ' name, so Concrete gives Co; a one-letter name is its own
+                                ' abbreviation.
+                                strMaterialAbbr = strMaterialName.ToString.Substring(0, Math.Min(2, strMaterialName.Length))
                                 InsertNewMaterial(sTableMaterial, strMaterialName, strMaterialAbbr, dblEQRough, dblManning)
                             End If
                         End If
