@@ -2051,7 +2051,7 @@ Private boolIsManningM As Boolean = False
                             If datatype < 3 Then datatype = 2 Else datatype = 1
                             ' The whole ms_CRSD table is read again for every profile, then
                             ' filtered by CrsID and ordered by Sqn.
-                            Dim pdrCRSD() As DataRow = GetDataTable(dbCon, "select * from ms_CRSD").Select(String.Format("CrsID='{0}'", CrsID), "Sqn")
+                            Dim pdrCRSD() As DataRow = GetDataTable(dbCon, "select * from ms_CRSD").Select(String.Format("CrsID='{0}'", CrsID.Replace("'", "''")), "Sqn")
                             If pdrCRSD IsNot Nothing AndAlso pdrCRSD.Count > 0 Then
                                 Dim i_max As Integer = pdrCRSD.Count - 1
                                 Dim HX(i_max) As Double
