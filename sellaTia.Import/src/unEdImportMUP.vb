@@ -714,6 +714,7 @@ Private boolIsManningM As Boolean = False
 
                     If TypeOf pdTable.Rows(i).Item(g.FieldName) Is Byte() Then
                         Dim geo As IGraphicObject = GetGraphicObjectFromArcGISMDBByteArray(CType(pdTable.Rows(i).Item(g.FieldName), Byte()))
+                        If geo Is Nothing Then Continue For
                         Dim st As IGraphicObjectStyle = objFactory.GetNewGraphicObjectStyle(enumGraphicObjectType.UsekObjekt)
                         Dim f As IFeature = objFactory.GetNewFeature(geo, i_FeatureCount, (i_FeatureCount + 1).ToString)
                         f.Style = st
@@ -907,6 +908,7 @@ Private boolIsManningM As Boolean = False
 
                     If TypeOf pdTable.Rows(i).Item(g.FieldName) Is Byte() Then
                         Dim geo As IGraphicObject = GetGraphicObjectFromArcGISMDBByteArray(CType(pdTable.Rows(i).Item(g.FieldName), Byte()))
+                        If geo Is Nothing Then Continue For
                         Dim st As IGraphicObjectStyle = objFactory.GetNewGraphicObjectStyle(enumGraphicObjectType.UsekObjekt)
                         Dim f As IFeature = objFactory.GetNewFeature(geo, i_FeatureCount, (i_FeatureCount + 1).ToString)
                         f.Style = st
@@ -1019,6 +1021,7 @@ Private boolIsManningM As Boolean = False
 
                     If TypeOf pdTable.Rows(i).Item(g.FieldName) Is Byte() Then
                         Dim geo As IGraphicObject = GetGraphicObjectFromArcGISMDBByteArray(CType(pdTable.Rows(i).Item(g.FieldName), Byte()))
+                        If geo Is Nothing Then Continue For
                         Dim st As IGraphicObjectStyle = objFactory.GetNewGraphicObjectStyle(enumGraphicObjectType.UsekObjekt)
                         Dim f As IFeature = objFactory.GetNewFeature(geo, i_FeatureCount, (i_FeatureCount + 1).ToString)
                         f.Style = st
@@ -1143,6 +1146,7 @@ Private boolIsManningM As Boolean = False
 
                     If TypeOf pdTable.Rows(i).Item(g.FieldName) Is Byte() Then
                         Dim geo As IGraphicObject = GetGraphicObjectFromArcGISMDBByteArray(CType(pdTable.Rows(i).Item(g.FieldName), Byte()))
+                        If geo Is Nothing Then Continue For
                         Dim st As IGraphicObjectStyle = objFactory.GetNewGraphicObjectStyle(enumGraphicObjectType.UsekObjekt)
                         Dim f As IFeature = objFactory.GetNewFeature(geo, i_FeatureCount, (i_FeatureCount + 1).ToString)
                         f.Style = st
@@ -1297,8 +1301,7 @@ Private boolIsManningM As Boolean = False
 
                     If TypeOf pdTable.Rows(i).Item(g.FieldName) Is Byte() AndAlso (TypeOf pdTable.Rows(i).Item("MUID") Is DBNull OrElse seenCatchIDs.Add(pdTable.Rows(i).Item("MUID").ToString.Trim)) Then
                         Dim geo As IGraphicObject = GetGraphicObjectFromArcGISMDBByteArray(CType(pdTable.Rows(i).Item(g.FieldName), Byte()))
-                        ' Only this loader checks for a missing geometry object; rows whose bytes
-                        ' produce none are skipped.
+                        ' Rows whose bytes produce no geometry object are skipped.
                         If geo IsNot Nothing Then
                             Dim st As IGraphicObjectStyle = objFactory.GetNewGraphicObjectStyle(enumGraphicObjectType.enumPolygon)
                             Dim f As IFeature = objFactory.GetNewFeature(geo, i_FeatureCount, (i_FeatureCount + 1).ToString)
