@@ -485,6 +485,17 @@ Namespace Import
             Assert.Equal(100.0, alignments.Features(0).GraphicObject.Vertex(1).X)
         End Sub
 
+        ''' <summary> A link without a material number gets none; the links after it still come in. </summary>
+        <Fact>
+        Public Sub Mouse_LinkWithoutMaterialNo_KeepsTheLinksAfterIt()
+            unEdImportMOUSE.OpenUNDFile(WriteFile("blank.und", "[MOUSE_NODES]", "   NODEHeader = 'NodeID', 'TypeNo', 'X', 'Y', 'InvertLevel', 'GroundLevel', 'Diameter'",
+                                                  "   NODE = 'N1', 1, 100, 200, 250.5, 253, 1.0", "   NODE = 'N2', 1, 150, 200, 249, 252, 1.0", "EndSect",
+                                                  "[MOUSE_LINKS]", "   LINKHeader = 'LinkID', 'FromNode', 'ToNode', 'TypeNo', 'Diameter', 'MaterialNo'",
+                                                  "   LINK = 'L1', 'N1', 'N2', 1, 0.4, ", "   LINK = 'L2', 'N2', 'N1', 1, 0.3, 5", "EndSect"))
+            Assert.Equal({"L1", "L2"}, Ids("k_usek"))
+            Assert.Equal("ocel", objTables("k_usek").Feature("L2").DataRow("c_material"))
+        End Sub
+
     End Class
 
 End Namespace
