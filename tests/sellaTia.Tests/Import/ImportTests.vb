@@ -496,6 +496,16 @@ Namespace Import
             Assert.Equal("ocel", objTables("k_usek").Feature("L2").DataRow("c_material"))
         End Sub
 
+        ''' <summary> A one-letter material takes that letter as its code; the materials after it still come in. </summary>
+        <Fact>
+        Public Sub MikeUrbanSimpleXml_OneLetterMaterial_KeepsTheMaterialsAfterIt()
+            unEdImportMikeUrbanSimpleXML.OpenMikeUrbanSimpleXMLFile(WriteFile("materials.xml", "<MU><Group Name=""ms_Material""><Rows>",
+                                                                              "<R MUID=""Q"" EQRough=""0.002"" Manning=""0.012""/>", "<R MUID=""Quartzite"" EQRough=""0.003"" Manning=""0.015""/>", "</Rows></Group></MU>"))
+            Dim material As Func(Of String, DataRow) = Function(name) objTables("c_material").DataTable.Rows.Cast(Of DataRow).Single(Function(r) name.Equals(r("nazev")))
+            Assert.Equal("Q", material("Q")("znacka"))
+            Assert.Equal(0.015, CDbl(material("Quartzite")("n")))
+        End Sub
+
     End Class
 
 End Namespace
