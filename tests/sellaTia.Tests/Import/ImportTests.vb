@@ -506,6 +506,19 @@ Namespace Import
             Assert.Equal(0.015, CDbl(material("Quartzite")("n")))
         End Sub
 
+        ''' <summary> A cross-section whose ID holds a quote is stored once, and a pipe of that section takes its size. </summary>
+        <Fact>
+        Public Sub MikeUrbanSimpleXml_CrossSectionIdWithAQuote_IsStoredOnce()
+            Dim point As Func(Of Double, Double, String) = Function(hx, wz) String.Format("<R CrsID=""O'Neil"" HX=""{0}"" WZ=""{1}""/>", hx, wz)
+            unEdImportMikeUrbanSimpleXML.OpenMikeUrbanSimpleXMLFile(WriteFile("crs.xml", "<MU>", "<Group Name=""ms_CRS""><Rows><R MUID=""O'Neil"" TypeNo=""3""/></Rows></Group>",
+                                                                              "<Group Name=""ms_CRSD""><Rows>", point(0, 0), point(0.8, 0), point(0.8, 1.2), point(0, 1.2), "</Rows></Group>",
+                                                                              "<Group Name=""msm_Link""><Rows>",
+                                                                              String.Format("<R MUID=""L1"" TypeNo=""2"" CrsID=""O'Neil"" SHAPE=""{0}""/>", Convert.ToBase64String(Blob({2, 2}, 100, 200, 150, 200))),
+                                                                              "</Rows></Group>", "</MU>"))
+            Assert.Equal(1, objTables("c_profil_nazev").DataTable.Rows.Cast(Of DataRow).Count(Function(r) "O'Neil".Equals(r("nazev"))))
+            Assert.Equal({0.8, 1.2}, {CDbl(objTables("k_usek").Feature("L1").DataRow("sirka")), CDbl(objTables("k_usek").Feature("L1").DataRow("vyska"))})
+        End Sub
+
     End Class
 
 End Namespace
