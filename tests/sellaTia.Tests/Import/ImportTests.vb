@@ -519,6 +519,26 @@ Namespace Import
             Assert.Equal({0.8, 1.2}, {CDbl(objTables("k_usek").Feature("L1").DataRow("sirka")), CDbl(objTables("k_usek").Feature("L1").DataRow("vyska"))})
         End Sub
 
+        ''' <summary> The optional columns of the MIKE URBAN structure file reach weirs and orifices each from its own table's list. </summary>
+        <Fact>
+        Public Sub MikeUrbanSimpleXml_OptionalAttributes_GoToTheirOwnTable()
+            Dim structure_file As String = Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.Personal), unEdImportMain.unEdService.GetApplicationName(), "UpdateStructure", "update_brararex.kanal_structure_for_mikeurban.xml")
+            Directory.CreateDirectory(Path.GetDirectoryName(structure_file))
+            Dim kept As String = If(File.Exists(structure_file), File.ReadAllText(structure_file), Nothing)
+            File.WriteAllText(structure_file, "<unEdFeatureStructure><tables><k_otvor><columns><item name=""gate_no"" data_type=""System.String""/></columns></k_otvor>" &
+                                              "<k_preliv><columns><item name=""crest_no"" data_type=""System.String""/></columns></k_preliv></tables></unEdFeatureStructure>")
+            Try
+                objTables("k_otvor").ColumnAdd(New DataColumn("gate_no", GetType(String)))
+                objTables("k_preliv").ColumnAdd(New DataColumn("crest_no", GetType(String)))
+                Dim line As String = Convert.ToBase64String(Blob({2, 2}, 100, 200, 150, 200))
+                unEdImportMikeUrbanSimpleXML.OpenMikeUrbanSimpleXMLFile(WriteFile("mu.xml", "<MU>", String.Format("<Group Name=""msm_Orifice""><Rows><R MUID=""OR1"" gate_no=""G7"" SHAPE=""{0}""/></Rows></Group>", line),
+                                                                                  String.Format("<Group Name=""msm_Weir""><Rows><R MUID=""W1"" crest_no=""C3"" SHAPE=""{0}""/></Rows></Group>", line), "</MU>"))
+                Assert.Equal({"G7", "C3"}, {objTables("k_otvor").Feature("OR1").DataRow("gate_no"), objTables("k_preliv").Feature("W1").DataRow("crest_no")})
+            Finally
+                If kept Is Nothing Then File.Delete(structure_file) Else File.WriteAllText(structure_file, kept)
+            End Try
+        End Sub
+
     End Class
 
 End Namespace
