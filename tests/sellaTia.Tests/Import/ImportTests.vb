@@ -539,6 +539,22 @@ Namespace Import
             End Try
         End Sub
 
+        ''' <summary> A metric file after a US one, OPTIONS with both start dates, a description line before each SHAPE curve. </summary>
+        <Fact>
+        Public Sub Swmm_Inp_AfterAUsFile_ReadsMetresTheStartDateAndEachCurvesDescription()
+            unEdImportSWMM.OpenINPFile(WriteFile("us.inp", "[OPTIONS]", "FLOW_UNITS CFS", "LINK_OFFSETS ELEVATION", "[JUNCTIONS]", "U1 100 3", "[END]"))
+            MainWindow.Form().LoadNewEmptyProject()
+            unEdImportSWMM.OpenINPFile(WriteFile("si.inp", "[OPTIONS]", "FLOW_UNITS LPS", "START_DATE 03/01/2020", "REPORT_START_DATE 03/05/2020",
+                                                 "[JUNCTIONS]", "J1 100 3", "J2 99.5", "J3 99", "[CONDUITS]", "E1 J1 J2 50 0.013 0.5 0", "E2 J2 J3 40 0.013 0 0",
+                                                 "[XSECTIONS]", "E1 CUSTOM 1 EGG1 0 0 1", "E2 CUSTOM 1 EGG2 0 0 1",
+                                                 "[CURVES]", ";first egg", "EGG1 SHAPE 0.0 0.0 0.5 0.8 1.0 0.0", ";second egg", "EGG2 SHAPE 0.0 0.0 0.5 0.6 1.0 0.0",
+                                                 "[TIMESERIES]", "T1 6 2", "[COORDINATES]", "J1 10 20", "J2 50 20", "J3 90 20", "[END]"))
+            Assert.Equal({10.0, 20.0}, {objTables("k_uzel").Feature("J1").GraphicObject.Vertex(0).X, objTables("k_uzel").Feature("J1").GraphicObject.Vertex(0).Y})
+            Assert.Equal(100.5, CDbl(objTables("k_usek").Feature("E1").DataRow("vtok")), 6)
+            Assert.Equal(Blob({2, 1}, New Date(2020, 3, 1).ToOADate + 0.25, 2), objTables("c_data").DataTable.Select("nazev='T1'").Single()("h1"))
+            Assert.Equal({"first egg", "second egg"}, {"EGG1", "EGG2"}.Select(Function(id) objTables("c_profil_nazev").DataTable.Select("nazev='" & id & "'").Single()("popis")))
+        End Sub
+
     End Class
 
 End Namespace
