@@ -555,6 +555,17 @@ Namespace Import
             Assert.Equal({"first egg", "second egg"}, {"EGG1", "EGG2"}.Select(Function(id) objTables("c_profil_nazev").DataTable.Select("nazev='" & id & "'").Single()("popis")))
         End Sub
 
+        <Fact>
+        Public Sub DxfFile_ClockwiseBulge_BendsTheSegmentOneHalfTurnToItsRight()
+            unEdImportDXF.OpenDXFFile(WriteFile("arc.dxf", "0", "SECTION", "2", "ENTITIES",
+                                                "0", "LWPOLYLINE", "8", "kerb", "90", "2", "70", "0", "10", "10", "20", "0", "42", "-1", "10", "0", "20", "0",
+                                                "0", "ENDSEC", "0", "EOF"), enumDataSourceType.FILE, True)
+            Dim arc As List(Of unEdPoint) = TableEndingWith("_POLYLINE").Features.Single.GraphicObject.Vertexes
+            Assert.Equal({0.0, 0.0}, {arc.Last.X, arc.Last.Y})
+            Assert.All(arc, Sub(p) Assert.InRange(p.Y, -5.01, 0.01))
+            Assert.All(arc, Sub(p) Assert.InRange(Math.Sqrt((p.X - 5) ^ 2 + p.Y ^ 2), 4.99, 5.01))
+        End Sub
+
     End Class
 
 End Namespace
