@@ -566,6 +566,13 @@ Namespace Import
             Assert.All(arc, Sub(p) Assert.InRange(Math.Sqrt((p.X - 5) ^ 2 + p.Y ^ 2), 4.99, 5.01))
         End Sub
 
+        <Fact>
+        Public Sub Mike11_Simulation_WithACrossSectionFileNotNamedXns11_StillCreatesTheNetwork()
+            WriteFile("river.nwk11", "[POINTS]", "   point = 1, 100.5, 200, 1, 0", "EndSect")
+            unEdImportMIKE11.OpenSIM11File(WriteFile("river.sim11", "[Input]", "   nwk = |.\river.nwk11|".Replace("|", "'"), "   xs = |.\river.xns|".Replace("|", "'"), "EndSect"))
+            Assert.Equal(1, objTables("m11_points").Features.Count)
+        End Sub
+
     End Class
 
 End Namespace
