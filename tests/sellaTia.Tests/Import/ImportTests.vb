@@ -573,6 +573,28 @@ Namespace Import
             Assert.Equal(1, objTables("m11_points").Features.Count)
         End Sub
 
+        ''' <summary> A topology file: two nodes with one ID holding an apostrophe, and a reach with an open cross section. </summary>
+        <Fact>
+        Public Sub Mike1D_Topology_RenamesATakenIdAndKeepsAnOpenSectionOpen()
+            Dim topo As String = Path.Combine(folder, "net.M1Dtopo")
+            Using w As New BinaryWriter(File.Create(topo))
+                w.Write(0) : w.Write(2) : w.Write(1) : w.Write(0)
+                For Each x As Double In {0.0, 20}
+                    w.Write("N'1") : w.Write(x) : w.Write(0.0) : w.Write(98.0F) : w.Write(100.0F) : w.Write(1.0F) : w.Write(CByte(2))
+                Next
+                w.Write("R1") : w.Write(2) : w.Write(0.0) : w.Write(0.0) : w.Write(0.0F) : w.Write(20.0) : w.Write(0.0) : w.Write(0.0F)
+                w.Write("N'1") : w.Write("N'1") : w.Write(CByte(1)) : w.Write(20.0F) : w.Write(98.0F) : w.Write(97.0F)
+                w.Write(CByte(5)) : w.Write(2.0F) : w.Write(1.0F) : w.Write("X1") : w.Write(3)
+                Dim xy() As Single = {0, 1, 1, 0, 2, 1}
+                For i As Integer = 0 To 4 Step 2
+                    w.Write(xy(i)) : w.Write(xy(i + 1)) : w.Write(CByte(0))
+                Next
+            End Using
+            unEdImportMike1D.OpenMike1DResultFile(topo)
+            Assert.StartsWith("N'1_", Ids("k_uzel")(1))
+            Assert.Equal(Blob({2, 3}, 0, 1, 1, 0, 2, 1), objTables("c_profil_nazev").DataTable.Select("nazev='X1'").Single()("SHAPE"))
+        End Sub
+
     End Class
 
 End Namespace
