@@ -81,6 +81,8 @@ Friend Module unEdImportHecRas ' HEC-RAS
     ''' </summary>
     Public Sub OpenHecRasPrjFile(ByVal strFile As String, ByVal strDirName As String, ByVal strName As String)
         Try
+            SI_Units = True
+            Is_Schema = True
             Dim strFileContent() As String = unEdImportMain.GetTextFileContentAsStringArray(strFile)
             If Not strFileContent Is Nothing AndAlso strFileContent.Length > 1 Then
                 Dim int_eqi As Integer = 0
