@@ -595,7 +595,7 @@ Namespace Import
             Assert.Equal(Blob({2, 3}, 0, 1, 1, 0, 2, 1), objTables("c_profil_nazev").DataTable.Select("nazev='X1'").Single()("SHAPE"))
         End Sub
 
-        ''' <summary> A levee on the second side of a bent cut line: its joint's address is its share of the whole section's length. </summary>
+        ''' <summary> A metric project after an English-units one: a levee on the second side of a bent cut line, at its own height, its address its share of the whole section's length. </summary>
         <Fact>
         Public Sub HecRas_CrossSection_PlacesALeveeOnTheSecondSideOfItsCutLine()
             NewTable("usek_toku", enumFeatureType.Edge, "c_tok$")
@@ -608,8 +608,11 @@ Namespace Import
             WriteFile("brook.g01", "Geom Title=geometry", "River Reach=Brook           ,Upper           ", "Reach XY= 2 ", f16({-10, -10, 10, 10}), "", "Rch Text X Y=0,0", "",
                       "Type RM Length L Ch R = 1 ,100 ,10,10,10", "XS GIS Cut Line=3", f16({0, -20, 0, 0}), f16({20, 0}),
                       "#Sta/Elev= 3 ", String.Concat({0, 105, 20, 100, 40, 105}.Select(Function(v) v.ToString.PadLeft(8))), "Levee=-1,30,106,0,,", "", "")
+            unEdImportHecRas.OpenHecRasPrjFile(WriteFile("old.prj", "Proj Title=old", "English Units"), folder, "old")
             unEdImportHecRas.OpenHecRasPrjFile(prj, folder, "brook")
-            Assert.Equal(75.0, objTables("stycnik").Features.Single(Function(f) f.SubType = 5).ToConnection.FeatureAddress, 3)
+            Dim levee As IFeature = objTables("stycnik").Features.Single(Function(f) f.SubType = 5)
+            Assert.Equal(75.0, levee.ToConnection.FeatureAddress, 3)
+            Assert.Equal(106.0, levee.GraphicObject.Vertex(0).Z, 3)
         End Sub
 
     End Class
