@@ -1984,7 +1984,7 @@ Friend Module unEdImportSewerGEMS
                 AlternativeID = GetTheRightAlternativeID(dbCon, "Conduit_HMIUserDefinedExtensions_Data", DomainElementID, AlternativeTypeID.UserDataExtensions)
                 sql = String.Format("select CO_Data_Source from Conduit_HMIUserDefinedExtensions_Data where DomainElementID={0} and AlternativeID={1}", DomainElementID, AlternativeID)
                 ReturnedValue = GetSingleValue(dbCon, sql)
-                If Not ReturnedValue Is DBNull.Value Then data_source = CInt(ReturnedValue)
+                If ReturnedValue IsNot Nothing AndAlso ReturnedValue IsNot DBNull.Value Then data_source = CInt(ReturnedValue)
             End If
         End If
 
