@@ -3040,7 +3040,7 @@ Friend Module unEdImportSewerGEMS
 
         unEdImportMUP.GetProfileWidthAndHeight(dW, dH, iNumber, ProfileWidth, ProfileHeight)
 
-        Dim strWhere As String = String.Format("nazev='{0}'", strProfileID)
+        Dim strWhere As String = String.Format("nazev='{0}'", strProfileID.Replace("'", "''"))
         Dim rows() As DataRow = tbl.DataTable.Select(strWhere)
         If rows.Length > 0 Then
             rows(0)("popis") = strProfileID
