@@ -194,7 +194,7 @@ Namespace Import
             Assert.Equal(300, objTables("k_uzel").Feature("12001B").SubType)
             Dim pipe As IFeature = objTables("k_usek").Feature("12001P")
             Assert.Equal({248.0, 247.0, 0.3}, {CDbl(pipe.DataRow("vtok")), CDbl(pipe.DataRow("vytok")), CDbl(pipe.DataRow("vyska"))})
-            Assert.Equal("pipes", pipe.DataRow("c_stoka"))
+            Assert.Equal(Path.GetFileName(folder), pipe.DataRow("c_stoka"))
 
             MainWindow.Form().LoadNewEmptyProject()
             Dim xlsx As String = Path.Combine(folder, "line7.xlsx")
@@ -615,6 +615,22 @@ Namespace Import
             Assert.Equal(106.0, levee.GraphicObject.Vertex(0).Z, 3)
         End Sub
 
+        ''' <summary>
+        ''' A second survey folder goes to a sewer line of its own name. Its bell pipe keeps width and height, and the
+        ''' pipe whose start manhole has no depth still gets its length.
+        ''' </summary>
+        <Fact>
+        Public Sub ZalbetorSurvey_SecondFolder_TakesItsOwnLineAndBellSizes()
+            For Each line As String In {"12", "13"}
+                Directory.CreateDirectory(Path.Combine(folder, line))
+                File.WriteAllLines(Path.Combine(folder, line, "manholes.csv"), {"ID;X;Y;TERRAIN;DEPTH;SHAPE;WIDTH;LENGTH;NOTE", line & "001A;0;0;250;;circle;1;1;", line & "001B;30;40;249;2;circle;1;1;"})
+                File.WriteAllLines(Path.Combine(folder, line, "pipes.csv"), {"ID;FROM;TO;DEPTH_FROM;DEPTH_TO;SHAPE;WIDTH;HEIGHT;MATERIAL", line & "001P;" & line & "001A;" & line & "001B;;2;bell;1.2;0.9;"})
+                Assert.True(unEdImportStructZALBETOR.OpenZALBETORSewerSurveyTextFiles(Path.Combine(folder, line)))
+            Next
+            Dim pipe As IFeature = objTables("k_usek").Feature("13001P")
+            Assert.Equal("13", pipe.DataRow("c_stoka"))
+            Assert.Equal({1.2, 0.9, 50.0}, {CDbl(pipe.DataRow("sirka")), CDbl(pipe.DataRow("vyska")), CDbl(pipe.DataRow("delka"))})
+        End Sub
     End Class
 
 End Namespace
