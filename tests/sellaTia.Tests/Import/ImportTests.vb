@@ -631,6 +631,53 @@ Namespace Import
             Assert.Equal("13", pipe.DataRow("c_stoka"))
             Assert.Equal({1.2, 0.9, 50.0}, {CDbl(pipe.DataRow("sirka")), CDbl(pipe.DataRow("vyska")), CDbl(pipe.DataRow("delka"))})
         End Sub
+        ''' <summary>
+        ''' A file imported twice: a manhole label with an apostrophe, a tap on the pipe, a cross section, and extension
+        ''' tables with no row for the manhole or the pipe. The second import adds every element again under label_ID.
+        ''' </summary>
+        <Fact>
+        Public Sub SewerGems_SQLite_TwiceWithTapCrossSectionAndApostrophe()
+            Dim db As String = WriteSQLite("twice.sqlite",
+                "create table HMIDomainDataSet(DomainDataSetID, ActiveScenarioID); insert into HMIDomainDataSet values(1, 1)",
+                "create table HMIScenarioAlternative(ScenarioID, AlternativeTypeID, AlternativeID); insert into HMIScenarioAlternative values(1,1,1),(1,2,1),(1,3,1),(1,4,1),(1,7,1),(1,21,1),(1,22,1),(1,100,1)",
+                "create table HMIAlternative(AlternativeID, ParentID); insert into HMIAlternative values(1, null)",
+                "create table HMIDomainElement(DomainElementID, DomainElementTypeID, IsDeleted, IsPrototype, DomainDataSetID); insert into HMIDomainElement values(1,1,0,0,1),(2,1,0,0,1),(3,3,0,0,1),(5,9,0,0,1),(6,26,0,0,1)",
+                "create table HMIModelingElement(ElementID, Label, Notes, IsDeleted, DomainDataSetID); insert into HMIModelingElement values(1,'O''Hara',null,0,1),(2,'MH2',null,0,1),(3,'P1',null,0,1),(5,'X1',null,0,1),(6,'T1',null,0,1)",
+                "create table HMISelectionSet(SelectionSetID, SelectionSetElementIDs, SelectionSetCount, SelectionSetType, IsDeleted, DomainDataSetID)",
+                "create table BaseNode(DomainElementID); insert into BaseNode values(1),(2),(5)",
+                "create table BaseNode_HMIActiveTopology_Data(DomainElementID, AlternativeID, HMIActiveTopologyIsActive); insert into BaseNode_HMIActiveTopology_Data values(1,1,1),(2,1,1),(5,1,1)",
+                "create table BaseNode_HmiDataSetGeometry_Data(DomainElementID, AlternativeID, HMIGeometry); insert into BaseNode_HmiDataSetGeometry_Data values(1,1,@n1),(2,1,@n2),(5,1,@n2)",
+                "create table BaseNode_Physical_Data(DomainElementID, AlternativeID, Physical_GroundElevation); insert into BaseNode_Physical_Data values(1,1,330),(2,1,329),(5,1,329)",
+                "create table GravityNode(DomainElementID); insert into GravityNode values(1),(2)",
+                "create table GravityNode_Physical_Data(DomainElementID, AlternativeID, Physical_InvertElevation); insert into GravityNode_Physical_Data values(1,1,320),(2,1,319)",
+                "create table GravitySurfaceStructure(DomainElementID)",
+                "create table Manhole_HMIUserDefinedExtensions_Data(DomainElementID, AlternativeID, MH_Data_Source)",
+                "create table Conduit_HMIUserDefinedExtensions_Data(DomainElementID, AlternativeID, CO_Data_Source)",
+                "create table CrossSectionNode(DomainElementID)",
+                "create table TapNode(DomainElementID); insert into TapNode values(6)",
+                "create table TapNode_HMIActiveTopology_Data(DomainElementID, AlternativeID, HMIActiveTopologyIsActive); insert into TapNode_HMIActiveTopology_Data values(6,1,1)",
+                "create table TapNode_HmiDataSetGeometry_Data(DomainElementID, AlternativeID, HMIGeometry); insert into TapNode_HmiDataSetGeometry_Data values(6,1,@n1)",
+                "create table TapNode_HMIDataSetTopology_Data(DomainElementID, AlternativeID, HMITopologyReferenceNodeLinkID); insert into TapNode_HMIDataSetTopology_Data values(6,1,3)",
+                "create table TapNode_Physical_Data(DomainElementID, AlternativeID, TapConnectsAt, TapElevationOffset); insert into TapNode_Physical_Data values(6,1,0,1)",
+                "create table BaseLink(DomainElementID); insert into BaseLink values(3)",
+                "create table BaseLink_HMIActiveTopology_Data(DomainElementID, AlternativeID, HMIActiveTopologyIsActive); insert into BaseLink_HMIActiveTopology_Data values(3,1,1)",
+                "create table BaseLink_HmiDataSetGeometry_Data(DomainElementID, AlternativeID, HMIGeometry); insert into BaseLink_HmiDataSetGeometry_Data values(3,1,@l3)",
+                "create table BaseLink_HMIDataSetTopology_Data(DomainElementID, AlternativeID, HMITopologyStartNodeID, HMITopologyStopNodeID); insert into BaseLink_HMIDataSetTopology_Data values(3,1,1,2)",
+                "create table BaseLink_Physical_Data(DomainElementID, AlternativeID, Physical_IsUserDefinedLength, Physical_UserDefinedLength); insert into BaseLink_Physical_Data values(3,1,0,null)",
+                "create table GravityLinkBase(DomainElementID)",
+                "create table PhysicalLink(DomainElementID); insert into PhysicalLink values(3)",
+                "create table PhysicalLink_Physical_Data(DomainElementID, AlternativeID, Physical_SetInvertToUpstream, Physical_UpstreamInvert, Physical_SetInvertToDownstream, Physical_DownstreamInvert); insert into PhysicalLink_Physical_Data values(3,1,0,320,0,319)",
+                "create table Conduit(DomainElementID); insert into Conduit values(3)",
+                "create table Conduit_Physical_Data(DomainElementID, AlternativeID, Physical_IsDivertedLink, DiversionType, ConduitType, ConduitShape, ConduitSpan, ConduitRise, Physical_NumberOfBarrels, Physical_ConduitShapeLabel, ConduitDiameter); " &
+                "insert into Conduit_Physical_Data values(3,1,0,0,0,2,null,null,1,null,1)")
+            unEdImportSewerGEMS.OpenSewerGemsSQLiteDatabase(db)
+            Assert.Equal({DBNull.Value, DBNull.Value}, {objTables("k_uzel").Feature("O'Hara").DataRow("data_source"), objTables("k_usek").Feature("P1").DataRow("data_source")})
+            Assert.Equal("P1", objTables("k_uzel").Feature("T1").ToConnection.FeatureID)
+            unEdImportSewerGEMS.OpenSewerGemsSQLiteDatabase(db)
+            Assert.Equal({"O'Hara", "MH2", "T1", "O'Hara_1", "MH2_2", "T1_6"}, Ids("k_uzel"))
+            Assert.Equal({"P1", "P1_3"}, Ids("k_usek"))
+        End Sub
+
     End Class
 
 End Namespace
