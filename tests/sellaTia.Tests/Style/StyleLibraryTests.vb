@@ -96,5 +96,15 @@ Namespace Style
             Assert.Equal(New Single() {4, 2}, loaded.DashPattern.ToArray)
             Assert.Empty(host.Errors)
         End Sub
+
+        <Fact>
+        Public Sub Pen_WithoutDashStyle_KeepsWidthAndColour()
+            Dim doc As New Xml.XmlDocument
+            doc.LoadXml("<pen width=""3""><color a=""255"" r=""255"" g=""0"" b=""0""/></pen>")
+            Dim loaded As clsPen = library.LoadElementPEN(doc.DocumentElement)
+            Assert.Equal(3.0F, loaded.Width)
+            Assert.Equal(Color.Red.ToArgb, loaded.Color.GetColor.ToArgb)
+            Assert.Empty(host.Errors)
+        End Sub
     End Class
 End Namespace
