@@ -106,5 +106,13 @@ Namespace Style
             Assert.Equal(Color.Red.ToArgb, loaded.Color.GetColor.ToArgb)
             Assert.Empty(host.Errors)
         End Sub
+
+        <Fact>
+        Public Sub Brush_SwitchedToNoBrushAndBackToSolid_KeepsItsColour()
+            Dim brush As New clsBrush With {.BackColor = New clsColor(Color.Red)}
+            brush.Type = enumBrushType.NoBrush
+            brush.Type = enumBrushType.SolidColor
+            Assert.Equal(Color.Red.ToArgb, DirectCast(brush.GetBrush, SolidBrush).Color.ToArgb)
+        End Sub
     End Class
 End Namespace
