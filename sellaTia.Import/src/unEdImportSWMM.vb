@@ -9,7 +9,7 @@ Module unEdImportSWMM
     ''' These factors are applied only when SI_Units is False. Example: 10 ft is 3.048 m, and 10
     ''' acres is 4.047 ha.
     ''' </summary>
-    Private Const foot_to_meter As Single = 0.3048 '1ft = 0.3048m
+    Private Const foot_to_meter As Double = 0.3048 '1ft = 0.3048m
     Public Const inch_to_milimeter As Single = 25.4 '1inch = 25.4mm
     Private Const acre_to_hectare As Single = 0.4047 '1acr = 0.4047ha
     Private Const sq_foot_to_meter As Single = 0.0929 '1ft2 = 0.0929m2
