@@ -10,7 +10,7 @@ Imports sellaTia.Import.unEdImportMain
 ''' </summary>
 Module unEdImportEPANET
     ' Input EPANET file can't have different Units, only one Flow Unit is avaible
-    Private Const foot_to_meter As Single = 0.3048
+    Private Const foot_to_meter As Double = 0.3048
     ''' <summary>
     ''' Used for pipe and valve diameters: 12 in gives 304.8 mm, stored as 0.3048 m.
     ''' </summary>
