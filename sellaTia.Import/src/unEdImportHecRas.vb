@@ -71,7 +71,7 @@ Friend Module unEdImportHecRas ' HEC-RAS
     ''' <summary>
     ''' For example, 100 ft gives 30.48 m.
     ''' </summary>
-    Private Const feet_to_meter As Single = 0.3048 'feet * feet_to_meter = meters
+    Private Const feet_to_meter As Double = 0.3048 'feet * feet_to_meter = meters
     Private Is_Schema As Boolean = True
     Private SI_Units As Boolean = True
 
