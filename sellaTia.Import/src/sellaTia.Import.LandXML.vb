@@ -290,8 +290,10 @@ Module unEdImportLandXML
                     If lstHorizontal Is Nothing OrElse lstHorizontal.Count <= 1 Then Continue For
                     str_name = GetElementAttributeValue(collAlignmentNodes.Item(i), "name")
                     elNode = collAlignmentNodes.Item(i).SelectSingleNode("ns:Profile", nsm)
-                    ' Without a Profile, the alignment is stored as its plain horizontal line.
-                    If elNode Is Nothing Then
+                    lstVertical = If(elNode Is Nothing, Nothing, LoadProfile(elNode, nsm, lst_ProfSurf_name, lst_ProfAlign_name))
+                    ' Without a Profile, or with one that gives no points, the alignment is stored
+                    ' as its plain horizontal line.
+                    If lstVertical Is Nothing Then
                         objNewFeature = CreateNewFeature(counter, TypeLib.enumGraphicObjectType.UsekObjekt, lstHorizontal)
                         objTableAlignments.FeatureAdd(objNewFeature)
                         If str_name.Length > 0 Then objNewFeature.DataRow("Alignment_name") = str_name
@@ -303,15 +305,6 @@ Module unEdImportLandXML
 
                     ' One feature is made per profile, each combining the horizontal line with
                     ' that profile's points.
-                    lstVertical = LoadProfile(elNode, nsm, lst_ProfSurf_name, lst_ProfAlign_name)
-                    If lstVertical Is Nothing Then
-                        objNewFeature = CreateNewFeature(counter, TypeLib.enumGraphicObjectType.UsekObjekt, lstHorizontal)
-                        objTableAlignments.FeatureAdd(objNewFeature)
-                        If str_name.Length > 0 Then objNewFeature.DataRow("Alignment_name") = str_name
-                        If strAlignments_name.Length > 0 Then objNewFeature.DataRow("Alignments_name") = strAlignments_name
-                        counter += 1
-                        Continue For
-                    End If
                     For j As Integer = 0 To lstVertical.Count - 1
                         lstIntersectionPoints = unEdImportMath.GetIntersectionOfHorizontalAndVerticalPointLists(lstHorizontal, lstVertical(j))
                         objNewFeature = CreateNewFeature(counter, TypeLib.enumGraphicObjectType.UsekObjekt, lstIntersectionPoints)
