@@ -631,6 +631,7 @@ Namespace Import
             Assert.Equal("13", pipe.DataRow("c_stoka"))
             Assert.Equal({1.2, 0.9, 50.0}, {CDbl(pipe.DataRow("sirka")), CDbl(pipe.DataRow("vyska")), CDbl(pipe.DataRow("delka"))})
         End Sub
+
         ''' <summary>
         ''' A file imported twice: a manhole label with an apostrophe, a tap on the pipe, a cross section, and extension
         ''' tables with no row for the manhole or the pipe. The second import adds every element again under label_ID.
