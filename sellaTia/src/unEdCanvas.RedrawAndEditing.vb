@@ -644,9 +644,9 @@ Partial Friend Class unEdCanvas
     ''' </summary>
     Private Sub DrawThematicMapLegend(ByVal hDc As Graphics, ByVal px_width As Integer)
         Try
-            Dim row As Integer = CInt(5 * _mNoPixelsInMM)
-            Dim x As Integer = _mvarMarginXY.X + px_width - 12 * row
-            Dim y As Integer = _mvarMarginXY.Y + row \ 2
+            Dim row_height As Integer = CInt(5 * _mNoPixelsInMM)
+            Dim x As Integer = _mvarMarginXY.X + px_width - 12 * row_height
+            Dim y As Integer = _mvarMarginXY.Y + row_height \ 2
             Using fnt As New Font("Arial", CSng(3 * _mNoPixelsInMM), FontStyle.Regular, GraphicsUnit.Pixel)
                 For Each tableName As structCanvasTable In _mListOfTableNames
                     If Not tableName.Show OrElse tableName.DrawAsDefault OrElse tableName.ThematicMapName.Length = 0 OrElse Not objTables.ContainsKey(tableName.Name) Then Continue For
@@ -654,18 +654,18 @@ Partial Friend Class unEdCanvas
                         If String.Equals(tm.name, tableName.ThematicMapName) AndAlso String.Equals(tm.src_table, tableName.Name) Then
                             hDc.DrawString(String.Format("{0} ({1})", tm.name, objTables(tableName.Name).Description), fnt, Brushes.Black, x, y)
                             For i As Integer = 0 To tm.RangeArray.Length - 1
-                                y += row
+                                y += row_height
                                 Select Case objTables(tableName.Name).FeatureType
                                     Case enumFeatureType.Point
-                                        RedrawFeature_Point(hDc, tm.RangeArray(i).Style, enumGraphicObjectType.POINT, {New Point(x + row \ 2, y + row \ 2)}, _mNoPixelsInMM / 100, 1000, _mNoPixelsInMM, True)
+                                        RedrawFeature_Point(hDc, tm.RangeArray(i).Style, enumGraphicObjectType.POINT, {New Point(x + row_height \ 2, y + row_height \ 2)}, _mNoPixelsInMM / 100, 1000, _mNoPixelsInMM, True)
                                     Case enumFeatureType.Edge
-                                        RedrawFeature_Polyline(hDc, tm.RangeArray(i).Style, enumGraphicObjectType.UsekObjekt, {New Point(x, y + row \ 2), New Point(x + row, y + row \ 2)}, _mNoPixelsInMM / 100, 1000, _mNoPixelsInMM, False, True, False)
+                                        RedrawFeature_Polyline(hDc, tm.RangeArray(i).Style, enumGraphicObjectType.UsekObjekt, {New Point(x, y + row_height \ 2), New Point(x + row_height, y + row_height \ 2)}, _mNoPixelsInMM / 100, 1000, _mNoPixelsInMM, False, True, False)
                                     Case enumFeatureType.Region
-                                        RedrawFeature_Polygon(hDc, tm.RangeArray(i).Style, enumGraphicObjectType.BOX, {New Point(x, y + 2), New Point(x + row, y + row - 2)}, _mNoPixelsInMM / 100, 1000, _mNoPixelsInMM, True)
+                                        RedrawFeature_Polygon(hDc, tm.RangeArray(i).Style, enumGraphicObjectType.BOX, {New Point(x, y + 2), New Point(x + row_height, y + row_height - 2)}, _mNoPixelsInMM / 100, 1000, _mNoPixelsInMM, True)
                                 End Select
-                                hDc.DrawString(tm.RangeArray(i).description, fnt, Brushes.Black, x + row + 5, y)
+                                hDc.DrawString(tm.RangeArray(i).description, fnt, Brushes.Black, x + row_height + 5, y)
                             Next
-                            y += 2 * row
+                            y += 2 * row_height
                             Exit For
                         End If
                     Next
