@@ -183,9 +183,9 @@ Public Class unEdFrmAttribSynch
 
     Private Sub btnTransfer_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnTransfer.Click
 
-        Dim lstString As String = Me.cmbSourceColumn.SelectedItem.ToString & " => " & Me.cmbTargetColumn.SelectedItem.ToString()
+        Dim strDataFlowDef As String = Me.cmbSourceColumn.SelectedItem.ToString & " => " & Me.cmbTargetColumn.SelectedItem.ToString()
 
-        Me.lstDataFlowDef.Items.Add(lstString)
+        Me.lstDataFlowDef.Items.Add(strDataFlowDef)
         Me.lstTargetColumn.Add(Me.cmbTargetColumn.SelectedItem.ToString())
         Me.lstSourceColumn.Add(Me.cmbSourceColumn.SelectedItem.ToString())
         ' This index into ListOfTargetColumnTypes works only because that list holds one type per
