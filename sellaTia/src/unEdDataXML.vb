@@ -1544,10 +1544,10 @@ Module unEdDataXML
     ''' <param name="strFileName">Datasync filename</param>
     ''' <param name="dbSourceCon">Source database connection</param>
     ''' <param name="dbTargetCon">Target database connection</param>
-    ''' <param name="strSourceTable">list of source tables names</param>
-    ''' <param name="strTargetTable">list of target query names</param>
-    ''' <param name="strSourceColumnJoin">list of source join columns names</param>
-    ''' <param name="strTargetColumnJoin">list of target join columns names</param>
+    ''' <param name="lstSourceTable">list of source tables names</param>
+    ''' <param name="lstTargetTable">list of target query names</param>
+    ''' <param name="lstSourceColumnJoin">list of source join columns names</param>
+    ''' <param name="lstTargetColumnJoin">list of target join columns names</param>
     ''' <param name="IsJoinString">list of boolean values if column is string</param>
     ''' <param name="lstSourceColumn">list of lists of source table column names</param>
     ''' <param name="lstTargetColumn">list of lists of target query column names</param>
@@ -1555,7 +1555,7 @@ Module unEdDataXML
     ''' <returns></returns>
     ''' <remarks></remarks>
     Public Function LoadDataSynchronizationFile(ByVal strFileName As String, ByRef dbSourceCon As OleDb.OleDbConnection, ByRef dbTargetCon As OleDb.OleDbConnection, _
-                                                ByRef strSourceTable As List(Of String), ByRef strTargetTable As List(Of String), ByRef strSourceColumnJoin As List(Of String), ByRef strTargetColumnJoin As List(Of String), ByRef IsJoinString As List(Of Boolean), _
+                                                ByRef lstSourceTable As List(Of String), ByRef lstTargetTable As List(Of String), ByRef lstSourceColumnJoin As List(Of String), ByRef lstTargetColumnJoin As List(Of String), ByRef IsJoinString As List(Of Boolean), _
                                                 ByRef lstSourceColumn As List(Of List(Of String)), ByRef lstTargetColumn As List(Of List(Of String)), ByRef lstIsColumnString As List(Of List(Of Boolean))) As Boolean
         Try
             If My.Computer.FileSystem.FileExists(strFileName) Then
@@ -1574,10 +1574,10 @@ Module unEdDataXML
                     If subRoot IsNot Nothing AndAlso LoadDatasetOfDataSynchronization(subRoot, UpdateLanguageOfItem("dialogue.open_target_dataset"), dbTargetCon) = True Then
                         Dim nodeListOfSyncBlocks As XmlNodeList = root.SelectNodes("synchronization")
                         If nodeListOfSyncBlocks IsNot Nothing AndAlso nodeListOfSyncBlocks.Count > 0 Then
-                            strSourceTable = New List(Of String)
-                            strTargetTable = New List(Of String)
-                            strSourceColumnJoin = New List(Of String)
-                            strTargetColumnJoin = New List(Of String)
+                            lstSourceTable = New List(Of String)
+                            lstTargetTable = New List(Of String)
+                            lstSourceColumnJoin = New List(Of String)
+                            lstTargetColumnJoin = New List(Of String)
                             IsJoinString = New List(Of Boolean)
                             lstSourceColumn = New List(Of List(Of String))
                             lstTargetColumn = New List(Of List(Of String))
@@ -1602,10 +1602,10 @@ Module unEdDataXML
                                 slstIsColumnString = Nothing
 
                                 If LoadSynchroBlockOfDataSynchronization(nodeListOfSyncBlocks.Item(iNode), sSourceTable, sTargetTable, sSourceColumnJoin, sTargetColumnJoin, bIsJoinString, slstSourceColumn, slstTargetColumn, slstIsColumnString) = True Then
-                                    strSourceTable.Add(sSourceTable)
-                                    strTargetTable.Add(sTargetTable)
-                                    strSourceColumnJoin.Add(sSourceColumnJoin)
-                                    strTargetColumnJoin.Add(sTargetColumnJoin)
+                                    lstSourceTable.Add(sSourceTable)
+                                    lstTargetTable.Add(sTargetTable)
+                                    lstSourceColumnJoin.Add(sSourceColumnJoin)
+                                    lstTargetColumnJoin.Add(sTargetColumnJoin)
                                     IsJoinString.Add(bIsJoinString)
                                     lstSourceColumn.Add(slstSourceColumn)
                                     lstTargetColumn.Add(slstTargetColumn)
@@ -1613,7 +1613,7 @@ Module unEdDataXML
                                 End If
                             Next
                             ' Returns True only when at least one block loaded.
-                            If strSourceTable.Count > 0 Then Return True
+                            If lstSourceTable.Count > 0 Then Return True
                         End If
                     End If
                 End If
