@@ -100,15 +100,13 @@ Friend Class clsGraphicObject
             Case TypeLib.enumGraphicObjectType.None
                 '--- nothing to be prepared ---
             Case TypeLib.enumGraphicObjectType.Point,
-                 TypeLib.enumGraphicObjectType.POINT,
                  TypeLib.enumGraphicObjectType.enumText
 
                 '--- create initial unit vector ---
                 _mVertexes.Add(New TypeLib.unEdPoint(0, 0, 0))
 
             Case TypeLib.enumGraphicObjectType.UsekObjekt,
-                 TypeLib.enumGraphicObjectType.LINESTRING3D,
-                 TypeLib.enumGraphicObjectType.UsekObjekt
+                 TypeLib.enumGraphicObjectType.LINESTRING3D
 
                 '--- create initial unit line ---
                 _mVertexes.Add(New TypeLib.unEdPoint(0, 0, 0))
@@ -122,8 +120,7 @@ Friend Class clsGraphicObject
                 _mVertexes.Add(New TypeLib.unEdPoint(-1, -1, 0))
                 _mVertexes.Add(New TypeLib.unEdPoint(1, -1, 0))
 
-            Case TypeLib.enumGraphicObjectType.ELLIPSE,
-                 TypeLib.enumGraphicObjectType.ELLIPSE
+            Case TypeLib.enumGraphicObjectType.ELLIPSE
 
                 '--- create initial ellipse/circle unit  ---
                 _mVertexes.Add(New TypeLib.unEdPoint(1, 1, 0))
@@ -141,7 +138,7 @@ Friend Class clsGraphicObject
         '--- if graphic object is LobEllipse/LobCircle then there are only 2 unit points ---
         '--- and default unit ellipse/circle is a perfect ellipse/circle ---
         '--- it requires that only the first 2 points are regarded ---
-        If graphic_object_type = TypeLib.enumGraphicObjectType.ELLIPSE OrElse graphic_object_type = TypeLib.enumGraphicObjectType.ELLIPSE Then
+        If graphic_object_type = TypeLib.enumGraphicObjectType.ELLIPSE Then
             If _mVertexes.Count > 2 Then
 
                 ' Removing from the end keeps lower indexes stable; e.g. five points lose indexes
