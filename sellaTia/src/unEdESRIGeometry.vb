@@ -6,10 +6,10 @@ Module unEdESRIGeometry
                     ' Text and symbols are written as points taken from their first vertex.
                     Case TypeLib.enumGraphicObjectType.POINT, TypeLib.enumGraphicObjectType.enumMarker, TypeLib.enumGraphicObjectType.enumText
                         Return GetByteArrayFromPoint(graphic_object)
-                    Case TypeLib.enumGraphicObjectType.UsekObjekt, TypeLib.enumGraphicObjectType.LINESTRING3D, TypeLib.enumGraphicObjectType.UsekObjekt
+                    Case TypeLib.enumGraphicObjectType.UsekObjekt, TypeLib.enumGraphicObjectType.LINESTRING3D
                         Return GetByteArrayFromEdge(graphic_object)
                     ' Circles and ellipses are written as polygons from their vertexes.
-                    Case TypeLib.enumGraphicObjectType.enumPolygon, TypeLib.enumGraphicObjectType.ELLIPSE, TypeLib.enumGraphicObjectType.ELLIPSE
+                    Case TypeLib.enumGraphicObjectType.enumPolygon, TypeLib.enumGraphicObjectType.ELLIPSE
                         Return GetByteArrayFromRegion(graphic_object)
                     Case Else
                         ' Unsupported types yield an empty array. Nothing instead means a null
