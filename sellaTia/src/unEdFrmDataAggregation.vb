@@ -186,8 +186,7 @@ Friend Class unEdFrmDataAggregation
         ' when the target is an edge table. The target table itself is never offered.
         If intWhatTask = 0 Then ' if we assign attribute data to feature data selected by minimal distance
             For Each tab As KeyValuePair(Of String, clsFeatureTable) In objTables
-                If tab.Value.FeatureType = enumFeatureType.Point OrElse
-                    tab.Value.FeatureType = enumFeatureType.Point Then
+                If tab.Value.FeatureType = enumFeatureType.Point Then
                     ' if we assign data to vertexes, source table can be point, multipoint
                     If Not String.Equals(tab.Key, cbTargetTable.Items.Item(cbTargetTable.SelectedIndex).ToString) Then cbSourceTable.Items.Add(tab.Key)
 
@@ -882,7 +881,7 @@ Friend Class unEdFrmDataAggregation
 
         Try
             Select Case objTables.Item(src_table_name).FeatureType
-                Case enumFeatureType.Point, enumFeatureType.Point
+                Case enumFeatureType.Point
                     result = GetPointFeaturesInsideRegionFeature(target_feature, src_table_name, selected_src_only)
 
                 Case enumFeatureType.Edge
