@@ -128,8 +128,7 @@ Friend Class clsFeatureConnection
         If (objTables.Count > 0) Then
             For Each kvp In objTables
                 If (kvp.Value.FeatureType = sellaTia.TypeLib.enumFeatureType.Edge _
-                    OrElse kvp.Value.FeatureType = sellaTia.TypeLib.enumFeatureType.Region _
-                    OrElse kvp.Value.FeatureType = sellaTia.TypeLib.enumFeatureType.Edge) Then
+                    OrElse kvp.Value.FeatureType = sellaTia.TypeLib.enumFeatureType.Region) Then
                     Call results.Add(kvp.Key)
                 End If
             Next
