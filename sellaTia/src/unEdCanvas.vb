@@ -607,7 +607,7 @@ Partial Friend Class unEdCanvas
 
         If Not obj Is Nothing Then
             ' The bitmap is cloned so the two canvases do not draw into the same image.
-            _mMemBmp = CType(CType(obj._mMemBmp, Bitmap).Clone, Bitmap)
+            _mMemBmp = CType(obj._mMemBmp.Clone, Bitmap)
             _mvarZoomRect = obj._mvarZoomRect
             _mvarMarginXY = obj._mvarMarginXY
             _mdblScaleRate = obj._mdblScaleRate
