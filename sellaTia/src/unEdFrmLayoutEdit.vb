@@ -307,20 +307,20 @@ Friend Class unEdFrmLayoutEdit
                 ' The reverse conversion, from hundredths of an inch to millimetres. Example: 827
                 ' * 0.254 = 210.06, shown as 210. A whole millimetre value survives the round trip
                 ' because the rounding error stays under 0.13 mm.
-                txtPageWidth.Text = Math.Round((CType(objTmpLayout.Page.Width, Double) * 0.254), 0).ToString
-                txtPageHeight.Text = Math.Round((CType(objTmpLayout.Page.Height, Double) * 0.254), 0).ToString
+                txtPageWidth.Text = Math.Round((objTmpLayout.Page.Width * 0.254), 0).ToString
+                txtPageHeight.Text = Math.Round((objTmpLayout.Page.Height * 0.254), 0).ToString
                 chkPageLandscape.Checked = objTmpLayout.Landscape
 
                 _mRawKind = objTmpLayout.Page.RawKind
 
-                txtMarginsLeft.Text = Math.Round((CType(objTmpLayout.Margins.Left, Double) * 0.254), 0).ToString
-                txtMarginsTop.Text = Math.Round((CType(objTmpLayout.Margins.Top, Double) * 0.254), 0).ToString
-                txtMarginsRight.Text = Math.Round((CType(objTmpLayout.Margins.Right, Double) * 0.254), 0).ToString
-                txtMarginsBottom.Text = Math.Round((CType(objTmpLayout.Margins.Bottom, Double) * 0.254), 0).ToString
+                txtMarginsLeft.Text = Math.Round((objTmpLayout.Margins.Left * 0.254), 0).ToString
+                txtMarginsTop.Text = Math.Round((objTmpLayout.Margins.Top * 0.254), 0).ToString
+                txtMarginsRight.Text = Math.Round((objTmpLayout.Margins.Right * 0.254), 0).ToString
+                txtMarginsBottom.Text = Math.Round((objTmpLayout.Margins.Bottom * 0.254), 0).ToString
                 chkMarginsShow.Checked = objTmpLayout.ShowMargins
 
-                txtFoldingMarkWidth.Text = Math.Round((CType(objTmpLayout.FoldingMark.Width, Double) * 0.254), 0).ToString
-                txtFoldingMarkHeight.Text = Math.Round((CType(objTmpLayout.FoldingMark.Height, Double) * 0.254), 0).ToString
+                txtFoldingMarkWidth.Text = Math.Round((objTmpLayout.FoldingMark.Width * 0.254), 0).ToString
+                txtFoldingMarkHeight.Text = Math.Round((objTmpLayout.FoldingMark.Height * 0.254), 0).ToString
                 chkFoldingMarkShow.Checked = objTmpLayout.ShowFoldingMark
             End If
         Catch ex As Exception
