@@ -49,7 +49,7 @@ Friend Class unEdFrmReferenceFiles
                     ' Vertical margin above and below the 16-pixel icon in a row. With ItemHeight
                     ' 20 it is 2, so a click counts only when its offset in the row is between 2
                     ' and 18.
-                    Dim helpVariable2 As Integer = (lstList.ItemHeight - 16) / 2
+                    Dim iconMargin As Integer = (lstList.ItemHeight - 16) / 2
                     ' Assigning the division to an Integer rounds to the nearest value, so the
                     ' next line corrects it. For example, Y 35 with height 20 gives 1.75, which
                     ' rounds to 2, and the check brings it back to 1 with an offset of 15.
@@ -57,7 +57,7 @@ Friend Class unEdFrmReferenceFiles
                     If itemIndex * itemHeight > e.Location.Y Then itemIndex -= 1
                     Dim helpVariable3 As Integer = e.Location.Y - itemIndex * itemHeight
 
-                    If helpVariable2 < helpVariable3 And helpVariable3 < lstList.ItemHeight - helpVariable2 AndAlso lstList.TopIndex + itemIndex = lstList.SelectedIndex Then
+                    If iconMargin < helpVariable3 And helpVariable3 < lstList.ItemHeight - iconMargin AndAlso lstList.TopIndex + itemIndex = lstList.SelectedIndex Then
                         ' Matches the check box drawn at Left + 5 with a width of 16.
                         If e.Location.X > 5 And e.Location.X < 21 Then
                             ' The row under the mouse is the selected row (checked above), so the
