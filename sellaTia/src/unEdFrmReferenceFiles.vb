@@ -55,9 +55,9 @@ Friend Class unEdFrmReferenceFiles
                     ' rounds to 2, and the check brings it back to 1 with an offset of 15.
                     Dim itemIndex As Integer = e.Location.Y / itemHeight
                     If itemIndex * itemHeight > e.Location.Y Then itemIndex -= 1
-                    Dim helpVariable3 As Integer = e.Location.Y - itemIndex * itemHeight
+                    Dim offsetInRow As Integer = e.Location.Y - itemIndex * itemHeight
 
-                    If iconMargin < helpVariable3 And helpVariable3 < lstList.ItemHeight - iconMargin AndAlso lstList.TopIndex + itemIndex = lstList.SelectedIndex Then
+                    If iconMargin < offsetInRow And offsetInRow < lstList.ItemHeight - iconMargin AndAlso lstList.TopIndex + itemIndex = lstList.SelectedIndex Then
                         ' Matches the check box drawn at Left + 5 with a width of 16.
                         If e.Location.X > 5 And e.Location.X < 21 Then
                             ' The row under the mouse is the selected row (checked above), so the
