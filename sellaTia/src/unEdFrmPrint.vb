@@ -215,7 +215,7 @@ Friend Class unEdFrmPrint
     Private Sub btnPage_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnPage.Click
         Try
             Dim pgDialog As New PageSetupDialog
-            Dim mOriginal As Margins = CType(pg.DefaultPageSettings.Margins.Clone, Margins)
+            Dim originalMargins As Margins = CType(pg.DefaultPageSettings.Margins.Clone, Margins)
             pgDialog.Document = pg
             With pgDialog
                 'konverze mm -> 0,01 inch na obou OS stejne
@@ -237,7 +237,7 @@ Friend Class unEdFrmPrint
                 pg.PrinterSettings = pgDialog.PrinterSettings
                 PrepareShowDialog()
             Else
-                pg.DefaultPageSettings.Margins = mOriginal
+                pg.DefaultPageSettings.Margins = originalMargins
             End If
             pgDialog.Dispose()
         Catch ex As Exception
