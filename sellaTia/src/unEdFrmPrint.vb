@@ -317,9 +317,9 @@ Friend Class unEdFrmPrint
         ' the printer of the document.
         Dim pg As New PrinterSettings
         For Each iPrinter As String In PrinterSettings.InstalledPrinters
-            pg.PrinterName = iPrinter.ToString
+            pg.PrinterName = iPrinter
             If pg.IsValid Then
-                cbPrinters.Items.Add(iPrinter.ToString)
+                cbPrinters.Items.Add(iPrinter)
             End If
         Next
     End Sub
@@ -554,7 +554,7 @@ Friend Class unEdFrmPrint
     Private Function SetFirstCorrespondingPrinterName(ByVal ps As PaperSize) As Boolean
         Try
             For Each iPrinter As String In PrinterSettings.InstalledPrinters
-                pg.PrinterSettings.PrinterName = iPrinter.ToString
+                pg.PrinterSettings.PrinterName = iPrinter
                 If pg.PrinterSettings.IsValid Then
                     For Each iPrintDocumentsPage As PaperSize In pg.PrinterSettings.PaperSizes
                         If iPrintDocumentsPage.Kind = ps.Kind Then
