@@ -466,8 +466,8 @@ Partial Class unEdFrmPlan
             If IsNothing(objCanvas) Then Exit Sub
 
             ' Every add tool is reset first. Then only the tools that fit the selected table's
-            ' feature type are enabled and the default one is clicked: focBOD gives point; focLINE
-            ' gives line and spline, with line checked; focPLOCHA gives polygon, circle and
+            ' feature type are enabled and the default one is clicked: Point gives point; Edge
+            ' gives line and spline, with line checked; Region gives polygon, circle and
             ' rectangle, with polygon checked.
             If objCanvas.WorkingMode = enumWorkingMode.wmAdd Then
                 toolAddPoint.Checked = False
