@@ -1287,7 +1287,7 @@ Module unEdMath
         End Try
     End Function
     ''' <summary>
-    ''' POLYGON length is the open vertex chain, so the closing edge counts only if the list repeats
+    ''' enumPolygon length is the open vertex chain, so the closing edge counts only if the list repeats
     ''' the first vertex. BOX gives the perimeter of the two corners. ELLIPSE uses (pi/2)(a + b +
     ''' sqrt(2(a^2 + b^2))), which gives 2*pi*r for a circle. Unlisted types return Nothing, which
     ''' is 0.0 for Double.
@@ -2205,7 +2205,7 @@ Module unEdMath
         Return GetCentroidOfGraphicObject(graphic_object.Vertexes, graphic_object.Type)
     End Function
     ''' <summary>
-    ''' The rules depend on the type. LINESTRING2D uses its midpoint for 2 vertices and the point at
+    ''' The rules depend on the type. UsekObjekt uses its midpoint for 2 vertices and the point at
     ''' half its length for more, and that can be Nothing for a zero-length line. LINESTRING3D and
     ''' GRIP use the midpoint of the first and last vertex without Z. BOX and ELLIPSE use the center
     ''' of the two corners. Other types return a default point.
