@@ -365,7 +365,7 @@ Module unEdWKBGeometry
                     ' After the outer ring, count - 1 rings remain, and the second decrement turns
                     ' that into the loop's upper bound.
                     For i As Integer = 0 To count
-                        ' Inner rings become Portal parts whatever type the caller asked for.
+                        ' Inner rings become enumPolygon parts whatever type the caller asked for.
                         Dim part_graphic_object As IGraphicObject = New clsGraphicObject(enumGraphicObjectType.enumPolygon)
                         part_graphic_object.Vertexes = GetLinearRingFromByteArray(position, byte_array, wkb_geometry_type)
                         part_graphic_object.ExtendsRefresh()
@@ -374,7 +374,7 @@ Module unEdWKBGeometry
                 End If
                 graphic_object.ExtendsRefresh()
 
-                ' Only the outer object is checked, so inner rings stay Portal regardless of their
+                ' Only the outer object is checked, so inner rings stay enumPolygon regardless of their
                 ' vertex count.
                 If graphic_object.NumberOfVertexes = 2 AndAlso graphic_object.Type = enumGraphicObjectType.enumPolygon Then
                     DirectCast(graphic_object, clsGraphicObject).ChangeGraphicObjectType(enumGraphicObjectType.GRIP)
