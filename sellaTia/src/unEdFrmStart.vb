@@ -28,14 +28,14 @@ Public Class unEdFrmStart
         Else
             If Me.rbExisting.Checked = True Then
                 'Get filename of project to open
-                Dim FileName As List(Of String) = Nothing
-                FileName = unEdSystemDialogues.ShowOpenFileDialogue(FileTypeCategory.Project, unEdLanguage.UpdateLanguageOfItem("dialogue.open_project"), False, True, "")
+                Dim FileNames As List(Of String) = Nothing
+                FileNames = unEdSystemDialogues.ShowOpenFileDialogue(FileTypeCategory.Project, unEdLanguage.UpdateLanguageOfItem("dialogue.open_project"), False, True, "")
                 ' If the dialogue returns nothing or not exactly one file, ProjectName keeps its
                 ' previous value and the form stays open.
-                If Not FileName Is Nothing Then
+                If Not FileNames Is Nothing Then
                     'Check and open
-                    If FileName.Count = 1 Then
-                        unEdDeclare.ApplicationInfo.ProjectName = FileName.Item(0)
+                    If FileNames.Count = 1 Then
+                        unEdDeclare.ApplicationInfo.ProjectName = FileNames.Item(0)
                     Else
                         Exit Sub
                     End If
