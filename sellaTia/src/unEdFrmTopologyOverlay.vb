@@ -165,7 +165,6 @@ Friend Class unEdFrmTopologyOverlay
         For Each kvpTable As System.Collections.Generic.KeyValuePair(Of String, clsFeatureTable) In objTables
             '
             If kvpTable.Value.FeatureType <> enumFeatureType.ftNonSpatial AndAlso _
-                kvpTable.Value.FeatureType <> enumFeatureType.ftNonSpatial AndAlso _
                 String.Equals(kvpTable.Key, cmbSourceTable.Items(cmbSourceTable.SelectedIndex).ToString) = False Then
                 '
                 Select Case lstList.SelectedIndex
@@ -201,7 +200,6 @@ Friend Class unEdFrmTopologyOverlay
         For Each kvpTable As System.Collections.Generic.KeyValuePair(Of String, clsFeatureTable) In objTables
             '
             If kvpTable.Value.FeatureType <> enumFeatureType.ftNonSpatial AndAlso _
-                kvpTable.Value.FeatureType <> enumFeatureType.ftNonSpatial AndAlso _
                 String.Equals(kvpTable.Key, cmbSourceTable.Items(cmbSourceTable.SelectedIndex).ToString) = False AndAlso _
                     String.Equals(kvpTable.Key, cmbHelpTable.Items(cmbHelpTable.SelectedIndex).ToString) = False Then
                     ' An existing target must have the source's feature type and be neither the
@@ -274,8 +272,7 @@ Friend Class unEdFrmTopologyOverlay
             'Naplní se vstupní tabulka
             For Each kvpTable As System.Collections.Generic.KeyValuePair(Of String, clsFeatureTable) In objTables
                 '
-                If kvpTable.Value.FeatureType <> enumFeatureType.ftNonSpatial AndAlso _
-                    kvpTable.Value.FeatureType <> enumFeatureType.ftNonSpatial Then
+                If kvpTable.Value.FeatureType <> enumFeatureType.ftNonSpatial Then
                     '
                     Select Case lstList.SelectedIndex
                         Case 0 'Clipped, aspoň jeden prvek linie, polygon
