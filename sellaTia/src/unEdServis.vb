@@ -306,7 +306,7 @@ Public Class unEdServis
       'first list all tables
       If objTables.Count > 0 Then
         For Each t As KeyValuePair(Of String, clsFeatureTable) In objTables
-          ' Tables of type Other are not feature tables and are left out.
+          ' Tables of type ftNonSpatial are not feature tables and are left out.
           If objTables(t.Key).FeatureType <> TypeLib.enumFeatureType.ftNonSpatial Then
             ListOfData.Add(t.Key)
           End If
