@@ -588,7 +588,7 @@ Partial Friend Class unEdFrmPlan
                     End If
 
 
-                    ' The direction arrow checkbox is drawn only for AREA feature tables.
+                    ' The direction arrow checkbox is drawn only for Region feature tables.
                     If objTables.Item(structTable.Name).FeatureType = TypeLib.enumFeatureType.Region Then
                         If structTable.DrawDirectionArrow Then
                             rSourceBitmap = dBmpPublic.Item("check_small1")
