@@ -210,7 +210,7 @@ Public Class unEdFrmZonalStatistic
 
                             'create output table
                             Dim boolIncludeBasicStatistic As Boolean = Me.cbAddBasicStatistic.Checked
-                            Dim boolRecordFoundInTargetTable As Boolean = False
+                            Dim boolRecordNotFoundInTargetTable As Boolean = False
                             Dim targetStatisticValues As Dictionary(Of String, Object) = Nothing
                             Dim ztStatisticFTable As IFeatureTable = GetZonalStatisticFeatureTable(strTargetTableName, strSourceTableName, boolIncludeBasicStatistic)
 
@@ -312,15 +312,15 @@ Public Class unEdFrmZonalStatistic
                                                 ' UNEDID. In that case a fresh dictionary collects
                                                 ' the values for RowAdd. False means the matching
                                                 ' row is updated in place.
-                                                boolRecordFoundInTargetTable = False
+                                                boolRecordNotFoundInTargetTable = False
                                             Else 'row or table not exist -> create new row
-                                                boolRecordFoundInTargetTable = True
+                                                boolRecordNotFoundInTargetTable = True
                                                 targetStatisticValues = New Dictionary(Of String, Object)
                                                 targetStatisticValues.Add("UNEDID", fTarget.sellaTiaID)
                                             End If
 
                                             'fill unchanged values
-                                            If boolRecordFoundInTargetTable Then
+                                            If boolRecordNotFoundInTargetTable Then
                                                 targetStatisticValues.Add("area_polygon", sPolygonArea)
                                                 targetStatisticValues.Add("area_grid", sGridArea)
                                             Else
@@ -329,10 +329,10 @@ Public Class unEdFrmZonalStatistic
                                             End If
 
                                             'fill statistic values
-                                            FillZonalStatisticTableByData(olValues, olCounts, boolRecordFoundInTargetTable, boolIncludeBasicStatistic, targetStatisticValues, targetRows)
+                                            FillZonalStatisticTableByData(olValues, olCounts, boolRecordNotFoundInTargetTable, boolIncludeBasicStatistic, targetStatisticValues, targetRows)
 
                                             'when row not exist -> add new row
-                                            If boolRecordFoundInTargetTable Then
+                                            If boolRecordNotFoundInTargetTable Then
                                                 ztStatisticFTable.RowAdd(targetStatisticValues)
                                             End If
                                         End If
