@@ -195,12 +195,12 @@ Public Class unEdFrmZonalStatistic
                             Dim sPolygonArea As Double = 0
                             Dim sGridArea As Double = 0
                             Dim sGridCellWidth As Double = 0
-                            Dim sZoneGridArea As Double = 0
+                            Dim sGridCellHeight As Double = 0
                             ' Width and height of one grid cell; their product is the cell area,
                             ' e.g. 50 × 50 = 2,500 m². Text that fails to parse falls back to 10,
                             ' not the 50 shown in the boxes.
                             If Not (Double.TryParse(Me.txtWX.Text, sGridCellWidth)) Then sGridCellWidth = 10
-                            If Not (Double.TryParse(Me.txtHY.Text, sZoneGridArea)) Then sZoneGridArea = 10
+                            If Not (Double.TryParse(Me.txtHY.Text, sGridCellHeight)) Then sGridCellHeight = 10
                             Dim sNoDataValue As Single = 0
                             Dim strNoDataValue As String = Me.txtNoDataValue.Text
                             ' The text is parsed as Double but held as Single, the same precision
@@ -256,7 +256,7 @@ Public Class unEdFrmZonalStatistic
 
                                     'solve unknown area value - value NOT covered by points
                                     'warning - one point has influence for float polygon area
-                                    sGridArea = olCounts.Sum * sGridCellWidth * sZoneGridArea
+                                    sGridArea = olCounts.Sum * sGridCellWidth * sGridCellHeight
                                     ' Each point stands for one grid cell, so the covered area is
                                     ' the cell count times width times height. The uncovered rest
                                     ' is rounded to whole cells and tallied as the no-data value.
@@ -268,7 +268,7 @@ Public Class unEdFrmZonalStatistic
                                         ' Convert.ToInt32 rounds half to even, so a remainder of
                                         ' exactly half a cell becomes 0 and the next check skips
                                         ' the fill.
-                                        iCount2 = Convert.ToInt32(((sPolygonArea - sGridArea) / (sGridCellWidth * sZoneGridArea)))
+                                        iCount2 = Convert.ToInt32(((sPolygonArea - sGridArea) / (sGridCellWidth * sGridCellHeight)))
                                         If (iCount2 > 0) Then
                                             If (olValues.Count < 1) Then
                                                 olValues.Add(sNoDataValue)
