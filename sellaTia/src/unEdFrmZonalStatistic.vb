@@ -218,7 +218,7 @@ Public Class unEdFrmZonalStatistic
                             Dim olValues As List(Of Single) = New List(Of Single)
                             Dim olCounts As List(Of Integer) = New List(Of Integer)
                             Dim iIndex As Integer = 0
-                            Dim iCount2 As Integer = 0
+                            Dim iNoDataCellCount As Integer = 0
                             Dim fTarget As IFeature = Nothing
                             Dim fSource As IFeature = Nothing
                             Dim plTargetFeatureExtend As IExtends = Nothing
@@ -268,11 +268,11 @@ Public Class unEdFrmZonalStatistic
                                         ' Convert.ToInt32 rounds half to even, so a remainder of
                                         ' exactly half a cell becomes 0 and the next check skips
                                         ' the fill.
-                                        iCount2 = Convert.ToInt32(((sPolygonArea - sGridArea) / (sGridCellWidth * sGridCellHeight)))
-                                        If (iCount2 > 0) Then
+                                        iNoDataCellCount = Convert.ToInt32(((sPolygonArea - sGridArea) / (sGridCellWidth * sGridCellHeight)))
+                                        If (iNoDataCellCount > 0) Then
                                             If (olValues.Count < 1) Then
                                                 olValues.Add(sNoDataValue)
-                                                olCounts.Add(iCount2)
+                                                olCounts.Add(iNoDataCellCount)
                                             Else
                                                 ' Points whose value equals the no-data value,
                                                 ' including points with a null attribute, may
@@ -282,10 +282,10 @@ Public Class unEdFrmZonalStatistic
                                                 iIndex = GetIndexOfValueInList(sNoDataValue, olValues)
                                                 If (iIndex < 0) Then
                                                     olValues.Add(sNoDataValue)
-                                                    olCounts.Add(iCount2)
+                                                    olCounts.Add(iNoDataCellCount)
                                                 Else
-                                                    iCount2 += olCounts(iIndex)
-                                                    olCounts(iIndex) = iCount2
+                                                    iNoDataCellCount += olCounts(iIndex)
+                                                    olCounts(iIndex) = iNoDataCellCount
                                                 End If
                                             End If
                                         End If
