@@ -980,14 +980,14 @@ Friend Class unEdFrmTableEdit
                         Exit For
                     End If
                     Dim colName As String = dtStructure.Columns(Ix).ColumnName
-                    Dim match As Boolean = True
+                    Dim notInGrid As Boolean = True
                     For Iy As Integer = 0 To numOfGridRows
                         If String.Equals(NewDataColumns(Iy), colName) Then
-                            match = False
+                            notInGrid = False
                             Exit For
                         End If
                     Next
-                    If match Then
+                    If notInGrid Then
                         dtStructure.Columns.Remove(colName)
                         ' Removing a column shifts the later ones down by one index. Stepping Ix
                         ' back makes the next pass examine the column that moved into this slot
