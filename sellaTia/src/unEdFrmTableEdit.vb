@@ -1041,17 +1041,17 @@ Friend Class unEdFrmTableEdit
                 ' Step no.3 : Add new columns
                 numOfGridRows = NewDataColumns.Length - 1
                 For Iy As Integer = 0 To numOfGridRows
-                    Dim matched As Boolean = True
+                    Dim notInTable As Boolean = True
                     numOfColumns = dtStructure.Columns.Count - 1
                     For Ix As Integer = 0 To numOfColumns
                         Dim colName As String = dtStructure.Columns(Ix).ColumnName
                         If String.Equals(NewDataColumns(Iy), colName) Then
-                            matched = False
+                            notInTable = False
                             Exit For
                         End If
                     Next
                     ' add new column
-                    If matched Then
+                    If notInTable Then
                         Dim dc As New DataColumn
                         dc.ColumnName = .Item(0, Iy).Value.ToString.Trim
                         If dc.ColumnName.Contains(" ") Then
