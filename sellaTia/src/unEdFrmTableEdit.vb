@@ -506,13 +506,13 @@ Friend Class unEdFrmTableEdit
         Try
             If Me.DataGrid.SelectedRows.Count = 1 AndAlso Me.DataGrid.SelectedRows(0).Index > DataGrid.Rows.GetFirstRow(DataGridViewElementStates.Visible) Then
                 Dim selectedRowIndex As Integer = Me.DataGrid.SelectedRows(0).Index
-                Dim selectedRowIndexCollumn As Integer
+                Dim columnIndex As Integer
                 Dim tempData As Object
-                For selectedRowIndexCollumn = 0 To Me.DataGrid.Columns.Count - 1
-                    tempData = Me.DataGrid.Item(selectedRowIndexCollumn, selectedRowIndex-1).Value
-                    Me.DataGrid.Item(selectedRowIndexCollumn, selectedRowIndex-1).Value = Me.DataGrid.Item(selectedRowIndexCollumn, selectedRowIndex).Value
-                    Me.DataGrid.Item(selectedRowIndexCollumn, selectedRowIndex).Value = tempData
-                Next selectedRowIndexCollumn
+                For columnIndex = 0 To Me.DataGrid.Columns.Count - 1
+                    tempData = Me.DataGrid.Item(columnIndex, selectedRowIndex-1).Value
+                    Me.DataGrid.Item(columnIndex, selectedRowIndex-1).Value = Me.DataGrid.Item(columnIndex, selectedRowIndex).Value
+                    Me.DataGrid.Item(columnIndex, selectedRowIndex).Value = tempData
+                Next columnIndex
                 Me.DataGrid.Rows.Item(selectedRowIndex).Selected = False
                 Me.DataGrid.Rows.Item(selectedRowIndex-1).Selected = True
             End If
@@ -531,13 +531,13 @@ Friend Class unEdFrmTableEdit
             If Me.DataGrid.SelectedRows.Count = 1 AndAlso Me.DataGrid.SelectedRows(0).Index < (DataGrid.RowCount - 2) Then
                 Dim selectedRowIndex As Integer = Me.DataGrid.SelectedRows(0).Index
                 Dim tempData As Object
-                Dim selectedRowIndexCollumn As Integer
+                Dim columnIndex As Integer
                 If Me.DataGrid.Rows.Item(selectedRowIndex+1).Visible Then
-                    For selectedRowIndexCollumn = 0 To Me.DataGrid.Columns.Count - 1
-                        tempData = Me.DataGrid.Item(selectedRowIndexCollumn, selectedRowIndex+1).Value
-                        Me.DataGrid.Item(selectedRowIndexCollumn, selectedRowIndex+1).Value = Me.DataGrid.Item(selectedRowIndexCollumn, selectedRowIndex).Value
-                        Me.DataGrid.Item(selectedRowIndexCollumn, selectedRowIndex).Value = tempData
-                    Next selectedRowIndexCollumn
+                    For columnIndex = 0 To Me.DataGrid.Columns.Count - 1
+                        tempData = Me.DataGrid.Item(columnIndex, selectedRowIndex+1).Value
+                        Me.DataGrid.Item(columnIndex, selectedRowIndex+1).Value = Me.DataGrid.Item(columnIndex, selectedRowIndex).Value
+                        Me.DataGrid.Item(columnIndex, selectedRowIndex).Value = tempData
+                    Next columnIndex
                     Me.DataGrid.Rows.Item(selectedRowIndex).Selected = False
                     Me.DataGrid.Rows.Item(selectedRowIndex+1).Selected = True
                 End If
