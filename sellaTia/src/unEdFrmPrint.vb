@@ -315,10 +315,10 @@ Friend Class unEdFrmPrint
         cbPrinters.Items.Clear()
         ' A local PrinterSettings is used so that probing each installed printer does not change
         ' the printer of the document.
-        Dim pg As New PrinterSettings
+        Dim probeSettings As New PrinterSettings
         For Each iPrinter As String In PrinterSettings.InstalledPrinters
-            pg.PrinterName = iPrinter
-            If pg.IsValid Then
+            probeSettings.PrinterName = iPrinter
+            If probeSettings.IsValid Then
                 cbPrinters.Items.Add(iPrinter)
             End If
         Next
