@@ -195,7 +195,6 @@ Public Class unEdFrmRaster
                 txtSource.Text = objRasters(m_TableName).DataSourceFileName
                 txtBitmapInfo.Text = String.Format(unEdLanguage.UpdateLanguageOfItem("unEdFrmRaster.bitmap_info"), objRasters(m_TableName).BitmapWidth, objRasters(m_TableName).BitmapHeight)
                 txtPixelInfo.Text = String.Format(unEdLanguage.UpdateLanguageOfItem("unEdFrmRaster.pixel_info"), objRasters(m_TableName).BitmapPixelSize.X, objRasters(m_TableName).BitmapPixelSize.Y)
-                Dim w As Integer = txtSource.TextLength
                 cbDataType.SelectedItem = objRasters(m_TableName).RasterDataType
                 txtNoData.Text = objRasters(m_TableName).DataNoValue
                 txtMaxValue.Text = objRasters(m_TableName).DataMaxValue
