@@ -146,7 +146,6 @@ Friend Class unEdFrmTextTableLabel
 
     Private Sub FillLabelOfTextTable()
         Dim objProgressBox As New unEdServis
-        Dim objFeature As sellaTia.TypeLib.IFeature
         Dim tmpColumns() As String
         Dim boolUpdateFont As Boolean
         Dim boolUpdateCoor As Boolean
