@@ -309,10 +309,10 @@ Friend Class unEdGDALRaster
         LoadHeaderFileTFW = False
         Try
             If My.Computer.FileSystem.FileExists(strFileName) Then
-                Dim sw As New IO.StreamReader(strFileName, True)
-                Dim strContent As String = sw.ReadToEnd()
-                sw.Close()
-                sw.Dispose()
+                Dim sr As New IO.StreamReader(strFileName, True)
+                Dim strContent As String = sr.ReadToEnd()
+                sr.Close()
+                sr.Dispose()
 
                 Dim strAr() As String = Nothing
                 If strContent.Contains(Environment.NewLine) Then
@@ -354,10 +354,10 @@ Friend Class unEdGDALRaster
         LoadHeaderFileTAB = False
         Try
             If My.Computer.FileSystem.FileExists(strFileName) Then
-                Dim sw As New IO.StreamReader(strFileName, True)
-                Dim strContent As String = sw.ReadToEnd()
-                sw.Close()
-                sw.Dispose()
+                Dim sr As New IO.StreamReader(strFileName, True)
+                Dim strContent As String = sr.ReadToEnd()
+                sr.Close()
+                sr.Dispose()
                 Dim strAr() As String = Regex.Split(strContent, Environment.NewLine)
                 If strAr.Length > 6 Then
                     Dim separator As String = Globalization.CultureInfo.CurrentCulture.NumberFormat.NumberDecimalSeparator
