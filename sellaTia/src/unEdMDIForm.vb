@@ -925,11 +925,11 @@ Friend Class unEdMDIForm
                 frm_active = CType(dockPanel.ActiveDocument, unEdFrmPlan)
 
 
-                Dim name1 As String
-                name1 = frm_active.PlanName
+                Dim oldPlanName As String
+                oldPlanName = frm_active.PlanName
                 Dim name2 As String
                 ' These prompts are literal text and do not go through unEdLanguage.
-                name2 = InputBox("Zadejte nový název okna", "Změna názvu", name1)
+                name2 = InputBox("Zadejte nový název okna", "Změna názvu", oldPlanName)
                 Dim renamed As Boolean = False
                 If Not String.IsNullOrEmpty(name2) Then
                     ' Entering the unchanged name is reported as an existing name. InputBox
@@ -937,13 +937,13 @@ Friend Class unEdMDIForm
                     If objPlans.ContainsKey(name2) Then
                         MessageBox.Show(String.Format("Název '{0}' již existuje", name2), "Chyba", MessageBoxButtons.OK, MessageBoxIcon.Error)
                     Else
-                        If objPlans.ContainsKey(name1) Then
+                        If objPlans.ContainsKey(oldPlanName) Then
                             Dim plan As unEdPlan
-                            plan = objPlans(name1)
+                            plan = objPlans(oldPlanName)
                             ' Dictionary keys cannot be changed, so the plan is removed and added
                             ' again under the new name. The window's PlanName and the layout
                             ' references below must follow, or they point at a missing key.
-                            objPlans.Remove(name1)
+                            objPlans.Remove(oldPlanName)
                             plan.Name = name2
                             objPlans.Add(plan.Name, plan)
                             frm_active.PlanName = plan.Name
@@ -963,7 +963,7 @@ Friend Class unEdMDIForm
                         If key_value.Value.ListOfLayoutObjects IsNot Nothing AndAlso key_value.Value.ListOfLayoutObjects.Count > 0 Then
                             For i As Integer = 0 To key_value.Value.ListOfLayoutObjects.Count - 1
                                 k1 = key_value.Value.ListOfLayoutObjects.Item(i)
-                                If k1.Type = enumLayoutObjectType.Plan AndAlso String.Equals(k1.ObjName, name1) Then
+                                If k1.Type = enumLayoutObjectType.Plan AndAlso String.Equals(k1.ObjName, oldPlanName) Then
                                     k1.ObjName = name2
                                     ' The item is written back after the change, which keeps the
                                     ' new name even if unEdLayoutObject is a value type.
