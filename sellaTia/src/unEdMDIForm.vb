@@ -927,15 +927,15 @@ Friend Class unEdMDIForm
 
                 Dim oldPlanName As String
                 oldPlanName = frm_active.PlanName
-                Dim name2 As String
+                Dim newPlanName As String
                 ' These prompts are literal text and do not go through unEdLanguage.
-                name2 = InputBox("Zadejte nový název okna", "Změna názvu", oldPlanName)
+                newPlanName = InputBox("Zadejte nový název okna", "Změna názvu", oldPlanName)
                 Dim renamed As Boolean = False
-                If Not String.IsNullOrEmpty(name2) Then
+                If Not String.IsNullOrEmpty(newPlanName) Then
                     ' Entering the unchanged name is reported as an existing name. InputBox
                     ' returns an empty string on Cancel, which leaves everything as it was.
-                    If objPlans.ContainsKey(name2) Then
-                        MessageBox.Show(String.Format("Název '{0}' již existuje", name2), "Chyba", MessageBoxButtons.OK, MessageBoxIcon.Error)
+                    If objPlans.ContainsKey(newPlanName) Then
+                        MessageBox.Show(String.Format("Název '{0}' již existuje", newPlanName), "Chyba", MessageBoxButtons.OK, MessageBoxIcon.Error)
                     Else
                         If objPlans.ContainsKey(oldPlanName) Then
                             Dim plan As unEdPlan
@@ -944,7 +944,7 @@ Friend Class unEdMDIForm
                             ' again under the new name. The window's PlanName and the layout
                             ' references below must follow, or they point at a missing key.
                             objPlans.Remove(oldPlanName)
-                            plan.Name = name2
+                            plan.Name = newPlanName
                             objPlans.Add(plan.Name, plan)
                             frm_active.PlanName = plan.Name
                             renamed = True
@@ -964,7 +964,7 @@ Friend Class unEdMDIForm
                             For i As Integer = 0 To key_value.Value.ListOfLayoutObjects.Count - 1
                                 k1 = key_value.Value.ListOfLayoutObjects.Item(i)
                                 If k1.Type = enumLayoutObjectType.Plan AndAlso String.Equals(k1.ObjName, oldPlanName) Then
-                                    k1.ObjName = name2
+                                    k1.ObjName = newPlanName
                                     ' The item is written back after the change, which keeps the
                                     ' new name even if unEdLayoutObject is a value type.
                                     key_value.Value.ListOfLayoutObjects.Item(i) = k1
