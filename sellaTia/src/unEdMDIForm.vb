@@ -955,19 +955,19 @@ Friend Class unEdMDIForm
 
                 ' Promotion into related layouts
                 If renamed AndAlso objReportLayouts IsNot Nothing AndAlso objReportLayouts.Count > 0 Then
-                    Dim k1 As unEdLayoutObject
-                    k1 = Nothing
+                    Dim layoutObject As unEdLayoutObject
+                    layoutObject = Nothing
                     ' Layout objects of type Plan refer to their plan by name, matched exactly and
                     ' case-sensitively. They are updated only when the rename took place.
                     For Each key_value In objReportLayouts
                         If key_value.Value.ListOfLayoutObjects IsNot Nothing AndAlso key_value.Value.ListOfLayoutObjects.Count > 0 Then
                             For i As Integer = 0 To key_value.Value.ListOfLayoutObjects.Count - 1
-                                k1 = key_value.Value.ListOfLayoutObjects.Item(i)
-                                If k1.Type = enumLayoutObjectType.Plan AndAlso String.Equals(k1.ObjName, oldPlanName) Then
-                                    k1.ObjName = newPlanName
+                                layoutObject = key_value.Value.ListOfLayoutObjects.Item(i)
+                                If layoutObject.Type = enumLayoutObjectType.Plan AndAlso String.Equals(layoutObject.ObjName, oldPlanName) Then
+                                    layoutObject.ObjName = newPlanName
                                     ' The item is written back after the change, which keeps the
                                     ' new name even if unEdLayoutObject is a value type.
-                                    key_value.Value.ListOfLayoutObjects.Item(i) = k1
+                                    key_value.Value.ListOfLayoutObjects.Item(i) = layoutObject
                                 End If
                             Next
                         End If
