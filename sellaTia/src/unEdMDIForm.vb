@@ -1819,13 +1819,13 @@ Friend Class unEdMDIForm
                         'Seeking only for: A -> (B, C) while  A.X < B.X and A.Y > C.Y . A is the SW corner, B is the SE corner and C is the NW corner
                         Dim x_from_y, y_from_x As Double
                         Dim x_from_y_ind, y_from_x_ind As Integer
-                        Dim temp As Double
+                        Dim distance As Double
 
                         x_from_y = -1
                         y_from_x = -1
                         x_from_y_ind = -1
                         y_from_x_ind = -1
-                        temp = -1
+                        distance = -1
 
                         ' For each intersection point A, B is the nearest point with exactly the
                         ' same Y and a larger X, and C is the nearest point with exactly the same
@@ -1843,16 +1843,16 @@ Friend Class unEdMDIForm
                             For j As Integer = 0 To fea_max
                                 If i <> j Then
                                     If list_of_points(i).Y = list_of_points(j).Y AndAlso list_of_points(i).X < list_of_points(j).X Then
-                                        temp = PointToPointDistance(list_of_points(i), list_of_points(j), False)
-                                        If x_from_y = -1 OrElse x_from_y > temp Then
-                                            x_from_y = temp
+                                        distance = PointToPointDistance(list_of_points(i), list_of_points(j), False)
+                                        If x_from_y = -1 OrElse x_from_y > distance Then
+                                            x_from_y = distance
                                             x_from_y_ind = j
                                         End If
                                     End If
                                     If list_of_points(i).X = list_of_points(j).X AndAlso list_of_points(i).Y > list_of_points(j).Y Then
-                                        temp = PointToPointDistance(list_of_points(i), list_of_points(j), False)
-                                        If y_from_x = -1 OrElse y_from_x > temp Then
-                                            y_from_x = temp
+                                        distance = PointToPointDistance(list_of_points(i), list_of_points(j), False)
+                                        If y_from_x = -1 OrElse y_from_x > distance Then
+                                            y_from_x = distance
                                             y_from_x_ind = j
                                         End If
                                     End If
