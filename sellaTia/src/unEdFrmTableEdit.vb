@@ -922,8 +922,7 @@ Friend Class unEdFrmTableEdit
                                 If newVal.GetType Is GetType(DBNull) Then
                                     newVal = 1
                                 End If
-                                Dim idx As Integer = Convert.ToInt32(newVal) + 1
-                                row(iCounter) = idx
+                                row(iCounter) = Convert.ToInt32(newVal) + 1
                             End If
                         End If
                     Next
