@@ -645,7 +645,6 @@ Partial Class unEdFrmPlan
 
             dPPM = 0
             If Not IsNothing(objCanvas) Then
-                Dim scaleRate As Double = objCanvas.ScaleRate
 
                 'Pocet pixelu na milimetr v realu (prevod na metry)
                 dPPM = CInt(objCanvas.GetNoPixelsInMM() / (objCanvas.ScaleRate / 10))
