@@ -527,7 +527,6 @@ Partial Class unEdFrmPlan
         Try
             bSystemTable = False
 
-            Dim strTableName As String = String.Empty
             Dim cbColl As System.Windows.Forms.ComboBox.ObjectCollection
 
             cbColl = toolTable.Items
