@@ -112,7 +112,6 @@ Friend Class unEdFrmReferenceFiles
             e.Graphics.DrawImage(hBmpPublic, e.Bounds.Left + 5, e.Bounds.Top + ((lstList.ItemHeight - 16) / 2), helpRectangle, GraphicsUnit.Pixel)
 
             Dim text As String = dict_of_tables(lstList.Items(e.Index).ToString).file_name
-            Dim YOfText As Single = (e.Bounds.Top + e.Bounds.Bottom) / 2
             If text.Length > 0 Then
                 Dim size As SizeF = e.Graphics.MeasureString(text, Font)
                 ' The path sits between the check box and the open button, and EllipsisPath
