@@ -111,7 +111,6 @@ Friend Class unEdFrmTopologyOverlay
                 Dim item_text As String = lstList.Items(e.Index).ToString
                 If item_text.Length > 0 Then
                     '
-                    Dim tm As SizeF = e.Graphics.MeasureString(item_text, Me.Font)
                     Dim field_rect As RectangleF = RectangleF.FromLTRB( _
                         e.Bounds.Left + 2, _
                         e.Bounds.Top + 2, _
