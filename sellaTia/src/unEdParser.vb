@@ -225,7 +225,6 @@ Friend Class unEdParser
                     sSegment = sExpression.Substring(nStartIdx + 1, nEndIdx - nStartIdx - 1)
 
                     If sColumnNames.Contains(sSegment) Then
-                        Dim nIndex As Int32 = Array.IndexOf(sColumnNames, sSegment)
                         Dim nIdx As Int32
 
                         For nIdx = 0 To sColumnNames.Length - 1
