@@ -8,7 +8,7 @@ Friend Class unEdFrmTableCopy
     ''' </summary>
     Private dictOfSelected As Dictionary(Of String, List(Of IFeature)) = Nothing
     Private dictOfTargetTableNames As Dictionary(Of String, String) = Nothing
-    Private dictOfBoolean As Dictionary(Of String, Boolean) = Nothing
+    Private dictOfCopyData As Dictionary(Of String, Boolean) = Nothing
 
     ''' <summary>
     ''' Setting this rebuilds the whole dialog state from the given dictionary, so it must be
@@ -38,7 +38,7 @@ Friend Class unEdFrmTableCopy
         ' either way.
         If Not Me.dictOfSelected Is Nothing AndAlso Me.dictOfSelected.Count > 0 AndAlso _
             Not Me.dictOfTargetTableNames Is Nothing AndAlso Me.dictOfTargetTableNames.Count > 0 AndAlso _
-            Not Me.dictOfBoolean Is Nothing AndAlso Me.dictOfBoolean.Count > 0 Then
+            Not Me.dictOfCopyData Is Nothing AndAlso Me.dictOfCopyData.Count > 0 Then
             CreateCopyOfSelectedDataOfTables()
         End If
 
@@ -69,7 +69,7 @@ Friend Class unEdFrmTableCopy
                 End If
 
                 ' This raises CheckedChanged, which stores the same value and repaints the list.
-                Me.cbCopyData.Checked = Me.dictOfBoolean(sSelectedTable)
+                Me.cbCopyData.Checked = Me.dictOfCopyData(sSelectedTable)
             End If
 
         Catch ex As Exception
@@ -112,7 +112,7 @@ Friend Class unEdFrmTableCopy
                 e.Graphics.DrawString(sDraw, drawFont, Brushes.Black, r, StringFormat)
 
                 Dim loc As Point
-                If Me.dictOfBoolean(sText) = True Then
+                If Me.dictOfCopyData(sText) = True Then
                     loc = dBmpPublic("check1")
                 Else
                     loc = dBmpPublic("check2")
@@ -148,7 +148,7 @@ Friend Class unEdFrmTableCopy
         Try
             If Me.lstList.SelectedIndex > -1 Then
                 Dim sSelectedTable As String = Me.lstList.SelectedItem.ToString()
-                Me.dictOfBoolean(sSelectedTable) = Me.cbCopyData.Checked
+                Me.dictOfCopyData(sSelectedTable) = Me.cbCopyData.Checked
                 Me.lstList.Refresh()
             End If
         Catch ex As Exception
@@ -163,13 +163,13 @@ Friend Class unEdFrmTableCopy
     Private Sub PrepareDialogForDisplaying()
         Try
             Me.dictOfTargetTableNames = New Dictionary(Of String, String)
-            Me.dictOfBoolean = New Dictionary(Of String, Boolean)
+            Me.dictOfCopyData = New Dictionary(Of String, Boolean)
 
             Me.lstList.Items.Clear()
             For Each tbl_data As KeyValuePair(Of String, List(Of IFeature)) In Me.dictOfSelected
                 ' Each table starts targeting itself with copying switched on.
                 Me.dictOfTargetTableNames.Add(tbl_data.Key, tbl_data.Key)
-                Me.dictOfBoolean.Add(tbl_data.Key, True)
+                Me.dictOfCopyData.Add(tbl_data.Key, True)
                 Me.lstList.Items.Add(tbl_data.Key)
             Next
             ' Selecting the first item raises SelectedIndexChanged, which fills the right-hand
@@ -195,7 +195,7 @@ Friend Class unEdFrmTableCopy
             For Each tbl_data As KeyValuePair(Of String, List(Of IFeature)) In Me.dictOfSelected
                 ' The target is checked again here because a missing table or a different feature
                 ' type would break CopySelectedData.
-                If Me.dictOfBoolean.ContainsKey(tbl_data.Key) AndAlso Me.dictOfBoolean(tbl_data.Key) = True AndAlso _
+                If Me.dictOfCopyData.ContainsKey(tbl_data.Key) AndAlso Me.dictOfCopyData(tbl_data.Key) = True AndAlso _
                     Not tbl_data.Value Is Nothing AndAlso tbl_data.Value.Count > 0 AndAlso _
                     Me.dictOfTargetTableNames.ContainsKey(tbl_data.Key) AndAlso _
                     objTables.ContainsKey(Me.dictOfTargetTableNames(tbl_data.Key)) AndAlso _
