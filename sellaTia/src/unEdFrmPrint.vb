@@ -377,11 +377,11 @@ Friend Class unEdFrmPrint
             Dim drawPoint As Point = pxMargins
             Dim PageSettingsCurrent As PageSettings = pg.DefaultPageSettings
             'prepocet rozliseni tiskarny a obrazovky
-            Dim soft As Single
+            Dim scaleX As Single
             Dim framegraph As Graphics = Me.CreateGraphics()
             ' Cell sizes are screen pixels, so they are scaled by printer dpi over screen dpi,
             ' e.g. 600 / 96 = 6.25 turns a 100 px column into 625 printer pixels.
-            soft = PageSettingsCurrent.PrinterResolution.X / framegraph.DpiX
+            scaleX = PageSettingsCurrent.PrinterResolution.X / framegraph.DpiX
             Dim soft2 As Single
             soft2 = PageSettingsCurrent.PrinterResolution.Y / framegraph.DpiY
             framegraph.Dispose()
@@ -393,7 +393,7 @@ Friend Class unEdFrmPrint
                         Dim hcCell As DataGridViewColumnHeaderCell = DataGrid.Columns(ColumnCount).HeaderCell
 
                         'ukonceni radku pokud je dalsi sloupec mimo plochu pro vykreslovani
-                        If CInt(drawPoint.X + (hcCell.Size.Width * soft)) > (pxPrintAreaWidth + pxMargins.X) Then
+                        If CInt(drawPoint.X + (hcCell.Size.Width * scaleX)) > (pxPrintAreaWidth + pxMargins.X) Then
                             Exit For
                         End If
 
@@ -430,12 +430,12 @@ Friend Class unEdFrmPrint
                                 sf.LineAlignment = StringAlignment.Center
                         End Select
 
-                        hDc.DrawRectangle(pb, drawPoint.X, drawPoint.Y, hcCell.Size.Width * soft, hcCell.Size.Height * soft2)
+                        hDc.DrawRectangle(pb, drawPoint.X, drawPoint.Y, hcCell.Size.Width * scaleX, hcCell.Size.Height * soft2)
                         If hcCell.Value IsNot Nothing AndAlso Not hcCell.Value.GetType Is GetType(System.DBNull) Then
-                            hDc.DrawString(hcCell.Value.ToString, DataGrid.Font, sbText, New RectangleF(drawPoint.X, drawPoint.Y, hcCell.Size.Width * soft, hcCell.Size.Height * soft2), sf)
+                            hDc.DrawString(hcCell.Value.ToString, DataGrid.Font, sbText, New RectangleF(drawPoint.X, drawPoint.Y, hcCell.Size.Width * scaleX, hcCell.Size.Height * soft2), sf)
                         End If
                         'nasobeno koeficientem
-                        drawPoint.X = CInt(drawPoint.X + (hcCell.Size.Width * soft))
+                        drawPoint.X = CInt(drawPoint.X + (hcCell.Size.Width * scaleX))
                         hcCell = Nothing
                     End If 'If DataGrid.Columns(ColumnCount).Visible Then
                 Next 'For ColumnCount As Integer = 0 To DataGrid.Columns.Count - 1
@@ -456,7 +456,7 @@ Friend Class unEdFrmPrint
                             Dim dgvCell As DataGridViewCell = DataGrid.Item(CellCount, RowCount)
 
                             'ukonceni radku pokud je dalsi sloupec mimo plochu pro vykreslovani
-                            If CInt(drawPoint.X + (dgvCell.Size.Width * soft)) > (pxPrintAreaWidth + pxMargins.X) Then
+                            If CInt(drawPoint.X + (dgvCell.Size.Width * scaleX)) > (pxPrintAreaWidth + pxMargins.X) Then
                                 Exit For
                             End If
 
@@ -493,7 +493,7 @@ Friend Class unEdFrmPrint
                                     sf.LineAlignment = StringAlignment.Center
                             End Select
 
-                            hDc.DrawRectangle(pb, drawPoint.X, drawPoint.Y, dgvCell.Size.Width * soft, dgvCell.Size.Height * soft2)
+                            hDc.DrawRectangle(pb, drawPoint.X, drawPoint.Y, dgvCell.Size.Width * scaleX, dgvCell.Size.Height * soft2)
                             Dim sEditTypeName As String = ""
                             If dgvCell.EditType IsNot Nothing Then
                                 sEditTypeName = dgvCell.EditType.Name
@@ -503,15 +503,15 @@ Friend Class unEdFrmPrint
                             Select Case sEditTypeName
                                 Case "DataGridViewTextBoxEditingControl"
                                     If dgvCell.FormattedValue.ToString.Length > 0 Then
-                                        hDc.DrawString(dgvCell.FormattedValue.ToString, DataGrid.Font, sbText, New RectangleF(drawPoint.X, drawPoint.Y, dgvCell.Size.Width * soft, dgvCell.Size.Height * soft2), sf)
+                                        hDc.DrawString(dgvCell.FormattedValue.ToString, DataGrid.Font, sbText, New RectangleF(drawPoint.X, drawPoint.Y, dgvCell.Size.Width * scaleX, dgvCell.Size.Height * soft2), sf)
                                     End If
                                 Case "DataGridViewComboBoxEditingControl"
                                     If dgvCell.FormattedValue.ToString.Length > 0 Then
-                                        hDc.DrawString(dgvCell.FormattedValue.ToString, DataGrid.Font, sbText, New RectangleF(drawPoint.X, drawPoint.Y, dgvCell.Size.Width * soft, dgvCell.Size.Height * soft2), sf)
+                                        hDc.DrawString(dgvCell.FormattedValue.ToString, DataGrid.Font, sbText, New RectangleF(drawPoint.X, drawPoint.Y, dgvCell.Size.Width * scaleX, dgvCell.Size.Height * soft2), sf)
                                     End If
                             End Select
                             'nasobeno koeficientem
-                            drawPoint.X = CInt(drawPoint.X + (dgvCell.Size.Width * soft))
+                            drawPoint.X = CInt(drawPoint.X + (dgvCell.Size.Width * scaleX))
                             dgvCell = Nothing
                         End If
                     Next
