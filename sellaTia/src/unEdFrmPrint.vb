@@ -382,8 +382,8 @@ Friend Class unEdFrmPrint
             ' Cell sizes are screen pixels, so they are scaled by printer dpi over screen dpi,
             ' e.g. 600 / 96 = 6.25 turns a 100 px column into 625 printer pixels.
             scaleX = PageSettingsCurrent.PrinterResolution.X / framegraph.DpiX
-            Dim soft2 As Single
-            soft2 = PageSettingsCurrent.PrinterResolution.Y / framegraph.DpiY
+            Dim scaleY As Single
+            scaleY = PageSettingsCurrent.PrinterResolution.Y / framegraph.DpiY
             framegraph.Dispose()
 
             ' The header is drawn on every call, so it repeats at the top of each page.
@@ -430,9 +430,9 @@ Friend Class unEdFrmPrint
                                 sf.LineAlignment = StringAlignment.Center
                         End Select
 
-                        hDc.DrawRectangle(pb, drawPoint.X, drawPoint.Y, hcCell.Size.Width * scaleX, hcCell.Size.Height * soft2)
+                        hDc.DrawRectangle(pb, drawPoint.X, drawPoint.Y, hcCell.Size.Width * scaleX, hcCell.Size.Height * scaleY)
                         If hcCell.Value IsNot Nothing AndAlso Not hcCell.Value.GetType Is GetType(System.DBNull) Then
-                            hDc.DrawString(hcCell.Value.ToString, DataGrid.Font, sbText, New RectangleF(drawPoint.X, drawPoint.Y, hcCell.Size.Width * scaleX, hcCell.Size.Height * soft2), sf)
+                            hDc.DrawString(hcCell.Value.ToString, DataGrid.Font, sbText, New RectangleF(drawPoint.X, drawPoint.Y, hcCell.Size.Width * scaleX, hcCell.Size.Height * scaleY), sf)
                         End If
                         'nasobeno koeficientem
                         drawPoint.X = CInt(drawPoint.X + (hcCell.Size.Width * scaleX))
@@ -442,7 +442,7 @@ Friend Class unEdFrmPrint
 
                 drawPoint.X = pxMargins.X
                 ' The header height of column 0 is used for the whole header row.
-                drawPoint.Y = CInt(drawPoint.Y + (DataGrid.Columns.Item(0).HeaderCell.Size.Height * soft2)) 'pouziti na jednom radku u vsech - postup dolu
+                drawPoint.Y = CInt(drawPoint.Y + (DataGrid.Columns.Item(0).HeaderCell.Size.Height * scaleY)) 'pouziti na jednom radku u vsech - postup dolu
             End If 'If DataGrid.ColumnHeadersVisible = True Then 
 
             ' Rows start at _mCurrentRow so each page continues where the previous page stopped.
@@ -493,7 +493,7 @@ Friend Class unEdFrmPrint
                                     sf.LineAlignment = StringAlignment.Center
                             End Select
 
-                            hDc.DrawRectangle(pb, drawPoint.X, drawPoint.Y, dgvCell.Size.Width * scaleX, dgvCell.Size.Height * soft2)
+                            hDc.DrawRectangle(pb, drawPoint.X, drawPoint.Y, dgvCell.Size.Width * scaleX, dgvCell.Size.Height * scaleY)
                             Dim sEditTypeName As String = ""
                             If dgvCell.EditType IsNot Nothing Then
                                 sEditTypeName = dgvCell.EditType.Name
@@ -503,11 +503,11 @@ Friend Class unEdFrmPrint
                             Select Case sEditTypeName
                                 Case "DataGridViewTextBoxEditingControl"
                                     If dgvCell.FormattedValue.ToString.Length > 0 Then
-                                        hDc.DrawString(dgvCell.FormattedValue.ToString, DataGrid.Font, sbText, New RectangleF(drawPoint.X, drawPoint.Y, dgvCell.Size.Width * scaleX, dgvCell.Size.Height * soft2), sf)
+                                        hDc.DrawString(dgvCell.FormattedValue.ToString, DataGrid.Font, sbText, New RectangleF(drawPoint.X, drawPoint.Y, dgvCell.Size.Width * scaleX, dgvCell.Size.Height * scaleY), sf)
                                     End If
                                 Case "DataGridViewComboBoxEditingControl"
                                     If dgvCell.FormattedValue.ToString.Length > 0 Then
-                                        hDc.DrawString(dgvCell.FormattedValue.ToString, DataGrid.Font, sbText, New RectangleF(drawPoint.X, drawPoint.Y, dgvCell.Size.Width * scaleX, dgvCell.Size.Height * soft2), sf)
+                                        hDc.DrawString(dgvCell.FormattedValue.ToString, DataGrid.Font, sbText, New RectangleF(drawPoint.X, drawPoint.Y, dgvCell.Size.Width * scaleX, dgvCell.Size.Height * scaleY), sf)
                                     End If
                             End Select
                             'nasobeno koeficientem
@@ -517,7 +517,7 @@ Friend Class unEdFrmPrint
                     Next
 
                     drawPoint.X = pxMargins.X
-                    drawPoint.Y = CInt(drawPoint.Y + (DataGrid.Rows(RowCount).Height * soft2))
+                    drawPoint.Y = CInt(drawPoint.Y + (DataGrid.Rows(RowCount).Height * scaleY))
                     ' This counter is the only page-to-page state, and it is read again on the
                     ' next PrintPage call.
                     _mCurrentRow = RowCount + 1
