@@ -108,23 +108,23 @@ Friend Class unEdFrmTextTableLabel
 
     Private Function PrepareDialogForDisplaying() As Boolean
         Dim boolValue As Boolean = False
-        Dim tmpColBool As Boolean
+        Dim boolAddColumn As Boolean
         Dim tmpColumns As DataColumnCollection
 
         Try
             Me.cmbSourceColumn.Items.Clear()
             tmpColumns = unEdDeclare.objTables(Me.mTableName).DataTable.Columns
             For iLoop As Integer = 0 To (tmpColumns.Count - 1)
-                tmpColBool = True
+                boolAddColumn = True
                 'nezobrazí sloupce z outputu ST
                 If String.Equals(tmpColumns(iLoop).DataType.FullName, "System.Byte[]") Then
-                    tmpColBool = False
+                    boolAddColumn = False
                 End If
                 ' Auto-increment columns are also left out of the list.
                 If tmpColumns(iLoop).AutoIncrement Then
-                    tmpColBool = False
+                    boolAddColumn = False
                 End If
-                If tmpColBool Then
+                If boolAddColumn Then
                     Me.cmbSourceColumn.Items.Add(tmpColumns(iLoop).ColumnName)
                 End If
             Next iLoop
