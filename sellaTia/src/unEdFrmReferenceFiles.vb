@@ -16,13 +16,13 @@ Friend Class unEdFrmReferenceFiles
         ' Vyvolání Me.InitializeComponent() pro inicializaci komponent Windows Forms
         InitializeComponent()
 
-        SetHelpNavigatorAttributes(hlp, CType(Me, Form))
+        SetHelpNavigatorAttributes(hlp, Me)
     End Sub
 
 
     Private Sub unEdFrmReferenceFiles_Load(sender As Object, e As EventArgs) Handles Me.Load
         ' upravime podle jazyka
-        UpdateLanguageOfForm(CType(Me, Form), True)
+        UpdateLanguageOfForm(Me, True)
         FillListOfReferenceTables()
     End Sub
 
