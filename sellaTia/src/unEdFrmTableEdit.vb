@@ -423,18 +423,18 @@ Friend Class unEdFrmTableEdit
     Private Sub ctxRowMenuSelect_Click(ByVal sender As Object,ByVal e As EventArgs) Handles ctxRowMenuSelect.click
         Try
             If Me.DataGrid.SelectedRows.Count > 0 Then
-                Dim NrOfRecords As Integer = DataGrid.SelectedRows.Count - 1
-                Dim SelectedIDs(0 To NrOfRecords) As String
+                Dim LastRecordIndex As Integer = DataGrid.SelectedRows.Count - 1
+                Dim SelectedIDs(0 To LastRecordIndex) As String
                 Dim RowIdColumn As String = "OBJECTID"
                 If objTables(Me.mTableName).FeatureType <> enumFeatureType.ftNonSpatial Then
                     RowIdColumn = "UNEDID"
                 End If
                 Dim iCounter As Integer
-                For iCounter = 0 To NrOfRecords
+                For iCounter = 0 To LastRecordIndex
                     Dim rowData As DataRowView = DataGrid.SelectedRows(iCounter).DataBoundItem
                     SelectedIDs(iCounter) = rowData.Row.Item(RowIdColumn).ToString
                 Next iCounter
-                For iCounter = 0 To NrOfRecords
+                For iCounter = 0 To LastRecordIndex
                     If objTables(Me.mTableName).FeatureType = enumFeatureType.ftNonSpatial Then
                         ' The lookup text is unquoted, e.g. "OBJECTID=17", and (0) needs a match.
                         ' A missing ID throws, the error is logged and the remaining rows are left
@@ -855,22 +855,22 @@ Friend Class unEdFrmTableEdit
                 If objTables(mTableName).FeatureType <> enumFeatureType.ftNonSpatial Then
                     PrimaryField = "UNEDID"
                 End If
-                Dim NrOfRecords As Integer = -1
+                Dim LastRecordIndex As Integer = -1
                 If SelectedOnly Then
                     If Me.DataGrid.SelectedRows.Count > 0 Then
-                        NrOfRecords = Me.DataGrid.SelectedRows.Count - 1
-                        ReDim PrimaryFieldValues(0 To NrOfRecords)
+                        LastRecordIndex = Me.DataGrid.SelectedRows.Count - 1
+                        ReDim PrimaryFieldValues(0 To LastRecordIndex)
                         Dim iCounter As Integer
-                        For iCounter = 0 To NrOfRecords
+                        For iCounter = 0 To LastRecordIndex
                             Dim rowData As DataRowView = DataGrid.SelectedRows(iCounter).DataBoundItem
                             PrimaryFieldValues(iCounter) = rowData.Row.Item(PrimaryField).ToString
                         Next iCounter
                     End If
                 Else
-                    NrOfRecords = Me.DataGrid.RowCount - 1
-                    ReDim PrimaryFieldValues(0 To NrOfRecords)
+                    LastRecordIndex = Me.DataGrid.RowCount - 1
+                    ReDim PrimaryFieldValues(0 To LastRecordIndex)
                     Dim iCounter As Integer
-                    For iCounter = 0 To NrOfRecords
+                    For iCounter = 0 To LastRecordIndex
                         Dim rowData As DataRowView = Me.DataGrid.Rows(iCounter).DataBoundItem
                         PrimaryFieldValues(iCounter) = rowData.Row.Item(PrimaryField).ToString
                     Next iCounter
@@ -878,9 +878,9 @@ Friend Class unEdFrmTableEdit
                 ' IDs are collected before any row is changed. Disabling a row drops it from the
                 ' "ENABLED=True" filter, which would shift the indexes of SelectedRows and Rows if
                 ' they were read inside this loop.
-                If NrOfRecords > -1 Then
+                If LastRecordIndex > -1 Then
                     Dim iCounter As Integer
-                    For iCounter = 0 To NrOfRecords
+                    For iCounter = 0 To LastRecordIndex
                         If objTables(Me.mTableName).FeatureType = enumFeatureType.ftNonSpatial Then
                             ' The filter text is built unquoted, e.g. "OBJECTID=17", so the ID
                             ' must be numeric. If no row matches, (0) throws, the error is logged
