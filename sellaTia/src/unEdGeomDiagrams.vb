@@ -263,20 +263,20 @@ Module unEdGeomDiagrams
     ) As OSGeo.OGR.Geometry
 
         Dim res As New OSGeo.OGR.Geometry(OSGeo.OGR.wkbGeometryType.wkbPolygon)
-        Dim res2 As New OSGeo.OGR.Geometry(OSGeo.OGR.wkbGeometryType.wkbLinearRing)
+        Dim ring As New OSGeo.OGR.Geometry(OSGeo.OGR.wkbGeometryType.wkbLinearRing)
 
         For j As Integer = 0 To vertex_list.Count - 1
-            res2.AddPoint(vertex_list(j).X, vertex_list(j).Y, vertex_list(j).Z)
+            ring.AddPoint(vertex_list(j).X, vertex_list(j).Y, vertex_list(j).Z)
         Next
 
         ' Closes the ring only when the ends are more than 0.01 apart. An empty list fails at
         ' vertex_list(0).
         If PointToPointDistance(vertex_list(0), vertex_list(vertex_list.Count - 1), False) > 0.01 _
 Then
-            res2.AddPoint(vertex_list(0).X, vertex_list(0).Y, vertex_list(0).Z)
+            ring.AddPoint(vertex_list(0).X, vertex_list(0).Y, vertex_list(0).Z)
         End If
 
-        res.AddGeometry(res2)
+        res.AddGeometry(ring)
 
         Return res
 
