@@ -241,20 +241,20 @@ Friend Class unEdReportLayout
             Offset.X = 0
             Offset.Y = 0
 
-            Dim rArea As Double = CDbl(mPage.Width) / CDbl(mPage.Height)
+            Dim rAspectRatio As Double = CDbl(mPage.Width) / CDbl(mPage.Height)
             Dim pbArea As Double = px_width / px_height
 
             ' Landscape swaps the page's width and height, both for the ratio and for the limit.
             If mLandscape = True Then
-                rArea = CDbl(mPage.Height) / CDbl(mPage.Width)
-                If rArea < pbArea Then
+                rAspectRatio = CDbl(mPage.Height) / CDbl(mPage.Width)
+                If rAspectRatio < pbArea Then
                     ZoomCorrection = (px_height - 10) / (mPage.Width * 0.254) ' (0.254) mm
                 Else
                     ZoomCorrection = (px_width - 10) / (mPage.Height * 0.254) ' (0.254) mm
                 End If
 
             Else
-                If rArea < pbArea Then
+                If rAspectRatio < pbArea Then
                     ZoomCorrection = (px_height - 10) / (mPage.Height * 0.254) ' (0.254) mm
                 Else
                     ZoomCorrection = (px_width - 10) / (mPage.Width * 0.254) ' (0.254) mm
