@@ -242,19 +242,19 @@ Friend Class unEdReportLayout
             Offset.Y = 0
 
             Dim rAspectRatio As Double = CDbl(mPage.Width) / CDbl(mPage.Height)
-            Dim pbArea As Double = px_width / px_height
+            Dim pbAspectRatio As Double = px_width / px_height
 
             ' Landscape swaps the page's width and height, both for the ratio and for the limit.
             If mLandscape = True Then
                 rAspectRatio = CDbl(mPage.Height) / CDbl(mPage.Width)
-                If rAspectRatio < pbArea Then
+                If rAspectRatio < pbAspectRatio Then
                     ZoomCorrection = (px_height - 10) / (mPage.Width * 0.254) ' (0.254) mm
                 Else
                     ZoomCorrection = (px_width - 10) / (mPage.Height * 0.254) ' (0.254) mm
                 End If
 
             Else
-                If rAspectRatio < pbArea Then
+                If rAspectRatio < pbAspectRatio Then
                     ZoomCorrection = (px_height - 10) / (mPage.Height * 0.254) ' (0.254) mm
                 Else
                     ZoomCorrection = (px_width - 10) / (mPage.Width * 0.254) ' (0.254) mm
