@@ -241,12 +241,12 @@ Friend Class unEdReportLayout
             Offset.X = 0
             Offset.Y = 0
 
-            Dim rAspectRatio As Double = CDbl(mPage.Width) / CDbl(mPage.Height)
+            Dim rAspectRatio As Double = mPage.Width / mPage.Height
             Dim pbAspectRatio As Double = px_width / px_height
 
             ' Landscape swaps the page's width and height, both for the ratio and for the limit.
             If mLandscape = True Then
-                rAspectRatio = CDbl(mPage.Height) / CDbl(mPage.Width)
+                rAspectRatio = mPage.Height / mPage.Width
                 If rAspectRatio < pbAspectRatio Then
                     ZoomCorrection = (px_height - 10) / (mPage.Width * 0.254) ' (0.254) mm
                 Else
