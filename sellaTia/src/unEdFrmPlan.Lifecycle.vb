@@ -229,9 +229,9 @@ Partial Friend Class unEdFrmPlan
                     ' case-sensitively.
                     If objReportLayouts.Count > 0 Then
                         For Each objlayout In objReportLayouts
-                            For objLayoutObjectCount As Integer = 0 To objlayout.Value.ListOfLayoutObjects.Count - 1
-                                If objlayout.Value.ListOfLayoutObjects(objLayoutObjectCount).Type = enumLayoutObjectType.Plan AndAlso
-                                   String.Equals(objlayout.Value.ListOfLayoutObjects(objLayoutObjectCount).ObjName, mPlanName) Then
+                            For objLayoutObjectIndex As Integer = 0 To objlayout.Value.ListOfLayoutObjects.Count - 1
+                                If objlayout.Value.ListOfLayoutObjects(objLayoutObjectIndex).Type = enumLayoutObjectType.Plan AndAlso
+                                   String.Equals(objlayout.Value.ListOfLayoutObjects(objLayoutObjectIndex).ObjName, mPlanName) Then
                                     removePlan = False
                                     ' Leaves only the inner loop. The check below stops the outer
                                     ' loop.
