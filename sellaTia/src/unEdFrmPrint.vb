@@ -446,14 +446,14 @@ Friend Class unEdFrmPrint
             End If 'If DataGrid.ColumnHeadersVisible = True Then 
 
             ' Rows start at _mCurrentRow so each page continues where the previous page stopped.
-            For RowCount As Integer = _mCurrentRow To DataGrid.Rows.Count - 1
+            For RowIndex As Integer = _mCurrentRow To DataGrid.Rows.Count - 1
 
-                If DataGrid.Rows(RowCount).Visible Then
+                If DataGrid.Rows(RowIndex).Visible Then
 
                     For CellCount As Integer = 0 To DataGrid.Columns.Count - 1
                         If DataGrid.Columns(CellCount).Visible Then
 
-                            Dim dgvCell As DataGridViewCell = DataGrid.Item(CellCount, RowCount)
+                            Dim dgvCell As DataGridViewCell = DataGrid.Item(CellCount, RowIndex)
 
                             'ukonceni radku pokud je dalsi sloupec mimo plochu pro vykreslovani
                             If CInt(drawPoint.X + (dgvCell.Size.Width * scaleX)) > (pxPrintAreaWidth + pxMargins.X) Then
@@ -517,10 +517,10 @@ Friend Class unEdFrmPrint
                     Next
 
                     drawPoint.X = pxMargins.X
-                    drawPoint.Y = CInt(drawPoint.Y + (DataGrid.Rows(RowCount).Height * scaleY))
+                    drawPoint.Y = CInt(drawPoint.Y + (DataGrid.Rows(RowIndex).Height * scaleY))
                     ' This counter is the only page-to-page state, and it is read again on the
                     ' next PrintPage call.
-                    _mCurrentRow = RowCount + 1
+                    _mCurrentRow = RowIndex + 1
                     ' The page breaks only after a row has crossed the bottom edge, so that row is
                     ' already drawn on this page and the next page starts with the row after it.
                     If (drawPoint.Y > pxPrintAreaHeight + pxMargins.Y) Then
@@ -532,7 +532,7 @@ Friend Class unEdFrmPrint
                     End If
 
                 End If
-            Next RowCount
+            Next RowIndex
 
         Catch ex As Exception
             GlobalWriteError("unEdFrmPrint:PrintDataGridView", ex, "", "unEd")
