@@ -388,9 +388,9 @@ Friend Class unEdFrmPrint
 
             ' The header is drawn on every call, so it repeats at the top of each page.
             If DataGrid.ColumnHeadersVisible = True Then
-                For ColumnCount As Integer = 0 To DataGrid.Columns.Count - 1
-                    If DataGrid.Columns(ColumnCount).Visible Then
-                        Dim hcCell As DataGridViewColumnHeaderCell = DataGrid.Columns(ColumnCount).HeaderCell
+                For ColumnIndex As Integer = 0 To DataGrid.Columns.Count - 1
+                    If DataGrid.Columns(ColumnIndex).Visible Then
+                        Dim hcCell As DataGridViewColumnHeaderCell = DataGrid.Columns(ColumnIndex).HeaderCell
 
                         'ukonceni radku pokud je dalsi sloupec mimo plochu pro vykreslovani
                         If CInt(drawPoint.X + (hcCell.Size.Width * scaleX)) > (pxPrintAreaWidth + pxMargins.X) Then
@@ -437,8 +437,8 @@ Friend Class unEdFrmPrint
                         'nasobeno koeficientem
                         drawPoint.X = CInt(drawPoint.X + (hcCell.Size.Width * scaleX))
                         hcCell = Nothing
-                    End If 'If DataGrid.Columns(ColumnCount).Visible Then
-                Next 'For ColumnCount As Integer = 0 To DataGrid.Columns.Count - 1
+                    End If 'If DataGrid.Columns(ColumnIndex).Visible Then
+                Next 'For ColumnIndex As Integer = 0 To DataGrid.Columns.Count - 1
 
                 drawPoint.X = pxMargins.X
                 ' The header height of column 0 is used for the whole header row.
