@@ -450,10 +450,10 @@ Friend Class unEdFrmPrint
 
                 If DataGrid.Rows(RowIndex).Visible Then
 
-                    For CellCount As Integer = 0 To DataGrid.Columns.Count - 1
-                        If DataGrid.Columns(CellCount).Visible Then
+                    For CellIndex As Integer = 0 To DataGrid.Columns.Count - 1
+                        If DataGrid.Columns(CellIndex).Visible Then
 
-                            Dim dgvCell As DataGridViewCell = DataGrid.Item(CellCount, RowIndex)
+                            Dim dgvCell As DataGridViewCell = DataGrid.Item(CellIndex, RowIndex)
 
                             'ukonceni radku pokud je dalsi sloupec mimo plochu pro vykreslovani
                             If CInt(drawPoint.X + (dgvCell.Size.Width * scaleX)) > (pxPrintAreaWidth + pxMargins.X) Then
