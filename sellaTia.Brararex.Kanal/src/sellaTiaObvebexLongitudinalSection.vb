@@ -291,7 +291,7 @@ Module sellaTiaObvebexLongitudinalSection
         Dim node As IFeature
         Dim list_to_connectd As List(Of IFeature) = Nothing
         Dim list_from_connectd As List(Of IFeature) = Nothing
-        Dim usek As IFeatureTable = sellaTiaObvebexMain.sellaTiaService.Table("k_usek")
+        Dim tabUsek As IFeatureTable = sellaTiaObvebexMain.sellaTiaService.Table("k_usek")
         Dim crossing_points_indexes As List(Of Integer) = Nothing
         Dim list_of_area_style_table_names As List(Of String) = Nothing
         Dim list_of_area_style_attribute_names As List(Of String) = Nothing
@@ -313,14 +313,14 @@ Module sellaTiaObvebexLongitudinalSection
                 If node IsNot Nothing Then
                     ' Apostrophes in the ID are doubled so the filter stays a single string
                     ' literal; for example O'B becomes 'O''B'.
-                    list_to_connectd = usek.SelectFeatures("TO_FEATURE_ID='" & Replace(node.sellaTiaID, "'", "''") & "'")
+                    list_to_connectd = tabUsek.SelectFeatures("TO_FEATURE_ID='" & Replace(node.sellaTiaID, "'", "''") & "'")
                     If list_to_connectd IsNot Nothing AndAlso list_to_connectd.Count > 0 Then
                         ' Pokud obsahuje pripojene uzly, odstrani se ten, ktery je soucasti applikace
                         list_to_connectd.Remove(ListOfUsek(i))
                     End If
                     ' Pipes leaving the outlet node are not filtered, since the first pipe ends
                     ' there and cannot be among them.
-                    list_from_connectd = usek.SelectFeatures("FROM_FEATURE_ID='" & Replace(node.sellaTiaID, "'", "''") & "'")
+                    list_from_connectd = tabUsek.SelectFeatures("FROM_FEATURE_ID='" & Replace(node.sellaTiaID, "'", "''") & "'")
                     If is_it_update Then
                         is_it_added = UpdateNodeToLongProfile(sellaTiaLP, node, list_to_connectd, list_from_connectd)
                     Else
@@ -342,14 +342,14 @@ Module sellaTiaObvebexLongitudinalSection
             End If
             node = GetPipeUpstreamNode(ListOfUsek(i))
             If node IsNot Nothing Then
-                list_to_connectd = usek.SelectFeatures("TO_FEATURE_ID='" & Replace(node.sellaTiaID, "'", "''") & "'")
+                list_to_connectd = tabUsek.SelectFeatures("TO_FEATURE_ID='" & Replace(node.sellaTiaID, "'", "''") & "'")
                 ' The last pipe has no i+1, so for it every pipe ending at its upstream node stays
                 ' in the list as a side branch.
                 If list_to_connectd IsNot Nothing AndAlso list_to_connectd.Count > 0 AndAlso i <> ListOfUsek.Count - 1 Then
                     ' Pokud obsahuje pripojene uzly, odstrani se ten, ktery je soucasti applikace
                     list_to_connectd.Remove(ListOfUsek(i + 1))
                 End If
-                list_from_connectd = usek.SelectFeatures("FROM_FEATURE_ID='" & Replace(node.sellaTiaID, "'", "''") & "'")
+                list_from_connectd = tabUsek.SelectFeatures("FROM_FEATURE_ID='" & Replace(node.sellaTiaID, "'", "''") & "'")
                 ' Pipe i starts at this node and is removed so it is not added again as a side
                 ' branch.
                 If list_from_connectd IsNot Nothing AndAlso list_from_connectd.Count > 0 Then
