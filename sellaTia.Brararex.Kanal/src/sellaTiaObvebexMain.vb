@@ -222,32 +222,32 @@ Module sellaTiaObvebexMain
                     Dim strNodeName As String = xmlEditor.ChildNodes.Item(i).Name
                     Select Case strNodeName
                         Case "HydraulicCalculationAuthor"
-                            Dim s As String = CStr(xmlEditor.ChildNodes.Item(i).Attributes.ItemOf("value").Value)
+                            Dim s As String = xmlEditor.ChildNodes.Item(i).Attributes.ItemOf("value").Value
                             If s.Length > 0 Then
                                 HydraulicCalculationAuthor = CInt(s)
                             End If
                         Case "LongProfVersion"
-                            Dim s As String = CStr(xmlEditor.ChildNodes.Item(i).Attributes.ItemOf("value").Value)
+                            Dim s As String = xmlEditor.ChildNodes.Item(i).Attributes.ItemOf("value").Value
                             If s.Length > 0 Then
                                 LongProfVersion = CInt(s)
                             End If
                         Case "LongProfFont"
-                            Dim s As String = CStr(xmlEditor.ChildNodes.Item(i).Attributes.ItemOf("value").Value)
+                            Dim s As String = xmlEditor.ChildNodes.Item(i).Attributes.ItemOf("value").Value
                             If s.Length > 0 Then
                                 LongProfFont = s
                             End If
                         Case "LongProfTitle"
-                            Dim s As String = CStr(xmlEditor.ChildNodes.Item(i).Attributes.ItemOf("value").Value)
+                            Dim s As String = xmlEditor.ChildNodes.Item(i).Attributes.ItemOf("value").Value
                             If s.Length > 0 Then
                                 LongProfTitle = s
                             End If
                         Case "AccelerateDialogueLoad"
-                            Dim s As String = CStr(xmlEditor.ChildNodes.Item(i).Attributes.ItemOf("value").Value)
+                            Dim s As String = xmlEditor.ChildNodes.Item(i).Attributes.ItemOf("value").Value
                             If s.Length > 0 Then
                                 AccelerateDialogueLoad = CBool(s)
                             End If
                         Case "FlowThroughSystemBottomLevelDifference"
-                            Dim s As String = CStr(xmlEditor.ChildNodes.Item(i).Attributes.ItemOf("value").Value)
+                            Dim s As String = xmlEditor.ChildNodes.Item(i).Attributes.ItemOf("value").Value
                             If s.Length > 0 Then
                                 ' Double.ToString in SaveApplicationSettings writes the
                                 ' current culture's separator, so the value goes through
@@ -255,7 +255,7 @@ Module sellaTiaObvebexMain
                                 FlowThroughSystemBottomLevelDifference = CDbl(StringToNumber(s))
                             End If
                         Case "TableOfCharactericticsDataReport"
-                            Dim s As String = CStr(xmlEditor.ChildNodes.Item(i).Attributes.ItemOf("value").Value)
+                            Dim s As String = xmlEditor.ChildNodes.Item(i).Attributes.ItemOf("value").Value
                             If s.Length > 0 Then
                                 TableOfCharactericticsDataReport = s
                             End If
