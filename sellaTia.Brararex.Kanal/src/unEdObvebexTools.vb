@@ -63,7 +63,7 @@ Partial Friend Class sellaTiaObvebexTools
                         sellaTiaObvebexMain.sellaTiaService.ProgressValue(progress)
                         ' Single quotes are doubled so the ID stays a literal inside the
                         ' DataTable.Select filter.
-                        If dataTab.DataTable.Select(String.Format("nazev='{0}' and typ={1}", CStr(dataQuery(i).sellaTiaID).Replace("'", "''"), 1)).Length = 0 OrElse iresult = DialogResult.Yes Then
+                        If dataTab.DataTable.Select(String.Format("nazev='{0}' and typ={1}", dataQuery(i).sellaTiaID.Replace("'", "''"), 1)).Length = 0 OrElse iresult = DialogResult.Yes Then
                             Dim invertLev As Double = GetNodeInvertLevel(dataQuery(i))
                             ' Int32.MaxValue is the getters' marker for a missing value. A missing
                             ' invert defaults to 0 and a missing terrain to 2.
