@@ -377,7 +377,7 @@ Module sellaTiaObvebexMain
                 If i_row.Length < 1 Then
                     Continue For
                 End If
-                Dim astrClipboardColumns() As String = CType(i_row.Split(vbTab), String())
+                Dim astrClipboardColumns() As String = i_row.Split(vbTab)
                 For i_column As Integer = 0 To astrClipboardColumns.Length - 1
                     If (i_selected_column + i_column) >= DataGrid.ColumnCount Then Continue For
                     dgvCell = DataGrid.Item(i_selected_column + i_column, i_selected_row)
