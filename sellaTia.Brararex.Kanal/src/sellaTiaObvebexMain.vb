@@ -371,13 +371,13 @@ Module sellaTiaObvebexMain
             End If
 
             Dim dgvCell As DataGridViewCell
-            For Each i_row As String In astrClipboardRows
+            For Each strClipboardRow As String In astrClipboardRows
                 If i_selected_row >= DataGrid.RowCount Then Continue For
                 ' A zero-length row is skipped without moving the target row.
-                If i_row.Length < 1 Then
+                If strClipboardRow.Length < 1 Then
                     Continue For
                 End If
-                Dim astrClipboardColumns() As String = i_row.Split(vbTab)
+                Dim astrClipboardColumns() As String = strClipboardRow.Split(vbTab)
                 For i_column As Integer = 0 To astrClipboardColumns.Length - 1
                     If (i_selected_column + i_column) >= DataGrid.ColumnCount Then Continue For
                     dgvCell = DataGrid.Item(i_selected_column + i_column, i_selected_row)
@@ -393,7 +393,7 @@ Module sellaTiaObvebexMain
                     End If
                 Next 'i_column
                 i_selected_row += 1
-            Next 'i_row
+            Next 'strClipboardRow
         Catch ex As Exception
             sellaTiaObvebexMain.GlobalWriteError("sellaTiaObvebexMain:DataGridViewPasteData", ex)
         End Try
