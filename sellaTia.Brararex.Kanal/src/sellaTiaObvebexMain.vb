@@ -21,7 +21,7 @@ Module sellaTiaObvebexMain
     ''' These defaults apply until LoadApplicationSettings finds the same names in
     ''' sellaTiaObvebexKanal.xml.
     ''' </summary>
-    Friend HydraulicCalculationAuthor As Integer = 1
+    Friend HydraulicCalculationAuthor As Integer = CalculationAuthor.CHEZY
     Friend LongProfVersion As Integer = 5
     Friend LongProfFont As String = "Arial"
     Friend LongProfTitle As String = "sewer {0}"

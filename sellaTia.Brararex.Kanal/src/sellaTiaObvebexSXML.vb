@@ -349,9 +349,9 @@ Module sellaTiaObvebexSXML
             element = xmlDoc.CreateElement("comp_author")
             ' A value of 1 selects Manning; 0 and any other value give Colebrook.
             Select Case sellaTiaObvebexMain.HydraulicCalculationAuthor
-                Case 0
+                Case CalculationAuthor.STOKA
                     element.InnerText = "Colebrook"
-                Case 1
+                Case CalculationAuthor.CHEZY
                     element.InnerText = "Manning"
                 Case Else
                     element.InnerText = "Colebrook"
