@@ -335,8 +335,8 @@ Friend Class unEdObvebexComputation
                 Dim c As Integer = tmpColNames.Count - 1
                 For r = 0 To tmpMaxRow
                     'Zmena urovne a sirky prelivne hrany
-                    sellaTiaObvebexAttributes.SetWeirCrestLevel(tmpFeatures(r), 2 ^ 31 - 1)
-                    sellaTiaObvebexAttributes.SetWeirOverflowWidth(tmpFeatures(r), 2 ^ 31 - 1)
+                    sellaTiaObvebexAttributes.SetWeirCrestLevel(tmpFeatures(r), Integer.MaxValue)
+                    sellaTiaObvebexAttributes.SetWeirOverflowWidth(tmpFeatures(r), Integer.MaxValue)
 
                     'Reset slozek
                     For i = 0 To c
