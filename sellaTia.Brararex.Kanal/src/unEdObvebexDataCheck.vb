@@ -808,14 +808,14 @@ Public Class unEdObvebexDataCheck
                             If pumpBound.Length < 1 Then
                                 boolResult = True
                             Else
-                                Dim relationDataType As sellaTia.Common.enumDataType = CType(2, sellaTia.Common.enumDataType)
+                                Dim relationDataType As sellaTia.Common.enumDataType = sellaTia.Common.enumDataType.dHQ
 
-                                ' Pump subtype 1 uses relation data type 3, and every other
-                                ' subtype uses 2. Both branches overwrite the initial value.
+                                ' Pump subtype 1 uses HQ relation data, and every other
+                                ' subtype uses dHQ. Both branches overwrite the initial value.
                                 If pumpList(i).SubType = 1 Then
-                                    relationDataType = CType(3, sellaTia.Common.enumDataType)
+                                    relationDataType = sellaTia.Common.enumDataType.HQ
                                 Else
-                                    relationDataType = CType(2, sellaTia.Common.enumDataType)
+                                    relationDataType = sellaTia.Common.enumDataType.dHQ
                                 End If
 
                                 If sellaTiaObvebexMain.CommonData.IsRelationDataDefined(pumpBound, relationDataType) = False Then
