@@ -18,7 +18,7 @@ Partial Friend Class sellaTiaObvebexTools
     Dim UpstrPipeList As List(Of IFeature)
     Dim DownstrPipeList As List(Of IFeature)
     Dim UpstrNode As IFeature
-    Dim tblKanal As IFeatureTable
+    Dim tblNodes As IFeatureTable
     Dim SelectString As String
     Dim i, j, pb_value, n As Integer
 
@@ -33,8 +33,8 @@ Partial Friend Class sellaTiaObvebexTools
         SelectString = "ENABLED = True"
       End If
 
-      tblKanal = sellaTiaService.Table("k_uzel")
-      SelectedNodes = tblKanal.SelectFeatures(SelectString)
+      tblNodes = sellaTiaService.Table("k_uzel")
+      SelectedNodes = tblNodes.SelectFeatures(SelectString)
 
       ' An Exit Sub inside Try still runs the Finally block, so the progress bar and status are
       ' always reset.
