@@ -746,7 +746,7 @@ Partial Friend Class sellaTiaObvebexTools
     Dim ptItem As unEdPoint
     Dim PolygonExtendsCatchment As IExtends
     Dim PolygonVertexes As List(Of sellaTia.TypeLib.unEdPoint)
-    Dim ITable As IFeatureTable = Nothing
+    Dim NodeTable As IFeatureTable = Nothing
     Dim j As Integer
 
     Try
@@ -754,22 +754,22 @@ Partial Friend Class sellaTiaObvebexTools
       PolygonExtendsCatchment = Nothing
       PolygonVertexes = Nothing
 
-      ITable = sellaTiaService.Table("k_uzel")
+      NodeTable = sellaTiaService.Table("k_uzel")
       ' An empty node table leaves the result as Nothing.
-      If ITable.Features.Count > 0 Then
+      If NodeTable.Features.Count > 0 Then
 
-        j = ITable.Features.Count - 1
+        j = NodeTable.Features.Count - 1
         PolygonExtendsCatchment = catchment.GraphicObject.Extends
         PolygonVertexes = catchment.GraphicObject.Vertexes
         ptItem = Nothing
 
         For i = 0 To j
 
-          If ITable.Features.Item(i) Is Nothing OrElse Not ITable.Features.Item(i).Enabled OrElse ITable.Features.Item(i).GraphicObject Is Nothing OrElse ITable.Features.Item(i).GraphicObject.NumberOfVertexes < 1 Then Continue For
+          If NodeTable.Features.Item(i) Is Nothing OrElse Not NodeTable.Features.Item(i).Enabled OrElse NodeTable.Features.Item(i).GraphicObject Is Nothing OrElse NodeTable.Features.Item(i).GraphicObject.NumberOfVertexes < 1 Then Continue For
 
           ' Only the first vertex of a node is tested. Disabled nodes and nodes without geometry
           ' were skipped above.
-          ptItem = ITable.Features.Item(i).GraphicObject.Vertexes.Item(0)
+          ptItem = NodeTable.Features.Item(i).GraphicObject.Vertexes.Item(0)
           ' The cheap bounding-box test runs before PointInPolygon, so most nodes skip the polygon
           ' test.
           If PolygonExtendsCatchment.Xmin <= ptItem.X AndAlso ptItem.X <= PolygonExtendsCatchment.Xmax AndAlso
@@ -778,7 +778,7 @@ Partial Friend Class sellaTiaObvebexTools
             If PointInPolygon(PolygonVertexes, ptItem, True) Then
 
               If ResultFeaturelist Is Nothing Then ResultFeaturelist = New List(Of IFeature)
-              ResultFeaturelist.Add(ITable.Features.Item(i))
+              ResultFeaturelist.Add(NodeTable.Features.Item(i))
 
             End If
           End If
