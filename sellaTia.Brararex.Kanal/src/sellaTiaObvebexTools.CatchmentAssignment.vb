@@ -11,7 +11,7 @@ Partial Friend Class sellaTiaObvebexTools
   ''' </summary>
   ''' <remarks></remarks>
   Private Sub PipeLevelAndNodeInvertRegeneration()
-    Dim MinInvertLevel As Double
+    Dim PipeEndLevel As Double
     Dim PipeInvertLevel As Double
     Dim NodeInvertLevel As Double
     Dim SelectedNodes As List(Of IFeature)
@@ -61,11 +61,11 @@ Partial Friend Class sellaTiaObvebexTools
         UpstrPipeList = GetNodeConnectedPipesLeadingOut(UpstrNode)
         If UpstrPipeList IsNot Nothing AndAlso UpstrPipeList.Count > 0 Then
           For j = 0 To UpstrPipeList.Count - 1
-            MinInvertLevel = GetPipeUpstreamLevel(UpstrPipeList.Item(j), True)
+            PipeEndLevel = GetPipeUpstreamLevel(UpstrPipeList.Item(j), True)
             ' Integer.MaxValue is treated as "no level stored". Such ends are left out of the
             ' minimum, so a pipe without a level cannot lower the manhole.
-            If MinInvertLevel <> Integer.MaxValue Then
-              If PipeInvertLevel > MinInvertLevel Then PipeInvertLevel = MinInvertLevel
+            If PipeEndLevel <> Integer.MaxValue Then
+              If PipeInvertLevel > PipeEndLevel Then PipeInvertLevel = PipeEndLevel
             End If
           Next
         End If
@@ -73,9 +73,9 @@ Partial Friend Class sellaTiaObvebexTools
         DownstrPipeList = GetNodeConnectedPipesLeadingIn(UpstrNode)
         If DownstrPipeList IsNot Nothing AndAlso DownstrPipeList.Count > 0 Then
           For j = 0 To DownstrPipeList.Count - 1
-            MinInvertLevel = GetPipeDownstreamLevel(DownstrPipeList.Item(j), True)
-            If MinInvertLevel <> Integer.MaxValue Then
-              If PipeInvertLevel > MinInvertLevel Then PipeInvertLevel = MinInvertLevel
+            PipeEndLevel = GetPipeDownstreamLevel(DownstrPipeList.Item(j), True)
+            If PipeEndLevel <> Integer.MaxValue Then
+              If PipeInvertLevel > PipeEndLevel Then PipeInvertLevel = PipeEndLevel
             End If
           Next
         End If
@@ -92,11 +92,11 @@ Partial Friend Class sellaTiaObvebexTools
 
         If UpstrPipeList IsNot Nothing AndAlso UpstrPipeList.Count > 0 Then
           For j = 0 To UpstrPipeList.Count - 1
-            MinInvertLevel = GetPipeUpstreamLevel(UpstrPipeList.Item(j), True)
+            PipeEndLevel = GetPipeUpstreamLevel(UpstrPipeList.Item(j), True)
             ' This runs only after the manhole invert is final. Any outgoing pipe whose start
             ' level is at or below the manhole invert has that level cleared to Integer.MaxValue.
             ' In the example, the 100.8 end is cleared and the 101.5 end keeps its own level.
-            If MinInvertLevel <> Integer.MaxValue AndAlso MinInvertLevel <= NodeInvertLevel Then
+            If PipeEndLevel <> Integer.MaxValue AndAlso PipeEndLevel <= NodeInvertLevel Then
               SetPipeUpstreamLevel(UpstrPipeList.Item(j), Integer.MaxValue)
             End If
           Next
@@ -104,8 +104,8 @@ Partial Friend Class sellaTiaObvebexTools
 
         If DownstrPipeList IsNot Nothing AndAlso DownstrPipeList.Count > 0 Then
           For j = 0 To DownstrPipeList.Count - 1
-            MinInvertLevel = GetPipeDownstreamLevel(DownstrPipeList.Item(j), True)
-            If MinInvertLevel <> Integer.MaxValue AndAlso MinInvertLevel <= NodeInvertLevel Then
+            PipeEndLevel = GetPipeDownstreamLevel(DownstrPipeList.Item(j), True)
+            If PipeEndLevel <> Integer.MaxValue AndAlso PipeEndLevel <= NodeInvertLevel Then
               SetPipeDownstreamLevel(DownstrPipeList.Item(j), Integer.MaxValue)
             End If
           Next
