@@ -12,7 +12,7 @@ Partial Friend Class sellaTiaObvebexTools
   ''' <remarks></remarks>
   Private Sub PipeLevelAndNodeInvertRegeneration()
     Dim PipeEndLevel As Double
-    Dim PipeInvertLevel As Double
+    Dim MinPipeEndLevel As Double
     Dim NodeInvertLevel As Double
     Dim SelectedNodes As List(Of IFeature)
     Dim UpstrPipeList As List(Of IFeature)
@@ -55,7 +55,7 @@ Partial Friend Class sellaTiaObvebexTools
 
         ' Double.MaxValue is the start value for the minimum search. If it is still this value
         ' after both loops, no connected pipe had a level.
-        PipeInvertLevel = Double.MaxValue
+        MinPipeEndLevel = Double.MaxValue
         NodeInvertLevel = GetNodeInvertLevel(UpstrNode)
 
         UpstrPipeList = GetNodeConnectedPipesLeadingOut(UpstrNode)
@@ -65,7 +65,7 @@ Partial Friend Class sellaTiaObvebexTools
             ' Integer.MaxValue is treated as "no level stored". Such ends are left out of the
             ' minimum, so a pipe without a level cannot lower the manhole.
             If PipeEndLevel <> Integer.MaxValue Then
-              If PipeInvertLevel > PipeEndLevel Then PipeInvertLevel = PipeEndLevel
+              If MinPipeEndLevel > PipeEndLevel Then MinPipeEndLevel = PipeEndLevel
             End If
           Next
         End If
@@ -75,16 +75,16 @@ Partial Friend Class sellaTiaObvebexTools
           For j = 0 To DownstrPipeList.Count - 1
             PipeEndLevel = GetPipeDownstreamLevel(DownstrPipeList.Item(j), True)
             If PipeEndLevel <> Integer.MaxValue Then
-              If PipeInvertLevel > PipeEndLevel Then PipeInvertLevel = PipeEndLevel
+              If MinPipeEndLevel > PipeEndLevel Then MinPipeEndLevel = PipeEndLevel
             End If
           Next
         End If
 
-        If PipeInvertLevel <> Double.MaxValue Then
+        If MinPipeEndLevel <> Double.MaxValue Then
           ' The manhole invert is lowered to the lowest pipe end, or taken from it when the
           ' manhole has none, but never raised. For example, a manhole at 101.2 with pipe ends at
           ' 100.8 and 101.5 becomes 100.8.
-          If NodeInvertLevel = Integer.MaxValue OrElse NodeInvertLevel > PipeInvertLevel Then NodeInvertLevel = PipeInvertLevel
+          If NodeInvertLevel = Integer.MaxValue OrElse NodeInvertLevel > MinPipeEndLevel Then NodeInvertLevel = MinPipeEndLevel
         End If
         ' The node is written even when its level is unchanged. A node with no level and no pipe
         ' levels gets Integer.MaxValue written back.
