@@ -342,14 +342,14 @@ Partial Friend Class sellaTiaObvebexTools
                     Dim h As Integer = lstInflow.Count - 1
                     Dim hNodes As Integer = lstNodes.Count - 1
 
-                    Dim h3 As Integer = 0
+                    Dim progress As Integer = 0
                     Dim bestIndex As Integer
                     Dim bestDistance As Double
                     For i As Integer = 0 To h
                         ' Progress example: 4 inflows give 0, 25, 50 and 75; 100 is not
                         ' reached inside the loop.
-                        h3 = CInt(100 * i / (h + 1))
-                        sellaTiaService.ProgressValue(h3)
+                        progress = CInt(100 * i / (h + 1))
+                        sellaTiaService.ProgressValue(progress)
 
                         ' Cleared first so an inflow with no eligible node ends unconnected
                         ' rather than keeping an earlier link.
@@ -417,7 +417,7 @@ Partial Friend Class sellaTiaObvebexTools
         If lstPipes IsNot Nothing AndAlso lstPipes.Count > 0 Then
 
             Dim h As Integer = lstPipes.Count - 1
-            Dim h3 As Integer = 0
+            Dim progress As Integer = 0
 
             Dim netPipeType As Integer = -1
             Dim netNode1 As Integer = -1
@@ -432,8 +432,8 @@ Partial Friend Class sellaTiaObvebexTools
             ' unselected pipe is typed from the selected pipes alone.
             For i As Integer = 0 To h
                 ' Both passes drive the progress bar from 0 again.
-                h3 = CInt(100 * i / (h + 1))
-                sellaTiaService.ProgressValue(h3)
+                progress = CInt(100 * i / (h + 1))
+                sellaTiaService.ProgressValue(progress)
 
                 nodUpstream = GetPipeUpstreamNode(lstPipes(i))
                 SetNodeNetType(nodUpstream, netPipeType)
@@ -443,8 +443,8 @@ Partial Friend Class sellaTiaObvebexTools
             Next
 
             For i As Integer = 0 To h
-                h3 = CInt(100 * i / (h + 1))
-                sellaTiaService.ProgressValue(h3)
+                progress = CInt(100 * i / (h + 1))
+                sellaTiaService.ProgressValue(progress)
 
                 netPipeType = GetPipeNetType(lstPipes(i))
                 nodUpstream = GetPipeUpstreamNode(lstPipes(i))
@@ -521,13 +521,13 @@ Partial Friend Class sellaTiaObvebexTools
 
         If lstNodes IsNot Nothing AndAlso lstNodes.Count > 0 Then
             Dim h As Integer = lstNodes.Count - 1
-            Dim h3 As Integer = 0
+            Dim progress As Integer = 0
 
             Dim netNodeType As Integer = -1
             Dim lstCatchmentsForNode As List(Of IFeature) = Nothing
             For i As Integer = 0 To h
-                h3 = CInt(100 * i / (h + 1))
-                sellaTiaService.ProgressValue(h3)
+                progress = CInt(100 * i / (h + 1))
+                sellaTiaService.ProgressValue(progress)
 
                 netNodeType = GetNodeNetType(lstNodes(i))
                 lstCatchmentsForNode = GetNodeConnectedCatchments(lstNodes(i))
@@ -585,12 +585,12 @@ Partial Friend Class sellaTiaObvebexTools
 
                 Dim h As Integer = lstHouses.Count - 1
                 Dim h2 As Integer = tblPipes.Features.Count - 1
-                Dim h3 As Integer = 0
+                Dim progress As Integer = 0
 
                 For i As Integer = 0 To h
 
-                    h3 = CInt(100 * i / (h + 1))
-                    sellaTiaService.ProgressValue(h3)
+                    progress = CInt(100 * i / (h + 1))
+                    sellaTiaService.ProgressValue(progress)
 
                     nodDownstream = GetPipeDownstreamNode(lstHouses(i))
                     ' House connections with no downstream node, or a disabled one, are
