@@ -918,7 +918,7 @@ Partial Public Class sellaTiaObvebexSewer
                                                                       LongSectionName As String, _
                                                                       MaxLengthOfLongSectionPart As Integer, _
                                                                       GetTerrainBreaks As Boolean) As String
-        Dim NumberOfLines As Integer = ListOfUsek.Count - 1
+        Dim LastLineIndex As Integer = ListOfUsek.Count - 1
         Dim PartNumber As Integer = 1
         Dim LengthOfCutLongSection As Double = 0.0
         Dim LengthOfLinePart As Double = 0.0
@@ -929,7 +929,7 @@ Partial Public Class sellaTiaObvebexSewer
         Dim PartOfThePipeline As New Generic.List(Of sellaTia.TypeLib.IFeature)
         ' A segment is never split, so a part can be longer than the limit when one segment alone
         ' is longer.
-        For i As Integer = 0 To NumberOfLines
+        For i As Integer = 0 To LastLineIndex
             LengthOfLinePart = sellaTiaObvebexMath.LengthOfPolyline(ListOfUsek(i).GraphicObject.Vertexes)
             ' Parts are filled greedily with whole segments. Example with limit 100 and segments
             ' 40, 50, 30, 70: 40+50=90 fits, and adding 30 gives 120, so part 1 (90) is exported
