@@ -250,9 +250,9 @@ Partial Class sellaTiaObvebexSelection
                 Dim strFileName As String = String.Empty
                 Dim sewerName As String = String.Empty
                 Dim g_progress As Integer = 0
-                Dim count_of_rows As Integer = dtRows.Length - 1
-                For r As Integer = 0 To count_of_rows
-                    g_progress = ((100 * r) / (count_of_rows + 1))
+                Dim last_row_index As Integer = dtRows.Length - 1
+                For r As Integer = 0 To last_row_index
+                    g_progress = ((100 * r) / (last_row_index + 1))
                     sellaTiaObvebexMain.sellaTiaService.ProgressValue(g_progress)
                     If dtRows(r)("nazev").GetType IsNot GetType(DBNull) Then
                         sewerName = dtRows(r)("nazev").ToString.Trim
