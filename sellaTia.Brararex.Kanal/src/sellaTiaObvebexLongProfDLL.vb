@@ -450,8 +450,7 @@ Friend Class sellaTiaObvebexLongProfDLL
     ''' </summary>
     Public Sub OpenLongProf(ListOfUsek As List(Of IFeature))
         If Not ListOfUsek Is Nothing AndAlso ListOfUsek.Count > 0 Then
-            Dim arr_tmp As IFeature() = ListOfUsek.ToArray
-            m_ListOfUsek = arr_tmp.ToList()
+            m_ListOfUsek = ListOfUsek.ToList()
             RunDataTransferProcedure(False)
         End If
     End Sub
