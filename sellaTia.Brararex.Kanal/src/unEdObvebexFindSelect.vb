@@ -30,13 +30,13 @@ Module unEdObvebexFindSelect
     ''' </summary>
     Friend Function GetNodeConnectedLineFeatureLeadingIn(ByVal uzel As sellaTia.TypeLib.IFeature, ByVal line_feature_table_name As String) As Generic.List(Of sellaTia.TypeLib.IFeature)
         Try
-            Dim vodojemy As List(Of sellaTia.TypeLib.IFeature) = sellaTiaObvebexMain.sellaTiaService.GetListOfUpstreamFeatures(uzel)
-            If vodojemy IsNot Nothing AndAlso vodojemy.Count > 0 Then
+            Dim connected_features As List(Of sellaTia.TypeLib.IFeature) = sellaTiaObvebexMain.sellaTiaService.GetListOfUpstreamFeatures(uzel)
+            If connected_features IsNot Nothing AndAlso connected_features.Count > 0 Then
                 Dim list_of_pipes As List(Of sellaTia.TypeLib.IFeature) = Nothing
-                For i As Integer = 0 To vodojemy.Count - 1
-                    If String.Equals(vodojemy.Item(i).Parent.Name, line_feature_table_name) Then
+                For i As Integer = 0 To connected_features.Count - 1
+                    If String.Equals(connected_features.Item(i).Parent.Name, line_feature_table_name) Then
                         If list_of_pipes Is Nothing Then list_of_pipes = New List(Of sellaTia.TypeLib.IFeature)
-                        list_of_pipes.Add(vodojemy.Item(i))
+                        list_of_pipes.Add(connected_features.Item(i))
                     End If
                 Next
                 Return list_of_pipes
@@ -52,13 +52,13 @@ Module unEdObvebexFindSelect
     ''' </summary>
     Friend Function GetNodeConnectedLineFeatureLeadingOut(ByVal uzel As sellaTia.TypeLib.IFeature, ByVal line_feature_table_name As String) As Generic.List(Of sellaTia.TypeLib.IFeature)
         Try
-            Dim vodojemy As List(Of sellaTia.TypeLib.IFeature) = sellaTiaObvebexMain.sellaTiaService.GetListOfDownstreamFeatures(uzel)
-            If vodojemy IsNot Nothing AndAlso vodojemy.Count > 0 Then
+            Dim connected_features As List(Of sellaTia.TypeLib.IFeature) = sellaTiaObvebexMain.sellaTiaService.GetListOfDownstreamFeatures(uzel)
+            If connected_features IsNot Nothing AndAlso connected_features.Count > 0 Then
                 Dim list_of_pipes As List(Of sellaTia.TypeLib.IFeature) = Nothing
-                For i As Integer = 0 To vodojemy.Count - 1
-                    If String.Equals(vodojemy.Item(i).Parent.Name, line_feature_table_name) Then
+                For i As Integer = 0 To connected_features.Count - 1
+                    If String.Equals(connected_features.Item(i).Parent.Name, line_feature_table_name) Then
                         If list_of_pipes Is Nothing Then list_of_pipes = New List(Of sellaTia.TypeLib.IFeature)
-                        list_of_pipes.Add(vodojemy.Item(i))
+                        list_of_pipes.Add(connected_features.Item(i))
                     End If
                 Next
                 Return list_of_pipes
@@ -98,13 +98,13 @@ Module unEdObvebexFindSelect
     ''' </summary>
     Friend Function GetNodeConnectedCatchments(ByVal uzel As sellaTia.TypeLib.IFeature) As Generic.List(Of sellaTia.TypeLib.IFeature)
         Try
-            Dim vodojemy As List(Of sellaTia.TypeLib.IFeature) = sellaTiaObvebexMain.sellaTiaService.GetListOfUpstreamFeatures(uzel)
-            If vodojemy IsNot Nothing AndAlso vodojemy.Count > 0 Then
+            Dim connected_features As List(Of sellaTia.TypeLib.IFeature) = sellaTiaObvebexMain.sellaTiaService.GetListOfUpstreamFeatures(uzel)
+            If connected_features IsNot Nothing AndAlso connected_features.Count > 0 Then
                 Dim list_of_cathments As List(Of sellaTia.TypeLib.IFeature) = Nothing
-                For i As Integer = 0 To vodojemy.Count - 1
-                    If String.Equals(vodojemy.Item(i).Parent.Name, "povodi") Then
+                For i As Integer = 0 To connected_features.Count - 1
+                    If String.Equals(connected_features.Item(i).Parent.Name, "povodi") Then
                         If list_of_cathments Is Nothing Then list_of_cathments = New List(Of sellaTia.TypeLib.IFeature)
-                        list_of_cathments.Add(vodojemy.Item(i))
+                        list_of_cathments.Add(connected_features.Item(i))
                     End If
                 Next
                 Return list_of_cathments
@@ -120,13 +120,13 @@ Module unEdObvebexFindSelect
     ''' </summary>
     Friend Function GetNodeConnectedNodeInflows(ByVal uzel As sellaTia.TypeLib.IFeature) As Generic.List(Of sellaTia.TypeLib.IFeature)
         Try
-            Dim vodojemy As List(Of sellaTia.TypeLib.IFeature) = sellaTiaObvebexMain.sellaTiaService.GetListOfUpstreamFeatures(uzel)
-            If vodojemy IsNot Nothing AndAlso vodojemy.Count > 0 Then
+            Dim connected_features As List(Of sellaTia.TypeLib.IFeature) = sellaTiaObvebexMain.sellaTiaService.GetListOfUpstreamFeatures(uzel)
+            If connected_features IsNot Nothing AndAlso connected_features.Count > 0 Then
                 Dim list_of_inflows As List(Of sellaTia.TypeLib.IFeature) = Nothing
-                For i As Integer = 0 To vodojemy.Count - 1
-                    If String.Equals(vodojemy.Item(i).Parent.Name, "uzlovy_vtok") Then
+                For i As Integer = 0 To connected_features.Count - 1
+                    If String.Equals(connected_features.Item(i).Parent.Name, "uzlovy_vtok") Then
                         If list_of_inflows Is Nothing Then list_of_inflows = New List(Of sellaTia.TypeLib.IFeature)
-                        list_of_inflows.Add(vodojemy.Item(i))
+                        list_of_inflows.Add(connected_features.Item(i))
                     End If
                 Next
                 Return list_of_inflows
