@@ -32,14 +32,14 @@ Module unEdObvebexFindSelect
         Try
             Dim connected_features As List(Of sellaTia.TypeLib.IFeature) = sellaTiaObvebexMain.sellaTiaService.GetListOfUpstreamFeatures(uzel)
             If connected_features IsNot Nothing AndAlso connected_features.Count > 0 Then
-                Dim list_of_pipes As List(Of sellaTia.TypeLib.IFeature) = Nothing
+                Dim list_of_line_features As List(Of sellaTia.TypeLib.IFeature) = Nothing
                 For i As Integer = 0 To connected_features.Count - 1
                     If String.Equals(connected_features.Item(i).Parent.Name, line_feature_table_name) Then
-                        If list_of_pipes Is Nothing Then list_of_pipes = New List(Of sellaTia.TypeLib.IFeature)
-                        list_of_pipes.Add(connected_features.Item(i))
+                        If list_of_line_features Is Nothing Then list_of_line_features = New List(Of sellaTia.TypeLib.IFeature)
+                        list_of_line_features.Add(connected_features.Item(i))
                     End If
                 Next
-                Return list_of_pipes
+                Return list_of_line_features
             End If
         Catch ex As Exception
             GlobalWriteError("unEdObvebexFindSelect:GetNodeConnectedLineFeatureLeadingIn", ex, "")
@@ -54,14 +54,14 @@ Module unEdObvebexFindSelect
         Try
             Dim connected_features As List(Of sellaTia.TypeLib.IFeature) = sellaTiaObvebexMain.sellaTiaService.GetListOfDownstreamFeatures(uzel)
             If connected_features IsNot Nothing AndAlso connected_features.Count > 0 Then
-                Dim list_of_pipes As List(Of sellaTia.TypeLib.IFeature) = Nothing
+                Dim list_of_line_features As List(Of sellaTia.TypeLib.IFeature) = Nothing
                 For i As Integer = 0 To connected_features.Count - 1
                     If String.Equals(connected_features.Item(i).Parent.Name, line_feature_table_name) Then
-                        If list_of_pipes Is Nothing Then list_of_pipes = New List(Of sellaTia.TypeLib.IFeature)
-                        list_of_pipes.Add(connected_features.Item(i))
+                        If list_of_line_features Is Nothing Then list_of_line_features = New List(Of sellaTia.TypeLib.IFeature)
+                        list_of_line_features.Add(connected_features.Item(i))
                     End If
                 Next
-                Return list_of_pipes
+                Return list_of_line_features
             End If
         Catch ex As Exception
             GlobalWriteError("unEdObvebexFindSelect:GetNodeConnectedLineFeatureLeadingOut", ex, "")
