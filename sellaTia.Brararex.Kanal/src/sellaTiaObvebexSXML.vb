@@ -203,7 +203,7 @@ Module sellaTiaObvebexSXML
                 position = 0
                 Dim in_right_side As Boolean = True
                 Dim list_of_house_connections As List(Of IFeature) = Nothing
-                Dim list_of_node As List(Of IFeature) = Nothing
+                Dim list_of_pipes_leading_in As List(Of IFeature) = Nothing
 
                 For i As Integer = 0 To ListOfUsek.Count - 1
                     If String.Equals(ListOfUsek(i).Parent.Name, "k_usek") = True Then
@@ -222,14 +222,14 @@ Module sellaTiaObvebexSXML
                     list_of_house_connections = sellaTiaObvebexMain.sellaTiaService.Table("k_uzel").SelectFeatures(String.Format("TO_FEATURE_ID='{0}' AND SUB_TYPE=199", ListOfUsek(i).sellaTiaID))
                     If list_of_house_connections IsNot Nothing AndAlso list_of_house_connections.Count > 0 Then
                         For u As Integer = 0 To list_of_house_connections.Count - 1
-                            list_of_node = unEdObvebexFindSelect.GetNodeConnectedPipesLeadingIn(list_of_house_connections(u))
+                            list_of_pipes_leading_in = unEdObvebexFindSelect.GetNodeConnectedPipesLeadingIn(list_of_house_connections(u))
                             ' Only a connection node with exactly one pipe leading into it is
                             ' exported; nodes with none or several are skipped silently. The
                             ' side is judged from that pipe's first vertex against the
                             ' straight line from the segment's first to its last vertex, so a
                             ' bent segment is treated as that straight line.
-                            If (list_of_node IsNot Nothing AndAlso list_of_node.Count = 1) Then
-                                If (sellaTiaObvebexMath.DirectionOfPointFromLineSegment(ListOfUsek(i).GraphicObject.Vertexes(0), ListOfUsek(i).GraphicObject.Vertexes(ListOfUsek(i).GraphicObject.Vertexes.Count - 1), list_of_node(0).GraphicObject.Vertexes(0)) = 1) Then
+                            If (list_of_pipes_leading_in IsNot Nothing AndAlso list_of_pipes_leading_in.Count = 1) Then
+                                If (sellaTiaObvebexMath.DirectionOfPointFromLineSegment(ListOfUsek(i).GraphicObject.Vertexes(0), ListOfUsek(i).GraphicObject.Vertexes(ListOfUsek(i).GraphicObject.Vertexes.Count - 1), list_of_pipes_leading_in(0).GraphicObject.Vertexes(0)) = 1) Then
                                     in_right_side = True
                                 Else
                                     in_right_side = False
@@ -240,7 +240,7 @@ Module sellaTiaObvebexSXML
                                 ' overload. The feature passed is the pipe leading into the
                                 ' node, not the node itself, so id, dn, flow and name all come
                                 ' from that pipe.
-                                element = CreateTopologySewerInnerPieceElement(xmlDoc, position + lenght * list_of_house_connections(u).ToConnection.FeatureAddress / 100.0, list_of_node(0), in_right_side)
+                                element = CreateTopologySewerInnerPieceElement(xmlDoc, position + lenght * list_of_house_connections(u).ToConnection.FeatureAddress / 100.0, list_of_pipes_leading_in(0), in_right_side)
                                 mainElement.AppendChild(element)
                             End If
                         Next
