@@ -584,14 +584,14 @@ Friend Module sellaTiaObvebexRationalMethod
                     Else
                         rm_maslo_link_dict_of_flow_diagram = New Dictionary(Of String, List(Of structMasloFlowDiagramRecord))
                     End If
-                    Dim lstUpstrFE As List(Of IFeature) = sellaTiaService.Table("k_usek").SelectFeatures("ENABLED=True")
-                    For i As Integer = 0 To lstUpstrFE.Count - 1
-                        rm_maslo_link_dict_of_flow_diagram.Add(lstUpstrFE.Item(i).sellaTiaID, New List(Of structMasloFlowDiagramRecord))
+                    Dim lstEnabledFeatures As List(Of IFeature) = sellaTiaService.Table("k_usek").SelectFeatures("ENABLED=True")
+                    For i As Integer = 0 To lstEnabledFeatures.Count - 1
+                        rm_maslo_link_dict_of_flow_diagram.Add(lstEnabledFeatures.Item(i).sellaTiaID, New List(Of structMasloFlowDiagramRecord))
                     Next
-                    lstUpstrFE = sellaTiaService.Table("k_otvor").SelectFeatures("ENABLED=True")
-                    If lstUpstrFE IsNot Nothing AndAlso lstUpstrFE.Count > 0 Then
-                        For i As Integer = 0 To lstUpstrFE.Count - 1
-                            rm_maslo_link_dict_of_flow_diagram.Add(lstUpstrFE.Item(i).sellaTiaID, New List(Of structMasloFlowDiagramRecord))
+                    lstEnabledFeatures = sellaTiaService.Table("k_otvor").SelectFeatures("ENABLED=True")
+                    If lstEnabledFeatures IsNot Nothing AndAlso lstEnabledFeatures.Count > 0 Then
+                        For i As Integer = 0 To lstEnabledFeatures.Count - 1
+                            rm_maslo_link_dict_of_flow_diagram.Add(lstEnabledFeatures.Item(i).sellaTiaID, New List(Of structMasloFlowDiagramRecord))
                         Next
                     End If
 
@@ -600,9 +600,9 @@ Friend Module sellaTiaObvebexRationalMethod
                     Else
                         rm_maslo_node_dict_of_flow_diagram = New Dictionary(Of String, List(Of structMasloFlowDiagramRecord))
                     End If
-                    lstUpstrFE = sellaTiaService.Table("k_uzel").SelectFeatures("ENABLED=True")
-                    For i As Integer = 0 To lstUpstrFE.Count - 1
-                        rm_maslo_node_dict_of_flow_diagram.Add(lstUpstrFE.Item(i).sellaTiaID, New List(Of structMasloFlowDiagramRecord))
+                    lstEnabledFeatures = sellaTiaService.Table("k_uzel").SelectFeatures("ENABLED=True")
+                    For i As Integer = 0 To lstEnabledFeatures.Count - 1
+                        rm_maslo_node_dict_of_flow_diagram.Add(lstEnabledFeatures.Item(i).sellaTiaID, New List(Of structMasloFlowDiagramRecord))
                     Next
 
                     Dim strMasloFileName As String = GetNewFileByGetProjectDirectoryAndName("_maslo.txt")
