@@ -1860,11 +1860,11 @@ Friend Module sellaTiaObvebexAttributes
             uzel.DataRow("dno") = value
             ' projdi napojené úseky a odstraní lep. výšky
             Dim invertLevelOfPipe As Double = 0
-            Dim invertLevelTable As IFeatureTable = sellaTiaObvebexMain.sellaTiaService.Table("k_usek")
+            Dim pipeTable As IFeatureTable = sellaTiaObvebexMain.sellaTiaService.Table("k_usek")
             ' Pipes that end at this node have their stored downstream level compared with the new
             ' invert. With a new invert of 250.300, a pipe with vytok 250.250 or 250.300 is
             ' cleared, and one with 250.500 keeps its value.
-            Dim query As List(Of IFeature) = invertLevelTable.SelectFeatures(String.Format("TO_FEATURE_ID='{0}'", uzel.sellaTiaID))
+            Dim query As List(Of IFeature) = pipeTable.SelectFeatures(String.Format("TO_FEATURE_ID='{0}'", uzel.sellaTiaID))
             If Not (query Is Nothing) AndAlso query.Count > 0 Then
                 For Each item As IFeature In query
                     ' direct_value True reads only a level stored on the pipe itself. An empty
@@ -1876,7 +1876,7 @@ Friend Module sellaTiaObvebexAttributes
             End If
 
             ' Pipes that start at this node get the same treatment for their upstream level.
-            query = invertLevelTable.SelectFeatures(String.Format("FROM_FEATURE_ID='{0}'", uzel.sellaTiaID))
+            query = pipeTable.SelectFeatures(String.Format("FROM_FEATURE_ID='{0}'", uzel.sellaTiaID))
             If Not (query Is Nothing) AndAlso query.Count > 0 Then
                 For Each item As IFeature In query
                     invertLevelOfPipe = GetPipeUpstreamLevel(item, True)
