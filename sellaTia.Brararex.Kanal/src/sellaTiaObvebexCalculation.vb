@@ -94,7 +94,7 @@ Module sellaTiaObvebexCalculation
                         ' When no length is stored, it is measured from the geometry and written
                         ' back. A stored length is used as is; a stored 0 skips the slope through
                         ' the check below.
-                        If pipe_length = 2147483647.0 Then
+                        If pipe_length = Integer.MaxValue Then
                             pipe_length = LengthOfPolyline(usek.GraphicObject.Vertexes)
                             ' The 0.1 m floor keeps degenerate geometry from dividing by zero or
                             ' giving huge slopes.
@@ -109,7 +109,7 @@ Module sellaTiaObvebexCalculation
                     'slope recalculation
                     Dim up_level As Double = GetPipeUpstreamLevel(usek, False)
                     Dim dn_level As Double = GetPipeDownstreamLevel(usek, False)
-                    If up_level <> 2147483647.0 AndAlso dn_level <> 2147483647.0 AndAlso pipe_length > 0D Then
+                    If up_level <> Integer.MaxValue AndAlso dn_level <> Integer.MaxValue AndAlso pipe_length > 0D Then
                         ' For example, inverts 100.50 and 100.20 over 60 m give 1000 × 0.30 / 60 =
                         ' 5.0. The result is negative when the downstream end is higher. The
                         ' unrounded length is used, not the stored one.
@@ -173,7 +173,7 @@ Module sellaTiaObvebexCalculation
                     If what_to_recompute = 2 OrElse what_to_recompute = 3 Then
                         'search only one attributes - nowadays we use 25-Qt
                         q_skut = GetPipeRealFlow(usek)
-                        If q_skut = 2147483647.0 Then
+                        If q_skut = Integer.MaxValue Then
                             boolEval_q_skut = False
                         End If
                     End If
@@ -182,7 +182,7 @@ Module sellaTiaObvebexCalculation
                     If boolEval_q_skut Then
                         Dim pipe_slope As Double = GetPipeSlope(usek, True)
 
-                        If pipe_slope <> 2147483647.0 Then
+                        If pipe_slope <> Integer.MaxValue Then
                             ' The slope attribute is in per mille, and dividing by 1000 gives m/m:
                             ' 5.0 becomes 0.005.
                             pipe_slope = pipe_slope / clipperlib_scale
@@ -262,7 +262,7 @@ Module sellaTiaObvebexCalculation
         Try
             If usek IsNot Nothing Then
                 Dim pipe_slope As Double = GetPipeSlope(usek, True)
-                If pipe_slope <> 2147483647.0 Then
+                If pipe_slope <> Integer.MaxValue Then
                     pipe_slope = pipe_slope / clipperlib_scale
 
                     Dim profile_typ As Integer
@@ -316,9 +316,9 @@ Module sellaTiaObvebexCalculation
         Try
             If uzel IsNot Nothing AndAlso uzel.Enabled Then
                 Dim uzel_tery_down As Double = GetNodeTerrainLevel(uzel)
-                If uzel_tery_down <> 2147483647.0 Then
+                If uzel_tery_down <> Integer.MaxValue Then
                     Dim uzel_hladina_max_down As Double = GetNodeMaxWaterLevel(uzel)
-                    If uzel_hladina_max_down <> 2147483647.0 Then
+                    If uzel_hladina_max_down <> Integer.MaxValue Then
                         ' Positive depth means the maximum level is below terrain: terrain 250.40
                         ' and level 249.90 give 0.50. Disabled nodes are skipped.
                         Dim up_depth As Double = uzel_tery_down - uzel_hladina_max_down
@@ -361,10 +361,10 @@ Module sellaTiaObvebexCalculation
                     If uzel_up IsNot Nothing AndAlso uzel_dn IsNot Nothing Then
                         Dim uzel_up_tery As Double = GetNodeTerrainLevel(uzel_up)
                         Dim uzel_dn_tery As Double = GetNodeTerrainLevel(uzel_dn)
-                        If uzel_up_tery <> 2147483647.0 AndAlso uzel_dn_tery <> 2147483647.0 Then
+                        If uzel_up_tery <> Integer.MaxValue AndAlso uzel_dn_tery <> Integer.MaxValue Then
                             Dim uzel_up_max_hladina As Double = GetPipeMaxUpstreamWaterLevel(usek)
                             Dim uzel_dn_max_hladina As Double = GetPipeMaxDownstreamWaterLevel(usek)
-                            If uzel_up_max_hladina <> 2147483647.0 AndAlso uzel_dn_max_hladina <> 2147483647.0 Then
+                            If uzel_up_max_hladina <> Integer.MaxValue AndAlso uzel_dn_max_hladina <> Integer.MaxValue Then
                                 Dim i_pr_hloubka As Double = uzel_up_tery - uzel_up_max_hladina
                                 Dim i_zp_hloubka As Double = uzel_dn_tery - uzel_dn_max_hladina
                                 SetPipeUpstreamWaterDepth(usek, Math.Round(i_pr_hloubka, 2))
@@ -431,9 +431,9 @@ Module sellaTiaObvebexCalculation
                             Next
                             If max_ind > -1 AndAlso max_L > 0.0 Then
                                 Dim dh_up As Double = GetNodeTerrainLevel(uzel)
-                                If dh_up <> 2147483647.0 Then
+                                If dh_up <> Integer.MaxValue Then
                                     Dim dh_povodi As Double = arrP(max_ind).Z
-                                    If dh_povodi <> 2147483647.0 Then
+                                    If dh_povodi <> Integer.MaxValue Then
                                         Dim skl_povodi As Double = (dh_povodi - dh_up) / max_L
                                         ' The floor also covers zero and negative slopes, where
                                         ' the farthest vertex is not above the node. It keeps the
@@ -480,7 +480,7 @@ Module sellaTiaObvebexCalculation
                     For j As Integer = 0 To listCatch.Count - 1
                         act_area = GetCatchmentArea(listCatch.Item(j))
                         ' A missing area counts as 0 instead of adding 2147483647.0 into the sum.
-                        If act_area = 2147483647.0 Then act_area = 0D
+                        If act_area = Integer.MaxValue Then act_area = 0D
                         node_area = node_area + act_area
                     Next
                 End If
@@ -521,13 +521,13 @@ Module sellaTiaObvebexCalculation
                 listLink = sellaTiaService.Table("k_usek").SelectFeatures(String.Format("ENABLED=True and c_povodi='{0}'", actCatch))
                 If listLink IsNot Nothing AndAlso listLink.Count > 0 Then
                     cat_area = GetCatchmentArea(listCatch.Item(j))
-                    If cat_area = 2147483647.0 Then cat_area = 0D
+                    If cat_area = Integer.MaxValue Then cat_area = 0D
                     tot_len = 0D
                     i_num = listLink.Count - 1
                     'all links of act_catch must ENABLED = True
                     For i As Integer = 0 To i_num
                         lin_len = GetPipeLength(listLink.Item(i), False)
-                        If lin_len = 2147483647.0 Then lin_len = 0D
+                        If lin_len = Integer.MaxValue Then lin_len = 0D
                         tot_len = tot_len + lin_len
                     Next
                     For i As Integer = 0 To i_num
@@ -573,7 +573,7 @@ Module sellaTiaObvebexCalculation
                 If listInflow IsNot Nothing AndAlso listInflow.Count > 0 Then
                     For j As Integer = 0 To listInflow.Count - 1
                         act_flow = GetNodeInflowValue(listInflow.Item(j))
-                        If act_flow = 2147483647.0 Then act_flow = 0D
+                        If act_flow = Integer.MaxValue Then act_flow = 0D
                         node_flow = node_flow + act_flow
                     Next
                 End If
@@ -612,7 +612,7 @@ Module sellaTiaObvebexCalculation
                 If listInhab IsNot Nothing AndAlso listInhab.Count > 0 Then
                     For j As Integer = 0 To listInhab.Count - 1
                         act_inhab = GetCatchmentInhabitant(listInhab.Item(j))
-                        If act_inhab = 2147483647.0 Then act_inhab = 0D
+                        If act_inhab = Integer.MaxValue Then act_inhab = 0D
                         node_inhab = node_inhab + act_inhab
                     Next
                 End If
@@ -1044,7 +1044,7 @@ Module sellaTiaObvebexCalculation
             'kotevní bod vytvoří potrubí
             'kotevní bod vytvoří přeliv
             'the mathematical explosion will be the result of comparison
-            If node_level = 2147483647.0 Then node_level = 0D
+            If node_level = Integer.MaxValue Then node_level = 0D
             Dim num_of_links As Integer = ListOfDownstreamLinks.Count - 1
             Dim dblArr(num_of_links) As Double
             For i As Integer = 0 To num_of_links
@@ -1056,7 +1056,7 @@ Module sellaTiaObvebexCalculation
                     dblArr(i) = node_level
                 ElseIf String.Equals(ListOfDownstreamLinks(i).Parent.Name, "k_usek") Then
                     dblArr(i) = GetPipeUpstreamLevel(ListOfDownstreamLinks(i), False)
-                    If dblArr(i) = 2147483647.0 Then dblArr(i) = node_level
+                    If dblArr(i) = Integer.MaxValue Then dblArr(i) = node_level
                 Else
                     dblArr(i) = Double.MaxValue
                 End If
@@ -1085,7 +1085,7 @@ Module sellaTiaObvebexCalculation
         Try
             Dim dLevel As Double = connection_elevation(0)
             ' A missing node invert is compared as 0.
-            If dLevel = 2147483647.0 Then dLevel = 0D
+            If dLevel = Integer.MaxValue Then dLevel = 0D
             For i As Integer = 0 To ListOfDownstreamLinks.Count - 1
                 connection_elevation(i) = Double.MaxValue
                 boolArray(i) = False
@@ -1109,7 +1109,7 @@ Module sellaTiaObvebexCalculation
                     connection_elevation(i) = GetPipeUpstreamLevel(ListOfDownstreamLinks(i), False)
                     ' A pipe with no upstream level is placed at the node invert, so it is always
                     ' flagged.
-                    If connection_elevation(i) = 2147483647.0 Then connection_elevation(i) = dLevel
+                    If connection_elevation(i) = Integer.MaxValue Then connection_elevation(i) = dLevel
                     If Not (connection_elevation(i) - dLevel > FlowThroughSystemBottomLevelDifference) Then boolArray(i) = True
                     If pipes Is Nothing Then pipes = New List(Of Integer)
                     pipes.Add(i)
@@ -1692,7 +1692,7 @@ Module sellaTiaObvebexCalculation
     Friend Function DesignPipeByFlow(ByVal link As IFeature, ByVal qskut As Double) As Boolean
         'Kontrola korektnosti vstupních dat
         Dim L_sklon As Double = GetPipeSlope(link, False)
-        If L_sklon = 2147483647.0 Then Return False
+        If L_sklon = Integer.MaxValue Then Return False
         L_sklon /= 1000.0 ' [‰] -> [m/m]
 
         Dim L_profil_typ As Integer
@@ -1735,7 +1735,7 @@ Module sellaTiaObvebexCalculation
         Try
             'Kontrola korektnosti vstupních dat
             Dim L_sklon As Double = GetPipeSlope(link, False)
-            If L_sklon = 2147483647.0 Then Return False
+            If L_sklon = Integer.MaxValue Then Return False
             L_sklon /= 1000.0 ' [‰] -> [m/m]
 
             Dim L_profil_typ As Integer
@@ -1753,7 +1753,7 @@ Module sellaTiaObvebexCalculation
             Dim L_R_kap As Double = 0D
             ' Starting at 2147483647.0 means that when capacity cannot be computed, the test below
             ' still takes the uniform-flow branch.
-            Dim L_Qkap As Double = 2147483647.0
+            Dim L_Qkap As Double = Integer.MaxValue
             Dim L_Vkap As Double = 0D
             '1-1. Výpočet kapacity zadaného profilu
             If GetAttributesOfProfile_Capacity(HydraulicCalculationAuthor, L_profil_typ, L_profil_sirka, L_profil_vyska, L_profil_geometrie, L_profil_x, L_profil_y, Math.Abs(L_sklon), L_profil_drsnost, L_Qkap, L_Vkap) Then
@@ -1800,7 +1800,7 @@ Module sellaTiaObvebexCalculation
         If ListOfProfileTypesAndDefs IsNot Nothing AndAlso ListOfProfileTypesAndDefs.Count > 0 Then
             'get slope
             Dim L_sklon As Double = GetPipeSlope(link, False)
-            If L_sklon <> 2147483647.0 Then
+            If L_sklon <> Integer.MaxValue Then
                 L_sklon /= 1000.0 ' [‰] -> [m/m]
 
                 'get current profile values
