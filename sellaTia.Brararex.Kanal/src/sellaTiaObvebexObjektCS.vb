@@ -339,7 +339,7 @@ Friend Class sellaTiaObvebexObjektCS
                     If Not node Is Nothing Then
                         invert_level = sellaTiaObvebexAttributes.GetNodeInvertLevel(node)
 
-                        If invert_level = 2147483647.0 Then
+                        If invert_level = Integer.MaxValue Then
                             invert_level = 0
                         End If
                     End If
@@ -835,7 +835,7 @@ Friend Class sellaTiaObvebexObjektCS
                     Dim up_node As sellaTia.TypeLib.IFeature = sellaTiaObvebexAttributes.GetPipeUpstreamNode(pump)
                     ' Integer.MaxValue stays here when there is no upstream node. The depth boxes
                     ' are then left empty instead of showing a level minus the sentinel.
-                    Dim up_invert_level As Double = 2147483647.0
+                    Dim up_invert_level As Double = Integer.MaxValue
                     If up_node Is Nothing = False Then
                         Me.txtFromNode.Text = up_node.sellaTiaID
                         Me.txtFromNode.Tag = up_node.sellaTiaID
@@ -898,10 +898,10 @@ Friend Class sellaTiaObvebexObjektCS
 
                     'start level
                     Dim dval As Double = sellaTiaObvebexAttributes.GetPumpStartLevel(pump)
-                    If dval <> 2147483647.0 Then
+                    If dval <> Integer.MaxValue Then
                         Me.txtStartLevel.Text = Math.Round(dval, 3).ToString
 
-                        If up_invert_level <> 2147483647.0 Then
+                        If up_invert_level <> Integer.MaxValue Then
                             ' Depth below the upstream manhole invert is derived only for display
                             ' and never saved. For example, a start level of 245.5 with an invert
                             ' of 243.2 shows 2.3, rounded to 3 decimals.
@@ -916,10 +916,10 @@ Friend Class sellaTiaObvebexObjektCS
 
                     'stop level
                     dval = sellaTiaObvebexAttributes.GetPumpStopLevel(pump)
-                    If dval <> 2147483647.0 Then
+                    If dval <> Integer.MaxValue Then
                         Me.txtStopLevel.Text = Math.Round(dval, 3).ToString
 
-                        If up_invert_level <> 2147483647.0 Then
+                        If up_invert_level <> Integer.MaxValue Then
                             Me.txtStopDepth.Text = Math.Round(dval - up_invert_level, 3).ToString
                         Else
                             Me.txtStopDepth.Text = String.Empty
@@ -931,7 +931,7 @@ Friend Class sellaTiaObvebexObjektCS
 
                     'constant flow
                     dval = sellaTiaObvebexAttributes.GetPumpConstantFlow(pump)
-                    If dval <> 2147483647.0 Then
+                    If dval <> Integer.MaxValue Then
                         Me.txtQconst.Text = Math.Round(dval, 3).ToString
                     Else
                         Me.txtQconst.Text = String.Empty
@@ -1057,21 +1057,21 @@ Friend Class sellaTiaObvebexObjektCS
             If Me.txtStartLevel.Text.Length > 0 AndAlso Double.TryParse(Me.txtStartLevel.Text, dval) = True Then
                 sellaTiaObvebexAttributes.SetPumpStartLevel(edited_object, dval)
             Else
-                sellaTiaObvebexAttributes.SetPumpStartLevel(edited_object, 2147483647.0)
+                sellaTiaObvebexAttributes.SetPumpStartLevel(edited_object, Integer.MaxValue)
             End If
 
             'stop level
             If Me.txtStopLevel.Text.Length > 0 AndAlso Double.TryParse(Me.txtStopLevel.Text, dval) = True Then
                 sellaTiaObvebexAttributes.SetPumpStopLevel(edited_object, dval)
             Else
-                sellaTiaObvebexAttributes.SetPumpStopLevel(edited_object, 2147483647.0)
+                sellaTiaObvebexAttributes.SetPumpStopLevel(edited_object, Integer.MaxValue)
             End If
 
             'constant flow
             If Me.txtQconst.Text.Length > 0 AndAlso Double.TryParse(Me.txtQconst.Text, dval) = True Then
                 sellaTiaObvebexAttributes.SetPumpConstantFlow(edited_object, dval)
             Else
-                sellaTiaObvebexAttributes.SetPumpConstantFlow(edited_object, 2147483647.0)
+                sellaTiaObvebexAttributes.SetPumpConstantFlow(edited_object, Integer.MaxValue)
             End If
 
             'nastavit d(H-Q) název křivky
