@@ -57,18 +57,18 @@ Partial Friend Class sellaTiaObvebexTools
             Else
               ' 2147483647.0 is the value the relative branch checks for as missing. It is written
               ' when the swapped level would not be above the invert level of the node.
-              SetPipeUpstreamLevel(selectedPipes(i), 2147483647.0)
+              SetPipeUpstreamLevel(selectedPipes(i), Integer.MaxValue)
             End If
 
             If pipeLevelFrom > pipeInvertLevelTo Then
               'prohodim
               SetPipeDownstreamLevel(selectedPipes(i), pipeLevelFrom)
             Else
-              SetPipeDownstreamLevel(selectedPipes(i), 2147483647.0)
+              SetPipeDownstreamLevel(selectedPipes(i), Integer.MaxValue)
             End If
           ElseIf cbSwapSelectedPipesConnections.SelectedIndex = 1 Then
             'pokracuju s relativnimi koty
-            If pipeTerrainLevelFrom <> 2147483647.0 AndAlso pipeLevelFrom <> 2147483647.0 AndAlso pipeTerrainLevelTo <> 2147483647.0 AndAlso pipeInvertLevelTo <> 2147483647.0 Then
+            If pipeTerrainLevelFrom <> Integer.MaxValue AndAlso pipeLevelFrom <> Integer.MaxValue AndAlso pipeTerrainLevelTo <> Integer.MaxValue AndAlso pipeInvertLevelTo <> Integer.MaxValue Then
               'relativni navaznost podbehu
               'prevod z absolutni navaznosti na relativni
               pipeLevelFrom = pipeTerrainLevelFrom - pipeLevelFrom
@@ -78,14 +78,14 @@ Partial Friend Class sellaTiaObvebexTools
               If pipeLevelFrom > pipeInvertLevelTo Then
                 SetPipeDownstreamLevel(selectedPipes(i), pipeLevelFrom)
               Else
-                SetPipeDownstreamLevel(selectedPipes(i), 2147483647.0)
+                SetPipeDownstreamLevel(selectedPipes(i), Integer.MaxValue)
               End If
             Else
-              SetPipeDownstreamLevel(selectedPipes(i), 2147483647.0)
+              SetPipeDownstreamLevel(selectedPipes(i), Integer.MaxValue)
             End If
 
             ' Same conversion in the other direction, for the upstream level.
-            If pipeTerrainLevelTo <> 2147483647.0 AndAlso pipeLevelTo <> 2147483647.0 AndAlso pipeTerrainLevelFrom <> 2147483647.0 AndAlso pipeInvertLevelFrom <> 2147483647.0 Then
+            If pipeTerrainLevelTo <> Integer.MaxValue AndAlso pipeLevelTo <> Integer.MaxValue AndAlso pipeTerrainLevelFrom <> Integer.MaxValue AndAlso pipeInvertLevelFrom <> Integer.MaxValue Then
               'relativni navaznost podbehu
               'prevod z absolutni navaznosti na relativni
               pipeLevelTo = pipeTerrainLevelTo - pipeLevelTo
@@ -95,10 +95,10 @@ Partial Friend Class sellaTiaObvebexTools
               If pipeLevelTo > pipeInvertLevelFrom Then
                 SetPipeUpstreamLevel(selectedPipes(i), pipeLevelTo)
               Else
-                SetPipeUpstreamLevel(selectedPipes(i), 2147483647.0)
+                SetPipeUpstreamLevel(selectedPipes(i), Integer.MaxValue)
               End If
             Else
-              SetPipeUpstreamLevel(selectedPipes(i), 2147483647.0)
+              SetPipeUpstreamLevel(selectedPipes(i), Integer.MaxValue)
             End If
 
           End If
@@ -389,7 +389,7 @@ Partial Friend Class sellaTiaObvebexTools
                         floatDepth = GetPipeDepth(listOfPipes(j), floatVertexDist)
                         ' A pipe whose depth is missing or above the maximum is passed over, and
                         ' the search goes on with the next pipe.
-                        If floatDepth <> 2147483647.0 AndAlso floatMaxDepth >= floatDepth Then
+                        If floatDepth <> Integer.MaxValue AndAlso floatMaxDepth >= floatDepth Then
                           'trouba ok
                           floatDist = floatHeight
                           newPipeFeature = listOfPipes(j)
