@@ -626,7 +626,7 @@ Module sellaTiaObvebexLongitudinalSection
             If list_of_optional_node_attributes IsNot Nothing AndAlso list_of_optional_node_attributes.Count > 0 Then
                 For i As Int32 = 0 To list_of_optional_node_attributes.Count - 1
                     ' Any stored value equal to 2147483647 is treated as missing.
-                    node_level_in = 2147483647
+                    node_level_in = Integer.MaxValue
                     att_in = sellaTiaLP.GetNodeOptionalAttributName_In(list_of_optional_node_attributes(i))
                     ' In.
                     If att_in.Length > 0 Then
@@ -639,7 +639,7 @@ Module sellaTiaObvebexLongitudinalSection
                         End If
                     End If
                     ' if node_level_in is NOT updated - try to find the water levell in the node attributes
-                    If node_level_in = 2147483647 Then
+                    If node_level_in = Integer.MaxValue Then
                         ' Second choice is the node's own column named like the optional attribute
                         ' itself.
                         If uzel.Parent.DataTable.Columns.Contains(list_of_optional_node_attributes(i)) Then
@@ -649,7 +649,7 @@ Module sellaTiaObvebexLongitudinalSection
                         End If
                     End If
                     ' If node_level_in is NOT updated - maybe there is no water level in the node attributes - Set the downstream bottom level
-                    If node_level_in = 2147483647 Then
+                    If node_level_in = Integer.MaxValue Then
                         ' The last choice depends on the incoming link's table: a pipe gives its
                         ' downstream invert, a pump gives this node's invert, and a weir or
                         ' opening gives its crest level. Links from other tables leave the marker
@@ -668,7 +668,7 @@ Module sellaTiaObvebexLongitudinalSection
                         End If
                     End If
 
-                    node_level_out = 2147483647
+                    node_level_out = Integer.MaxValue
                     att_out = sellaTiaLP.GetNodeOptionalAttributName_Out(list_of_optional_node_attributes(i))
                     ' Out.
                     If att_out.Length > 0 Then
@@ -681,7 +681,7 @@ Module sellaTiaObvebexLongitudinalSection
                         End If
                     End If
                     ' if node_level_out is NOT updated - try to find the water levell in the node attributes
-                    If node_level_out = 2147483647 Then
+                    If node_level_out = Integer.MaxValue Then
                         If uzel.Parent.DataTable.Columns.Contains(list_of_optional_node_attributes(i)) Then
                             If uzel.DataRow(list_of_optional_node_attributes(i)).GetType IsNot GetType(System.DBNull) Then
                                 node_level_out = Convert.ToSingle(uzel.DataRow(list_of_optional_node_attributes(i)))
@@ -689,7 +689,7 @@ Module sellaTiaObvebexLongitudinalSection
                         End If
                     End If
                     ' If node_level_out is NOT updated - maybe there is no water level in the node attributes - Set the upstream bottom level
-                    If node_level_out = 2147483647 Then
+                    If node_level_out = Integer.MaxValue Then
                         If from_link IsNot Nothing Then
                             If from_link.Parent.Name.Equals("k_usek") Then
                                 ' Pokud jde na dolni uzel - bere na vstupu cih
@@ -707,12 +707,12 @@ Module sellaTiaObvebexLongitudinalSection
                     ' With nothing found on either side, both values become the node invert. With
                     ' one side found, it is copied to the other, e.g. inlet missing and outlet
                     ' 245.30 gives 245.30 for both.
-                    If node_level_in = 2147483647 AndAlso node_level_out = 2147483647 Then
+                    If node_level_in = Integer.MaxValue AndAlso node_level_out = Integer.MaxValue Then
                         node_level_in = Convert.ToSingle(GetNodeInvertLevel(uzel))
                         node_level_out = node_level_in
-                    ElseIf node_level_in = 2147483647 AndAlso node_level_out <> 2147483647 Then
+                    ElseIf node_level_in = Integer.MaxValue AndAlso node_level_out <> Integer.MaxValue Then
                         node_level_in = node_level_out
-                    ElseIf node_level_in <> 2147483647 AndAlso node_level_out = 2147483647 Then
+                    ElseIf node_level_in <> Integer.MaxValue AndAlso node_level_out = Integer.MaxValue Then
                         node_level_out = node_level_in
                     End If
 
@@ -1226,7 +1226,7 @@ Module sellaTiaObvebexLongitudinalSection
         ' 2147483647 means the node has no terrain level. It is then interpolated between the
         ' pipe's end nodes at FeatureAddress percent of the pipe length. Example: length 40,
         ' address 25 and end levels 250.00 and 248.00 give 249.50 at 10 m.
-        If point_elevation = 2147483647 Then ' In case in point connected object is not the terrain level in attributes
+        If point_elevation = Integer.MaxValue Then ' In case in point connected object is not the terrain level in attributes
             ' Pokud není v uzlovém prvku informace o výšce najde se na roubli
             ups_point_elev = GetNodeTerrainLevel(GetPipeUpstreamNode(usek))
             dws_point_elev = GetNodeTerrainLevel(GetPipeDownstreamNode(usek))
@@ -1234,7 +1234,7 @@ Module sellaTiaObvebexLongitudinalSection
             house_conn_length = GetPipeLength(usek, False) ' So far use only actually defined length of the pipe, otherwise Use Length 3D
             ' The stored length is preferred; the geometric 3D length is used only when no length
             ' is stored.
-            If house_conn_length = 2147483647 Then house_conn_length = GetPipeLength(usek, True)
+            If house_conn_length = Integer.MaxValue Then house_conn_length = GetPipeLength(usek, True)
 
             point_elevation = LinearInterpolation(0, ups_point_elev, house_conn_length, dws_point_elev, house_conn_length * to_feature_node.ToConnection.FeatureAddress / 100)
         End If
@@ -1242,13 +1242,13 @@ Module sellaTiaObvebexLongitudinalSection
         house_conn_invert = GetNodeInvertLevel(to_feature_node)
         ' The same fallback applies to the invert, interpolated between the pipe's upstream and
         ' downstream inverts.
-        If house_conn_invert = 2147483647 Then ' In case in point connected object is not the terrain level in attributes
+        If house_conn_invert = Integer.MaxValue Then ' In case in point connected object is not the terrain level in attributes
             ' Pokud není v uzlovém prvku informace o výšce najde se na roubli
             ups_point_elev = GetPipeUpstreamLevel(usek, False)
             dws_point_elev = GetPipeDownstreamLevel(usek, False)
 
             house_conn_length = GetPipeLength(usek, False) ' So far use only actually defined length of the pipe, otherwise Use Length 3D
-            If house_conn_length = 2147483647 Then house_conn_length = GetPipeLength(usek, True)
+            If house_conn_length = Integer.MaxValue Then house_conn_length = GetPipeLength(usek, True)
 
             house_conn_invert = LinearInterpolation(0, ups_point_elev, house_conn_length, dws_point_elev, house_conn_length * to_feature_node.ToConnection.FeatureAddress / 100)
         End If
@@ -1348,23 +1348,23 @@ Module sellaTiaObvebexLongitudinalSection
         ' when no maximum exists) and the node's maximum, e.g. 246.10 and 246.40 give 246.40.
         ' Without either, it falls back to the pipe's downstream invert and then to the node
         ' invert.
-        Dim max_dwn_wtr_lev As Double = 2147483647
+        Dim max_dwn_wtr_lev As Double = Integer.MaxValue
         If upstr_usek IsNot Nothing AndAlso String.Equals(upstr_usek.Parent.Name, "k_usek") Then
             max_dwn_wtr_lev = GetPipeMaxDownstreamWaterLevel(upstr_usek)
-            If max_dwn_wtr_lev = 2147483647 Then
+            If max_dwn_wtr_lev = Integer.MaxValue Then
                 max_dwn_wtr_lev = GetPipeRealDownstreamWaterLevel(upstr_usek)
             End If
         End If
         Dim max_node_wtr_lev As Double = GetNodeMaxWaterLevel(uzel)
-        If max_dwn_wtr_lev <> 2147483647 AndAlso max_node_wtr_lev <> 2147483647 Then
+        If max_dwn_wtr_lev <> Integer.MaxValue AndAlso max_node_wtr_lev <> Integer.MaxValue Then
             If max_dwn_wtr_lev > max_node_wtr_lev Then
                 Return max_dwn_wtr_lev
             Else
                 Return max_node_wtr_lev
             End If
-        ElseIf max_dwn_wtr_lev <> 2147483647 Then
+        ElseIf max_dwn_wtr_lev <> Integer.MaxValue Then
             Return max_dwn_wtr_lev
-        ElseIf max_node_wtr_lev <> 2147483647 Then
+        ElseIf max_node_wtr_lev <> Integer.MaxValue Then
             Return max_node_wtr_lev
         ElseIf upstr_usek IsNot Nothing AndAlso String.Equals(upstr_usek.Parent.Name, "k_usek") Then
             ' Pokud jde o usek
@@ -1383,23 +1383,23 @@ Module sellaTiaObvebexLongitudinalSection
     Private Function GetNodeDownstreamWaterLevel(ByVal uzel As IFeature, ByVal dwnstr_usek As IFeature) As Double
         ' Mirror for the pipe leaving the node, using its upstream-end water levels and its
         ' upstream invert.
-        Dim max_ups_wtr_lev As Double = 2147483647
+        Dim max_ups_wtr_lev As Double = Integer.MaxValue
         If dwnstr_usek IsNot Nothing AndAlso String.Equals(dwnstr_usek.Parent.Name, "k_usek") Then
             max_ups_wtr_lev = GetPipeMaxUpstreamWaterLevel(dwnstr_usek)
-            If max_ups_wtr_lev = 2147483647 Then
+            If max_ups_wtr_lev = Integer.MaxValue Then
                 max_ups_wtr_lev = GetPipeRealUpstreamWaterLevel(dwnstr_usek)
             End If
         End If
         Dim max_node_wtr_lev As Double = GetNodeMaxWaterLevel(uzel)
-        If max_ups_wtr_lev <> 2147483647 AndAlso max_node_wtr_lev <> 2147483647 Then
+        If max_ups_wtr_lev <> Integer.MaxValue AndAlso max_node_wtr_lev <> Integer.MaxValue Then
             If max_ups_wtr_lev > max_node_wtr_lev Then
                 Return max_ups_wtr_lev
             Else
                 Return max_node_wtr_lev
             End If
-        ElseIf max_ups_wtr_lev <> 2147483647 Then
+        ElseIf max_ups_wtr_lev <> Integer.MaxValue Then
             Return max_ups_wtr_lev
-        ElseIf max_node_wtr_lev <> 2147483647 Then
+        ElseIf max_node_wtr_lev <> Integer.MaxValue Then
             Return max_node_wtr_lev
         ElseIf dwnstr_usek IsNot Nothing AndAlso String.Equals(dwnstr_usek.Parent.Name, "k_usek") Then
             ' Pokud jde o usek
