@@ -448,9 +448,9 @@ Partial Friend Class sellaTiaObvebexSelection
     Private Sub SelectNodeFloodedFromOutlet_TraceUpstream(ByVal uzel As IFeature, ByVal dHmax As Double)
         Try
             Dim ugl As Double = sellaTiaObvebexAttributes.GetNodeTerrainLevel(uzel)
-            ' 2147483647 equals Integer.MaxValue and is treated as "no terrain level", so such
+            ' Integer.MaxValue is treated as "no terrain level", so such
             ' nodes are neither selected nor traced past.
-            If ugl <> 2147483647 AndAlso dHmax > ugl Then
+            If ugl <> Integer.MaxValue AndAlso dHmax > ugl Then
                 uzel.Selected = True
                 Dim next_list As List(Of IFeature) = sellaTiaService.GetListOfNextUpstreamFeatures(uzel)
                 If next_list IsNot Nothing AndAlso next_list.Count > 0 Then
