@@ -1345,7 +1345,7 @@ Friend Module sellaTiaObvebexRationalMethod
     End Sub
     ''' <summary>
     ''' Splits flow_to_distribute over the running links in proportion to what each can carry at its
-    ''' water depth. Pipes use pressure flow above i_to_2 and uniform flow below. Orifices use the
+    ''' water depth. Pipes use pressure flow above profile_height and uniform flow below. Orifices use the
     ''' wall-opening outflow, and weirs of type above 3 use overflow. The capacities are then scaled
     ''' to the flow. Example: capacities 0.3 and 0.1 with 0.2 to distribute give 0.15 and 0.05,
     ''' which are shares of 0.75 and 0.25. When all capacities are 0, every downstream link gets
@@ -1356,7 +1356,7 @@ Friend Module sellaTiaObvebexRationalMethod
             Dim sgn_slope As Double = 0
             Dim dblValue As Double = 0
             Dim lenght As Double = 0
-            Dim profile_type As Integer, profile_width As Double, i_to_2 As Double, i_shape As enumWKBGeometry
+            Dim profile_type As Integer, profile_width As Double, profile_height As Double, i_shape As enumWKBGeometry
 
             ' pole pro tvar profilu
             Dim shape_arr_x As Double() = New Double(-1) {}
@@ -1385,29 +1385,29 @@ Friend Module sellaTiaObvebexRationalMethod
                         If sgn_slope <> Int32.MaxValue Then
                             sgn_slope = sgn_slope / 1000
 
-                            If sellaTiaObvebexAttributes.GetPipeProfileCharacteristics(ListOfDownstreamLinks.Item(j), profile_type, profile_width, i_to_2, i_shape, shape_arr_x, shape_arr_y, dblValue) Then
+                            If sellaTiaObvebexAttributes.GetPipeProfileCharacteristics(ListOfDownstreamLinks.Item(j), profile_type, profile_width, profile_height, i_shape, shape_arr_x, shape_arr_y, dblValue) Then
                                 water_depth = arr_water_depth(j)
-                                ' A depth above i_to_2 is treated as pressure flow over the pipe
+                                ' A depth above profile_height is treated as pressure flow over the pipe
                                 ' length.
-                                If water_depth > i_to_2 Then
+                                If water_depth > profile_height Then
                                     'pressure flow
                                     lenght = sellaTiaObvebexAttributes.GetPipeLength(ListOfDownstreamLinks.Item(j), False)
                                     rm_q_max = 1
-                                    If sellaTiaObvebexCalculation.GetAttributesOfProfile_PressureFlow_ByWaterDepth(HydraulicCalculationAuthor, profile_type, profile_width, i_to_2, i_shape, shape_arr_x, shape_arr_y, Math.Abs(sgn_slope), lenght, dblValue, water_depth, i_to_2, rm_q_max, flow, pom_ye) Then
+                                    If sellaTiaObvebexCalculation.GetAttributesOfProfile_PressureFlow_ByWaterDepth(HydraulicCalculationAuthor, profile_type, profile_width, profile_height, i_shape, shape_arr_x, shape_arr_y, Math.Abs(sgn_slope), lenght, dblValue, water_depth, profile_height, rm_q_max, flow, pom_ye) Then
                                         arr_spc_flow_acd(j) = flow
                                     End If
                                 Else
                                     'uniform flow
-                                    If sellaTiaObvebexCalculation.GetAttributesOfProfile_UniformFlow_ByWaterDepth(HydraulicCalculationAuthor, profile_type, profile_width, i_to_2, i_shape, shape_arr_x, shape_arr_y, Math.Abs(sgn_slope), dblValue, water_depth, flow, pom_ye, flow_am, pom_depth, prof_area) Then
+                                    If sellaTiaObvebexCalculation.GetAttributesOfProfile_UniformFlow_ByWaterDepth(HydraulicCalculationAuthor, profile_type, profile_width, profile_height, i_shape, shape_arr_x, shape_arr_y, Math.Abs(sgn_slope), dblValue, water_depth, flow, pom_ye, flow_am, pom_depth, prof_area) Then
                                         arr_spc_flow_acd(j) = flow
                                     End If
                                 End If
                             End If
                         End If
                     ElseIf String.Equals(ListOfDownstreamLinks.Item(j).Parent.Name, "k_otvor") Then
-                        If sellaTiaObvebexAttributes.GetPipeProfileCharacteristics(ListOfDownstreamLinks.Item(j), profile_type, profile_width, i_to_2, i_shape, shape_arr_x, shape_arr_y, dblValue) Then
+                        If sellaTiaObvebexAttributes.GetPipeProfileCharacteristics(ListOfDownstreamLinks.Item(j), profile_type, profile_width, profile_height, i_shape, shape_arr_x, shape_arr_y, dblValue) Then
                             water_depth = arr_water_depth(j)
-                            If sellaTiaObvebexCalculation.GetOutflowFromOpeningInWall_ByWaterDepth(profile_type, profile_width, i_to_2, i_shape, shape_arr_x, shape_arr_y, water_depth, flow) Then
+                            If sellaTiaObvebexCalculation.GetOutflowFromOpeningInWall_ByWaterDepth(profile_type, profile_width, profile_height, i_shape, shape_arr_x, shape_arr_y, water_depth, flow) Then
                                 arr_spc_flow_acd(j) = flow
                             End If
                         End If
@@ -1415,7 +1415,7 @@ Friend Module sellaTiaObvebexRationalMethod
                         ' Weirs of type 1-3 are sized by the weir design step and get no capacity
                         ' here.
                         If sellaTiaObvebexAttributes.GetWeirComputationType(ListOfDownstreamLinks.Item(j)) > 3 Then
-                            If sellaTiaObvebexAttributes.GetPipeProfileCharacteristics(ListOfDownstreamLinks.Item(j), profile_type, profile_width, i_to_2, i_shape, shape_arr_x, shape_arr_y, dblValue) Then
+                            If sellaTiaObvebexAttributes.GetPipeProfileCharacteristics(ListOfDownstreamLinks.Item(j), profile_type, profile_width, profile_height, i_shape, shape_arr_x, shape_arr_y, dblValue) Then
                                 water_depth = arr_water_depth(j)
                                 flow = sellaTiaObvebexCalculation.GetOverflow_ByCrestLengthAndWaterDepth(ListOfDownstreamLinks.Item(j).SubType, profile_width, water_depth, rm_q_max) '  prutok nad stenou
                                 arr_spc_flow_acd(j) = flow
