@@ -1354,7 +1354,7 @@ Friend Module sellaTiaObvebexRationalMethod
     Private Sub UpdateSummaryRationalMethod_OtherLinks(ByVal node As IFeature, ByVal flow_to_distribute As Double, ByVal ListOfDownstreamLinks As List(Of IFeature), ByVal num_of_links As Integer, ByVal bIsOutflowLink() As Boolean, ByVal arr_water_depth() As Double)
         Try
             Dim sgn_slope As Double = 0
-            Dim dblValue As Double = 0
+            Dim profile_roughness As Double = 0
             Dim lenght As Double = 0
             Dim profile_type As Integer, profile_width As Double, profile_height As Double, i_shape As enumWKBGeometry
 
@@ -1385,7 +1385,7 @@ Friend Module sellaTiaObvebexRationalMethod
                         If sgn_slope <> Int32.MaxValue Then
                             sgn_slope = sgn_slope / 1000
 
-                            If sellaTiaObvebexAttributes.GetPipeProfileCharacteristics(ListOfDownstreamLinks.Item(j), profile_type, profile_width, profile_height, i_shape, shape_arr_x, shape_arr_y, dblValue) Then
+                            If sellaTiaObvebexAttributes.GetPipeProfileCharacteristics(ListOfDownstreamLinks.Item(j), profile_type, profile_width, profile_height, i_shape, shape_arr_x, shape_arr_y, profile_roughness) Then
                                 water_depth = arr_water_depth(j)
                                 ' A depth above profile_height is treated as pressure flow over the pipe
                                 ' length.
@@ -1393,19 +1393,19 @@ Friend Module sellaTiaObvebexRationalMethod
                                     'pressure flow
                                     lenght = sellaTiaObvebexAttributes.GetPipeLength(ListOfDownstreamLinks.Item(j), False)
                                     rm_q_max = 1
-                                    If sellaTiaObvebexCalculation.GetAttributesOfProfile_PressureFlow_ByWaterDepth(HydraulicCalculationAuthor, profile_type, profile_width, profile_height, i_shape, shape_arr_x, shape_arr_y, Math.Abs(sgn_slope), lenght, dblValue, water_depth, profile_height, rm_q_max, flow, pom_ye) Then
+                                    If sellaTiaObvebexCalculation.GetAttributesOfProfile_PressureFlow_ByWaterDepth(HydraulicCalculationAuthor, profile_type, profile_width, profile_height, i_shape, shape_arr_x, shape_arr_y, Math.Abs(sgn_slope), lenght, profile_roughness, water_depth, profile_height, rm_q_max, flow, pom_ye) Then
                                         arr_spc_flow_acd(j) = flow
                                     End If
                                 Else
                                     'uniform flow
-                                    If sellaTiaObvebexCalculation.GetAttributesOfProfile_UniformFlow_ByWaterDepth(HydraulicCalculationAuthor, profile_type, profile_width, profile_height, i_shape, shape_arr_x, shape_arr_y, Math.Abs(sgn_slope), dblValue, water_depth, flow, pom_ye, flow_am, pom_depth, prof_area) Then
+                                    If sellaTiaObvebexCalculation.GetAttributesOfProfile_UniformFlow_ByWaterDepth(HydraulicCalculationAuthor, profile_type, profile_width, profile_height, i_shape, shape_arr_x, shape_arr_y, Math.Abs(sgn_slope), profile_roughness, water_depth, flow, pom_ye, flow_am, pom_depth, prof_area) Then
                                         arr_spc_flow_acd(j) = flow
                                     End If
                                 End If
                             End If
                         End If
                     ElseIf String.Equals(ListOfDownstreamLinks.Item(j).Parent.Name, "k_otvor") Then
-                        If sellaTiaObvebexAttributes.GetPipeProfileCharacteristics(ListOfDownstreamLinks.Item(j), profile_type, profile_width, profile_height, i_shape, shape_arr_x, shape_arr_y, dblValue) Then
+                        If sellaTiaObvebexAttributes.GetPipeProfileCharacteristics(ListOfDownstreamLinks.Item(j), profile_type, profile_width, profile_height, i_shape, shape_arr_x, shape_arr_y, profile_roughness) Then
                             water_depth = arr_water_depth(j)
                             If sellaTiaObvebexCalculation.GetOutflowFromOpeningInWall_ByWaterDepth(profile_type, profile_width, profile_height, i_shape, shape_arr_x, shape_arr_y, water_depth, flow) Then
                                 arr_spc_flow_acd(j) = flow
@@ -1415,7 +1415,7 @@ Friend Module sellaTiaObvebexRationalMethod
                         ' Weirs of type 1-3 are sized by the weir design step and get no capacity
                         ' here.
                         If sellaTiaObvebexAttributes.GetWeirComputationType(ListOfDownstreamLinks.Item(j)) > 3 Then
-                            If sellaTiaObvebexAttributes.GetPipeProfileCharacteristics(ListOfDownstreamLinks.Item(j), profile_type, profile_width, profile_height, i_shape, shape_arr_x, shape_arr_y, dblValue) Then
+                            If sellaTiaObvebexAttributes.GetPipeProfileCharacteristics(ListOfDownstreamLinks.Item(j), profile_type, profile_width, profile_height, i_shape, shape_arr_x, shape_arr_y, profile_roughness) Then
                                 water_depth = arr_water_depth(j)
                                 flow = sellaTiaObvebexCalculation.GetOverflow_ByCrestLengthAndWaterDepth(ListOfDownstreamLinks.Item(j).SubType, profile_width, water_depth, rm_q_max) '  prutok nad stenou
                                 arr_spc_flow_acd(j) = flow
