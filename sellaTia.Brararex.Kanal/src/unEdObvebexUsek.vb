@@ -205,13 +205,13 @@ Partial Friend Class sellaTiaObvebexUsek
                 If GetProfileCharacteristics(profileType, profileWidth, profileHeight, geometry, vX, vY) Then
                     Dim Vmax As Double = 0
                     Dim H As Double = 0
-                    Dim S As Double = 0
+                    Dim B As Double = 0
                     Dim kapQ As Double = 0
                     Dim R As Double = 0
 
                     ' The calculation receives the slope's absolute value, so -0.5 is computed as
                     ' 0.5. Only RecomputeMinSlope gets the signed slope.
-                    If GetAttributesOfProfile_UniformFlow_ByFlow(HydraulicCalculationAuthor, profileType, profileWidth, profileHeight, geometry, vX, vY, Math.Abs(slope), rough, qmax, Vmax, H, S, kapQ, R) Then
+                    If GetAttributesOfProfile_UniformFlow_ByFlow(HydraulicCalculationAuthor, profileType, profileWidth, profileHeight, geometry, vX, vY, Math.Abs(slope), rough, qmax, Vmax, H, B, kapQ, R) Then
                         txtH.Text = Math.Round(H, 2).ToString
                         txtS.Text = Math.Round(kapQ, 3).ToString
                         txtR.Text = Math.Round(R, 3).ToString
@@ -219,7 +219,7 @@ Partial Friend Class sellaTiaObvebexUsek
 
                     End If
 
-                    Dim FroudeNumber As Double = GetFroudeNumber(Vmax, S, kapQ)
+                    Dim FroudeNumber As Double = GetFroudeNumber(Vmax, B, kapQ)
                     txtFr.Text = Math.Round(FroudeNumber, 1).ToString
 
                     Dim ShearStress As Double = GetShearStress(R, Math.Abs(slope))
@@ -265,18 +265,18 @@ Partial Friend Class sellaTiaObvebexUsek
                 If GetProfileCharacteristics(profileType, profileWidth, profileHeight, geometry, vX, vY) Then
                     Dim Qmax As Double = 0
                     Dim Vmax As Double = 0
-                    Dim S As Double = 0
+                    Dim B As Double = 0
                     Dim kapQ As Double = 0
                     Dim R As Double = 0
 
-                    If GetAttributesOfProfile_UniformFlow_ByWaterDepth(HydraulicCalculationAuthor, profileType, profileWidth, profileHeight, geometry, vX, vY, Math.Abs(slope), rough, hmax, Qmax, Vmax, S, kapQ, R) Then
+                    If GetAttributesOfProfile_UniformFlow_ByWaterDepth(HydraulicCalculationAuthor, profileType, profileWidth, profileHeight, geometry, vX, vY, Math.Abs(slope), rough, hmax, Qmax, Vmax, B, kapQ, R) Then
                         txtQmax.Text = Math.Round(Qmax, 2).ToString
                         txtS.Text = Math.Round(kapQ, 3).ToString
                         txtR.Text = Math.Round(R, 3).ToString
                         txtVmax.Text = Math.Round(Vmax, 3).ToString
                     End If
 
-                    Dim FroudeNumber As Double = GetFroudeNumber(Vmax, S, kapQ)
+                    Dim FroudeNumber As Double = GetFroudeNumber(Vmax, B, kapQ)
                     txtFr.Text = Math.Round(FroudeNumber, 1).ToString
 
                     Dim ShearStress As Double = GetShearStress(R, Math.Abs(slope))
@@ -389,12 +389,12 @@ Partial Friend Class sellaTiaObvebexUsek
                                 ' UNIFORM FLOW
                                 Dim Vmax As Double = 0
                                 Dim H As Double = 0
-                                Dim S As Double = 0
+                                Dim B As Double = 0
                                 Dim kapQ As Double = 0
                                 Dim R As Double = 0
                                 ' Uniform flow is evaluated for the designed profile at the
                                 ' original flow.
-                                If sellaTiaObvebexCalculation.GetAttributesOfProfile_UniformFlow_ByFlow(HydraulicCalculationAuthor, profileType, profileWidth, profileHeight, geometry, vX, vY, Math.Abs(slope), rough, qmax, Vmax, H, S, kapQ, R) Then
+                                If sellaTiaObvebexCalculation.GetAttributesOfProfile_UniformFlow_ByFlow(HydraulicCalculationAuthor, profileType, profileWidth, profileHeight, geometry, vX, vY, Math.Abs(slope), rough, qmax, Vmax, H, B, kapQ, R) Then
                                     txtDesignProfileWaterDepth.Text = Math.Round(H, 2).ToString
                                     txtDesignProfileArea.Text = Math.Round(kapQ, 3).ToString
                                     txtDesignProfileHydraulicRadius.Text = Math.Round(R, 3).ToString
