@@ -206,20 +206,20 @@ Partial Friend Class sellaTiaObvebexUsek
                     Dim Vmax As Double = 0
                     Dim H As Double = 0
                     Dim B As Double = 0
-                    Dim kapQ As Double = 0
+                    Dim S As Double = 0
                     Dim R As Double = 0
 
                     ' The calculation receives the slope's absolute value, so -0.5 is computed as
                     ' 0.5. Only RecomputeMinSlope gets the signed slope.
-                    If GetAttributesOfProfile_UniformFlow_ByFlow(HydraulicCalculationAuthor, profileType, profileWidth, profileHeight, geometry, vX, vY, Math.Abs(slope), rough, qmax, Vmax, H, B, kapQ, R) Then
+                    If GetAttributesOfProfile_UniformFlow_ByFlow(HydraulicCalculationAuthor, profileType, profileWidth, profileHeight, geometry, vX, vY, Math.Abs(slope), rough, qmax, Vmax, H, B, S, R) Then
                         txtH.Text = Math.Round(H, 2).ToString
-                        txtS.Text = Math.Round(kapQ, 3).ToString
+                        txtS.Text = Math.Round(S, 3).ToString
                         txtR.Text = Math.Round(R, 3).ToString
                         txtVmax.Text = Math.Round(Vmax, 3).ToString
 
                     End If
 
-                    Dim FroudeNumber As Double = GetFroudeNumber(Vmax, B, kapQ)
+                    Dim FroudeNumber As Double = GetFroudeNumber(Vmax, B, S)
                     txtFr.Text = Math.Round(FroudeNumber, 1).ToString
 
                     Dim ShearStress As Double = GetShearStress(R, Math.Abs(slope))
@@ -266,17 +266,17 @@ Partial Friend Class sellaTiaObvebexUsek
                     Dim Qmax As Double = 0
                     Dim Vmax As Double = 0
                     Dim B As Double = 0
-                    Dim kapQ As Double = 0
+                    Dim S As Double = 0
                     Dim R As Double = 0
 
-                    If GetAttributesOfProfile_UniformFlow_ByWaterDepth(HydraulicCalculationAuthor, profileType, profileWidth, profileHeight, geometry, vX, vY, Math.Abs(slope), rough, hmax, Qmax, Vmax, B, kapQ, R) Then
+                    If GetAttributesOfProfile_UniformFlow_ByWaterDepth(HydraulicCalculationAuthor, profileType, profileWidth, profileHeight, geometry, vX, vY, Math.Abs(slope), rough, hmax, Qmax, Vmax, B, S, R) Then
                         txtQmax.Text = Math.Round(Qmax, 2).ToString
-                        txtS.Text = Math.Round(kapQ, 3).ToString
+                        txtS.Text = Math.Round(S, 3).ToString
                         txtR.Text = Math.Round(R, 3).ToString
                         txtVmax.Text = Math.Round(Vmax, 3).ToString
                     End If
 
-                    Dim FroudeNumber As Double = GetFroudeNumber(Vmax, B, kapQ)
+                    Dim FroudeNumber As Double = GetFroudeNumber(Vmax, B, S)
                     txtFr.Text = Math.Round(FroudeNumber, 1).ToString
 
                     Dim ShearStress As Double = GetShearStress(R, Math.Abs(slope))
@@ -390,13 +390,13 @@ Partial Friend Class sellaTiaObvebexUsek
                                 Dim Vmax As Double = 0
                                 Dim H As Double = 0
                                 Dim B As Double = 0
-                                Dim kapQ As Double = 0
+                                Dim S As Double = 0
                                 Dim R As Double = 0
                                 ' Uniform flow is evaluated for the designed profile at the
                                 ' original flow.
-                                If sellaTiaObvebexCalculation.GetAttributesOfProfile_UniformFlow_ByFlow(HydraulicCalculationAuthor, profileType, profileWidth, profileHeight, geometry, vX, vY, Math.Abs(slope), rough, qmax, Vmax, H, B, kapQ, R) Then
+                                If sellaTiaObvebexCalculation.GetAttributesOfProfile_UniformFlow_ByFlow(HydraulicCalculationAuthor, profileType, profileWidth, profileHeight, geometry, vX, vY, Math.Abs(slope), rough, qmax, Vmax, H, B, S, R) Then
                                     txtDesignProfileWaterDepth.Text = Math.Round(H, 2).ToString
-                                    txtDesignProfileArea.Text = Math.Round(kapQ, 3).ToString
+                                    txtDesignProfileArea.Text = Math.Round(S, 3).ToString
                                     txtDesignProfileHydraulicRadius.Text = Math.Round(R, 3).ToString
                                     txtDesignProfileVelocity.Text = Math.Round(Vmax, 3).ToString
                                 End If
