@@ -1367,7 +1367,7 @@ Friend Module sellaTiaObvebexRationalMethod
             Dim flow_am As Double = 0
             Dim pom_depth As Double = 0
             Dim prof_area As Double = 0
-            Dim rm_q_max As Double = CDbl(node.DataRow.Item("rm_v"))
+            Dim v_in As Double = CDbl(node.DataRow.Item("rm_v"))
 
             Dim i As Integer = ListOfDownstreamLinks.Count - 1
             'vytvoreni  pole podilu odtoku na jednotlivych orientovanych usecich 
@@ -1392,8 +1392,8 @@ Friend Module sellaTiaObvebexRationalMethod
                                 If water_depth > profile_height Then
                                     'pressure flow
                                     lenght = sellaTiaObvebexAttributes.GetPipeLength(ListOfDownstreamLinks.Item(j), False)
-                                    rm_q_max = 1
-                                    If sellaTiaObvebexCalculation.GetAttributesOfProfile_PressureFlow_ByWaterDepth(HydraulicCalculationAuthor, profile_type, profile_width, profile_height, i_shape, shape_arr_x, shape_arr_y, Math.Abs(sgn_slope), lenght, profile_roughness, water_depth, profile_height, rm_q_max, flow, pom_ye) Then
+                                    v_in = 1
+                                    If sellaTiaObvebexCalculation.GetAttributesOfProfile_PressureFlow_ByWaterDepth(HydraulicCalculationAuthor, profile_type, profile_width, profile_height, i_shape, shape_arr_x, shape_arr_y, Math.Abs(sgn_slope), lenght, profile_roughness, water_depth, profile_height, v_in, flow, pom_ye) Then
                                         arr_spc_flow_acd(j) = flow
                                     End If
                                 Else
@@ -1417,7 +1417,7 @@ Friend Module sellaTiaObvebexRationalMethod
                         If sellaTiaObvebexAttributes.GetWeirComputationType(ListOfDownstreamLinks.Item(j)) > 3 Then
                             If sellaTiaObvebexAttributes.GetPipeProfileCharacteristics(ListOfDownstreamLinks.Item(j), profile_type, profile_width, profile_height, i_shape, shape_arr_x, shape_arr_y, profile_roughness) Then
                                 water_depth = arr_water_depth(j)
-                                flow = sellaTiaObvebexCalculation.GetOverflow_ByCrestLengthAndWaterDepth(ListOfDownstreamLinks.Item(j).SubType, profile_width, water_depth, rm_q_max) '  prutok nad stenou
+                                flow = sellaTiaObvebexCalculation.GetOverflow_ByCrestLengthAndWaterDepth(ListOfDownstreamLinks.Item(j).SubType, profile_width, water_depth, v_in) '  prutok nad stenou
                                 arr_spc_flow_acd(j) = flow
                             End If
                         End If
