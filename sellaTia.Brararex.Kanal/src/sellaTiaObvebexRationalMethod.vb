@@ -1362,7 +1362,7 @@ Friend Module sellaTiaObvebexRationalMethod
             Dim shape_arr_x As Double() = New Double(-1) {}
             Dim shape_arr_y As Double() = New Double(-1) {}
             Dim flow As Double = 0
-            Dim pom_ye As Double = 0
+            Dim velocity As Double = 0
             Dim water_depth As Double = 0
             Dim flow_am As Double = 0
             Dim pom_depth As Double = 0
@@ -1393,12 +1393,12 @@ Friend Module sellaTiaObvebexRationalMethod
                                     'pressure flow
                                     lenght = sellaTiaObvebexAttributes.GetPipeLength(ListOfDownstreamLinks.Item(j), False)
                                     v_in = 1
-                                    If sellaTiaObvebexCalculation.GetAttributesOfProfile_PressureFlow_ByWaterDepth(HydraulicCalculationAuthor, profile_type, profile_width, profile_height, i_shape, shape_arr_x, shape_arr_y, Math.Abs(sgn_slope), lenght, profile_roughness, water_depth, profile_height, v_in, flow, pom_ye) Then
+                                    If sellaTiaObvebexCalculation.GetAttributesOfProfile_PressureFlow_ByWaterDepth(HydraulicCalculationAuthor, profile_type, profile_width, profile_height, i_shape, shape_arr_x, shape_arr_y, Math.Abs(sgn_slope), lenght, profile_roughness, water_depth, profile_height, v_in, flow, velocity) Then
                                         arr_spc_flow_acd(j) = flow
                                     End If
                                 Else
                                     'uniform flow
-                                    If sellaTiaObvebexCalculation.GetAttributesOfProfile_UniformFlow_ByWaterDepth(HydraulicCalculationAuthor, profile_type, profile_width, profile_height, i_shape, shape_arr_x, shape_arr_y, Math.Abs(sgn_slope), profile_roughness, water_depth, flow, pom_ye, flow_am, pom_depth, prof_area) Then
+                                    If sellaTiaObvebexCalculation.GetAttributesOfProfile_UniformFlow_ByWaterDepth(HydraulicCalculationAuthor, profile_type, profile_width, profile_height, i_shape, shape_arr_x, shape_arr_y, Math.Abs(sgn_slope), profile_roughness, water_depth, flow, velocity, flow_am, pom_depth, prof_area) Then
                                         arr_spc_flow_acd(j) = flow
                                     End If
                                 End If
