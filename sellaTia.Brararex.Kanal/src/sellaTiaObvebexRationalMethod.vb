@@ -1366,7 +1366,7 @@ Friend Module sellaTiaObvebexRationalMethod
             Dim water_depth As Double = 0
             Dim surface_width As Double = 0
             Dim flow_area As Double = 0
-            Dim prof_area As Double = 0
+            Dim hydraulic_radius As Double = 0
             Dim v_in As Double = CDbl(node.DataRow.Item("rm_v"))
 
             Dim i As Integer = ListOfDownstreamLinks.Count - 1
@@ -1398,7 +1398,7 @@ Friend Module sellaTiaObvebexRationalMethod
                                     End If
                                 Else
                                     'uniform flow
-                                    If sellaTiaObvebexCalculation.GetAttributesOfProfile_UniformFlow_ByWaterDepth(HydraulicCalculationAuthor, profile_type, profile_width, profile_height, i_shape, shape_arr_x, shape_arr_y, Math.Abs(sgn_slope), profile_roughness, water_depth, flow, velocity, surface_width, flow_area, prof_area) Then
+                                    If sellaTiaObvebexCalculation.GetAttributesOfProfile_UniformFlow_ByWaterDepth(HydraulicCalculationAuthor, profile_type, profile_width, profile_height, i_shape, shape_arr_x, shape_arr_y, Math.Abs(sgn_slope), profile_roughness, water_depth, flow, velocity, surface_width, flow_area, hydraulic_radius) Then
                                         arr_spc_flow_acd(j) = flow
                                     End If
                                 End If
