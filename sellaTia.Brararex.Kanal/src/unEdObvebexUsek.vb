@@ -434,15 +434,15 @@ Partial Friend Class sellaTiaObvebexUsek
                     Select Case cbHWSPR.SelectedIndex
                         ' h Q, S, V
                         Case Is = 0, 1, 2, 3
-                            Dim vQ() As Double = Nothing
+                            Dim vW() As Double = Nothing
                             Dim vV() As Double = Nothing
                             Dim vS() As Double = Nothing
                             Dim vR() As Double = Nothing
 
-                            If GetProfileCharacteristics_GetAllCurves(HydraulicCalculationAuthor, profileType, profileWidth, profileHeight, geometry, vX, vY, rough, vh, vQ, vS, vV, vR) Then
+                            If GetProfileCharacteristics_GetAllCurves(HydraulicCalculationAuthor, profileType, profileWidth, profileHeight, geometry, vX, vY, rough, vh, vW, vS, vV, vR) Then
                                 If cbHWSPR.SelectedIndex = 0 Then
-                                    SetHWSPRDataToGrid(vh, vQ)
-                                    FillGraphHWSPR(vh, vQ)
+                                    SetHWSPRDataToGrid(vh, vW)
+                                    FillGraphHWSPR(vh, vW)
                                 ElseIf cbHWSPR.SelectedIndex = 1 Then
                                     SetHWSPRDataToGrid(vh, vS)
                                     FillGraphHWSPR(vh, vS)
