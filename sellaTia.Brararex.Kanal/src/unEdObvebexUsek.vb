@@ -432,14 +432,14 @@ Partial Friend Class sellaTiaObvebexUsek
                     ' against depth that need no slope; 4 and 5 are capacity curves that need a
                     ' slope. No selection (-1) draws nothing.
                     Select Case cbHWSPR.SelectedIndex
-                        ' h Q, S, V
+                        ' h W, S, P, R
                         Case Is = 0, 1, 2, 3
                             Dim vW() As Double = Nothing
-                            Dim vV() As Double = Nothing
+                            Dim vP() As Double = Nothing
                             Dim vS() As Double = Nothing
                             Dim vR() As Double = Nothing
 
-                            If GetProfileCharacteristics_GetAllCurves(HydraulicCalculationAuthor, profileType, profileWidth, profileHeight, geometry, vX, vY, rough, vh, vW, vS, vV, vR) Then
+                            If GetProfileCharacteristics_GetAllCurves(HydraulicCalculationAuthor, profileType, profileWidth, profileHeight, geometry, vX, vY, rough, vh, vW, vS, vP, vR) Then
                                 If cbHWSPR.SelectedIndex = 0 Then
                                     SetHWSPRDataToGrid(vh, vW)
                                     FillGraphHWSPR(vh, vW)
@@ -447,8 +447,8 @@ Partial Friend Class sellaTiaObvebexUsek
                                     SetHWSPRDataToGrid(vh, vS)
                                     FillGraphHWSPR(vh, vS)
                                 ElseIf cbHWSPR.SelectedIndex = 2 Then
-                                    SetHWSPRDataToGrid(vh, vV)
-                                    FillGraphHWSPR(vh, vV)
+                                    SetHWSPRDataToGrid(vh, vP)
+                                    FillGraphHWSPR(vh, vP)
                                 ElseIf cbHWSPR.SelectedIndex = 3 Then
                                     SetHWSPRDataToGrid(vh, vR)
                                     FillGraphHWSPR(vh, vR)
