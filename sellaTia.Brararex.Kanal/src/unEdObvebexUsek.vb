@@ -460,12 +460,12 @@ Partial Friend Class sellaTiaObvebexUsek
                             Dim slope As Double = GetSlope()
                             If slope <> Integer.MaxValue Then
 
-                                Dim vQkap() As Double = Nothing
+                                Dim vV() As Double = Nothing
                                 Dim vVkap() As Double = Nothing
-                                If GetHydraulicCharacteristics_GetAllCurves(HydraulicCalculationAuthor, profileType, profileWidth, profileHeight, geometry, vX, vY, rough, Math.Abs(slope), vh, vQkap, vVkap) Then
+                                If GetHydraulicCharacteristics_GetAllCurves(HydraulicCalculationAuthor, profileType, profileWidth, profileHeight, geometry, vX, vY, rough, Math.Abs(slope), vh, vV, vVkap) Then
                                     If cbHWSPR.SelectedIndex = 4 Then
-                                        SetHWSPRDataToGrid(vh, vQkap)
-                                        FillGraphHWSPR(vh, vQkap)
+                                        SetHWSPRDataToGrid(vh, vV)
+                                        FillGraphHWSPR(vh, vV)
                                     ElseIf cbHWSPR.SelectedIndex = 5 Then
                                         SetHWSPRDataToGrid(vh, vVkap)
                                         FillGraphHWSPR(vh, vVkap)
