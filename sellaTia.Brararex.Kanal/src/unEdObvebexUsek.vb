@@ -461,14 +461,14 @@ Partial Friend Class sellaTiaObvebexUsek
                             If slope <> Integer.MaxValue Then
 
                                 Dim vV() As Double = Nothing
-                                Dim vVkap() As Double = Nothing
-                                If GetHydraulicCharacteristics_GetAllCurves(HydraulicCalculationAuthor, profileType, profileWidth, profileHeight, geometry, vX, vY, rough, Math.Abs(slope), vh, vV, vVkap) Then
+                                Dim vQ() As Double = Nothing
+                                If GetHydraulicCharacteristics_GetAllCurves(HydraulicCalculationAuthor, profileType, profileWidth, profileHeight, geometry, vX, vY, rough, Math.Abs(slope), vh, vV, vQ) Then
                                     If cbHWSPR.SelectedIndex = 4 Then
                                         SetHWSPRDataToGrid(vh, vV)
                                         FillGraphHWSPR(vh, vV)
                                     ElseIf cbHWSPR.SelectedIndex = 5 Then
-                                        SetHWSPRDataToGrid(vh, vVkap)
-                                        FillGraphHWSPR(vh, vVkap)
+                                        SetHWSPRDataToGrid(vh, vQ)
+                                        FillGraphHWSPR(vh, vQ)
                                     End If
                                 End If
 
