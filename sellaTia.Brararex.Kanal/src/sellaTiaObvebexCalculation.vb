@@ -185,7 +185,7 @@ Module sellaTiaObvebexCalculation
                         If pipe_slope <> Integer.MaxValue Then
                             ' The slope attribute is in per mille, and dividing by 1000 gives m/m:
                             ' 5.0 becomes 0.005.
-                            pipe_slope = pipe_slope / clipperlib_scale
+                            pipe_slope = pipe_slope / 1000
 
                             Dim profile_typ As Integer
                             Dim profile_geometrie As enumWKBGeometry
@@ -263,7 +263,7 @@ Module sellaTiaObvebexCalculation
             If usek IsNot Nothing Then
                 Dim pipe_slope As Double = GetPipeSlope(usek, True)
                 If pipe_slope <> Integer.MaxValue Then
-                    pipe_slope = pipe_slope / clipperlib_scale
+                    pipe_slope = pipe_slope / 1000
 
                     Dim profile_typ As Integer
                     Dim profile_geometrie As enumWKBGeometry
