@@ -741,7 +741,7 @@ Partial Friend Class sellaTiaObvebexUsek
 
             ' For example, dQskut 0.06 with coefficient 3 gives 0.02.
             Dim dQmin As Double = dQskut / iCoefRis
-            Dim dI As Double = 0.0
+            Dim dVmin As Double = 0.0
             Dim dHk As Double = 0.0
             Dim dSh As Double = 0.0
             Dim dHv As Double = 0.0
@@ -750,7 +750,7 @@ Partial Friend Class sellaTiaObvebexUsek
             ' The absolute slope is passed, so a pipe drawn against its fall still gets a result.
             If (sellaTiaObvebexCalculation.ComputePipeSiltingParameters(sellaTiaObvebexMain.HydraulicCalculationAuthor, _
                                                    intType, dSirka, dVyska, wkbType, x, y, Math.Abs(dSklon), dDrsnost, _
-                                                   dQmin, dI, dHk, dSh, dHv, dImin) = True) Then
+                                                   dQmin, dVmin, dHk, dSh, dHv, dImin) = True) Then
 
                 ' The ratio is shown in per mille. For example, 0.0042 shows as 4.2.
                 Me.txtImin.Text = Math.Round((1000 * dImin), 2).ToString
