@@ -777,7 +777,7 @@ Public Class unEdImport
       ' Only an OK result imports anything. Close and Dispose below run either way.
       If _frmImportSewerStructureSurveyZALBETOR.ShowDialog(unEdImportMain.unEdService.GetMainForm) = DialogResult.OK Then
         If _frmImportSewerStructureSurveyZALBETOR.tcTab.SelectedTab Is _frmImportSewerStructureSurveyZALBETOR.tpSingle Then
-          Dim strExcelFileTXT As String = String.Empty
+          Dim strTextFilesFolder As String = String.Empty
           Dim strExcelFileXLS As String = String.Empty
           Dim strDxfFile As String = String.Empty
           ' Both Excel options read the path from the same text box as the text-file option. The
@@ -785,19 +785,19 @@ Public Class unEdImport
           If _frmImportSewerStructureSurveyZALBETOR.rbnExcelFileExcel.Checked OrElse _frmImportSewerStructureSurveyZALBETOR.rbnExcelFileOdbc.Checked Then
             strExcelFileXLS = _frmImportSewerStructureSurveyZALBETOR.txtExcelFile.Text
           ElseIf _frmImportSewerStructureSurveyZALBETOR.rbnTextFiles.Checked Then
-            strExcelFileTXT = _frmImportSewerStructureSurveyZALBETOR.txtExcelFile.Text
+            strTextFilesFolder = _frmImportSewerStructureSurveyZALBETOR.txtExcelFile.Text
           End If
 
           strDxfFile = _frmImportSewerStructureSurveyZALBETOR.txtDxfFile.Text
           ' Survey data and the DXF drawing are independent. Either can be given alone, and when
           ' both are, the survey is loaded first.
-          If strExcelFileTXT.Length > 0 OrElse strExcelFileXLS.Length > 0 Then
+          If strTextFilesFolder.Length > 0 OrElse strExcelFileXLS.Length > 0 Then
             unEdImportMain.unEdService.StatusValue(unEdImportMain.unEdService.GetLanguageCorrectTextOfItem("unEd.Import.status_importing_ZALBETOR_survey_data"))
             unEdImportMain.unEdService.StartProgress()
             unEdImportMain.unEdService.GlobalStopRedrawing = True
             Dim _boolImportOK As Boolean = False
-            If strExcelFileTXT.Length > 0 Then
-              _boolImportOK = unEdImportStructZALBETOR.OpenZALBETORSewerSurveyTextFiles(strExcelFileTXT)
+            If strTextFilesFolder.Length > 0 Then
+              _boolImportOK = unEdImportStructZALBETOR.OpenZALBETORSewerSurveyTextFiles(strTextFilesFolder)
             ElseIf strExcelFileXLS.Length > 0 AndAlso _frmImportSewerStructureSurveyZALBETOR.rbnExcelFileOdbc.Checked Then
               _boolImportOK = unEdImportStructZALBETOR.OpenZALBETORSewerSurveyExcelFile_OLEDB(strExcelFileXLS)
             ElseIf strExcelFileXLS.Length > 0 Then
