@@ -35,9 +35,9 @@ Friend Class unEdImportZALBETORSewer
             End If
 
         ElseIf rbnTextFiles.Checked Then
-            Dim aText As String = unEdImportMain.ShowFolderBrowserDialog(unEdImportMain.unEdService.GetLanguageCorrectTextOfItem("unEd.Import.show_folder_text_files"))
-            If aText.Length > 0 Then
-                txtExcelFile.Text = aText
+            Dim aFolder As String = unEdImportMain.ShowFolderBrowserDialog(unEdImportMain.unEdService.GetLanguageCorrectTextOfItem("unEd.Import.show_folder_text_files"))
+            If aFolder.Length > 0 Then
+                txtExcelFile.Text = aFolder
             End If
         End If
     End Sub
