@@ -998,15 +998,15 @@ Public Class unEdImport
         Else
           ' VB InputBox returns an empty string when cancelled, so the length check below also
           ' handles cancel.
-          Dim user_file_name As String = InputBox(unEdImportMain.unEdService.GetLanguageCorrectTextOfItem("unEd.Import.prompt_monet_1"), _
+          Dim user_command As String = InputBox(unEdImportMain.unEdService.GetLanguageCorrectTextOfItem("unEd.Import.prompt_monet_1"), _
                                                   unEdImportMain.unEdService.GetLanguageCorrectTextOfItem("unEd.Import.prompt_monet_2"), _
                                                   unEdImportMain.unEdService.GetLanguageCorrectTextOfItem("unEd.Import.prompt_monet_3"))
-          If user_file_name IsNot Nothing AndAlso user_file_name.Length > 0 Then
+          If user_command IsNot Nothing AndAlso user_command.Length > 0 Then
             ' The MONET text must split on single spaces into exactly three parts, the first
             ' being "MONET" in exactly that case. For example, "MONET a b" passes, but "monet a
             ' b" fails and so does "MONET  a b", whose double space makes four parts. Any other
             ' input imports nothing and shows no message.
-            Dim _parts As String() = user_file_name.Split(" "c)
+            Dim _parts As String() = user_command.Split(" "c)
             If _parts.Length = 3 AndAlso String.Equals(_parts(0), "MONET") Then
               unEdImportGeomedia.OpenGeomediaPersonalGeodatabase(oleDBConn, _parts)
             End If
