@@ -1740,17 +1740,17 @@ Module unEdImportEPANET
                 ' 30 min.
                 If Not TimeSpan.TryParse(strData(value_index), TransferTimesSectionInputToTimeSpanOutput) Then
                     Dim arr() As String = strData(value_index).Split(":"c)
-                    Dim i1 As Integer = 0
-                    If Integer.TryParse(arr(0), i1) Then
-                        Dim i2 As Integer = 0
-                        If Integer.TryParse(arr(1), i2) Then
+                    Dim iHours As Integer = 0
+                    If Integer.TryParse(arr(0), iHours) Then
+                        Dim iMinutes As Integer = 0
+                        If Integer.TryParse(arr(1), iMinutes) Then
                             If arr.Length > 2 Then
-                                Dim i3 As Integer = 0
-                                If Integer.TryParse(arr(2), i3) Then
-                                    TransferTimesSectionInputToTimeSpanOutput = New TimeSpan(i1, i2, i3)
+                                Dim iSeconds As Integer = 0
+                                If Integer.TryParse(arr(2), iSeconds) Then
+                                    TransferTimesSectionInputToTimeSpanOutput = New TimeSpan(iHours, iMinutes, iSeconds)
                                 End If
                             Else
-                                TransferTimesSectionInputToTimeSpanOutput = New TimeSpan(i1, i2, 0)
+                                TransferTimesSectionInputToTimeSpanOutput = New TimeSpan(iHours, iMinutes, 0)
                             End If
                         End If
                     End If
