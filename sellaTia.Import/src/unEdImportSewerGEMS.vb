@@ -3063,12 +3063,12 @@ Friend Module unEdImportSewerGEMS
             ' vytvoreni noveho seznamu bodu s vyuzitim stredoveho bodu objektu
             Dim iMax As Integer = dX.Length - 1
             ' Convert.ToInt32 rounds halves to even: iMax 4 → 2, iMax 5 → 2, iMax 7 → 4.
-            Dim iMin As Integer = Convert.ToInt32(iMax / 2)
+            Dim iMiddle As Integer = Convert.ToInt32(iMax / 2)
             For ii As Integer = 0 To iMax
                 Dim tmp As New unEdPoint(p)
                 ' Shifts X so the middle station lands on p.X, and Z is p.Z plus the
                 ' elevation. For example, stations 0, 1, 2 with p.X 100 give X 99, 100, 101.
-                tmp.X -= (dX(iMin) - dX(ii))
+                tmp.X -= (dX(iMiddle) - dX(ii))
                 tmp.Z += dY(ii)
 
                 txy.Add(tmp)
@@ -3096,14 +3096,14 @@ Friend Module unEdImportSewerGEMS
         Dim iMax As Integer = txy.Count - 1
         ' This must pick the same middle index as GetListOfunEdPointFromStationElevationArray,
         ' and it does because it uses the same conversion and rounding.
-        Dim iMin As Integer = Convert.ToInt32(iMax / 2)   ' the middle point is a reference
+        Dim iMiddle As Integer = Convert.ToInt32(iMax / 2)   ' the middle point is a reference
         Dim p_dist(iMax) As Double
         Dim p_cotu(iMax) As Double
         For ii As Integer = 0 To iMax
-            p_dist(ii) = PointToPointDistance(txy.Item(ii), txy.Item(iMin))
+            p_dist(ii) = PointToPointDistance(txy.Item(ii), txy.Item(iMiddle))
             ' Points before the middle get negative distances, so the two banks end up on
             ' opposite sides of the junction.
-            If ii < iMin Then p_dist(ii) *= -1
+            If ii < iMiddle Then p_dist(ii) *= -1
             p_cotu(ii) = txy.Item(ii).Z
         Next
         Dim dAngle As Double = 0.0
@@ -3124,7 +3124,7 @@ Friend Module unEdImportSewerGEMS
                 pt = CrossSectionInOutPointsDict.Item(DomainElementID)(1)
 
                 For ii As Integer = 0 To iMax
-                    If ii = iMin Then Continue For
+                    If ii = iMiddle Then Continue For
 
                     ' Each point is placed along direction dAngle from pt, the junction
                     ' position stored in slot 1, at its signed distance.
@@ -3136,7 +3136,7 @@ Friend Module unEdImportSewerGEMS
                 ' Only an incoming point exists. The section is set perpendicular to the line
                 ' from slot 0 to the junction.
                 For ii As Integer = 0 To iMax
-                    If ii = iMin Then Continue For
+                    If ii = iMiddle Then Continue For
 
                     pt = GetPointOnPerpendicularLine(CrossSectionInOutPointsDict.Item(DomainElementID)(0),
                                                      CrossSectionInOutPointsDict.Item(DomainElementID)(1),
@@ -3149,7 +3149,7 @@ Friend Module unEdImportSewerGEMS
             End If
         ElseIf CrossSectionInOutPointsDict.Item(DomainElementID)(2) IsNot Nothing Then   ' existuje pouze vystupni bod
             For ii As Integer = 0 To iMax
-                If ii = iMin Then Continue For
+                If ii = iMiddle Then Continue For
 
                 ' Only an outgoing point exists. The reference line runs from slot 2 back to
                 ' the junction, which is the reverse direction, so the distances are negated.
