@@ -130,7 +130,7 @@ Public Class unEdDMTTools
                         unEdService.GlobalStopRedrawing = True
                     End If
                     Dim feaOrder As Integer = feas.Count - 1
-                    Dim feaOrder1 As Integer
+                    Dim vertexOrder As Integer
                     Dim percProgr As Integer = 0
                     Dim zval As Double = 0
                     Dim pnt As unEdPoint = Nothing
@@ -142,10 +142,10 @@ Public Class unEdDMTTools
                         percProgr = 100 * (i + 1) / (feaOrder + 1)
                         unEdService.ProgressValue(percProgr)
                         vertexes = feas(i).GraphicObject.Vertexes
-                        feaOrder1 = vertexes.Count
-                        If feaOrder1 > 0 Then
-                            feaOrder1 -= 1
-                            For j As Integer = 0 To feaOrder1
+                        vertexOrder = vertexes.Count
+                        If vertexOrder > 0 Then
+                            vertexOrder -= 1
+                            For j As Integer = 0 To vertexOrder
                                 pnt = vertexes(j)
                                 ' Every vertex of a feature overwrites the same data-row cell, so
                                 ' the column ends up holding the height at the feature's last
