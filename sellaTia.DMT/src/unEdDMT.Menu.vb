@@ -74,8 +74,8 @@ Partial Public Class unEdDMT
                         frmDMTTools.ShowDialog(unEdDMTMain.unEdService.GetMainForm)
                     End Using
                 Case strBaseName & "_MikeUrban"
-                    Dim dmtFileName As String = unEdDMTMain.ShowOpenFileDialogue(1)
-                    If My.Computer.FileSystem.FileExists(dmtFileName) Then unEdDMTMikeUrban.UpdateDataOfMikeUrbanProject(dmtFileName)
+                    Dim mikeUrbanFileName As String = unEdDMTMain.ShowOpenFileDialogue(1)
+                    If My.Computer.FileSystem.FileExists(mikeUrbanFileName) Then unEdDMTMikeUrban.UpdateDataOfMikeUrbanProject(mikeUrbanFileName)
             End Select
 
         Catch ex As Exception
