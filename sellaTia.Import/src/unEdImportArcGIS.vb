@@ -204,8 +204,8 @@ Module unEdImportArcGIS
             Dim ix As Integer = 0
             ' ix is the shared read position, and the first integer is the shape type code. Codes
             ' other than 1, 3, 4 and 5 return Nothing.
-            Dim byte_i As Integer = GetIntegerFromByteArray(ix, byte_array)
-            Select Case byte_i
+            Dim shape_type As Integer = GetIntegerFromByteArray(ix, byte_array)
+            Select Case shape_type
                 Case 1 'POINT
                     Dim p As New sellaTia.TypeLib.unEdPoint
                     p.X = GetDoubleFromByteArray(ix, byte_array)
