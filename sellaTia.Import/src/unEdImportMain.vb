@@ -988,7 +988,7 @@ Module unEdImportMain
     ''' must carry its own "|" separators. Cancel returns an empty list.
     ''' </summary>
     Friend Function ShowOpenFileDialogue(WhatType As Short) As List(Of String)
-        Dim selectedPath As New List(Of String)
+        Dim selectedFiles As New List(Of String)
         Try
             Dim dfsd As New System.Windows.Forms.OpenFileDialog
             With dfsd
@@ -1041,12 +1041,12 @@ Module unEdImportMain
             If dfsd.ShowDialog = Windows.Forms.DialogResult.OK Then
                 If dfsd.Multiselect Then
                     For i As Integer = 0 To dfsd.FileNames.Length - 1
-                        selectedPath.Add(dfsd.FileNames(i))
+                        selectedFiles.Add(dfsd.FileNames(i))
                     Next
                 Else
-                    selectedPath.Add(dfsd.FileName)
+                    selectedFiles.Add(dfsd.FileName)
                 End If
-                strApplicationPath = My.Computer.FileSystem.GetFileInfo(selectedPath(0)).DirectoryName
+                strApplicationPath = My.Computer.FileSystem.GetFileInfo(selectedFiles(0)).DirectoryName
                 unEdService.ActiveDirectory = strApplicationPath
             End If
             dfsd.Dispose()
@@ -1054,7 +1054,7 @@ Module unEdImportMain
         Catch ex As Exception
             GlobalWriteError("unEdImportMain:ShowOpenFileDialogue", ex)
         End Try
-        Return selectedPath
+        Return selectedFiles
     End Function
 
     ''' <summary>
