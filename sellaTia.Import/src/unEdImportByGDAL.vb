@@ -1149,8 +1149,7 @@ Module unEdImportByGDAL
         Else
             obj_color.SetColor(ColorTranslator.FromHtml(color_string.Substring(0, 7)))
             ' The alpha digits are parsed as base 16.
-            Dim temp As Integer = Convert.ToInt32(color_string.Substring(7, 2), 16)
-            obj_color.Alpha = temp
+            obj_color.Alpha = Convert.ToInt32(color_string.Substring(7, 2), 16)
         End If
     End Sub
 
