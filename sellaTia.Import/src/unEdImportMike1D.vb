@@ -698,9 +698,9 @@ Module unEdImportMike1D
         ' Coordinates and levels are stored as integers in hundredths. Example: 123456 becomes
         ' 1234.56.
         Dim i As Integer = brs_Pembin.ReadInt32
-        p.X = CDbl(1.0R * i / 100)
+        p.X = 1.0R * i / 100
         i = brs_Pembin.ReadInt32
-        p.Y = CDbl(1.0R * i / 100)
+        p.Y = 1.0R * i / 100
         i = brs_Pembin.ReadInt32
         Dim bed As Single = System.Convert.ToSingle(1.0R * i / 100)
         i = brs_Pembin.ReadInt32
@@ -881,7 +881,7 @@ Module unEdImportMike1D
         End If
 
         ' This value is stored in ten-thousandths. Example: 50000 becomes 5.0.
-        Dim x As Double = CDbl(1.0R * brs_Pembin.ReadInt32 / 10000)
+        Dim x As Double = 1.0R * brs_Pembin.ReadInt32 / 10000
 
         If profile_type = enumCrossSectionType.cst_Res1DEggshapedCrossSection Then
             ' Example: an egg of width 0.9 gets a height of 0.6.
