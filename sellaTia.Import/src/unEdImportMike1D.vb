@@ -881,16 +881,16 @@ Module unEdImportMike1D
         End If
 
         ' This value is stored in ten-thousandths. Example: 50000 becomes 5.0.
-        Dim x As Double = 1.0R * brs_Pembin.ReadInt32 / 10000
+        Dim area As Double = 1.0R * brs_Pembin.ReadInt32 / 10000
 
         If profile_type = enumCrossSectionType.cst_Res1DEggshapedCrossSection Then
             ' Example: an egg of width 0.9 gets a height of 0.6.
             f_profile_height = System.Convert.ToSingle(f_profile_width * (2 / 3))
         ElseIf profile_type = enumCrossSectionType.cst_Res1DRectangularCrossSection Then
             ' Height is this value divided by the width. Example: 5.0 / 2.0 gives 2.5.
-            f_profile_height = System.Convert.ToSingle(x / f_profile_width)
+            f_profile_height = System.Convert.ToSingle(area / f_profile_width)
         ElseIf profile_type = enumCrossSectionType.cst_Res1DClosedPolygonCrossSection Then
-            f_profile_height = System.Convert.ToSingle(x / f_profile_width)
+            f_profile_height = System.Convert.ToSingle(area / f_profile_width)
         End If
 
         ' Read so that the next pipe record starts at the right place.
