@@ -712,19 +712,19 @@ Module unEdImportLandXML
             ' table is empty or that value is below 1. Example: a last row of 4 gives 5; a last
             ' row of 0 or -2 gives 1. Each pipe network adds its own row, and its structures and
             ' pipes carry this value in c_oblast.
-            Dim dblArea As Integer = 0
+            Dim intArea As Integer = 0
             If tableArea.RowCount > 0 Then
-                dblArea = Convert.ToInt32(tableArea.DataTable.Rows(tableArea.RowCount - 1)("hodnota"))
-                If dblArea < 1 Then
-                    dblArea = 1
+                intArea = Convert.ToInt32(tableArea.DataTable.Rows(tableArea.RowCount - 1)("hodnota"))
+                If intArea < 1 Then
+                    intArea = 1
                 Else
-                    dblArea += 1
+                    intArea += 1
                 End If
             Else
-                dblArea = 1
+                intArea = 1
             End If
             Dim dict_radku As New Dictionary(Of String, Object)
-            dict_radku.Add("hodnota", dblArea)
+            dict_radku.Add("hodnota", intArea)
             dict_radku.Add("nazev", strPipeNetwork_name)
             tableArea.RowAdd(dict_radku)
 
@@ -776,7 +776,7 @@ Module unEdImportLandXML
                                 Case Else
                                     ro.Item("c_system_odvodneni") = 3
                             End Select
-                            ro.Item("c_oblast") = dblArea
+                            ro.Item("c_oblast") = intArea
                             If struct_info.desc.Length > 0 Then
                                 ' Descriptions longer than 250 characters are cut to their first
                                 ' 250.
@@ -865,7 +865,7 @@ Module unEdImportLandXML
                                     ' The network's alignmentRef is written to c_stoka of each
                                     ' pipe.
                                     If strPipeNetwork_alignmentRef.Length > 0 Then ro.Item("c_stoka") = strPipeNetwork_alignmentRef
-                                    ro.Item("c_oblast") = dblArea
+                                    ro.Item("c_oblast") = intArea
                                     If pipe_info.desc.Length > 0 Then
                                         If pipe_info.desc.Length > 250 Then
                                             ro.Item("poznamka") = pipe_info.desc.Substring(0, 250)
