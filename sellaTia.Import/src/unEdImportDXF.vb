@@ -3486,7 +3486,7 @@ Module unEdImportDXF
             If strValue.ToLower.Contains(uni) = True Then
                 Dim int_UNI As Integer = 0
                 Dim str_UNI As String = String.Empty
-                Dim str_conv As Integer = 0
+                Dim int_conv As Integer = 0
                 Dim str_out As New System.Text.StringBuilder
                 '
                 Do
@@ -3494,10 +3494,10 @@ Module unEdImportDXF
                     If int_UNI > -1 Then
                         str_UNI = strValue.Substring(int_UNI + 3, 4)
                         If str_UNI.Length = 4 Then
-                            str_conv = Convert.ToInt32(str_UNI, 16)
+                            int_conv = Convert.ToInt32(str_UNI, 16)
                             str_out.Clear()
                             str_out.Append(strValue.Substring(0, int_UNI))
-                            str_out.Append(Convert.ToChar(str_conv).ToString)
+                            str_out.Append(Convert.ToChar(int_conv).ToString)
                             str_out.Append(strValue.Substring(int_UNI + 7))
                             '
                             strValue = str_out.ToString
