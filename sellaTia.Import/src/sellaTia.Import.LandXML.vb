@@ -521,7 +521,7 @@ Module unEdImportLandXML
     ''' the other. When no profile part has points, the result is Nothing and the ByRef name lists
     ''' are left as passed.
     ''' </summary>
-    Private Function LoadProfile(ByVal root As XmlNode, ByVal nsm As XmlNamespaceManager, ByRef str_ProfSurf_name As List(Of String), ByRef str_ProfAlign_name As List(Of String)) As List(Of List(Of TypeLib.unEdPoint))
+    Private Function LoadProfile(ByVal root As XmlNode, ByVal nsm As XmlNamespaceManager, ByRef lst_ProfSurf_name As List(Of String), ByRef lst_ProfAlign_name As List(Of String)) As List(Of List(Of TypeLib.unEdPoint))
         Dim lst_of_lst_verticals As List(Of List(Of TypeLib.unEdPoint)) = Nothing
         Try
             Dim lstPart As List(Of TypeLib.unEdPoint) = Nothing
@@ -532,12 +532,12 @@ Module unEdImportLandXML
                     If lstPart IsNot Nothing AndAlso lstPart.Count > 0 Then
                         If lst_of_lst_verticals Is Nothing Then
                             lst_of_lst_verticals = New List(Of List(Of TypeLib.unEdPoint))
-                            str_ProfSurf_name = New List(Of String)
-                            str_ProfAlign_name = New List(Of String)
+                            lst_ProfSurf_name = New List(Of String)
+                            lst_ProfAlign_name = New List(Of String)
                         End If
                         lst_of_lst_verticals.Add(lstPart)
-                        str_ProfSurf_name.Add(GetElementAttributeValue(collNodes.Item(i), "name"))
-                        str_ProfAlign_name.Add(String.Empty)
+                        lst_ProfSurf_name.Add(GetElementAttributeValue(collNodes.Item(i), "name"))
+                        lst_ProfAlign_name.Add(String.Empty)
                     End If
                 Next
             End If
@@ -549,12 +549,12 @@ Module unEdImportLandXML
                     If lstPart IsNot Nothing AndAlso lstPart.Count > 0 Then
                         If lst_of_lst_verticals Is Nothing Then
                             lst_of_lst_verticals = New List(Of List(Of TypeLib.unEdPoint))
-                            str_ProfSurf_name = New List(Of String)
-                            str_ProfAlign_name = New List(Of String)
+                            lst_ProfSurf_name = New List(Of String)
+                            lst_ProfAlign_name = New List(Of String)
                         End If
                         lst_of_lst_verticals.Add(lstPart)
-                        str_ProfSurf_name.Add(String.Empty)
-                        str_ProfAlign_name.Add(GetElementAttributeValue(collNodes.Item(i), "name"))
+                        lst_ProfSurf_name.Add(String.Empty)
+                        lst_ProfAlign_name.Add(GetElementAttributeValue(collNodes.Item(i), "name"))
                     End If
                 Next
             End If
