@@ -200,30 +200,30 @@ Module unEdImportObvebex3
                 iCount = DataRows.Count - 1
                 iProgress = 0
                 unEdService.ProgressValue(iProgress)
-                For dataRow As Integer = 0 To iCount
+                For iRow As Integer = 0 To iCount
                     '100*iRow/iCount = iProgress
-                    If CInt(100 * dataRow / (iCount + 1)) <> iProgress Then
-                        iProgress = CInt(100 * dataRow / (iCount + 1))
+                    If CInt(100 * iRow / (iCount + 1)) <> iProgress Then
+                        iProgress = CInt(100 * iRow / (iCount + 1))
                         unEdService.ProgressValue(iProgress)
                     End If
-                    If (Not Object.ReferenceEquals(DataRows(dataRow).Item("nazev").GetType(), GetType(System.DBNull))) AndAlso _
-                        DataRows(dataRow).Item("nazev").ToString().Length > 0 Then
-                        Dim CrsID As String = DataRows(dataRow).Item("nazev").ToString()
+                    If (Not Object.ReferenceEquals(DataRows(iRow).Item("nazev").GetType(), GetType(System.DBNull))) AndAlso _
+                        DataRows(iRow).Item("nazev").ToString().Length > 0 Then
+                        Dim CrsID As String = DataRows(iRow).Item("nazev").ToString()
                         Dim width As Double = 0
                         Dim height As Double = 0
 
                         'Test if profile already exist
                         If ProfileAlreadyExists(sTableProfil, CrsID, width, height) = False Then
                             'Insert of new profile
-                            Dim iProfileID As Integer = CInt(DataRows(dataRow).Item("id"))
+                            Dim iProfileID As Integer = CInt(DataRows(iRow).Item("id"))
                             Dim Popis As String = CrsID
-                            If (Not Object.ReferenceEquals(DataRows(dataRow).Item("popis").GetType(), GetType(System.DBNull))) AndAlso _
-                                DataRows(dataRow).Item("popis").ToString().Length > 0 Then
-                                Popis = DataRows(dataRow).Item("popis").ToString()
+                            If (Not Object.ReferenceEquals(DataRows(iRow).Item("popis").GetType(), GetType(System.DBNull))) AndAlso _
+                                DataRows(iRow).Item("popis").ToString().Length > 0 Then
+                                Popis = DataRows(iRow).Item("popis").ToString()
                             End If
 
                             Dim byteShape() As Byte = New Byte() {}
-                            Dim iDataRecordType As Integer = CInt(DataRows(dataRow).Item("data_typ"))
+                            Dim iDataRecordType As Integer = CInt(DataRows(iRow).Item("data_typ"))
                             ' A data_typ of 0 or below is treated as 2, a line string. Values
                             ' above 2 produce no SHAPE bytes and leave width at 0, while height is
                             ' still derived.
@@ -720,7 +720,7 @@ Module unEdImportObvebex3
 
                 Dim iCount As Integer = 0
                 Dim iProgress As Integer = 0
-                Dim dataRow As Integer = 0
+                Dim iRow As Integer = 0
                 Dim iFeatureCount As Integer = sTableObject.Features.Count
                 Dim row As DataRow
 
@@ -728,18 +728,18 @@ Module unEdImportObvebex3
                 iProgress = 0
                 unEdService.ProgressValue(iProgress)
 
-                For dataRow = 0 To iCount
+                For iRow = 0 To iCount
                     '100*iRow/iCount = iProgress
-                    If CInt(100 * dataRow / (iCount + 1)) <> iProgress Then
-                        iProgress = CInt(100 * dataRow / (iCount + 1))
+                    If CInt(100 * iRow / (iCount + 1)) <> iProgress Then
+                        iProgress = CInt(100 * iRow / (iCount + 1))
                         unEdService.ProgressValue(iProgress)
                     End If
 
-                    If (Not Object.ReferenceEquals(DataRows(dataRow).Item("id").GetType(), GetType(System.DBNull))) AndAlso _
-                        (Not Object.ReferenceEquals(DataRows(dataRow).Item("sachta_jmeno").GetType(), GetType(System.DBNull))) Then
+                    If (Not Object.ReferenceEquals(DataRows(iRow).Item("id").GetType(), GetType(System.DBNull))) AndAlso _
+                        (Not Object.ReferenceEquals(DataRows(iRow).Item("sachta_jmeno").GetType(), GetType(System.DBNull))) Then
 
                         'Import k_otvor
-                        c_DataRows = qo_def.Select(String.Format("id_objekt={0}", DataRows(dataRow).Item("id").ToString()))
+                        c_DataRows = qo_def.Select(String.Format("id_objekt={0}", DataRows(iRow).Item("id").ToString()))
                         ' Zero definition rows and several definition rows both cause the object
                         ' to be skipped.
                         If (Not c_DataRows Is Nothing) AndAlso c_DataRows.Count = 1 Then
@@ -747,7 +747,7 @@ Module unEdImportObvebex3
                                 Dim listPoints As New List(Of unEdPoint)
 
                                 'Set geometry of line connecting manhole objects
-                                Dim ls_o_Point As New unEdPoint(sTableUzel.Feature(DataRows(dataRow).Item("sachta_jmeno").ToString()).GraphicObject.Vertex(0))
+                                Dim ls_o_Point As New unEdPoint(sTableUzel.Feature(DataRows(iRow).Item("sachta_jmeno").ToString()).GraphicObject.Vertex(0))
                                 listPoints.Add(ls_o_Point)
                                 Dim ls_d_Point As New unEdPoint(sTableUzel.Feature(c_DataRows(0).Item("kam_jmeno").ToString()).GraphicObject.Vertex(0))
                                 listPoints.Add(ls_d_Point)
@@ -760,14 +760,14 @@ Module unEdImportObvebex3
                                 o_NewFeature.Style = o_GraphicObjectStyle
 
                                 'Set new feature identifier
-                                If dt.Columns.Contains("muid") AndAlso (Not Object.ReferenceEquals(DataRows(dataRow).Item("muid").GetType(), GetType(System.DBNull))) AndAlso _
-                                    DataRows(dataRow).Item("muid").ToString.Length > 0 Then
-                                    o_NewFeature.sellaTiaID = DataRows(dataRow).Item("muid").ToString().Trim()
+                                If dt.Columns.Contains("muid") AndAlso (Not Object.ReferenceEquals(DataRows(iRow).Item("muid").GetType(), GetType(System.DBNull))) AndAlso _
+                                    DataRows(iRow).Item("muid").ToString.Length > 0 Then
+                                    o_NewFeature.sellaTiaID = DataRows(iRow).Item("muid").ToString().Trim()
                                 Else
                                     ' The fallback uses a "CS" prefix, unlike the "ID" prefix used
                                     ' for nodes, pipes and catchments. Example: id 12 gives
                                     ' "CS0012".
-                                    o_NewFeature.sellaTiaID = String.Format("CS{0:D4}", DataRows(dataRow).Item("id"))
+                                    o_NewFeature.sellaTiaID = String.Format("CS{0:D4}", DataRows(iRow).Item("id"))
                                 End If
 
                                 'Add newly created featue to feature class
@@ -793,7 +793,7 @@ Module unEdImportObvebex3
                                     End If
 
                                     'Populate referencing end nodes
-                                    o_NewFeature.FromConnection = objFactory.GetNewFeatureConnection("k_uzel", GetNodeID(sTableUzel, DataRows(dataRow).Item("sachta_jmeno").ToString()))
+                                    o_NewFeature.FromConnection = objFactory.GetNewFeatureConnection("k_uzel", GetNodeID(sTableUzel, DataRows(iRow).Item("sachta_jmeno").ToString()))
                                     o_NewFeature.ToConnection = objFactory.GetNewFeatureConnection("k_uzel", GetNodeID(sTableUzel, c_DataRows(0).Item("kam_jmeno").ToString()))
 
                                     row = o_NewFeature.DataRow
@@ -854,19 +854,19 @@ Module unEdImportObvebex3
                                                 row.Item("c_profil_typ") = iProfilType
 
                                                 'Get profile width
-                                                If (Not Object.ReferenceEquals(DataRows(dataRow).Item("sirka").GetType(), GetType(System.DBNull))) Then
+                                                If (Not Object.ReferenceEquals(DataRows(iRow).Item("sirka").GetType(), GetType(System.DBNull))) Then
                                                     ' Scaled by 1/1000 as for pipes, so 600 becomes 0.6.
-                                                    row.Item("sirka") = (CDbl(DataRows(dataRow).Item("sirka")) / 1000.0)
+                                                    row.Item("sirka") = (CDbl(DataRows(iRow).Item("sirka")) / 1000.0)
                                                 End If
 
                                                 'Get profile height
-                                                If (Not Object.ReferenceEquals(DataRows(dataRow).Item("vyska").GetType(), GetType(System.DBNull))) Then
-                                                    row.Item("vyska") = (CDbl(DataRows(dataRow).Item("vyska")) / 1000.0)
+                                                If (Not Object.ReferenceEquals(DataRows(iRow).Item("vyska").GetType(), GetType(System.DBNull))) Then
+                                                    row.Item("vyska") = (CDbl(DataRows(iRow).Item("vyska")) / 1000.0)
                                                 End If
 
                                                 'Get profile name
-                                                If (Not Object.ReferenceEquals(DataRows(dataRow).Item("nazev").GetType(), GetType(System.DBNull))) Then
-                                                    row.Item("c_profil_nazev") = DataRows(dataRow).Item("nazev")
+                                                If (Not Object.ReferenceEquals(DataRows(iRow).Item("nazev").GetType(), GetType(System.DBNull))) Then
+                                                    row.Item("c_profil_nazev") = DataRows(iRow).Item("nazev")
                                                 End If
                                             End If
                                         End If
