@@ -136,7 +136,7 @@ Module unEdImportGeomedia
                         ' attribute copying and imports geometry only.
                         If Not listDBfColumnNames Is Nothing Then cntDBcolumns = listDBfColumnNames.Count - 1
                         Dim percent As Integer = 0
-                        Dim percent1 As Integer = 0
+                        Dim position As Integer = 0
                         unEdService.ProgressValue(percent)
                         For i As Integer = 0 To cnt
                             If CInt(100 * i / (cnt + 1)) <> percent Then
@@ -145,11 +145,11 @@ Module unEdImportGeomedia
                             End If
                             If Not TypeOf (dt.Rows(i)(g.FieldName)) Is DBNull Then
                                 Dim data() As Byte = DirectCast(dt.Rows(i)(g.FieldName), Byte())
-                                percent1 = 0
-                                ' percent1 is reused here only as the read offset for this row's
+                                position = 0
+                                ' position is the read offset for this row's
                                 ' geometry. It must be 0 before each row because the decoder
                                 ' advances it past every byte it reads.
-                                Dim g1 As IGraphicObject = GetGraphicObjectFromGeomediaMDBByteArray(percent1, data)
+                                Dim g1 As IGraphicObject = GetGraphicObjectFromGeomediaMDBByteArray(position, data)
                                 If Not g1 Is Nothing Then
                                     Dim s As IGraphicObjectStyle = objFactory.GetNewGraphicObjectStyle(g1.Type)
                                     Dim f As IFeature = objFactory.GetNewFeature(g1)
