@@ -121,11 +121,11 @@ Friend Module unEdImportMOUSE
 
                         '---naplnim vyslednou tabulku
                         'k_uzel
-                        Dim FeatureURL As Integer = i - position
+                        Dim FeatureNumber As Integer = i - position
                         ' This is the offset from the line after the section marker. It numbers
                         ' the feature and serves as the fallback ID when the row has no NODEID
                         ' column. Example: a marker at index 100 and a row at index 105 give 4.
-                        key = FeatureURL.ToString
+                        key = FeatureNumber.ToString
 
                         Dim nodeID As String = key
                         Dim ptList As New List(Of TypeLib.unEdPoint)
@@ -295,8 +295,8 @@ Friend Module unEdImportMOUSE
 
                         '---naplnim vyslednou tabulku
                         'k_usek
-                        Dim FeatureURL As Integer = i - position
-                        key = FeatureURL.ToString
+                        Dim FeatureNumber As Integer = i - position
+                        key = FeatureNumber.ToString
 
                         Dim linkID As String = key
                         Dim nodeID01 As String = String.Empty
@@ -527,8 +527,8 @@ Friend Module unEdImportMOUSE
 
                         '---naplnim vyslednou tabulku
                         'k_cerpadlo
-                        Dim FeatureURL As Integer = i - position
-                        key = FeatureURL.ToString
+                        Dim FeatureNumber As Integer = i - position
+                        key = FeatureNumber.ToString
 
                         Dim pumpID As String = key
                         Dim nodeID01 As String = String.Empty
@@ -690,8 +690,8 @@ Friend Module unEdImportMOUSE
 
                         '---naplnim vyslednou tabulku
                         'k_preliv
-                        Dim FeatureURL As Integer = i - position
-                        key = FeatureURL.ToString
+                        Dim FeatureNumber As Integer = i - position
+                        key = FeatureNumber.ToString
 
                         Dim weirID As String = key
                         Dim nodeID01 As String = String.Empty
@@ -880,8 +880,8 @@ Friend Module unEdImportMOUSE
 
                         '---naplnim vyslednou tabulku
                         'k_otvor
-                        Dim FeatureURL As Integer = i - position
-                        key = FeatureURL.ToString
+                        Dim FeatureNumber As Integer = i - position
+                        key = FeatureNumber.ToString
 
                         Dim weirID As String = key
                         Dim nodeID01 As String = String.Empty
@@ -1489,8 +1489,8 @@ Friend Module unEdImportMOUSE
 
                             '---naplnim vyslednou tabulku
                             'povodi
-                            Dim FeatureURL As Integer = i - position
-                            key = FeatureURL.ToString
+                            Dim FeatureNumber As Integer = i - position
+                            key = FeatureNumber.ToString
 
                             Dim catchmentID As String = key
                             Dim nodeID As String = String.Empty
