@@ -514,20 +514,20 @@ Friend Module sellaTiaDMTGeoTiff
                 End If
             Case 33922 'ModelTiepointTag (I, J, K, X, Y, Z)
                 Read_DoubleArray(byte_array, de, pt3d_array)
-                For pt_array As Integer = 0 To pt3d_array.Length \ 6 - 1
+                For index As Integer = 0 To pt3d_array.Length \ 6 - 1
                     Dim tie_point_i As New unEdPoint
-                    tie_point_i.X = pt3d_array(pt_array)
-                    tie_point_i.Y = pt3d_array(pt_array + 1)
-                    tie_point_i.Z = pt3d_array(pt_array + 2)
+                    tie_point_i.X = pt3d_array(index)
+                    tie_point_i.Y = pt3d_array(index + 1)
+                    tie_point_i.Z = pt3d_array(index + 2)
                     ModelTiepoint(0) = tie_point_i
 
                     Dim tie_point_j As New unEdPoint
-                    tie_point_j.X = pt3d_array(pt_array + 3)
-                    tie_point_j.Y = pt3d_array(pt_array + 4)
-                    tie_point_j.Z = pt3d_array(pt_array + 5)
+                    tie_point_j.X = pt3d_array(index + 3)
+                    tie_point_j.Y = pt3d_array(index + 4)
+                    tie_point_j.Z = pt3d_array(index + 5)
                     ModelTiepoint(1) = tie_point_j
 
-                    pt_array += 5
+                    index += 5
                 Next
             Case 34735 'GeoKeyDirectoryTag .tag 2048 .keyid 1 .value 2, .tag 3072 .keyid 1 .value 32632, .tag 33550 .keyid 1 .value 31 .tag 0 .keyid 2 .value 301 .tag 0 .keyid 3 .value 2 .tag 1024 .keyid 4 .value 1 .tag 1024 .keyid 5 .value 1 .tag 2056 .keyid 6 .value 9001
                 Read_GeoKeyDirectoryTag(byte_array, de)
