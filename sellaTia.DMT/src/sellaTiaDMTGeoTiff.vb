@@ -234,20 +234,20 @@ Friend Module sellaTiaDMTGeoTiff
     ''' <summary>Open and read the GeoTiff binary file</summary>
     ''' <param name="strFileName">name of the file</param>
     Private Sub OpenBinaryTiff(ByVal strFileName As String)
-        Dim bufferReadHeader As Byte() = Nothing
+        Dim bufferFile As Byte() = Nothing
 
         'reading the whole file
         Dim fs_tiff As FileStream = File.OpenRead(strFileName)
-        bufferReadHeader = New Byte(CInt(fs_tiff.Length)) {}
-        fs_tiff.Read(bufferReadHeader, 0, CInt(fs_tiff.Length))
+        bufferFile = New Byte(CInt(fs_tiff.Length)) {}
+        fs_tiff.Read(bufferFile, 0, CInt(fs_tiff.Length))
         fs_tiff.Close()
         fs_tiff.Dispose()
         Dim index As Integer = 0
 
         'Reading the File Header
-        Read_ImageFileHeader(bufferReadHeader, index)
+        Read_ImageFileHeader(bufferFile, index)
         'Reading / populating Image File Directory Entries
-        Read_ImageFileDirectory(bufferReadHeader, index)
+        Read_ImageFileDirectory(bufferFile, index)
 
 
         '----------
@@ -269,7 +269,7 @@ Friend Module sellaTiaDMTGeoTiff
                     unEdService.ProgressValue(p)
                 End If
 
-                Read_ContentOfDirectoryEntry(bufferReadHeader, ListOfDE(entries))
+                Read_ContentOfDirectoryEntry(bufferFile, ListOfDE(entries))
             Next
         End If
 
@@ -288,7 +288,7 @@ Friend Module sellaTiaDMTGeoTiff
             supported_data = True
         End If
 
-        If supported_data AndAlso ImageLength > 0 AndAlso ImageWidth > 0 AndAlso CLng(ImageLength) * ImageWidth * samples_size_bytes <= bufferReadHeader.Length Then
+        If supported_data AndAlso ImageLength > 0 AndAlso ImageWidth > 0 AndAlso CLng(ImageLength) * ImageWidth * samples_size_bytes <= bufferFile.Length Then
             Dim row As Integer = 0
             Dim column As Integer = 0
             'STAGE A- put the points into the list of points
@@ -325,15 +325,15 @@ Friend Module sellaTiaDMTGeoTiff
                     End If
 
                     If de_strip_tile.Type = eFieldType.eBYTE Then
-                        Read_1ByteIntArray(bufferReadHeader, de_strip_tile, int_array)
+                        Read_1ByteIntArray(bufferFile, de_strip_tile, int_array)
                     ElseIf de_strip_tile.Type = eFieldType.eSHORT Then
-                        Read_2ByteUIntArray(bufferReadHeader, de_strip_tile, int_array)
+                        Read_2ByteUIntArray(bufferFile, de_strip_tile, int_array)
                     ElseIf de_strip_tile.Type = eFieldType.eLONG Then
-                        Read_4ByteIntArray(bufferReadHeader, de_strip_tile, int_array)
+                        Read_4ByteIntArray(bufferFile, de_strip_tile, int_array)
                     ElseIf de_strip_tile.Type = eFieldType.eFLOAT Then
-                        Read_FloatArray(bufferReadHeader, de_strip_tile, double_array)
+                        Read_FloatArray(bufferFile, de_strip_tile, double_array)
                     ElseIf de_strip_tile.Type = eFieldType.eDOUBLE Then
-                        Read_DoubleArray(bufferReadHeader, de_strip_tile, double_array)
+                        Read_DoubleArray(bufferFile, de_strip_tile, double_array)
                     End If
 
                     If de_strip_tile.Type = eFieldType.eBYTE OrElse de_strip_tile.Type = eFieldType.eSHORT OrElse de_strip_tile.Type = eFieldType.eLONG Then
