@@ -4341,24 +4341,24 @@ Module unEdImportSWMM
         x1 /= 24 '1h = 1/24d
 
         If (strDate.Length > 0) Then
-            Dim tmp As DateTime = Date.MinValue
+            Dim dateValue As DateTime = Date.MinValue
             ' Date.TryParse follows the current culture. On failure the text is split as
             ' month/day/year. If that does not yield three parts, a fixed date is used.
-            If (Date.TryParse(strDate, tmp) = False) Then
+            If (Date.TryParse(strDate, dateValue) = False) Then
                 Dim arrField As String() = strDate.Split(New String() {"/", "-"}, StringSplitOptions.RemoveEmptyEntries)
                 If (arrField IsNot Nothing AndAlso arrField.Length = 3) Then
                     Dim yyyy As Integer = CInt(arrField(2))
                     Dim mm As Integer = CInt(arrField(0))
                     Dim dd As Integer = CInt(arrField(1))
-                    tmp = New DateTime(yyyy, mm, dd)
+                    dateValue = New DateTime(yyyy, mm, dd)
                 Else
-                    tmp = New Date(2010, 6, 13)
+                    dateValue = New Date(2010, 6, 13)
                 End If
             End If
 
             ' ToOADate counts in days, so the hour fraction can be added to it directly.
             ' Example: 6 h adds 0.25.
-            x1 += tmp.ToOADate
+            x1 += dateValue.ToOADate
 
         Else
             ' Without a date on the line, times are relative to START_DATE from OPTIONS, or
