@@ -3065,13 +3065,13 @@ Friend Module unEdImportSewerGEMS
             ' Convert.ToInt32 rounds halves to even: iMax 4 → 2, iMax 5 → 2, iMax 7 → 4.
             Dim iMiddle As Integer = Convert.ToInt32(iMax / 2)
             For ii As Integer = 0 To iMax
-                Dim tmp As New unEdPoint(p)
+                Dim station_point As New unEdPoint(p)
                 ' Shifts X so the middle station lands on p.X, and Z is p.Z plus the
                 ' elevation. For example, stations 0, 1, 2 with p.X 100 give X 99, 100, 101.
-                tmp.X -= (dX(iMiddle) - dX(ii))
-                tmp.Z += dY(ii)
+                station_point.X -= (dX(iMiddle) - dX(ii))
+                station_point.Z += dY(ii)
 
-                txy.Add(tmp)
+                txy.Add(station_point)
             Next
 
             Return txy
