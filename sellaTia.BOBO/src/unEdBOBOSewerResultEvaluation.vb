@@ -1300,20 +1300,20 @@ Module unEdBoboSewerResultEvaluation
 
 
   Private Function MakeSureFieldsExists_pump(ByVal et As enumEvaluationType) As Boolean
-    Dim tWeirPump As DataTable = unEdService.Table("k_cerpadlo").DataTable
+    Dim tPump As DataTable = unEdService.Table("k_cerpadlo").DataTable
 
-    If (Not tWeirPump.Columns.Contains("qmax")) Then tWeirPump.Columns.Add(GetNewColumn(Of Double)("qmax", unEdService.GetLanguageCorrectTextOfItem("unEd.BOBO.name_q_max"), 0))
-    If (Not tWeirPump.Columns.Contains("vcelk")) Then tWeirPump.Columns.Add(GetNewColumn(Of Double)("vcelk", unEdService.GetLanguageCorrectTextOfItem("unEd.BOBO.name_vol_tot"), 0))
-    If (Not tWeirPump.Columns.Contains("n_vcelk")) Then tWeirPump.Columns.Add(GetNewColumn(Of Double)("n_vcelk", unEdService.GetLanguageCorrectTextOfItem("unEd.BOBO.name_vol_inflow"), 0))
-    If (Not tWeirPump.Columns.Contains("p_qmax")) Then tWeirPump.Columns.Add(GetNewColumn(Of Double)("p_qmax", unEdService.GetLanguageCorrectTextOfItem("unEd.BOBO.name_q_max_overflow"), 0))
-    If (Not tWeirPump.Columns.Contains("p_vcelk")) Then tWeirPump.Columns.Add(GetNewColumn(Of Double)("p_vcelk", unEdService.GetLanguageCorrectTextOfItem("unEd.BOBO.name_vol_overflow"), 0))
-    If (Not tWeirPump.Columns.Contains("p_pocet")) Then tWeirPump.Columns.Add(GetNewColumn(Of Double)("p_pocet", unEdService.GetLanguageCorrectTextOfItem("unEd.BOBO.name_no_overflows"), 0))
-    If (Not tWeirPump.Columns.Contains("p_cas")) Then tWeirPump.Columns.Add(GetNewColumn(Of Double)("p_cas", unEdService.GetLanguageCorrectTextOfItem("unEd.BOBO.name_t_overflow"), 0))
+    If (Not tPump.Columns.Contains("qmax")) Then tPump.Columns.Add(GetNewColumn(Of Double)("qmax", unEdService.GetLanguageCorrectTextOfItem("unEd.BOBO.name_q_max"), 0))
+    If (Not tPump.Columns.Contains("vcelk")) Then tPump.Columns.Add(GetNewColumn(Of Double)("vcelk", unEdService.GetLanguageCorrectTextOfItem("unEd.BOBO.name_vol_tot"), 0))
+    If (Not tPump.Columns.Contains("n_vcelk")) Then tPump.Columns.Add(GetNewColumn(Of Double)("n_vcelk", unEdService.GetLanguageCorrectTextOfItem("unEd.BOBO.name_vol_inflow"), 0))
+    If (Not tPump.Columns.Contains("p_qmax")) Then tPump.Columns.Add(GetNewColumn(Of Double)("p_qmax", unEdService.GetLanguageCorrectTextOfItem("unEd.BOBO.name_q_max_overflow"), 0))
+    If (Not tPump.Columns.Contains("p_vcelk")) Then tPump.Columns.Add(GetNewColumn(Of Double)("p_vcelk", unEdService.GetLanguageCorrectTextOfItem("unEd.BOBO.name_vol_overflow"), 0))
+    If (Not tPump.Columns.Contains("p_pocet")) Then tPump.Columns.Add(GetNewColumn(Of Double)("p_pocet", unEdService.GetLanguageCorrectTextOfItem("unEd.BOBO.name_no_overflows"), 0))
+    If (Not tPump.Columns.Contains("p_cas")) Then tPump.Columns.Add(GetNewColumn(Of Double)("p_cas", unEdService.GetLanguageCorrectTextOfItem("unEd.BOBO.name_t_overflow"), 0))
 
-    Dim last_index As Integer = tWeirPump.Rows.Count - 1
+    Dim last_index As Integer = tPump.Rows.Count - 1
     Dim progress_value As Integer = 0
     For i As Integer = 0 To last_index
-      Dim row As DataRow = tWeirPump.Rows(i)
+      Dim row As DataRow = tPump.Rows(i)
       If (CInt(100 * i / (last_index + 1)) <> progress_value) Then progress_value = CInt(100 * i / (last_index + 1)) : unEdService.ProgressValue(progress_value)
 
       row("qmax") = 0
