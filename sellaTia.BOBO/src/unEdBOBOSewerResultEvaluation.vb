@@ -454,7 +454,7 @@ Module unEdBoboSewerResultEvaluation
     Dim dilFactor As Single = 0.0F
     Dim tmpF1, tmpF2 As Single
     Dim lstFlow_PipeOrifice As List(Of Single) = Nothing
-    Dim numOfOverflows As Integer = 0
+    Dim first_overrun_index As Integer = 0
 
     unEdService.ProgressValue(progress_value)
 
@@ -472,10 +472,9 @@ Module unEdBoboSewerResultEvaluation
             foulFlow = 0.0F
             dilFactor = 0.0F
             'first I need to find index of first step when overrun is occured
-            numOfOverflows = GetIndexOfFirstOverrun(TSDataResult(structTS).TSData(discharge_index), 0.0001)
-            ' numOfOverflows holds a time step index, not a count. A value of -1 means the weir
-            ' discharge never exceeded 0.0001.
-            If (numOfOverflows > -1) Then    'so overrun is occured
+            first_overrun_index = GetIndexOfFirstOverrun(TSDataResult(structTS).TSData(discharge_index), 0.0001)
+            ' A value of -1 means the weir discharge never exceeded 0.0001.
+            If (first_overrun_index > -1) Then    'so overrun is occured
               For j As Integer = 0 To lst_PipeOrifice.Count - 1
                 structTSPipeOrifice.StructName = lst_PipeOrifice(j).sellaTiaID 'the first needed in our case is the Orifice because this is reflection UpstrU
                 If (lst_PipeOrifice(j).Parent.Name = "k_usek") Then
@@ -492,13 +491,13 @@ Module unEdBoboSewerResultEvaluation
                   ' neighbouring steps. A positive shift needs a step after the first overrun, and
                   ' a negative one uses the first step itself when no step precedes it.
                   If (WeirDilutionRateTimeStepShift = 0) Then
-                    contFlow += lstFlow_PipeOrifice(numOfOverflows)
+                    contFlow += lstFlow_PipeOrifice(first_overrun_index)
                   ElseIf (WeirDilutionRateTimeStepShift > 0) Then
                     If (WeirDilutionRateTimeStepShift = 1) Then
-                      contFlow += lstFlow_PipeOrifice(numOfOverflows + 1)
+                      contFlow += lstFlow_PipeOrifice(first_overrun_index + 1)
                     Else
-                      tmpF1 = lstFlow_PipeOrifice(numOfOverflows)
-                      tmpF2 = lstFlow_PipeOrifice(numOfOverflows + 1)
+                      tmpF1 = lstFlow_PipeOrifice(first_overrun_index)
+                      tmpF2 = lstFlow_PipeOrifice(first_overrun_index + 1)
                       ' Positive fractional shift interpolates between step k and k+1. With shift
                       ' 0.25, Q(k) = 0.2 and Q(k+1) = 0.6 this adds 0.2 + 0.4 * 0.25 = 0.3. Values
                       ' above 1 extrapolate with the same formula.
@@ -506,10 +505,10 @@ Module unEdBoboSewerResultEvaluation
                     End If
                   Else
                     If (WeirDilutionRateTimeStepShift = -1) Then
-                      contFlow += lstFlow_PipeOrifice(Math.Max(numOfOverflows - 1, 0))
+                      contFlow += lstFlow_PipeOrifice(Math.Max(first_overrun_index - 1, 0))
                     Else
-                      tmpF1 = lstFlow_PipeOrifice(Math.Max(numOfOverflows - 1, 0))
-                      tmpF2 = lstFlow_PipeOrifice(numOfOverflows)
+                      tmpF1 = lstFlow_PipeOrifice(Math.Max(first_overrun_index - 1, 0))
+                      tmpF2 = lstFlow_PipeOrifice(first_overrun_index)
                       ' Negative fractional shift interpolates between k-1 and k with weight 1 +
                       ' shift. With shift -0.25, Q(k-1) = 0.1 and Q(k) = 0.5 this adds 0.1 + 0.4 *
                       ' 0.75 = 0.4.
