@@ -374,7 +374,7 @@ Module unEdBoboSewerResultEvaluation
     Dim progress_value As Integer = 0
     Dim discharge_index As Integer = -1
     Dim maxQ As Single = 0
-    Dim limit_Q As Single = 0.0001
+    Dim limit_Q As Single = MIN_DISCHARGE_VALUE
     Dim lstNumberOfOverflows As New List(Of Integer)
     Dim lstOverflowsTime As New List(Of Double)
     Dim time_limit_saved As Integer
@@ -472,7 +472,7 @@ Module unEdBoboSewerResultEvaluation
             foulFlow = 0.0F
             dilFactor = 0.0F
             'first I need to find index of first step when overrun is occured
-            first_overrun_index = GetIndexOfFirstOverrun(TSDataResult(structTS).TSData(discharge_index), 0.0001)
+            first_overrun_index = GetIndexOfFirstOverrun(TSDataResult(structTS).TSData(discharge_index), MIN_DISCHARGE_VALUE)
             ' A value of -1 means the weir discharge never exceeded 0.0001.
             If (first_overrun_index > -1) Then    'so overrun is occured
               For j As Integer = 0 To lst_PipeOrifice.Count - 1
@@ -555,7 +555,7 @@ Module unEdBoboSewerResultEvaluation
     Dim last_index As Integer = tWeirs.Features.Count - 1
     Dim progress_value As Integer = 0
     Dim discharge_index As Integer = -1
-    Dim limit_Q As Single = 0.0001
+    Dim limit_Q As Single = MIN_DISCHARGE_VALUE
     Dim lstNumberOfOverflows As New List(Of Integer)
     Dim lstOverflowsTime As New List(Of Double)
     Dim time_limit_saved As Integer
@@ -999,7 +999,7 @@ Module unEdBoboSewerResultEvaluation
     Dim saved_last_event_index As Integer
     Dim last_index As Integer
     Dim dataTimeStepSize As Integer = 1440 * 60 'seconds per daily time step
-    Dim limit_value As Single = 0.0001
+    Dim limit_value As Single = MIN_DISCHARGE_VALUE
 
     TSTimeStep(0) = TSTimeResult(0)
     TSDataStep(0) = limit_value
