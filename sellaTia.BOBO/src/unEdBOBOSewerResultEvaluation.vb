@@ -758,17 +758,17 @@ Module unEdBoboSewerResultEvaluation
     If (ts_data_dwnstr IsNot Nothing) AndAlso (ts_data_dwnstr.Count > 0) Then
       Dim H As Single = ts_data_dwnstr.Max
       Dim h2 As Single = ts_data_dwnstr.Min
-      Dim profileH As Single
+      Dim invert_level As Single
 
       SetPipeMaxDownstreamWaterLevel(fLink, Math.Round(H, 3))
 
       'if ts_data contain height data on ground level then following condition is always false
-      profileH = GetPipeDownstreamLevel(fLink, False)
-      If (profileH = Integer.MaxValue) Then profileH = 0
+      invert_level = GetPipeDownstreamLevel(fLink, False)
+      If (invert_level = Integer.MaxValue) Then invert_level = 0
 
       Dim profile_H As Single = GetPipeProfileHeight(fLink)
       If (profile_H = Integer.MaxValue) Then profile_H = 0
-      profile_H += profileH
+      profile_H += invert_level
       ' The threshold base is the stored level plus the profile height. If both are missing, the
       ' lowest simulated level is used instead.
       If (profile_H = 0) Then profile_H = h2
@@ -799,17 +799,17 @@ Module unEdBoboSewerResultEvaluation
     If (ts_data_upstr IsNot Nothing) AndAlso (ts_data_upstr.Count > 0) Then
       Dim H As Single = ts_data_upstr.Max
       Dim h2 As Single = ts_data_upstr.Min
-      Dim profileH As Single
+      Dim invert_level As Single
 
       SetPipeMaxUpstreamWaterLevel(fLink, Math.Round(H, 3))
 
       'if ts_data contain height data on ground level then following condition is always false
-      profileH = GetPipeUpstreamLevel(fLink, False)
-      If (profileH = Integer.MaxValue) Then profileH = 0
+      invert_level = GetPipeUpstreamLevel(fLink, False)
+      If (invert_level = Integer.MaxValue) Then invert_level = 0
 
       Dim profile_H As Single = GetPipeProfileHeight(fLink)
       If (profile_H = Integer.MaxValue) Then profile_H = 0
-      profile_H += profileH
+      profile_H += invert_level
       If (profile_H = 0) Then profile_H = h2
 
       profile_H += (WaterLevelLimit / 100)
