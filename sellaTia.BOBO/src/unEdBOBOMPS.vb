@@ -36,7 +36,7 @@ Public Class unEdBOBOMPS
         For i = 0 To lTextOfItems.Length - 1
             cbSingleEvent.Items.Add(lTextOfItems(i))
         Next
-        ' Preselecting keeps SelectedIndex from being -1 when it is mapped to the enum at 527.
+        ' Preselecting keeps SelectedIndex from being -1 when btnRunOverloading_Click maps it to the enum.
         cbSingleEvent.SelectedIndex = 0
 
         cbMultipleEvents.Items.Clear()
@@ -108,12 +108,12 @@ Public Class unEdBOBOMPS
 
                 lEvaluationType = unEdBoboSewerResultEvaluation.enumEvaluationType.MPS_Q
                 If rbSingleEvent.Checked Then
-                    ' Maps list index 0..4 to enum values 2..6, so the item order at 447 must
+                    ' Maps list index 0..4 to enum values 2..6, so the item order in unEdBOBOMPS_Load must
                     ' follow the enum order. For example, by_water_level at index 1 gives value 3.
                     lEvaluationType = CType(cbSingleEvent.SelectedIndex + 2, unEdBoboSewerResultEvaluation.enumEvaluationType)
                 ElseIf rbMultipleEvents.Checked Then
                     lEvaluationType = CType(cbMultipleEvents.SelectedIndex + 7, unEdBoboSewerResultEvaluation.enumEvaluationType)
-                    ' Only one multiple-events option is offered (460), so this branch always uses
+                    ' Only one multiple-events option is offered, so this branch always uses
                     ' MPS_LTS.
                     lEvaluationType = unEdBoboSewerResultEvaluation.enumEvaluationType.MPS_LTS
                 End If
