@@ -280,7 +280,7 @@ Public Class unEdBOBOMPS
 
         Dim lStructEvents As structEvents
         Dim lPreviousIndex As Integer
-        Dim lDistance As Integer
+        Dim lSecondsPerDay As Integer
         Dim i As Integer
 
         Try
@@ -297,13 +297,13 @@ Public Class unEdBOBOMPS
                     ListOfEvents.Add(lStructEvents)
                 Else
                     ' Seconds in one day, used to turn day fractions into seconds.
-                    lDistance = 24 * 60 * 60
+                    lSecondsPerDay = 24 * 60 * 60
                     lPreviousIndex = 0
 
                     For i = 1 To TSTimeResult.Count - 1
 
                         ' The gap between steps is longer than LTSGap minutes. We found a new event
-                        If (lDistance * (TSTimeResult(i) - TSTimeResult(i - 1))) > (60 * LTSGap) Then
+                        If (lSecondsPerDay * (TSTimeResult(i) - TSTimeResult(i - 1))) > (60 * LTSGap) Then
                             ' The run from lPreviousIndex to i - 1 becomes an event only if it
                             ' spans at least two time steps. For example, lPreviousIndex 5 with a
                             ' gap at i = 6 is dropped, and a gap at i = 7 gives the event 5..6.
