@@ -56,9 +56,9 @@ Friend Class unEdBOBOGraph
                 Dim txt As New System.Text.StringBuilder
                 ' Name, not Text, tells which series to copy. Each Show method sets Name when it
                 ' adds the item.
-                Dim new_item_name As String = CType(sender, ToolStripMenuItem).Name
+                Dim clicked_item_name As String = CType(sender, ToolStripMenuItem).Name
 
-                If new_item_name = unEdBOBOMain.TSCompareHeader.measured_TS Then
+                If clicked_item_name = unEdBOBOMain.TSCompareHeader.measured_TS Then
                     'zobrazení naměřených dat
                     For i As Integer = 0 To unEdBOBOMain.TSDataMeasured(_mTSKey)(0).Count - 1
                         ' The placeholders run as time, tab, value, giving rows like "dd.MM.yyyy
@@ -66,7 +66,7 @@ Friend Class unEdBOBOGraph
                         ' column 1 the values, at the same index.
                         txt.AppendLine(String.Format("{0:dd.MM.yyyy HH:mm:ss}{2}{1}", Date.FromOADate(unEdBOBOMain.TSDataMeasured(_mTSKey)(0)(i)), unEdBOBOMain.TSDataMeasured(_mTSKey)(1)(i), vbTab))
                     Next
-                ElseIf new_item_name = unEdBOBOMain.TSCompareHeader.compared_TS OrElse new_item_name = _mTSKeyLocation.StructName Then
+                ElseIf clicked_item_name = unEdBOBOMain.TSCompareHeader.compared_TS OrElse clicked_item_name = _mTSKeyLocation.StructName Then
                     'zobrazení zrovnávaných dat
                     For i As Integer = 0 To unEdBOBOMain.TSTimeResult.Count - 1
                         ' Every result series shares TSTimeResult as its time axis. Item i of the
