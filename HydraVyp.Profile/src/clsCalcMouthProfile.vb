@@ -346,20 +346,20 @@ Public Class clsCalcMouthProfile
                         ByRef s() As Double, ByRef p() As Double, ByRef r() As Double,
                         Optional ByVal MinStep As Double = -1)
         Dim h_max, dH As Double
-        Dim count_by_100mm As Integer, i, h_i As Integer
+        Dim h_step_default As Integer, i, h_i As Integer
         Dim HWSPR_next As New structHWSPR, HWSPR_prev As structHWSPR
 
         ' 1.268 * r1 equals 0.634 * Width, so h_max is the crown and the same as Height.
         h_max = Me.Width / 2 * (1.268)
-        count_by_100mm = 10
+        h_step_default = 10
         ' MinStep is in metres and becomes whole millimetres. The default step is 10 mm.
-        If MinStep > 0 Then count_by_100mm = Math.Max(1, CInt(1000 * MinStep))
+        If MinStep > 0 Then h_step_default = Math.Max(1, CInt(1000 * MinStep))
 
         ' The step count is rounded down, so the last depth can fall a little below h_max but never
         ' above it. Example: Width 2.366 gives 1500.044 / 10, which rounds down to 150 steps, so
         ' the last depth is 1.500 against h_max 1.500044.
-        i = CInt(System.Math.Floor(1000 * h_max / count_by_100mm))
-        dH = count_by_100mm / 1000
+        i = CInt(System.Math.Floor(1000 * h_max / h_step_default))
+        dH = h_step_default / 1000
 
         ReDim h(i), w(i), s(i), p(i), r(i)
 
@@ -388,13 +388,13 @@ Public Class clsCalcMouthProfile
     ''' </summary>
     Private Sub GetHWSPR(ByRef hwspr_array() As structHWSPR)
         Dim h_max, dH As Double
-        Dim count_by_100mm As Integer, i, h_i As Integer
+        Dim h_step_default As Integer, i, h_i As Integer
 
         h_max = Me.Width / 2 * (1.268)
-        count_by_100mm = 10
+        h_step_default = 10
         ' This table always uses 10 mm steps and has no MinStep.
-        i = CInt(System.Math.Floor(1000 * h_max / count_by_100mm))
-        dH = count_by_100mm / 1000
+        i = CInt(System.Math.Floor(1000 * h_max / h_step_default))
+        dH = h_step_default / 1000
 
         ReDim hwspr_array(i)
 

@@ -344,18 +344,18 @@ Public Class clsCalcRectangleProfile
                         ByRef s() As Double, ByRef p() As Double, ByRef r() As Double,
                         Optional ByVal MinStep As Double = -1)
         Dim dH As Double
-        Dim count_by_100mm As Integer, i, h_i As Integer
+        Dim h_step_default As Integer, i, h_i As Integer
         Dim HWSPR As New structHWSPR
 
-        count_by_100mm = 10
+        h_step_default = 10
         ' MinStep is in metres and becomes whole millimetres. The default step is 10 mm.
-        If MinStep > 0 Then count_by_100mm = Math.Max(1, CInt(1000 * MinStep))
+        If MinStep > 0 Then h_step_default = Math.Max(1, CInt(1000 * MinStep))
 
         ' Assigning to an Integer rounds, and no crown adjustment follows, so the last depth can
         ' sit up to half a step off Height. Example: Height 1.507 gives 150.7, which rounds to 151
         ' steps, so the last depth is 1.51.
-        i = 1000 * Me.Height / count_by_100mm
-        dH = count_by_100mm / 1000
+        i = 1000 * Me.Height / h_step_default
+        dH = h_step_default / 1000
 
         ReDim h(i), w(i), s(i), p(i), r(i)
 
@@ -372,11 +372,11 @@ Public Class clsCalcRectangleProfile
     ''' </summary>
     Private Sub GetHWSPR(ByRef hwspr_array() As structHWSPR)
         Dim dH As Double
-        Dim count_by_100mm As Integer, i, h_i As Integer
+        Dim h_step_default As Integer, i, h_i As Integer
 
-        count_by_100mm = 10
-        i = 1000 * Me.Height / count_by_100mm
-        dH = count_by_100mm / 1000
+        h_step_default = 10
+        i = 1000 * Me.Height / h_step_default
+        dH = h_step_default / 1000
 
         ReDim hwspr_array(i)
 
