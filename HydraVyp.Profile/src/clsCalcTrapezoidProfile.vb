@@ -39,14 +39,14 @@ Public Class clsCalcTrapezoidProfile
       ReDim Q(0 To size)
       ' One structure serves every depth. GetHWSPR overwrites W, S, P and R each time, so no value
       ' carries over from the previous depth.
-      Dim hwspr_array As structHWSPR
+      Dim hwspr As structHWSPR
       For i As Integer = 0 To size
         'Compute S and R:
-        hwspr_array.H = H(i)
-        GetHWSPR(hwspr_array)
-        H(i) = hwspr_array.H
-        V(i) = GetVelocity(hwspr_array.R, slope)
-        Q(i) = hwspr_array.S * V(i)
+        hwspr.H = H(i)
+        GetHWSPR(hwspr)
+        H(i) = hwspr.H
+        V(i) = GetVelocity(hwspr.R, slope)
+        Q(i) = hwspr.S * V(i)
       Next i
 
       Return True
