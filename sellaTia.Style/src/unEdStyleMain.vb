@@ -581,11 +581,11 @@ Module unEdStyleMain
             ' become points again, the inverse of LoadElementPEN. Values are rounded, so 3 and 1.5
             ' are stored as (3, 2).
             if(tmpPEN.DashStyle=Drawing2D.DashStyle.Custom) AndAlso (tmpPEN.DashPattern.Count > 1) Then
-                ' Example: a pattern of 4 values gives count 1, so two points.
-                Dim count As Integer = CInt(tmpPEN.DashPattern.Count / 2 - 1)
-                Dim tmpPointArr As Point() = New Point(count) {}
+                ' Example: a pattern of 4 values gives last_index 1, so two points.
+                Dim last_index As Integer = CInt(tmpPEN.DashPattern.Count / 2 - 1)
+                Dim tmpPointArr As Point() = New Point(last_index) {}
                 Dim index As Integer = 0
-                for i As Integer = 0 To count
+                for i As Integer = 0 To last_index
                     tmpPointArr(i).X = CInt(tmpPEN.DashPattern(index))
                     tmpPointArr(i).Y = CInt(tmpPEN.DashPattern(index + 1))
                     index = index + 2
