@@ -1015,11 +1015,11 @@ Module unEdExportEpanet
         inp_sb.AppendLine("PAGESIZE  0")
 
         'file report 
-        Dim ichybareademinidx As Integer = strFileName.LastIndexOfAny({"\"c, "/"c})
+        Dim iLastSeparatorIndex As Integer = strFileName.LastIndexOfAny({"\"c, "/"c})
         ' Keeps only the name after the last backslash or slash and replaces its last four characters with
         ' ".rpt", expecting a three-letter extension: C:\data\net.inp becomes net.rpt. A name
         ' shorter than four characters throws and ends the export.
-        strFileName = strFileName.Substring(ichybareademinidx + 1)
+        strFileName = strFileName.Substring(iLastSeparatorIndex + 1)
         strFileName = strFileName.Substring(0, strFileName.Length - 4)
         strFileName = strFileName + ".rpt"
 
