@@ -281,7 +281,7 @@ Friend Class sellaTiaBOBOSheet
                         ' This stops at the same column limit as col_count, so no index goes past
                         ' the matrix.
                         If i + c_iConstantColumns + 1 > dataGrid.ActiveWorksheet.Cells.ColumnCount Then Exit For
-                        mobjMatrix(0, i + 5) = String.Format("{0} - {1}", ListOfEvents(i).StartDateTime.ToString, ListOfEvents(i).EndDateTime.ToString)
+                        mobjMatrix(0, i + c_iConstantColumns) = String.Format("{0} - {1}", ListOfEvents(i).StartDateTime.ToString, ListOfEvents(i).EndDateTime.ToString)
                     Next
 
                     For i = 0 To ListOfMPS.Count - 1
@@ -296,7 +296,7 @@ Friend Class sellaTiaBOBOSheet
                         If ListOfMPS(i).MPS_Q.Count = ListOfEvents.Count Then
                             For j = 0 To ListOfEvents.Count - 1
                                 If j + c_iConstantColumns + 1 > dataGrid.ActiveWorksheet.Cells.ColumnCount Then Exit For
-                                mobjMatrix(i + 1, j + 5) = ListOfMPS(i).MPS_Q(j)
+                                mobjMatrix(i + 1, j + c_iConstantColumns) = ListOfMPS(i).MPS_Q(j)
                             Next
                         End If
 
@@ -346,7 +346,7 @@ Friend Class sellaTiaBOBOSheet
 
                     For i = 0 To ListOfEvents.Count - 1
                         If i + c_iConstantColumns + 1 > dataGrid.ActiveWorksheet.Cells.ColumnCount Then Exit For
-                        mobjMatrix(0, i + 5) = String.Format("{0} - {1}", ListOfEvents(i).StartDateTime.ToString, ListOfEvents(i).EndDateTime.ToString)
+                        mobjMatrix(0, i + c_iConstantColumns) = String.Format("{0} - {1}", ListOfEvents(i).StartDateTime.ToString, ListOfEvents(i).EndDateTime.ToString)
                     Next
 
                     For i = 0 To ListOfMPS.Count - 1
@@ -359,7 +359,7 @@ Friend Class sellaTiaBOBOSheet
                         If ListOfMPS(i).MPS_H.Count = ListOfEvents.Count Then
                             For j = 0 To ListOfEvents.Count - 1
                                 If j + c_iConstantColumns + 1 > dataGrid.ActiveWorksheet.Cells.ColumnCount Then Exit For
-                                mobjMatrix(i + 1, j + 5) = ListOfMPS(i).MPS_H(j)
+                                mobjMatrix(i + 1, j + c_iConstantColumns) = ListOfMPS(i).MPS_H(j)
                             Next
                         End If
 
@@ -410,7 +410,7 @@ Friend Class sellaTiaBOBOSheet
 
                     For i = 0 To ListOfEvents.Count - 1
                         If i + c_iConstantColumns + 1 > dataGrid.ActiveWorksheet.Cells.ColumnCount Then Exit For
-                        mobjMatrix(0, i + 5) = String.Format("{0} - {1}", ListOfEvents(i).StartDateTime.ToString, ListOfEvents(i).EndDateTime.ToString)
+                        mobjMatrix(0, i + c_iConstantColumns) = String.Format("{0} - {1}", ListOfEvents(i).StartDateTime.ToString, ListOfEvents(i).EndDateTime.ToString)
                     Next
 
                     For i = 0 To ListOfMPS.Count - 1
@@ -423,7 +423,7 @@ Friend Class sellaTiaBOBOSheet
                         If ListOfMPS(i).MPS_V.Count = ListOfEvents.Count Then
                             For j = 0 To ListOfEvents.Count - 1
                                 If j + c_iConstantColumns + 1 > dataGrid.ActiveWorksheet.Cells.ColumnCount Then Exit For
-                                mobjMatrix(i + 1, j + 5) = ListOfMPS(i).MPS_V(j)
+                                mobjMatrix(i + 1, j + c_iConstantColumns) = ListOfMPS(i).MPS_V(j)
                             Next
                         End If
 
