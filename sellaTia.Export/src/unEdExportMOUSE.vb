@@ -970,10 +970,10 @@ Module unEdExportMOUSE
                 For i As Integer = 0 To rowsTabularData.Length - 1
                     If rowsTabularData(i).Item("nazev").GetType IsNot GetType(DBNull) AndAlso rowsTabularData(i).Item("typ").GetType IsNot GetType(DBNull) Then
                         iType = CType(rowsTabularData(i).Item("typ"), Integer)
-                        If iType = 1 Then
+                        If iType = Datovy_model.prTable.profil Then
                             'PLOCHY VE VZTAHU K HLOUBCE H 
                             builder.Append(GetUNDBlockMouseTabularDataBasinGeometry(rowsTabularData(i)))
-                        ElseIf iType = 2 Then
+                        ElseIf iType = Datovy_model.prTable.komparsni_data Then
                             'VZTAH MEZI Q A H, VYHÁŇĚCÍ PROFIL ČERPADLA, OBJEMEM A H, VYHÁŇEČCÍ PROFIL LAVORU
                             builder.Append(GetUNDBlockMouseTabularDataQHRelation(rowsTabularData(i)))
                         End If
