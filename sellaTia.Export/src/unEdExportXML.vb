@@ -168,19 +168,19 @@ Friend Module unEdExportXML
         Try
             Dim dblValue As Double = 0
             xmlItem.SetAttribute("name", usek.sellaTiaID)
-            Dim xmlManhole As XmlElement = xmlDoc.CreateElement("connection_level")
+            Dim xmlPipe As XmlElement = xmlDoc.CreateElement("connection_level")
             If Not usek.DataRow.Item("vtok").[GetType] Is (GetType(System.DBNull)) Then
                 dblValue = usek.DataRow.Item("vtok")
-                xmlManhole.InnerText = Math.Round(dblValue, 2).ToString()
+                xmlPipe.InnerText = Math.Round(dblValue, 2).ToString()
             Else
                 If Not uzel.DataRow.Item("dno").[GetType] Is (GetType(System.DBNull)) Then
                     dblValue = uzel.DataRow.Item("dno")
-                    xmlManhole.InnerText = Math.Round(dblValue, 2).ToString()
+                    xmlPipe.InnerText = Math.Round(dblValue, 2).ToString()
                 Else
-                    xmlManhole.InnerText = String.Empty
+                    xmlPipe.InnerText = String.Empty
                 End If
             End If
-            xmlItem.AppendChild(xmlManhole)
+            xmlItem.AppendChild(xmlPipe)
             Dim index As Integer = 1
             ' Vertex 1 is the first point after the pipe leaves the manhole, so the pipe needs at
             ' least two vertices.
@@ -201,28 +201,28 @@ Friend Module unEdExportXML
         Try
             Dim dblValue As Double = 0
             xmlItem.SetAttribute("name", usek.sellaTiaID)
-            Dim xmlManhole As XmlElement = xmlDoc.CreateElement("connection_level")
+            Dim xmlPipe As XmlElement = xmlDoc.CreateElement("connection_level")
             If Not usek.DataRow.Item("vytok").[GetType] Is (GetType(System.DBNull)) Then
                 dblValue = usek.DataRow.Item("vytok")
-                xmlManhole.InnerText = Math.Round(dblValue, 2).ToString()
+                xmlPipe.InnerText = Math.Round(dblValue, 2).ToString()
             Else
                 If Not uzel.DataRow.Item("dno").[GetType] Is (GetType(System.DBNull)) Then
                     dblValue = uzel.DataRow.Item("dno")
-                    xmlManhole.InnerText = Math.Round(dblValue, 2).ToString()
+                    xmlPipe.InnerText = Math.Round(dblValue, 2).ToString()
                 Else
-                    xmlManhole.InnerText = String.Empty
+                    xmlPipe.InnerText = String.Empty
                 End If
             End If
-            xmlItem.AppendChild(xmlManhole)
+            xmlItem.AppendChild(xmlPipe)
             ' Vertex 0 of the manhole is its centre, the vertex of the angle.
             Dim center As sellaTia.TypeLib.unEdPoint = New sellaTia.TypeLib.unEdPoint(uzel.GraphicObject.Vertexes.Item(0).X, uzel.GraphicObject.Vertexes.Item(0).Y, uzel.GraphicObject.Vertexes.Item(0).Z)
             ' Count - 2 is the vertex just before the pipe's end at this manhole. With 2 vertices
             ' it is index 0, the upstream end.
             Dim index As Integer = usek.GraphicObject.Vertexes.Count - 2
             Dim dblAngle As Double = unEdExportMain.GetAngleBetweenThreePoints_Oriented(New sellaTia.TypeLib.unEdPoint(usek.GraphicObject.Vertexes.Item(index).X, usek.GraphicObject.Vertexes.Item(index).Y, usek.GraphicObject.Vertexes.Item(index).Z), center, direction_point)
-            xmlManhole = xmlDoc.CreateElement("angle")
-            xmlManhole.InnerText = Math.Round(dblAngle, 2).ToString()
-            xmlItem.AppendChild(xmlManhole)
+            xmlPipe = xmlDoc.CreateElement("angle")
+            xmlPipe.InnerText = Math.Round(dblAngle, 2).ToString()
+            xmlItem.AppendChild(xmlPipe)
         Catch ex As Exception
             unEdExportMain.GlobalWriteError("unEdExportXML:CreateManholeOutflowPipeElement", ex, "")
         End Try
