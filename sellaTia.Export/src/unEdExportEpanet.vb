@@ -522,10 +522,10 @@ Module unEdExportEpanet
             ' Only SubType 2 (HEAD) pumps reference curves, matching what [PUMPS] writes.
             Dim list As DataRow() = unEdService.Table("v_cerpadlo").DataTable.Select("ENABLED=True AND SUB_TYPE=2")
             If (list IsNot Nothing) AndAlso (list.Length > 0) Then
-                Dim ListCount As Integer = list.Length - 1
+                Dim LastIndex As Integer = list.Length - 1
                 Dim HQFunction As String = String.Empty
                 Dim HQExportList As New List(Of String)
-                For i As Integer = 0 To ListCount
+                For i As Integer = 0 To LastIndex
 
                     If (Not list(i).Item("c_qh_nazev").GetType() Is GetType(DBNull)) Then
                         HQFunction = list(i).Item("c_qh_nazev").ToString
