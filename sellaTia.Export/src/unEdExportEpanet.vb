@@ -684,7 +684,7 @@ Module unEdExportEpanet
                                                                     conditions(Integer.Parse(DT.Rows(i).Item("c_condition").ToString)),
                                                                     DT.Rows(i).Item("node").ToString,
                                                                     nodes(Integer.Parse(DT.Rows(i).Item("c_node_status").ToString)),
-                                                                    GetSQLFormOfNumber(DT.Rows(i).Item("node_value").ToString).ToString))
+                                                                    GetSQLFormOfNumber(DT.Rows(i).Item("node_value").ToString)))
 
                                 Else
 
@@ -694,7 +694,7 @@ Module unEdExportEpanet
                                                                     conditions(Integer.Parse(DT.Rows(i).Item("c_condition").ToString)),
                                                                        DT.Rows(i).Item("node").ToString,
                                                                        nodes(Integer.Parse(DT.Rows(i).Item("c_node_status").ToString)),
-                                                                       GetSQLFormOfNumber(DT.Rows(i).Item("node_value").ToString).ToString))
+                                                                       GetSQLFormOfNumber(DT.Rows(i).Item("node_value").ToString)))
 
                                 End If
 
