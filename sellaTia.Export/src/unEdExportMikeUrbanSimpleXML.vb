@@ -336,7 +336,7 @@ Partial Friend Module unEdExportMikeUrbanSimpleXML
 
                     'ATTRIBUTES
                     'MUID
-                    xml_r.Attributes.Append(CreateAttribute(xmlDoc, "MUID", CStr(rows(l)("nazev").ToString)))
+                    xml_r.Attributes.Append(CreateAttribute(xmlDoc, "MUID", rows(l)("nazev").ToString))
                     'MANNING
                     '-----------------------------------------
                     'Manning is in [n] 
@@ -678,9 +678,9 @@ Partial Friend Module unEdExportMikeUrbanSimpleXML
 
                 'ATTRIBUTES
                 'CrsID
-                xml_r.Attributes.Append(CreateAttribute(xmlDoc, "CrsID", CStr(row("nazev").ToString)))
+                xml_r.Attributes.Append(CreateAttribute(xmlDoc, "CrsID", row("nazev").ToString))
                 'Sqn
-                xml_r.Attributes.Append(CreateAttribute(xmlDoc, "Sqn", CStr(l + 1).ToString))
+                xml_r.Attributes.Append(CreateAttribute(xmlDoc, "Sqn", CStr(l + 1)))
                 ' For type 1, x goes to WZ and the paired value to HX. For type 3, the two are
                 ' swapped. Any other type, including -1, gives rows with only CrsID and Sqn.
                 If douShapeType = 1 Then
