@@ -2150,7 +2150,7 @@ namespace sellaTia.Common
                 if ((table_names.Length > 0))
                 {
                     IEnumerable<IFeature> fs = null;
-                    List<IFeature> stringlList = new List<IFeature>();
+                    List<IFeature> list_of_features = new List<IFeature>();
 
                     //nasbiram z tabulek
                     int iend = table_names.Length;
@@ -2161,12 +2161,12 @@ namespace sellaTia.Common
                         if ((fs != null) && (fs.Count() > 0))
                         {
                             //add array
-                            stringlList.AddRange(fs);
+                            list_of_features.AddRange(fs);
                         }
                     }
                     List<IFeature> feature_list = null;
                     //projdu výsledky a zkotroluji navaznost
-                    if (!unEdCommonMain.GetEnumerableInTheRightOrder(stringlList, ref feature_list))
+                    if (!unEdCommonMain.GetEnumerableInTheRightOrder(list_of_features, ref feature_list))
                     {
                         if (bMustBeConsistent)
                         {
