@@ -1393,9 +1393,9 @@ namespace sellaTia.Common
         {
             if (x.Length != 0)
             {
-                int cyc = 0;
+                int position = 0;
                 Byte[] byte_array = new Byte[0];
-                unEdCommonMain.SetWKBLineStringToByteArray(x, y, ref cyc, ref byte_array, true);
+                unEdCommonMain.SetWKBLineStringToByteArray(x, y, ref position, ref byte_array, true);
                 if (byte_array.Length != 0)
                 {
                     cell = byte_array;
