@@ -438,7 +438,7 @@ namespace sellaTia.Common
                 int rules = listOfSpreadsheetHighlightRules.Count;
                 if (rules > 0)
                 {
-                    int row_index = 0, i2 = 0;
+                    int row_index = 0, column_index = 0;
                     DataRow[] rows;
                     for (int i = 0, loopTo = rules - 1; i <= loopTo; i++)
                     {
@@ -450,14 +450,14 @@ namespace sellaTia.Common
                         {
                             if (rows.Length != 0)
                             {
-                                i2 = table_of_values.Columns.IndexOf(listOfSpreadsheetHighlightRules[i].target_quantity);
+                                column_index = table_of_values.Columns.IndexOf(listOfSpreadsheetHighlightRules[i].target_quantity);
                                 for (int j = 0, loopTo1 = rows.Length - 1; j <= loopTo1; j++)
                                 {
                                     row_index = table_of_values.Rows.IndexOf(rows[j]);
                                     // Worksheet row 0 holds the captions, so table row n is
                                     // written to sheet row n + 1.
-                                    w.Cells[row_index + 1, i2].Font.Color = listOfSpreadsheetHighlightRules[i].true_color;
-                                    w.Cells[row_index + 1, i2].Font.Bold = true;
+                                    w.Cells[row_index + 1, column_index].Font.Color = listOfSpreadsheetHighlightRules[i].true_color;
+                                    w.Cells[row_index + 1, column_index].Font.Bold = true;
                                 }
                             }
                         }
