@@ -435,12 +435,12 @@ namespace sellaTia.Common
         {
             try
             {
-                int rules = listOfSpreadsheetHighlightRules.Count;
-                if (rules > 0)
+                int rule_count = listOfSpreadsheetHighlightRules.Count;
+                if (rule_count > 0)
                 {
                     int row_index = 0, column_index = 0;
                     DataRow[] rows;
-                    for (int i = 0, loopTo = rules - 1; i <= loopTo; i++)
+                    for (int i = 0, loopTo = rule_count - 1; i <= loopTo; i++)
                     {
                         // The rule formula is a DataTable filter expression. Every matching row
                         // gets the target column painted in the rule's colour and made bold. Later
