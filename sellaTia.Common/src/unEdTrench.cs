@@ -425,7 +425,7 @@ namespace sellaTia.Common
                 string strDataset = string.Empty;
                 float singleBedding_Coef = 0f;
                 float singleHaunch_Coef = 0f;
-                float singleHeightOut = 0f;
+                float singleCoverDepth = 0f;
                 bool boolSupport = true;
                 bool boolBaseFret = false;
                 bool boolDraining = false;
@@ -439,7 +439,7 @@ namespace sellaTia.Common
                         ref singleBedding_Coef,
                         ref intHaunch_Angle,
                         ref singleHaunch_Coef,
-                        ref singleHeightOut,
+                        ref singleCoverDepth,
                         ref boolSupport,
                         ref intTrenchAngleLeft,
                         ref intTrenchAngleRight,
@@ -484,7 +484,7 @@ namespace sellaTia.Common
 
                 txtHaunchCoef.Text = singleHaunch_Coef.ToString();
                 txtHaunchAngle.Text = intHaunch_Angle.ToString();
-                txtCoverDepth.Text = singleHeightOut.ToString();
+                txtCoverDepth.Text = singleCoverDepth.ToString();
 
                 chbSupport.Checked = boolSupport;
                 // With shoring on, the wall angles are not editable, matching SetTrenchData, which
@@ -541,7 +541,7 @@ namespace sellaTia.Common
                     intHaunch_Angle =
                         Convert.ToInt32(unEdCommonMain.StringToNumber(txtHaunchAngle.Text));
 
-                float singleHeightOut =
+                float singleCoverDepth =
                     Convert.ToSingle(unEdCommonMain.StringToNumber(txtCoverDepth.Text));
 
                 bool boolSupport = chbSupport.Checked;
@@ -578,7 +578,7 @@ namespace sellaTia.Common
                         singleBedding_Coef,
                         intHaunch_Angle,
                         singleHaunch_Coef,
-                        singleHeightOut,
+                        singleCoverDepth,
                         boolSupport,
                         intTrenchAngleLeft,
                         intTrenchAngleRight,
