@@ -217,13 +217,13 @@ namespace sellaTia.Common
                         AddValuesTothePointPairList(ref listOfX, ref listOfY, X, Y);
                     }
                 }
-                int x = 0;
+                int progress = 0;
                 for (int i = 1; i <= NumTemp; i++)
                 {
                     // Progress runs 0 to 100; with 101 lines, row 50 reports round(5000 / 101) =
                     // 50.
-                    x = (int)Math.Round((double)(100 * i) / (NumTemp + 1));
-                    unEdCommonMain.unEdService.ProgressValue(x);
+                    progress = (int)Math.Round((double)(100 * i) / (NumTemp + 1));
+                    unEdCommonMain.unEdService.ProgressValue(progress);
 
                     sRowArray = sArray[i].Split(delimiters, StringSplitOptions.RemoveEmptyEntries);
 
@@ -254,14 +254,14 @@ namespace sellaTia.Common
                 double x_day;
                 double y_value;
                 int max_row = arrFileLines.Length - 1;
-                int x = 0;
+                int progress = 0;
                 string st;
                 string[] sa = null;
                 string[] delimiters = new string[] { " ", "\t" };
                 for (int i = 0; i <= max_row; i++)
                 {
-                    x = (int)Math.Round((double)(100 * i) / (max_row + 1));
-                    unEdCommonMain.unEdService.ProgressValue(x);
+                    progress = (int)Math.Round((double)(100 * i) / (max_row + 1));
+                    unEdCommonMain.unEdService.ProgressValue(progress);
 
                     st = arrFileLines[i].Trim();
                     // Lines starting with ';' are comments and are skipped.
@@ -322,15 +322,15 @@ namespace sellaTia.Common
                 sArray[0].Split(delimiters, StringSplitOptions.RemoveEmptyEntries);
 
                 int NumTemp = sArray.Length - 1;
-                int x = 0;
+                int progress = 0;
 
                 double X = 0;
                 double Y = 0;
 
                 for (int i = index; i <= NumTemp; i++)
                 {
-                    x = (int)Math.Round((double)(100 * i) / (NumTemp + 1));
-                    unEdCommonMain.unEdService.ProgressValue(x);
+                    progress = (int)Math.Round((double)(100 * i) / (NumTemp + 1));
+                    unEdCommonMain.unEdService.ProgressValue(progress);
 
                     if (ProcessTextLineOfTimeSeries_WINDOWS_ETS(sArray[i].Split(delimiters, StringSplitOptions.RemoveEmptyEntries), ref X, ref Y))
                     {
@@ -366,15 +366,15 @@ namespace sellaTia.Common
                 index++;
 
                 int NumTemp = sArray.Length - 1;
-                int x = 0;
+                int progress = 0;
 
                 double X = 0;
                 double Y = 0;
 
                 for (int i = index; i <= NumTemp; i++)
                 {
-                    x = (int)Math.Round((double)(100 * i) / (NumTemp + 1));
-                    unEdCommonMain.unEdService.ProgressValue(x);
+                    progress = (int)Math.Round((double)(100 * i) / (NumTemp + 1));
+                    unEdCommonMain.unEdService.ProgressValue(progress);
 
                     if (ProcessTextLineOfTimeSeries_WINDOWS_ETS(sArray[i].Split(delimiters, StringSplitOptions.RemoveEmptyEntries), ref X, ref Y))
                     {
@@ -443,7 +443,7 @@ namespace sellaTia.Common
                 listOfY = new List<double>();
 
                 int NumTemp = sArray.Length - 1;
-                int x = 0;
+                int progress = 0;
 
                 double X = 0;
                 double Y = 0;
@@ -454,8 +454,8 @@ namespace sellaTia.Common
                 // as a date.
                 for (int i = 0; i <= NumTemp; i++)
                 {
-                    x = (int)Math.Round((double)(100 * i) / (NumTemp + 1));
-                    unEdCommonMain.unEdService.ProgressValue(x);
+                    progress = (int)Math.Round((double)(100 * i) / (NumTemp + 1));
+                    unEdCommonMain.unEdService.ProgressValue(progress);
 
                     if (ProcessTextLineOfTimeSeries_WINDOWS_ETS(sArray[i].Split(delimiters, StringSplitOptions.RemoveEmptyEntries), ref X, ref Y))
                     {
@@ -477,7 +477,7 @@ namespace sellaTia.Common
                 listOfY = new List<double>();
 
                 int NumTemp = sArray.Length - 1;
-                int x = 0;
+                int progress = 0;
 
                 double X = 0;
                 double Y = 0;
@@ -487,8 +487,8 @@ namespace sellaTia.Common
                 DateTime g;
                 for (int i = 0; i <= NumTemp; i++)
                 {
-                    x = (int)Math.Round((double)(100 * i) / (NumTemp + 1));
-                    unEdCommonMain.unEdService.ProgressValue(x);
+                    progress = (int)Math.Round((double)(100 * i) / (NumTemp + 1));
+                    unEdCommonMain.unEdService.ProgressValue(progress);
 
                     sRowArray = sArray[i].Split(delimiters, StringSplitOptions.RemoveEmptyEntries);
                     if (sRowArray.Length == 2)
@@ -531,15 +531,15 @@ namespace sellaTia.Common
                 string[] sTemp = sArray[0].Split(delimiters, StringSplitOptions.RemoveEmptyEntries);
 
                 int NumTemp = sArray.Length - 1;
-                int x = 0;
+                int progress = 0;
 
                 double X = 0;
                 double Y = 0;
 
                 for (int i = 1; i <= NumTemp; i++)
                 {
-                    x = (int)Math.Round((double)(100 * i) / (NumTemp + 1));
-                    unEdCommonMain.unEdService.ProgressValue(x);
+                    progress = (int)Math.Round((double)(100 * i) / (NumTemp + 1));
+                    unEdCommonMain.unEdService.ProgressValue(progress);
 
                     sTemp = sArray[i].Split(delimiters, StringSplitOptions.RemoveEmptyEntries);
 
