@@ -218,14 +218,14 @@ namespace sellaTia.LongProfile
                 // f.Size is a float, so the division is floating-point even though Height is an
                 // int.
                 double d = f.Size / sm.Height;
-                SizeF sf = new SizeF((float)(sm.Width * d), (float)(sm.Height * d));
+                SizeF text_size = new SizeF((float)(sm.Width * d), (float)(sm.Height * d));
                 if (to_left)
                 {
-                    sellaTiaLPDXF.GetEntity_LINE(ref dxf_sb, p2.X, p2.Y, p2.X - sf.Width, p2.Y, "AxisPlaneScale", false, lt, sc, ac);
+                    sellaTiaLPDXF.GetEntity_LINE(ref dxf_sb, p2.X, p2.Y, p2.X - text_size.Width, p2.Y, "AxisPlaneScale", false, lt, sc, ac);
                 }
                 else
                 {
-                    sellaTiaLPDXF.GetEntity_LINE(ref dxf_sb, p2.X, p2.Y, p2.X + sf.Width, p2.Y, "AxisPlaneScale", false, lt, sc, ac);
+                    sellaTiaLPDXF.GetEntity_LINE(ref dxf_sb, p2.X, p2.Y, p2.X + text_size.Width, p2.Y, "AxisPlaneScale", false, lt, sc, ac);
                 }
             }
             else
@@ -338,14 +338,14 @@ namespace sellaTia.LongProfile
                 // The same scaling as in the spot-height marker turns measured pixels into drawing
                 // units at font size.
                 double d = f.Size / sm.Height;
-                SizeF sf = new SizeF((float)(sm.Width * d), (float)(sm.Height * d));
+                SizeF text_size = new SizeF((float)(sm.Width * d), (float)(sm.Height * d));
                 if (to_left)
                 {
-                    sellaTiaLPDXF.GetEntity_LINE(ref dxf_sb, p.X, p.Y, p.X - sf.Width, p.Y, "AxisPlaneScale", false, lt, sc, ac);
+                    sellaTiaLPDXF.GetEntity_LINE(ref dxf_sb, p.X, p.Y, p.X - text_size.Width, p.Y, "AxisPlaneScale", false, lt, sc, ac);
                 }
                 else
                 {
-                    sellaTiaLPDXF.GetEntity_LINE(ref dxf_sb, p.X, p.Y, p.X + sf.Width, p.Y, "AxisPlaneScale", false, lt, sc, ac);
+                    sellaTiaLPDXF.GetEntity_LINE(ref dxf_sb, p.X, p.Y, p.X + text_size.Width, p.Y, "AxisPlaneScale", false, lt, sc, ac);
                 }
 
                 // Text sits on its baseline at the point and runs away from it on the side of the
