@@ -208,14 +208,14 @@ namespace sellaTia.LongProfile
 
         private void DrawLinkTable_LinkComputedSlope(Graphics g, cTable table, Font table_font, StringFormat sf, bool is_selected = false)
         {
-            List<float> list_of_f = new List<float>();
+            List<float> list_of_stationings = new List<float>();
             List<float> list_of_g = new List<float>();
             
             // The route is walked from the end node of the first link, following LinkIn through
             // each link's start node, until the last link of the definition or a node with no
             // incoming link.
             cNode n = this.m_LongitudinalSectionDefinition[0].EndNode;
-            list_of_f.Add(n.Stationing);
+            list_of_stationings.Add(n.Stationing);
             cLink l = null;
             if (n != null)
             {
@@ -261,17 +261,17 @@ namespace sellaTia.LongProfile
                                 d = float.MinValue;
                             }
                         }
-                        // list_of_f holds one more entry than list_of_g: list_of_g[i] is the slope
-                        // between list_of_f[i] and list_of_f[i+1].
+                        // list_of_stationings holds one more entry than list_of_g: list_of_g[i] is the slope
+                        // between list_of_stationings[i] and list_of_stationings[i+1].
                         list_of_g.Add(d);
-                        list_of_f.Add(list_of_directional_breakpoints[i+1].X);
+                        list_of_stationings.Add(list_of_directional_breakpoints[i+1].X);
                     }
 
                 }
                 else
                 {
                     list_of_g.Add((float)l.GetValueOfAttribute("link_computed_slope"));
-                    list_of_f.Add(l.StartNode.Stationing);
+                    list_of_stationings.Add(l.StartNode.Stationing);
                 }
                 if (l.StartNode.LinkIn != null)
                 {
@@ -300,8 +300,8 @@ namespace sellaTia.LongProfile
             // The loop below needs at least one slope and two stations; an empty route would fail
             // on these indexes.
             object[] list_of_attr_values = new object[1] { list_of_g[0] };
-            float f1 = list_of_f[0];
-            float f2 = list_of_f[1];
+            float f1 = list_of_stationings[0];
+            float f2 = list_of_stationings[1];
 
             t0 = sellaTiaLPMain.GetTableText(table, list_of_attr_values);
 
@@ -342,7 +342,7 @@ namespace sellaTia.LongProfile
                 }
                 // f2 always advances, so after the loop f1..f2 covers the last open run, which is
                 // drawn below.
-                f2 = list_of_f[i + 1];
+                f2 = list_of_stationings[i + 1];
             }
             RecalculateMetersTo10MM(f1, this.m_GridRect.Bottom, ref f0, ref g0);
             RecalculateUnitsToPixels(f0, m_Settings.PageEdgeToZero.Y + table.DisplayPosition, ref x0, ref y0);
