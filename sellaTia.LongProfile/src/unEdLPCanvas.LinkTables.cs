@@ -209,7 +209,7 @@ namespace sellaTia.LongProfile
         private void DrawLinkTable_LinkComputedSlope(Graphics g, cTable table, Font table_font, StringFormat sf, bool is_selected = false)
         {
             List<float> list_of_stationings = new List<float>();
-            List<float> list_of_g = new List<float>();
+            List<float> list_of_slopes = new List<float>();
             
             // The route is walked from the end node of the first link, following LinkIn through
             // each link's start node, until the last link of the definition or a node with no
@@ -261,16 +261,17 @@ namespace sellaTia.LongProfile
                                 d = float.MinValue;
                             }
                         }
-                        // list_of_stationings holds one more entry than list_of_g: list_of_g[i] is the slope
-                        // between list_of_stationings[i] and list_of_stationings[i+1].
-                        list_of_g.Add(d);
+                        // list_of_stationings holds one more entry than list_of_slopes:
+                        // list_of_slopes[i] is the slope between list_of_stationings[i] and
+                        // list_of_stationings[i+1].
+                        list_of_slopes.Add(d);
                         list_of_stationings.Add(list_of_directional_breakpoints[i+1].X);
                     }
 
                 }
                 else
                 {
-                    list_of_g.Add((float)l.GetValueOfAttribute("link_computed_slope"));
+                    list_of_slopes.Add((float)l.GetValueOfAttribute("link_computed_slope"));
                     list_of_stationings.Add(l.StartNode.Stationing);
                 }
                 if (l.StartNode.LinkIn != null)
@@ -299,16 +300,16 @@ namespace sellaTia.LongProfile
             string t0 = null;
             // The loop below needs at least one slope and two stations; an empty route would fail
             // on these indexes.
-            object[] list_of_attr_values = new object[1] { list_of_g[0] };
+            object[] list_of_attr_values = new object[1] { list_of_slopes[0] };
             float f1 = list_of_stationings[0];
             float f2 = list_of_stationings[1];
 
             t0 = sellaTiaLPMain.GetTableText(table, list_of_attr_values);
 
-            count = list_of_g.Count;
+            count = list_of_slopes.Count;
             for (int i = 0; i < count; i++)
             {
-                list_of_attr_values[0] = list_of_g[i];
+                list_of_attr_values[0] = list_of_slopes[i];
                 string t1 = sellaTiaLPMain.GetTableText(table, list_of_attr_values);
                 // Consecutive slopes whose formatted text is equal are merged into one cell; a
                 // cell is drawn only when the text changes, from f1 to the current f2.
