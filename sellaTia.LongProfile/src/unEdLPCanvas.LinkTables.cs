@@ -465,7 +465,7 @@ namespace sellaTia.LongProfile
             float f1 = 0;
             float f2 = 0;
    
-            List<float> list_of_f = null;
+            List<float> list_of_stationings = null;
             List<float> f = new List<float>();
             List<string> t = new List<string>();
             cNode n = this.m_LongitudinalSectionDefinition[0].EndNode;
@@ -480,10 +480,10 @@ namespace sellaTia.LongProfile
                 f2 = l.StartNode.Stationing;
                 // Links without area data for this table add nothing; f and t are expected to grow
                 // in step, one value per stationing.
-                list_of_f = l.AreaData_GetStationingList(table.Name);
-                if (list_of_f != null)
+                list_of_stationings = l.AreaData_GetStationingList(table.Name);
+                if (list_of_stationings != null)
                 {
-                    f.AddRange(list_of_f);
+                    f.AddRange(list_of_stationings);
                     t.AddRange(l.AreaData_GetValueList(table.Name));
                 }
                 if (l.StartNode.LinkIn != null)
