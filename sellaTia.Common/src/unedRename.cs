@@ -303,15 +303,15 @@ namespace sellaTia.Common
                        {
                            // A feature with a null sort value gets double.MaxValue, so it sorts
                            // after every feature that has a value.
-                           double id1 = double.MaxValue;
+                           double value1 = double.MaxValue;
                            if (!f1.DataRow.IsNull(sort_by_field))
-                               id1 = Convert.ToDouble(f1.DataRow[sort_by_field]);
+                               value1 = Convert.ToDouble(f1.DataRow[sort_by_field]);
 
-                           double id2 = double.MaxValue;
+                           double value2 = double.MaxValue;
                            if (!f2.DataRow.IsNull(sort_by_field))
-                               id2 = Convert.ToDouble(f2.DataRow[sort_by_field]);
+                               value2 = Convert.ToDouble(f2.DataRow[sort_by_field]);
 
-                           return id1.CompareTo(id2);
+                           return value1.CompareTo(value2);
                        }
                        );
                 }
