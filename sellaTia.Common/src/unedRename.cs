@@ -344,7 +344,7 @@ namespace sellaTia.Common
                     //If ID is duplicite add value
                     if (!this.lstFeatures[i].sellaTiaID.Equals(newID))
                     {
-                        // This runs only when the unEdID setter did not keep the assigned value;
+                        // This runs only when the sellaTiaID setter did not keep the assigned value;
                         // the feature's value in the chosen body column is then appended after an
                         // underscore.
                         newID = newID + "_" + this.lstFeatures[i].DataRow[cbBody.Text].ToString();
