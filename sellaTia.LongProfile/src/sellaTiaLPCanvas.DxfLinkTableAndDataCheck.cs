@@ -198,7 +198,7 @@ namespace sellaTia.LongProfile
             // The profile is walked backwards: it starts at the end node of the first section link
             // and follows LinkIn towards the start node of the last section link.
             cNode start_node = m_LongitudinalSectionDefinition[0].EndNode;
-            stationingList.Add((float)start_node.Stationing);
+            stationingList.Add(start_node.Stationing);
             cLink current = null;
             if (start_node != null)
             {
@@ -214,9 +214,9 @@ namespace sellaTia.LongProfile
                 {
                     // Breakpoints are framed by the invert levels at both link ends (node Z minus
                     // link depth), so each consecutive pair of points yields one sloped segment.
-                    PointF pt = new PointF((float)current.EndNode.Stationing, (float)(current.EndNode.Z - current.EndDepth));
+                    PointF pt = new PointF(current.EndNode.Stationing, current.EndNode.Z - current.EndDepth);
                     pointsList.Insert(0, pt);
-                    pt = new PointF((float)current.StartNode.Stationing, (float)(current.StartNode.Z - current.StartDepth));
+                    pt = new PointF(current.StartNode.Stationing, current.StartNode.Z - current.StartDepth);
                     pointsList.Add(pt);
                     count = pointsList.Count - 1;
                     for (int i = 0; i < count; i++)
@@ -247,7 +247,7 @@ namespace sellaTia.LongProfile
                     // Without breakpoints the whole link contributes a single slope taken from its
                     // stored attribute, spanning up to its start node.
                     slopesList.Add((float)current.GetValueOfAttribute("link_computed_slope"));
-                    stationingList.Add((float)current.StartNode.Stationing);
+                    stationingList.Add(current.StartNode.Stationing);
                 }
                 // going backwards
                 if (current.StartNode.LinkIn != null)
@@ -276,8 +276,8 @@ namespace sellaTia.LongProfile
             // link must have been visited; if the first EndNode has no LinkIn, these indexes
             // throw.
             objs = new object[1] { slopesList[0] };
-            low_base_stationing = (float)stationingList[0];
-            high_stationing = (float)stationingList[1];
+            low_base_stationing = stationingList[0];
+            high_stationing = stationingList[1];
             low_base_text = sellaTiaLPMain.GetTableText(table, objs);
             count = slopesList.Count;
             // Neighbouring segments whose formatted slope text is the same are merged into one
@@ -292,10 +292,10 @@ namespace sellaTia.LongProfile
                 {
                     // The stationing is converted to drawing units; only the X value is used,
                     // while the Y values come from the table's position below the page zero point.
-                    RecalculateMetersTo10MM((float)low_base_stationing, m_GridRect.Bottom, ref px, ref py);
+                    RecalculateMetersTo10MM(low_base_stationing, m_GridRect.Bottom, ref px, ref py);
                     pt1.X = px;
                     pt1.Y = m_Settings.PageEdgeToZero.Y + table.DisplayPosition;
-                    RecalculateMetersTo10MM((float)high_stationing, m_GridRect.Bottom, ref px, ref py);
+                    RecalculateMetersTo10MM(high_stationing, m_GridRect.Bottom, ref px, ref py);
                     pt2.X = px;
                     pt2.Y = m_Settings.PageEdgeToZero.Y + table.DisplayPosition - table.DisplayHeight;
                     if (table.DrawBoundary)
@@ -327,12 +327,12 @@ namespace sellaTia.LongProfile
                 }
                 // This runs after the change check, so a cell ends at the stationing of the
                 // segment just before the one whose text differs.
-                high_stationing = (float)stationingList[i + 1];
+                high_stationing = stationingList[i + 1];
             }
-            RecalculateMetersTo10MM((float)low_base_stationing, m_GridRect.Bottom, ref px, ref py);
+            RecalculateMetersTo10MM(low_base_stationing, m_GridRect.Bottom, ref px, ref py);
             pt1.X = px;
             pt1.Y = m_Settings.PageEdgeToZero.Y + table.DisplayPosition;
-            RecalculateMetersTo10MM((float)high_stationing, m_GridRect.Bottom, ref px, ref py);
+            RecalculateMetersTo10MM(high_stationing, m_GridRect.Bottom, ref px, ref py);
             pt2.X = px;
             pt2.Y = m_Settings.PageEdgeToZero.Y + table.DisplayPosition - table.DisplayHeight;
             if (table.DrawBoundary)
@@ -375,10 +375,10 @@ namespace sellaTia.LongProfile
             while (current != null)  // backwards iteration
             {
                 link_length = (float)current.GetValueOfAttribute("link_computed_length");
-                RecalculateMetersTo10MM((float)current.EndNode.Stationing, m_GridRect.Bottom, ref px, ref py);
+                RecalculateMetersTo10MM(current.EndNode.Stationing, m_GridRect.Bottom, ref px, ref py);
                 pt1.X = px;
                 pt1.Y = m_Settings.PageEdgeToZero.Y + table.DisplayPosition;
-                RecalculateMetersTo10MM((float)current.StartNode.Stationing, m_GridRect.Bottom, ref px, ref py);
+                RecalculateMetersTo10MM(current.StartNode.Stationing, m_GridRect.Bottom, ref px, ref py);
                 pt2.X = px;
                 pt2.Y = m_Settings.PageEdgeToZero.Y + table.DisplayPosition - table.DisplayHeight;
                 string cmp_txt = sellaTiaLPMain.GetLinkTableText(table, current);
@@ -387,13 +387,13 @@ namespace sellaTia.LongProfile
                     string desiredText = sellaTiaLPMain.GetLinkTableText(table, next);
                     // Merging also ends once the next link's start stationing lies beyond the
                     // right edge of the grid.
-                    if (!string.Equals(cmp_txt, desiredText) || (((float)next.StartNode.Stationing) > m_GridRect.Right))
+                    if (!string.Equals(cmp_txt, desiredText) || (next.StartNode.Stationing > m_GridRect.Right))
                     {
                         break;
                     }
                     link_addition = (float)next.GetValueOfAttribute("link_computed_length");
                     link_length += link_addition;
-                    RecalculateMetersTo10MM((float)next.StartNode.Stationing, m_GridRect.Bottom, ref px, ref py);
+                    RecalculateMetersTo10MM(next.StartNode.Stationing, m_GridRect.Bottom, ref px, ref py);
                     pt2.X = px;
                     pt2.Y = m_Settings.PageEdgeToZero.Y + table.DisplayPosition - table.DisplayHeight;
                     // current moves forward as links are merged, so the step below continues from
@@ -460,7 +460,7 @@ namespace sellaTia.LongProfile
             cNode start_node = m_LongitudinalSectionDefinition[0].EndNode;
             // start_node is dereferenced here before the null check below, so the check only
             // guards the LinkIn access.
-            low_base_stationing = (float)start_node.Stationing;
+            low_base_stationing = start_node.Stationing;
             cLink current = null;
             if (start_node != null)
             {
@@ -468,7 +468,7 @@ namespace sellaTia.LongProfile
             }
             while (current != null) // backwards iteration
             {
-                high_stationing = (float)(current.StartNode.Stationing);
+                high_stationing = current.StartNode.Stationing;
                 // Links without area data for this table are skipped; stationings and values are
                 // assumed to come back as parallel lists of the same length.
                 stationingListAdditional = current.AreaData_GetStationingList(table.Name);
@@ -505,25 +505,25 @@ namespace sellaTia.LongProfile
                 // otherwise it starts at the first area breakpoint.
                 if (!sellaTiaLPMain.ReverseData)
                 {
-                    low_base_stationing = (float)stationingList[0];
+                    low_base_stationing = stationingList[0];
                 }
                 base_text = valuesList[0];
                 for (int i = 1; i < count; i++)
                 {
                     if (!base_text.Equals(valuesList[i]))
                     {
-                        RecalculateMetersTo10MM((float)low_base_stationing, m_GridRect.Bottom, ref px, ref py);
+                        RecalculateMetersTo10MM(low_base_stationing, m_GridRect.Bottom, ref px, ref py);
                         pt1.X = px;
                         pt1.Y = m_Settings.PageEdgeToZero.Y + table.DisplayPosition;
                         // The closing edge of a cell depends on direction: reversed data ends at
                         // the previous breakpoint, normal data at the one where the value changes.
                         if (sellaTiaLPMain.ReverseData)
                         {
-                            RecalculateMetersTo10MM((float)stationingList[i - 1], m_GridRect.Bottom, ref px, ref py);
+                            RecalculateMetersTo10MM(stationingList[i - 1], m_GridRect.Bottom, ref px, ref py);
                         }
                         else
                         {
-                            RecalculateMetersTo10MM((float)stationingList[i], m_GridRect.Bottom, ref px, ref py);
+                            RecalculateMetersTo10MM(stationingList[i], m_GridRect.Bottom, ref px, ref py);
                         }
                         pt2.X = px;
                         pt2.Y = m_Settings.PageEdgeToZero.Y + table.DisplayPosition - table.DisplayHeight;
@@ -557,20 +557,20 @@ namespace sellaTia.LongProfile
                         }
                         if (sellaTiaLPMain.ReverseData)
                         {
-                            low_base_stationing = (float)stationingList[i - 1];
+                            low_base_stationing = stationingList[i - 1];
                         }
                         else
                         {
-                            low_base_stationing = (float)stationingList[i];
+                            low_base_stationing = stationingList[i];
                         }
                         base_text = valuesList[i];
                     }
                 }
-                RecalculateMetersTo10MM((float)low_base_stationing, m_GridRect.Bottom, ref px, ref py);
+                RecalculateMetersTo10MM(low_base_stationing, m_GridRect.Bottom, ref px, ref py);
                 pt1.X = px;
                 pt1.Y = m_Settings.PageEdgeToZero.Y + table.DisplayPosition;
                 // The final cell always runs to the start stationing of the last link visited.
-                RecalculateMetersTo10MM((float)high_stationing, m_GridRect.Bottom, ref px, ref py);
+                RecalculateMetersTo10MM(high_stationing, m_GridRect.Bottom, ref px, ref py);
                 pt2.X = px;
                 pt2.Y = m_Settings.PageEdgeToZero.Y + table.DisplayPosition - table.DisplayHeight;
                 if (table.DrawBoundary)
