@@ -534,22 +534,21 @@ namespace sellaTia.LongProfile
                         RecalculateScaleRate(((Form)sender).Width, ((Form)sender).Height);
                     }
                 }
-                float y = (float)m_ZoomRect.Left;
-                float x2 = (float)m_ZoomRect.Top;
-                float y2 = (float)m_ZoomRect.Right;
-                float x3 = (float)m_ZoomRect.Bottom;
+                float left = (float)m_ZoomRect.Left;
+                float top = (float)m_ZoomRect.Top;
+                float right = (float)m_ZoomRect.Right;
+                float bottom = (float)m_ZoomRect.Bottom;
                 // Keeps the paper point under the cursor fixed while zooming. The point is taken
                 // before the zoom, its new pixel position is computed with the new rate, and the
                 // rectangle is then shifted by the difference between that position and the cursor
-                // pixel. The variables are named as they are, but they hold Left (y), Top (x2),
-                // Right (y2) and Bottom (x3).
-                dxPlus = (float)((myPoint.X - y) * m_ScaleRate);
-                dyPlus = (float)((x2 - myPoint.Y) * m_ScaleRate);
-                y2 = (float)(y2 + (dxPlus - e.Location.X) / m_ScaleRate);
-                x2 = (float)(x2 - (dyPlus - e.Location.Y) / m_ScaleRate);
-                y = (float)(y + (dxPlus - e.Location.X) / m_ScaleRate);
-                x3 = (float)(x3 - (dyPlus - e.Location.Y) / m_ScaleRate);
-                m_ZoomRect = RectangleF.FromLTRB(y, x2, y2, x3);
+                // pixel.
+                dxPlus = (float)((myPoint.X - left) * m_ScaleRate);
+                dyPlus = (float)((top - myPoint.Y) * m_ScaleRate);
+                right = (float)(right + (dxPlus - e.Location.X) / m_ScaleRate);
+                top = (float)(top - (dyPlus - e.Location.Y) / m_ScaleRate);
+                left = (float)(left + (dxPlus - e.Location.X) / m_ScaleRate);
+                bottom = (float)(bottom - (dyPlus - e.Location.Y) / m_ScaleRate);
+                m_ZoomRect = RectangleF.FromLTRB(left, top, right, bottom);
                 Redraw();
                 InvalidateSender(sender);
             }
