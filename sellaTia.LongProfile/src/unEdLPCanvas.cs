@@ -534,10 +534,10 @@ namespace sellaTia.LongProfile
                         RecalculateScaleRate(((Form)sender).Width, ((Form)sender).Height);
                     }
                 }
-                float left = (float)m_ZoomRect.Left;
-                float top = (float)m_ZoomRect.Top;
-                float right = (float)m_ZoomRect.Right;
-                float bottom = (float)m_ZoomRect.Bottom;
+                float left = m_ZoomRect.Left;
+                float top = m_ZoomRect.Top;
+                float right = m_ZoomRect.Right;
+                float bottom = m_ZoomRect.Bottom;
                 // Keeps the paper point under the cursor fixed while zooming. The point is taken
                 // before the zoom, its new pixel position is computed with the new rate, and the
                 // rectangle is then shifted by the difference between that position and the cursor
