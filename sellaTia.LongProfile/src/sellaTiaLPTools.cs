@@ -1135,9 +1135,9 @@ namespace sellaTia.LongProfile
                 //5.) podle informace o terénu spustit kód
                 //6.) dorovnáme to mezi sebon tak, abychom se trefi do konce koncové linie (kusu)
 
-                float slope_per_mile = 0f;
-                // slope_per_mile holds the shift in metres here and is not divided by 1000.
-                if (float.TryParse(this.txtSlope.Text, out slope_per_mile))
+                float shift = 0f;
+                // The shift is in metres, so unlike a slope it is not divided by 1000.
+                if (float.TryParse(this.txtSlope.Text, out shift))
                 {
                     cLink up_linker = null;
                     do
@@ -1152,12 +1152,12 @@ namespace sellaTia.LongProfile
 
                             if (this.chbTerrain.Checked)
                             {
-                                up_linker.EndNode.Z += slope_per_mile;
+                                up_linker.EndNode.Z += shift;
                             }
                             else
                             {
-                                up_linker.EndDepth -= slope_per_mile;
-                                up_linker.EndNode.DepthOrHeight -= slope_per_mile;
+                                up_linker.EndDepth -= shift;
+                                up_linker.EndNode.DepthOrHeight -= shift;
                             }
                         }
                         else
@@ -1167,7 +1167,7 @@ namespace sellaTia.LongProfile
                             // measured from the node Z that has already moved.
                             if (!this.chbTerrain.Checked)
                             {
-                                up_linker.EndDepth -= slope_per_mile;
+                                up_linker.EndDepth -= shift;
                             }
                         }
 
@@ -1178,12 +1178,12 @@ namespace sellaTia.LongProfile
 
                         if (this.chbTerrain.Checked)
                         {
-                            up_linker.StartNode.Z += slope_per_mile;
+                            up_linker.StartNode.Z += shift;
                         }
                         else
                         {
-                            up_linker.StartDepth -= slope_per_mile;
-                            up_linker.StartNode.DepthOrHeight -= slope_per_mile;
+                            up_linker.StartDepth -= shift;
+                            up_linker.StartNode.DepthOrHeight -= shift;
                         }
 
                         // Nodes returned by ConnectedNode_GetList get the same shift, so they move
@@ -1196,11 +1196,11 @@ namespace sellaTia.LongProfile
                             {
                                 if (this.chbTerrain.Checked)
                                 {
-                                    connected_nodes[i].Z += slope_per_mile;
+                                    connected_nodes[i].Z += shift;
                                 }
                                 else
                                 {
-                                    connected_nodes[i].DepthOrHeight -= slope_per_mile;
+                                    connected_nodes[i].DepthOrHeight -= shift;
                                 }
                             }
                         }
