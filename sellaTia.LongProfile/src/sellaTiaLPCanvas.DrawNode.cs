@@ -184,9 +184,9 @@ internal partial class sellaTiaLPCanvas
 
         List<Point> points = new List<Point>();
         List<float> positions = new List<float>();
-        PointF nodeAxisPositionOnPaper_Topmost = GetNodeAxisPositionOnPaper_Topmost(node);
-        axisX = nodeAxisPositionOnPaper_Topmost.X;
-        axisY = nodeAxisPositionOnPaper_Topmost.Y;
+        PointF axisPositionOnPaper = GetNodeAxisPositionOnPaper_Topmost(node);
+        axisX = axisPositionOnPaper.X;
+        axisY = axisPositionOnPaper.Y;
         positions.Add(axisY);
         float Z = 0f;
         float YB = 0f;
@@ -207,11 +207,9 @@ internal partial class sellaTiaLPCanvas
             }
         }
 
-        // The variable is reused for the lowest point. Its name no longer matches its content from
-        // here on.
-        nodeAxisPositionOnPaper_Topmost = GetNodeAxisPositionOnPaper_Lowest(node);
-        axisX = nodeAxisPositionOnPaper_Topmost.X;
-        axisY = nodeAxisPositionOnPaper_Topmost.Y;
+        axisPositionOnPaper = GetNodeAxisPositionOnPaper_Lowest(node);
+        axisX = axisPositionOnPaper.X;
+        axisY = axisPositionOnPaper.Y;
         positions.Add(axisY);
         // Sorting assumes the table bands do not overlap. If two bands overlapped, the pairs would
         // span the wrong intervals.
