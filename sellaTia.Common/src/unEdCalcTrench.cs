@@ -607,11 +607,11 @@ namespace sellaTia.Common
               #region pipe length
               tmp_double = unEdCommonMain.GetNodeLength(upstream_node);
               // A manhole of unknown length is treated as 1 m long.
-              if (tmp_double == -9999) tmp_double = 1;
+              if (tmp_double == unEdCommonMain.NULL_VALUE) tmp_double = 1;
               node_L_up = Convert.ToSingle(tmp_double);
 
               tmp_double = unEdCommonMain.GetNodeLength(downstream_node);
-              if (tmp_double == -9999) tmp_double = 1;
+              if (tmp_double == unEdCommonMain.NULL_VALUE) tmp_double = 1;
               node_L_down = Convert.ToSingle(tmp_double);
               
               // Half of each end manhole is cut from the axis. Example: axis 20, both nodes 1 → 20
@@ -636,18 +636,18 @@ namespace sellaTia.Common
               // Depth is read at the pipe start (0) and at its end (100). The average below is
               // only formed when both are known.
               depth_up = unEdCommonMain.GetPipeDepth(features[i], 0);
-              if (depth_up != -9999) dr["pipe_depth_from"] = depth_up;
+              if (depth_up != unEdCommonMain.NULL_VALUE) dr["pipe_depth_from"] = depth_up;
               else dr["pipe_depth_from"] = System.DBNull.Value;
               #endregion
 
               #region pipe depth to
               depth_down = unEdCommonMain.GetPipeDepth(features[i], 100);
-              if (depth_down != -9999) dr["pipe_depth_to"] = depth_down;
+              if (depth_down != unEdCommonMain.NULL_VALUE) dr["pipe_depth_to"] = depth_down;
               else dr["pipe_depth_to"] = System.DBNull.Value;
               #endregion
 
               #region pipe depth avrg
-              if (depth_up != -9999 && depth_down != -9999)
+              if (depth_up != unEdCommonMain.NULL_VALUE && depth_down != unEdCommonMain.NULL_VALUE)
               {
                 depth_avrg = (depth_up + depth_down) / 2;
                 dr["pipe_depth_avrg"] = depth_avrg;
@@ -672,11 +672,11 @@ namespace sellaTia.Common
                 tmp_double = unEdCommonMain.GetPipeWidth(features[i]);
                 width_DN = Convert.ToSingle(tmp_double);
 
-                // -9999 marks a trench that no size row of the pattern could compute.
-                trench_depth = -9999;
+                // NULL_VALUE marks a trench that no size row of the pattern could compute.
+                trench_depth = unEdCommonMain.NULL_VALUE;
                 GetTrenchCalculatedData(trench, width_DN, depth_avrg, ref trench_depth, ref trench_bottom_width, ref trench_top_width, ref trench_area);
 
-                if (trench_depth != -9999)
+                if (trench_depth != unEdCommonMain.NULL_VALUE)
                 {
                   dr["trench_depth"] = trench_depth;
                   dr["trench_bottom_width"] = trench_bottom_width;
@@ -876,7 +876,7 @@ namespace sellaTia.Common
           tmp_double = unEdCommonMain.GetNodeDepth(features[i]);
           // The manhole pit is computed only when the node depth is known. Otherwise all its
           // values are cleared.
-          if (tmp_double != -9999)
+          if (tmp_double != unEdCommonMain.NULL_VALUE)
           {
             tmp_single = Convert.ToSingle(tmp_double);
             dr["depth_node"] = tmp_single;
@@ -890,7 +890,7 @@ namespace sellaTia.Common
 
             #region width
             tmp_double = unEdCommonMain.GetNodeWidth(features[i]);
-            if (tmp_double == -9999) tmp_double = 1.0;
+            if (tmp_double == unEdCommonMain.NULL_VALUE) tmp_double = 1.0;
             // Walls and clearance are added on both sides: +2×0.12 + 2×1.0 = +2.24. Example: an
             // unknown width taken as 1.0 → 3.24.
             trench_width = Convert.ToSingle(tmp_double + 2 * ManholeWallThickness + 2 * TrenchManholeWallsDistance);
@@ -899,7 +899,7 @@ namespace sellaTia.Common
 
             #region length
             tmp_double = unEdCommonMain.GetNodeLength(features[i]);
-            if (tmp_double == -9999) tmp_double = 1.0;
+            if (tmp_double == unEdCommonMain.NULL_VALUE) tmp_double = 1.0;
             trench_length = Convert.ToSingle(tmp_double + 2 * ManholeWallThickness + 2 * TrenchManholeWallsDistance);
             dr["length"] = trench_length; 
             #endregion
