@@ -17,7 +17,7 @@ namespace sellaTia.LongProfile
         private void DXF_DrawNodeTableGraphic_NodeExternConnections(ref System.Text.StringBuilder dxf_sb, cTable table, cNode node, Font table_font, StringFormat sf, PointF p0, PointF p1, string line_type, float thickness, int color_index)
         {
             string text;
-            bool flag;
+            bool I_Did_Draw;
             List<cVerticalText> list_of_text;
             PointF[] wide_flow_arrow_drawing;
             float arrow_half_width;
@@ -25,12 +25,12 @@ namespace sellaTia.LongProfile
             List<PointF> arrow_vertices;
 
             text = sellaTiaLPMain.GetNodeTableText(table, node);
-            flag = true;
+            I_Did_Draw = true;
             if (text.Length > 0)
             {
-                flag = false;
+                I_Did_Draw = false;
             }
-            if (!flag)
+            if (!I_Did_Draw)
             {
                 list_of_text = null;
                 wide_flow_arrow_drawing = null;
@@ -43,17 +43,17 @@ namespace sellaTia.LongProfile
                 arrow_vertices = wide_flow_arrow_drawing.ToList<PointF>();
                 sellaTiaLPDXF.GetEntity_POLYLINE(ref dxf_sb, arrow_vertices, "NodeTable", true, false, line_type, thickness, color_index);
                 // The text is drawn at most once. At the last section link's start node it is
-                // anchored near the first arrow; flag is then set so that no later placement runs.
-                if (!flag && object.ReferenceEquals(node, m_LongitudinalSectionDefinition[m_LongitudinalSectionDefinition.Count - 1].StartNode))
+                // anchored near the first arrow; I_Did_Draw is then set so that no later placement runs.
+                if (!I_Did_Draw && object.ReferenceEquals(node, m_LongitudinalSectionDefinition[m_LongitudinalSectionDefinition.Count - 1].StartNode))
                 {
                     sf.Alignment = StringAlignment.Near;
                     DXF_DrawNodeTableText(ref list_of_text, ref dxf_sb, table, node, table_font, sf, wide_flow_arrow_drawing[3].X, wide_flow_arrow_drawing[3].Y, 0F, 0F, text);
-                    flag = true;
+                    I_Did_Draw = true;
                 }
                 FillWideArrowDrawingArray(ref wide_flow_arrow_drawing, arrow_position, arrow_half_width, false);
                 arrow_vertices = wide_flow_arrow_drawing.ToList<PointF>();
                 sellaTiaLPDXF.GetEntity_POLYLINE(ref dxf_sb, arrow_vertices, "NodeTable", true, false, line_type, thickness, color_index);
-                if (!flag)
+                if (!I_Did_Draw)
                 {
                     // At the first link's end node the text is right-aligned to the second arrow.
                     // At any other node it is centred on the line end p1.
