@@ -34,7 +34,7 @@ namespace sellaTia.LongProfile
                 
                 g.DrawLine(this.m_StandardPen, px0, py0, px1, py1);
 
-                FillWideArrowDrawingArray(ref point_list, center, (float)d, true);
+                FillWideArrowDrawingArray(ref point_list, center, d, true);
                 g.DrawPolygon(this.m_StandardPen, point_list);
                 if (!I_Did_Draw)
                 {
@@ -48,7 +48,7 @@ namespace sellaTia.LongProfile
                     }
                 }
 
-                FillWideArrowDrawingArray(ref point_list, center, (float)d, false);
+                FillWideArrowDrawingArray(ref point_list, center, d, false);
                 g.DrawPolygon(this.m_StandardPen, point_list);
                 if (!I_Did_Draw)
                 {
