@@ -817,7 +817,7 @@ namespace sellaTia.LongProfile
 			}
 
 			// Alternate boxes are filled, giving the striped scale look of a map.
-			bool flag = false;
+			bool mark_box = false;
 			while (j < m_GridRect.Top + m_Grid_VerticalStep)
 			{
 				RecalculateMetersTo10MM(m_GridRect.Left, j, ref x_still, ref y_still);
@@ -826,12 +826,12 @@ namespace sellaTia.LongProfile
 				RecalculateUnitsToPixels(m_Settings.PageEdgeToZero.X - m_Settings.VerticalScaleOffset, y_still, ref x2, ref y2);
 				// Each box covers the interval from j - step up to j.
 				g.DrawRectangle(m_Settings.VerticalScalePen, x, y, x2 - x, y2 - y);
-				if (flag)
+				if (mark_box)
 				{
 					g.FillRectangle(m_StandardBrush, x, y, x2 - x, y2 - y);
 				}
 
-				flag = !flag;
+				mark_box = !mark_box;
 				if (m_Settings.VerticalScaleShowLabels)
 				{
 					RecalculateMetersTo10MM(m_GridRect.Left, j, ref x_still, ref y_still);
