@@ -628,8 +628,8 @@ namespace sellaTia.LongProfile
             {
                 ii += m_Grid_VerticalStep;
             }
-            // s alternates the crosses; the first box drawn is left open.
-            bool s = false;
+            // mark_box alternates the crosses; the first box drawn is left open.
+            bool mark_box = false;
             for (; ii < m_GridRect.Top + m_Grid_VerticalStep; ii += m_Grid_VerticalStep)
             {
                 RecalculateMetersTo10MM(m_GridRect.Left, ii, ref dx, ref dy);
@@ -641,12 +641,12 @@ namespace sellaTia.LongProfile
                 p2.Y = dy;
                 sellaTiaLPDXF.GetEntity_RECT(ref dxf_sb, p1, p2, "AxisPlaneScale", false, lt, sc, ac);
 
-                if (s)
+                if (mark_box)
                     {
                         sellaTiaLPDXF.GetEntity_LINE(ref dxf_sb, p1.X, p1.Y, p2.X, p2.Y, "AxisPlaneScale", false, lt, sc, ac);
                         sellaTiaLPDXF.GetEntity_LINE(ref dxf_sb, p1.X, p2.Y, p2.X, p1.Y, "AxisPlaneScale", false, lt, sc, ac);
                     }
-                    s = !s;
+                    mark_box = !mark_box;
 
                 if (m_Settings.VerticalScaleShowLabels)
                 {
