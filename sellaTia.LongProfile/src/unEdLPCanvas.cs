@@ -651,10 +651,10 @@ namespace sellaTia.LongProfile
                     // denominator. Example: a 20 m range at a vertical scale of 100 gives 10000 *
                     // 20 / 100 = 2000. The page is enlarged only when the profile does not fit
                     // above the zero offset.
-                    float MaxStationingY = 10000F * (m_MaxH - m_MinH) / m_Settings.ScaleVertical;//v mm
-                    if (MaxStationingY > (m_Settings.PageSize.Height - m_Settings.PageEdgeToZero.Y))
+                    float ElevationRangeY = 10000F * (m_MaxH - m_MinH) / m_Settings.ScaleVertical;//v mm
+                    if (ElevationRangeY > (m_Settings.PageSize.Height - m_Settings.PageEdgeToZero.Y))
                     {
-                        mY = (int)(m_Settings.PageEdgeToZero.Y + MaxStationingY);
+                        mY = (int)(m_Settings.PageEdgeToZero.Y + ElevationRangeY);
                     }
                     int mX = m_Settings.PageSize.Width;
                     float MaxStationingX = 10000F * mMaxStationing / m_Settings.ScaleHorizontal;
