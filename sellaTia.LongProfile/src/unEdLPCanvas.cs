@@ -666,15 +666,15 @@ namespace sellaTia.LongProfile
                 }
                 else
                 {
-                    float m_MaxX = 0F;
-                    float m_MaxY = 0F;
+                    float mMaxX = 0F;
+                    float mMaxY = 0F;
                     // Without a page, the view height comes from the top of the grid and the width
                     // from the stationing of the start node of the last link.
-                    RecalculateMetersTo10MM(0F, m_GridRect.Top, ref m_MaxX, ref m_MaxY);
+                    RecalculateMetersTo10MM(0F, m_GridRect.Top, ref mMaxX, ref mMaxY);
                     float _X = 0F, _Y = 0F;
                     float mLastStationing = m_LongitudinalSectionDefinition[m_LongitudinalSectionDefinition.Count - 1].StartNode.Stationing;
                     RecalculateMetersTo10MM(mLastStationing, 0F, ref _X, ref _Y);
-                    m_ZoomRect = RectangleF.FromLTRB(0, m_MaxY, _X, 0);
+                    m_ZoomRect = RectangleF.FromLTRB(0, mMaxY, _X, 0);
                 }
 
             }
