@@ -26,7 +26,7 @@ namespace sellaTia.Common
         internal static unEdServis unEdService = null;
 
         /// <summary>
-        /// Finds the unEdServis type by name in the unEd assembly and creates it once. Every other
+        /// Finds the unEdServis type by name in the sellaTia assembly and creates it once. Every other
         /// helper here dereferences unEdService, so this must run first. A load failure is shown
         /// in a message box, because logging needs the service.
         /// </summary>
