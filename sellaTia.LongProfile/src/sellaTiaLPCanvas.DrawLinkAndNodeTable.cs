@@ -798,10 +798,10 @@ namespace sellaTia.LongProfile
                         IsThereChangeOfStationingReferencePlanePoint(node.Stationing) == true
                        )
                     {
-                        int test = ix2;
+                        int saved_ix2 = ix2;
                         RecalculateMetersTo10MM(station_list[i].X, station_list[i + 1].Y, ref mmx, ref mmy);
                         RecalculateUnitsToPixels(mmx, mmy, ref ix2, ref iy2);
-                        ix2 = test;
+                        ix2 = saved_ix2;
                     }
                     g.DrawLine(table.DrawPen, ix, iy, ix2, iy2);
                 }
