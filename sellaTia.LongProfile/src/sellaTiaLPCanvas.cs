@@ -344,8 +344,8 @@ namespace sellaTia.LongProfile
 		/// </summary>
 		private void RecalculateUnitsToPixels(float x, float y, ref int px, ref int py)
 		{
-			px = (int)(this.m_ScaleRate * (double)(x - this.m_ZoomRect.Left));
-			py = (int)(this.m_ScaleRate * (double)(this.m_ZoomRect.Top - y));
+			px = (int)(this.m_ScaleRate * (x - this.m_ZoomRect.Left));
+			py = (int)(this.m_ScaleRate * (this.m_ZoomRect.Top - y));
 		}
 
 		/// <summary>
@@ -354,8 +354,8 @@ namespace sellaTia.LongProfile
 		/// </summary>
 		private void RecalculatePixelsToUnits(int px, int py, ref float x, ref float y)
 		{
-			x = (float)((double)this.m_ZoomRect.Left + px / this.m_ScaleRate);
-			y = (float)((double)this.m_ZoomRect.Top - py / this.m_ScaleRate);
+			x = (float)(this.m_ZoomRect.Left + px / this.m_ScaleRate);
+			y = (float)(this.m_ZoomRect.Top - py / this.m_ScaleRate);
 		}
 
 		/// <summary>
@@ -406,7 +406,7 @@ namespace sellaTia.LongProfile
 		/// </summary>
 		private Font GetFontInProperSize(Font source_font)
 		{
-			float pixel_size = (float)(this.m_ScaleRate * (double)source_font.Size);
+			float pixel_size = (float)(this.m_ScaleRate * source_font.Size);
 			if (pixel_size > 0f)
 			{
 				pixel_size *= source_font.FontFamily.GetLineSpacing(FontStyle.Regular) / source_font.FontFamily.GetEmHeight(FontStyle.Regular);
