@@ -521,7 +521,7 @@ namespace sellaTia.Brararex.Voda
                         double dist = 0;
                         unEdPoint closest_point = new unEdPoint();
                         IFeature sPipe = null;
-                        IFeature aPipe = null;
+                        IFeature fromNode = null;
                         IFeature bPipe = null;
                         for (i = 0; i < M; i++)
                         {
@@ -540,9 +540,9 @@ namespace sellaTia.Brararex.Voda
                             if (closest_idx > -1)
                             {
                                 sPipe = unEdObvebexMain.unEdService.get_Table("v_potrubi").Features[closest_idx];
-                                aPipe = sellaTiaObvebexFindSelect.GetLineFeatureConnectedFromPointFeature(sPipe);
+                                fromNode = sellaTiaObvebexFindSelect.GetLineFeatureConnectedFromPointFeature(sPipe);
                                 bPipe = sellaTiaObvebexFindSelect.GetLineFeatureConnectedToPointFeature(sPipe);
-                                dist = unEdObvebexMain.PointToPointDistance(lstNodeInflows[i].GraphicObject.Vertexes[0], aPipe.GraphicObject.Vertexes[0]);
+                                dist = unEdObvebexMain.PointToPointDistance(lstNodeInflows[i].GraphicObject.Vertexes[0], fromNode.GraphicObject.Vertexes[0]);
                                 closest_dist = unEdObvebexMain.PointToPointDistance(lstNodeInflows[i].GraphicObject.Vertexes[0], bPipe.GraphicObject.Vertexes[0]);
                                 // On equal distance the node at the pipe's from end wins.
                                 if (closest_dist < dist)
@@ -551,7 +551,7 @@ namespace sellaTia.Brararex.Voda
                                 }
                                 else
                                 {
-                                    lstNodeInflows[i].ToConnection = unEdObvebexMain.objFactory.GetNewFeatureConnection("v_uzel", aPipe.sellaTiaID);
+                                    lstNodeInflows[i].ToConnection = unEdObvebexMain.objFactory.GetNewFeatureConnection("v_uzel", fromNode.sellaTiaID);
                                 }
                             }
                             else //pokus o napojení do nejbližšího uzlu
