@@ -522,7 +522,7 @@ namespace sellaTia.Brararex.Voda
                         unEdPoint closest_point = new unEdPoint();
                         IFeature sPipe = null;
                         IFeature fromNode = null;
-                        IFeature bPipe = null;
+                        IFeature toNode = null;
                         for (i = 0; i < M; i++)
                         {
                             intPercentage = 100 * i / (M + 1);
@@ -541,13 +541,13 @@ namespace sellaTia.Brararex.Voda
                             {
                                 sPipe = unEdObvebexMain.unEdService.get_Table("v_potrubi").Features[closest_idx];
                                 fromNode = sellaTiaObvebexFindSelect.GetLineFeatureConnectedFromPointFeature(sPipe);
-                                bPipe = sellaTiaObvebexFindSelect.GetLineFeatureConnectedToPointFeature(sPipe);
+                                toNode = sellaTiaObvebexFindSelect.GetLineFeatureConnectedToPointFeature(sPipe);
                                 dist = unEdObvebexMain.PointToPointDistance(lstNodeInflows[i].GraphicObject.Vertexes[0], fromNode.GraphicObject.Vertexes[0]);
-                                closest_dist = unEdObvebexMain.PointToPointDistance(lstNodeInflows[i].GraphicObject.Vertexes[0], bPipe.GraphicObject.Vertexes[0]);
+                                closest_dist = unEdObvebexMain.PointToPointDistance(lstNodeInflows[i].GraphicObject.Vertexes[0], toNode.GraphicObject.Vertexes[0]);
                                 // On equal distance the node at the pipe's from end wins.
                                 if (closest_dist < dist)
                                 {
-                                    lstNodeInflows[i].ToConnection = unEdObvebexMain.objFactory.GetNewFeatureConnection("v_uzel", bPipe.sellaTiaID);
+                                    lstNodeInflows[i].ToConnection = unEdObvebexMain.objFactory.GetNewFeatureConnection("v_uzel", toNode.sellaTiaID);
                                 }
                                 else
                                 {
