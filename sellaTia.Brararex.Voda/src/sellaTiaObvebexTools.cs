@@ -603,7 +603,7 @@ namespace sellaTia.Brararex.Voda
                     List<IFeature> lstSelectedNodes = sellaTiaObvebexFindSelect.GetSelectedFeatures(new string[] { "v_uzel" });
                     if (lstSelectedNodes != null && lstSelectedNodes.Count > 0)
                     {
-                        IFeature uPipe = null;
+                        IFeature sharedNode = null;
                         IFeature sNode = null;
                         List<IFeature> lstPipes = null;
 
@@ -616,18 +616,18 @@ namespace sellaTia.Brararex.Voda
                             unEdObvebexMain.unEdService.ProgressValue(intPercentage);
 
                             //1. Potrubí "DOWNSTREAM" napojeno do vybraného uzlu
-                            uPipe = sellaTiaObvebexFindSelect.GetLineFeatureConnectedToPointFeature(lstSelectedPipes[i]);
+                            sharedNode = sellaTiaObvebexFindSelect.GetLineFeatureConnectedToPointFeature(lstSelectedPipes[i]);
                             // A merge happens only when this pipe's downstream node is selected,
                             // this pipe is the only one leading into it, and exactly one pipe
                             // leads out with matching checked attributes. Any other case leaves
                             // both pipes untouched.
-                            if (lstSelectedNodes.Contains(uPipe))
+                            if (lstSelectedNodes.Contains(sharedNode))
                             {
                                 //tento selektovaný node má právě dvě potrubí
-                                lstPipes = sellaTiaObvebexFindSelect.GetPointFeatureConnectedLineFeatureLeadingIn(uPipe, "", false);
+                                lstPipes = sellaTiaObvebexFindSelect.GetPointFeatureConnectedLineFeatureLeadingIn(sharedNode, "", false);
                                 if (lstPipes != null && lstPipes.Count == 1 && lstPipes[0] == lstSelectedPipes[i])
                                 {
-                                    lstPipes = sellaTiaObvebexFindSelect.GetPointFeatureConnectedLineFeatureLeadingOut(uPipe, "", false);
+                                    lstPipes = sellaTiaObvebexFindSelect.GetPointFeatureConnectedLineFeatureLeadingOut(sharedNode, "", false);
 
 
                                     if (lstPipes != null && lstPipes.Count == 1 && this.AttributesOfPipesAreEqual(lstPipes[0], lstSelectedPipes[i]))
@@ -656,7 +656,7 @@ namespace sellaTia.Brararex.Voda
 
                                         // Runs after both connections have changed, so the node's
                                         // connected list is rebuilt from the final state.
-                                        unEdObvebexMain.unEdService.UpdateListOfConnectedFeatures(uPipe);
+                                        unEdObvebexMain.unEdService.UpdateListOfConnectedFeatures(sharedNode);
                                     }
                                 }
                             }
@@ -689,7 +689,7 @@ namespace sellaTia.Brararex.Voda
                     List<IFeature> lstSelectedNodes = sellaTiaObvebexFindSelect.GetSelectedFeatures(new string[] { "v_uzel" });
                     if (lstSelectedNodes != null && lstSelectedNodes.Count > 0)
                     {
-                        IFeature uPipe = null;
+                        IFeature sharedNode = null;
                         IFeature sNode = null;
                         List<IFeature> lstPipes = null;
 
@@ -702,17 +702,17 @@ namespace sellaTia.Brararex.Voda
                             unEdObvebexMain.unEdService.ProgressValue(intPercentage);
 
                             //1. Potrubí "UPSTREAM" napojeno ze selektovaného uzlu
-                            uPipe = sellaTiaObvebexFindSelect.GetLineFeatureConnectedFromPointFeature(lstSelectedPipes[i]);
+                            sharedNode = sellaTiaObvebexFindSelect.GetLineFeatureConnectedFromPointFeature(lstSelectedPipes[i]);
                             // A merge needs the selected pipe's upstream node to be selected. This
                             // pipe must be the node's only outgoing pipe, and exactly one incoming
                             // pipe must have matching checked attributes.
-                            if (lstSelectedNodes.Contains(uPipe))
+                            if (lstSelectedNodes.Contains(sharedNode))
                             {
                                 //tento selektovaný node má právě dvě potrubí
-                                lstPipes = sellaTiaObvebexFindSelect.GetPointFeatureConnectedLineFeatureLeadingOut(uPipe, "", false);
+                                lstPipes = sellaTiaObvebexFindSelect.GetPointFeatureConnectedLineFeatureLeadingOut(sharedNode, "", false);
                                 if (lstPipes != null && lstPipes.Count == 1 && lstPipes[0] == lstSelectedPipes[i])
                                 {
-                                    lstPipes = sellaTiaObvebexFindSelect.GetPointFeatureConnectedLineFeatureLeadingIn(uPipe, "", false);
+                                    lstPipes = sellaTiaObvebexFindSelect.GetPointFeatureConnectedLineFeatureLeadingIn(sharedNode, "", false);
 
 
                                     if (lstPipes != null && lstPipes.Count == 1 && this.AttributesOfPipesAreEqual(lstPipes[0], lstSelectedPipes[i]))
@@ -734,7 +734,7 @@ namespace sellaTia.Brararex.Voda
 
                                         lstSelectedPipes[i].Enabled = false; //vypni selektované potrubí ze simulačního modelu
 
-                                        unEdObvebexMain.unEdService.UpdateListOfConnectedFeatures(uPipe);
+                                        unEdObvebexMain.unEdService.UpdateListOfConnectedFeatures(sharedNode);
                                     }
                                 }
                             }
