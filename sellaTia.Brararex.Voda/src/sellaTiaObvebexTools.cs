@@ -604,7 +604,7 @@ namespace sellaTia.Brararex.Voda
                     if (lstSelectedNodes != null && lstSelectedNodes.Count > 0)
                     {
                         IFeature sharedNode = null;
-                        IFeature sNode = null;
+                        IFeature joinedPipe = null;
                         List<IFeature> lstPipes = null;
 
                         int i = 0;
@@ -632,7 +632,7 @@ namespace sellaTia.Brararex.Voda
 
                                     if (lstPipes != null && lstPipes.Count == 1 && this.AttributesOfPipesAreEqual(lstPipes[0], lstSelectedPipes[i]))
                                     {
-                                        sNode = lstPipes[0];
+                                        joinedPipe = lstPipes[0];
 
                                         // The points are copied so that dropping the last one
                                         // below does not shorten the selected pipe's own geometry.
@@ -641,16 +641,16 @@ namespace sellaTia.Brararex.Voda
                                         // shared node, become [A, B, C', D, E].
                                         List<unEdPoint> lstVertexes = this.GetHardCopyOfListOfVertexes(lstSelectedPipes[i].GraphicObject.Vertexes);
                                         lstVertexes.RemoveAt(lstVertexes.Count - 1); //jdi vyhodit zeměřický uzel
-                                        lstVertexes.AddRange(sNode.GraphicObject.Vertexes); //přidej vertexes těchto dvou potrubních dat
+                                        lstVertexes.AddRange(joinedPipe.GraphicObject.Vertexes); //přidej vertexes těchto dvou potrubních dat
 
                                         lstPipes[0].FromConnection = null; //dropni napojení
 
-                                        this.SetValueOfGraphicObjectVertexes(lstVertexes, ref sNode); //aktualizuj vertexes V "sNode"
+                                        this.SetValueOfGraphicObjectVertexes(lstVertexes, ref joinedPipe); //aktualizuj vertexes V "joinedPipe"
                                         // The surviving downstream pipe now starts where the
                                         // selected pipe started. The selected pipe is only
                                         // disabled, not removed, and its own connections are left
                                         // as they were.
-                                        sNode.FromConnection = lstSelectedPipes[i].FromConnection; //nově spoj "sNode"
+                                        joinedPipe.FromConnection = lstSelectedPipes[i].FromConnection; //nově spoj "joinedPipe"
 
                                         lstSelectedPipes[i].Enabled = false; //vypni selektované potrubí ze simulačního modelu
 
@@ -690,7 +690,7 @@ namespace sellaTia.Brararex.Voda
                     if (lstSelectedNodes != null && lstSelectedNodes.Count > 0)
                     {
                         IFeature sharedNode = null;
-                        IFeature sNode = null;
+                        IFeature joinedPipe = null;
                         List<IFeature> lstPipes = null;
 
                         int i = 0;
@@ -717,20 +717,20 @@ namespace sellaTia.Brararex.Voda
 
                                     if (lstPipes != null && lstPipes.Count == 1 && this.AttributesOfPipesAreEqual(lstPipes[0], lstSelectedPipes[i]))
                                     {
-                                        sNode = lstPipes[0];
+                                        joinedPipe = lstPipes[0];
 
                                         // The same merge, mirrored: here the upstream pipe
                                         // survives. Example: upstream [P, Q, R] and selected [R',
                                         // S] become [P, Q, R', S], and the upstream pipe then ends
                                         // where the selected pipe ended.
-                                        List<unEdPoint> lstVertexes = this.GetHardCopyOfListOfVertexes(sNode.GraphicObject.Vertexes);
+                                        List<unEdPoint> lstVertexes = this.GetHardCopyOfListOfVertexes(joinedPipe.GraphicObject.Vertexes);
                                         lstVertexes.RemoveAt(lstVertexes.Count - 1); //jdi vyhodit zeměřický uzel
                                         lstVertexes.AddRange(lstSelectedPipes[i].GraphicObject.Vertexes); //přidej vertexes těchto dvou potrubních dat
 
-                                        lstPipes[0].ToConnection = null; //dropni napojení z uzlu sNode
+                                        lstPipes[0].ToConnection = null; //dropni napojení z uzlu joinedPipe
 
-                                        this.SetValueOfGraphicObjectVertexes(lstVertexes, ref sNode); //aktualizuj vertexes V "sNode"
-                                        sNode.ToConnection = lstSelectedPipes[i].ToConnection; //nově spoj "sNode"
+                                        this.SetValueOfGraphicObjectVertexes(lstVertexes, ref joinedPipe); //aktualizuj vertexes V "joinedPipe"
+                                        joinedPipe.ToConnection = lstSelectedPipes[i].ToConnection; //nově spoj "joinedPipe"
 
                                         lstSelectedPipes[i].Enabled = false; //vypni selektované potrubí ze simulačního modelu
 
