@@ -527,17 +527,17 @@ namespace sellaTia.Brararex.Welratia
 			sellaTiaObvebexMain.sellaTiaService.ProgressValue(0);
 			// Only enabled junctions that are already selected are used. Their cross section is
 			// selected only if it exists and is enabled.
-			List<IFeature> line = sellaTiaObvebexMain.sellaTiaService.get_Table("r_junction").SelectFeatures("ENABLED=true and SELECTED=true"); // selected junctions
-			if (line != null && line.Count > 0) {
+			List<IFeature> junctions = sellaTiaObvebexMain.sellaTiaService.get_Table("r_junction").SelectFeatures("ENABLED=true and SELECTED=true"); // selected junctions
+			if (junctions != null && junctions.Count > 0) {
 				string sellaTiaID = string.Empty;
 				IFeature feature = null;
-				int countLine = line.Count;
+				int countLine = junctions.Count;
 				int r = 0;
 				for (int pomL = 0; pomL < countLine; pomL++) {
 					// Here the divisor is the plain count, so 4 items give 0, 25, 50 and 75.
 					r = (100 * pomL) / (countLine);
 					sellaTiaObvebexMain.sellaTiaService.ProgressValue(r);
-					sellaTiaID = unEdObvebexAttributes.GetJunctionCrossSectionName(line[pomL]);
+					sellaTiaID = unEdObvebexAttributes.GetJunctionCrossSectionName(junctions[pomL]);
 					if (sellaTiaID.Length > 0) {
 						feature = sellaTiaObvebexMain.sellaTiaService.get_Table("r_cross_section").get_Feature(sellaTiaID);
 						if ((feature != null) && feature.Enabled) {
@@ -691,33 +691,33 @@ namespace sellaTia.Brararex.Welratia
 					strWhere = "ENABLED=true and SUB_TYPE=-1";
 					break;
 			}
-			List<IFeature> line = sellaTiaObvebexMain.sellaTiaService.get_Table("r_junction").SelectFeatures(strWhere);
-			if (line != null && line.Count > 0) {
+			List<IFeature> junctions = sellaTiaObvebexMain.sellaTiaService.get_Table("r_junction").SelectFeatures(strWhere);
+			if (junctions != null && junctions.Count > 0) {
 				List<IFeature> lineReach = null;
-				int countLine = line.Count;
+				int countLine = junctions.Count;
 				int r = 0;
 				for (int pomL = 0; pomL < countLine; pomL++) {
 					r = (100 * pomL) / (countLine + 1);
 					sellaTiaObvebexMain.sellaTiaService.ProgressValue(r);
-					lineReach = sellaTiaObvebexMain.sellaTiaService.GetListOfUpstreamFeatures(line[pomL]);
+					lineReach = sellaTiaObvebexMain.sellaTiaService.GetListOfUpstreamFeatures(junctions[pomL]);
 					if (lineReach == null || lineReach.Count < 1) {
-						lineReach = sellaTiaObvebexMain.sellaTiaService.GetListOfDownstreamFeatures(line[pomL]);
+						lineReach = sellaTiaObvebexMain.sellaTiaService.GetListOfDownstreamFeatures(junctions[pomL]);
 						if (lineReach == null || lineReach.Count < 1) {
 							// A subtype 3 or 4 junction with no upstream or downstream features is
 							// still accepted if it names an existing, enabled cross section.
 							// Otherwise it is selected.
 							if (subTypeIs3or4) { // junction 3 or 4
-								string crossName = unEdObvebexAttributes.GetJunctionCrossSectionName(line[pomL]);
+								string crossName = unEdObvebexAttributes.GetJunctionCrossSectionName(junctions[pomL]);
 								if (crossName.Length > 0) {
 									IFeature feature = sellaTiaObvebexMain.sellaTiaService.get_Table("r_cross_section").get_Feature(crossName);
 									if (feature ==  null || !(feature.Enabled)) {
-										line[pomL].Selected = true;
+										junctions[pomL].Selected = true;
 									}
 								} else {
-									line[pomL].Selected = true;
+									junctions[pomL].Selected = true;
 								}
 							} else {
-								line[pomL].Selected = true;
+								junctions[pomL].Selected = true;
 							}
 						}
 					}
@@ -821,29 +821,29 @@ namespace sellaTia.Brararex.Welratia
 			sellaTiaObvebexMain.sellaTiaService.StatusValue(string.Format(sellaTiaObvebexMain.UpdateLanguageOfItem("status_selecting"), rbSelectJunctionWithoutCrossSection.Text));
 			sellaTiaObvebexMain.sellaTiaService.ProgressValue(0);
 			string where = "ENABLED=true";
-			List<IFeature> line = sellaTiaObvebexMain.sellaTiaService.get_Table("r_junction").SelectFeatures(where);
-			if (line != null && line.Count > 0) {
+			List<IFeature> junctions = sellaTiaObvebexMain.sellaTiaService.get_Table("r_junction").SelectFeatures(where);
+			if (junctions != null && junctions.Count > 0) {
 				string sellaTiaID = string.Empty;
 				IFeature feature = null;
-				int countLine = line.Count;
+				int countLine = junctions.Count;
 				int r = 0;
 				for (int pomL = 0; pomL < countLine; pomL++) {
 					r = (100 * pomL) / (countLine + 1);
 					sellaTiaObvebexMain.sellaTiaService.ProgressValue(r);
 					// An enabled junction is selected when its cross-section name is empty, the
 					// named section does not exist, or the section is disabled.
-					sellaTiaID = unEdObvebexAttributes.GetJunctionCrossSectionName(line[pomL]);
+					sellaTiaID = unEdObvebexAttributes.GetJunctionCrossSectionName(junctions[pomL]);
 					if (sellaTiaID.Length > 0) {
 						feature = sellaTiaObvebexMain.sellaTiaService.get_Table("r_cross_section").get_Feature(sellaTiaID);
 						if (feature != null) {
 							if (!(feature.Enabled)) {
-								line[pomL].Selected = true;
+								junctions[pomL].Selected = true;
 							}
 						} else {
-							line[pomL].Selected = true;
+							junctions[pomL].Selected = true;
 						}
 					} else {
-						line[pomL].Selected = true;
+						junctions[pomL].Selected = true;
 					}
 				}
 			}
