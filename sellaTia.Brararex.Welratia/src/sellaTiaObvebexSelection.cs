@@ -566,7 +566,7 @@ namespace sellaTia.Brararex.Welratia
 				string[] _sellaTiaID = null;
 				int[] _specificationCode = null;
 				List<int> _specList = null;
-				List<IFeature> _line = null;
+				List<IFeature> junctions = null;
 				float junctionLevel = 0;
 				int countLine = line.Count;
 				int r = 0;
@@ -626,8 +626,8 @@ namespace sellaTia.Brararex.Welratia
 					//
 					// search connected junctions
 					//
-					_line = sellaTiaObvebexMain.sellaTiaService.get_Table("r_junction").SelectFeatures(string.Format("ENABLED=true and UNEDID='{0}'", _sellaTiaID[italong]));
-					if (_line == null || _line.Count < 1)
+					junctions = sellaTiaObvebexMain.sellaTiaService.get_Table("r_junction").SelectFeatures(string.Format("ENABLED=true and UNEDID='{0}'", _sellaTiaID[italong]));
+					if (junctions == null || junctions.Count < 1)
 					{
 						line[pomL].Selected = true;
 						continue;
@@ -636,7 +636,7 @@ namespace sellaTia.Brararex.Welratia
 					//
 					// position of start and end into polyline
 					//
-					sellaTiaObvebexMain.PointOnPolyline_PositionInvestigation(line[pomL].GraphicObject.Vertexes,_line[0].GraphicObject.Vertexes[0], ref downsal, ref upsal);
+					sellaTiaObvebexMain.PointOnPolyline_PositionInvestigation(line[pomL].GraphicObject.Vertexes,junctions[0].GraphicObject.Vertexes[0], ref downsal, ref upsal);
 					// The section is selected only when both positions come back negative. With
 					// one valid position, the level check below still runs.
 					if (downsal < 0 && upsal < 0)
@@ -648,7 +648,7 @@ namespace sellaTia.Brararex.Welratia
 					//
 					// difference with junction bottom
 					//
-					junctionLevel = unEdObvebexAttributes.GetJunctionInvertLevel(_line[0]);
+					junctionLevel = unEdObvebexAttributes.GetJunctionInvertLevel(junctions[0]);
 					// The junction's invert level must match the Z of the vertex right after
 					// downsal within 0.01. For example, a level of 245.30 against a Z of 245.315
 					// differs by 0.015, so the section is selected. A level equal to the constant
