@@ -531,11 +531,11 @@ namespace sellaTia.Brararex.Welratia
 			if (junctions != null && junctions.Count > 0) {
 				string sellaTiaID = string.Empty;
 				IFeature feature = null;
-				int countLine = junctions.Count;
+				int countJunction = junctions.Count;
 				int r = 0;
-				for (int pomL = 0; pomL < countLine; pomL++) {
+				for (int pomL = 0; pomL < countJunction; pomL++) {
 					// Here the divisor is the plain count, so 4 items give 0, 25, 50 and 75.
-					r = (100 * pomL) / (countLine);
+					r = (100 * pomL) / (countJunction);
 					sellaTiaObvebexMain.sellaTiaService.ProgressValue(r);
 					sellaTiaID = unEdObvebexAttributes.GetJunctionCrossSectionName(junctions[pomL]);
 					if (sellaTiaID.Length > 0) {
@@ -694,10 +694,10 @@ namespace sellaTia.Brararex.Welratia
 			List<IFeature> junctions = sellaTiaObvebexMain.sellaTiaService.get_Table("r_junction").SelectFeatures(strWhere);
 			if (junctions != null && junctions.Count > 0) {
 				List<IFeature> lineReach = null;
-				int countLine = junctions.Count;
+				int countJunction = junctions.Count;
 				int r = 0;
-				for (int pomL = 0; pomL < countLine; pomL++) {
-					r = (100 * pomL) / (countLine + 1);
+				for (int pomL = 0; pomL < countJunction; pomL++) {
+					r = (100 * pomL) / (countJunction + 1);
 					sellaTiaObvebexMain.sellaTiaService.ProgressValue(r);
 					lineReach = sellaTiaObvebexMain.sellaTiaService.GetListOfUpstreamFeatures(junctions[pomL]);
 					if (lineReach == null || lineReach.Count < 1) {
@@ -825,10 +825,10 @@ namespace sellaTia.Brararex.Welratia
 			if (junctions != null && junctions.Count > 0) {
 				string sellaTiaID = string.Empty;
 				IFeature feature = null;
-				int countLine = junctions.Count;
+				int countJunction = junctions.Count;
 				int r = 0;
-				for (int pomL = 0; pomL < countLine; pomL++) {
-					r = (100 * pomL) / (countLine + 1);
+				for (int pomL = 0; pomL < countJunction; pomL++) {
+					r = (100 * pomL) / (countJunction + 1);
 					sellaTiaObvebexMain.sellaTiaService.ProgressValue(r);
 					// An enabled junction is selected when its cross-section name is empty, the
 					// named section does not exist, or the section is disabled.
