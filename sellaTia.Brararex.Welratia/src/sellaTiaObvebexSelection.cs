@@ -651,9 +651,9 @@ namespace sellaTia.Brararex.Welratia
 					junctionLevel = unEdObvebexAttributes.GetJunctionInvertLevel(junctions[0]);
 					// The junction's invert level must match the Z of the vertex right after
 					// downsal within 0.01. For example, a level of 245.30 against a Z of 245.315
-					// differs by 0.015, so the section is selected. A level equal to the constant
-					// here is always treated as a mismatch.
-					if (junctionLevel == 2.1474836E+09f || (Math.Abs(junctionLevel - line[pomL].GraphicObject.Vertexes[downsal + 1].Z) > 0.01f))
+					// differs by 0.015, so the section is selected. A junction with no invert level
+					// (NULL_VALUE) is always treated as a mismatch.
+					if (junctionLevel == unEdObvebexAttributes.NULL_VALUE || (Math.Abs(junctionLevel - line[pomL].GraphicObject.Vertexes[downsal + 1].Z) > 0.01f))
 					{
 						line[pomL].Selected = true;
 					}
