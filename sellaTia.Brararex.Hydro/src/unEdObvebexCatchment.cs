@@ -780,17 +780,17 @@ namespace sellaTia.Brararex.Hydro
 
                     // runoff coeff.
                     f_value = sellaTiaObvebexAttributes.GetCatchmentRunoffCoeff(lstIFeature[i]);
-                    // The GetCatchment... getters return 2147483647f for a value that is not set,
+                    // The GetCatchment... getters return NULL_VALUE for a value that is not set,
                     // and such cells stay empty. SetCatchmentData writes the same value back for
                     // an empty or unparseable field, so "not set" survives a round trip.
-                    if (f_value != 2147483647f)
+                    if (f_value != sellaTiaObvebexAttributes.NULL_VALUE)
                     { DataGrid["kf", i].Value = f_value.ToString("N3"); }
                     else
                     { DataGrid["kf", i].Value = null; }
 
                     // area
                     f_value = sellaTiaObvebexAttributes.GetCatchmentArea(lstIFeature[i]);
-                    if (f_value != 2147483647f)
+                    if (f_value != sellaTiaObvebexAttributes.NULL_VALUE)
                     { DataGrid["plocha", i].Value = f_value.ToString("N5"); }
                     else
                     { DataGrid["plocha", i].Value = null; }
@@ -881,35 +881,35 @@ namespace sellaTia.Brararex.Hydro
 
                 // Area
                 float fValue = sellaTiaObvebexAttributes.GetCatchmentArea(objPovodi);
-                if (fValue != 2147483647f)
+                if (fValue != sellaTiaObvebexAttributes.NULL_VALUE)
                 { txtPlocha.Text = fValue.ToString("N5");}
                 else
                 { txtPlocha.Text = string.Empty; }
 
                 // Run-off coeff.
                 fValue = sellaTiaObvebexAttributes.GetCatchmentRunoffCoeff(objPovodi);
-                if (fValue != 2147483647f)
+                if (fValue != sellaTiaObvebexAttributes.NULL_VALUE)
                 { txtKf.Text = fValue.ToString("N3"); }
                 else
                 { txtKf.Text = string.Empty; }
 
                 // Length
                 fValue = sellaTiaObvebexAttributes.GetCatchmentLength(objPovodi);
-                if (fValue != 2147483647f)
+                if (fValue != sellaTiaObvebexAttributes.NULL_VALUE)
                 { txtLength.Text = fValue.ToString("N2"); }
                 else
                 { txtLength.Text = string.Empty; }
 
                 // Slope
                 fValue = sellaTiaObvebexAttributes.GetCatchmentSlope(objPovodi);
-                if (fValue != 2147483647f)
+                if (fValue != sellaTiaObvebexAttributes.NULL_VALUE)
                 { txtSlope.Text = fValue.ToString("N2"); }
                 else
                 { txtSlope.Text = string.Empty; }
 
                 // Toc
                 fValue = sellaTiaObvebexAttributes.GetCatchmentToc(objPovodi);
-                if (fValue != 2147483647f)
+                if (fValue != sellaTiaObvebexAttributes.NULL_VALUE)
                 { txtToc.Text = fValue.ToString("N1"); }
                 else
                 { txtToc.Text = string.Empty; }
@@ -923,14 +923,14 @@ namespace sellaTia.Brararex.Hydro
 
                 // Water demand
                 fValue = sellaTiaObvebexAttributes.GetCatchmentWaterDemand(objPovodi);
-                if (fValue != 2147483647f)
+                if (fValue != sellaTiaObvebexAttributes.NULL_VALUE)
                 { txtPotreba.Text = fValue.ToString("N3"); }
                 else
                 { txtPotreba.Text = string.Empty; }
 
                 // Height of development
                 fValue = sellaTiaObvebexAttributes.GetCatchmentDevelopmentHeight(objPovodi);
-                if (fValue != 2147483647f)
+                if (fValue != sellaTiaObvebexAttributes.NULL_VALUE)
                 { txtVyska.Text = fValue.ToString("N3"); }
                 else
                 { txtVyska.Text = string.Empty; }
@@ -1030,31 +1030,31 @@ namespace sellaTia.Brararex.Hydro
             if (txtPlocha.Text.Length > 0 && float.TryParse(txtPlocha.Text, out fValue))
             { sellaTiaObvebexAttributes.SetCatchmentArea(objPovodi, fValue); }
             else
-            { sellaTiaObvebexAttributes.SetCatchmentArea(objPovodi, 2147483647f); }
+            { sellaTiaObvebexAttributes.SetCatchmentArea(objPovodi, sellaTiaObvebexAttributes.NULL_VALUE); }
 
             // Run-off coeff.
             if (txtKf.Text.Length > 0 && float.TryParse(txtKf.Text, out fValue))
             { sellaTiaObvebexAttributes.SetCatchmentRunoffCoeff(objPovodi, fValue); }
             else
-            { sellaTiaObvebexAttributes.SetCatchmentRunoffCoeff(objPovodi, 2147483647f); }
+            { sellaTiaObvebexAttributes.SetCatchmentRunoffCoeff(objPovodi, sellaTiaObvebexAttributes.NULL_VALUE); }
 
             // Length
             if (txtLength.Text.Length > 0 && float.TryParse(txtLength.Text, out fValue))
             { sellaTiaObvebexAttributes.SetCatchmentLength(objPovodi, fValue); }
             else
-            { sellaTiaObvebexAttributes.SetCatchmentLength(objPovodi, 2147483647f); }
+            { sellaTiaObvebexAttributes.SetCatchmentLength(objPovodi, sellaTiaObvebexAttributes.NULL_VALUE); }
 
             // Slope
             if (txtSlope.Text.Length > 0 && float.TryParse(txtSlope.Text, out fValue))
             { sellaTiaObvebexAttributes.SetCatchmentSlope(objPovodi, fValue); }
             else
-            { sellaTiaObvebexAttributes.SetCatchmentSlope(objPovodi, 2147483647f); }
+            { sellaTiaObvebexAttributes.SetCatchmentSlope(objPovodi, sellaTiaObvebexAttributes.NULL_VALUE); }
 
             // Toc
             if (txtToc.Text.Length > 0 && float.TryParse(txtToc.Text, out fValue))
             { sellaTiaObvebexAttributes.SetCatchmentToc(objPovodi, fValue); }
             else
-            { sellaTiaObvebexAttributes.SetCatchmentToc(objPovodi, 2147483647f); }
+            { sellaTiaObvebexAttributes.SetCatchmentToc(objPovodi, sellaTiaObvebexAttributes.NULL_VALUE); }
 
             // Inhabitant
             if(txtObyvatel.Text.Length > 0 && int.TryParse(txtObyvatel.Text, out iValue))
@@ -1066,13 +1066,13 @@ namespace sellaTia.Brararex.Hydro
             if (txtPotreba.Text.Length > 0 && float.TryParse(txtPotreba.Text, out fValue))
             { sellaTiaObvebexAttributes.SetCatchmentWaterDemand(objPovodi, fValue); }
             else
-            { sellaTiaObvebexAttributes.SetCatchmentWaterDemand(objPovodi, 2147483647f); }
+            { sellaTiaObvebexAttributes.SetCatchmentWaterDemand(objPovodi, sellaTiaObvebexAttributes.NULL_VALUE); }
 
             // Height of development
             if (txtVyska.Text.Length > 0 && float.TryParse(txtVyska.Text, out fValue))
             { sellaTiaObvebexAttributes.SetCatchmentDevelopmentHeight(objPovodi, fValue); }
             else
-            { sellaTiaObvebexAttributes.SetCatchmentDevelopmentHeight(objPovodi, 2147483647f); }
+            { sellaTiaObvebexAttributes.SetCatchmentDevelopmentHeight(objPovodi, sellaTiaObvebexAttributes.NULL_VALUE); }
 
             // Note
             if (txtNote.Text.Length > 0)
@@ -1201,10 +1201,10 @@ namespace sellaTia.Brararex.Hydro
         private void RecalculateSelected_Toc(IFeature povodi)
         {
             float fMaxLength = sellaTiaObvebexAttributes.GetCatchmentLength(povodi);
-            if (fMaxLength != 2147483647f)
+            if (fMaxLength != sellaTiaObvebexAttributes.NULL_VALUE)
             {
                 float fSlope = sellaTiaObvebexAttributes.GetCatchmentSlope(povodi);
-                if (fSlope != 2147483647f)
+                if (fSlope != sellaTiaObvebexAttributes.NULL_VALUE)
                 {
                     // The slope is stored in per mille; dividing by 1000 gives m/m.
                     fSlope = fSlope / 1000;
