@@ -317,7 +317,7 @@ namespace sellaTia.Brararex.Welratia
                                         // The vertex list is edited as a separate list and written
                                         // back as a whole.
                                         List<unEdPoint> point_list = sellaTiaObvebexMain.GetHardCopyOfListOfVertexes(objCrossSection.GraphicObject.Vertexes);
-                                        point_list[index].Z = (double)invert_level;
+                                        point_list[index].Z = invert_level;
                                         // Neighbours lying exactly at the old invert are lowered
                                         // with it, so a flat bottom stays flat. Example: Z values
                                         // 100.0 / 100.0 / 101.2 around the invert with new value
@@ -325,11 +325,11 @@ namespace sellaTia.Brararex.Welratia
                                         // vertex has a neighbour on each side.
                                         if (point_list[index - 1].Z == h[index])
                                         {
-                                            point_list[index - 1].Z = (double)invert_level;
+                                            point_list[index - 1].Z = invert_level;
                                         }
                                         if (point_list[index + 1].Z == h[index])
                                         {
-                                            point_list[index + 1].Z = (double)invert_level;
+                                            point_list[index + 1].Z = invert_level;
                                         }
                                         // Order is cross-section geometry, then the junction
                                         // attribute, then the profile node, then a drawing area
