@@ -1306,7 +1306,7 @@ namespace sellaTia.Brararex.Welratia
                 }
                 b = -(PP.Y - a);
                 c = -(AB[start_index].Y - a);
-                double m = System.Convert.ToDouble((-(AB[start_index + 1].Y - a) - c) / (double)(AB[start_index + 1].X - AB[start_index].X));
+                double m = (-(AB[start_index + 1].Y - a) - c) / (double)(AB[start_index + 1].X - AB[start_index].X);
                 m1 = -m;
                 q1 = m * AB[start_index].X - c;
                 q2 = m1 * PP.X + b + q1;
