@@ -955,7 +955,7 @@ namespace sellaTia.Brararex.Hydro
                 {
                     // Rounding to one decimal keeps levels such as 0.7 from drifting to
                     // 0.70000005, which matters for the ±0.01 match made when building isolines.
-                    d_this_range_equals = Math.Round((double)(range_start - range_step * i), 1);
+                    d_this_range_equals = Math.Round(range_start - range_step * i, 1);
                     relative_position_in_vector = sellaTiaObvebexMain.LinearInterpolation_ByY(0, range_start,
                         f_lenght_of_vector, arf_end_in_position,
                         d_this_range_equals);
