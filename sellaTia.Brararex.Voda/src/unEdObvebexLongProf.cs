@@ -58,9 +58,9 @@ namespace sellaTia.Brararex.Voda
         private void unEdObvebexLongProf_Load(object sender, EventArgs e)
         {
             // The title set by the caller is kept over the translated caption.
-            string s = this.Text;
+            string title = this.Text;
             unEdObvebexMain.UpdateLanguageOfForm(this);
-            this.Text = s;
+            this.Text = title;
         }
 
         /// <summary>
