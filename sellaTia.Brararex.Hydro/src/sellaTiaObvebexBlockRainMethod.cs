@@ -373,7 +373,7 @@ namespace sellaTia.Brararex.Hydro
             }
             // NN is chosen so that the curve through the first two points also passes through the
             // third. The two intensity ratios are passed in the order (i3/i1, i2/i1), and the
-            // support function takes them as (intensity_ratio3, arg03). If dip01.Y is 0, both ratios stay 0.
+            // support function takes them as (intensity_ratio3, intensity_ratio2). If dip01.Y is 0, both ratios stay 0.
             GetReinholdsExponent(ref NN, dip01, dip02, tmpFloat, intensityRatio);
             if (NN > 0)
             {
@@ -415,7 +415,7 @@ namespace sellaTia.Brararex.Hydro
             }
             return detailedData;
         }
-        private static void GetReinholdsExponent(ref double NN, PointF dip01, PointF dip02, double intensity_ratio3, double arg03)
+        private static void GetReinholdsExponent(ref double NN, PointF dip01, PointF dip02, double intensity_ratio3, double intensity_ratio2)
         {
             double EPS = 0.00001;
             double Z1 = 0.3;
@@ -437,7 +437,7 @@ namespace sellaTia.Brararex.Hydro
                 {
                     // This keeps the half where the function changes sign between Z1 and the
                     // midpoint. A product of exactly 0 also moves Z2.
-                    if (ReinholdsExponentSupportFunction(Z1, dip01, dip02, intensity_ratio3, arg03) * ReinholdsExponentSupportFunction(NN, dip01, dip02, intensity_ratio3, arg03) <= 0)
+                    if (ReinholdsExponentSupportFunction(Z1, dip01, dip02, intensity_ratio3, intensity_ratio2) * ReinholdsExponentSupportFunction(NN, dip01, dip02, intensity_ratio3, intensity_ratio2) <= 0)
                         Z2 = NN;
                     else
                         Z1 = NN;
@@ -446,11 +446,11 @@ namespace sellaTia.Brararex.Hydro
             while (i < 100000);
         }
 
-        private static double ReinholdsExponentSupportFunction(double arg, PointF dip01, PointF dip02, double intensity_ratio3, double arg03)
+        private static double ReinholdsExponentSupportFunction(double arg, PointF dip01, PointF dip02, double intensity_ratio3, double intensity_ratio2)
         {
             double tmpFloat = 0;
-            // tmpFloat = t1 * r2^(1/N), where r2 is i2/i1 (arg03).
-            tmpFloat = dip01.X * Math.Pow(arg03, (1f / arg));
+            // tmpFloat = t1 * r2^(1/N), where r2 is i2/i1 (intensity_ratio2).
+            tmpFloat = dip01.X * Math.Pow(intensity_ratio2, (1f / arg));
             // Returns r3^(1/N) * (t2 - t1 * r2^(1/N)) - t1 * r2^(1/N), where r3 is i3/i1 (intensity_ratio3).
             // Its root is the exponent NN.
             tmpFloat = Math.Pow(intensity_ratio3, (1f / arg)) * (dip02.X - tmpFloat) - tmpFloat;
