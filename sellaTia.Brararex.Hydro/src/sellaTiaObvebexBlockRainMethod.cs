@@ -446,14 +446,14 @@ namespace sellaTia.Brararex.Hydro
             while (i < 100000);
         }
 
-        private static double ReinholdsExponentSupportFunction(double arg, PointF dip01, PointF dip02, double intensity_ratio3, double intensity_ratio2)
+        private static double ReinholdsExponentSupportFunction(double exponent, PointF dip01, PointF dip02, double intensity_ratio3, double intensity_ratio2)
         {
             double tmpFloat = 0;
             // tmpFloat = t1 * r2^(1/N), where r2 is i2/i1 (intensity_ratio2).
-            tmpFloat = dip01.X * Math.Pow(intensity_ratio2, (1f / arg));
+            tmpFloat = dip01.X * Math.Pow(intensity_ratio2, (1f / exponent));
             // Returns r3^(1/N) * (t2 - t1 * r2^(1/N)) - t1 * r2^(1/N), where r3 is i3/i1 (intensity_ratio3).
             // Its root is the exponent NN.
-            tmpFloat = Math.Pow(intensity_ratio3, (1f / arg)) * (dip02.X - tmpFloat) - tmpFloat;
+            tmpFloat = Math.Pow(intensity_ratio3, (1f / exponent)) * (dip02.X - tmpFloat) - tmpFloat;
             return tmpFloat;
         }
     } //class sellaTiaObvebexBlockRainMethod
