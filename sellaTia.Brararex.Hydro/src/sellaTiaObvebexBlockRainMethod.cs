@@ -404,7 +404,7 @@ namespace sellaTia.Brararex.Hydro
                 }
                 else
                 {
-                    tmpFloat = tmpFloat = Math.Pow((i + parR), NN);
+                    tmpFloat = Math.Pow((i + parR), NN);
                     if (tmpFloat != 0)
                     {
                         tmpPnt.Y = (float)(parB / tmpFloat);
