@@ -912,7 +912,7 @@ namespace sellaTia.Brararex.Voda
 
                 if (this.list_of_line_feature_names != null && this.list_of_line_feature_names.Count > 0)
                 {
-                    IFeature connected_point_features = null;
+                    IFeature connected_point_feature = null;
                     List<IFeature> line_features = null;
 
                     // selIndex 0 takes both end points, 1 only the point the line comes from and 2
@@ -938,19 +938,19 @@ namespace sellaTia.Brararex.Voda
 
                                 if (selIndex == 0 || selIndex == 1)
                                 {
-                                    connected_point_features = sellaTiaObvebexFindSelect.GetLineFeatureConnectedFromPointFeature(line_features[j]);
-                                    if (connected_point_features != null && !connected_point_features.Selected)
+                                    connected_point_feature = sellaTiaObvebexFindSelect.GetLineFeatureConnectedFromPointFeature(line_features[j]);
+                                    if (connected_point_feature != null && !connected_point_feature.Selected)
                                     {
-                                        connected_point_features.Selected = true;
+                                        connected_point_feature.Selected = true;
                                     }
                                 }
 
                                 if (selIndex == 0 || selIndex == 2)
                                 {
-                                    connected_point_features = sellaTiaObvebexFindSelect.GetLineFeatureConnectedToPointFeature(line_features[j]);
-                                    if (connected_point_features != null && !connected_point_features.Selected)
+                                    connected_point_feature = sellaTiaObvebexFindSelect.GetLineFeatureConnectedToPointFeature(line_features[j]);
+                                    if (connected_point_feature != null && !connected_point_feature.Selected)
                                     {
-                                        connected_point_features.Selected = true;
+                                        connected_point_feature.Selected = true;
                                     }
                                 }
                             }
