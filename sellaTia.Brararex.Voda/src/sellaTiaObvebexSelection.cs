@@ -990,7 +990,7 @@ namespace sellaTia.Brararex.Voda
 
                 if (line_features != null && line_features.Count > 0)
                 {
-                    IFeature point_features = null;
+                    IFeature point_feature = null;
 
                     int iMaxCount = line_features.Count;
                     int iProgress = 0;
@@ -1000,16 +1000,16 @@ namespace sellaTia.Brararex.Voda
                         iProgress = 100 * i / (iMaxCount + 1);
                         unEdObvebexMain.unEdService.ProgressValue(iProgress);
 	
-	                    point_features = sellaTiaObvebexFindSelect.GetLineFeatureConnectedFromPointFeature(line_features[i]);
-                        if (point_features != null && string.Equals(point_features.Parent.Name, pointFeatureName) && (point_features.SubType == pointFeatureType) && !point_features.Selected)
+	                    point_feature = sellaTiaObvebexFindSelect.GetLineFeatureConnectedFromPointFeature(line_features[i]);
+                        if (point_feature != null && string.Equals(point_feature.Parent.Name, pointFeatureName) && (point_feature.SubType == pointFeatureType) && !point_feature.Selected)
                         {
-                            point_features.Selected = true;
+                            point_feature.Selected = true;
                         }
 
-                        point_features = sellaTiaObvebexFindSelect.GetLineFeatureConnectedToPointFeature(line_features[i]);
-                        if (point_features != null && string.Equals(point_features.Parent.Name, pointFeatureName) && (point_features.SubType == pointFeatureType) && !point_features.Selected)
+                        point_feature = sellaTiaObvebexFindSelect.GetLineFeatureConnectedToPointFeature(line_features[i]);
+                        if (point_feature != null && string.Equals(point_feature.Parent.Name, pointFeatureName) && (point_feature.SubType == pointFeatureType) && !point_feature.Selected)
                         {
-                            point_features.Selected = true;
+                            point_feature.Selected = true;
                         }
                     }
                 }
