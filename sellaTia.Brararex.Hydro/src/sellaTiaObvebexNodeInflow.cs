@@ -857,12 +857,12 @@ namespace sellaTia.Brararex.Hydro
                     this.cbState.SelectedValue = -1;
                 }
 
-                float val2 = sellaTiaObvebexAttributes.GetNodeInflowConstantFlow(feat);
-                if (val2 != int.MaxValue)
+                float constant_flow = sellaTiaObvebexAttributes.GetNodeInflowConstantFlow(feat);
+                if (constant_flow != int.MaxValue)
                 {
                     // The same N4 text is parsed back on Apply. float.TryParse accepts group
                     // separators by default, so "1,234.5000" returns 1234.5 in en-US.
-                    this.txtConstantFlow.Text = val2.ToString("N4");
+                    this.txtConstantFlow.Text = constant_flow.ToString("N4");
                 }
                 else
                 {
@@ -961,10 +961,10 @@ namespace sellaTia.Brararex.Hydro
             }
             sellaTiaObvebexAttributes.SetNodeInflowState(feat, val);
 
-            float val2 = int.MaxValue;
-            if (float.TryParse(this.txtConstantFlow.Text, out val2))
+            float constant_flow = int.MaxValue;
+            if (float.TryParse(this.txtConstantFlow.Text, out constant_flow))
             {
-                sellaTiaObvebexAttributes.SetNodeInflowConstantFlow(feat, val2);
+                sellaTiaObvebexAttributes.SetNodeInflowConstantFlow(feat, constant_flow);
             }
             else
             {
