@@ -983,14 +983,14 @@ namespace sellaTia.Brararex.Hydro
 
             // A coordinate box that does not parse keeps the feature's current value for that
             // axis.
-            double val3 = 0;
-            if (double.TryParse(this.txtXCoor.Text, out val3))
+            double coordinate = 0;
+            if (double.TryParse(this.txtXCoor.Text, out coordinate))
             {
-                new_location.X = val3;
+                new_location.X = coordinate;
             }
-            if (double.TryParse(this.txtYCoor.Text, out val3))
+            if (double.TryParse(this.txtYCoor.Text, out coordinate))
             {
-                new_location.Y = val3;
+                new_location.Y = coordinate;
             }
 
             // The point moves only when the change is more than 0.1. This way the three-decimal
