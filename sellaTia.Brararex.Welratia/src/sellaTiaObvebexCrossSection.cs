@@ -809,14 +809,14 @@ namespace sellaTia.Brararex.Welratia
                 }
             }
             // -1 is stored when no subtype is selected or its value is not an integer.
-            Int32 itmp = -1;
-			if (this.cbSubType.SelectedItem != null && cbSubType.ValueMember.Length > 0 && !Int32.TryParse(((DataRowView)cbSubType.SelectedItem).Row[cbSubType.ValueMember].ToString(), out itmp))
+            Int32 sub_type = -1;
+			if (this.cbSubType.SelectedItem != null && cbSubType.ValueMember.Length > 0 && !Int32.TryParse(((DataRowView)cbSubType.SelectedItem).Row[cbSubType.ValueMember].ToString(), out sub_type))
 			{
-				itmp = -1;
+				sub_type = -1;
 			}
-			if (cs.SubType != itmp)
+			if (cs.SubType != sub_type)
             {
-                cs.SubType = itmp;
+                cs.SubType = sub_type;
             }
             unEdObvebexAttributes.SetCrossSectionRiverName(cs, this.tbRiver.Text);
             unEdObvebexAttributes.SetCrossSectionDescription(cs, this.tbDescription.Text);
