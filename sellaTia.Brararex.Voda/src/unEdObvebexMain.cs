@@ -2611,17 +2611,17 @@ namespace sellaTia.Brararex.Voda
             if (!string.Equals(strVal, strKey))
                 tsb.ToolTipText = strVal;
         }
-        internal static void UpdateLabelItem(string form_name, ToolStripLabel tsb)
+        internal static void UpdateLabelItem(string form_name, ToolStripLabel tsl)
         {
-            string strKey = string.Format("{0}.{1}.Text", form_name, tsb.Name);
+            string strKey = string.Format("{0}.{1}.Text", form_name, tsl.Name);
             string strVal = unEdObvebexMain.UpdateLanguageOfTextItem(strKey);
             if (!string.Equals(strVal, strKey))
-                tsb.Text = strVal;
+                tsl.Text = strVal;
 
-            strKey = string.Format("{0}.{1}.ToolTipText", form_name, tsb.Name);
+            strKey = string.Format("{0}.{1}.ToolTipText", form_name, tsl.Name);
             strVal = unEdObvebexMain.UpdateLanguageOfTextItem(strKey);
             if (!string.Equals(strVal, strKey))
-                tsb.ToolTipText = strVal;
+                tsl.ToolTipText = strVal;
         }
         internal static void UpdateDropDownButtonItem(string form_name, ToolStripDropDownButton tsddb)
         {

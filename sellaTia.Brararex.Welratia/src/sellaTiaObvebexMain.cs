@@ -912,16 +912,16 @@ namespace sellaTia.Brararex.Welratia
             if (!string.Equals(strRes, strSearch))
                 tsb.ToolTipText = strRes;
         }
-        internal static void UpdateLabelItem(string form_name, ToolStripLabel tsb)
+        internal static void UpdateLabelItem(string form_name, ToolStripLabel tsl)
         {
-            string strSearch = string.Format("sellaTia.Brararex.Welratia.{0}.{1}.Text", form_name, tsb.Name);
+            string strSearch = string.Format("sellaTia.Brararex.Welratia.{0}.{1}.Text", form_name, tsl.Name);
             string strRes = sellaTiaService.GetLanguageCorrectTextOfItem(strSearch);
             if (!string.Equals(strRes, strSearch))
-                tsb.Text = strRes;
-            strSearch = string.Format("sellaTia.Brararex.Welratia.{0}.{1}.ToolTipText", form_name, tsb.Name);
+                tsl.Text = strRes;
+            strSearch = string.Format("sellaTia.Brararex.Welratia.{0}.{1}.ToolTipText", form_name, tsl.Name);
             strRes = sellaTiaService.GetLanguageCorrectTextOfItem(strSearch);
             if (!string.Equals(strRes, strSearch))
-                tsb.ToolTipText = strRes;
+                tsl.ToolTipText = strRes;
         }
         /// <summary>
         /// Items tagged "DONOTTRANSLATE" and MDI window-list entries keep their text, but their
