@@ -732,8 +732,8 @@ namespace sellaTia.Brararex.Voda
             if (this.m_ListOfLinks != null && this.m_ListOfLinks.Count > 1)
             {
                 IFeature tmpFeature;
-                int max_index = this.m_ListOfLinks.Count;
-                for (int i = 0; i < max_index; i++)
+                int link_count = this.m_ListOfLinks.Count;
+                for (int i = 0; i < link_count; i++)
                 {
                     // Each link and both its end nodes are selected. Nodes shared by neighbouring
                     // links are simply selected again. The map is redrawn once, after the loop.
