@@ -754,16 +754,16 @@ namespace sellaTia.Brararex.Welratia
             Int32 subtype = crossSection.SubType;
             this.cbSubType.SelectedValue = subtype;
             this.tbRiver.Text = unEdObvebexAttributes.GetCrossSectionRiverName(crossSection);
-            float s = unEdObvebexAttributes.GetCrossSectionStationing(crossSection);
+            float stationing = unEdObvebexAttributes.GetCrossSectionStationing(crossSection);
             // The float is compared with Int32.MaxValue converted to float (2147483648f), the
             // marker SetCrossSectionData stores when chainage is empty or unparsable, so such a
             // section shows an empty field rather than a huge number.
-            if (s != Int32.MaxValue)
+            if (stationing != Int32.MaxValue)
             {
                 // N3 uses the current culture with group separators, and Single.TryParse in
                 // SetCrossSectionData accepts them, so 1234.5 shows as "1,234.500" in en-US and
                 // reads back as 1234.5.
-                this.tbStationing.Text = s.ToString("N3");
+                this.tbStationing.Text = stationing.ToString("N3");
             }
             else
             {
