@@ -648,8 +648,7 @@ namespace sellaTia.Brararex.Welratia
 
                 this.tbUnEdId.Text = reach.sellaTiaID;
 
-                int x = reach.SubType;
-                this.cbSubType.SelectedValue = x;
+                this.cbSubType.SelectedValue = reach.SubType;
 
                 this.tbRiver.Text = unEdObvebexAttributes.GetReachRiverName(reach);
 
