@@ -578,8 +578,7 @@ namespace sellaTia.Brararex.Voda
                     dVelocity = sellaTiaObvebexAttributes.GetPipeVelocity_Report(usek);
                 }
             }
-            XmlElement element = CreateTopologyTerrainElement(xmlDoc, stationing, global_id, terrain, dNodeLevel, nodeName, NodeSlopeAngle, dFlow, dVelocity, dPressureLimit);
-            return element;
+            return CreateTopologyTerrainElement(xmlDoc, stationing, global_id, terrain, dNodeLevel, nodeName, NodeSlopeAngle, dFlow, dVelocity, dPressureLimit);
         }
 
         private static XmlElement CreateTopologyTerrainElement(XmlDocument xmlDoc, double stationing, int global_id,
