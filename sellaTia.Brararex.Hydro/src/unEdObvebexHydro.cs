@@ -106,8 +106,7 @@ namespace sellaTia.Brararex.Hydro
             get
             {
                 // Returns only the file name of the plug-in DLL, without its folder.
-                FileInfo fiAssemblyInfo = new FileInfo(Assembly.GetExecutingAssembly().Location);
-                return fiAssemblyInfo.Name;
+                return new FileInfo(Assembly.GetExecutingAssembly().Location).Name;
             }
         }
 
