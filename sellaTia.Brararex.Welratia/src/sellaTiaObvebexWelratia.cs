@@ -119,8 +119,7 @@ namespace sellaTia.Brararex.Welratia
             {
                 // Location is the full path of the loaded plugin file, and Name keeps only the
                 // file name with its extension.
-                FileInfo thisAssembly = new FileInfo(Assembly.GetExecutingAssembly().Location);
-                return thisAssembly.Name;
+                return new FileInfo(Assembly.GetExecutingAssembly().Location).Name;
             }
         }
 
