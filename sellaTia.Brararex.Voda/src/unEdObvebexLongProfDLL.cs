@@ -567,8 +567,7 @@ namespace sellaTia.Brararex.Voda
             {
                 // Copies into a new list, so later changes to the caller's list do not alter the
                 // loaded links.
-                IFeature[] tmpPole = ListOfUsek.ToArray();
-                this.m_ListOfLinks = tmpPole.ToList();
+                this.m_ListOfLinks = ListOfUsek.ToList();
                 // false clears earlier profile data. RefreshData passes true to keep it and update
                 // in place.
                 RunDataTransferProcedure(false);
