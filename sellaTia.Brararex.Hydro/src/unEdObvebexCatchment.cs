@@ -966,7 +966,7 @@ namespace sellaTia.Brararex.Hydro
                     if (sellaTiaObvebexMain.sellaTiaService.get_Table("k_uzel").get_Feature(txtToNode.Text) != null)
                     {
                         objFConnection.FeatureTable = "k_uzel";
-                        objFConnection.FeatureID = txtToNode.Text.ToString();
+                        objFConnection.FeatureID = txtToNode.Text;
                     }
                 }
             }
