@@ -423,7 +423,7 @@ namespace sellaTia.Brararex.Welratia
 								v_d_node = Convert.ToSingle(node.DataRow[lst_attrs[i]]);
 						}
 						if (v_d_node == int.MaxValue)
-							v_d_node = Convert.ToSingle(unEdObvebexAttributes.GetJunctionInvertLevel(node));
+							v_d_node = unEdObvebexAttributes.GetJunctionInvertLevel(node);
 
 						v_h_node = int.MaxValue;
                         an_h_node = sellaTiaLP.GetNodeOptionalAttributName_Out(lst_attrs[i]);
@@ -438,7 +438,7 @@ namespace sellaTia.Brararex.Welratia
 								v_h_node = Convert.ToSingle(node.DataRow[lst_attrs[i]]);
 						}
 						if (v_h_node == int.MaxValue)
-							v_h_node = Convert.ToSingle(unEdObvebexAttributes.GetJunctionInvertLevel(node));
+							v_h_node = unEdObvebexAttributes.GetJunctionInvertLevel(node);
 
 						bResult = sellaTiaLP.NodeDataUpdate(node.sellaTiaID, lst_attrs[i], v_d_node, v_h_node);
 					}
