@@ -133,8 +133,8 @@ namespace sellaTia.Brararex.Voda
             gb2.Visible = false;
             gb3.Visible = false;
             gb4.Visible = false;
-            long obvebex_id = Convert.ToInt64(((DataRowView)cbSubType.SelectedItem)?.Row["hodnota"]);
-            switch (obvebex_id)
+            long sub_type = Convert.ToInt64(((DataRowView)cbSubType.SelectedItem)?.Row["hodnota"]);
+            switch (sub_type)
             {
                 case 2: { gb2.Visible = true; break; }
                 case 3: { gb3.Visible = true; break; }
