@@ -79,16 +79,16 @@ namespace sellaTia.Brararex.Voda
                     // Progress here steps once per table, while each per-table call also reports
                     // its own per-point progress to the same bar, so the value jumps back and
                     // forth.
-                    int feature_count = list_of_point_feature_table_names.Count;
+                    int table_count = list_of_point_feature_table_names.Count;
                     int percent = 0;
-                    for (int index = 0; index < feature_count; index++)
+                    for (int index = 0; index < table_count; index++)
                     {
                         if (boolShowProgress)
                         {
                             // Progress is scaled against count + 1, so the bar never reaches 100
                             // inside the loop. For example, with 4 items the last index gives 100
                             // * 3 / 5 = 60.
-                            percent = 100 * index / (feature_count + 1);
+                            percent = 100 * index / (table_count + 1);
                             unEdObvebexMain.unEdService.ProgressValue(percent);
                         }
                         List<IFeature> list_of_point_features = GetListOfInputUpstreamPointFeatures(list_of_point_feature_table_names[index], boolShowProgress);
