@@ -165,7 +165,7 @@ namespace sellaTia.Brararex.Voda
                     List<IFeature> list_of_connected_links = null;
                     bool boolPointIsInflow = false;
                     int feature_count = list_of_point_features.Count;
-                    int point_count = 0;
+                    int link_count = 0;
                     int percent = 0;
                     for (int index = 0; index < feature_count; index++)
                     {
@@ -181,8 +181,8 @@ namespace sellaTia.Brararex.Voda
                         if (list_of_connected_links != null && list_of_connected_links.Count > 0)
                         {
                             boolPointIsInflow = true;
-                            point_count = list_of_connected_links.Count;
-                            for (int ipoint = 0; ipoint < point_count; ipoint++)
+                            link_count = list_of_connected_links.Count;
+                            for (int ipoint = 0; ipoint < link_count; ipoint++)
                             {
                                 // Only the feature type of the parent table is checked. The table
                                 // name plays no part here.
@@ -266,7 +266,7 @@ namespace sellaTia.Brararex.Voda
                     List<IFeature> list_of_connected_links = null;
                     bool boolPointIsOutflow = false;
                     int feature_count = list_of_point_features.Count;
-                    int point_count = 0;
+                    int link_count = 0;
                     int percent = 0;
                     for (int index = 0; index < feature_count; index++)
                     {
@@ -281,8 +281,8 @@ namespace sellaTia.Brararex.Voda
                         if (list_of_connected_links != null && list_of_connected_links.Count > 0)
                         {
                             boolPointIsOutflow = true;
-                            point_count = list_of_connected_links.Count;
-                            for (int ipoint = 0; ipoint < point_count; ipoint++)
+                            link_count = list_of_connected_links.Count;
+                            for (int ipoint = 0; ipoint < link_count; ipoint++)
                             {
                                 if (list_of_connected_links[ipoint].Parent.FeatureType == enumFeatureType.Edge)
                                 {
