@@ -182,11 +182,11 @@ namespace sellaTia.Brararex.Voda
                         {
                             boolPointIsInflow = true;
                             link_count = list_of_connected_links.Count;
-                            for (int ipoint = 0; ipoint < link_count; ipoint++)
+                            for (int ilink = 0; ilink < link_count; ilink++)
                             {
                                 // Only the feature type of the parent table is checked. The table
                                 // name plays no part here.
-                                if (list_of_connected_links[ipoint].Parent.FeatureType == enumFeatureType.Edge)
+                                if (list_of_connected_links[ilink].Parent.FeatureType == enumFeatureType.Edge)
                                 {
                                     boolPointIsInflow = false;
                                     break;
@@ -282,9 +282,9 @@ namespace sellaTia.Brararex.Voda
                         {
                             boolPointIsOutflow = true;
                             link_count = list_of_connected_links.Count;
-                            for (int ipoint = 0; ipoint < link_count; ipoint++)
+                            for (int ilink = 0; ilink < link_count; ilink++)
                             {
-                                if (list_of_connected_links[ipoint].Parent.FeatureType == enumFeatureType.Edge)
+                                if (list_of_connected_links[ilink].Parent.FeatureType == enumFeatureType.Edge)
                                 {
                                     boolPointIsOutflow = false;
                                     break;
