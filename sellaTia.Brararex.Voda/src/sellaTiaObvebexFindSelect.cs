@@ -326,7 +326,7 @@ namespace sellaTia.Brararex.Voda
                 var list_of_upstream_line_features = unEdObvebexMain.unEdService.GetListOfUpstreamFeatures(point_feature);
                 if (list_of_upstream_line_features != null && list_of_upstream_line_features.Count > 0)
                 {
-                    bool boolValidPoint = false;
+                    bool boolValidLine = false;
                     List<IFeature> list_of_line_features = null;
                     int feature_count = list_of_upstream_line_features.Count;
                     int percent = 0;
@@ -341,16 +341,16 @@ namespace sellaTia.Brararex.Voda
                         // skipped.
                         if (list_of_upstream_line_features[index].Parent.FeatureType == enumFeatureType.Edge)
                         {
-                            boolValidPoint = true;
+                            boolValidLine = true;
                             // An empty table name keeps lines from every line table. A non-empty
                             // name keeps only upstream lines whose parent table name matches
                             // exactly, case included.
                             if (line_feature_table_name.Length > 0)
                             {
                                 if (!string.Equals(list_of_upstream_line_features[index].Parent.Name, line_feature_table_name))
-                                { boolValidPoint = false; }
+                                { boolValidLine = false; }
                             }
-                            if (boolValidPoint)
+                            if (boolValidLine)
                             {
                                 if (list_of_line_features == null)
                                 { list_of_line_features = new List<IFeature>(); }
@@ -380,7 +380,7 @@ namespace sellaTia.Brararex.Voda
                 var list_of_downstream_line_features = unEdObvebexMain.unEdService.GetListOfDownstreamFeatures(point_feature);
                 if (list_of_downstream_line_features != null && list_of_downstream_line_features.Count > 0)
                 {
-                    bool boolValidPoint = false;
+                    bool boolValidLine = false;
                     List<IFeature> list_of_line_features = null;
                     int feature_count = list_of_downstream_line_features.Count;
                     int percent = 0;
@@ -393,15 +393,15 @@ namespace sellaTia.Brararex.Voda
                         }
                         if (list_of_downstream_line_features[index].Parent.FeatureType == enumFeatureType.Edge)
                         {
-                            boolValidPoint = true;
+                            boolValidLine = true;
                             // Same table-name rule as for incoming lines, applied to the lines
                             // leaving the point.
                             if (line_feature_table_name.Length > 0)
                             {
                                 if (!string.Equals(list_of_downstream_line_features[index].Parent.Name, line_feature_table_name))
-                                { boolValidPoint = false; }
+                                { boolValidLine = false; }
                             }
-                            if (boolValidPoint)
+                            if (boolValidLine)
                             {
                                 if (list_of_line_features == null)
                                 { list_of_line_features = new List<IFeature>(); }
