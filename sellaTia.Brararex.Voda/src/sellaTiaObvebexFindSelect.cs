@@ -667,8 +667,8 @@ namespace sellaTia.Brararex.Voda
                 IEnumerable<IFeature> tmp_features = null;
                 List<IFeature> list_of_feature = new List<IFeature>();
 
-                int formsCount = table_names.Count;
-                for (int index = 0; index < formsCount; index++)
+                int table_count = table_names.Count;
+                for (int index = 0; index < table_count; index++)
                 {
                     // The same filter text is applied to every table, so it must be valid for each
                     // of them.
