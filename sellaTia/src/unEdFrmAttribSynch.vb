@@ -440,8 +440,7 @@ Public Class unEdFrmAttribSynch
                     If objItem.Value.FeatureType <> enumFeatureType.ftNonSpatial Then
 
                         'Tables-Structure and View-Select are hidden
-                        If objItem.Value.FeatureType <> enumFeatureType.ftNonSpatial And _
-                            objItem.Value.FeatureType <> enumFeatureType.ftNonSpatial Then
+                        If objItem.Value.FeatureType <> enumFeatureType.ftNonSpatial Then
 
                             'A system table is searched
                             If unEdFeatures.IsSystemFeatureTable(objItem.Key) = True Then .Add(objItem.Key)
