@@ -1137,7 +1137,7 @@ namespace sellaTia.Common
                 data_list.Add(top_W.ToList());
                 data_list.Add(top_area.ToList());
             }
-            else if ((unEdCommonMain.unEdService.GetProjectModelType() == (int)enumModelType.mikeUrban) || (unEdCommonMain.unEdService.GetProjectModelType() == (int)enumModelType.mikeUrban))
+            else if (unEdCommonMain.unEdService.GetProjectModelType() == (int)enumModelType.mikeUrban)
             {
                 double[] top_area = new double[iend];
                 for (int i = 0; i < iend; i++)
@@ -2108,7 +2108,7 @@ namespace sellaTia.Common
                 {
                     if (MyObjectTable.Features.Count > 0)
                     {
-                        if ((MyObjectTable.FeatureType == enumFeatureType.Point) || (MyObjectTable.FeatureType == enumFeatureType.Point))
+                        if (MyObjectTable.FeatureType == enumFeatureType.Point)
                         {
                             return MyObjectTable.SelectFeatures(filter);
                         }
