@@ -1,6 +1,7 @@
 // Plain stand-in for Free Spire.Doc / Spire.XLS, which render the first page of an office document
-// to an image (004 unEdLayoutObject, a document or sheet placed in a print layout). The renderer is
-// not served, so a document shows as a white page with its file name on it. Written from the callers.
+// to an image (the main program's unEdLayoutObject, a document or sheet placed in a print layout). The
+// renderer is not served, so a document shows as a white page with its file name on it. Written from the
+// callers.
 using System;
 using System.Drawing;
 using System.IO;

@@ -1,4 +1,4 @@
-// Stand-in for SpreadsheetGear (not served): the page setup members that 006 unEdSheet calls,
+// Stand-in for SpreadsheetGear (not served): the page setup members that Common's unEdSheet calls,
 // written into ClosedXML's page setup of the sheet, so they are saved with the workbook.
 using ClosedXML.Excel;
 

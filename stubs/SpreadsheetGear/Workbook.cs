@@ -1,6 +1,7 @@
 // Stand-in for the commercial SpreadsheetGear library, which is not served: the workbook, worksheet
 // and formula members that sellaTia calls, and no others, doing the work over ClosedXML. Written
-// from the callers (004 unEdParser/unEdFrmSheet, 005 sellaTiaBOBOSheet, 006 unEdSheet, 009 Obvebex).
+// from the callers (the main program's unEdParser/unEdFrmSheet, BOBO's sellaTiaBOBOSheet, Common's
+// unEdSheet, the sewer plug-in's Obvebex classes).
 using System;
 using System.Globalization;
 using System.IO;

@@ -12,8 +12,8 @@ using Xunit;
 namespace sellaTia.CSharp.Tests.LongProfile
 {
     /// <summary>
-    /// A sewer path as 009 hands it in: manholes S1 -> S2 -> S3 (flow towards S3), link L1 straight
-    /// (50 m), link L2 along a route with one bend (30 m + 40 m). Stationing starts at S3.
+    /// A sewer path as the sewer plug-in hands it in: manholes S1 -> S2 -> S3 (flow towards S3), link L1
+    /// straight (50 m), link L2 along a route with one bend (30 m + 40 m). Stationing starts at S3.
     /// </summary>
     public class LongProfileTests
     {

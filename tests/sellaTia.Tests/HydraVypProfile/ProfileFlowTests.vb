@@ -3,7 +3,7 @@ Imports HydraVyp.Profile
 Namespace HydraVypProfile
 
     ''' <summary>
-    ''' The profile calculations as 009 calls them: New Profile, then Profile.Calculation.(shape).
+    ''' The profile calculations as the sewer plug-in calls them: New Profile, then Profile.Calculation.(shape).
     ''' Expected values are worked out here from the geometry, with Manning n = 0.013.
     ''' </summary>
     Public Class ProfileFlowTests
@@ -93,8 +93,8 @@ Namespace HydraVypProfile
         End Sub
 
         ''' <summary>
-        ''' The curves at the 0.05 m step that 009 asks for end at the crown, with zero width there,
-        ''' also where the height is not a whole number of steps.
+        ''' The curves at the 0.05 m step that the sewer plug-in asks for end at the crown, with zero width
+        ''' there, also where the height is not a whole number of steps.
         ''' </summary>
         <Theory>
         <InlineData("Egg", 0.25, 0.375)>
@@ -111,7 +111,7 @@ Namespace HydraVypProfile
         End Sub
 
         ''' <summary>
-        ''' A user outline, a box 1 m wide and 1 m high, set as 009 sets it before a pressure or
+        ''' A user outline, a box 1 m wide and 1 m high, set as the sewer plug-in sets it before a pressure or
         ''' uniform flow query.
         ''' </summary>
         Private Shared Function NewUserBox() As clsCalcUserProfile
