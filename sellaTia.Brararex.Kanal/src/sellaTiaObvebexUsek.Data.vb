@@ -742,15 +742,15 @@ Partial Friend Class sellaTiaObvebexUsek
             ' For example, dQskut 0.06 with coefficient 3 gives 0.02.
             Dim dQmin As Double = dQskut / iCoefRis
             Dim dVmin As Double = 0.0
-            Dim dHk As Double = 0.0
-            Dim dSh As Double = 0.0
-            Dim dHv As Double = 0.0
+            Dim dHmin As Double = 0.0
+            Dim dRmin As Double = 0.0
+            Dim dTuMin As Double = 0.0
             Dim dImin As Double = 0.0
 
             ' The absolute slope is passed, so a pipe drawn against its fall still gets a result.
             If (sellaTiaObvebexCalculation.ComputePipeSiltingParameters(sellaTiaObvebexMain.HydraulicCalculationAuthor, _
                                                    intType, dSirka, dVyska, wkbType, x, y, Math.Abs(dSklon), dDrsnost, _
-                                                   dQmin, dVmin, dHk, dSh, dHv, dImin) = True) Then
+                                                   dQmin, dVmin, dHmin, dRmin, dTuMin, dImin) = True) Then
 
                 ' The ratio is shown in per mille. For example, 0.0042 shows as 4.2.
                 Me.txtImin.Text = Math.Round((1000 * dImin), 2).ToString
