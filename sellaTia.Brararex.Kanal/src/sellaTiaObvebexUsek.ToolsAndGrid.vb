@@ -52,7 +52,7 @@ Partial Friend Class sellaTiaObvebexUsek
         Try
             Dim oFeatures As List(Of sellaTia.TypeLib.IFeature) = GetListOfDisplayedFeatures()
             If oFeatures IsNot Nothing AndAlso oFeatures.Count > 0 Then
-                Dim profile_id As Integer, profile_width As Double, profile_height As Double, profile_type As sellaTia.Common.enumWKBGeometry
+                Dim profile_id As Integer, profile_width As Double, profile_height As Double, profile_geometry As sellaTia.Common.enumWKBGeometry
                 Dim x_values() As Double = New Double() {}, y_values() As Double = New Double() {}, profile_roughness As Double = 0, pipe_length As Double = 0
                 Dim capacity_area As Double = 0, hydraulic_radius As Double = 0, length As Double = 0, capacityVolume As Double = 0
                 For i As Integer = 0 To oFeatures.Count - 1
@@ -60,11 +60,11 @@ Partial Friend Class sellaTiaObvebexUsek
                     ' A length of Int32.MaxValue comes back for a segment with no usable length.
                     ' Such segments add nothing to either total.
                     If pipe_length <> System.Int32.MaxValue Then
-                        If sellaTiaObvebexAttributes.GetPipeProfileCharacteristics(oFeatures(i), profile_id, profile_width, profile_height, profile_type, x_values, y_values, profile_roughness) = True Then
+                        If sellaTiaObvebexAttributes.GetPipeProfileCharacteristics(oFeatures(i), profile_id, profile_width, profile_height, profile_geometry, x_values, y_values, profile_roughness) = True Then
                             ' A segment counts only when its profile and its capacity both
                             ' resolve. This keeps the summed length over the same segments as the
                             ' summed volume.
-                            If sellaTiaObvebexCalculation.GetProfileCharacteristics_Capacity_GetValues(sellaTiaObvebexMain.HydraulicCalculationAuthor, profile_id, profile_width, profile_height, profile_type, x_values, y_values, profile_roughness, capacity_area, hydraulic_radius) = True Then
+                            If sellaTiaObvebexCalculation.GetProfileCharacteristics_Capacity_GetValues(sellaTiaObvebexMain.HydraulicCalculationAuthor, profile_id, profile_width, profile_height, profile_geometry, x_values, y_values, profile_roughness, capacity_area, hydraulic_radius) = True Then
                                 length += pipe_length
                                 ' The volume is the capacity area times the pipe length, summed over
                                 ' segments. For example, area 0.2 on 30 and area 0.5 on 10
