@@ -450,7 +450,9 @@ Friend Module sellaTiaDMTGeoTiff
             Case 262 'PhotometricInterpretation 2 (RGB color space)
                 PhotometricInterpretation = de.ValuesOffset
             Case 273 'StripOffsets 8 (file offset of the rows containing image data)
-                If de.Type = eFieldType.eSHORT Then
+                If de.NumberOfValues = 1 Then
+                    StripOffsets = {de.ValuesOffset} 'a single value stands in the entry itself
+                ElseIf de.Type = eFieldType.eSHORT Then
                     Read_2ByteUIntArray(byte_array, de, StripOffsets)
                 ElseIf de.Type = eFieldType.eLONG Then
                     Read_4ByteIntArray(byte_array, de, StripOffsets)
@@ -462,7 +464,9 @@ Friend Module sellaTiaDMTGeoTiff
             Case 278 'RowsPerStrip RowsPerStrip 32 (32 image rows per strip)
                 RowsPerStrip = de.ValuesOffset
             Case 279 'StripByteCounts 476, 1250 (1250 bytes in the only strip of image data)
-                If de.Type = eFieldType.eSHORT Then
+                If de.NumberOfValues = 1 Then
+                    StripByteCounts = {de.ValuesOffset} 'a single value stands in the entry itself
+                ElseIf de.Type = eFieldType.eSHORT Then
                     Read_2ByteUIntArray(byte_array, de, StripByteCounts)
                 ElseIf de.Type = eFieldType.eLONG Then
                     Read_4ByteIntArray(byte_array, de, StripByteCounts)
