@@ -135,20 +135,21 @@ Module unEdDMTMain
     End Function
 
     ''' <summary>
-    ''' Returns text, not a number; callers rely on implicit conversion. Unparseable text has ".",
-    ''' "," and "#" replaced in turn by the current separator, cumulatively, stopping at the first
-    ''' parse: with "." as separator, "12#5" parses only after the third step, as "12.5". If nothing
-    ''' parses, the fully replaced text is returned.
+    ''' Returns text, not a number; callers rely on implicit conversion. Text that does not parse
+    ''' without thousands separators (so "0,5" under en-US is not 5) has ".", "," and "#" replaced in
+    ''' turn by the current separator, cumulatively, stopping at the first parse: with "." as
+    ''' separator, "12#5" parses only after the third step, as "12.5". If nothing parses, the fully
+    ''' replaced text is returned.
     ''' </summary>
     Friend Function StringToNumber(strText As String) As String
         Dim CurrentDecimalPoint As String = Globalization.CultureInfo.CurrentCulture.NumberFormat.NumberDecimalSeparator
         Dim decimal_points_arr() As String = New String() {".", ",", "#"}
         Dim number_dbl As Double = 0
 
-        If (Not Double.TryParse(strText, number_dbl)) Then
+        If (Not Double.TryParse(strText, Globalization.NumberStyles.Float, Globalization.CultureInfo.CurrentCulture, number_dbl)) Then
             For i As Integer = 0 To decimal_points_arr.Length - 1
                 strText = strText.Replace(decimal_points_arr(i), CurrentDecimalPoint)
-                If Double.TryParse(strText, number_dbl) Then
+                If Double.TryParse(strText, Globalization.NumberStyles.Float, Globalization.CultureInfo.CurrentCulture, number_dbl) Then
                     Exit For
                 End If
             Next

@@ -71,6 +71,21 @@ Namespace DMT
         End Sub
 
         <Fact>
+        Public Sub LoadDMTModel_TextPoints_ReadsCommaDecimals_UnderAnEnglishCulture()
+            Dim file As String = Path.Combine(Path.GetTempPath(), "sellaTia_dmt_comma_points.txt")
+            IO.File.WriteAllLines(file, {"0,5 0,5 2,5", "10,5 0,5 12,5", "0,5 10,5 22,5"})
+            Dim culture As Globalization.CultureInfo = Threading.Thread.CurrentThread.CurrentCulture
+            Threading.Thread.CurrentThread.CurrentCulture = New Globalization.CultureInfo("en-US")
+            Try
+                sellaTiaDMTTin.LoadDMTModel(file)
+            Finally
+                Threading.Thread.CurrentThread.CurrentCulture = culture
+            End Try
+            ' "0,5" is half a metre, not 5 read with "," as the thousands separator.
+            Assert.Equal(9, sellaTiaDMTTin.GetZValue(2, 3), 6)
+        End Sub
+
+        <Fact>
         Public Sub LoadDMTModel_LandXml_FacesFindTheirPointsById_AfterASkippedPoint()
             Dim file As String = Path.Combine(Path.GetTempPath(), "sellaTia_dmt_surface.xml")
             ' P holds "northing easting height"; point 2 has no coordinates and is skipped.
