@@ -579,10 +579,10 @@ Friend Module unEdBoboEpanet
                 unEdService.ProgressValue(15)
                 ' Integer division of duration by step gives the last period index, and the loop
                 ' below reads that index inclusively. For example, 86400 / 3600 = 24 means 25
-                ' periods are read. If this exceeds the count from the epilog, it is clamped to
+                ' periods are read. If this reaches the count from the epilog, it is clamped to
                 ' noOfMaxSteps - 1 so the reads stay inside the stored periods.
                 Dim iChangeOfResultSetPosition As Integer = CInt(TimeDuration / TimeStep)
-                If iChangeOfResultSetPosition > noOfMaxSteps Then iChangeOfResultSetPosition = noOfMaxSteps - 1
+                If iChangeOfResultSetPosition >= noOfMaxSteps Then iChangeOfResultSetPosition = noOfMaxSteps - 1
                 ' PREPARE WHOLE STRCTURE OF TS IN TSDATATRESULT
                 ' = create list of timestamps of TS
                 ' = add names of nodes and links to TSDataResults

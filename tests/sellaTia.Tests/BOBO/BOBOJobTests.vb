@@ -193,6 +193,19 @@ Namespace BOBO
         End Sub
 
         ''' <summary>
+        ''' A duration of one and a half report steps: the engine stores the periods at 0 and 1 h, and only those are read.
+        ''' </summary>
+        <Fact>
+        Public Sub EpanetAnalysis_InTime_DurationBetweenReportSteps_ReadsTheStoredPeriodsOnly()
+            MakeWaterProject("1:30", 40)
+            InvestigateRemainingCapacityOfJ3()
+
+            Assert.Equal(2, TSTimeResult.Count)
+            Dim j2 As clsResultTSData = TSDataResult(New structTSLocation(enumStructType.Node, "J2"))
+            Assert.Equal({46.4, 46.4}, j2.TSData(j2.TSType.IndexOf(enumTSType.EPANET_NodePressure)).Select(Function(p) Math.Round(CDbl(p), 2)))
+        End Sub
+
+        ''' <summary>
         ''' Standard evaluation of an extreme event: maxima into the project's tables; the context menu of a
         ''' pipe offers its series, and the graph draws the one chosen.
         ''' </summary>
