@@ -325,11 +325,11 @@ Module unEdBOBOMain
     End Function
 
     ''' <summary>
-    ''' Returns text, not a number. Input that already parses under the current culture comes back
-    ''' unchanged. Otherwise ".", "," and "#" are replaced in turn by the current culture's decimal
-    ''' separator until the text parses. Replacements accumulate, so a failed attempt's substitution
-    ''' stays in the text for the next one. Text that never parses is returned in its last, changed
-    ''' form.
+    ''' Returns text, not a number. Input that already parses under the current culture without
+    ''' thousands separators (so "0,5" under en-US is not 5) comes back unchanged. Otherwise ".",
+    ''' "," and "#" are replaced in turn by the current culture's decimal separator until the text
+    ''' parses. Replacements accumulate, so a failed attempt's substitution stays in the text for the
+    ''' next one. Text that never parses is returned in its last, changed form.
     ''' </summary>
     Friend Function StringToNumber(ByVal strText As String) As String
         Dim strLocale As String = System.Globalization.CultureInfo.CurrentCulture.NumberFormat.NumberDecimalSeparator
@@ -337,13 +337,13 @@ Module unEdBOBOMain
         Dim strArray() As String = {".", ",", "#"}
         Dim dblNum As Double = 0.0
 
-        If Not Double.TryParse(strText, dblNum) Then
+        If Not Double.TryParse(strText, Globalization.NumberStyles.Float, Globalization.CultureInfo.CurrentCulture, dblNum) Then
             'no double value ...
             For i As Integer = 0 To strArray.Length - 1
                 'change string from source string
                 strText = strText.Replace(strArray(i), strLocale)
                 'try to parse new string
-                If Double.TryParse(strText, dblNum) Then Exit For
+                If Double.TryParse(strText, Globalization.NumberStyles.Float, Globalization.CultureInfo.CurrentCulture, dblNum) Then Exit For
             Next
         End If
 

@@ -432,6 +432,28 @@ Namespace BOBO
             SaveApplicationSettings()
         End Sub
 
+        ''' <summary>
+        ''' A discharge limit typed with a decimal comma under an English culture is 1.25, not 125.
+        ''' </summary>
+        <Fact>
+        Public Sub Settings_DischargeLimitTypedWithADecimalComma_IsReadAsADecimal_UnderAnEnglishCulture()
+            Dim saved As Single = DischargeLimit
+            Dim culture As Globalization.CultureInfo = Threading.Thread.CurrentThread.CurrentCulture
+            Threading.Thread.CurrentThread.CurrentCulture = New Globalization.CultureInfo("en-US")
+            Try
+                Using form As New sellaTiaBOBOSettings
+                    form.Show()
+                    form.txtDischargeLimit.Text = "1,25"
+                    form.btnApply.PerformClick()
+                End Using
+                Assert.Equal(1.25, CDbl(DischargeLimit))
+            Finally
+                Threading.Thread.CurrentThread.CurrentCulture = culture
+                DischargeLimit = saved
+                SaveApplicationSettings()
+            End Try
+        End Sub
+
     End Class
 
 End Namespace
