@@ -365,17 +365,18 @@ namespace sellaTia.Brararex.Voda
         }
 
         /// <summary>
-        /// Returns the text, not a number. When it does not parse in the current culture, each of
-        /// ".", "," and "#" is replaced in turn by the current culture's decimal separator until it
-        /// parses. Example under a comma culture: "3.5" becomes "3,5". Text that never parses comes
-        /// back with all three characters replaced.
+        /// Returns the text, not a number. When it does not parse in the current culture without
+        /// thousands separators (so "0,5" under en-US is not 5), each of ".", "," and "#" is replaced
+        /// in turn by the current culture's decimal separator until it parses. Example under a comma
+        /// culture: "3.5" becomes "3,5". Text that never parses comes back with all three characters
+        /// replaced.
         /// </summary>
         internal static string StringToNumber(string strText)
         {
             try
             {
                 double dVal = 0;
-                if (!double.TryParse(strText, out dVal))
+                if (!double.TryParse(strText, System.Globalization.NumberStyles.Float, System.Globalization.CultureInfo.CurrentCulture, out dVal))
                 {
                     // 1) number can contains : "." "," or '#', replace all by decimal separator
                     string strDecimal = System.Globalization.CultureInfo.CurrentCulture.NumberFormat.NumberDecimalSeparator;
@@ -385,7 +386,7 @@ namespace sellaTia.Brararex.Voda
                     {
                         if (strText.Contains(aSeparators[i]))
                             strText = strText.Replace(aSeparators[i], strDecimal);
-                        if (double.TryParse(strText, out dVal))
+                        if (double.TryParse(strText, System.Globalization.NumberStyles.Float, System.Globalization.CultureInfo.CurrentCulture, out dVal))
                             break;
                     }
                 }

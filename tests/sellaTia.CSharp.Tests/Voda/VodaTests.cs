@@ -332,6 +332,29 @@ namespace sellaTia.CSharp.Tests.Voda
         }
 
         /// <summary>
+        /// A demand multiplier typed with a decimal comma under an English culture is 0.5, not 5.
+        /// </summary>
+        [Fact]
+        public void Settings_DemandMultiplierTypedWithADecimalComma_IsReadAsADecimal_UnderAnEnglishCulture()
+        {
+            BuildNetwork();
+            CultureInfo culture = Thread.CurrentThread.CurrentCulture;
+            Thread.CurrentThread.CurrentCulture = new CultureInfo("en-US");
+            try
+            {
+                sellaTiaObvebexSettings form = new sellaTiaObvebexSettings();
+                form.Show(MainForm);
+                form.txtDemandMultiplier.Text = "0,5";
+                Click(form, "cmbApply_Click");
+            }
+            finally
+            {
+                Thread.CurrentThread.CurrentCulture = culture;
+            }
+            Assert.Equal(0.5, (double)Service.get_Table("epanet_settings").DataTable.Rows[0]["demand_multiplier"]);
+        }
+
+        /// <summary>
         /// A folder without EPANET is reported with its path; an input EPANET cannot solve is
         /// reported with EPANET's own output.
         /// </summary>
