@@ -259,7 +259,6 @@ Public Class unEdFrmCoorTransform
                             End If
                         Next
                         RefreshFeatureTableExtends(FeatureTableName)
-                        bGlobalStopRedrawing = False
                     End If
                 End If
             End If
@@ -271,6 +270,9 @@ Public Class unEdFrmCoorTransform
                 objServis.ClearStatus()
                 objServis = Nothing
             End If
+            ' Cleared in Finally, as in TransformCoordsOfFeatureTable, so drawing resumes even when
+            ' the transformation throws.
+            bGlobalStopRedrawing = False
         End Try
     End Sub
 #Region "Klasifikační systém"

@@ -328,6 +328,10 @@ Namespace DataCommands
             ' Prague in Krovak East North: negative, about 743 km west and 1044 km south of the origin
             Assert.InRange(p.X, -744000, -742000)
             Assert.InRange(p.Y, -1045000, -1043000)
+            ' a feature without geometry stops the run; the map is redrawn again afterwards
+            Add("gps", "G2", 14.42, 50.087).GraphicObject = Nothing
+            Click(frm.cmdApply)
+            Assert.False(bGlobalStopRedrawing)
         End Sub
 
         <Fact>
