@@ -68,7 +68,9 @@ Friend Class unEdFrmDuplicity
             If objTables.ContainsKey(__tableName) AndAlso Not objTables(__tableName).FeatureType = enumFeatureType.Point Then
                 ' Only enabled features are searched.
                 Dim list_of_features As List(Of IFeature) = objTables(__tableName).SelectFeatures("ENABLED=true")
-                If Not list_of_features Is Nothing AndAlso list_of_features.Count > 0 Then
+                ' Matching by attribute needs a column; a table with only system, object or byte-array
+                ' columns offers none, and then nothing is searched.
+                If Not list_of_features Is Nothing AndAlso list_of_features.Count > 0 AndAlso (Not rbDuplicityByAttribute.Checked OrElse cbColumn.SelectedIndex > -1) Then
                     Dim s As New unEdServis
                     s.StatusValue(String.Format(UpdateLanguageOfItem("status.searching_duplicities"), __tableName))
                     s.StartProgress()

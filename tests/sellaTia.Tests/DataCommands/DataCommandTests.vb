@@ -345,6 +345,10 @@ Namespace DataCommands
             frm.rbDuplicityByLocation.Checked = True
             Click(frm.cmdApply)
             Assert.Equal({"P1", "P2"}, Selected("pipes"))
+            ' by attribute, on a table with only system columns: nothing is searched and no progress is left running
+            frm.rbDuplicityByAttribute.Checked = True
+            Click(frm.cmdApply)
+            Assert.Equal(Cursors.Default, mainForm.Cursor)
         End Sub
 
         <Fact>
