@@ -199,12 +199,12 @@ Public Class unEdFrmRaster
                 txtNoData.Text = objRasters(m_TableName).DataNoValue
                 txtMaxValue.Text = objRasters(m_TableName).DataMaxValue
                 txtMinValue.Text = objRasters(m_TableName).DataMinValue
-                ' Corners are shown rounded to two decimals. Apply writes the shown text back, so
-                ' 1234.5678 is stored as 1234.57 even when the field is not edited.
-                txtULCX.Text = Math.Round(objRasters(m_TableName).UpperLeftCorner.X, 2).ToString
-                txtULCY.Text = Math.Round(objRasters(m_TableName).UpperLeftCorner.Y, 2).ToString
-                txtLRCX.Text = Math.Round(objRasters(m_TableName).LowerRightCorner.X, 2).ToString
-                txtLRCY.Text = Math.Round(objRasters(m_TableName).LowerRightCorner.Y, 2).ToString
+                ' Corners are shown in full (round-trip format): Apply writes the shown text back, so
+                ' a corner that is not edited keeps its stored value.
+                txtULCX.Text = objRasters(m_TableName).UpperLeftCorner.X.ToString("R")
+                txtULCY.Text = objRasters(m_TableName).UpperLeftCorner.Y.ToString("R")
+                txtLRCX.Text = objRasters(m_TableName).LowerRightCorner.X.ToString("R")
+                txtLRCY.Text = objRasters(m_TableName).LowerRightCorner.Y.ToString("R")
                 picMaxValueColor.BackColor = objRasters(m_TableName).MaxValueColor
                 picMinValueColor.BackColor = objRasters(m_TableName).MinValueColor
                 ' Colour rows are built only when the raster has a colour table and distinct

@@ -268,7 +268,7 @@ Namespace MapWindow
 
         <Fact>
         Public Sub RasterProperties_Apply_DrawsAnImageAtItsNewCorners()
-            ' a red 4 x 2 image whose world file puts it at 0..40 x 80..100
+            ' a red 4 x 2 image whose world file puts it at 0..40 x 80.006..100.006
             Dim file As String = IO.Path.Combine(IO.Path.GetTempPath(), "sellaTia_raster.png")
             Using image As New Bitmap(4, 2)
                 Using g As Graphics = Graphics.FromImage(image)
@@ -276,17 +276,20 @@ Namespace MapWindow
                 End Using
                 image.Save(file, Imaging.ImageFormat.Png)
             End Using
-            IO.File.WriteAllLines(IO.Path.ChangeExtension(file, "pgw"), {"10", "0", "0", "-10", "5", "95"})
+            IO.File.WriteAllLines(IO.Path.ChangeExtension(file, "pgw"), {"10", "0", "0", "-10", "5", "95.006"})
             Dim raster As New unEdGDALRaster With {.DataSourceFileName = file}
             raster.LoadRasterFile()
             objRasters(raster.Name) = raster
             plan.TableAdd(raster.Name)
+            Dim top As Double = raster.UpperLeftCorner.Y, bottom As Double = raster.LowerRightCorner.Y
             Using properties As New unEdFrmRaster With {.TableName = raster.Name}
                 properties.Show()
                 properties.txtULCX.Text = "100"
                 properties.txtLRCX.Text = "140"
                 properties.cmdApply.PerformClick()
             End Using
+            ' the corners left as shown keep their stored value
+            Assert.Equal({top, bottom}, {raster.UpperLeftCorner.Y, raster.LowerRightCorner.Y})
             Using image As Bitmap = CType(plan.GetImage, Bitmap)
                 For Each c In {Tuple.Create(120.0, 90.0, Color.Red.ToArgb), Tuple.Create(20.0, 90.0, Color.White.ToArgb)}
                     Dim p As Point
