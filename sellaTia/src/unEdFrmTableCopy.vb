@@ -29,7 +29,7 @@ Friend Class unEdFrmTableCopy
     End Sub
 
     Private Sub cmdCancel_Click(sender As Object, e As EventArgs) Handles cmdCancel.Click
-        Me.DialogResult = Windows.Forms.DialogResult.OK
+        Me.DialogResult = Windows.Forms.DialogResult.Cancel
         Me.Close()
     End Sub
 
@@ -42,7 +42,7 @@ Friend Class unEdFrmTableCopy
             CreateCopyOfSelectedDataOfTables()
         End If
 
-        Me.DialogResult = Windows.Forms.DialogResult.Cancel
+        Me.DialogResult = Windows.Forms.DialogResult.OK
         Me.Close()
     End Sub
 

@@ -352,6 +352,22 @@ Namespace DataCommands
         End Sub
 
         <Fact>
+        Public Sub CopyOfSelected_OK_CopiesTheSelectedFeatures_AndReportsOK()
+            Table("pipes", enumFeatureType.Edge)
+            Add("pipes", "P1", 0, 0, 10, 0).Selected = True
+            Add("pipes", "P2", 0, 5, 10, 5)
+            Dim frm As New unEdFrmTableCopy With {.DictionaryOfSelected = New Dictionary(Of String, List(Of IFeature)) From {{"pipes", objTables("pipes").GetSelectedFeatures}}}
+            Dim result As DialogResult
+            Using t As New Timer With {.Interval = 100}
+                AddHandler t.Tick, Sub() If frm.Visible Then frm.cmdOK.PerformClick()
+                t.Start()
+                result = frm.ShowDialog()
+            End Using
+            Assert.Equal(DialogResult.OK, result)
+            Assert.Equal({"P1_c1"}, Selected("pipes"))
+        End Sub
+
+        <Fact>
         Public Sub FieldCalculator_FillsAColumnFromAFormulaOverTheRow()
             Table("pipes", enumFeatureType.Edge, "diameter", GetType(Double), "area", GetType(Double))
             Add("pipes", "P1", 0, 0, 30, 40).DataRow("diameter") = 0.5
