@@ -346,7 +346,7 @@ Friend Class unEdFrmTableEdit
                     End If
                 Next i
                 Cursor = Cursors.Default
-                isSingleColumn = 0 = 0
+                isSingleColumn = i = DataGrid.SelectedCells.Count
                 If isSingleColumn = False Then
                     MessageBox.Show(unEdLanguage.UpdateLanguageOfItem("unEdFrmTableEdit.not_all_data_are_part_of_column"), unEdLanguage.UpdateLanguageOfItem("message.error"), MessageBoxButtons.OK, MessageBoxIcon.Warning)
                 Else

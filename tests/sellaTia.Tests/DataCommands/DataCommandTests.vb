@@ -368,6 +368,33 @@ Namespace DataCommands
         End Sub
 
         <Fact>
+        Public Sub TableData_StatisticsOfCellsFromTwoColumns_AreRefused()
+            Table("wells", enumFeatureType.Point, "depth", GetType(Double), "yield", GetType(Double))
+            Add("wells", "W1", 0, 0).DataRow("depth") = 10.0
+            objTables("wells").Feature("W1").DataRow("yield") = 2.0
+            Dim data = Shown(Of unEdFrmTableEdit)()
+            data.TableName = "wells"
+            Dim depth As Integer = data.DataGrid.Columns("depth").Index
+            ' a right click on the depth header opens the column menu
+            data.GetType.GetMethod("DataGrid_ColumnHeaderMouseClick", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(data, {data.DataGrid, New DataGridViewCellMouseEventArgs(depth, -1, 5, 5, New MouseEventArgs(MouseButtons.Right, 1, 5, 5, 0))})
+            data.DataGrid.ClearSelection()
+            data.DataGrid.Item(depth, 0).Selected = True
+            data.DataGrid.Item("yield", 0).Selected = True
+            Dim boxes As New List(Of String)
+            Using t As New Timer With {.Interval = 100}
+                AddHandler t.Tick, Sub()
+                                       For Each box As Form In Application.OpenForms.Cast(Of Form).Where(Function(f) f.GetType.Name = "MessageBoxForm" OrElse TypeOf f Is unEdFrmGridEdit).ToList
+                                           boxes.Add(box.GetType.Name)
+                                           box.Close()
+                                       Next
+                                   End Sub
+                t.Start()
+                data.ctxColumnMenuAggregation.PerformClick()
+            End Using
+            Assert.Equal({"MessageBoxForm"}, boxes)
+        End Sub
+
+        <Fact>
         Public Sub FieldCalculator_FillsAColumnFromAFormulaOverTheRow()
             Table("pipes", enumFeatureType.Edge, "diameter", GetType(Double), "area", GetType(Double))
             Add("pipes", "P1", 0, 0, 30, 40).DataRow("diameter") = 0.5
