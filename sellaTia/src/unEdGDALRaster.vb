@@ -649,9 +649,9 @@ Friend Class unEdGDALRaster
     End Sub
 
     Private Function ConvertValueToCorrectColor(ByVal fValue As Single) As Color
-        ' Both bounds are exclusive. A value equal to the minimum or maximum, or outside them,
-        ' gets white. UpdateBitmapColorByData then makes white transparent.
-        If mMinValue < fValue AndAlso fValue < mMaxValue Then
+        ' Both bounds are inclusive. A value outside them gets white. UpdateBitmapColorByData
+        ' then makes white transparent.
+        If mMinValue <= fValue AndAlso fValue <= mMaxValue Then
             ' Each channel runs from the minimum colour to the maximum colour through
             ' unEdMath.LinearInterpolation.
             Dim r As Double = unEdMath.LinearInterpolation(mMinValue, mMinValueColor.R, mMaxValue, mMaxValueColor.R, _

@@ -300,6 +300,28 @@ Namespace MapWindow
         End Sub
 
         ''' <summary>
+        ''' A value grid of three classes is drawn with the ramp's colours, its lowest class (the
+        ''' near-white minimum colour) and its highest (black) included.
+        ''' </summary>
+        <Fact>
+        Public Sub ValueGrid_DrawsItsLowestAndHighestClass()
+            Dim file As String = IO.Path.Combine(IO.Path.GetTempPath(), "sellaTia_grid.asc")
+            IO.File.WriteAllLines(file, {"ncols 3", "nrows 1", "xllcorner 0", "yllcorner 80", "cellsize 10", "1 2 3"})
+            Dim raster As New unEdGDALRaster With {.DataSourceFileName = file}
+            raster.LoadRasterFile()
+            objRasters(raster.Name) = raster
+            plan.TableAdd(raster.Name)
+            plan.PublicRedrawAll()
+            Using image As Bitmap = CType(plan.GetImage, Bitmap)
+                For Each c In {Tuple.Create(5.0, 85.0, Color.FromArgb(250, 250, 250)), Tuple.Create(25.0, 85.0, Color.Black)}
+                    Dim p As Point
+                    unEdGraphicObject.RecalculateUnitsToPixels(c.Item1, c.Item2, p.X, p.Y, canvas.ZoomRect, canvas.MarginXY, canvas.ScaleRate)
+                    Assert.Equal(c.Item3.ToArgb, image.GetPixel(p.X, p.Y).ToArgb)
+                Next
+            End Using
+        End Sub
+
+        ''' <summary>
         ''' The property grid shows a pipe's sub-type by the name its relation gives the code (a small
         ''' integer, as an Access project stores it), and shows a pipe whose sub-type is empty.
         ''' </summary>
