@@ -421,9 +421,9 @@ Friend Class unEdParser
                                                 fromPoint = unEdMath.GetCentroidOfGraphicObject(feat.GraphicObject)
 
                                             Case Else
-                                                If fromPoint Is Nothing Then
-                                                    fromPoint = New unEdPoint
-                                                End If
+                                                ' A new point, as fromPoint may still hold this
+                                                ' feature's first vertex from DistanceFromFeature.
+                                                fromPoint = New unEdPoint
                                                 fromPoint.X = 0
                                                 fromPoint.Y = 0
 
@@ -444,9 +444,9 @@ Friend Class unEdParser
                                                 toPoint = unEdMath.GetCentroidOfGraphicObject(toFeat.GraphicObject)
 
                                             Case Else
-                                                If toPoint Is Nothing Then
-                                                    toPoint = New unEdPoint
-                                                End If
+                                                ' A new point, as toPoint may still hold the
+                                                ' connected feature's vertex from DistanceFromFeature.
+                                                toPoint = New unEdPoint
                                                 toPoint.X = 0
                                                 toPoint.Y = 0
 

@@ -428,6 +428,35 @@ Namespace DataCommands
             Assert.Equal(1000.0, CDbl(objTables("parcels").Feature("Z1").DataRow("cx")), 3)
         End Sub
 
+        ''' <summary>
+        ''' DistanceFromFeature then DistanceToFeature over a symbol (neither point, line nor polygon)
+        ''' drawn from a node to another symbol: the symbol's end and the other symbol count as the
+        ''' origin, and neither the symbol nor the node moves.
+        ''' </summary>
+        <Fact>
+        Public Sub FieldCalculator_DistancesOfASymbol_MoveNoFeature()
+            Table("nodes", enumFeatureType.Point)
+            Add("nodes", "N1", 30, 40)
+            Table("signs", enumFeatureType.Symbol, "distance", GetType(Double))
+            For Each s In {Tuple.Create("S1", 60.0, 80.0), Tuple.Create("S2", 3.0, 4.0)}
+                objTables("signs").FeatureAdd(objFactory.GetNewFeature(objFactory.GetNewGraphicObject(enumGraphicObjectType.POINT, {New unEdPoint(s.Item2, s.Item3, 0)}.ToList), objTables("signs").Features.Count, s.Item1))
+            Next
+            objTables("signs").Feature("S1").FromConnection = objFactory.GetNewFeatureConnection("nodes", "N1")
+            objTables("signs").Feature("S1").ToConnection = objFactory.GetNewFeatureConnection("signs", "S2")
+            Dim frm As New unEdFrmFieldCalculator
+            Assert.True(frm.SetAndPrepareDialogForDisplaying(True))
+            opened.Add(frm)
+            frm.Show()
+            frm.cmbDestTable.SelectedItem = "signs"
+            frm.cmbDestColumn.SelectedItem = "distance"
+            frm.txtValue.Text = "DistanceFromFeature() + DistanceToFeature()"
+            Click(frm.cmdApply)
+            Assert.Equal(50.0, objTables("signs").Feature("S1").DataRow("distance"))
+            For Each f In {objTables("signs").Feature("S1"), objTables("nodes").Feature("N1")}
+                Assert.NotEqual(0.0, f.GraphicObject.Vertexes(0).X)
+            Next
+        End Sub
+
         <Fact>
         Public Sub MultipleDataEdit_FillsTheColumnOfTheSelectedRecords()
             Table("pipes", enumFeatureType.Edge, "material", GetType(String))
