@@ -603,7 +603,7 @@ Public Class unEdExport
                 If unEdExportMikeUrban.ExpSynch_PointInflow Then
                     unEdExportMikeUrban.ExpSynch_PointInflowTopo = tn("point_inflow").Nodes("point_inflow_topo").Checked
                 Else
-                    unEdExportMikeUrban.ExpSynch_PointInflowTopo = True
+                    unEdExportMikeUrban.ExpSynch_PointInflowTopo = False
                 End If
 
                 tn = Nothing

@@ -264,6 +264,28 @@ Namespace Export
             Assert.Equal({"06:00:00", "12:00:00"}, SimpleXmlRows(Output("mu.xml"), "ms_DPPatternD", "IntervalEnd"))
         End Sub
 
+        ''' <summary>
+        ''' MikeUrban synchronization, the point inflows unchecked in its dialogue (no target chosen): neither they
+        ''' nor their topology are synchronized, as no other unchecked table's topology is.
+        ''' </summary>
+        <Fact>
+        Public Sub MikeUrbanSynchronization_OfUncheckedPointInflows_LeavesOutTheirTopology()
+            Using t As New Timer With {.Interval = 100}
+                AddHandler t.Tick, Sub()
+                                       For Each f As Form In Application.OpenForms.Cast(Of Form).ToArray
+                                           If f.GetType.Name = "MessageBoxForm" Then f.DialogResult = DialogResult.OK
+                                           If TypeOf f Is unEdExportSynchroMU AndAlso f.Visible Then
+                                               CType(f, unEdExportSynchroMU).tvSynchro.Nodes("point_inflow").Checked = False
+                                               f.DialogResult = DialogResult.OK
+                                           End If
+                                       Next
+                                   End Sub
+                t.Start()
+                ExportProject.Plugin.GetType.GetMethod("SynchronizeMikeUrbanFile", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(ExportProject.Plugin, Nothing)
+            End Using
+            Assert.Equal({True, False, False}, {unEdExportMikeUrban.ExpSynch_Node, unEdExportMikeUrban.ExpSynch_PointInflow, unEdExportMikeUrban.ExpSynch_PointInflowTopo})
+        End Sub
+
         <Fact>
         Public Sub DxfExport_ReadsBackWithItsEntities()
             sellaTiaExportDXF.SaveDXFFile(Output("sewer.dxf"), New List(Of String) From {"k_uzel", "k_usek", "povodi"})
