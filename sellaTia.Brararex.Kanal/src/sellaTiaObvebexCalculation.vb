@@ -907,7 +907,7 @@ Module sellaTiaObvebexCalculation
                     Dim p_sum As Integer = 0
                     For i As Integer = 0 To num_of_links
                         Dim p_type As Integer = GetWeirComputationType(ListOfDownstreamLinks(listWeirs(i)))
-                        If 1 <= p_type AndAlso p_type >= 3 Then
+                        If 1 <= p_type AndAlso p_type <= 3 Then
                             p_sum += 1
                         End If
                     Next

@@ -76,6 +76,27 @@ Namespace Kanal
             Next
         End Sub
 
+        ''' <summary>
+        ''' N3 made an overflow chamber with two weirs to be designed (computation types 1 and 2) to N4 beside P3: the
+        ''' rational method stops with the error of more than one weir to be designed in a node.
+        ''' </summary>
+        <Fact>
+        Public Sub RationalMethodRefusesTwoWeirsToBeDesignedInOneNode()
+            SewerNetwork.Build()
+            GlobalRecomputePipeValuesOfSlopeAndLength()
+            sellaTiaService.Table("k_uzel").Feature("N3").SubType = 230
+            For i As Integer = 1 To 2
+                Dim weir As IFeature = SewerNetwork.AddFeature("k_preliv", enumGraphicObjectType.UsekObjekt, "W" & i, 100, 0, 0, 150, 0, 0)
+                weir.FromConnection = objFactory.GetNewFeatureConnection("k_uzel", "N3")
+                weir.ToConnection = objFactory.GetNewFeatureConnection("k_uzel", "N4")
+                weir.DataRow("c_vypocet_typ") = i
+            Next
+            RationalMethodBlockRainDefinition = New List(Of PointF) From {New PointF(10, 160), New PointF(15, 130), New PointF(30, 90)}
+            RationalMethodRunoffMethod = 0
+            RationalMethodDesignRainDuration = 15
+            Assert.Equal(7, RationalMethodComputation())
+        End Sub
+
         Private Shared Function Draw(table As String, id As String, x0 As Double, y0 As Double, x1 As Double, y1 As Double) As IFeature
             Dim f As IFeature = objFactory.GetNewFeature(objFactory.GetNewGraphicObject(If(x1 = x0 AndAlso y1 = y0, enumGraphicObjectType.POINT, enumGraphicObjectType.UsekObjekt),
                 New List(Of unEdPoint) From {New unEdPoint(x0, y0, 0), New unEdPoint(x1, y1, 0)}.Distinct.ToList), 0, id)
