@@ -52,7 +52,7 @@ Partial Friend Class sellaTiaObvebexSelection
                             ' Any extension other than .xml or .mus, in any letter case, writes
                             ' nothing.
                             If String.Equals(fiFile.Extension.ToUpper, ".XML") Then
-                                SaveSelection_MUS(strFile, strFeatureTableName, oIDs)
+                                SaveSelection_XML(strFile, strTableName, oIDs)
                             ElseIf String.Equals(fiFile.Extension.ToUpper, ".MUS") Then
                                 SaveSelection_MUS(strFile, strFeatureTableName, oIDs)
                             End If

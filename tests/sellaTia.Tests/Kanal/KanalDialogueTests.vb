@@ -251,7 +251,7 @@ Namespace Kanal
 
         ''' <summary>
         ''' Save selection by the unique values of the manholes' notes, one of them "1/2", which no file name can hold:
-        ''' the other note still gets its file.
+        ''' the other note still gets its file, as MUS and as XML.
         ''' </summary>
         <Fact>
         Public Sub SelectionSavedByUniqueValueWritesTheFileOfEachValue()
@@ -261,14 +261,19 @@ Namespace Kanal
             Next
             Dim folder As String = IO.Directory.CreateDirectory(IO.Path.Combine(IO.Path.GetTempPath(), "kanal_unique")).FullName
             IO.File.Delete(IO.Path.Combine(folder, "sel_old.mus"))
+            IO.File.Delete(IO.Path.Combine(folder, "sel_old.xml"))
             Using selection As New sellaTiaObvebexSelection
                 selection.Show()
                 selection.cbSaveSelectionByUniqueValue_Tables.SelectedIndex = 0
                 selection.cbSaveSelectionByUniqueValue_Columns.SelectedItem = "poznamka"
                 ' As Save selection calls it with the file name chosen in its dialogue.
-                selection.GetType.GetMethod("SaveSelectionByUniqueValue", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(selection, {IO.Path.Combine(folder, "sel.mus")})
+                For Each file As String In {"sel.mus", "sel.xml"}
+                    selection.GetType.GetMethod("SaveSelectionByUniqueValue", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(selection, {IO.Path.Combine(folder, file)})
+                Next
             End Using
             Assert.Equal({"msm_Node", "N2", "N3", "N4"}, IO.File.ReadAllLines(IO.Path.Combine(folder, "sel_old.mus")))
+            Dim saved As Xml.Linq.XDocument = Xml.Linq.XDocument.Load(IO.Path.Combine(folder, "sel_old.xml"))
+            Assert.Equal({"N2", "N3", "N4"}, saved.Root.Element("k_uzel").Elements("item").Select(Function(i) i.Attribute("unedid").Value))
         End Sub
 
         <Fact>
