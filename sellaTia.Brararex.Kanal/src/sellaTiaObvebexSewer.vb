@@ -266,9 +266,6 @@ Partial Public Class sellaTiaObvebexSewer
 
                             ' Shortening long profiles
                             Dim IndexOfRowToDelete As Integer = sTableStoka.DataTable.Rows.IndexOf(draSewer(0))
-                            ' RowRemove takes the position of the row in DataTable.Rows, not its
-                            ' OBJECTID, so the position is looked up from the selected row first.
-                            sTableStoka.RowRemove(IndexOfRowToDelete)
 
                             ' Segments still carrying the deleted name get an empty c_stoka, so
                             ' they no longer point at a missing sewer.
@@ -276,6 +273,9 @@ Partial Public Class sellaTiaObvebexSewer
                             If Not (draSewer(0).Item("nazev").GetType Is GetType(System.DBNull)) Then
                                 ExistingName = draSewer(0).Item("nazev").ToString
                             End If
+                            ' RowRemove takes the position of the row in DataTable.Rows, not its
+                            ' OBJECTID, so the position is looked up from the selected row first.
+                            sTableStoka.RowRemove(IndexOfRowToDelete)
                             If ExistingName.Length > 0 Then
                                 ClearSewerAttributeInLineTables(ExistingName)
                             End If

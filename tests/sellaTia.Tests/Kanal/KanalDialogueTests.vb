@@ -276,6 +276,23 @@ Namespace Kanal
             Assert.Equal({"N2", "N3", "N4"}, saved.Root.Element("k_uzel").Elements("item").Select(Function(i) i.Attribute("unedid").Value))
         End Sub
 
+        ''' <summary>
+        ''' The sewer list deletes sewer A, the sewer of P1 to P3: the pipes lose its name and the list no longer shows it.
+        ''' </summary>
+        <Fact>
+        Public Sub SewerDeletedFromTheListLeavesItsPipesWithoutIt()
+            SewerNetwork.Build()
+            sellaTiaService.Table("c_stoka").RowAdd(New Dictionary(Of String, Object) From {{"nazev", "A"}, {"ENABLED", True}})
+            Using sewers As New sellaTiaObvebexSewer, t As New Timer With {.Interval = 100}
+                sewers.Show()
+                AddHandler t.Tick, Sub() Application.OpenForms.Cast(Of Form).Where(Function(f) f.GetType.Name = "MessageBoxForm").ToList.ForEach(Sub(f) f.DialogResult = DialogResult.Yes)
+                t.Start()
+                sewers.toolDelete.PerformClick()
+                Assert.Equal(0, sewers.lstList.Items.Count)
+            End Using
+            Assert.Equal({"", "", ""}, {"P1", "P2", "P3"}.Select(Function(p) sellaTiaService.Table("k_usek").Feature(p).DataRow("c_stoka").ToString))
+        End Sub
+
         <Fact>
         Public Sub LongProfileToTableFillsTheSheet()
             SewerNetwork.Build()
