@@ -356,8 +356,12 @@ Friend Class unEdObvebexComputation
                 Dim c As Integer = tmpColNames.Count - 1
                 For r = 0 To tmpMaxRow
                     'Zmena sirky a vysky 
-                    sellaTiaObvebexAttributes.SetPipeProfileWidth(tmpFeatures(r), tmpVal)
-                    sellaTiaObvebexAttributes.SetPipeProfileHeight(tmpFeatures(r), tmpVal)
+                    ' Openings take the pipe size, and keep their own when the pipe reset is off or
+                    ' its text does not parse.
+                    If cbPipeWidthHeightReset.Checked AndAlso Single.TryParse(StringToNumber(txtPipeWidthHeightReset.Text), tmpVal) Then
+                        sellaTiaObvebexAttributes.SetPipeProfileWidth(tmpFeatures(r), tmpVal)
+                        sellaTiaObvebexAttributes.SetPipeProfileHeight(tmpFeatures(r), tmpVal)
+                    End If
 
                     'Reset slozek
                     For i = 0 To c

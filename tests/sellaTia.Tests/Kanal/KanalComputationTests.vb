@@ -97,6 +97,28 @@ Namespace Kanal
             Assert.Equal(7, RationalMethodComputation())
         End Sub
 
+        ''' <summary>
+        ''' The rational method run from the dialogue with the weirs reset and the pipe size not: a planned opening
+        ''' keeps its size, and does not take the node size of the reset above.
+        ''' </summary>
+        <Fact>
+        Public Sub RationalMethodResetOfWeirsKeepsTheOpeningSizeWithoutAPipeSize()
+            SewerNetwork.Build()
+            Dim opening As IFeature = SewerNetwork.AddFeature("k_otvor", enumGraphicObjectType.UsekObjekt, "O1", 50, 0, 0, 100, 0, 0)
+            For Each v As Object() In {({"c_profil_typ", 1}), ({"sirka", 0.4}), ({"vyska", 0.4}), ({"c_stav", 2})}
+                opening.DataRow(CStr(v(0))) = v(1)
+            Next
+            RationalMethodBlockRainDefinition = New List(Of PointF) From {New PointF(10, 160), New PointF(15, 130), New PointF(30, 90)}
+            RationalMethodDesignRainDuration = 15
+            Using dialogue As New unEdObvebexComputation
+                dialogue.Show()
+                dialogue.tcTab.SelectedTab = dialogue.tpRationalMethod
+                dialogue.cbPipeWidthHeightReset.Checked = False
+                dialogue.btnApply.PerformClick()
+            End Using
+            Assert.Equal({0.4, 0.4}, {Value("k_otvor", "O1", "sirka"), Value("k_otvor", "O1", "vyska")})
+        End Sub
+
         Private Shared Function Draw(table As String, id As String, x0 As Double, y0 As Double, x1 As Double, y1 As Double) As IFeature
             Dim f As IFeature = objFactory.GetNewFeature(objFactory.GetNewGraphicObject(If(x1 = x0 AndAlso y1 = y0, enumGraphicObjectType.POINT, enumGraphicObjectType.UsekObjekt),
                 New List(Of unEdPoint) From {New unEdPoint(x0, y0, 0), New unEdPoint(x1, y1, 0)}.Distinct.ToList), 0, id)
