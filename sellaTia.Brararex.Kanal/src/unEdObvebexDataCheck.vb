@@ -1006,29 +1006,29 @@ Public Class unEdObvebexDataCheck
                     If cbWeirCrestLevel.Checked AndAlso boolResult = False Then
 
                         ' The crest must lie within the invert and terrain of the weir's
-                        ' downstream node, inclusive. For example, with invert 198.00 and terrain
-                        ' 202.00, a crest of 202.00 passes and 202.10 fails.
+                        ' upstream node, the overflow chamber, inclusive. For example, with invert
+                        ' 198.00 and terrain 202.00, a crest of 202.00 passes and 202.10 fails.
                         weirRealValue = sellaTiaObvebexAttributes.GetWeirCrestLevel(weirsList(i))
 
                         If weirRealValue = Integer.MaxValue Then
                             boolResult = True
                         Else
 
-                            '----- get downstream node
-                            nodeDownstream = sellaTiaObvebexAttributes.GetPipeDownstreamNode(weirsList(i))
+                            '----- get upstream node
+                            nodeUpstream = sellaTiaObvebexAttributes.GetPipeUpstreamNode(weirsList(i))
 
-                            If nodeDownstream Is Nothing Then
+                            If nodeUpstream Is Nothing Then
                                 boolResult = True
                             Else
                                 '----- get invert level
-                                weirRealValue2 = sellaTiaObvebexAttributes.GetNodeInvertLevel(nodeDownstream)
+                                weirRealValue2 = sellaTiaObvebexAttributes.GetNodeInvertLevel(nodeUpstream)
 
                                 If weirRealValue2 = Integer.MaxValue Then
                                     boolResult = True
                                 Else
 
                                     '----- get terrain level
-                                    minBound = sellaTiaObvebexAttributes.GetNodeTerrainLevel(nodeDownstream)
+                                    minBound = sellaTiaObvebexAttributes.GetNodeTerrainLevel(nodeUpstream)
 
                                     If minBound = Integer.MaxValue Then
                                         boolResult = True

@@ -24,6 +24,29 @@ Namespace Kanal
             Assert.Equal({"N3"}, sellaTiaService.Table("k_uzel").SelectFeatures("SELECTED=True").Select(Function(n) n.sellaTiaID))
         End Sub
 
+        ''' <summary>
+        ''' Two weirs out of the overflow chamber N2 (invert 101.75, terrain 104.5) into N3 (101.5, 104): the crest
+        ''' is checked against the chamber, so 104.2 passes and 101.6 fails.
+        ''' </summary>
+        <Fact>
+        Public Sub DataCheckComparesTheWeirCrestWithTheOverflowChamber()
+            SewerNetwork.Build()
+            sellaTiaService.Table("k_uzel").Feature("N2").SubType = 230
+            For Each v As Object() In {({"W1", 104.2}), ({"W2", 101.6})}
+                Dim weir As IFeature = SewerNetwork.AddFeature("k_preliv", enumGraphicObjectType.UsekObjekt, CStr(v(0)), 50, 0, 0, 100, 10, 0)
+                weir.FromConnection = objFactory.GetNewFeatureConnection("k_uzel", "N2")
+                weir.ToConnection = objFactory.GetNewFeatureConnection("k_uzel", "N3")
+                weir.DataRow("uroven_hrany") = v(1)
+            Next
+            Using check As New unEdObvebexDataCheck
+                check.Show()
+                check.tcTab.SelectedTab = check.tpWeirs
+                check.cbWeirCrestLevel.Checked = True
+                check.cmdApply.PerformClick()
+            End Using
+            Assert.Equal({"W2"}, sellaTiaService.Table("k_preliv").SelectFeatures("SELECTED=True").Select(Function(w) w.sellaTiaID))
+        End Sub
+
         <Fact>
         Public Sub NodeEditorOpenedByDialogueSavesTerrain()
             SewerNetwork.Build()
