@@ -921,6 +921,18 @@ namespace sellaTia.Brararex.Hydro
                 {
                     this.AccelerateDialogueLoad(_mSellaTiaID);
                 }
+                else
+                {
+                    // A listed row takes the new name, so that ShowFeature below and a later
+                    // click on the row find the renamed inflow.
+                    foreach (DataGridViewRow row in this.DataGrid.Rows)
+                    {
+                        if (string.Equals(row.Cells["UNEDID"].Value.ToString(), old_sellatia_id))
+                        {
+                            row.Cells["UNEDID"].Value = _mSellaTiaID;
+                        }
+                    }
+                }
             }
 
             // -1 is written when nothing is selected or when the selected value is not an int.

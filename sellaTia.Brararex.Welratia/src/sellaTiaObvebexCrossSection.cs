@@ -807,6 +807,18 @@ namespace sellaTia.Brararex.Welratia
                 {
                     this.AccelerateDialogueLoad(_mSellaTiaID);
                 }
+                else
+                {
+                    // A listed row takes the new name, so that ShowFeature below and a later
+                    // click on the row find the renamed record.
+                    foreach (DataGridViewRow row in this.DataGrid.Rows)
+                    {
+                        if (String.Equals(row.Cells["UNEDID"].Value.ToString(), old_sellatia_id))
+                        {
+                            row.Cells["UNEDID"].Value = _mSellaTiaID;
+                        }
+                    }
+                }
             }
             // -1 is stored when no subtype is selected or its value is not an integer.
             Int32 sub_type = -1;

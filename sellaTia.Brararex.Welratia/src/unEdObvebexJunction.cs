@@ -946,6 +946,15 @@ namespace sellaTia.Brararex.Welratia
 				// from other form of hydrologic analysis
 				// fill data grid with one row for return to normal editing mode
 				if (DataGrid.Rows.Count < 1) AccelerateDialogueLoad(_mUnEdID);
+				else
+				{
+					// a listed row takes the new uned_id, so ShowFeature below and a later click
+					// on the row find the renamed junction
+					foreach (DataGridViewRow row in DataGrid.Rows)
+					{
+						if (String.Equals(row.Cells["UNEDID"].Value.ToString(), s_uned_id)) row.Cells["UNEDID"].Value = _mUnEdID;
+					}
+				}
 			}	// if uned_id has been changed
 
 			// subtype

@@ -190,6 +190,18 @@ namespace sellaTia.CSharp.Tests.Hydro
             Assert.Equal(1, Service.get_Table("uzlovy_vtok").get_Feature("X2").DataRow["c_oblast"]);
         }
 
+        [Fact]
+        public void NodeInflowEditor_RenamedOnApply_ListsTheNewNameInItsGrid()
+        {
+            BuildProject();
+            Assert.True(Plugin.RunFunction("EditByDialogue", "uzlovy_vtok", "X2"));
+            sellaTiaObvebexNodeInflow form = Application.OpenForms.OfType<sellaTiaObvebexNodeInflow>().Single();
+            Control<TextBox>(form, "txtSellaTiaID").Text = "Y2";
+            Click(form, "bApply_Click");
+            DataGridView grid = Control<DataGridView>(form, "DataGrid");
+            Assert.Contains("Y2", grid.Rows.Cast<DataGridViewRow>().Select(r => r.Cells["UNEDID"].Value));
+        }
+
         [Theory]
         [InlineData("povodi", "txtUnEdID")]
         [InlineData("uzlovy_vtok", "txtSellaTiaID")]

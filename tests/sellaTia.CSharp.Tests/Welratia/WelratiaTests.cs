@@ -136,6 +136,20 @@ namespace sellaTia.CSharp.Tests.Welratia
         }
 
         [Theory]
+        [InlineData("r_junction", "J2", "tbUnEdId")]
+        [InlineData("r_cross_section", "CS2", "tbSellaTiaId")]
+        public void Editor_RenamedOnApply_ListsTheNewNameInItsGrid(string table, string id, string id_box)
+        {
+            BuildRiver();
+            Assert.True(Plugin.RunFunction("EditByDialogue", table, id));
+            Form form = Application.OpenForms.Cast<Form>().Single(f => f.Name != "unEdMDIForm" && f.Visible);
+            Control<TextBox>(form, id_box).Text = "NEW";
+            Click(form, "bApply_Click");
+            DataGridView grid = Control<DataGridView>(form, "DataGrid");
+            Assert.Contains("NEW", grid.Rows.Cast<DataGridViewRow>().Select(r => r.Cells["UNEDID"].Value));
+        }
+
+        [Theory]
         [InlineData("r_junction", "J2", "txtTerrain", "110.5", "teren", 110.5)]
         [InlineData("r_reach", "R2", "txtLength", "", "length", null)]
         [InlineData("r_cross_section", "CS2", "tbDescription", "weir", "description", "weir")]
