@@ -594,6 +594,18 @@ namespace sellaTia.Brararex.Hydro
                 {
                     AccelerateDialogueLoad(_mSellaTiaID);
                 }
+                else
+                {
+                    // A listed row takes the new name, so that ShowFeature below and a later
+                    // click on the row find the renamed gauge.
+                    foreach (DataGridViewRow row in DataGrid.Rows)
+                    {
+                        if (String.Equals(row.Cells["UNEDID"].Value.ToString(), oldSellaTiaId))
+                        {
+                            row.Cells["UNEDID"].Value = _mSellaTiaID;
+                        }
+                    }
+                }
 
                 DoRenamingInConnectedObjects(oldSellaTiaId, _mSellaTiaID);
             }

@@ -989,6 +989,18 @@ namespace sellaTia.Brararex.Hydro
                     // dialogue was accelerated loaded
                     AccelerateDialogueLoad(_mUnEdID);
                 }
+                else
+                {
+                    // A listed row takes the new name, so that ShowFeature below and a later
+                    // click on the row find the renamed catchment.
+                    foreach (DataGridViewRow row in DataGrid.Rows)
+                    {
+                        if (string.Equals(row.Cells["UNEDID"].Value.ToString(), old_name))
+                        {
+                            row.Cells["UNEDID"].Value = _mUnEdID;
+                        }
+                    }
+                }
                 DoRenamingInConnectedObjects(old_name, _mUnEdID);
             }
 

@@ -737,6 +737,18 @@ namespace sellaTia.Brararex.Welratia
                 {
                     this.AccelerateDialogueLoad(_mUnEdID);
                 }
+                else
+                {
+                    // A listed row takes the new name, so that ShowFeature below and a later
+                    // click on the row find the renamed reach.
+                    foreach (DataGridViewRow row in this.DataGrid.Rows)
+                    {
+                        if (string.Equals(row.Cells["UNEDID"].Value.ToString(), old_name))
+                        {
+                            row.Cells["UNEDID"].Value = _mUnEdID;
+                        }
+                    }
+                }
 
                 this.DoRenamingInConnectedObjects(old_name, _mUnEdID);
             }

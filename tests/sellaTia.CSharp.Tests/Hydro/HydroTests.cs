@@ -190,13 +190,16 @@ namespace sellaTia.CSharp.Tests.Hydro
             Assert.Equal(1, Service.get_Table("uzlovy_vtok").get_Feature("X2").DataRow["c_oblast"]);
         }
 
-        [Fact]
-        public void NodeInflowEditor_RenamedOnApply_ListsTheNewNameInItsGrid()
+        [Theory]
+        [InlineData("povodi", "txtUnEdID")]
+        [InlineData("uzlovy_vtok", "txtSellaTiaID")]
+        [InlineData("rain_gauge", "tbSellaTiaId")]
+        public void Editor_RenamedOnApply_ListsTheNewNameInItsGrid(string table, string id_box)
         {
             BuildProject();
-            Assert.True(Plugin.RunFunction("EditByDialogue", "uzlovy_vtok", "X2"));
-            sellaTiaObvebexNodeInflow form = Application.OpenForms.OfType<sellaTiaObvebexNodeInflow>().Single();
-            Control<TextBox>(form, "txtSellaTiaID").Text = "Y2";
+            Assert.True(Plugin.RunFunction("EditByDialogue", table, "X2"));
+            Form form = Application.OpenForms.Cast<Form>().Single(f => f.GetType().Assembly == typeof(unEdObvebexHydro).Assembly);
+            Control<TextBox>(form, id_box).Text = "Y2";
             Click(form, "bApply_Click");
             DataGridView grid = Control<DataGridView>(form, "DataGrid");
             Assert.Contains("Y2", grid.Rows.Cast<DataGridViewRow>().Select(r => r.Cells["UNEDID"].Value));

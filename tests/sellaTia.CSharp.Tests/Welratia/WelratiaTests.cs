@@ -137,6 +137,7 @@ namespace sellaTia.CSharp.Tests.Welratia
 
         [Theory]
         [InlineData("r_junction", "J2", "tbUnEdId")]
+        [InlineData("r_reach", "R2", "tbUnEdId")]
         [InlineData("r_cross_section", "CS2", "tbSellaTiaId")]
         public void Editor_RenamedOnApply_ListsTheNewNameInItsGrid(string table, string id, string id_box)
         {
