@@ -167,18 +167,19 @@ Module sellaTiaObvebexMain
     End Function
 
     ''' <summary>
-    ''' Returns text, not a number. If the text does not parse, ".", "," and "#" are replaced in
-    ''' turn by the current culture's decimal separator, the replacements add up, and the loop stops
-    ''' at the first one that parses. Example with ",": "0.05" becomes "0,05".
+    ''' Returns text, not a number. If the text does not parse without thousands separators (so "0,5"
+    ''' under en-US is not 5), ".", "," and "#" are replaced in turn by the current culture's decimal
+    ''' separator, the replacements add up, and the loop stops at the first one that parses. Example
+    ''' with ",": "0.05" becomes "0,05".
     ''' </summary>
     Friend Function StringToNumber(ByVal strText As String) As String
         Dim NumDecSep As String = Globalization.CultureInfo.CurrentCulture.NumberFormat.NumberDecimalSeparator
         Dim enGroupSeparator() As String = {".", ",", "#"}
         Dim dResult As Double = 0.0
-        If Double.TryParse(strText, dResult) = False Then
+        If Double.TryParse(strText, Globalization.NumberStyles.Float, Globalization.CultureInfo.CurrentCulture, dResult) = False Then
             For i As Integer = 0 To enGroupSeparator.Length - 1
                 strText = strText.Replace(enGroupSeparator(i), NumDecSep)
-                If Double.TryParse(strText, dResult) = True Then Exit For
+                If Double.TryParse(strText, Globalization.NumberStyles.Float, Globalization.CultureInfo.CurrentCulture, dResult) = True Then Exit For
             Next
         End If
         Return strText

@@ -119,6 +119,30 @@ Namespace Kanal
             Assert.Equal({0.4, 0.4}, {Value("k_otvor", "O1", "sirka"), Value("k_otvor", "O1", "vyska")})
         End Sub
 
+        ''' <summary>
+        ''' The rational method run from the dialogue under an English culture with its default reset sizes "0,8"
+        ''' and "0,1": a planned node becomes 0.8 m wide, not 8 m.
+        ''' </summary>
+        <Fact>
+        Public Sub RationalMethodResetReadsTheDefaultCommaSizes_UnderAnEnglishCulture()
+            SewerNetwork.Build()
+            sellaTiaService.Table("k_uzel").Feature("N1").DataRow("c_stav") = 2
+            RationalMethodBlockRainDefinition = New List(Of PointF) From {New PointF(10, 160), New PointF(15, 130), New PointF(30, 90)}
+            RationalMethodDesignRainDuration = 15
+            Dim culture As Globalization.CultureInfo = Threading.Thread.CurrentThread.CurrentCulture
+            Threading.Thread.CurrentThread.CurrentCulture = New Globalization.CultureInfo("en-US")
+            Try
+                Using dialogue As New unEdObvebexComputation
+                    dialogue.Show()
+                    dialogue.tcTab.SelectedTab = dialogue.tpRationalMethod
+                    dialogue.btnApply.PerformClick()
+                End Using
+            Finally
+                Threading.Thread.CurrentThread.CurrentCulture = culture
+            End Try
+            Assert.Equal(0.8, Value("k_uzel", "N1", "sirka"), 6)
+        End Sub
+
         Private Shared Function Draw(table As String, id As String, x0 As Double, y0 As Double, x1 As Double, y1 As Double) As IFeature
             Dim f As IFeature = objFactory.GetNewFeature(objFactory.GetNewGraphicObject(If(x1 = x0 AndAlso y1 = y0, enumGraphicObjectType.POINT, enumGraphicObjectType.UsekObjekt),
                 New List(Of unEdPoint) From {New unEdPoint(x0, y0, 0), New unEdPoint(x1, y1, 0)}.Distinct.ToList), 0, id)
