@@ -875,12 +875,12 @@ Module unEdMain
         ' all three characters have been replaced in the returned text.
         Dim listOfCharSeparator As String() = {".", ",", "#"}
         Dim f0 As Double = 0
-        If Not Double.TryParse(strText, f0) Then
+        If Not Double.TryParse(strText, Globalization.NumberStyles.Float, Globalization.CultureInfo.CurrentCulture, f0) Then
             'string se nepodařilo převést do čísla
             'Change decimal separator
             For i = 0 To listOfCharSeparator.Length - 1
                 strText = strText.Replace(listOfCharSeparator(i), strSeparator)
-                If Double.TryParse(strText, f0) Then
+                If Double.TryParse(strText, Globalization.NumberStyles.Float, Globalization.CultureInfo.CurrentCulture, f0) Then
                     Exit For
                 End If
             Next

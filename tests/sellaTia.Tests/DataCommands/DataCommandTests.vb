@@ -711,6 +711,25 @@ Namespace DataCommands
         End Sub
 
         <Fact>
+        Public Sub TableStructure_ADefaultTypedWithADecimalComma_IsReadAsADecimal_UnderAnEnglishCulture()
+            Table("wells", enumFeatureType.Point, "depth", GetType(Double))
+            Dim frm As New unEdFrmColumnStructure With {.TableName = "wells", .FieldName = "depth"}
+            Assert.True(frm.PrepareDialogForDisplaying())
+            opened.Add(frm)
+            frm.Show()
+            Dim culture As Globalization.CultureInfo = Threading.Thread.CurrentThread.CurrentCulture
+            Threading.Thread.CurrentThread.CurrentCulture = New Globalization.CultureInfo("en-US")
+            Try
+                frm.txtAdjDefaultValue.Text = "0,5"
+                frm.cmdApply.PerformClick()
+            Finally
+                Threading.Thread.CurrentThread.CurrentCulture = culture
+            End Try
+            ' "0,5" is half a metre, not 5 read with "," as the thousands separator.
+            Assert.Equal(0.5, objTables("wells").DataTable.Columns("depth").DefaultValue)
+        End Sub
+
+        <Fact>
         Public Sub DataTransfer_ACaseListSavedAfterAnotherPairIsSelected_GoesToThePairItWasOpenedFor()
             Table("survey", enumFeatureType.Point, "kind", GetType(String))
             Add("survey", "S1", 1, 2).DataRow("kind") = "MH"
