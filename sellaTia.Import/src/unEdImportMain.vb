@@ -1230,20 +1230,21 @@ Module unEdImportMain
     End Function
 
     ''' <summary>
-    ''' Returns text, not a number. Text that already parses is returned unchanged. Otherwise ".",
-    ''' "," and "#" are replaced in turn by the culture separator, stopping at the first form that
-    ''' parses; the replacements accumulate. With "," as separator, "3#75" becomes "3,75". Text that
-    ''' never parses comes back with all three replacements applied.
+    ''' Returns text, not a number. Text that already parses without thousands separators (so "0,5"
+    ''' under en-US is not 5) is returned unchanged. Otherwise ".", "," and "#" are replaced in turn
+    ''' by the culture separator, stopping at the first form that parses; the replacements accumulate.
+    ''' With "," as separator, "3#75" becomes "3,75". Text that never parses comes back with all three
+    ''' replacements applied.
     ''' </summary>
     Friend Function StringToNumber(strText As String) As String
         Try
             Dim strDecimalSeparator As String = System.Globalization.CultureInfo.CurrentCulture.NumberFormat.NumberDecimalSeparator
             Dim strNewDecimalSeparators() As String = {".", ",", "#"}
             Dim dblTest As Double = 0.0
-            If Not Double.TryParse(strText, dblTest) Then
+            If Not Double.TryParse(strText, Globalization.NumberStyles.Float, Globalization.CultureInfo.CurrentCulture, dblTest) Then
                 For i As Integer = 0 To strNewDecimalSeparators.Length - 1
                     strText = strText.Replace(strNewDecimalSeparators(i), strDecimalSeparator)
-                    If Double.TryParse(strText, dblTest) Then Exit For
+                    If Double.TryParse(strText, Globalization.NumberStyles.Float, Globalization.CultureInfo.CurrentCulture, dblTest) Then Exit For
                 Next
             End If
         Catch ex As Exception

@@ -153,6 +153,26 @@ Namespace Import
         End Sub
 
         <Fact>
+        Public Sub TextFile_SurveyPointsWithDecimalCommas_ComeInAsDecimals_UnderAnEnglishCulture()
+            Dim txt As String = WriteFile("survey.csv", "id;x;y;z", "P1;100,5;200,25;10,5", "P2;110;210;11")
+            Dim culture As Globalization.CultureInfo = Threading.Thread.CurrentThread.CurrentCulture
+            Threading.Thread.CurrentThread.CurrentCulture = New Globalization.CultureInfo("en-US")
+            Try
+                Using form As New unEdImportTXT() With {.FileName = txt}
+                    form.Show()
+                    form.rbnDelimSemiColon.Checked = True
+                    form.chkFirstLine.Checked = True
+                    form.chbTopologySurveyData.Checked = True
+                    form.OK_Button.PerformClick()
+                End Using
+            Finally
+                Threading.Thread.CurrentThread.CurrentCulture = culture
+            End Try
+            Dim vertex As unEdPoint = objTables("survey").Features(0).GraphicObject.Vertex(0)
+            Assert.Equal({100.5, 200.25, 10.5}, {vertex.X, vertex.Y, vertex.Z})
+        End Sub
+
+        <Fact>
         Public Sub TextFile_PointsWithoutZ_ComeInWithTheirXAndY()
             Dim txt As String = WriteFile("plan.csv", "x;y", "100.5;200.25", "110;210")
             Using form As New unEdImportTXT() With {.FileName = txt}
