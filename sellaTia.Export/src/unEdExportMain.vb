@@ -240,18 +240,18 @@ Module unEdExportMain
     End Function
 
     ''' <summary>
-    ''' Returns text, not a number. Text that already parses is returned unchanged. Otherwise ".",
-    ''' "," and "#" are replaced in turn by the culture separator, stopping at the first form that
-    ''' parses.
+    ''' Returns text, not a number. Text that already parses without thousands separators (so "0,5"
+    ''' under en-US is not 5) is returned unchanged. Otherwise ".", "," and "#" are replaced in turn
+    ''' by the culture separator, stopping at the first form that parses.
     ''' </summary>
     Friend Function StringToNumber(strText As String) As String
         Try
             Dim strDecimalSeparator As String = System.Globalization.CultureInfo.CurrentCulture.NumberFormat.NumberDecimalSeparator
             Dim dblTest As Double = 0.0
-            If Not Double.TryParse(strText, dblTest) Then
+            If Not Double.TryParse(strText, Globalization.NumberStyles.Float, Globalization.CultureInfo.CurrentCulture, dblTest) Then
                 For Each strSeparator As String In {".", ",", "#"}
                     strText = strText.Replace(strSeparator, strDecimalSeparator)
-                    If Double.TryParse(strText, dblTest) Then Exit For
+                    If Double.TryParse(strText, Globalization.NumberStyles.Float, Globalization.CultureInfo.CurrentCulture, dblTest) Then Exit For
                 Next
             End If
         Catch ex As Exception

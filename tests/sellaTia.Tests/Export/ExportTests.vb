@@ -296,6 +296,28 @@ Namespace Export
         End Sub
 
         ''' <summary> Drawn in the table's default look, the pipes take the linetype of their layer, which is dashed. </summary>
+        ''' <summary>
+        ''' A text size ratio written with a decimal comma in unEdExport.xml is read as 0.8 under an English
+        ''' culture, not as 8.
+        ''' </summary>
+        <Fact>
+        Public Sub DxfSettings_ATextRatioWithADecimalComma_IsReadAsADecimal_UnderAnEnglishCulture()
+            Dim settings As String = Path.Combine(unEdExportMain.unEdService.GetDirectoryName_SpecialFolderApplicationData(), "unEdExport.xml")
+            Dim kept() As Byte = If(File.Exists(settings), File.ReadAllBytes(settings), Nothing)
+            Dim ratio As Single = unEdExportMain.DXF_TextWidthHeightRatio
+            Dim culture As Globalization.CultureInfo = Threading.Thread.CurrentThread.CurrentCulture
+            File.WriteAllText(settings, "<settings><DXF_TextWidthHeightRatio value=""0,8"" /></settings>")
+            Threading.Thread.CurrentThread.CurrentCulture = New Globalization.CultureInfo("en-US")
+            Try
+                unEdExportMain.LoadApplicationSettings()
+                Assert.Equal(0.8F, unEdExportMain.DXF_TextWidthHeightRatio)
+            Finally
+                Threading.Thread.CurrentThread.CurrentCulture = culture
+                unEdExportMain.DXF_TextWidthHeightRatio = ratio
+                If kept IsNot Nothing Then File.WriteAllBytes(settings, kept) Else File.Delete(settings)
+            End Try
+        End Sub
+
         <Fact>
         Public Sub DxfExport_DrawsTheDefaultLookByLayer()
             CType(objTables("k_usek").DefaultStyle, IGraphicObjectEdgeStyle).Pen.DashStyle = Drawing.Drawing2D.DashStyle.Dash
