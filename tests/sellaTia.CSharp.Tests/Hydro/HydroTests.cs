@@ -319,6 +319,36 @@ namespace sellaTia.CSharp.Tests.Hydro
         }
 
         [Fact]
+        public void BlockRainDatabase_WithDecimalCommas_IsReadAsDecimals_UnderAnEnglishCulture()
+        {
+            // A database saved under a comma culture, as the save writes it, loaded under an English one.
+            string file = Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.Personal), "BraraRex 4.x", "RationalMethod", "BlockRainDatabase.xml");
+            byte[] kept = File.Exists(file) ? File.ReadAllBytes(file) : null;
+            Directory.CreateDirectory(Path.GetDirectoryName(file));
+            File.WriteAllText(file, "<database><block_rain_set name=\"Praha\"><periodicity value=\"0,5\">"
+                + "<duration value=\"10\">150,5</duration><duration value=\"20\">100,5</duration></periodicity></block_rain_set></database>");
+            CultureInfo culture = Thread.CurrentThread.CurrentCulture;
+            try
+            {
+                MainWindow.NewProject();
+                sellaTiaObvebexBlockRainMethod.BlockRainDatabase = null;
+                sellaTiaObvebexBlockRainDatabase form = new sellaTiaObvebexBlockRainDatabase();
+                form.Show();
+                Thread.CurrentThread.CurrentCulture = new CultureInfo("en-US");
+                Click(form, "toolLoad_Click");
+                Thread.CurrentThread.CurrentCulture = culture;
+                KeyValuePair<float, List<System.Drawing.PointF>> period = sellaTiaObvebexBlockRainMethod.BlockRainDatabase["Praha"].Single();
+                Assert.Equal(0.5f, period.Key);
+                Assert.Equal(new[] { 150.5f, 100.5f }, period.Value.Select(p => p.Y));
+            }
+            finally
+            {
+                Thread.CurrentThread.CurrentCulture = culture;
+                if (kept != null) File.WriteAllBytes(file, kept); else File.Delete(file);
+            }
+        }
+
+        [Fact]
         public void BlockRainDatabase_IsSavedWithALocationThatHasNoReturnPeriod()
         {
             // A location whose last return period was deleted is stored with none.
