@@ -180,23 +180,23 @@ namespace sellaTia.Common
         }
 
         /// <summary>
-        /// Tries the text as a number in the current culture. On failure it replaces ".", "," and
-        /// then "#" in turn with the current separator, stopping at the first form that parses.
-        /// Example: "2.5" under a comma culture becomes "2,5". Text that never parses is returned
-        /// after all three replacements.
+        /// Tries the text as a number in the current culture, without thousands separators (so "0,5"
+        /// under en-US is not 5). On failure it replaces ".", "," and then "#" in turn with the
+        /// current separator, stopping at the first form that parses. Example: "2.5" under a comma
+        /// culture becomes "2,5". Text that never parses is returned after all three replacements.
         /// </summary>
         internal static string StringToNumber(string strText)
         {
             string CurrentSeparator = CultureInfo.CurrentCulture.NumberFormat.NumberDecimalSeparator;
             string[] NumberSeparators = { ".", ",", "#" };
             double number = 0.0;
-            if (!double.TryParse(strText, out number))
+            if (!double.TryParse(strText, System.Globalization.NumberStyles.Float, System.Globalization.CultureInfo.CurrentCulture, out number))
             {
                 int i = 0, iend = NumberSeparators.Length;
                 for (i = 0; i < iend; i++)
                 {
                     strText = strText.Replace(NumberSeparators[i], CurrentSeparator);
-                    if (double.TryParse(strText, out number))
+                    if (double.TryParse(strText, System.Globalization.NumberStyles.Float, System.Globalization.CultureInfo.CurrentCulture, out number))
                     {
                         break;
                     }

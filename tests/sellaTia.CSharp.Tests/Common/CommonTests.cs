@@ -269,6 +269,27 @@ namespace sellaTia.CSharp.Tests.Common
         }
 
         [Fact]
+        public void TimeSeries_MouseFileWithDecimalCommas_IsReadAsDecimals_UnderAnEnglishCulture()
+        {
+            string file = Path.GetTempFileName();
+            File.WriteAllText(file, string.Join(Environment.NewLine, "2004 05 17 12 45 00   49,15", "2004 05 17 12 50 00   49,25",
+                "2004 05 17 12 55 00   49,35", "2004 05 17 13 00 00   49,45"));
+            List<double> x = null, y = null;
+            CultureInfo culture = Thread.CurrentThread.CurrentCulture;
+            Thread.CurrentThread.CurrentCulture = new CultureInfo("en-US");
+            try
+            {
+                Assert.True(Data.OpenFileOfTimeSeries(file, ref x, ref y));
+            }
+            finally
+            {
+                Thread.CurrentThread.CurrentCulture = culture;
+            }
+            // "49,15" is 49.15, not 4915 read with "," as the thousands separator.
+            Assert.Equal(new[] { 49.15, 49.25, 49.35, 49.45 }, y);
+        }
+
+        [Fact]
         public void TimeSeries_HeaderlessAndDsf0Files_KeepEveryRow()
         {
             string headerless = Path.GetTempFileName(), dsf0 = Path.GetTempFileName();
