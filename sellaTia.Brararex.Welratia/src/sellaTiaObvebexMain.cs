@@ -304,7 +304,7 @@ namespace sellaTia.Brararex.Welratia
             {
                 // K nahrazování desetinné tečky (" , ") v textu :
                 double dval = 0;
-                if (double.TryParse(strText, out dval) == false)
+                if (double.TryParse(strText, NumberStyles.Float, CultureInfo.CurrentCulture, out dval) == false)
                 {
                     // budeme zkoušet čárku místo tečky
                     string strChar = CultureInfo.CurrentCulture.NumberFormat.NumberDecimalSeparator;
@@ -313,7 +313,7 @@ namespace sellaTia.Brararex.Welratia
                     {
                         if (strText.Contains(strChars[i]))
                             strText = strText.Replace(strChars[i], strChar);
-                        if (double.TryParse(strText, out dval))
+                        if (double.TryParse(strText, NumberStyles.Float, CultureInfo.CurrentCulture, out dval))
                             break;
                     }
                 }
