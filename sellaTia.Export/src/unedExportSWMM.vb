@@ -1205,6 +1205,9 @@ Friend Module unEdExportSWMM
                         Dim cnd_InOffset As Single = 0
                         Dim cnd_OutOffset As Single = 0
                         Dim cnd_NodeInvert As Single = 0
+                        ' A river reach (r_reach) keeps its length in the column length and has
+                        ' no material, inlet or outlet level columns.
+                        Dim col_Length As String = If(sTableUsek.Name.Equals("r_reach"), "length", "delka")
                         'Pocet vytvaranych radku v dxfu
                         Dim intNumber As Integer = al_Features.Count - 1
                         'Hlidani procent cisla uz zapsanych
@@ -1238,9 +1241,9 @@ Friend Module unEdExportSWMM
                                        ift.ToConnection.IsValid Then
                                         cnd_ToNode = ift.ToConnection.FeatureID
                                     End If
-                                    If Not ift.DataRow.Item("delka") Is System.DBNull.Value Then
+                                    If Not ift.DataRow.Item(col_Length) Is System.DBNull.Value Then
                                         'Jestli mame vyplnené pole
-                                        cnd_Length = CSng(ift.DataRow.Item("delka"))
+                                        cnd_Length = CSng(ift.DataRow.Item(col_Length))
                                     Else
                                         cnd_Length = 0
                                     End If
@@ -1248,7 +1251,7 @@ Friend Module unEdExportSWMM
                                     ' material, or when its material name does not match
                                     ' exactly one row of c_material.
                                     cnd_Manning = 0.014
-                                    If Not ift.DataRow.Item("c_material") Is System.DBNull.Value Then
+                                    If ift.DataRow.Table.Columns.Contains("c_material") AndAlso Not ift.DataRow.Item("c_material") Is System.DBNull.Value Then
                                         ' Single quotes in the material name are doubled, so
                                         ' that a name such as A'B stays one literal inside the
                                         ' DataTable.Select filter.
@@ -1261,7 +1264,7 @@ Friend Module unEdExportSWMM
                                         End If
                                     End If
 
-                                    If Not ift.DataRow.Item("vtok") Is System.DBNull.Value Then
+                                    If ift.DataRow.Table.Columns.Contains("vtok") AndAlso Not ift.DataRow.Item("vtok") Is System.DBNull.Value Then
                                         'Jestli mame vyplnené pole
                                         cnd_InOffset = CSng(ift.DataRow.Item("vtok"))
 
@@ -1282,11 +1285,12 @@ Friend Module unEdExportSWMM
                                             End If
                                         End If
                                     Else
-                                        ' An empty vtok is also written as the placeholder *.
+                                        ' An empty or missing vtok is also written as the
+                                        ' placeholder *.
                                         cnd_InOffset = Single.NaN
                                     End If
 
-                                    If Not ift.DataRow.Item("vytok") Is System.DBNull.Value Then
+                                    If ift.DataRow.Table.Columns.Contains("vytok") AndAlso Not ift.DataRow.Item("vytok") Is System.DBNull.Value Then
                                         'Jestli mame vyplnené pole
                                         cnd_OutOffset = CSng(ift.DataRow.Item("vytok"))
 

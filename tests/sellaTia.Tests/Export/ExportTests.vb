@@ -117,12 +117,20 @@ Namespace Export
             Assert.Equal(2, root.Element("pipes").Elements.Count)
         End Sub
 
+        ''' <summary> Beside the sewer, river reach R1 (100 m) from RJ1 to RJ2 goes out as a conduit with the transect of XS1, the section on RJ1: bed 100 there, banks XL and XR at 103, 10 m either side. </summary>
         <Fact>
         Public Sub SwmmExport_HoldsEveryNodeLinkAndCatchment()
+            For Each j As String() In {({"RJ1", "2", "0", "300", " c_r_cross_section=XS1"}), ({"XL", "3", "0", "290", " c_r_cross_section=XS1"}), ({"XR", "4", "0", "310", " c_r_cross_section=XS1"}), ({"RJ2", "2", "100", "300", ""})}
+                ExportProject.AddFeature("r_junction", enumGraphicObjectType.POINT, j(0), "dno=100" & j(4), CDbl(j(2)), CDbl(j(3))).SubType = CInt(j(1))
+            Next
+            Dim section As IFeature = ExportProject.AddFeature("r_cross_section", enumGraphicObjectType.UsekObjekt, "XS1", "", 0, 290, 0, 300, 0, 310)
+            section.GraphicObject.Vertexes.ForEach(Sub(v) v.Z = If(v.Y = 300, 100, 103))
+            ExportProject.Connect(ExportProject.AddFeature("r_reach", enumGraphicObjectType.UsekObjekt, "R1", "length=100", 0, 300, 100, 300), "r_junction", "RJ1", "r_junction", "RJ2")
             unEdExportSWMM.SaveSWMM_INPFile(Output("sewer.inp"), False)
             Dim inp As String = File.ReadAllText(Output("sewer.inp"))
             For Each row As String In {"\[JUNCTIONS\][^\[]*N1\s+102.00[^\[]*N2\s+101.75[^\[]*N3\s+101.50", "\[CONDUITS\][^\[]*P1\s+N1\s+N2\s+50.00[^\[]*P2\s+N2\s+N3",
-                                       "\[XSECTIONS\][^\[]*P1\s+CIRCULAR\s+0.300", "\[SUBCATCHMENTS\][^\[]*C1\s+\S+\s+N1\s+0.5"}
+                                       "\[XSECTIONS\][^\[]*P1\s+CIRCULAR\s+0.300", "\[SUBCATCHMENTS\][^\[]*C1\s+\S+\s+N1\s+0.5",
+                                       "\[CONDUITS\][^\[]*R1\s+RJ1\s+RJ2\s+100.00\s+0.0140\s+\*\s+\*", "\[XSECTIONS\][^\[]*R1\s+IRREGULAR\s+XS1"}
                 Assert.Matches(row, inp)
             Next
         End Sub
