@@ -1931,7 +1931,7 @@ Friend Module unEdExportSWMM
 
     ''' <summary>
     ''' Writes one transect per enabled reach. Each transect has an NC line with roughness
-    ''' values, an XC line with the name, point count and bank stations, and GR lines with
+    ''' values, an X1 line with the name, point count and bank stations, and GR lines with
     ''' station-elevation pairs. When the name matches no feature in r_cross_section, a fixed
     ''' six-point section with banks at stations 10 and 30 is written under that name.
     ''' </summary>
@@ -2006,18 +2006,18 @@ Friend Module unEdExportSWMM
 
                                             'Definition of channel section.
                                             ' NC is starting line for definition the roughness number
-                                            inp_sb.AppendLine(String.Format("NC{0,-10}{1,-10}{2,-10}",
+                                            inp_sb.AppendLine(String.Format("NC {0,-10}{1,-10}{2,-10}",
                                                             0.1,                    'Left over bank
                                                              0.02,
                                                              0.1                    'Right over bank
                                                              ))
 
-                                            ' XC is starting line for definition of cross section geometry
+                                            ' X1 is starting line for definition of cross section geometry
                                             '   1.columb - NAME
                                             '   2.columb - Number of GR pair line which contains a values
                                             '   3.columb - left bank x-coordinates (High elevation)
                                             '   4.columb - right bank x-coordinates  (High elevation)
-                                            inp_sb.AppendLine(String.Format("XC{0,-40}{1,-10}{2,-10:#0.000}{3,-10:#0.000}0 0 0 0 0 0",
+                                            inp_sb.AppendLine(String.Format("X1 {0,-40}{1,-10}{2,-10:#0.000}{3,-10:#0.000}0 0 0 0 0 0",
                                                             TS_Name,
                                                             TS_sta.Count,
                                                             TS_sta(TS_index_h),
@@ -2034,7 +2034,7 @@ Friend Module unEdExportSWMM
                                             grLine = 0
                                             ' The first GR line is opened here without a line
                                             ' break, so the loop can keep appending pairs to it.
-                                            inp_sb.Append("GR")    'Zacatek noveho radku
+                                            inp_sb.Append("GR ")    'Zacatek noveho radku
                                             For j As Integer = 0 To TS_sta.Count - 1
                                                 ' A GR line holds at most five pairs, and the sixth
                                                 ' pair starts a new GR line. Example: 12 points give
@@ -2046,7 +2046,7 @@ Friend Module unEdExportSWMM
                                                 Else
                                                     grLine = 0
                                                     inp_sb.AppendLine(String.Empty)
-                                                    inp_sb.Append(String.Format("GR{0,-10:#0.000}{1,-10:#0.000}",
+                                                    inp_sb.Append(String.Format("GR {0,-10:#0.000}{1,-10:#0.000}",
                                                      TS_sta(j),
                                                      TS_td(j)))
                                                 End If
@@ -2060,14 +2060,14 @@ Friend Module unEdExportSWMM
                                         End If 'Je profil definován v Cross_Section
                                     Else
                                         'Konstantni vychoziposunuti RX TH
-                                        inp_sb.AppendLine(String.Format("NC{0,-10}{1,-10}{2,-10}",
+                                        inp_sb.AppendLine(String.Format("NC {0,-10}{1,-10}{2,-10}",
                                                         0.1,                    'Left over bank
                                                          0.02,
                                                          0.1                    'Right over bank
                                                          ))
 
                                         '           NAME     Pocet profilu           Lsta            Rsta
-                                        inp_sb.AppendLine(String.Format("XC{0,-40}{1,-10}{2,-10}{3,-10}0 0 0 0 0 0",
+                                        inp_sb.AppendLine(String.Format("X1 {0,-40}{1,-10}{2,-10}{3,-10}0 0 0 0 0 0",
                                                         TS_Name,
                                                         6,
                                                         10,
@@ -2077,7 +2077,7 @@ Friend Module unEdExportSWMM
                                         'from 1 column to column 2.x * X. columb
                                         'X.columb is left station
                                         'X.+1.columb is left elevation
-                                        inp_sb.AppendLine(String.Format("GR{0,-10}{1,-10}{2,-10}{3,-10}{4,-10}{5,-10}{6,-10}{7,-10}{8,-10}{9,-10}{10,-10}{11,-10}",
+                                        inp_sb.AppendLine(String.Format("GR {0,-10}{1,-10}{2,-10}{3,-10}{4,-10}{5,-10}{6,-10}{7,-10}{8,-10}{9,-10}{10,-10}{11,-10}",
                                                         0.0,
                                                         400,
                                                         10.0,
