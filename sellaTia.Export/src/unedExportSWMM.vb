@@ -1932,7 +1932,7 @@ Friend Module unEdExportSWMM
     ''' <summary>
     ''' Writes one transect per enabled reach. Each transect has an NC line with roughness
     ''' values, an X1 line with the name, point count and bank stations, and GR lines with
-    ''' station-elevation pairs. When the name matches no feature in r_cross_section, a fixed
+    ''' elevation-station pairs. When the name matches no feature in r_cross_section, a fixed
     ''' six-point section with banks at stations 10 and 30 is written under that name.
     ''' </summary>
     Private Sub WriteSection_TRANSECTS(ByRef inp_sb As Text.StringBuilder,
@@ -2025,11 +2025,11 @@ Friend Module unEdExportSWMM
                                                              ))
 
                                             ' from 1 column to column 2.x * X. columb
-                                            ' X.columb is left station
-                                            ' X.+1.columb is left elevation
-                                            ' GR is starting line for definition of Station-Elevation pairs (TD-Stage)
-                                            '   2.(X) - left station (sta1_w)
-                                            '   3.(+1) - left stage in station 1 (td1_w)
+                                            ' X.columb is left elevation
+                                            ' X.+1.columb is left station
+                                            ' GR is starting line for definition of Elevation-Station pairs (Stage-TD)
+                                            '   2.(X) - left stage in station 1 (td1_w)
+                                            '   3.(+1) - left station (sta1_w)
 
                                             grLine = 0
                                             ' The first GR line is opened here without a line
@@ -2041,14 +2041,14 @@ Friend Module unEdExportSWMM
                                                 ' lines of 5, 5 and 2 pairs.
                                                 If grLine < 5 Then
                                                     inp_sb.Append(String.Format("{0,-10:#0.000}{1,-10:#0.000}",
-                                                     TS_sta(j),
-                                                     TS_td(j)))
+                                                     TS_td(j),
+                                                     TS_sta(j)))
                                                 Else
                                                     grLine = 0
                                                     inp_sb.AppendLine(String.Empty)
                                                     inp_sb.Append(String.Format("GR {0,-10:#0.000}{1,-10:#0.000}",
-                                                     TS_sta(j),
-                                                     TS_td(j)))
+                                                     TS_td(j),
+                                                     TS_sta(j)))
                                                 End If
 
 
@@ -2075,21 +2075,21 @@ Friend Module unEdExportSWMM
                                                          ))
 
                                         'from 1 column to column 2.x * X. columb
-                                        'X.columb is left station
-                                        'X.+1.columb is left elevation
+                                        'X.columb is left elevation
+                                        'X.+1.columb is left station
                                         inp_sb.AppendLine(String.Format("GR {0,-10}{1,-10}{2,-10}{3,-10}{4,-10}{5,-10}{6,-10}{7,-10}{8,-10}{9,-10}{10,-10}{11,-10}",
-                                                        0.0,
                                                         400,
-                                                        10.0,
+                                                        0.0,
                                                         399,
+                                                        10.0,
+                                                        395,
                                                         15.0,
                                                         395,
                                                         25.0,
-                                                        395,
-                                                        30.0,
                                                         399,
-                                                        40,
-                                                        400
+                                                        30.0,
+                                                        400,
+                                                        40
                                                          ))
                                     End If 'Je profil definován v Cross_Section
 
