@@ -2008,8 +2008,8 @@ Friend Module unEdExportSWMM
                                             ' NC is starting line for definition the roughness number
                                             inp_sb.AppendLine(String.Format("NC {0,-10}{1,-10}{2,-10}",
                                                             0.1,                    'Left over bank
-                                                             0.02,
-                                                             0.1                    'Right over bank
+                                                            0.1,                    'Right over bank
+                                                            0.02                    'Channel
                                                              ))
 
                                             ' X1 is starting line for definition of cross section geometry
@@ -2062,8 +2062,8 @@ Friend Module unEdExportSWMM
                                         'Konstantni vychoziposunuti RX TH
                                         inp_sb.AppendLine(String.Format("NC {0,-10}{1,-10}{2,-10}",
                                                         0.1,                    'Left over bank
-                                                         0.02,
-                                                         0.1                    'Right over bank
+                                                        0.1,                    'Right over bank
+                                                        0.02                    'Channel
                                                          ))
 
                                         '           NAME     Pocet profilu           Lsta            Rsta
