@@ -2017,11 +2017,13 @@ Friend Module unEdExportSWMM
                                             '   2.columb - Number of GR pair line which contains a values
                                             '   3.columb - left bank x-coordinates (High elevation)
                                             '   4.columb - right bank x-coordinates  (High elevation)
+                                            ' Without a marked bank, the first or last station
+                                            ' bounds the channel.
                                             inp_sb.AppendLine(String.Format("X1 {0,-40}{1,-10}{2,-10:#0.000}{3,-10:#0.000}0 0 0 0 0 0",
                                                             TS_Name,
                                                             TS_sta.Count,
-                                                            TS_sta(TS_index_h),
-                                                             TS_sta(TS_index_h2)
+                                                            TS_sta(If(TS_index_h < 0, 0, TS_index_h)),
+                                                             TS_sta(If(TS_index_h2 < 0, TS_sta.Count - 1, TS_index_h2))
                                                              ))
 
                                             ' from 1 column to column 2.x * X. columb

@@ -117,10 +117,10 @@ Namespace Export
             Assert.Equal(2, root.Element("pipes").Elements.Count)
         End Sub
 
-        ''' <summary> Beside the sewer, river reach R1 (100 m) from RJ1 to RJ2 goes out as a conduit with the transect of XS1, the section on RJ1: bed 100 there, banks XL and XR at 103, 10 m either side. </summary>
+        ''' <summary> Beside the sewer, river reach R1 (100 m) from RJ1 to RJ2 goes out as a conduit with the transect of XS1, the section on RJ1: bed 100 there, 103 at its ends, 10 m either side, with no bank marked, so that the whole section is channel. </summary>
         <Fact>
         Public Sub SwmmExport_HoldsEveryNodeLinkAndCatchment()
-            For Each j As String() In {({"RJ1", "2", "0", "300", " c_r_cross_section=XS1"}), ({"XL", "3", "0", "290", " c_r_cross_section=XS1"}), ({"XR", "4", "0", "310", " c_r_cross_section=XS1"}), ({"RJ2", "2", "100", "300", ""})}
+            For Each j As String() In {({"RJ1", "2", "0", "300", " c_r_cross_section=XS1"}), ({"RJ2", "2", "100", "300", ""})}
                 ExportProject.AddFeature("r_junction", enumGraphicObjectType.POINT, j(0), "dno=100" & j(4), CDbl(j(2)), CDbl(j(3))).SubType = CInt(j(1))
             Next
             Dim section As IFeature = ExportProject.AddFeature("r_cross_section", enumGraphicObjectType.UsekObjekt, "XS1", "", 0, 290, 0, 300, 0, 310)
