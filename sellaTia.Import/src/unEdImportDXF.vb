@@ -1310,11 +1310,10 @@ Module unEdImportDXF
                 End If
             Loop Until Code = 0
             '
-            If tmpEntity.closed = True AndAlso last_bulge <> 0.0F Then
+            If tmpEntity.closed = True AndAlso bulge <> 0.0F Then
                 ' For a closed outline, the closing segment from the last vertex back to the first
-                ' is bent with last_bulge, the value saved when the last vertex's code 10 was
-                ' read.
-                Dim tmpVerts As List(Of TypeLib.unEdPoint) = GetPointsOfBulge(tmpEntity.Vertexes.Item(tmpEntity.Vertexes.Count - 1), tmpEntity.Vertexes.Item(0), last_bulge)
+                ' is bent with bulge, the code 42 read after the last vertex.
+                Dim tmpVerts As List(Of TypeLib.unEdPoint) = GetPointsOfBulge(tmpEntity.Vertexes.Item(tmpEntity.Vertexes.Count - 1), tmpEntity.Vertexes.Item(0), bulge)
                 For b As Integer = 1 To tmpVerts.Count - 2
                     tmpEntity.Vertexes.Add(tmpVerts.Item(b))
                 Next

@@ -584,6 +584,14 @@ Namespace Import
             Assert.Equal({0.0, 0.0}, {arc.Last.X, arc.Last.Y})
             Assert.All(arc, Sub(p) Assert.InRange(p.Y, -5.01, 0.01))
             Assert.All(arc, Sub(p) Assert.InRange(Math.Sqrt((p.X - 5) ^ 2 + p.Y ^ 2), 4.99, 5.01))
+            ' closed, the bulge on its last vertex: the closing segment back to the first is the same half circle
+            MainWindow.Form().LoadNewEmptyProject()
+            unEdImportDXF.OpenDXFFile(WriteFile("ring.dxf", "0", "SECTION", "2", "ENTITIES",
+                                                "0", "LWPOLYLINE", "8", "kerb", "90", "2", "70", "1", "10", "0", "20", "0", "10", "10", "20", "0", "42", "-1",
+                                                "0", "ENDSEC", "0", "EOF"), enumDataSourceType.FILE, True)
+            Dim ring As List(Of unEdPoint) = TableEndingWith("_POLYGON").Features.Single.GraphicObject.Vertexes
+            Assert.InRange(ring.Min(Function(p) p.Y), -5.01, -4.99)
+            Assert.All(ring, Sub(p) Assert.InRange(Math.Sqrt((p.X - 5) ^ 2 + p.Y ^ 2), 4.99, 5.01))
         End Sub
 
         <Fact>
