@@ -412,10 +412,10 @@ Module unEdImportEPANET
                         objFeature.SubType = enumFeatureSubTypeBod.nadrz
                         sDataRow = objFeature.DataRow
                         dValue = StringToNumber(arrLine(1))
-                        sDataRow.Item("tlak_vyska") = dValue
                         If SI_Units = False Then
                             dValue = dValue * foot_to_meter
                         End If
+                        sDataRow.Item("tlak_vyska") = dValue
                         If arrLine.Length > 2 Then
                             ' The third token is either the head pattern ID or a comment
                             ' starting with ';'.
@@ -523,10 +523,10 @@ Module unEdImportEPANET
                             ' foot_to_meter, not the inch conversion used for pipes.
                             sDataRow.Item("prumer") = dValue
                             dValue = StringToNumber(arrLine(6))
-                            sDataRow.Item("min_objem") = dValue
                             If SI_Units = False Then
                                 dValue = dValue * cubic_foot_to_meter
                             End If
+                            sDataRow.Item("min_objem") = dValue
                             If arrLine.Length > 7 Then
                                 sDataRow.Item("c_hV_nazev") = arrLine(7)
                             End If

@@ -239,6 +239,10 @@ Namespace Import
 
         <Fact>
         Public Sub Epanet_Inp_FillsTheWaterNetworkTables()
+            ' US flow units: the reservoir head in feet and the tank's minimum volume in cubic feet are stored in metres
+            unEdImportEPANET.OpenINPFile(WriteFile("us.inp", "[OPTIONS]", "UNITS GPM", "[RESERVOIRS]", "R1 100", "[TANKS]", "T1 100 5 0 20 50 1000", "[END]"))
+            Assert.Equal({30.48, 28.3168}, {Math.Round(CDbl(objTables("v_nadrz").Feature("R1").DataRow("tlak_vyska")), 4), Math.Round(CDbl(objTables("v_nadrz").Feature("T1").DataRow("min_objem")), 4)})
+            MainWindow.Form().LoadNewEmptyProject()
             Dim inp As String = WriteFile("net.inp", "[OPTIONS]", "UNITS LPS", "", "[JUNCTIONS]", "J1 100 2.5", "J2 95",
                                           "[RESERVOIRS]", "R1 120", "[PIPES]", "P1 R1 J1 500 150 100 0 Open", "P2 J1 J2 300 100 100 0 Open", "P3 J1 X9 300 100 100 0 Open",
                                           "[COORDINATES]", "R1 0 0", "J1 100 0", "J2 100 50", "[END]")
