@@ -21,9 +21,8 @@ Module unEdImportEPANET
     ''' </summary>
     Private Const cubic_foot_to_meter As Single = 0.028316846
     ''' <summary>
-    ''' SI_Units and FlowUnits are module state set only by a UNITS line. They are not reset
-    ''' when a new import starts, so a file without UNITS is read with the units of the previous
-    ''' import in the same session, or LPS if there was none.
+    ''' SI_Units and FlowUnits are module state set by a UNITS line. Each import starts from
+    ''' LPS, so a file without UNITS is read in LPS.
     ''' </summary>
     Private SI_Units As Boolean = True
     ''' <summary>
@@ -55,6 +54,8 @@ Module unEdImportEPANET
     ''' </summary>
     Friend Sub OpenINPFile(ByVal strFile As String)
         Try
+            SI_Units = True
+            FlowUnits = "LPS"
             Dim arr() As String = GetTextFileContentAsStringArray(strFile)
             ' A file with no lines or one line imports nothing and leaves the settings file
             ' untouched.

@@ -471,6 +471,8 @@ Namespace Import
         ''' </summary>
         <Fact>
         Public Sub Epanet_Inp_InANewProject_KeepsDemandsPipeEndsAndPumpCurves()
+            ' a US-units file before: the next file, which names no units, is not read in US units
+            unEdImportEPANET.OpenINPFile(WriteFile("us.inp", "[OPTIONS]", "UNITS GPM", "[JUNCTIONS]", "U1 100", "[END]"))
             MainWindow.Form().LoadNewEmptyProject()
             unEdImportEPANET.OpenINPFile(WriteFile("town.inp", "[JUNCTIONS]", "J1 100 1", "J2 95", "[RESERVOIRS]", "R1 90", "[PIPES]", "P1 J1 J2 300 150 100 0 Open",
                                                    "[PUMPS]", "U1 R1 J1 HEAD C1", "[CURVES]", ";PUMP: C1", "C1 0 80", "C1 8 60", "C1 14 30",
