@@ -1448,18 +1448,18 @@ namespace sellaTia.LongProfile
         /// </summary>
         private void RecomputeStationning()
         {
-            // Rebuilds the path from the links the user picked. Node stationing, LinkIn/LinkOut
-            // and node links are cleared first, then the picked links are reordered into one
-            // chain. Then the in/out links are reassigned and the stationing is accumulated from
-            // the first link's EndNode by walking LinkIn backwards. The order matters because each
-            // step reads what the step before it wrote.
+            // Rebuilds the path from the links the user picked. Node stationing, the nodes'
+            // side-link lists and the links' connected nodes are cleared first, then the picked
+            // links are reordered into one chain. Then the in/out links are reassigned and the
+            // stationing is accumulated from the first link's EndNode by walking LinkIn backwards.
+            // The order matters because each step reads what the step before it wrote.
             if (this.LongitudinalSectionDefinition.Count > 0)
             {
                 #region Clears stationing values of nodes.
                 sellaTiaLPMain.ListOfNodes_NullStationing(ref this.ListOfNodes);
                 #endregion
 
-                #region Clears LinkIn and LinkOut values the node objects.
+                #region Clears the side-link lists of the node objects.
                 sellaTiaLPMain.ListOfNodes_ClearConnectedLinksList(ref this.ListOfNodes);
                 #endregion
 
@@ -1536,10 +1536,15 @@ namespace sellaTia.LongProfile
                 #endregion
 
                 #region Assign LinkIn and LinkOut values the node objects.
-                // Only links off the path are attached here. A node's first link in each direction
-                // becomes its LinkIn or LinkOut, and every later one goes to its side-link list.
-                // Path links already set LinkIn/LinkOut through AddSectionLink, so they are not
-                // touched again.
+                // Path links are set first, as a side link updated since (LinkUpdate) may hold a
+                // path node's LinkIn or LinkOut. Then a node's first off-path link in each
+                // direction becomes its LinkIn or LinkOut, and every later one goes to its
+                // side-link list.
+                foreach (cLink LOC_link in this.LongitudinalSectionDefinition)
+                {
+                    LOC_link.StartNode.LinkOut = LOC_link;
+                    LOC_link.EndNode.LinkIn = LOC_link;
+                }
                 foreach (cLink LOC_link in this.ListOfLinks)
                 {
                     if (!this.LongitudinalSectionDefinition.Contains(LOC_link))

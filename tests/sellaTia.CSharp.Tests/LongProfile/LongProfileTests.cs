@@ -54,6 +54,13 @@ namespace sellaTia.CSharp.Tests.LongProfile
             Assert.Contains("250.00", dxf);
             Assert.Contains("249.50", dxf);
             Assert.Contains("249.00", dxf);
+
+            // A bypass pipe S1 -> S3, updated as a side pipe after the path, stays a side link.
+            lp.LinkAdd("L3", "S1", "S3", 2.0f, 2.3f, 0.3f, 0.3f, 0);
+            lp.LinkUpdate("L3", "S1", "S3");
+            lp.RedrawCanvas(new Rectangle(0, 0, 1000, 700));
+            Assert.Equal(170.0f, (float)lp.GetNodeAttribute("S2", "Stationing"), 3);
+            Assert.Equal(220.0f, (float)lp.GetNodeAttribute("S1", "Stationing"), 3);
         }
 
         [Fact]
