@@ -130,6 +130,8 @@ Friend Module sellaTiaDMTGeoTiff
         End If
 
         If pt_array IsNot Nothing Then pt_array = Nothing
+        Compression = 1
+        TileWidth = 0
         If ListOfDE IsNot Nothing Then
             ListOfDE.Clear()
             ListOfDE = Nothing
@@ -288,7 +290,7 @@ Friend Module sellaTiaDMTGeoTiff
             supported_data = True
         End If
 
-        If supported_data AndAlso ImageLength > 0 AndAlso ImageWidth > 0 AndAlso CLng(ImageLength) * ImageWidth * samples_size_bytes <= bufferFile.Length Then
+        If supported_data AndAlso Compression = 1 AndAlso TileWidth = 0 AndAlso ImageLength > 0 AndAlso ImageWidth > 0 AndAlso CLng(ImageLength) * ImageWidth * samples_size_bytes <= bufferFile.Length Then
             Dim row As Integer = 0
             Dim column As Integer = 0
             'STAGE A- put the points into the list of points

@@ -55,19 +55,25 @@ Namespace DMT
         Public Sub LoadDMTModel_GeoTiff_SingleStripWhoseOffsetAndCountStandInTheEntry()
             Dim file As String = Path.Combine(Path.GetTempPath(), "sellaTia_dmt_strip.tif")
             ' Header; the 2 x 2 heights 1..4 (16 bit) at 8; pixel scale at 16 and tie point at 40; the directory at 88.
-            Using w As New BinaryWriter(IO.File.Create(file))
-                w.Write(New Byte() {73, 73, 42, 0}) : w.Write(88)
-                For Each z As Short In {1, 2, 3, 4} : w.Write(z) : Next
-                For Each d As Double In {10, 10, 0, 0, 0, 0, 100, 220, 0} : w.Write(d) : Next
-                Dim entries()() As Integer = {({256, 3, 1, 2}), ({257, 3, 1, 2}), ({258, 3, 1, 16}), ({273, 4, 1, 8}), ({279, 4, 1, 8}), ({339, 3, 1, 1}), ({33550, 12, 3, 16}), ({33922, 12, 6, 40})}
-                w.Write(CShort(entries.Length))
-                For Each e As Integer() In entries : w.Write(CUShort(e(0))) : w.Write(CShort(e(1))) : w.Write(e(2)) : w.Write(e(3)) : Next
-                w.Write(0)
-            End Using
-            sellaTiaDMTTin.ListOfPoints.Clear()
-            sellaTiaDMTTin.ListOfTriangles.Clear()
-            sellaTiaDMTTin.LoadDMTModel(file)
-            Assert.Equal({"105 215 1", "115 215 2", "105 205 3", "115 205 4"}, sellaTiaDMTTin.ListOfPoints.Select(Function(p) $"{p.X} {p.Y} {p.Z}"))
+            ' An LZW (compression 5) file, or a tiled one (tile width 2, its offset and count in place of the strip's),
+            ' cannot be read and builds no model; the plain file after them, with no compression entry, is read.
+            For Each extra As Integer() In {({259, 3, 1, 5}), ({322, 3, 1, 2}), Nothing}
+                Using w As New BinaryWriter(IO.File.Create(file))
+                    w.Write(New Byte() {73, 73, 42, 0}) : w.Write(88)
+                    For Each z As Short In {1, 2, 3, 4} : w.Write(z) : Next
+                    For Each d As Double In {10, 10, 0, 0, 0, 0, 100, 220, 0} : w.Write(d) : Next
+                    Dim entries()() As Integer = {({256, 3, 1, 2}), ({257, 3, 1, 2}), ({258, 3, 1, 16}), ({273, 4, 1, 8}), ({279, 4, 1, 8}), ({339, 3, 1, 1}), ({33550, 12, 3, 16}), ({33922, 12, 6, 40})}
+                    If extra IsNot Nothing Then entries = entries.Append(extra).ToArray()
+                    If extra IsNot Nothing AndAlso extra(0) = 322 Then entries(3)(0) = 324 : entries(4)(0) = 325
+                    w.Write(CShort(entries.Length))
+                    For Each e As Integer() In entries : w.Write(CUShort(e(0))) : w.Write(CShort(e(1))) : w.Write(e(2)) : w.Write(e(3)) : Next
+                    w.Write(0)
+                End Using
+                sellaTiaDMTTin.ListOfPoints.Clear()
+                sellaTiaDMTTin.ListOfTriangles.Clear()
+                sellaTiaDMTTin.LoadDMTModel(file)
+                Assert.Equal(If(extra Is Nothing, {"105 215 1", "115 215 2", "105 205 3", "115 205 4"}, {}), sellaTiaDMTTin.ListOfPoints.Select(Function(p) $"{p.X} {p.Y} {p.Z}"))
+            Next
         End Sub
 
         <Fact>
