@@ -265,8 +265,8 @@ namespace sellaTia.Brararex.Welratia
             {
                 return;
             }
-            // The whole grid is read back, so every cell must hold a value that parses; the graph
-            // is redrawn only when the row count still matches the arrays.
+            // The whole grid is read back; the graph is redrawn only when the row count still
+            // matches the arrays.
             if (GetDataFromXYZDRTGrid())
             {
                 FillXYZDRTGraph(_mSellaTiaID);
@@ -943,16 +943,18 @@ namespace sellaTia.Brararex.Welratia
         {
             Boolean boolSuccess = false;
             // Reads back only when the grid has one row per vertex; z and distance keep three
-            // decimals, roughness five.
+            // decimals, roughness five. An empty cell or one whose text does not parse keeps its
+            // last value.
             if (XYZGrid.RowCount > 0 && XYZGrid.RowCount == _mX.Length)
             {
                 Int32 count = XYZGrid.RowCount;
+                Double value;
                 for (Int32 i = 0; i < count; i++)
                 {
-                    _mJunction[i] = XYZGrid["junction", i].Value.ToString();
-                    _mZ[i] = Convert.ToSingle(Math.Round(double.Parse(XYZGrid["z", i].Value.ToString()), 3));
-                    _mDistance[i] = Convert.ToSingle(Math.Round(double.Parse(XYZGrid["distance", i].Value.ToString()), 3));
-                    _mRoughness[i] = Math.Round(double.Parse(XYZGrid["roughness", i].Value.ToString()), 5);
+                    _mJunction[i] = Convert.ToString(XYZGrid["junction", i].Value);
+                    if (double.TryParse(Convert.ToString(XYZGrid["z", i].Value), out value)) _mZ[i] = Convert.ToSingle(Math.Round(value, 3));
+                    if (double.TryParse(Convert.ToString(XYZGrid["distance", i].Value), out value)) _mDistance[i] = Convert.ToSingle(Math.Round(value, 3));
+                    if (double.TryParse(Convert.ToString(XYZGrid["roughness", i].Value), out value)) _mRoughness[i] = Math.Round(value, 5);
                     _mType[i] = Int32.Parse(XYZGrid["type", i].Value.ToString());
                 }
                 boolSuccess = true;

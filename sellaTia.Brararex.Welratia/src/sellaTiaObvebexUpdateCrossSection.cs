@@ -228,20 +228,26 @@ namespace sellaTia.Brararex.Welratia
         /// Načte z gridu souřadnice
         /// </summary>
         private void GetCrossSectionDataFromGrid() {
-            // At least three rows are needed. With fewer rows, _mX and _mZ keep their previous
-            // contents, so the chart goes on showing the earlier profile.
+            // At least three rows are needed. With fewer rows, or with an empty cell or one whose
+            // text does not parse, _mX and _mZ keep their previous contents, so the chart goes on
+            // showing the earlier profile.
             if (this.XZGrid.RowCount > 2) { // alespoň tři body
                 int _l_Cnt = this.XZGrid.RowCount;
-                this._mX = new float[_l_Cnt];
-                this._mZ = new float[_l_Cnt];
+                float[] _l_X = new float[_l_Cnt];
+                float[] _l_Z = new float[_l_Cnt];
 
                 for (int Index = 0; Index < _l_Cnt; Index++) {
                     // Values are parsed with the current culture and rounded to three decimals,
-                    // for example 12.34567 becomes 12.346. A cell with a null value or text that
-                    // cannot be parsed throws here.
-                    this._mX[Index] = Convert.ToSingle(Math.Round(Double.Parse(this.XZGrid["X", Index].Value.ToString()), 3));
-                    this._mZ[Index] = Convert.ToSingle(Math.Round(Double.Parse(this.XZGrid["z", Index].Value.ToString()), 3));
+                    // for example 12.34567 becomes 12.346.
+                    double _l_ValueX, _l_ValueZ;
+                    if (!Double.TryParse(Convert.ToString(this.XZGrid["X", Index].Value), out _l_ValueX) || !Double.TryParse(Convert.ToString(this.XZGrid["z", Index].Value), out _l_ValueZ)) {
+                        return;
+                    }
+                    _l_X[Index] = Convert.ToSingle(Math.Round(_l_ValueX, 3));
+                    _l_Z[Index] = Convert.ToSingle(Math.Round(_l_ValueZ, 3));
                 }
+                this._mX = _l_X;
+                this._mZ = _l_Z;
             }
         }
 

@@ -218,6 +218,15 @@ namespace sellaTia.CSharp.Tests.Welratia
             update.Show();
             ZedGraph.IPointList points = update.XZGraph.GraphPane.CurveList[0].Points;
             Assert.Equal(Enumerable.Range(0, profile.Count).Select(i => profile[i]), Enumerable.Range(0, points.Count).Select(i => points[i]));
+
+            // A cell typed with text or cleared, in either grid, leaves the plotted profile as it was.
+            update.XZGrid["z", 1].Value = "abc";
+            update.XZGrid["X", 2].Value = null;
+            Assert.Equal(103.0, update.XZGraph.GraphPane.CurveList[0].Points[1].Y);
+            editor.XYZGrid["z", 1].Value = "abc";
+            editor.XYZGrid["distance", 2].Value = null;
+            editor.XYZGrid["junction", 0].Value = null;
+            Assert.Equal(new[] { 103.0, 102 }, new[] { 1, 2 }.Select(i => editor.XYZGraph.GraphPane.CurveList[0].Points[i].Y));
         }
 
         [Fact]
