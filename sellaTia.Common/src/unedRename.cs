@@ -330,7 +330,12 @@ namespace sellaTia.Common
                     {
                         // The attribute column is looked up by the combo's text, and the offset is
                         // added to its value. For example, an attribute value of 12 with an offset
-                        // of 100 gives 112.
+                        // of 100 gives 112. A feature without a value in the column keeps its name.
+                        if (this.lstFeatures[i].DataRow.IsNull(cbBody.Text))
+                        {
+                            this.lstOldNames.Add(this.lstFeatures[i].sellaTiaID);
+                            continue;
+                        }
                         currentBody = Convert.ToInt32(this.lstFeatures[i].DataRow[cbBody.Text]);
                         currentBody = currentBody + body_start;
                     }

@@ -337,6 +337,26 @@ namespace sellaTia.CSharp.Tests.Common
         }
 
         [Fact]
+        public void Rename_ByAnAttribute_RenamesEveryFeature_AndOneWithoutAValueKeepsItsName()
+        {
+            MainWindow.NewProject();
+            IFeatureTable nodes = NewTable(enumFeatureType.Point, "rename_nodes");
+            nodes.ColumnAdd(new DataColumn("cislo", typeof(int)));
+            List<IFeature> features = new[] { "A", "B", "C" }.Select((id, i) => AddFeature(nodes, id, i, 0)).ToList();
+            features[0].DataRow["cislo"] = 1;
+            features[2].DataRow["cislo"] = 3;
+            using (unedRename dialog = new unedRename())
+            {
+                dialog.ListofFeaturesToRename = features;
+                dialog.Show();
+                ((ComboBox)dialog.Controls.Find("cbBody", true).Single()).SelectedItem = "cislo";
+                ((Button)dialog.Controls.Find("bOK", true).Single()).PerformClick();
+                Assert.Equal(new[] { "X_1_Y", "B", "X_3_Y" }, features.Select(f => f.sellaTiaID));
+                Assert.Equal(new[] { "A", "B", "C" }, dialog.ListofOldNames);
+            }
+        }
+
+        [Fact]
         public void RelationData_HqCurve_IsStoredListedAndReadBack()
         {
             MainWindow.NewProject();
