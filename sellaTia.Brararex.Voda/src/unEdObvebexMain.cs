@@ -1499,8 +1499,6 @@ namespace sellaTia.Brararex.Voda
                         bCreatesNewInVertex = false;
                         for (int j = 0; j < n2; j++)
                         {
-                            // point_in_list is left at the last node tested, not at the vertex.
-                            // The created node below takes this value.
                             point_in_list = ListOfNodes[j].GraphicObject.Vertexes[0];
                             dDist = PointToPointDistance(ListOfPoints[i], point_in_list);
                             if (dDist < RV)
@@ -1521,6 +1519,7 @@ namespace sellaTia.Brararex.Voda
                             else
                             {
                                 // create node
+                                point_in_list = ListOfPoints[i];
                                 List<unEdPoint> lstPts = new List<unEdPoint>();
                                 lstPts.Add(point_in_list);
                                 
@@ -1548,8 +1547,6 @@ namespace sellaTia.Brararex.Voda
                                         sellaTiaObvebexAttributes.SetNodeTerrain(ref oF, int.MaxValue);
                                     }
                                     
-                                    // lstPts holds the same point object as the node list. The new
-                                    // node shares that instance; it is not copied.
                                     SetValueOfGraphicObjectVertexes(lstPts, ref oF, true);
 
                                     sNewNodeInVertex = oF;

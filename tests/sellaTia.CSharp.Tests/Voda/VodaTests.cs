@@ -307,6 +307,25 @@ namespace sellaTia.CSharp.Tests.Voda
         }
 
         /// <summary>
+        /// With node creation on, the selected pipe W4 from J1 to J2 is cut at its vertex (150, 50), which has no
+        /// node near: the new node stands on that vertex and starts the rest of W4.
+        /// </summary>
+        [Fact]
+        public void Tools_SelectedPipeCutWithNodeCreation_PutsTheNodeOnTheVertex()
+        {
+            BuildNetwork();
+            IFeature w4 = Pipe("W4", "J1", "J2", 100, 0, 150, 50, 200, 0);
+            w4.Selected = true;
+            sellaTiaObvebexTools form = new sellaTiaObvebexTools();
+            form.Show(MainForm);
+            form.tcTab.SelectedTab = form.tpSelectionTools;
+            form.rbSelectedPipesCutInVertexes.Checked = true;
+            Click(form, "cmdApply_Click");
+            unEdPoint vertex = Service.get_Table("v_uzel").get_Feature(w4.FromConnection.FeatureID).GraphicObject.Vertexes[0];
+            Assert.Equal(new[] { 150.0, 50.0 }, new[] { vertex.X, vertex.Y });
+        }
+
+        /// <summary>
         /// The network is written through the export plug-in (joined as the program joins it) and
         /// solved by EPANET, whose output the dialog shows; the folder entered is kept.
         /// </summary>
