@@ -112,7 +112,7 @@ namespace sellaTia.Brararex.Voda
             try
             {
                 // Redrawing is held off for the whole batch. It is switched back on before the
-                // property grid and the map are refreshed.
+                // property grid and the map are refreshed, or in the catch when an operation throws.
                 unEdObvebexMain.unEdService.GlobalStopRedrawing = true;
 
                 if (tcTab.SelectedTab == tpRegFunc)
@@ -189,6 +189,7 @@ namespace sellaTia.Brararex.Voda
             }
             catch (Exception ex)
             {
+                unEdObvebexMain.unEdService.GlobalStopRedrawing = false;
                 unEdObvebexMain.GlobalWriteError("sellaTiaObvebexTools:MaterialRegeneration", ex, "");
             }
         }

@@ -308,10 +308,11 @@ namespace sellaTia.CSharp.Tests.Voda
 
         /// <summary>
         /// With node creation on, the selected pipe W4 from J1 to J2 is cut at its vertex (150, 50), which has no
-        /// node near: the new node stands on that vertex and starts the rest of W4.
+        /// node near: the new node stands on that vertex and starts the rest of W4. The vertex-height update then
+        /// fails on the selected W5, which has no vertices, and redrawing is switched back on.
         /// </summary>
         [Fact]
-        public void Tools_SelectedPipeCutWithNodeCreation_PutsTheNodeOnTheVertex()
+        public void Tools_SelectedPipeCutWithNodeCreation_PutsTheNodeOnTheVertex_AndAFailedOperationLeavesRedrawingOn()
         {
             BuildNetwork();
             IFeature w4 = Pipe("W4", "J1", "J2", 100, 0, 150, 50, 200, 0);
@@ -323,6 +324,12 @@ namespace sellaTia.CSharp.Tests.Voda
             Click(form, "cmdApply_Click");
             unEdPoint vertex = Service.get_Table("v_uzel").get_Feature(w4.FromConnection.FeatureID).GraphicObject.Vertexes[0];
             Assert.Equal(new[] { 150.0, 50.0 }, new[] { vertex.X, vertex.Y });
+
+            w4.Selected = false;
+            Pipe("W5", "J2", "J3").Selected = true;
+            form.rbUpdatePipeVertexes.Checked = true;
+            Click(form, "cmdApply_Click");
+            Assert.False(Service.GlobalStopRedrawing);
         }
 
         /// <summary>
