@@ -1272,7 +1272,7 @@ Friend Module unEdExportSWMM
                                         ' turned into a height above the upstream node invert.
                                         ' Example: vtok 251.35 with node dno 250.80 gives
                                         ' 0.55. A level below the invert becomes NaN and is
-                                        ' written as *. If the node invert is unknown (NaN),
+                                        ' written as 0.00. If the node invert is unknown (NaN),
                                         ' the value is kept unchanged.
                                         If LinkOffset_Depth Then
                                             cnd_NodeInvert = GetLinkValue_NodeInvertByConnection(ift.FromConnection)
@@ -1285,8 +1285,7 @@ Friend Module unEdExportSWMM
                                             End If
                                         End If
                                     Else
-                                        ' An empty or missing vtok is also written as the
-                                        ' placeholder *.
+                                        ' An empty or missing vtok is written the same way.
                                         cnd_InOffset = Single.NaN
                                     End If
 
@@ -1297,7 +1296,7 @@ Friend Module unEdExportSWMM
                                         ' The outlet level is measured from the downstream
                                         ' node invert in the same way. Example: vytok 250.90
                                         ' with dno 250.40 gives 0.50, and a level below the
-                                        ' invert is written as *.
+                                        ' invert is written as 0.00.
                                         cnd_NodeInvert = GetLinkValue_NodeInvertByConnection(ift.ToConnection)
                                         If Not Single.IsNaN(cnd_NodeInvert) Then
                                             If cnd_OutOffset < cnd_NodeInvert Then
@@ -1311,7 +1310,9 @@ Friend Module unEdExportSWMM
                                     End If
 
                                     ' The offsets are formatted as text beforehand because NaN
-                                    ' has to appear as *. IIf evaluates both of its branches,
+                                    ' has to appear as 0.00 under DEPTH and as * under
+                                    ' ELEVATION, the only option in which SWMM reads *.
+                                    ' IIf evaluates both of its branches,
                                     ' so String.Format also runs for NaN values; that unused
                                     ' result is simply discarded.
                                     inp_sb.AppendLine(String.Format("{0,-40}{1,-40}{2,-40}{3,-10:#0.00}{4,-10:#0.0000}{5,-10}{6,-10}",
@@ -1320,8 +1321,8 @@ Friend Module unEdExportSWMM
                                                     cnd_ToNode,
                                                     cnd_Length,
                                                     cnd_Manning,
-                                                    IIf(Single.IsNaN(cnd_InOffset), "*", String.Format("{0:#0.00}", cnd_InOffset)),
-                                                    IIf(Single.IsNaN(cnd_OutOffset), "*", String.Format("{0:#0.00}", cnd_OutOffset))
+                                                    IIf(Single.IsNaN(cnd_InOffset), IIf(LinkOffset_Depth, "0.00", "*"), String.Format("{0:#0.00}", cnd_InOffset)),
+                                                    IIf(Single.IsNaN(cnd_OutOffset), IIf(LinkOffset_Depth, "0.00", "*"), String.Format("{0:#0.00}", cnd_OutOffset))
                                            ))
 
                                 End If  'Povolen
@@ -1551,7 +1552,7 @@ Friend Module unEdExportSWMM
                                         ' Uses the same rule as the conduit inlet offset. The
                                         ' edge level becomes a height above the upstream node
                                         ' invert, and an empty value or one below the invert
-                                        ' is written as *.
+                                        ' is written as 0.00.
                                         If LinkOffset_Depth Then
                                             ori_nodeInv = GetLinkValue_NodeInvertByConnection(ift.FromConnection)
                                             If Not Single.IsNaN(ori_nodeInv) Then
@@ -1580,7 +1581,7 @@ Friend Module unEdExportSWMM
                                                     ori_FromNode,
                                                     ori_ToNode,
                                                     ori_type,
-                                                    IIf(Single.IsNaN(arr_level), "*", String.Format("{0:#0.00}", arr_level)),
+                                                    IIf(Single.IsNaN(arr_level), IIf(LinkOffset_Depth, "0.00", "*"), String.Format("{0:#0.00}", arr_level)),
                                                     ori_coefQ,
                                                     "NO",
                                                     0
@@ -1683,7 +1684,7 @@ Friend Module unEdExportSWMM
                                         wei_CrestH = CSng(ift.DataRow.Item("uroven_hrany"))
 
                                         ' The crest height follows the orifice rule:
-                                        ' uroven_hrany minus the upstream node invert, or *
+                                        ' uroven_hrany minus the upstream node invert, or 0.00
                                         ' when it is empty or below the invert. Example:
                                         ' 251.20 over an invert of 250.00 gives 1.20.
                                         If LinkOffset_Depth Then
@@ -1717,7 +1718,7 @@ Friend Module unEdExportSWMM
                                                     wei_FromNode,
                                                     wei_ToNode,
                                                     wei_type,
-                                                    IIf(Single.IsNaN(wei_CrestH), "*", String.Format("{0:#0.00}", wei_CrestH)),
+                                                    IIf(Single.IsNaN(wei_CrestH), IIf(LinkOffset_Depth, "0.00", "*"), String.Format("{0:#0.00}", wei_CrestH)),
                                                     wei_coefQ,
                                                     "NO",
                                                     0,
