@@ -1803,10 +1803,11 @@ Friend Module unEdExportSWMM
                                             prf_shape = GetReachValue_CrossSectionByConnection(ift.ToConnection)
                                         End If
 
-                                        inp_sb.AppendLine(String.Format("{0,-40}{1,-20}{2}",
+                                        inp_sb.AppendLine(String.Format("{0,-40}{1,-20}{2,-40}{3,-10}{4,-10}{5,-10}{6}",
                                                                         ift.sellaTiaID,
                                                                         "IRREGULAR",
-                                                                        prf_shape
+                                                                        prf_shape,
+                                                                        0, 0, 0, 1
                                                ))
                                         Continue For
                                     Else

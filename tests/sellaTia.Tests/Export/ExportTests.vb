@@ -130,7 +130,7 @@ Namespace Export
             Dim inp As String = File.ReadAllText(Output("sewer.inp"))
             For Each row As String In {"\[JUNCTIONS\][^\[]*N1\s+102.00[^\[]*N2\s+101.75[^\[]*N3\s+101.50", "\[CONDUITS\][^\[]*P1\s+N1\s+N2\s+50.00[^\[]*P2\s+N2\s+N3",
                                        "\[XSECTIONS\][^\[]*P1\s+CIRCULAR\s+0.300", "\[SUBCATCHMENTS\][^\[]*C1\s+\S+\s+N1\s+0.5",
-                                       "\[CONDUITS\][^\[]*R1\s+RJ1\s+RJ2\s+100.00\s+0.0140\s+0.00\s+0.00", "\[XSECTIONS\][^\[]*R1\s+IRREGULAR\s+XS1",
+                                       "\[CONDUITS\][^\[]*R1\s+RJ1\s+RJ2\s+100.00\s+0.0140\s+0.00\s+0.00", "\[XSECTIONS\][^\[]*R1\s+IRREGULAR\s+XS1\s+0\s+0\s+0\s+1",
                                        "\[TRANSECTS\]\s+NC\s+0.1\s+0.1\s+0.02\s+X1\s+XS1\s+3\s+-10.000\s+10.000\s+0 0 0 0 0 0\s+GR\s+103.000\s+-10.000\s+100.000\s+0.000\s+103.000\s+10.000\s+\["}
                 Assert.Matches(row, inp)
             Next
