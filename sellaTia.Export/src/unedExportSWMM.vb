@@ -1968,6 +1968,9 @@ Friend Module unEdExportSWMM
                         Dim TS_index_h As Integer = -1
                         Dim TS_index_N As Integer = -1
                         Dim TS_index_h2 As Integer = -1
+                        ' Names already written: reaches that share a cross section write its
+                        ' transect once, as SWMM refuses a repeated transect name.
+                        Dim TS_Written As New List(Of String)
                         'Pocet vytvaranych radku v dxfu
                         Dim intNumber As Integer = al_Features.Count - 1
                         'Hlidani procent cisla uz zapsanych
@@ -1994,6 +1997,8 @@ Friend Module unEdExportSWMM
                                     If TS_Name.Length < 1 Then
                                         TS_Name = GetReachValue_CrossSectionByConnection(ift.ToConnection)
                                     End If
+                                    If TS_Written.Contains(TS_Name) Then Continue For
+                                    TS_Written.Add(TS_Name)
 
                                     Dim crsFeature As IFeature = unEdService.Table("r_cross_section").Feature(TS_Name)
                                     If crsFeature IsNot Nothing Then

@@ -117,7 +117,7 @@ Namespace Export
             Assert.Equal(2, root.Element("pipes").Elements.Count)
         End Sub
 
-        ''' <summary> Beside the sewer, river reach R1 (100 m) from RJ1 to RJ2 goes out as a conduit with the transect of XS1, the section on RJ1: bed 100 there, 103 at its ends, 10 m either side, with no bank marked, so that the whole section is channel. </summary>
+        ''' <summary> Beside the sewer, river reaches R1 and R2 (100 m) from RJ1 to RJ2 go out as conduits with the transect of XS1, the section on RJ1, written once: bed 100 there, 103 at its ends, 10 m either side, with no bank marked, so that the whole section is channel. </summary>
         <Fact>
         Public Sub SwmmExport_HoldsEveryNodeLinkAndCatchment()
             For Each j As String() In {({"RJ1", "2", "0", "300", " c_r_cross_section=XS1"}), ({"RJ2", "2", "100", "300", ""})}
@@ -125,7 +125,9 @@ Namespace Export
             Next
             Dim section As IFeature = ExportProject.AddFeature("r_cross_section", enumGraphicObjectType.UsekObjekt, "XS1", "", 0, 290, 0, 300, 0, 310)
             section.GraphicObject.Vertexes.ForEach(Sub(v) v.Z = If(v.Y = 300, 100, 103))
-            ExportProject.Connect(ExportProject.AddFeature("r_reach", enumGraphicObjectType.UsekObjekt, "R1", "length=100", 0, 300, 100, 300), "r_junction", "RJ1", "r_junction", "RJ2")
+            For Each r As String In {"R1", "R2"}
+                ExportProject.Connect(ExportProject.AddFeature("r_reach", enumGraphicObjectType.UsekObjekt, r, "length=100", 0, 300, 100, 300), "r_junction", "RJ1", "r_junction", "RJ2")
+            Next
             unEdExportSWMM.SaveSWMM_INPFile(Output("sewer.inp"), False)
             Dim inp As String = File.ReadAllText(Output("sewer.inp"))
             For Each row As String In {"\[JUNCTIONS\][^\[]*N1\s+102.00[^\[]*N2\s+101.75[^\[]*N3\s+101.50", "\[CONDUITS\][^\[]*P1\s+N1\s+N2\s+50.00[^\[]*P2\s+N2\s+N3",
