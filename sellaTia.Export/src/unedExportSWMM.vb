@@ -1311,10 +1311,9 @@ Friend Module unEdExportSWMM
 
                                     ' The offsets are formatted as text beforehand because NaN
                                     ' has to appear as 0.00 under DEPTH and as * under
-                                    ' ELEVATION, the only option in which SWMM reads *.
-                                    ' IIf evaluates both of its branches,
-                                    ' so String.Format also runs for NaN values; that unused
-                                    ' result is simply discarded.
+                                    ' ELEVATION, the only option in which SWMM reads *. IIf
+                                    ' evaluates both of its branches, so String.Format also runs
+                                    ' for NaN values; that unused result is simply discarded.
                                     inp_sb.AppendLine(String.Format("{0,-40}{1,-40}{2,-40}{3,-10:#0.00}{4,-10:#0.0000}{5,-10}{6,-10}",
                                                     ift.sellaTiaID,
                                                     cnd_FromNode,
