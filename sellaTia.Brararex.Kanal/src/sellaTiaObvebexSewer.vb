@@ -80,8 +80,14 @@ Partial Public Class sellaTiaObvebexSewer
                     ExistingName = draSewer(0).Item("nazev").ToString
                 End If
                 Dim newName As String = txtName.Text.Trim
-                ' An empty or blank name saves nothing, not even the description.
-                If newName.Length > 0 Then
+                ' An empty or blank name saves nothing, not even the description. Nor does a name
+                ' another sewer has, as in toolNew_Click, because segments link to it only by name.
+                If newName.Length > 0 AndAlso sTableStoka.DataTable.Select(String.Format("nazev='{0}' AND OBJECTID<>{1}", newName.Replace("'", "''"), _mObjectID(lstList.SelectedIndex))).Length > 0 Then
+                    'THE SEWER PIPELINE IS ALREADY EXISTING
+                    System.Windows.Forms.MessageBox.Show(String.Format(sellaTiaObvebexMain.UpdateLanguageOfTextItem("prompt_sewer_pipeline_already_exists"), newName), _
+                                                         sellaTiaObvebexMain.UpdateLanguageOfTextItem("prompt_attention"), _
+                                                         MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
+                ElseIf newName.Length > 0 Then
                     '1.3.2011 Sewer Net
                     draSewer(0).Item("nazev") = newName
                     If (txtDescription.Text.Trim.Length > 0) Then

@@ -316,6 +316,26 @@ Namespace Kanal
             Assert.Equal({"", "", ""}, {"P1", "P2", "P3"}.Select(Function(p) sellaTiaService.Table("k_usek").Feature(p).DataRow("c_stoka").ToString))
         End Sub
 
+        ''' <summary>
+        ''' Sewer A, of P1 to P3, saved under the name of sewer B is refused: the pipes stay A's.
+        ''' </summary>
+        <Fact>
+        Public Sub SewerSavedUnderAnotherSewersNameIsRefused()
+            SewerNetwork.Build()
+            For Each name As String In {"A", "B"}
+                sellaTiaService.Table("c_stoka").RowAdd(New Dictionary(Of String, Object) From {{"nazev", name}, {"ENABLED", True}})
+            Next
+            Using sewers As New sellaTiaObvebexSewer, t As New Timer With {.Interval = 100}
+                sewers.Show()
+                AddHandler t.Tick, Sub() Application.OpenForms.Cast(Of Form).Where(Function(f) f.GetType.Name = "MessageBoxForm").ToList.ForEach(Sub(f) f.DialogResult = DialogResult.OK)
+                t.Start()
+                sewers.lstList.SelectedIndex = 0
+                sewers.txtName.Text = "B"
+                sewers.btnSave.PerformClick()
+            End Using
+            Assert.Equal({"A", "A", "A"}, {"P1", "P2", "P3"}.Select(Function(p) sellaTiaService.Table("k_usek").Feature(p).DataRow("c_stoka").ToString))
+        End Sub
+
         <Fact>
         Public Sub LongProfileToTableFillsTheSheet()
             SewerNetwork.Build()
