@@ -535,27 +535,28 @@ namespace sellaTia.Brararex.Voda
 
                             closest_idx = -1;
                             // An inflow near a pipe is tied to that pipe's nearer end node, even
-                            // when only selected nodes are wanted. The node list is used only when
-                            // no pipe is found.
+                            // when only selected nodes are wanted; a missing end node is never
+                            // chosen. The node list is used only when no pipe is found, or the pipe
+                            // has no end node.
                             closest_dist = unEdObvebexMain.unEdService.GetClosestDistance("v_potrubi", lstNodeInflows[i].GraphicObject.get_Vertex(0), 15, ref closest_point, ref closest_idx, false);
                             if (closest_idx > -1)
                             {
                                 sPipe = unEdObvebexMain.unEdService.get_Table("v_potrubi").Features[closest_idx];
                                 fromNode = sellaTiaObvebexFindSelect.GetLineFeatureConnectedFromPointFeature(sPipe);
                                 toNode = sellaTiaObvebexFindSelect.GetLineFeatureConnectedToPointFeature(sPipe);
-                                dist = unEdObvebexMain.PointToPointDistance(lstNodeInflows[i].GraphicObject.Vertexes[0], fromNode.GraphicObject.Vertexes[0]);
-                                closest_dist = unEdObvebexMain.PointToPointDistance(lstNodeInflows[i].GraphicObject.Vertexes[0], toNode.GraphicObject.Vertexes[0]);
+                                dist = fromNode == null ? double.MaxValue : unEdObvebexMain.PointToPointDistance(lstNodeInflows[i].GraphicObject.Vertexes[0], fromNode.GraphicObject.Vertexes[0]);
+                                closest_dist = toNode == null ? double.MaxValue : unEdObvebexMain.PointToPointDistance(lstNodeInflows[i].GraphicObject.Vertexes[0], toNode.GraphicObject.Vertexes[0]);
                                 // On equal distance the node at the pipe's from end wins.
                                 if (closest_dist < dist)
                                 {
                                     lstNodeInflows[i].ToConnection = unEdObvebexMain.objFactory.GetNewFeatureConnection("v_uzel", toNode.sellaTiaID);
                                 }
-                                else
+                                else if (fromNode != null)
                                 {
                                     lstNodeInflows[i].ToConnection = unEdObvebexMain.objFactory.GetNewFeatureConnection("v_uzel", fromNode.sellaTiaID);
                                 }
                             }
-                            else //pokus o napojení do nejbližšího uzlu
+                            if (closest_idx == -1 || (fromNode == null && toNode == null)) //pokus o napojení do nejbližšího uzlu
                             {
                                 closest_idx = -1;
                                 for (j = 0; j < N; j++)

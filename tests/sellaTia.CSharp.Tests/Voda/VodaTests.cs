@@ -307,6 +307,28 @@ namespace sellaTia.CSharp.Tests.Voda
         }
 
         /// <summary>
+        /// Each inflow is tied to an end node of the pipe next to it: I1 lies by W4, whose from node is missing, and
+        /// takes its to node J2; I2 lies by W5, which has no end nodes, and takes the nearest node J1; I3 by W3 takes J3.
+        /// </summary>
+        [Fact]
+        public void Tools_NodeInflowAssignment_TakesAnExistingEndOfTheClosestPipe_OrElseTheClosestNode()
+        {
+            BuildNetwork();
+            Pipe("W4", "J1", "J2", 100, 0, 150, -50, 200, 0).FromConnection = null;
+            IFeature w5 = Pipe("W5", "J1", "J2", 100, 100, 200, 100);
+            w5.FromConnection = null; w5.ToConnection = null;
+            string[] ids = { "I1", "I2", "I3" };
+            double[] xy = { 140, -45, 120, 95, 260, 5 };
+            for (int i = 0; i < 3; i++) AddFeature("uzlovy_vtok", ids[i], xy[2 * i], xy[2 * i + 1]);
+            sellaTiaObvebexTools form = new sellaTiaObvebexTools();
+            form.Show(MainForm);
+            Control<RadioButton>(form, "rbNodeInflowAssignment").Checked = true;
+            Click(form, "cmdApply_Click");
+
+            Assert.Equal(new[] { "J2", "J1", "J3" }, ids.Select(id => Service.get_Table("uzlovy_vtok").get_Feature(id).ToConnection.FeatureID));
+        }
+
+        /// <summary>
         /// With node creation on, the selected pipe W4 from J1 to J2 is cut at its vertex (150, 50), which has no
         /// node near: the new node stands on that vertex and starts the rest of W4. The vertex-height update then
         /// fails on the selected W5, which has no vertices, and redrawing is switched back on.
