@@ -1612,7 +1612,8 @@ namespace sellaTia.Brararex.Voda
                             sellaTiaObvebexAttributes.SetPipeLength(ref usek, dDist);
                             
                             // Only for a node created in this pass: its height and terrain are
-                            // interpolated along the total length of the two pieces. Example: ends
+                            // interpolated between the upstream node and usek's downstream node,
+                            // along the total length of the two pieces. Example: ends
                             // at 100 and 90, total 20, first piece 5 gives a slope of 0.5 and
                             // 97.5. An unset end height counts as 0. A zero total length gives
                             // Infinity or NaN.
@@ -1620,7 +1621,7 @@ namespace sellaTia.Brararex.Voda
                             {
                                 zVstup = sellaTiaObvebexAttributes.GetNodeElevation(sellaTiaObvebexAttributes.GetPipeUpstreamNode(oF1));
                                 if (zVstup == int.MaxValue) { zVstup = 0; }
-                                zVystup = sellaTiaObvebexAttributes.GetNodeElevation(sellaTiaObvebexAttributes.GetPipeDownstreamNode(oF1));
+                                zVystup = sellaTiaObvebexAttributes.GetNodeElevation(sellaTiaObvebexAttributes.GetPipeDownstreamNode(usek));
                                 if (zVystup == int.MaxValue) { zVystup = 0; }
 
                                 dDist2 = sellaTiaObvebexAttributes.GetPipeLength(oF1);
@@ -1638,7 +1639,7 @@ namespace sellaTia.Brararex.Voda
 
                                 zVstup = sellaTiaObvebexAttributes.GetNodeTerrain(sellaTiaObvebexAttributes.GetPipeUpstreamNode(oF1));
                                 if (zVstup == int.MaxValue) { zVstup = 0; }
-                                zVystup = sellaTiaObvebexAttributes.GetNodeTerrain(sellaTiaObvebexAttributes.GetPipeDownstreamNode(oF1));
+                                zVystup = sellaTiaObvebexAttributes.GetNodeTerrain(sellaTiaObvebexAttributes.GetPipeDownstreamNode(usek));
                                 if (zVystup == int.MaxValue) { zVystup = 0; }
 
                                 dDist2 = sellaTiaObvebexAttributes.GetPipeLength(oF1);

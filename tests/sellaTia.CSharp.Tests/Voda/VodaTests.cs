@@ -330,7 +330,8 @@ namespace sellaTia.CSharp.Tests.Voda
 
         /// <summary>
         /// With node creation on, the selected pipe W4 from J1 to J2 is cut at its vertex (150, 50), which has no
-        /// node near: the new node stands on that vertex and starts the rest of W4. The vertex-height update then
+        /// node near: the new node stands on that vertex and starts the rest of W4, its height and terrain halfway
+        /// between those of J1 and J2 (lowered to 90 m and 98 m). The vertex-height update then
         /// fails on the selected W5, which has no vertices, and redrawing is switched back on.
         /// </summary>
         [Fact]
@@ -339,13 +340,17 @@ namespace sellaTia.CSharp.Tests.Voda
             BuildNetwork();
             IFeature w4 = Pipe("W4", "J1", "J2", 100, 0, 150, 50, 200, 0);
             w4.Selected = true;
+            Service.get_Table("v_uzel").get_Feature("J2").DataRow["dno"] = 90.0;
+            Service.get_Table("v_uzel").get_Feature("J2").DataRow["teren"] = 98.0;
             sellaTiaObvebexTools form = new sellaTiaObvebexTools();
             form.Show(MainForm);
             form.tcTab.SelectedTab = form.tpSelectionTools;
             form.rbSelectedPipesCutInVertexes.Checked = true;
             Click(form, "cmdApply_Click");
-            unEdPoint vertex = Service.get_Table("v_uzel").get_Feature(w4.FromConnection.FeatureID).GraphicObject.Vertexes[0];
+            IFeature node = Service.get_Table("v_uzel").get_Feature(w4.FromConnection.FeatureID);
+            unEdPoint vertex = node.GraphicObject.Vertexes[0];
             Assert.Equal(new[] { 150.0, 50.0 }, new[] { vertex.X, vertex.Y });
+            Assert.Equal(new[] { 95.0, 100.0 }, new[] { (double)node.DataRow["dno"], (double)node.DataRow["teren"] }.Select(v => Math.Round(v, 6)));
 
             w4.Selected = false;
             Pipe("W5", "J2", "J3").Selected = true;
