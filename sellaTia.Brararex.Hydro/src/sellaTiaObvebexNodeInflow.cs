@@ -542,7 +542,7 @@ namespace sellaTia.Brararex.Hydro
             }
             this.txtDistrict.Text = string.Empty;
 
-            if ((this.txtTimePattern.Text.Length > 1) && mark.Contains(this.txtTimePattern.Text.Substring(0, 1)))
+            if (this.txtTimePattern.Text.Length > 0)
             {
                 if (_mQuery.Length > 0)
                 {
@@ -553,7 +553,7 @@ namespace sellaTia.Brararex.Hydro
             }
             this.txtTimePattern.Text = string.Empty;
 
-            if ((this.txtNote.Text.Length > 1) && mark.Contains(this.txtNote.Text.Substring(0, 1)))
+            if (this.txtNote.Text.Length > 0)
             {
                 if (_mQuery.Length > 0)
                 {

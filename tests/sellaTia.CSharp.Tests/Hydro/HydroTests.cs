@@ -237,6 +237,28 @@ namespace sellaTia.CSharp.Tests.Hydro
             Assert.Equal("X1", grid["UNEDID", 0].Value);
         }
 
+        [Theory]
+        [InlineData("uzlovy_vtok", "txtTimePattern", "txtNote")]
+        public void Editor_SelectsByTheTimeSeriesName_AndByTheNote(string table, string series_box, string note_box)
+        {
+            BuildProject();
+            for (int i = 1; i <= 2; i++)
+            {
+                DataRow row = Service.get_Table(table).get_Feature("X" + i).DataRow;
+                row["c_ts_nazev"] = "TS" + i; row["poznamka"] = "note " + i;
+            }
+            Assert.True(Plugin.RunFunction("EditByDialogue", table, "X1"));
+            Form form = Application.OpenForms.Cast<Form>().Single(f => f.GetType().Assembly == typeof(unEdObvebexHydro).Assembly);
+            DataGridView grid = Control<DataGridView>(form, "DataGrid");
+            foreach (string[] criterion in new[] { new[] { series_box, "TS2" }, new[] { note_box, "%2" } })
+            {
+                Click(form, "toolQuery_Click");
+                Control<TextBox>(form, criterion[0]).Text = criterion[1];
+                Click(form, "toolSelect_Click");
+                Assert.Equal(new object[] { "X2" }, grid.Rows.Cast<DataGridViewRow>().Select(r => r.Cells["UNEDID"].Value));
+            }
+        }
+
         [Fact]
         public void Catchment_WithNoArea_ShowsNone_UntilTheAreaIsRecalculatedFromItsPolygon()
         {
