@@ -329,9 +329,7 @@ namespace sellaTia.Brararex.Hydro
             }
             sellaTiaObvebexMain.ClearComboBox(cbSubType);
 
-            // This field filters only when it is longer than one character and starts with =, > or
-            // <. "=abc" qualifies; "abc" and "=" do not.
-            if (txtTS.Text.Length > 1 && listUse.Contains(txtTS.Text.Substring(0, 1)))
+            if (txtTS.Text.Length > 0)
             {
                 if (_mQuery.Length > 0)
                 {
@@ -341,7 +339,7 @@ namespace sellaTia.Brararex.Hydro
             }
             txtTS.Text = String.Empty;
 
-            if (txtDescription.Text.Length > 1 && listUse.Contains(txtDescription.Text.Substring(0, 1)))
+            if (txtDescription.Text.Length > 0)
             {
                 if (_mQuery.Length > 0)
                 {

@@ -239,6 +239,7 @@ namespace sellaTia.CSharp.Tests.Hydro
 
         [Theory]
         [InlineData("uzlovy_vtok", "txtTimePattern", "txtNote")]
+        [InlineData("rain_gauge", "txtTS", "txtDescription")]
         public void Editor_SelectsByTheTimeSeriesName_AndByTheNote(string table, string series_box, string note_box)
         {
             BuildProject();
