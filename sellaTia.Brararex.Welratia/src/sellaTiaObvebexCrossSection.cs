@@ -949,13 +949,14 @@ namespace sellaTia.Brararex.Welratia
             {
                 Int32 count = XYZGrid.RowCount;
                 Double value;
+                Int32 type;
                 for (Int32 i = 0; i < count; i++)
                 {
                     _mJunction[i] = Convert.ToString(XYZGrid["junction", i].Value);
                     if (double.TryParse(Convert.ToString(XYZGrid["z", i].Value), out value)) _mZ[i] = Convert.ToSingle(Math.Round(value, 3));
                     if (double.TryParse(Convert.ToString(XYZGrid["distance", i].Value), out value)) _mDistance[i] = Convert.ToSingle(Math.Round(value, 3));
                     if (double.TryParse(Convert.ToString(XYZGrid["roughness", i].Value), out value)) _mRoughness[i] = Math.Round(value, 5);
-                    _mType[i] = Int32.Parse(XYZGrid["type", i].Value.ToString());
+                    if (Int32.TryParse(Convert.ToString(XYZGrid["type", i].Value), out type)) _mType[i] = type;
                 }
                 boolSuccess = true;
             }

@@ -226,6 +226,7 @@ namespace sellaTia.CSharp.Tests.Welratia
             editor.XYZGrid["z", 1].Value = "abc";
             editor.XYZGrid["distance", 2].Value = null;
             editor.XYZGrid["junction", 0].Value = null;
+            editor.XYZGrid["type", 3].Value = null;
             Assert.Equal(new[] { 103.0, 102 }, new[] { 1, 2 }.Select(i => editor.XYZGraph.GraphPane.CurveList[0].Points[i].Y));
         }
 
