@@ -133,22 +133,22 @@ Module sellaTiaDMTTin
                     ' Three columns are read as X Y Z. With four columns the first is ignored. Any
                     ' other column count skips the line.
                     If columns.Length = 3 Then
-                        ' A column is taken only when StringToNumber returns a string of the same
-                        ' length. One rejected column skips the whole line through Continue For.
+                        ' A column is taken only when StringToNumber returns a number. One rejected
+                        ' column skips the whole line through Continue For.
                         legal_number = StringToNumber(columns(0))
-                        If legal_number.Length = columns(0).Length Then p.X = CDbl(legal_number) Else Continue For
+                        If IsNumeric(legal_number) Then p.X = CDbl(legal_number) Else Continue For
                         legal_number = StringToNumber(columns(1))
-                        If legal_number.Length = columns(1).Length Then p.Y = CDbl(legal_number) Else Continue For
+                        If IsNumeric(legal_number) Then p.Y = CDbl(legal_number) Else Continue For
                         legal_number = StringToNumber(columns(2))
-                        If legal_number.Length = columns(2).Length Then p.Z = CDbl(legal_number) Else Continue For
+                        If IsNumeric(legal_number) Then p.Z = CDbl(legal_number) Else Continue For
                         point_legal = True
                     ElseIf columns.Length = 4 Then
                         legal_number = StringToNumber(columns(1))
-                        If legal_number.Length = columns(1).Length Then p.X = CDbl(legal_number) Else Continue For
+                        If IsNumeric(legal_number) Then p.X = CDbl(legal_number) Else Continue For
                         legal_number = StringToNumber(columns(2))
-                        If legal_number.Length = columns(2).Length Then p.Y = CDbl(legal_number) Else Continue For
+                        If IsNumeric(legal_number) Then p.Y = CDbl(legal_number) Else Continue For
                         legal_number = StringToNumber(columns(3))
-                        If legal_number.Length = columns(3).Length Then p.Z = CDbl(legal_number) Else Continue For
+                        If IsNumeric(legal_number) Then p.Z = CDbl(legal_number) Else Continue For
                         point_legal = True
                     End If
                     '2.3 add point to list of all points

@@ -38,9 +38,9 @@ Namespace DMT
             Assert.Equal(4, sellaTiaDMTTin.ListOfTriangles.Count)
             Assert.True(plugin.RunFunction("is_dmt"))
             Assert.Equal(9, sellaTiaDMTTin.GetZValue(2, 3), 6)
-            ' A blank first line or a one-word header is skipped like any other header.
-            For Each header As String In {"", "Points"}
-                IO.File.WriteAllLines(file, {header, "0 0 1", "10 0 11", "0 10 21"})
+            ' A blank first line or a one-word header is skipped like any other header, and a text line after it is skipped too.
+            For Each header As String() In {({""}), ({"Points"}), ({"", "X Y Z"})}
+                IO.File.WriteAllLines(file, header.Concat({"0 0 1", "10 0 11", "0 10 21"}))
                 sellaTiaDMTTin.LoadDMTModel(file)
                 Assert.Equal(3, sellaTiaDMTTin.ListOfPoints.Count)
             Next
