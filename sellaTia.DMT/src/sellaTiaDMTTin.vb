@@ -120,7 +120,7 @@ Module sellaTiaDMTTin
                     '2.2 skipping the header
                     If i = 0 Then
                         Dim dblColumn As Double = 0
-                        If columns.Length < 2 OrElse Not Double.TryParse(columns(1), dblColumn) Then
+                        If columns.Length < 2 OrElse Not Double.TryParse(StringToNumber(columns(1)), dblColumn) Then
                             i += 1
                             If i > lines_cnt Then Exit For
                             columns = arrList(i).Split(separators, StringSplitOptions.RemoveEmptyEntries)

@@ -95,6 +95,15 @@ Namespace DMT
             End Try
             ' "0,5" is half a metre, not 5 read with "," as the thousands separator.
             Assert.Equal(9, sellaTiaDMTTin.GetZValue(2, 3), 6)
+            ' Under a comma culture a first line with decimal points is a point, not a header.
+            IO.File.WriteAllLines(file, {"0.5 0.5 2.5", "10.5 0.5 12.5", "0.5 10.5 22.5"})
+            Threading.Thread.CurrentThread.CurrentCulture = New Globalization.CultureInfo("cs-CZ")
+            Try
+                sellaTiaDMTTin.LoadDMTModel(file)
+            Finally
+                Threading.Thread.CurrentThread.CurrentCulture = culture
+            End Try
+            Assert.Equal(3, sellaTiaDMTTin.ListOfPoints.Count)
         End Sub
 
         <Fact>
