@@ -23,10 +23,6 @@ Module unEdDataXML
             frmMDI.StatusStrip.Refresh()
             ' A missing file is ignored without any message.
             If My.Computer.FileSystem.FileExists(strFileName) Then
-                If boolSetAsProject Then ApplicationInfo.ProjectName = strFileName
-                ' Outside update mode the current project is emptied first. In update mode every
-                ' section below merges into the objects already loaded.
-                If Not boolUpdateStructure Then NullProjectObjects()
                 Dim xmlDoc As New XmlDocument()
                 xmlDoc.Load(strFileName)
                 Dim root As XmlNode = xmlDoc.DocumentElement
@@ -34,6 +30,11 @@ Module unEdDataXML
                     MessageBox.Show(String.Format(UpdateLanguageOfItem("message.file_unEdFeatureStructure_fail"), strFileName, vbCrLf), UpdateLanguageOfItem("message.error"), MessageBoxButtons.OK, MessageBoxIcon.Stop)
                     Exit Sub
                 End If
+                If boolSetAsProject Then ApplicationInfo.ProjectName = strFileName
+                ' Outside update mode the current project is emptied once the file is read as a
+                ' structure file. In update mode every section below merges into the objects
+                ' already loaded.
+                If Not boolUpdateStructure Then NullProjectObjects()
                 Dim sPI As New structProjectInfo
                 Dim subRoot As XmlNode = root.SelectSingleNode("settings")
                 If subRoot IsNot Nothing Then
@@ -86,7 +87,7 @@ Module unEdDataXML
                 End If
             End If
         Catch ex As Exception
-            GlobalWriteError("unEdDataXML:LoadFeatureStructureFile", ex, "", "unEd")
+            GlobalWriteError("unEdDataXML:LoadFeatureStructureFile", ex, strFileName, "unEd")
         End Try
     End Sub
     ''' <summary>

@@ -187,26 +187,36 @@ Namespace ProjectFiles
         End Sub
 
         <Fact>
-        Public Sub FileThatIsNoProject_IsLoggedAndLeavesTheEmptyProject()
+        Public Sub FileThatIsNoProject_IsLoggedWithItsName_AndAnXmlOneKeepsTheOpenProject()
             Directory.CreateDirectory(folder)
-            For Each name As String In {"text.h4db", "text.xml"}
+            For Each name As String In {"text.h4db", "text.xml", "other_root.xml"}
                 Dim file_name As String = Path.Combine(folder, name)
-                File.WriteAllText(file_name, "this is not a project")
+                File.WriteAllText(file_name, If(name = "other_root.xml", "<other/>", "this is not a project"))
                 BuildProject()
+                Dim built As String = DescribeProject(True)
+                ApplicationInfo.ProjectName = Path.Combine(folder, "project.xml")
                 If name.EndsWith(".xml") Then
-                    unEdDataXML.LoadFeatureStructureFile(file_name, True, False)
+                    ' a file with another root is refused with a message, which is closed here
+                    Using t As New Windows.Forms.Timer With {.Interval = 100}
+                        AddHandler t.Tick, Sub() Windows.Forms.Application.OpenForms.Cast(Of Windows.Forms.Form).Where(Function(f) f.GetType.Name = "MessageBoxForm").ToList.ForEach(Sub(f) f.Close())
+                        t.Start()
+                        unEdDataXML.LoadFeatureStructureFile(file_name, True, False)
+                    End Using
+                    Assert.Equal(built, DescribeProject(True))
+                    Assert.Equal(Path.Combine(folder, "project.xml"), ApplicationInfo.ProjectName)
+                    If name = "other_root.xml" Then Continue For
                 Else
                     unEdDataSQLite.LoadSQLiteDataFile(file_name)
+                    Assert.Equal(0, objTables.Count + objDataRelations.Count + objLabelDefinition.Count + objThematicMaps.Count + objPlans.Count)
                 End If
-                Assert.Equal(0, objTables.Count + objDataRelations.Count + objLabelDefinition.Count + objThematicMaps.Count + objPlans.Count)
-                ' the entry names the file: as the project (XML) or as the detail (SQLite)
+                ' the entry names the file
                 Dim logs As New Text.StringBuilder
                 For Each log As String In Directory.GetFiles(SpecialFolderMyDocuments, "_error_*.log")
                     Using s As New FileStream(log, FileMode.Open, FileAccess.Read, FileShare.ReadWrite), r As New StreamReader(s)
                         logs.Append(r.ReadToEnd)
                     End Using
                 Next
-                Assert.Contains(If(name.EndsWith(".xml"), "Project name: " & file_name, "Detail: " & file_name), logs.ToString)
+                Assert.Contains("Detail: " & file_name, logs.ToString)
             Next
         End Sub
 
