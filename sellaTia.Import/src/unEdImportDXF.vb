@@ -2240,11 +2240,12 @@ Module unEdImportDXF
                     End If
                 Next
                 If intReturn <= intCount Then
-                    ' BasePoint becomes the insertion point plus the block's own base point.
-                    ' GetListOfEntitiesFromBlock then adds it to every scaled vertex.
-                    InsertBlock.BasePoint.X = ParentEntity.Vertexes(0).X + InsertBlock.BasePoint.X
-                    InsertBlock.BasePoint.Y = ParentEntity.Vertexes(0).Y + InsertBlock.BasePoint.Y
-                    InsertBlock.BasePoint.Z = ParentEntity.Vertexes(0).Z + InsertBlock.BasePoint.Z
+                    ' BasePoint becomes the insertion point less the block's own base point, scaled.
+                    ' GetListOfEntitiesFromBlock then adds it to every scaled vertex, so the base
+                    ' point lands on the insertion point.
+                    InsertBlock.BasePoint.X = ParentEntity.Vertexes(0).X - InsertBlock.BasePoint.X * ParentEntity.InsertXScale
+                    InsertBlock.BasePoint.Y = ParentEntity.Vertexes(0).Y - InsertBlock.BasePoint.Y * ParentEntity.InsertYScale
+                    InsertBlock.BasePoint.Z = ParentEntity.Vertexes(0).Z - InsertBlock.BasePoint.Z * ParentEntity.InsertZScale
                 End If
             End If
         Catch ex As Exception
@@ -2303,8 +2304,8 @@ Module unEdImportDXF
                     For ll As Integer = 0 To tmpBlock.Entities.Item(e).Vertexes.Count - 1
                         ' The vertex is placed as BasePoint + vertex × scale, writing into the
                         ' copied point objects. Example: insertion (100, 50), block base (2, 3), X
-                        ' and Y scale 2, block vertex (1, 1) gives X = 102 + 2 = 104 and Y = 53 +
-                        ' 2 = 55.
+                        ' and Y scale 2, block vertex (1, 1) gives X = 96 + 2 = 98 and Y = 44 +
+                        ' 2 = 46.
                         tmpEnt.Vertexes(ll).X = tmpBlock.BasePoint.X + tmpEnt.Vertexes(ll).X * tmpEntity.InsertXScale
                         tmpEnt.Vertexes(ll).Y = tmpBlock.BasePoint.Y + tmpEnt.Vertexes(ll).Y * tmpEntity.InsertYScale
                         tmpEnt.Vertexes(ll).Z = tmpBlock.BasePoint.Z + tmpEnt.Vertexes(ll).Z * tmpEntity.InsertZScale

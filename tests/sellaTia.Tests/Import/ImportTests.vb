@@ -122,6 +122,14 @@ Namespace Import
             Dim lines As clsFeatureTable = TableEndingWith("_POLYLINE")
             Assert.Equal(1, lines.Features.Count)
             Assert.Equal(10.0, lines.Features(0).GraphicObject.Vertex(1).X)
+            ' a block based at (10, 20), inserted at (100, 50) twice its size: its base point lands on the insertion point
+            MainWindow.Form().LoadNewEmptyProject()
+            unEdImportDXF.OpenDXFFile(WriteFile("block.dxf", "0", "SECTION", "2", "BLOCKS", "0", "BLOCK", "2", "B", "10", "10", "20", "20", "30", "0",
+                                                "0", "LINE", "8", "0", "10", "10", "20", "20", "30", "0", "11", "12", "21", "20", "31", "0", "0", "ENDBLK", "0", "ENDSEC",
+                                                "0", "SECTION", "2", "ENTITIES", "0", "INSERT", "8", "signs", "2", "B", "10", "100", "20", "50", "30", "0", "41", "2", "42", "2",
+                                                "0", "ENDSEC", "0", "EOF"), enumDataSourceType.FILE, True)
+            Dim placed As List(Of unEdPoint) = TableEndingWith("_POLYLINE").Features.Single.GraphicObject.Vertexes
+            Assert.Equal({100.0, 50.0, 104.0, 50.0}, {placed(0).X, placed(0).Y, placed(1).X, placed(1).Y})
         End Sub
 
         ''' <summary> A header without $EXTMIN/$EXTMAX: the line comes in, its table's box is the line's. </summary>
