@@ -777,7 +777,9 @@ Friend Module unEdImportHecRas ' HEC-RAS
 
     ''' <summary>
     ''' Re-keys usek_toku_id from the reach name to the new reach feature's unEdID on segments,
-    ''' cross sections and joints. Single quotes are doubled for the filter text.
+    ''' cross sections and joints. Segments and cross sections carry the name without spaces, as
+    ''' AddSegmentFeature and AddCrossSectionFeature store it. Single quotes are doubled for the
+    ''' filter text.
     ''' </summary>
     Private Sub AdjustReachAndObjectsUnEdIDs(ByVal reach_name As String, ByVal reach_unedid As String)
         Try
@@ -787,7 +789,7 @@ Friend Module unEdImportHecRas ' HEC-RAS
             Dim List_CSFs As List(Of sellaTia.TypeLib.IFeature) = Nothing
 
             ' segments
-            SqlWhere = String.Format("ENABLED=True and usek_toku_id='{0}'", reach_name.Replace("'", "''"))
+            SqlWhere = String.Format("ENABLED=True and usek_toku_id='{0}'", reach_name.Replace(" ", "").Replace("'", "''"))
             List_Seg = unEdService.Table("segment_toku").SelectFeatures(SqlWhere)
             If List_Seg Is Nothing = False AndAlso List_Seg.Count > 0 Then
                 For i As Integer = 0 To List_Seg.Count - 1
@@ -796,7 +798,7 @@ Friend Module unEdImportHecRas ' HEC-RAS
             End If
 
             ' cs
-            SqlWhere = String.Format("ENABLED=True and usek_toku_id='{0}'", reach_name.Replace("'", "''"))
+            SqlWhere = String.Format("ENABLED=True and usek_toku_id='{0}'", reach_name.Replace(" ", "").Replace("'", "''"))
             List_CSFs = unEdService.Table("profil").SelectFeatures(SqlWhere)
             If List_CSFs Is Nothing = False AndAlso List_CSFs.Count > 0 Then
                 For i As Integer = 0 To List_CSFs.Count - 1
@@ -1365,7 +1367,7 @@ Friend Module unEdImportHecRas ' HEC-RAS
             Dim sqlWhere As String
             ' Segments run from the higher-milage joint to the lower one. That is why FROM is the
             ' upstream section and TO the downstream one.
-            sqlWhere = String.Format("ENABLED=True and usek_toku_id='{0}' and FROM_FEATURE_ID='{1}' and To_FEATURE_ID='{2}'", reach_name.Replace("'", "''"), upstr_center.sellaTiaID.Replace("'", "''"), dwnstr_center.sellaTiaID.Replace("'", "''"))
+            sqlWhere = String.Format("ENABLED=True and usek_toku_id='{0}' and FROM_FEATURE_ID='{1}' and To_FEATURE_ID='{2}'", reach_name.Replace(" ", "").Replace("'", "''"), upstr_center.sellaTiaID.Replace("'", "''"), dwnstr_center.sellaTiaID.Replace("'", "''"))
             Dim arrSegm As List(Of sellaTia.TypeLib.IFeature) = unEdService.Table("segment_toku").SelectFeatures(sqlWhere)
             If Not arrSegm Is Nothing AndAlso arrSegm.Count = 1 Then
                 ' The bridge point is the deck centre, measured from the segment's first vertex,

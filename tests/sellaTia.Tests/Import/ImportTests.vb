@@ -642,19 +642,31 @@ Namespace Import
         Public Sub HecRas_CrossSection_PlacesALeveeOnTheSecondSideOfItsCutLine()
             NewTable("usek_toku", enumFeatureType.Edge, "c_tok$")
             NewTable("segment_toku", enumFeatureType.Edge, "usek_toku_id$")
-            NewTable("profil", enumFeatureType.Edge, "usek_toku_id$")
+            NewTable("profil", enumFeatureType.Edge, "usek_toku_id$", "staniceni")
             NewTable("stycnik", enumFeatureType.Point, "usek_toku_id$", "staniceni")
+            NewTable("most", enumFeatureType.Point, "usek_toku_id$", "staniceni", "popis$", "sirka")
             Dim f16 As Func(Of Double(), String) = Function(v) String.Concat(v.Select(Function(x) x.ToString.PadLeft(16)))
             Dim prj As String = WriteFile("brook.prj", "Proj Title=brook", "Current Plan=p01", "SI Units")
             WriteFile("brook.p01", "Plan Title=plan", "Geom File=g01", "Flow File=f01")
-            WriteFile("brook.g01", "Geom Title=geometry", "River Reach=Brook           ,Upper           ", "Reach XY= 2 ", f16({-10, -10, 10, 10}), "", "Rch Text X Y=0,0", "",
+            WriteFile("brook.g01", "Geom Title=geometry", "River Reach=Brook           ,Upper reach     ", "Reach XY= 2 ", f16({-10, -10, 10, 10}), "", "Rch Text X Y=0,0", "",
                       "Type RM Length L Ch R = 1 ,100 ,10,10,10", "XS GIS Cut Line=3", f16({0, -20, 0, 0}), f16({20, 0}),
-                      "#Sta/Elev= 3 ", String.Concat({0, 105, 20, 100, 40, 105}.Select(Function(v) v.ToString.PadLeft(8))), "Levee=-1,30,106,0,,", "", "")
+                      "#Sta/Elev= 3 ", String.Concat({0, 105, 20, 100, 40, 105}.Select(Function(v) v.ToString.PadLeft(8))), "Levee=-1,30,106,0,,", "",
+                      "Type RM Length L Ch R = 3 ,95 ,,,", "Deck Dist Width WeirC Skew NumUp NumDn MinLoCord MaxHiCord MaxSubmerge Is_Ogee", "2,4,1.4,0,2,2,,,,0",
+                      "       0      10", "     106     106", "     104     104", "       0      10", "     106     106", "     104     104", "",
+                      "Type RM Length L Ch R = 1 ,90 ,0,0,0", "XS GIS Cut Line=2", f16({0, 20, 20, 0}), "#Sta/Elev= 3 ", String.Concat({0, 105, 14, 100, 28, 105}.Select(Function(v) v.ToString.PadLeft(8))), "", "")
             unEdImportHecRas.OpenHecRasPrjFile(WriteFile("old.prj", "Proj Title=old", "English Units"), folder, "old")
             unEdImportHecRas.OpenHecRasPrjFile(prj, folder, "brook")
             Dim levee As IFeature = objTables("stycnik").Features.Single(Function(f) f.SubType = 5)
             Assert.Equal(75.0, levee.ToConnection.FeatureAddress, 3)
             Assert.Equal(106.0, levee.GraphicObject.Vertex(0).Z, 3)
+            ' the reach name holds a space: the section is still keyed to the reach, and the levee to the section
+            Dim reach As String = objTables("usek_toku").Features.Single.sellaTiaID
+            Dim section As IFeature = objTables("profil").Features.Single(Function(f) f.sellaTiaID.EndsWith(".100"))
+            Assert.Equal({reach, section.sellaTiaID}, {section.DataRow("usek_toku_id").ToString, levee.ToConnection.FeatureID})
+            Assert.All(objTables("segment_toku").Features, Sub(f) Assert.Equal(reach, f.DataRow("usek_toku_id").ToString))
+            Assert.NotEmpty(objTables("segment_toku").Features)
+            ' the bridge between the two sections is placed on their segment
+            Assert.Equal("segment_toku", objTables("most").Features.Single.ToConnection.FeatureTable)
         End Sub
 
         ''' <summary>
