@@ -3049,9 +3049,9 @@ Module unEdImportDXF
                         ' prRadians = 360 − angle, the cosine stays cos(angle) and the sine
                         ' changes sign. Example: at angle 90, a point one unit right of the pivot
                         ' ends one unit above it. Only X and Y of the copies in sVertexes change.
-                        ' Z, ATTRIB entities, arc angles and text orientation keep their values.
-                        ' The circle and ellipse corners below are built from tmpEntity.Vertexes,
-                        ' not from sVertexes.
+                        ' Z, ATTRIB entities and text orientation keep their values; arc angles
+                        ' turn by BlockAngle below. The circle corners are built from the turned
+                        ' centre, the ellipse corners from tmpEntity.Vertexes.
                         sVertexes.Item(p).X = BlockBasePointX + (tmpEntity.Vertexes.Item(p).X - BlockBasePointX) * Math.Cos(prRadians) + (tmpEntity.Vertexes.Item(p).Y - BlockBasePointY) * Math.Sin(prRadians)
                         sVertexes.Item(p).Y = BlockBasePointY + (tmpEntity.Vertexes.Item(p).Y - BlockBasePointY) * Math.Cos(prRadians) - (tmpEntity.Vertexes.Item(p).X - BlockBasePointX) * Math.Sin(prRadians)
                     Next
@@ -3075,7 +3075,7 @@ Module unEdImportDXF
                     End With
                 Case "ARC"
                     enttype = TypeLib.enumGraphicObjectType.UsekObjekt
-                    Call unEdImportMath.GetPointsOf_ARC(sVertexes(0).X, sVertexes(0).Y, tmpEntity.radius, tmpEntity.radius, tmpEntity.angle, tmpEntity.Angle2, sVertexes, 0, True)
+                    Call unEdImportMath.GetPointsOf_ARC(sVertexes(0).X, sVertexes(0).Y, tmpEntity.radius, tmpEntity.radius, tmpEntity.angle + BlockAngle, tmpEntity.Angle2 + BlockAngle, sVertexes, 0, True)
                     graphic_style = unEdImportMain.objFactory.GetNewGraphicObjectStyle(enttype)
                     With CType(graphic_style, TypeLib.IGraphicObjectEdgeStyle)
                         .Pen = unEdImportMain.objFactory.GetNewPen
@@ -3109,16 +3109,17 @@ Module unEdImportDXF
                         .Font = tmpFont
                     End With
                 Case "CIRCLE"
+                    Dim centre As TypeLib.unEdPoint = sVertexes(0)
                     sVertexes.Clear()
                     sVertexes.Add(New TypeLib.unEdPoint)
                     sVertexes.Add(New TypeLib.unEdPoint)
                     ' A circle is passed as its bounding box: first corner top left (x − r, y +
                     ' r), second corner bottom right (x + r, y − r). Example: centre (5, 5) and r
                     ' 2 give (3, 7) and (7, 3).
-                    sVertexes(0).X = tmpEntity.Vertexes(0).X - tmpEntity.radius
-                    sVertexes(1).X = tmpEntity.Vertexes(0).X + tmpEntity.radius
-                    sVertexes(0).Y = tmpEntity.Vertexes(0).Y + tmpEntity.radius
-                    sVertexes(1).Y = tmpEntity.Vertexes(0).Y - tmpEntity.radius
+                    sVertexes(0).X = centre.X - tmpEntity.radius
+                    sVertexes(1).X = centre.X + tmpEntity.radius
+                    sVertexes(0).Y = centre.Y + tmpEntity.radius
+                    sVertexes(1).Y = centre.Y - tmpEntity.radius
                     enttype = TypeLib.enumGraphicObjectType.ELLIPSE
                     graphic_style = unEdImportMain.objFactory.GetNewGraphicObjectStyle(enttype)
                     With CType(graphic_style, TypeLib.IGraphicObjectRegionStyle)
