@@ -289,7 +289,7 @@ Public Class unEdExport
                     unEdExportMain.unEdService.StatusValue(unEdExportMain.unEdService.GetLanguageCorrectTextOfItem("unEd.Export.status_exporting_file"))
                     unEdExportMain.unEdService.StartProgress()
                     ' Redrawing stays suspended for the whole export and is switched back on after
-                    ' the writer returns.
+                    ' the writer returns, or in the Catch when it throws.
                     unEdExportMain.unEdService.GlobalStopRedrawing = True
 
                     ' Index 0 writes SHP and index 1 writes DXF. Any other index writes nothing.
@@ -325,6 +325,8 @@ Public Class unEdExport
 
             ee.Close()
         Catch ex As Exception
+            unEdExportMain.unEdService.GlobalStopRedrawing = False
+            unEdExportMain.unEdService.EndProgress()
             unEdExportMain.GlobalWriteError("unEdExport:ExportToVectorFile", ex, "")
         End Try
     End Sub

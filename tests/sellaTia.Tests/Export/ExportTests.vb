@@ -358,6 +358,31 @@ Namespace Export
             Assert.Equal(4, ReadVectorFile(Output("k_uzel.shp"))("k_uzel").Count)
         End Sub
 
+        ''' <summary>
+        ''' The vector export through its dialog, of a catchment whose outline is not drawn yet: the writer throws
+        ''' on it, and redrawing is switched back on and the progress bar ended all the same.
+        ''' </summary>
+        <Fact>
+        Public Sub VectorExport_WhenTheWriterThrows_LeavesTheHostRedrawing()
+            ExportProject.AddFeature("povodi", enumGraphicObjectType.enumPolygon, "C2", "plocha=0.1")
+            Using t As New Timer With {.Interval = 100}
+                AddHandler t.Tick, Sub()
+                                       For Each f As Form In Application.OpenForms.Cast(Of Form).ToArray
+                                           If TypeOf f Is unEdExportFrmList AndAlso f.Visible Then
+                                               CType(f, unEdExportFrmList).txtPath.Text = folder
+                                               CType(f, unEdExportFrmList).lstList.SelectedItem = "povodi"
+                                               f.DialogResult = DialogResult.OK
+                                           End If
+                                       Next
+                                   End Sub
+                t.Start()
+                ExportProject.Plugin.GetType.GetMethod("ExportToVectorFile", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(ExportProject.Plugin, Nothing)
+            End Using
+            Assert.True(File.Exists(Output("povodi.shp")))
+            Assert.False(unEdExportMain.unEdService.GlobalStopRedrawing)
+            Assert.Equal(Cursors.Default, unEdExportMain.unEdService.GetMainForm.Cursor)
+        End Sub
+
         Private Shared Function ReadValues(file_name As String, field As String) As String()
             Dim values As New List(Of String)
             Dim ds As DataSource = Ogr.Open(file_name, 0)
