@@ -359,6 +359,7 @@ Public Class unEdExport
                 unEdExportMain.unEdService.StatusValue(unEdExportMain.unEdService.GetLanguageCorrectTextOfItem("unEd.Export.status_export_completed"))
             End If
         Catch ex As Exception
+            unEdExportMain.unEdService.EndProgress()
             unEdExportMain.GlobalWriteError("unEdExport:ExportToXMLPrecastSewerManholesFile", ex, "")
         End Try
     End Sub
@@ -389,6 +390,8 @@ Public Class unEdExport
             End If
 
         Catch ex As Exception
+            unEdExportMain.unEdService.GlobalStopRedrawing = False
+            unEdExportMain.unEdService.EndProgress()
             unEdExportMain.GlobalWriteError("unEdExport:ExportToSWMMFiles", ex, "")
         End Try
     End Sub
@@ -421,6 +424,8 @@ Public Class unEdExport
             End If
 
         Catch ex As Exception
+            unEdExportMain.unEdService.GlobalStopRedrawing = False
+            unEdExportMain.unEdService.EndProgress()
             unEdExportMain.GlobalWriteError("unEdExport:ExportToMOUSEFile", ex, "")
         End Try
     End Sub
