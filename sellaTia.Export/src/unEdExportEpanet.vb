@@ -451,7 +451,7 @@ Module unEdExportEpanet
                     If String.Equals(Type, "GPV") Then
                         vValue = "ID_head_loss_curve"
                     Else
-                        vValue = Math.Round(Setting, 5).ToString
+                        vValue = GetSQLFormOfNumber(Math.Round(Setting, 5))
                     End If
 
                     'Minor Loss

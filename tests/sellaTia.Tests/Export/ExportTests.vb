@@ -83,6 +83,19 @@ Namespace Export
 
             Assert.True(ExportProject.Plugin.RunFunction("EXPORT_EPANET_RC_INP", Output("rc.inp"), "J1", "2.5"))
             Assert.Matches("J1\s+2.5\s+;ADD_DATA", File.ReadAllText(Output("rc.inp")))
+
+            ' a pressure reducing valve's fractional setting under a decimal-comma culture: a point, as every other number
+            Dim valve As IFeature = ExportProject.AddFeature("v_potrubi", enumGraphicObjectType.UsekObjekt, "V1", "prumer=0.1 c_typ_uzaver=1 vypocet_hodnota=2.5", 100, 200, 200, 200)
+            valve.SubType = 2
+            ExportProject.Connect(valve, "v_uzel", "J1", "v_uzel", "J2")
+            Dim culture As Globalization.CultureInfo = Threading.Thread.CurrentThread.CurrentCulture
+            Threading.Thread.CurrentThread.CurrentCulture = New Globalization.CultureInfo("cs-CZ")
+            Try
+                Assert.True(ExportProject.Plugin.RunFunction("EXPORT_EPANET_INP", Output("valve.inp")))
+            Finally
+                Threading.Thread.CurrentThread.CurrentCulture = culture
+            End Try
+            Assert.Matches("V1\s+J1\s+J2\s+100\s+PRV\s+2\.5\s+0\s", File.ReadAllText(Output("valve.inp")))
         End Sub
 
         ''' <summary>
