@@ -49,7 +49,11 @@ Friend Module unEdExportSWMM
         ' The whole file is built in a StringBuilder, and the target file is opened only after
         ' every section is finished. A failure while building therefore leaves any existing
         ' file untouched. Any exception is passed to GlobalWriteError and not rethrown, so the
-        ' caller receives no exception.
+        ' caller receives no exception. SWMM reads numbers and dates only in the invariant form
+        ' (1.5, 12/17/2026), so the file is built under the invariant culture and the caller's
+        ' culture is set back after.
+        Dim culture As Globalization.CultureInfo = Threading.Thread.CurrentThread.CurrentCulture
+        Threading.Thread.CurrentThread.CurrentCulture = Globalization.CultureInfo.InvariantCulture
         Try
             'definice vsech tabulek
             Dim sTablePovodi As IFeatureTable = unEdService.Table("povodi")
@@ -177,6 +181,7 @@ Friend Module unEdExportSWMM
         Catch ex As Exception
             GlobalWriteError("unEdExportSWMM:SaveINPFile", ex, "")
         End Try
+        Threading.Thread.CurrentThread.CurrentCulture = culture
     End Sub
 #End Region
 

@@ -149,6 +149,15 @@ Namespace Export
                                        "\[TRANSECTS\]\s+NC\s+0.1\s+0.1\s+0.02\s+X1\s+XS1\s+3\s+-10.000\s+10.000\s+0 0 0 0 0 0\s+GR\s+103.000\s+-10.000\s+100.000\s+0.000\s+103.000\s+10.000\s+\["}
                 Assert.Matches(row, inp)
             Next
+            ' under a decimal-comma culture the file is the same: SWMM reads numbers with a point only
+            Dim culture As Globalization.CultureInfo = Threading.Thread.CurrentThread.CurrentCulture
+            Threading.Thread.CurrentThread.CurrentCulture = New Globalization.CultureInfo("cs-CZ")
+            Try
+                unEdExportSWMM.SaveSWMM_INPFile(Output("cs.inp"), False)
+            Finally
+                Threading.Thread.CurrentThread.CurrentCulture = culture
+            End Try
+            Assert.Equal(inp, File.ReadAllText(Output("cs.inp")))
         End Sub
 
         ''' <summary> Side-flow weir W1, then W2 without a type: each its own type, both open rectangles. </summary>
