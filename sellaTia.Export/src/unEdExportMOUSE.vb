@@ -2,6 +2,10 @@ Module unEdExportMOUSE
 
     'UND Soubor
     Public Sub SaveUNDFile(ByVal strFileName As String)
+        ' A comma parts the values, so the numbers are written under the invariant culture (1.5)
+        ' and the caller's culture is set back after.
+        Dim culture As Globalization.CultureInfo = Threading.Thread.CurrentThread.CurrentCulture
+        Threading.Thread.CurrentThread.CurrentCulture = Globalization.CultureInfo.InvariantCulture
         Try
 
             Dim strData As New Text.StringBuilder
@@ -51,6 +55,7 @@ Module unEdExportMOUSE
         Catch ex As Exception
             GlobalWriteError("unEdExportMOUSE:SaveUNDFile", ex, "")
         End Try
+        Threading.Thread.CurrentThread.CurrentCulture = culture
     End Sub
     ''' <summary>
     ''' Writes MOUSE_NODES for the enabled k_uzel features. A Nothing or empty list still gives a
@@ -1155,6 +1160,10 @@ Module unEdExportMOUSE
 
     'HGF Soubor
     Public Sub SaveHGFFile(ByVal strFileName As String)
+        ' A comma parts the values, so the numbers are written under the invariant culture (1.5)
+        ' and the caller's culture is set back after.
+        Dim culture As Globalization.CultureInfo = Threading.Thread.CurrentThread.CurrentCulture
+        Threading.Thread.CurrentThread.CurrentCulture = Globalization.CultureInfo.InvariantCulture
         Try
 
             Dim strData As New Text.StringBuilder
@@ -1180,6 +1189,7 @@ Module unEdExportMOUSE
         Catch ex As Exception
             GlobalWriteError("unEdExportMOUSE:SaveHGFFile", ex, "")
         End Try
+        Threading.Thread.CurrentThread.CurrentCulture = culture
     End Sub
     Private Function GetHGFSectionMouseCatchments() As String
 

@@ -234,6 +234,17 @@ Namespace Export
             Assert.Matches("LINK = 'P2', 'N2', 'N3'", und)
             unEdExportMOUSE.SaveHGFFile(Output("sewer.hgf"))
             Assert.Matches("Line = 'N1', 'C1', 1, 120, 0.50000", File.ReadAllText(Output("sewer.hgf")))
+            ' under a decimal-comma culture both files are the same: a comma there parts the values
+            Dim culture As Globalization.CultureInfo = Threading.Thread.CurrentThread.CurrentCulture
+            Threading.Thread.CurrentThread.CurrentCulture = New Globalization.CultureInfo("cs-CZ")
+            Try
+                unEdExportMOUSE.SaveUNDFile(Output("cs.und"))
+                unEdExportMOUSE.SaveHGFFile(Output("cs.hgf"))
+            Finally
+                Threading.Thread.CurrentThread.CurrentCulture = culture
+            End Try
+            Assert.Equal(und, File.ReadAllText(Output("cs.und")))
+            Assert.Equal(File.ReadAllText(Output("sewer.hgf")), File.ReadAllText(Output("cs.hgf")))
         End Sub
 
         ''' <summary> A tabular weir names its Q-H dataset in c_qh_nazev; the dataset goes into the file as a weir's (TypeNo 6). </summary>
