@@ -713,7 +713,7 @@ namespace sellaTia.LongProfile
             }
             if (left_bank < 1)
             {
-                left_bank = river_bed + 1;
+                left_bank = Math.Min(river_bed + 1, ptc - 1);
                 m_right_bank = m_cross_section[left_bank].xyz.z;
                 for (int i = river_bed + 1; i < ptc; i++)
                 {

@@ -64,6 +64,15 @@ namespace sellaTia.CSharp.Tests.LongProfile
         }
 
         [Fact]
+        public void CrossSection_WhoseBedIsItsLastPoint_GivesTheNodeItsDepthToTheBed()
+        {
+            sellaTiaLongProfile lp = NewProfile(2.3f);
+            lp.NodeCrossSectionUpdate("S2", new List<cCrossSectionPoint> { new cCrossSectionPoint(0, 0, 250.0f, 0), new cCrossSectionPoint(1, 0, 248.0f, 1), new cCrossSectionPoint(2, 0, 246.0f, 2) });
+
+            Assert.Equal(3.5f, (float)lp.GetNodeAttribute("S2", "DepthOrHeight"), 3);
+        }
+
+        [Fact]
         public void DataCheck_ReportsTheLinkWhoseBottomRisesAgainstTheFlow()
         {
             // L2 leaves S2 at 247.30 and reaches S3 at 247.50.
