@@ -1503,11 +1503,12 @@ namespace sellaTia.LongProfile
                 // index 0 is the end whose EndNode starts the stationing.
                 this.LongitudinalSectionDefinition.Add(ToInsert[0]);
                 ToInsert.RemoveAt(0);
-                // Each pass inserts at most one link at each end. If no remaining link touches
-                // either end, as with a gap in the picked path, ToInsert never empties and this
-                // loop does not end.
-                while (ToInsert.Count > 0)
+                // Each pass inserts at most one link at each end. A pass that inserts nothing ends
+                // the loop, so links beyond a gap in the picked path, or picked twice, are left out.
+                int LOC_left = -1;
+                while (ToInsert.Count > 0 && ToInsert.Count != LOC_left)
                 {
+                    LOC_left = ToInsert.Count;
                     cLink LOC_fl = this.LongitudinalSectionDefinition[0];
                     cLink LOC_ll = this.LongitudinalSectionDefinition[this.LongitudinalSectionDefinition.Count - 1];
                     foreach (cLink LOC_to_insert in ToInsert)

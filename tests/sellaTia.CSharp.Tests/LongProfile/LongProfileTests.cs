@@ -61,6 +61,11 @@ namespace sellaTia.CSharp.Tests.LongProfile
             lp.RedrawCanvas(new Rectangle(0, 0, 1000, 700));
             Assert.Equal(170.0f, (float)lp.GetNodeAttribute("S2", "Stationing"), 3);
             Assert.Equal(220.0f, (float)lp.GetNodeAttribute("S1", "Stationing"), 3);
+
+            // L1 picked a second time: the redraw ends, and the path stays S1 -> S2 -> S3.
+            lp.AddSectionLink("L1");
+            Assert.True(System.Threading.Tasks.Task.Run(() => lp.RedrawCanvas(new Rectangle(0, 0, 1000, 700))).Wait(20000), "redraw did not end");
+            Assert.Equal(220.0f, (float)lp.GetNodeAttribute("S1", "Stationing"), 3);
         }
 
         [Fact]
