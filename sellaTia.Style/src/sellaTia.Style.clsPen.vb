@@ -106,7 +106,9 @@ Public Class clsPen
         End Get
         Set(value As List(Of [Single]))
             ' Assigning Pen.DashPattern switches the pen's DashStyle to Custom, so both
-            ' branches leave the style Custom. A Nothing list throws.
+            ' branches leave the style Custom. A non-empty list is taken whatever the style
+            ' was; an empty one gives the pattern {1}. A Nothing list throws.
+            If value.Count > 0 Then MyClass._mPen.DashStyle = DashStyle.Custom
             If MyClass._mPen.DashStyle = DashStyle.Custom Then
                 If value.Count > 0 Then
                     MyClass._mPen.DashPattern = value.ToArray() ' umwandeln List -> Array

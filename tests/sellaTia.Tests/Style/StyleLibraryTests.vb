@@ -94,6 +94,10 @@ Namespace Style
             Assert.Equal(3.0F, loaded.Width)
             Assert.Equal(Color.Red.ToArgb, loaded.Color.GetColor.ToArgb)
             Assert.Equal(New Single() {4, 2}, loaded.DashPattern.ToArray)
+            ' A pattern given to a solid pen, as an OGR style string's p: gives one, makes it dashed.
+            pen = New clsPen(Drawing2D.DashStyle.Solid, 3, Color.Red)
+            pen.DashPattern = New List(Of Single) From {4, 2}
+            Assert.Equal(New Single() {4, 2}, library.LoadElementPEN(library.SaveElementPEN(New Xml.XmlDocument, pen)).DashPattern.ToArray)
             Assert.Empty(host.Errors)
         End Sub
 
