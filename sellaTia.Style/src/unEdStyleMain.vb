@@ -839,11 +839,13 @@ Module unEdStyleMain
                 Dim rate As Double = canvasScaleRate*(canvasCurrentScale/100.0)
                 Dim d As Integer
                 ni=mline.Pen.DashPattern.Count-1
+                Dim pattern As List(Of Single) = tmpPen.DashPattern
                 for i=0 To ni
                     d=CInt(rate*mline.Pen.DashPattern(i))
                     If d < 1.0 Then d=1
-                    tmpPen.DashPattern(i)=d
+                    pattern(i)=d
                 Next
+                tmpPen.DashPattern = pattern
             End If
             ' A theme pen gives its colour, and its width when that is positive. Otherwise a style
             ' pen width of zero or less makes the line take the style pen's colour. A negative

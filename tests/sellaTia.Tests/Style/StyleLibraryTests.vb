@@ -27,14 +27,16 @@ Namespace Style
             End Sub
         End Class
 
-        ' A blue disc with a red rim, radius 500 units; a red line 3 wide carrying the disc half way.
+        ' A blue disc with a red rim, radius 500 units; a red line 3 wide carrying the disc half way; a red dashed line 1 wide.
         Private Const StyleXml As String =
             "<uned_style><MARKS><mark name=""disc""><definition><circle radius=""500"">" &
             "<pen dash_style=""0"" width=""1""><color a=""255"" r=""255"" g=""0"" b=""0""/></pen>" &
             "<brush type=""1""><back_color a=""255"" r=""0"" g=""0"" b=""255""/></brush>" &
             "</circle></definition></mark></MARKS>" &
             "<LINES><line name=""red""><pen dash_style=""0"" width=""3""><color a=""255"" r=""255"" g=""0"" b=""0""/></pen>" &
-            "<with_mark name=""disc""/></line></LINES></uned_style>"
+            "<with_mark name=""disc""/></line>" &
+            "<line name=""dash""><pen dash_style=""5"" width=""1""><color a=""255"" r=""255"" g=""0"" b=""0""/>" &
+            "<dash_array><point x=""4"" y=""4""/></dash_array></pen></line></LINES></uned_style>"
 
         ' 0.4 pixels in a mm: a mark unit is 0.04 px, so the disc's radius is 20 px.
         Private Const NoPixelsInMM As Double = 0.4
@@ -74,6 +76,10 @@ Namespace Style
             Assert.Equal(Color.Red.ToArgb, PixelAt(10, 51))
             Assert.Equal(Color.Blue.ToArgb, PixelAt(50, 40))
             Assert.Equal(Color.White.ToArgb, PixelAt(10, 55))
+            ' The dashed line's pattern 4, 4 is scaled by the zoom, 1.0 * 1000 / 100, to dashes and gaps of 40 px.
+            library.DrawUnEdStyleLineOnDC(g, "dash", {New Point(0, 80), New Point(100, 80)}, 1.0, 1000, NoPixelsInMM, New clsGraphicObjectEdgeStyle, enumGraphicObjectType.UsekObjekt)
+            Assert.Equal(Color.Red.ToArgb, PixelAt(14, 80))
+            Assert.Equal(Color.White.ToArgb, PixelAt(50, 80))
             Assert.Empty(host.Errors)
         End Sub
 
