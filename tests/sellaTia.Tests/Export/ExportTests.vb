@@ -154,6 +154,7 @@ Namespace Export
             Threading.Thread.CurrentThread.CurrentCulture = New Globalization.CultureInfo("cs-CZ")
             Try
                 unEdExportSWMM.SaveSWMM_INPFile(Output("cs.inp"), False)
+                Assert.Equal("cs-CZ", Threading.Thread.CurrentThread.CurrentCulture.Name)
             Finally
                 Threading.Thread.CurrentThread.CurrentCulture = culture
             End Try
@@ -240,6 +241,7 @@ Namespace Export
             Try
                 unEdExportMOUSE.SaveUNDFile(Output("cs.und"))
                 unEdExportMOUSE.SaveHGFFile(Output("cs.hgf"))
+                Assert.Equal("cs-CZ", Threading.Thread.CurrentThread.CurrentCulture.Name)
             Finally
                 Threading.Thread.CurrentThread.CurrentCulture = culture
             End Try
