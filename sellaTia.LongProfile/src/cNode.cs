@@ -720,8 +720,9 @@ namespace sellaTia.LongProfile
                     if (m_right_bank < m_cross_section[i].xyz.z) { m_right_bank = m_cross_section[i].xyz.z; left_bank = i; }
                 }
             }
-            // All types are reset so that each marker appears exactly once after this pass, even
-            // if the input had several points of the same type.
+            // All types are reset so that each marker appears at most once after this pass, even
+            // if the input had several points of the same type; where a bank falls on the bed, the
+            // bed's marker is kept.
             for (int i = 0; i < ptc; i++)
             {
                 m_cross_section[i].type = 0;
@@ -731,8 +732,8 @@ namespace sellaTia.LongProfile
             // the pairing is crossed on purpose in both the repair steps and here, so keep them
             // matched when editing.
             m_left_bank = m_cross_section[right_bank].xyz.z;
-            m_cross_section[river_bed].type = 2;
             m_cross_section[left_bank].type = 3;
+            m_cross_section[river_bed].type = 2;
             m_right_bank = m_cross_section[left_bank].xyz.z;
             // A cross-section point has no width, so width and shape are forced here, matching the
             // rule in the Width and Shape setters.

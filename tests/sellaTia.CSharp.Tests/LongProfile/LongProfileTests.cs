@@ -72,9 +72,11 @@ namespace sellaTia.CSharp.Tests.LongProfile
         public void CrossSection_WhoseBedIsItsLastPoint_GivesTheNodeItsDepthToTheBed()
         {
             sellaTiaLongProfile lp = NewProfile(2.3f);
-            lp.NodeCrossSectionUpdate("S2", new List<cCrossSectionPoint> { new cCrossSectionPoint(0, 0, 250.0f, 0), new cCrossSectionPoint(1, 0, 248.0f, 1), new cCrossSectionPoint(2, 0, 246.0f, 2) });
+            var cs = new List<cCrossSectionPoint> { new cCrossSectionPoint(0, 0, 250.0f, 0), new cCrossSectionPoint(1, 0, 248.0f, 1), new cCrossSectionPoint(2, 0, 246.0f, 2) };
+            lp.NodeCrossSectionUpdate("S2", cs);
 
             Assert.Equal(3.5f, (float)lp.GetNodeAttribute("S2", "DepthOrHeight"), 3);
+            Assert.Equal(2, cs[2].type);
         }
 
         [Fact]
