@@ -3049,7 +3049,7 @@ Module unEdImportDXF
                         ' prRadians = 360 − angle, the cosine stays cos(angle) and the sine
                         ' changes sign. Example: at angle 90, a point one unit right of the pivot
                         ' ends one unit above it. Only X and Y of the copies in sVertexes change.
-                        ' Z, ATTRIB entities and text orientation keep their values; arc angles
+                        ' Z and ATTRIB entities keep their values; arc angles and text orientation
                         ' turn by BlockAngle below. The circle corners are built from the turned
                         ' centre, the ellipse corners from tmpEntity.Vertexes.
                         sVertexes.Item(p).X = BlockBasePointX + (tmpEntity.Vertexes.Item(p).X - BlockBasePointX) * Math.Cos(prRadians) + (tmpEntity.Vertexes.Item(p).Y - BlockBasePointY) * Math.Sin(prRadians)
@@ -3101,7 +3101,7 @@ Module unEdImportDXF
                         With tmpFont
                             .Name = "Arial Narrow"
                             .Size = tmpEntity.TextHeight
-                            .Orientation = tmpEntity.angle
+                            .Orientation = tmpEntity.angle + If(String.Equals(tmpEntity.type, "ATTRIB"), 0.0F, BlockAngle)
                             Call unEdImportMain.CopyColorToObject(tmpPenStruct.Color, tmpFont)
                             .Alignment = tmpEntity.HorizAlignment
                             .LineAlignment = tmpEntity.VertAlignment

@@ -134,12 +134,14 @@ Namespace Import
             MainWindow.Form().LoadNewEmptyProject()
             unEdImportDXF.OpenDXFFile(WriteFile("turned.dxf", "0", "SECTION", "2", "BLOCKS", "0", "BLOCK", "2", "C", "10", "0", "20", "0", "30", "0",
                                                 "0", "CIRCLE", "8", "0", "10", "2", "20", "0", "30", "0", "40", "1", "0", "ARC", "8", "0", "10", "2", "20", "0", "30", "0", "40", "1", "50", "0", "51", "90",
+                                                "0", "TEXT", "8", "0", "10", "2", "20", "0", "30", "0", "40", "1", "1", "A", "50", "0",
                                                 "0", "ENDBLK", "0", "ENDSEC", "0", "SECTION", "2", "ENTITIES", "0", "INSERT", "8", "signs", "2", "C", "10", "0", "20", "0", "30", "0", "50", "90",
                                                 "0", "ENDSEC", "0", "EOF"), enumDataSourceType.FILE, True)
             Dim circle As List(Of unEdPoint) = TableEndingWith("_POLYGON").Features.Single.GraphicObject.Vertexes
             Assert.Equal({0.0, 2.0}, {Math.Round((circle.Min(Function(p) p.X) + circle.Max(Function(p) p.X)) / 2, 6), Math.Round((circle.Min(Function(p) p.Y) + circle.Max(Function(p) p.Y)) / 2, 6)})
             Dim arc As List(Of unEdPoint) = TableEndingWith("_POLYLINE").Features.Single.GraphicObject.Vertexes
             Assert.All(arc, Sub(p) Assert.True(p.X < 0.01 AndAlso p.Y > 1.99 AndAlso Math.Abs(Math.Sqrt(p.X ^ 2 + (p.Y - 2) ^ 2) - 1) < 0.01, p.X & " " & p.Y))
+            Assert.Equal(90.0F, CType(TableEndingWith("_TEXT").Features.Single.Style, IGraphicObjectTextStyle).Font.Orientation)
         End Sub
 
         ''' <summary> A header without $EXTMIN/$EXTMAX: the line comes in, its table's box is the line's. </summary>
