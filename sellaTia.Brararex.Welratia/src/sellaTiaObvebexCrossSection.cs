@@ -1072,10 +1072,15 @@ namespace sellaTia.Brararex.Welratia
                 if (l_collection != null && l_collection.Count > 0)
                 {
                     // A single existing junction of this kind on this cross-section is moved
-                    // rather than a new one created.
+                    // rather than a new one created. With several it is unclear which one to
+                    // move, so none is moved and the point stays free.
                     if (l_collection.Count == 1)
                     {
                         l_junction = l_collection[0];
+                    }
+                    else
+                    {
+                        return;
                     }
                 }
                 else

@@ -369,6 +369,15 @@ namespace sellaTia.CSharp.Tests.Welratia
             Click(editor, "bApply_Click");
             Assert.Equal(new object[] { "", "J2", "", "", "" }, Enumerable.Range(0, 5).Select(i => editor.XYZGrid["junction", i].Value));
             Assert.Equal(103.0, Convert.ToDouble(junction.DataRow["dno"]));
+
+            // With a second reach junction on the section neither is moved: the chosen point stays free.
+            IFeature second = AddFeature(Service.get_Table("r_junction"), "J9", 500, 500, 100);
+            second.SubType = 2;
+            second.DataRow["c_r_cross_section"] = "CS2";
+            MainWindow.RightClickRowHeader(editor.XYZGrid, 3);
+            editor.ctxRowMenuReachJunction.PerformClick();
+            Assert.Equal(new object[] { "", "J2", "", "", "" }, Enumerable.Range(0, 5).Select(i => editor.XYZGrid["junction", i].Value));
+            Assert.Equal(500.0, second.GraphicObject.Vertexes[0].X);
         }
 
         [Fact]
