@@ -847,6 +847,13 @@ namespace sellaTia.Brararex.Voda
                 ZvolenyPrvek.sellaTiaID = txtSellaTiaID.Text;
                 _mSellaTiaID = ZvolenyPrvek.sellaTiaID;
                 txtSellaTiaID.Text = _mSellaTiaID;
+                // A new name goes to the grid row and to the node's relation data, as in
+                // toolDataRename_Click, so that a later click on the row finds the node.
+                if (!string.Equals(strOldName, _mSellaTiaID))
+                {
+                    DataGrid.Rows[_mRowIndex].Cells["UNEDID"].Value = _mSellaTiaID;
+                    DoRenamingInConnectedObjects(strOldName, _mSellaTiaID);
+                }
                 // typ uzlu
                 intType = -1;
                 if (cbSubType.SelectedItem != null && cbSubType.ValueMember.Length > 0)

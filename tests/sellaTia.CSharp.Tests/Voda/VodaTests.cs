@@ -154,6 +154,13 @@ namespace sellaTia.CSharp.Tests.Voda
             IFeature j2 = Service.get_Table("v_uzel").get_Feature("J2");
             Assert.Equal(104.5, (double)j2.DataRow["teren"]);
             Assert.Equal(43.2, (double)j2.DataRow["potreba"]);
+
+            // Renamed on Apply: its grid row and its time series take the new name.
+            new sellaTia.Common.CommonData().SetRelationData("J2", sellaTia.Common.enumDataType.TimeSeries, new List<List<double>> { new List<double> { 0 }, new List<double> { 1 } });
+            Control<TextBox>(editor, "txtSellaTiaID").Text = "N2";
+            Click(editor, "btnApply_Click");
+            Assert.Contains("N2", Control<DataGridView>(editor, "DataGrid").Rows.Cast<DataGridViewRow>().Select(r => r.Cells["UNEDID"].Value));
+            Assert.True(new sellaTia.Common.CommonData().IsRelationDataDefined("N2", sellaTia.Common.enumDataType.TimeSeries));
         }
 
         [Fact]
