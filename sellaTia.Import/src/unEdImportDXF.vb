@@ -2230,7 +2230,9 @@ Module unEdImportDXF
                                 ' color_index and the attribute list at their defaults, so
                                 ' exploded block entities carry colour index 0 into _COLOR.
                                 CopyEntity(tmpEntity, DXF_BLOCKS.Item(i).Entities.Item(b))
-                                tmpEntity.Tag = ParentEntity.Tag
+                                ' An ATTDEF keeps its tag, which GetListOfEntitiesFromBlock matches
+                                ' with the tags of the insert's ATTRIB values.
+                                If Not String.Equals(tmpEntity.type, "ATTDEF") Then tmpEntity.Tag = ParentEntity.Tag
                                 tmpEntity.InsertBlockName = ParentEntity.InsertBlockName
                                 InsertBlock.Entities.Add(tmpEntity)
                             Next
@@ -2316,9 +2318,13 @@ Module unEdImportDXF
                     '
                     If String.Equals(tmpEnt.type, "ATTDEF") AndAlso int_count_attrib > 0 Then
                         For a As Integer = 0 To int_count_attrib - 1
-                            If String.Equals(tmpEnt.Tag, tmpEntity.InsertEntity_ListOfAttribEntity.Item(a).Tag) Then
+                            If String.Equals(tmpBlock.Entities.Item(e).Tag, tmpEntity.InsertEntity_ListOfAttribEntity.Item(a).Tag) Then
                                 tmpEnt.type = "ATTRIB"
                                 tmpEnt.text = tmpEntity.InsertEntity_ListOfAttribEntity.Item(a).text
+                                ' The value stands where the file's ATTRIB puts it, already placed
+                                ' and turned, as ATTRIB entities are drawn without the block's turn.
+                                tmpEnt.Vertexes = tmpEntity.InsertEntity_ListOfAttribEntity.Item(a).Vertexes
+                                tmpEnt.angle = tmpEntity.InsertEntity_ListOfAttribEntity.Item(a).angle
                                 Exit For
                             End If
                         Next

@@ -142,6 +142,15 @@ Namespace Import
             Dim arc As List(Of unEdPoint) = TableEndingWith("_POLYLINE").Features.Single.GraphicObject.Vertexes
             Assert.All(arc, Sub(p) Assert.True(p.X < 0.01 AndAlso p.Y > 1.99 AndAlso Math.Abs(Math.Sqrt(p.X ^ 2 + (p.Y - 2) ^ 2) - 1) < 0.01, p.X & " " & p.Y))
             Assert.Equal(90.0F, CType(TableEndingWith("_TEXT").Features.Single.Style, IGraphicObjectTextStyle).Font.Orientation)
+            ' the block's attribute definition shows the insert's value, placed and turned as its ATTRIB
+            MainWindow.Form().LoadNewEmptyProject()
+            unEdImportDXF.OpenDXFFile(WriteFile("attrib.dxf", "0", "SECTION", "2", "BLOCKS", "0", "BLOCK", "2", "W", "10", "0", "20", "0", "30", "0",
+                                                "0", "ATTDEF", "8", "0", "10", "2", "20", "0", "30", "0", "40", "1", "1", "default", "2", "NAME", "0", "ENDBLK", "0", "ENDSEC",
+                                                "0", "SECTION", "2", "ENTITIES", "0", "INSERT", "8", "signs", "66", "1", "2", "W", "10", "0", "20", "0", "30", "0", "50", "90",
+                                                "0", "ATTRIB", "8", "signs", "10", "0", "20", "2", "30", "0", "40", "1", "1", "W7", "2", "NAME", "50", "90", "0", "SEQEND", "8", "signs",
+                                                "0", "ENDSEC", "0", "EOF"), enumDataSourceType.FILE, True)
+            Dim value As IFeature = TableEndingWith("_TEXT").Features.Single
+            Assert.Equal({"W7", "0", "2", "90"}, {CType(value.Style, IGraphicObjectTextStyle).Text, Math.Round(value.GraphicObject.Vertex(0).X, 6).ToString, Math.Round(value.GraphicObject.Vertex(0).Y, 6).ToString, CType(value.Style, IGraphicObjectTextStyle).Font.Orientation.ToString})
         End Sub
 
         ''' <summary> A header without $EXTMIN/$EXTMAX: the line comes in, its table's box is the line's. </summary>
