@@ -1452,7 +1452,6 @@ Module unEdImportDXF
                             '??
                         Case 50
                             tmpEntity.angle = CSng(unEdImportMain.StringToNumber(strValue))
-                            tmpEntity.angle = tmpEntity.angle * 360.0F / 400.0F
                         Case 71
                             '1 = Top left;
                             '2 = Top center;

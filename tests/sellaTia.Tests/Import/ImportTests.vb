@@ -114,8 +114,11 @@ Namespace Import
                                           "0", "SECTION", "2", "ENTITIES",
                                           "0", "POINT", "8", "wells", "10", "3.5", "20", "4.5", "30", "0",
                                           "0", "LINE", "8", "roads", "10", "0", "20", "0", "30", "0", "11", "10", "21", "5", "31", "0",
+                                          "0", "MTEXT", "8", "notes", "10", "1", "20", "1", "30", "0", "40", "1", "1", "M", "50", "30",
                                           "0", "ENDSEC", "0", "EOF")
             unEdImportDXF.OpenDXFFile(dxf, enumDataSourceType.FILE, True)
+            ' the multiline text turns by its code 50 in degrees
+            Assert.Equal(30.0F, CType(TableEndingWith("_TEXT").Features.Single.Style, IGraphicObjectTextStyle).Font.Orientation)
             Dim points As clsFeatureTable = TableEndingWith("_POINT")
             Assert.Equal(1, points.Features.Count)
             Assert.Equal({3.5, 4.5}, {points.Features(0).GraphicObject.Vertex(0).X, points.Features(0).GraphicObject.Vertex(0).Y})
