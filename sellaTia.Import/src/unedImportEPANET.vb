@@ -186,9 +186,9 @@ Module unEdImportEPANET
                 ' Pokrok
                 intProgressValue = CType(((100 * i)) / (intCountOfLines + 1), Integer)
                 unEdService.ProgressValue(intProgressValue)
-                ' Lines are trimmed but not upper-cased here, so keywords and values must be
-                ' written in upper case to be recognised. The caller upper-cases only to find
-                ' headers.
+                ' Lines are trimmed but not upper-cased here: keywords are compared in upper
+                ' case, values must be written in upper case to be recognised. The caller
+                ' upper-cases only to find headers.
                 strLine = arrFileLines(i).Trim
                 ' Preskakovat prazdne radky
                 If strLine.Length > 0 AndAlso Not strLine.Substring(0, 1).Equals(";") Then
@@ -200,7 +200,7 @@ Module unEdImportEPANET
                     End If
                     arrLine = strLine.Split(arrSplitChars, StringSplitOptions.RemoveEmptyEntries)
                     ' U jednotek je nutne nastavit kroky, aby se spravne provadely prepocty mezi nimi v nasledujicich funkcich
-                    If arrLine(0).Equals("UNITS") Then
+                    If arrLine(0).ToUpper.Equals("UNITS") Then
                         ' An unrecognised unit leaves SI_Units and FlowUnits as they were.
                         Select Case arrLine(1)
                             ' Flow Units
@@ -214,7 +214,7 @@ Module unEdImportEPANET
                                 SI_Units = True
                                 FlowUnits = arrLine(1)
                         End Select
-                    ElseIf arrLine(0).Equals("HEADLOSS") Then
+                    ElseIf arrLine(0).ToUpper.Equals("HEADLOSS") Then
                         Select Case arrLine(1)
                             ' 0 and 1 select which c_material column, k or n, GetMaterialName
                             ' matches. Any other HEADLOSS value keeps the loaded setting.
@@ -223,10 +223,10 @@ Module unEdImportEPANET
                             Case "C-M"
                                 HydraulicCalculationAuthor = 1
                         End Select
-                    ElseIf arrLine(0).Equals("PATTERN") Then
+                    ElseIf arrLine(0).ToUpper.Equals("PATTERN") Then
                         ' Stored as written, without checking that the pattern exists.
                         DefaultPattern = arrLine(1)
-                    ElseIf arrLine(0).Equals("DEMAND") AndAlso arrLine(1).Equals("MULTIPLIER") Then
+                    ElseIf arrLine(0).ToUpper.Equals("DEMAND") AndAlso arrLine(1).ToUpper.Equals("MULTIPLIER") Then
                         ' DEMAND MULTIPLIER is two tokens, so the value is the third.
                         DemandMultiplier = StringToNumber(arrLine(2))
                     End If
@@ -265,15 +265,15 @@ Module unEdImportEPANET
                     End If
                     arrLine = strLine.Split(arrSplitChars, StringSplitOptions.RemoveEmptyEntries)
                     ' DURATION is one keyword, so its value starts at index 1; the two-word
-                    ' keywords below start at index 2. Lines are not upper-cased, so keywords
-                    ' and unit words must be upper case.
-                    If arrLine(0).Equals("DURATION") Then
+                    ' keywords below start at index 2. Lines are not upper-cased: keywords are
+                    ' compared in upper case, unit words must be upper case.
+                    If arrLine(0).ToUpper.Equals("DURATION") Then
                         CalcDuration = TransferTimesSectionInputToTimeSpanOutput(arrLine, 1)
-                    ElseIf arrLine(0).Equals("HYDRAULIC") AndAlso arrLine(1).Equals("TIMESTEP") Then
+                    ElseIf arrLine(0).ToUpper.Equals("HYDRAULIC") AndAlso arrLine(1).ToUpper.Equals("TIMESTEP") Then
                         CalcStep = TransferTimesSectionInputToTimeSpanOutput(arrLine, 2)
-                    ElseIf arrLine(0).Equals("PATTERN") AndAlso arrLine(1).Equals("TIMESTEP") Then
+                    ElseIf arrLine(0).ToUpper.Equals("PATTERN") AndAlso arrLine(1).ToUpper.Equals("TIMESTEP") Then
                         PatternStep = TransferTimesSectionInputToTimeSpanOutput(arrLine, 2)
-                    ElseIf arrLine(0).Equals("REPORT") AndAlso arrLine(1).Equals("TIMESTEP") Then
+                    ElseIf arrLine(0).ToUpper.Equals("REPORT") AndAlso arrLine(1).ToUpper.Equals("TIMESTEP") Then
                         ReportStep = TransferTimesSectionInputToTimeSpanOutput(arrLine, 2)
                     End If
                 End If

@@ -272,8 +272,13 @@ Namespace Import
         <Fact>
         Public Sub Epanet_Inp_FillsTheWaterNetworkTables()
             ' US flow units: the reservoir head in feet and the tank's minimum volume in cubic feet are stored in metres
-            unEdImportEPANET.OpenINPFile(WriteFile("us.inp", "[OPTIONS]", "UNITS GPM", "[RESERVOIRS]", "R1 100", "[TANKS]", "T1 100 5 0 20 50 1000", "[END]"))
+            unEdImportEPANET.OpenINPFile(WriteFile("us.inp", "[OPTIONS]", "UNITS GPM", "HEADLOSS H-W", "[RESERVOIRS]", "R1 100", "[TANKS]", "T1 100 5 0 20 50 1000", "[TIMES]", "DURATION 4:00", "[END]"))
             Assert.Equal({30.48, 28.3168}, {Math.Round(CDbl(objTables("v_nadrz").Feature("R1").DataRow("tlak_vyska")), 4), Math.Round(CDbl(objTables("v_nadrz").Feature("T1").DataRow("min_objem")), 4)})
+            ' the same options and times with the keywords in the mixed case that the EPANET editor writes
+            MainWindow.Form().LoadNewEmptyProject()
+            unEdImportEPANET.OpenINPFile(WriteFile("editor.inp", "[OPTIONS]", " Units" & vbTab & "GPM", " Headloss" & vbTab & "C-M", "[RESERVOIRS]", " R1" & vbTab & "100", "[TIMES]", " Duration" & vbTab & "6:00", "[END]"))
+            Dim settings As DataRow = objTables("epanet_settings").DataTable.Rows(0)
+            Assert.Equal({"30.48", "1", "0.06:00"}, {Math.Round(CDbl(objTables("v_nadrz").Feature("R1").DataRow("tlak_vyska")), 4).ToString, settings("calculation_author").ToString, settings("calc_duration").ToString})
             MainWindow.Form().LoadNewEmptyProject()
             Dim inp As String = WriteFile("net.inp", "[OPTIONS]", "UNITS LPS", "", "[JUNCTIONS]", "J1 100 2.5", "J2 95",
                                           "[RESERVOIRS]", "R1 120", "[PIPES]", "P1 R1 J1 500 150 100 0 Open", "P2 J1 J2 300 100 100 0 Open", "P3 J1 X9 300 100 100 0 Open",
