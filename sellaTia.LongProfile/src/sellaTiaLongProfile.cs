@@ -1439,7 +1439,10 @@ namespace sellaTia.LongProfile
             {
                 this.MyCanvas.Refresh();
             }
-            this.MyView.Refresh();
+            if (this.MyView != null)
+            {
+                this.MyView.Refresh();
+            }
         }
         #endregion
 

@@ -95,6 +95,24 @@ namespace sellaTia.CSharp.Tests.LongProfile
         }
 
         [Fact]
+        public void DataPanel_EditOfAPickedNode_ChangesTheNode_WithNoViewPanel()
+        {
+            sellaTiaLongProfile lp = NewProfile(2.3f);
+            sellaTiaLPData data = lp.GetDataDialogue(false);
+            BindingFlags hidden = BindingFlags.Instance | BindingFlags.NonPublic;
+            // S2 picked on the canvas, the host having no edit handler of its own.
+            object s2 = ((System.Collections.IList)lp.GetType().GetField("ListOfNodes", hidden).GetValue(lp))[1];
+            lp.GetType().GetMethod("MyCanvas_OnEvent_EditNode", hidden).Invoke(lp, new object[] { s2 });
+
+            GridItem root = ((PropertyGrid)data.GetType().GetField("propGrid", hidden).GetValue(data)).SelectedGridItem;
+            while (root.Parent != null) root = root.Parent;
+            GridItem depth = root.GridItems.Cast<GridItem>().SelectMany(c => c.GridItems.Cast<GridItem>()).First(i => i.PropertyDescriptor.Name == "m_depth");
+            depth.GetType().GetMethod("SetValue").Invoke(depth, new object[] { 2.5f, null });
+
+            Assert.Equal(2.5f, (float)lp.GetNodeAttribute("S2", "DepthOrHeight"), 3);
+        }
+
+        [Fact]
         public void DXF_HoldsTheTopAndBottomLineOfEachLink()
         {
             string[] dxf = DxfOf(NewProfile(2.3f));
