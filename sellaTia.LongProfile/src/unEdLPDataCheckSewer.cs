@@ -197,8 +197,8 @@ namespace sellaTia.LongProfile
             // link group at Y 12 with height 58 puts the node group at 75.
             gbNodes.Top = gbLinks.Top + gbLinks.Height + 5;
             AddCheckBoxesForNodeDataCheck();
-            // Here the margin is 100. For example, a node group at 75 with height 92 gives a
-            // window height of 267.
+            // Here the margin is 100. For example, a node group at 75 with height 110 gives a
+            // window height of 285.
             this.Height = gbNodes.Top + gbNodes.Height + 100;
             // These lookups need FceLinkBool and FceNodeBool to be non-null and to hold the keys
             // "slope", "in_depth", "out_depth", "in_out_depth" and "in_out_diameter". A missing
@@ -273,7 +273,9 @@ namespace sellaTia.LongProfile
                     checkBox.Location = checkBoxLoc;
                     checkBoxLoc.Y += checkBox.Height;
                 }
-                gbNodes.Height = checkBoxLoc.Y + 5;
+                // The designer check boxes stay in the group too, so it also keeps room for the
+                // lowest of them, the diameter check at Y 88.
+                gbNodes.Height = Math.Max(checkBoxLoc.Y, cbNodeInOutDiameter.Bottom) + 5;
             }
         }
     }

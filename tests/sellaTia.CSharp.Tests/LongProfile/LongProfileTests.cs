@@ -92,6 +92,14 @@ namespace sellaTia.CSharp.Tests.LongProfile
             string[] lines = File.ReadAllLines(report);
             Assert.Contains(lines, l => l.StartsWith("L2: Warning: slope"));
             Assert.DoesNotContain(lines, l => l.StartsWith("L1:"));
+
+            // The sewer check dialog: its node group keeps room for the last designer check box.
+            using (unEdLPDataCheckSewer dialog = new unEdLPDataCheckSewer())
+            {
+                dialog.Show();
+                CheckBox diameter = (CheckBox)dialog.GetType().GetField("cbNodeInOutDiameter", BindingFlags.Instance | BindingFlags.NonPublic).GetValue(dialog);
+                Assert.True(diameter.Bottom <= diameter.Parent.Height, diameter.Bottom + " > " + diameter.Parent.Height);
+            }
         }
 
         [Fact]
