@@ -859,8 +859,8 @@ Module unEdStyleMain
             if(graphic_object_type = enumGraphicObjectType.UsekObjekt) then
                 hDc.DrawLines(pStroke,arrPoints)
             ElseIf(graphic_object_type = enumGraphicObjectType.LINESTRING3D) then
-                Dim rect As Rectangle=Rectangle.FromLTRB(arrPoints(0).X,arrPoints(0).Y,arrPoints(1).X,arrPoints(1).Y)
-                hDc.DrawArc(pStroke,rect,0.0f,0.0f)
+                ' An arc's vertexes are points along it, as its length and buffer take them.
+                hDc.DrawLines(pStroke,arrPoints)
             ElseIf(graphic_object_type = enumGraphicObjectType.GRIP) then
                 Dim arrTempPoints As Point() = nothing
                 unEdPointsOfCurves.GetPointsOf_BAZIER(arrPoints,arrTempPoints)

@@ -80,6 +80,9 @@ Namespace Style
             library.DrawUnEdStyleLineOnDC(g, "dash", {New Point(0, 80), New Point(100, 80)}, 1.0, 1000, NoPixelsInMM, New clsGraphicObjectEdgeStyle, enumGraphicObjectType.UsekObjekt)
             Assert.Equal(Color.Red.ToArgb, PixelAt(14, 80))
             Assert.Equal(Color.White.ToArgb, PixelAt(50, 80))
+            ' An arc is drawn through its vertexes, as the program measures and buffers it.
+            library.DrawUnEdStyleLineOnDC(g, "red", {New Point(0, 20), New Point(50, 5), New Point(100, 20)}, 1.0, 1000, NoPixelsInMM, New clsGraphicObjectEdgeStyle, enumGraphicObjectType.LINESTRING3D)
+            Assert.Equal(Color.Red.ToArgb, PixelAt(10, 17))
             Assert.Empty(host.Errors)
         End Sub
 
