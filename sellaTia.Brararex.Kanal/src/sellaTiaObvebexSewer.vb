@@ -940,8 +940,8 @@ Partial Public Class sellaTiaObvebexSewer
             ' Parts are filled greedily with whole segments. Example with limit 100 and segments
             ' 40, 50, 30, 70: 40+50=90 fits, and adding 30 gives 120, so part 1 (90) is exported
             ' and part 2 starts with the 30 segment. Then 30+70=100 is not more than 100, so it
-            ' stays in part 2.
-            If (LengthOfCutLongSection + LengthOfLinePart > MaxLengthOfLongSectionPart) Then
+            ' stays in part 2. A first segment longer than the limit starts part 1 on its own.
+            If PartOfThePipeline.Count > 0 AndAlso (LengthOfCutLongSection + LengthOfLinePart > MaxLengthOfLongSectionPart) Then
                 'EXPORT LONG SECTION SEQUENCY
                 ExportedFile = CreateLonSectionAndExportToDXF(sellaTiaLP, _
                                                               PartOfThePipeline, _

@@ -364,14 +364,27 @@ Namespace Kanal
             Assert.Equal({103.5, 103.5}, {"N3", "N2"}.Select(Function(n) CDbl(sellaTiaService.Table("k_uzel").Feature(n).DataRow("teren"))))
         End Sub
 
+        ''' <summary>
+        ''' Sewer A to DXF in parts of at most 60 m, as the sewer list's DXF button calls it for the folder chosen
+        ''' in its dialogue: the first pipe, bent to 78 m, is part 1 alone, and the other two are parts 2 and 3.
+        ''' </summary>
         <Fact>
         Public Sub LongProfileToDxfOffersTheSewerFormat()
             SewerNetwork.Build()
-            Using dxf As New sellaTiaObvebexLongProfDXF
+            Dim pipes As List(Of IFeature) = sellaTiaObvebexLongitudinalSection.GetLineFeaturesByQueryInTheRightOrder(GetListOfLineSystemFeatureTableNames("kanal"), "ENABLED=True and c_stoka='A'")
+            Dim bend As List(Of unEdPoint) = pipes(0).GraphicObject.Vertexes
+            bend.Insert(1, New unEdPoint((bend(0).X + bend(1).X) / 2, 30, 0))
+            Dim folder As String = IO.Path.Combine(IO.Path.GetTempPath(), "kanal_parts")
+            If IO.Directory.Exists(folder) Then IO.Directory.Delete(folder, True)
+            IO.Directory.CreateDirectory(folder)
+            Using sewers As New sellaTiaObvebexSewer, dxf As New sellaTiaObvebexLongProfDXF
+                sewers.Show()
                 dxf.Show()
                 Assert.Equal("sellaTiaLongProfileKanal.xml", IO.Path.GetFileName(dxf.DXFFormatFileName))
                 Assert.NotNull(New LongProfile.sellaTiaLongProfile(dxf.DXFFormatFileName))
+                sewers.GetType.GetMethod("CutAndCreateLonSectionAndExportToDXF", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(sewers, {New LongProfile.sellaTiaLongProfile(dxf.DXFFormatFileName), pipes, folder, "A", 60, False})
             End Using
+            Assert.Equal({"A_1.dxf", "A_2.dxf", "A_3.dxf"}, IO.Directory.GetFiles(folder).Select(Function(f) IO.Path.GetFileName(f)).OrderBy(Function(f) f))
         End Sub
 
         ''' <summary>
