@@ -130,8 +130,17 @@ Friend Module sellaTiaDMTGeoTiff
         End If
 
         If pt_array IsNot Nothing Then pt_array = Nothing
+        ImageWidth = 0
+        ImageLength = 0
+        NO_VALUE = -9999
+        BitsPerSample = 1
+        SamplesPerPixel = 1
+        SampleFormat = eFieldType.eSHORT
         Compression = 1
         TileWidth = 0
+        TileLength = 0
+        TileOffsets = Nothing
+        TileByteCounts = Nothing
         If ListOfDE IsNot Nothing Then
             ListOfDE.Clear()
             ListOfDE = Nothing

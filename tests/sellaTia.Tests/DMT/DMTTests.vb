@@ -63,6 +63,9 @@ Namespace DMT
             ' Header; the 2 x 2 heights 1..4 (16 bit) at 8; pixel scale at 16 and tie point at 40; the directory at 88.
             ' An LZW (compression 5) file, or a tiled one (tile width 2, its offset and count in place of the strip's),
             ' cannot be read and builds no model; the plain file after them, with no compression entry, is read.
+            ' A grid with no-data height 1 opened first leaves no such value behind: the plain file keeps its height 1.
+            IO.File.WriteAllLines(file, {"ncols 2", "nrows 2", "xllcorner 100", "yllcorner 200", "cellsize 10", "NODATA_value 1", "1 2", "3 4"})
+            sellaTiaDMTTin.LoadDMTModel(file)
             For Each extra As Integer() In {({259, 3, 1, 5}), ({322, 3, 1, 2}), Nothing}
                 Using w As New BinaryWriter(IO.File.Create(file))
                     w.Write(New Byte() {73, 73, 42, 0}) : w.Write(88)
