@@ -409,7 +409,12 @@ Friend Module sellaTiaDMTGeoTiff
             .Tag = Get2ByteUIntFromByteArray(byte_array, position)
             .Type = CType(Get2ByteIntFromByteArray(byte_array, position), eFieldType)
             .NumberOfValues = Get4ByteIntFromByteArray(byte_array, position)
-            .ValuesOffset = Get4ByteIntFromByteArray(byte_array, position)
+            If .Type = eFieldType.eSHORT AndAlso .NumberOfValues = 1 Then
+                .ValuesOffset = Get2ByteUIntFromByteArray(byte_array, position) 'a single SHORT stands in the first two bytes of the field
+                position += 2
+            Else
+                .ValuesOffset = Get4ByteIntFromByteArray(byte_array, position)
+            End If
         End With
         Return take_de
     End Function
@@ -639,7 +644,7 @@ Friend Module sellaTiaDMTGeoTiff
         ReDim int_array(count - 1)
 
         Dim data_UInt16(count - 1) As UInt16 'unsigned 16bit
-        If count > 0 Then Buffer.BlockCopy(byte_array, de.ValuesOffset, data_UInt16, 0, 2 * count)
+        If count > 0 Then Buffer.BlockCopy(GetValueBytesInMachineOrder(byte_array, de, count, 2), 0, data_UInt16, 0, 2 * count)
         For i As Integer = 0 To count - 1
             int_array(i) = data_UInt16(i)
         Next
@@ -648,7 +653,7 @@ Friend Module sellaTiaDMTGeoTiff
         Dim count As Integer = CountOfValuesInBuffer(byte_array, de, 4)
         ReDim int_array(count - 1)
 
-        If count > 0 Then Buffer.BlockCopy(byte_array, de.ValuesOffset, int_array, 0, 4 * count)
+        If count > 0 Then Buffer.BlockCopy(GetValueBytesInMachineOrder(byte_array, de, count, 4), 0, int_array, 0, 4 * count)
     End Sub
     Private Sub Read_FloatArray(ByVal byte_array() As Byte, ByVal de As cDirectoryEntry, ByRef double_array() As Double)
         Dim count As Integer = CountOfValuesInBuffer(byte_array, de, 4)
@@ -656,7 +661,7 @@ Friend Module sellaTiaDMTGeoTiff
 
         ' buffer di 2 single 32-bit
         Dim data_Single(count - 1) As Single '32bit floating point number
-        If count > 0 Then Buffer.BlockCopy(byte_array, de.ValuesOffset, data_Single, 0, 4 * count)
+        If count > 0 Then Buffer.BlockCopy(GetValueBytesInMachineOrder(byte_array, de, count, 4), 0, data_Single, 0, 4 * count)
         For i As Integer = 0 To count - 1
             double_array(i) = data_Single(i)
         Next
@@ -665,8 +670,19 @@ Friend Module sellaTiaDMTGeoTiff
     Private Sub Read_DoubleArray(ByVal byte_array() As Byte, ByVal de As cDirectoryEntry, ByRef double_array() As Double)
         Dim count As Integer = CountOfValuesInBuffer(byte_array, de, 8)
         ReDim double_array(count - 1)
-        If count > 0 Then Buffer.BlockCopy(byte_array, de.ValuesOffset, double_array, 0, 8 * count)
+        If count > 0 Then Buffer.BlockCopy(GetValueBytesInMachineOrder(byte_array, de, count, 8), 0, double_array, 0, 8 * count)
     End Sub
+    ''' <summary>The bytes of count values of value_size bytes at the entry's offset, each value turned to little-endian order in a big-endian file</summary>
+    Private Function GetValueBytesInMachineOrder(ByVal byte_array() As Byte, ByVal de As cDirectoryEntry, ByVal count As Integer, ByVal value_size As Integer) As Byte()
+        Dim value_bytes(count * value_size - 1) As Byte
+        Buffer.BlockCopy(byte_array, de.ValuesOffset, value_bytes, 0, count * value_size)
+        If ByteOrder = eByteOrder.BigEndian Then
+            For v As Integer = 0 To count - 1
+                Array.Reverse(value_bytes, v * value_size, value_size)
+            Next
+        End If
+        Return value_bytes
+    End Function
     Private Function Get2ByteIntFromByteArray(ByVal byte_array() As Byte, ByRef position As Integer) As Short
         '85, 83 = 21333
         ' buffer di 2 signed 16byte

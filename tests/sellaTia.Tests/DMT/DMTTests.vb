@@ -63,25 +63,32 @@ Namespace DMT
             ' Header; the 2 x 2 heights 1..4 (16 bit) at 8; pixel scale at 16 and tie point at 40; the directory at 88.
             ' An LZW (compression 5) file, or a tiled one (tile width 2, its offset and count in place of the strip's),
             ' cannot be read and builds no model; the plain file after them, with no compression entry, is read.
+            ' Each file is written little-endian ("II"), then big-endian ("MM"); a single SHORT fills the first two bytes of its entry.
             ' A grid with no-data height 1 opened first leaves no such value behind: the plain file keeps its height 1.
             IO.File.WriteAllLines(file, {"ncols 2", "nrows 2", "xllcorner 100", "yllcorner 200", "cellsize 10", "NODATA_value 1", "1 2", "3 4"})
             sellaTiaDMTTin.LoadDMTModel(file)
-            For Each extra As Integer() In {({259, 3, 1, 5}), ({322, 3, 1, 2}), Nothing}
-                Using w As New BinaryWriter(IO.File.Create(file))
-                    w.Write(New Byte() {73, 73, 42, 0}) : w.Write(88)
-                    For Each z As Short In {1, 2, 3, 4} : w.Write(z) : Next
-                    For Each d As Double In {10, 10, 0, 0, 0, 0, 100, 220, 0} : w.Write(d) : Next
-                    Dim entries()() As Integer = {({256, 3, 1, 2}), ({257, 3, 1, 2}), ({258, 3, 1, 16}), ({273, 4, 1, 8}), ({279, 4, 1, 8}), ({339, 3, 1, 1}), ({33550, 12, 3, 16}), ({33922, 12, 6, 40})}
-                    If extra IsNot Nothing Then entries = entries.Append(extra).ToArray()
-                    If extra IsNot Nothing AndAlso extra(0) = 322 Then entries(3)(0) = 324 : entries(4)(0) = 325
-                    w.Write(CShort(entries.Length))
-                    For Each e As Integer() In entries : w.Write(CUShort(e(0))) : w.Write(CShort(e(1))) : w.Write(e(2)) : w.Write(e(3)) : Next
-                    w.Write(0)
-                End Using
-                sellaTiaDMTTin.ListOfPoints.Clear()
-                sellaTiaDMTTin.ListOfTriangles.Clear()
-                sellaTiaDMTTin.LoadDMTModel(file)
-                Assert.Equal(If(extra Is Nothing, {"105 215 1", "115 215 2", "105 205 3", "115 205 4"}, {}), sellaTiaDMTTin.ListOfPoints.Select(Function(p) $"{p.X} {p.Y} {p.Z}"))
+            For Each order As Byte In New Byte() {73, 77}
+                For Each extra As Integer() In {({259, 3, 1, 5}), ({322, 3, 1, 2}), Nothing}
+                    Using w As New BinaryWriter(IO.File.Create(file))
+                        Dim put As Action(Of Byte()) = Sub(bytes) w.Write(If(order = 77, bytes.Reverse().ToArray(), bytes))
+                        w.Write(New Byte() {order, order}) : put(BitConverter.GetBytes(42S)) : put(BitConverter.GetBytes(88))
+                        For Each z As Short In {1, 2, 3, 4} : put(BitConverter.GetBytes(z)) : Next
+                        For Each d As Double In {10, 10, 0, 0, 0, 0, 100, 220, 0} : put(BitConverter.GetBytes(d)) : Next
+                        Dim entries()() As Integer = {({256, 3, 1, 2}), ({257, 3, 1, 2}), ({258, 3, 1, 16}), ({273, 4, 1, 8}), ({279, 4, 1, 8}), ({339, 3, 1, 1}), ({33550, 12, 3, 16}), ({33922, 12, 6, 40})}
+                        If extra IsNot Nothing Then entries = entries.Append(extra).ToArray()
+                        If extra IsNot Nothing AndAlso extra(0) = 322 Then entries(3)(0) = 324 : entries(4)(0) = 325
+                        put(BitConverter.GetBytes(CShort(entries.Length)))
+                        For Each e As Integer() In entries
+                            put(BitConverter.GetBytes(CUShort(e(0)))) : put(BitConverter.GetBytes(CShort(e(1)))) : put(BitConverter.GetBytes(e(2)))
+                            If e(1) = 3 Then put(BitConverter.GetBytes(CUShort(e(3)))) : put(New Byte(1) {}) Else put(BitConverter.GetBytes(e(3)))
+                        Next
+                        w.Write(0)
+                    End Using
+                    sellaTiaDMTTin.ListOfPoints.Clear()
+                    sellaTiaDMTTin.ListOfTriangles.Clear()
+                    sellaTiaDMTTin.LoadDMTModel(file)
+                    Assert.Equal(If(extra Is Nothing, {"105 215 1", "115 215 2", "105 205 3", "115 205 4"}, {}), sellaTiaDMTTin.ListOfPoints.Select(Function(p) $"{p.X} {p.Y} {p.Z}"))
+                Next
             Next
         End Sub
 
