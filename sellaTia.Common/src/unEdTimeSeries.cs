@@ -96,8 +96,8 @@ namespace sellaTia.Common
                         }
                     }
 
-                    //WINDOWS no header
-                    else if (sRowArray.Length == 3 && sRowArray2.Length == 3)
+                    //WINDOWS no header, the time possibly followed by an AM/PM marker
+                    else if ((sRowArray.Length == 3 && sRowArray2.Length == 3) || (sRowArray.Length == 4 && sRowArray2.Length == 4 && !string.Equals(sRowArray[0], "Time")))
                     {
                         DateTime g;
                         // If row 0 already parses as a date it is data, so the no-header parser is
@@ -170,7 +170,8 @@ namespace sellaTia.Common
                     //ETS + value in feet (ELCF=1) example: 12/30/1899  5:30:00 PM	209.902
                     else if (sFileArray[0].Trim().Split(delimiters, StringSplitOptions.RemoveEmptyEntries).Length == 1 &&
                              sFileArray[1].Trim().Split(delimiters, StringSplitOptions.RemoveEmptyEntries).Length == 1 &&
-                             sFileArray[2].Trim().Split(delimiters, StringSplitOptions.RemoveEmptyEntries).Length == 3 &&
+                             (sFileArray[2].Trim().Split(delimiters, StringSplitOptions.RemoveEmptyEntries).Length == 3 ||
+                              sFileArray[2].Trim().Split(delimiters, StringSplitOptions.RemoveEmptyEntries).Length == 4) &&
                              int.TryParse(sFileArray[1], out numberOfTimeSeriesRows))
                     {
                         // Row 1 holds the count of data rows, which must parse as an integer to
@@ -656,8 +657,8 @@ namespace sellaTia.Common
         }
 
         /// <summary>
-        /// Expects exactly three fields: date, time, value. A time with a separate AM/PM marker
-        /// gives four fields and the row is rejected.
+        /// Expects three fields: date, time, value; or four, where a separate AM/PM marker follows
+        /// the time.
         /// </summary>
         private static bool ProcessTextLineOfTimeSeries_WINDOWS_ETS(string[] sRowArray, ref double x, ref double y)
         {
@@ -666,14 +667,14 @@ namespace sellaTia.Common
             try
             {
                 DateTime dt;
-                if (sRowArray.Length == 3)
+                if (sRowArray.Length == 3 || sRowArray.Length == 4)
                 {
                     // Parsing uses the current culture, so day/month order follows the machine's
                     // settings.
-                    if (DateTime.TryParse(string.Format("{0} {1}", sRowArray[0], sRowArray[1]), out dt))
+                    if (DateTime.TryParse(string.Join(" ", sRowArray, 0, sRowArray.Length - 1), out dt))
                     {
                         x = dt.ToOADate();
-                        if (Double.TryParse(unEdCommonMain.StringToNumber(sRowArray[2]), out y))
+                        if (Double.TryParse(unEdCommonMain.StringToNumber(sRowArray[sRowArray.Length - 1]), out y))
                         {
                             return true;
                         }

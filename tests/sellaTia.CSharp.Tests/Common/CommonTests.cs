@@ -306,6 +306,18 @@ namespace sellaTia.CSharp.Tests.Common
             Assert.True(Data.OpenFileOfTimeSeries(dsf0, ref x, ref y));
             Assert.Equal(new[] { 20.0, 21.0, 22.0, 23.0 }, y);
             Assert.Equal(new DateTime(2012, 8, 8, 11, 30, 0).ToOADate(), x[0], 9);
+            // A time followed by a separate AM/PM marker, headerless and under an ETS header (a name, then the row count).
+            string ets = Path.GetTempFileName();
+            string[] pmRows = rows.Select((r, i) => r + " PM " + (30 + i)).ToArray();
+            File.WriteAllText(headerless, string.Join(Environment.NewLine, pmRows));
+            File.WriteAllText(ets, string.Join(Environment.NewLine, new[] { "Level", "4" }.Concat(pmRows)));
+            foreach (string file in new[] { headerless, ets })
+            {
+                x = y = null;
+                Assert.True(Data.OpenFileOfTimeSeries(file, ref x, ref y));
+                Assert.Equal(new[] { 30.0, 31.0, 32.0, 33.0 }, y);
+                Assert.Equal(new DateTime(2012, 8, 8, 23, 30, 0).ToOADate(), x[0], 9);
+            }
         }
 
         private static bool ReportsTheLine(string log)
