@@ -1285,10 +1285,11 @@ Module unEdDataXML
             ' default_value leaves DBNull on load.
             If Not String.Equals(column.DefaultValue.GetType.FullName, "System.DBNull") Then xmlItem.SetAttribute("default_value", column.DefaultValue.ToString())
             If String.Equals(column.DataType.FullName, "System.String") Then xmlItem.SetAttribute("max_length", column.MaxLength.ToString())
-            ' Unique and auto_increment are written only when true; the reader treats a missing
-            ' attribute as False.
+            ' Unique, auto_increment and primary_key are written only when true; the reader treats
+            ' a missing attribute as False.
             If column.Unique Then xmlItem.SetAttribute("unique", column.Unique.ToString())
             If column.AutoIncrement Then xmlItem.SetAttribute("auto_increment", column.AutoIncrement.ToString())
+            If Array.IndexOf(column.Table.PrimaryKey, column) >= 0 Then xmlItem.SetAttribute("primary_key", True.ToString())
         Catch ex As Exception
             GlobalWriteError("unEdDataXML:CreateTableColumnElement", ex, "", "unEd")
         End Try

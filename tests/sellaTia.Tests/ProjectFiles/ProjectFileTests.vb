@@ -82,7 +82,7 @@ Namespace ProjectFiles
         End Sub
 
         ''' <summary>
-        ''' The project as text: tables with their style, columns (type, length, decimals) and rows (bytes as Base64), then the
+        ''' The project as text: tables with their style, columns (type, length, decimals), key and rows (bytes as Base64), then the
         ''' relations, label definitions and, when asked, the plans and thematic maps.
         ''' </summary>
         Private Shared Function DescribeProject(with_thematic_maps_and_plans As Boolean) As String
@@ -93,7 +93,7 @@ Namespace ProjectFiles
                 For Each c As DataColumn In t.DataTable.Columns
                     sb.AppendFormat(" {0}:{1}:{2}:{3}", c.ColumnName, c.DataType.Name, c.MaxLength, c.ExtendedProperties("decimals"))
                 Next
-                sb.AppendLine()
+                sb.Append(" key ").AppendLine(String.Join(",", t.DataTable.PrimaryKey.Select(Function(c) c.ColumnName)))
                 For Each r As DataRow In t.DataTable.Rows
                     For Each v As Object In r.ItemArray
                         sb.Append(" ").Append(If(TypeOf v Is Byte(), Convert.ToBase64String(CType(v, Byte())), v.ToString))
@@ -135,6 +135,8 @@ Namespace ProjectFiles
             Assert.Equal(New Double() {110, 70}, {objTables("points").Feature("P2").GraphicObject.Vertex(0).X, objTables("points").Feature("P2").GraphicObject.Vertex(0).Y})
 
             BuildProject()
+            ' a keyed table, as a label table is keyed by UNEDID
+            objTables("points").DataTable.PrimaryKey = {objTables("points").DataTable.Columns("UNEDID")}
             built = DescribeProject(False)
             ApplicationInfo.ProjectName = Path.Combine(folder, "project.xml")
             unEdDataXML.SaveDataStructureFile()
