@@ -153,6 +153,13 @@ Namespace MapWindow
             Assert.True(objTables("pipes").Feature("P2").Enabled)
             edit_menu.mnuEditRedo.PerformClick()
             Assert.False(objTables("pipes").Feature("P2").Enabled)
+            ' a history cleared, as with the project: a new delete is the only edit left to undo
+            unEdHistory.Clear()
+            ClickAt(30, 15)
+            Assert.False(objTables("pipes").Feature("P1").Enabled)
+            edit_menu.mnuEditUndo.PerformClick()
+            Assert.True(objTables("pipes").Feature("P1").Enabled)
+            Assert.False(edit_menu.mnuEditUndo.Enabled)
         End Sub
 
         ''' <summary>
