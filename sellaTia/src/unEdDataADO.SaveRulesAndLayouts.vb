@@ -481,7 +481,8 @@ CheckPrimaryKey:
                     Dim iReturn As Integer = daUpdate.Update(dtChanges)
                     ' When the batch update reports no affected rows, each changed row is replayed
                     ' as a literal SQL statement. The statement is built by putting the parameter
-                    ' values into the ? marks in order; null and date values are bound as parameters.
+                    ' values into the ? marks in order; null and date values are bound as parameters,
+                    ' and a null byte value is written as NULL.
                     If iReturn = 0 AndAlso .DataTable.PrimaryKey.Length > 0 Then
                         For index As Integer = 0 To dtChanges.Rows.Count - 1
                             If dtChanges.Rows(index).RowState = DataRowState.Added Then
@@ -511,8 +512,8 @@ CheckPrimaryKey:
                                         Case OleDb.OleDbType.Binary, OleDb.OleDbType.VarBinary, OleDb.OleDbType.LongVarBinary
                                             ' Bytes become a hex literal: {&H1A, &H2B} gives
                                             ' "1A-2B" from BitConverter and "0x1A2B" once the
-                                            ' dashes are removed.
-                                            strSQL = strSQL.Substring(0, iReturn) & "0x" & BitConverter.ToString(CType(cmd.Parameters.Item(ip).Value, Byte())).Replace("-", "") & strSQL.Substring(iReturn + 1)
+                                            ' dashes are removed. A null becomes NULL.
+                                            strSQL = strSQL.Substring(0, iReturn) & If(IsDBNull(cmd.Parameters.Item(ip).Value), "NULL", "0x" & BitConverter.ToString(CType(cmd.Parameters.Item(ip).Value, Byte())).Replace("-", "")) & strSQL.Substring(iReturn + 1)
                                         Case Else
                                             ' Null and date values keep their ? mark and are passed
                                             ' as parameters of the statement.
