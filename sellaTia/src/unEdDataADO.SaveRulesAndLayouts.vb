@@ -516,13 +516,15 @@ CheckPrimaryKey:
                                             strSQL = strSQL.Substring(0, iReturn) & If(IsDBNull(cmd.Parameters.Item(ip).Value), "NULL", "0x" & BitConverter.ToString(CType(cmd.Parameters.Item(ip).Value, Byte())).Replace("-", "")) & strSQL.Substring(iReturn + 1)
                                         Case Else
                                             ' Null and date values keep their ? mark and are passed
-                                            ' as parameters of the statement.
+                                            ' as parameters of the statement. Other values are
+                                            ' written in the invariant culture, so 1.5 keeps its
+                                            ' decimal point under a decimal-comma culture.
                                             If IsDBNull(cmd.Parameters.Item(ip).Value) OrElse TypeOf cmd.Parameters.Item(ip).Value Is Date Then
                                                 Dim prm As New OleDbParameter("p" & (lstParams.Count + 1).ToString, cmd.Parameters.Item(ip).OleDbType)
                                                 prm.Value = cmd.Parameters.Item(ip).Value
                                                 lstParams.Add(prm)
                                             Else
-                                                strSQL = strSQL.Substring(0, iReturn) & cmd.Parameters.Item(ip).Value & strSQL.Substring(iReturn + 1)
+                                                strSQL = strSQL.Substring(0, iReturn) & Convert.ToString(cmd.Parameters.Item(ip).Value, Globalization.CultureInfo.InvariantCulture) & strSQL.Substring(iReturn + 1)
                                             End If
                                     End Select
                                     iPos = strSQL.Length - iTail
