@@ -782,8 +782,9 @@ namespace sellaTia.Brararex.Voda
                 segmentLength = unEdObvebexMain.LengthOfPolyline(ListOfUsek[i].GraphicObject.Vertexes);
                 // When the next segment would overflow the current part, the part is written and
                 // that segment starts the next one. With segments 40, 30, 50 and a limit of 60 the
-                // parts are [40], [30], [50], starting at stations 0, 40 and 70.
-                if (partLength + segmentLength > MaxLengthOfLongSectionPart)
+                // parts are [40], [30], [50], starting at stations 0, 40 and 70. A first segment
+                // longer than the limit starts part 1 on its own.
+                if (list.Count > 0 && (partLength + segmentLength > MaxLengthOfLongSectionPart))
                 {
                     result = CreateLongSectionAndExportToDXF(ref unEdLP, list, SelectedDirectory, $"{LongSectionName}_{partNumber}", GetTerrainBreaks, Stationing);
                     list.Clear();

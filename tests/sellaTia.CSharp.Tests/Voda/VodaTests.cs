@@ -480,7 +480,7 @@ namespace sellaTia.CSharp.Tests.Voda
         /// <summary>
         /// The list shows the main; its map line is the main's 300 m; its long profile (version 5)
         /// runs from J3 at 0 m to R1 at 300 m and tells of the node under the mouse; its DXF holds
-        /// the profile's nodes.
+        /// the profile's nodes, and cut into parts of 60 m its three pipes are parts 1 to 3.
         /// </summary>
         [Fact]
         public void WaterMain_IsListed_MappedAtItsLength_AndItsLongProfileDrawsAndWritesDxf()
@@ -511,6 +511,12 @@ namespace sellaTia.CSharp.Tests.Voda
             string text = File.ReadAllText(file);
             Assert.Contains("SECTION", text);
             foreach (string id in new[] { "R1", "J1", "J2", "J3" }) Assert.Contains(id, text);
+
+            // Cut into parts of at most 60 m, as the DXF button does for the folder chosen: each 100 m pipe is a part of its own, the first one part 1.
+            string parts = Directory.CreateDirectory(Path.Combine(Output, "parts")).FullName;
+            foreach (string old in Directory.GetFiles(parts)) File.Delete(old);
+            form.GetType().GetMethod("CutAndCreateLonSectionAndExportToDXF", BindingFlags.Instance | BindingFlags.NonPublic).Invoke(form, new object[] { arguments[0], arguments[1], parts, "A", 60, false });
+            Assert.Equal(new[] { "A_1.dxf", "A_2.dxf", "A_3.dxf" }, Directory.GetFiles(parts).Select(Path.GetFileName).OrderBy(f => f));
         }
 
         /// <summary>
