@@ -418,8 +418,8 @@ Module sellaTiaBOBOTimeSeries
                     End If
                 End If
 
-            ElseIf (sFirstLine.Length = 3) AndAlso (sSecondLine.Length = 3) Then
-                'windows ets with/without header
+            ElseIf ((sFirstLine.Length = 3) AndAlso (sSecondLine.Length = 3)) OrElse ((sFirstLine.Length = 4) AndAlso (sSecondLine.Length = 4) AndAlso Not String.Equals(sFirstLine(0), "Time")) Then
+                'windows ets with/without header, the time possibly followed by an AM/PM marker
                 Dim dblTemp As DateTime
                 ' If the first two fields of line one parse together as a date and time, the file
                 ' is taken as having no header line. Otherwise line one is treated as a header.
@@ -466,7 +466,8 @@ Module sellaTiaBOBOTimeSeries
                     GetTimeSeries_WINDOWS_WithHeader(sArrayFileContext, listOfX, listOfY)
                 ElseIf sArrayFileContext(0).Trim.Split(sSeperator, StringSplitOptions.RemoveEmptyEntries).Length = 1 AndAlso
                         sArrayFileContext(1).Trim.Split(sSeperator, StringSplitOptions.RemoveEmptyEntries).Length = 1 AndAlso
-                        sArrayFileContext(2).Trim.Split(sSeperator, StringSplitOptions.RemoveEmptyEntries).Length = 3 AndAlso
+                        (sArrayFileContext(2).Trim.Split(sSeperator, StringSplitOptions.RemoveEmptyEntries).Length = 3 OrElse
+                         sArrayFileContext(2).Trim.Split(sSeperator, StringSplitOptions.RemoveEmptyEntries).Length = 4) AndAlso
                         Int32.TryParse(sArrayFileContext(1), iTemp) Then
                     'windows ets with header
                     GetTimeSeries_ETS_WithHeader(sArrayFileContext, listOfX, listOfY)
@@ -830,13 +831,14 @@ Module sellaTiaBOBOTimeSeries
     End Function
     Private Function ProcessTextLineOfTimeSeries_WINDOWS_ETS(ByVal sRowArray() As String, ByRef x As Double, ByRef y As Double) As Boolean
         Try
-            If (sRowArray.Length = 3) Then
+            If (sRowArray.Length = 3) OrElse (sRowArray.Length = 4) Then
                 Dim dtmTemp As DateTime
-                ' Date and time are joined with a space and parsed in the current culture. The
-                ' value goes through StringToNumber first.
-                If Date.TryParse(String.Format("{0} {1}", sRowArray(0), sRowArray(1)), dtmTemp) Then
+                ' Date and time, and an AM/PM marker where one follows the time, are joined with
+                ' spaces and parsed in the current culture. The value, the last field, goes through
+                ' StringToNumber first.
+                If Date.TryParse(String.Join(" ", sRowArray, 0, sRowArray.Length - 1), dtmTemp) Then
                     x = dtmTemp.ToOADate
-                    If Double.TryParse(StringToNumber(sRowArray(2)), y) Then
+                    If Double.TryParse(StringToNumber(sRowArray(sRowArray.Length - 1)), y) Then
                         Return True
                     End If
                 End If

@@ -393,6 +393,27 @@ Namespace BOBO
         End Sub
 
         ''' <summary>
+        ''' The plug-in's own time-series reader (the comparison reads through CommonData): rows of date, time, an
+        ''' AM/PM marker and value, headerless and under an ETS header (a name, then the row count), give every point;
+        ''' a DSF0 file whose header of four fields starts with "Time" still gives the fourth field of its rows.
+        ''' </summary>
+        <Fact>
+        Public Sub TimeSeriesFile_RowsWithAnAmPmMarker_GiveEveryPoint()
+            Dim rows() As String = Enumerable.Range(0, 4).Select(Function(i) String.Format("2012-08-08 11:{0}:00", 30 + 5 * i)).ToArray
+            Dim pmRows() As String = rows.Select(Function(r, i) r & " PM " & (30 + i)).ToArray
+            Dim headerless As String = Path.Combine(folder, "pm.txt"), ets As String = Path.Combine(folder, "ets.txt"), dsf0 As String = Path.Combine(folder, "dsf0.txt")
+            File.WriteAllText(headerless, String.Join(vbCrLf, pmRows))
+            File.WriteAllText(ets, String.Join(vbCrLf, {"Level", "4"}.Concat(pmRows)))
+            File.WriteAllText(dsf0, String.Join(vbCrLf, {"Time Water Level [m]"}.Concat(rows.Select(Function(r, i) r & " 464.5 " & (30 + i)))))
+            For Each name As String In {headerless, ets, dsf0}
+                Dim x As List(Of Double) = Nothing, y As List(Of Double) = Nothing
+                Assert.True(sellaTiaBOBOTimeSeries.OpenFileOfTimeSeries(name, "", x, y))
+                Assert.Equal({30.0, 31.0, 32.0, 33.0}, y)
+                Assert.Equal(New DateTime(2012, 8, 8, If(name = dsf0, 11, 23), 30, 0).ToOADate, x(0), 9)
+            Next
+        End Sub
+
+        ''' <summary>
         ''' The host's Admin item "BOBO - export all TS": one text file per series of a feature in the project;
         ''' the empty series is listed in the error file, the one of a feature not in the project is left out.
         ''' </summary>
